@@ -1,0 +1,678 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Linq;
+using System.Windows.Forms;
+using AlsaVo;
+using LightningChartLib.WinForms.Charting;
+using LightningChartLib.WinForms.Charting.Axes;
+using GallaNor;
+using ElneTix;
+using LandaVik;
+using RemotableChartValueGetSetInterface;
+
+namespace ZentaRio
+{
+    public partial class ELVENOChart : UserControl
+    {
+        /// <summary>
+        /// Suspends or restores every grid event handler this control listens to, so bulk edits of
+        /// grid cells do not re-enter the per-cell handlers. Calls must be paired: true then false.
+        /// </summary>
+        public void LockSeriesDataGridEvents(bool lockFlag)
+        {
+            if (lockFlag)
+            {
+                // Only the first lock detaches the handlers. Detaching twice is harmless in .NET,
+                // but attaching twice would fire every handler twice, so the counter gates the
+                // restore below.
+                if (EventsSuspendCount == 0)
+                {
+                    seriesDataGrid.SuspendLayout();
+                    seriesDataGrid.CellDoubleClick -= HandleGridCellClick;
+                    seriesDataGrid.CellClick -= jwneTSQZu2H;
+                    seriesDataGrid.CellContentClick -= OnCellContentClick;
+                    seriesDataGrid.CurrentCellDirtyStateChanged -= OnSeriesGridCurrentCellChanged;
+                    seriesDataGrid.CellValueChanged -= OnCellValueChanged;
+                    seriesDataGrid.CellMouseDown -= OnCellMouseDown;
+                    seriesDataGrid.SelectionChanged -= OnSeriesSelectionChanged;
+                    seriesDataGrid.Sorted -= HandleGridSortChanged;
+                    seriesDataGrid.ColumnDisplayIndexChanged -= OnColumnDisplayIndexChanged;
+                    seriesDataGrid.CellMouseEnter -= OnGridCellSelected;
+                    seriesDataGrid.CellMouseLeave -= AtdeAgvasaN;
+                    seriesDataGrid.DataError -= oXpeT75Tetx;
+                    seriesDataGrid.VisibleChanged -= HandleGridResize;
+                    EventsSuspendCount++;
+                }
+            }
+            else if (EventsSuspendCount == 1)
+            {
+                seriesDataGrid.CellDoubleClick += HandleGridCellClick;
+                seriesDataGrid.CellClick += jwneTSQZu2H;
+                seriesDataGrid.CellContentClick += OnCellContentClick;
+                seriesDataGrid.CurrentCellDirtyStateChanged += OnSeriesGridCurrentCellChanged;
+                seriesDataGrid.CellValueChanged += OnCellValueChanged;
+                seriesDataGrid.CellMouseDown += OnCellMouseDown;
+                seriesDataGrid.SelectionChanged += OnSeriesSelectionChanged;
+                seriesDataGrid.Sorted += HandleGridSortChanged;
+                seriesDataGrid.ColumnDisplayIndexChanged += OnColumnDisplayIndexChanged;
+                seriesDataGrid.CellMouseEnter += OnGridCellSelected;
+                seriesDataGrid.CellMouseLeave += AtdeAgvasaN;
+                seriesDataGrid.DataError += oXpeT75Tetx;
+                seriesDataGrid.VisibleChanged += HandleGridResize;
+                // ResumeLayout pairs with the SuspendLayout in the lock branch, so the grid lays
+                // out once after the bulk change.
+                seriesDataGrid.ResumeLayout();
+                EventsSuspendCount--;
+            }
+        }
+        private void OnCellMouseDown(object e, DataGridViewCellMouseEventArgs o)
+        {
+            ShowContextMenu(o.Button, o.RowIndex, o.ColumnIndex);
+        }
+
+        /// <summary>
+        /// e is the mouse button, o the row index and r the column index of the clicked cell. The
+        /// menu is rebuilt from scratch on every right click.
+        /// </summary>
+        private void ShowContextMenu(MouseButtons e, int o, int r)
+        {
+            if (e == MouseButtons.Right)
+            {
+                // CREATE CONTEXTUAL MENU FOR DATAGRID
+
+                var s = GetSelectedVisibleRowIndices().ToList();
+                // With no selected visible rows there is nothing for any menu entry to act on, so
+                // no menu is shown.
+                if (s.Count == 0)
+                {
+                    return;
+                }
+
+                // Clearing the items also drops the Click handlers attached to the old items, so
+                // handlers do not pile up across right clicks.
+                n4PeprDtY3W.Items.Clear();
+                n4PeprDtY3W.Items.Add(LanguageAndUIStaticClass.Tr("ChannelDetails")).Click += ShowChannelDetails;
+                n4PeprDtY3W.Items.Add(LanguageAndUIStaticClass.Tr("AutoMinMax")).Click += AutoMinMax;
+
+                // The copy-to-all entry only makes sense with two or more selected channels.
+                // Header clicks have a column index of -1 and are excluded here.
+                if (s.Count > 1 && r >= 0)
+                {
+                    switch (seriesDataGrid.Columns[r].Name ?? "")
+                    {
+                        case "VisibleC":
+                        case "MinimumC":
+                        case "MaximumC":
+                        case "SegmentC":
+                        case "AxisIsVisibleC":
+                        case "FormatC":
+                        case "ThicknessC":
+                        case "LineTypeC":
+                            {
+                                // Right Click in a cell that supports copy to all
+                                if (o >= 0 && r >= 0)
+                                {
+                                    // The clicked cell is remembered here because by the time the
+                                    // menu item is clicked, the mouse position and current cell
+                                    // may have moved.
+                                    contextColumnIndex = r;
+                                    contextRowIndex = o;
+                                    n4PeprDtY3W.Items.Add(LanguageAndUIStaticClass.Tr("ApplyCellValueToAllSelectedChannels") + " (" + seriesDataGrid.Columns[r].HeaderText + " = " + seriesDataGrid.Rows[o].Cells[r].Value + ")").Click += ApplyCellValueToAllSelectedChannels;
+                                }
+                                break;
+                            }
+                    }
+                }
+
+                // The menu is placed relative to this control. The cursor's screen position is
+                // shifted by the control's Left and by its Top plus the owner form's top, then
+                // moved 30 pixels down.
+                n4PeprDtY3W.Show(this, new Point(Cursor.Position.X - Left, Cursor.Position.Y + 30 - (Top + OwnerForm.ActualTop())));
+            }
+        }
+        /// <summary>
+        /// Copies the value of the cell remembered at right-click time into the same column of
+        /// every selected visible row.
+        /// </summary>
+        private void ApplyCellValueToAllSelectedChannels(object Sender, EventArgs e)
+        {
+            var o = GetSelectedVisibleRowIndices().ToList();
+            if (o.Count == 0)
+            {
+                return;
+            }
+
+            // The indices stay at -1 or at old values unless a supported cell was right-clicked.
+            // This guard covers the -1 case only.
+            if (contextColumnIndex >= 0 && contextRowIndex >= 0)
+            {
+                string r = seriesDataGrid.Columns[contextColumnIndex].Name;
+                object s = seriesDataGrid.Rows[contextRowIndex].Cells[contextColumnIndex].Value;
+
+                ApplyGridValueToSeries(o, r, s);
+            }
+        }
+        /// <summary>
+        /// e holds the row indices, o the column name and r the value to write. Grid events stay
+        /// locked for the whole batch, so the chart is updated once by the per-column code below,
+        /// not once per cell by the grid handlers.
+        /// </summary>
+        private void ApplyGridValueToSeries(List<int> e, string o, object r)
+        {
+            if (e.Count == 0)
+            {
+                return;
+            }
+
+            LockSeriesDataGridEvents(true);
+
+            BeginChartUpdate();
+
+            // The != here compares object references, because r is typed object. Boxed values that
+            // are equal can still count as different, so the write may happen even when the values
+            // match; that is harmless.
+            foreach (int t in e)
+            {
+                //  If the values are not equal, so don't update the same values
+                if (seriesDataGrid.Rows[t].Visible && seriesDataGrid.Rows[t].Cells[o].Value != r)
+                {
+                    seriesDataGrid.Rows[t].Cells[o].Value = r;
+                }
+            }
+
+            // Magari non è elegante ma per tutte quelle che serve fare un update del grafico con un update del generale setting on value commit
+            // ho semplicemente scritto lo stesso codice che ho scritto negli eventi value changed delle datagridview
+            switch (o ?? "")
+            {
+                case "VisibleC":
+                    {
+                        // grafici rigenerati per aggiornamenti dati sui gridevents
+                        ResetActiveSegment();
+                        // ------------------------------------------------------
+                        foreach (int t in e)
+                        {
+                            DataGridViewRow i = seriesDataGrid.Rows[t];
+                            if (i.Visible)
+                            {
+                                // The GUID in the hidden GUIDC column is the key for every
+                                // SeriesData call.
+                                string GUIDs = Convert.ToString(i.Cells["GUIDC"].Value);
+                                bool q = Convert.ToBoolean(i.Cells["VisibleC"].Value);
+                                SeriesData.SetSeriesVisible(GUIDs, q);
+
+                                if (!q)
+                                {
+                                    // In compacted list mode a hidden channel also leaves the
+                                    // grid. It is deselected too, so later selection-based actions
+                                    // skip it.
+                                    if (ListaCanaliCompattata)
+                                    {
+                                        i.Visible = false;
+                                        i.Selected = false;
+                                    }
+                                }
+                                else
+                                {
+                                    // Turning a channel visible marks it as managed, so it takes
+                                    // part in later processing.
+                                    if (!SeriesData.GetManaged(GUIDs))
+                                    {
+                                        SeriesData.SetManaged(GUIDs, true);
+                                    }
+                                }
+                            }
+                        }
+
+                        // Label widths are recomputed because the set of visible channels changed.
+                        RecalculateLabelWidths();
+                        RegenChartSeriesAndAxesVisibility_WithChartUpdate();
+                        SetSeriesSegment();
+                        // ------------------------------------------------------
+                        break;
+                    }
+
+                case "AxisIsVisibleC":
+                    {
+                        // grafici rigenerati per aggiornamenti dati sui gridevents
+                        ResetActiveSegment();
+                        // ------------------------------------------------------
+                        foreach (int t in e)
+                        {
+                            DataGridViewRow i = seriesDataGrid.Rows[t];
+                            if (i.Visible)
+                            {
+                                string GUIDs = Convert.ToString(i.Cells["GUIDC"].Value);
+                                bool a = Convert.ToBoolean(i.Cells["AxisIsVisibleC"].Value);
+                                SeriesData.SetAxisVisible(GUIDs, a);
+                            }
+                        }
+
+                        RegenChartSeriesAndAxesVisibility_WithChartUpdate();
+                        SetSeriesSegment();
+                        // ------------------------------------------------------
+                        break;
+                    }
+
+                case "MinimumC":
+                case "MaximumC":
+                    {
+                        // The value is parsed once, then re-rendered per row using that row's own
+                        // format, so each channel keeps its own display precision.
+                        double c = ToDoubleValue(r);
+                        foreach (int t in e)
+                        {
+                            DataGridViewRow i = seriesDataGrid.Rows[t];
+                            if (i.Visible)
+                            {
+                                i.Cells[o].Value = c.ToString(Convert.ToString(i.Cells["FormatC"].Value));
+                                // Each Min/Max cell goes through the normal single-cell edit path.
+                                // The grid handlers are locked, so that path is called by hand.
+                                ApplyGridCellEdit(i.Cells[o].RowIndex, i.Cells[o].ColumnIndex);
+                            }
+                        }
+
+                        break;
+                    }
+
+                case "FormatC":
+                    {
+                        foreach (int t in e)
+                        {
+                            if (seriesDataGrid.Rows[t].Visible)
+                            {
+                                string GUIDs = Convert.ToString(seriesDataGrid.Rows[t].Cells["GUIDC"].Value);
+                                string Format = Convert.ToString(seriesDataGrid.Rows[t].Cells["FormatC"].Value);
+
+                                if (SeriesData.GetFormat(GUIDs) != Format)
+                                {
+                                    SeriesData.SetFormat(GUIDs, Format);
+                                    // The chart is refreshed only for channels whose format really
+                                    // changed.
+                                    RefreshAfterFormatChange();
+                                }
+                            }
+                        }
+
+
+                        break;
+                    }
+
+                case "SegmentC":
+                    {
+                        // grafici rigenerati per aggiornamenti dati sui gridevents
+                        ResetActiveSegment();
+                        // ------------------------------------------------------
+                        foreach (int t in e)
+                        {
+                            DataGridViewRow i = seriesDataGrid.Rows[t];
+                            if (i.Visible)
+                            {
+                                // The grid shows segments starting at 1, while SeriesData stores
+                                // them starting at 0. For example, a cell value of 3 becomes
+                                // segment 2.
+                                int k = Convert.ToInt32(i.Cells["SegmentC"].Value) - 1;
+                                string GUIDs = Convert.ToString(i.Cells["GUIDC"].Value);
+                                ResetActiveSegment();
+                                // The stored segment is clamped before the comparison, so an
+                                // out-of-range stored value that clamps to the target is not
+                                // rewritten.
+                                if (ClampSegment(GUIDs, SeriesData.GetSegment(GUIDs)) != k)
+                                {
+                                    SeriesData.SetSegment(GUIDs, k);
+                                }
+                            }
+                        }
+
+                        SetSeriesSegment();
+                        mainChart.Invalidate();
+                        // ------------------------------------------------------
+                        break;
+                    }
+
+                case "ThicknessC":
+                    {
+                        foreach (int t in e)
+                        {
+                            if (seriesDataGrid.Rows[t].Visible)
+                            {
+                                string GUIDs = Convert.ToString(seriesDataGrid.Rows[t].Cells["GUIDC"].Value);
+                                int Thickness = Convert.ToInt32(seriesDataGrid.Rows[t].Cells["ThicknessC"].Value);
+                                if (SeriesData.GetThickness(GUIDs) != Thickness)
+                                {
+                                    SeriesData.SetThickness(GUIDs, Thickness);
+                                }
+                            }
+                        }
+
+                        SetSeriesThickness();
+                        // ------------------------------------------------------
+                        break;
+                    }
+
+                case "LineTypeC":
+                    {
+                        foreach (int t in e)
+                        {
+                            if (seriesDataGrid.Rows[t].Visible)
+                            {
+                                string GUIDs = Convert.ToString(seriesDataGrid.Rows[t].Cells["GUIDC"].Value);
+                                string LineType = Convert.ToString(seriesDataGrid.Rows[t].Cells["LineTypeC"].Value);
+                                int ni = -1;
+                                // The line type is stored as the position of the text within the
+                                // combo cell's item list. If the text is not found, ni stays -1
+                                // and the series is left unchanged.
+                                var c = (DataGridViewComboBoxCell)seriesDataGrid.Rows[t].Cells["LineTypeC"];
+                                for (int i = 0, loopTo1 = c.Items.Count - 1; i <= loopTo1; i++)
+                                {
+                                    if (c.Items[i].ToString() == LineType)
+                                    {
+                                        ni = i;
+                                        break;
+                                    }
+                                }
+
+                                if (ni >= 0)
+                                {
+                                    if (SeriesData.GetLineType(GUIDs) != ni)
+                                    {
+                                        int prevLineType = SeriesData.GetLineType(GUIDs);
+                                        // ApplySeriesLineType is given both the old and the new
+                                        // index, so it can undo the previous style.
+                                        ApplySeriesLineType(GUIDs, prevLineType, ni);
+                                    }
+                                }
+                            }
+                        }
+
+                        break;
+                    }
+            }
+
+            // The closing steps run for every column, including columns that have no case above.
+            UpdateCursorDisplay(-1); // this refresh bottom grid markers areas/sizes
+
+            EndChartUpdate();
+            // Writing cell values can disturb the grid's sort, so the user's sort is restored
+            // before the grid events are re-attached.
+            RestoreGridSortSettings();
+            SeriesDataGrid_SelectionChanged_ForQuickGrid_Code();
+            OnDataRefreshed();
+
+            LockSeriesDataGridEvents(false);
+        }
+        private void AutoMinMax(object Sender, EventArgs e)
+        {
+            var o = GetSelectedVisibleRowIndices().ToList();
+            if (o.Count == 0)
+            {
+                return;
+            }
+
+            LockSeriesDataGridEvents(true);
+
+            BeginChartUpdate();
+            BeginOverviewUpdate();
+
+            // This check is always true after the early return above.
+            if (o.Count >= 1)
+            {
+                foreach (int s in o)
+                {
+                    string t = Convert.ToString(seriesDataGrid.Rows[s].Cells["GUIDC"].Value);
+                    if (t != "")
+                    {
+                        // A failure on one channel is swallowed, so the others still get their
+                        // range.
+                        try
+                        {
+                            var noYAxisRangeChangeEvent = false;
+                            AutoMinMaxGuids(t, noYAxisRangeChangeEvent);
+                        }
+                        catch
+                        {
+                        }
+                    }
+                }
+            }
+
+
+            // grafici rigenerati per aggiornamenti dati sui gridevents
+
+            EndChartUpdate();
+            EndOverviewUpdate();
+
+            // ------------------------------------------------------
+
+
+            RestoreGridSortSettings();
+            SeriesDataGrid_SelectionChanged_ForQuickGrid_Code();
+
+            LockSeriesDataGridEvents(false);
+        }
+
+        /// <summary>
+        /// Sets the channel's range to its data min and max. A flat channel, where max minus min is
+        /// below 0.0001, is widened by 1 on each side so the axis does not collapse. For example,
+        /// 5..5 becomes 4..6.
+        /// </summary>
+        public void AutoMinMaxGuids(string GUIDs, bool noYAxisRangeChangeEvent)
+        {
+            double minimum = SeriesData.GetMinimumValue(GUIDs);
+            double maximum = SeriesData.GetMaximumValue(GUIDs);
+            if (Math.Abs(minimum - maximum) < 0.0001d)
+            {
+                minimum -= 1.0d;
+                maximum += 1.0d;
+            }
+
+            SeriesData.SetMinimum(GUIDs, minimum);
+            SeriesData.SetMaximum(GUIDs, maximum);
+
+            int nIndex;
+
+            nIndex = GetAssignYAxisIndex(mainChart, GUIDs);
+            // When asked, the range-changed handler is detached during SetRange so the
+            // programmatic change is not treated as a user zoom. It is re-attached right after.
+            if (noYAxisRangeChangeEvent)
+            {
+                mainChart.ViewXY.YAxes[nIndex].RangeChanged -= OnYAxisRangeChanged;
+            }
+
+            mainChart.ViewXY.YAxes[nIndex].SetRange(SeriesData.GetMinimum(GUIDs), SeriesData.GetMaximum(GUIDs));
+            if (noYAxisRangeChangeEvent)
+            {
+                mainChart.ViewXY.YAxes[nIndex].RangeChanged += OnYAxisRangeChanged;
+            }
+
+            // The second chart gets the same range using the main chart's axis index, which
+            // assumes both charts share one axis order.
+            FIrewG9u3lO.ViewXY.YAxes[nIndex].SetRange(SeriesData.GetMinimum(GUIDs), SeriesData.GetMaximum(GUIDs));
+
+            int nRow = GetDataGridRowIndexFromGUID(GUIDs);
+
+            // These cells use the invariant culture, while the Min/Max copy path above uses the
+            // current culture.
+            seriesDataGrid.Rows[nRow].Cells["MinimumC"].Value = SeriesData.GetMinimum(GUIDs).ToString(SeriesData.GetFormat(GUIDs), System.Globalization.CultureInfo.InvariantCulture);
+            seriesDataGrid.Rows[nRow].Cells["MaximumC"].Value = SeriesData.GetMaximum(GUIDs).ToString(SeriesData.GetFormat(GUIDs), System.Globalization.CultureInfo.InvariantCulture);
+
+            UpdateMinMaxCellColors(nRow, GUIDs);
+        }
+
+        /// <summary>
+        /// Builds a plain-text report for every selected visible channel and shows it in an
+        /// external viewer.
+        /// </summary>
+        private void ShowChannelDetails(object e, EventArgs o)
+        {
+            var r = GetSelectedVisibleRowIndices().ToList();
+            if (r.Count == 0)
+            {
+                return;
+            }
+
+            string s = "";
+            foreach (int t in r)
+            {
+                string u = Convert.ToString(seriesDataGrid.Rows[t].Cells["GUIDC"].Value);
+                if (u != "")
+                {
+                    try
+                    {
+                        int Count = SeriesData.GetXValuesCount(u);
+                        s += LanguageAndUIStaticClass.Tr("ChName") + ": " + SeriesData.GetChannelDisplayName(u) + "\r\n" + LanguageAndUIStaticClass.Tr("ChFactoryName") + ": " + SeriesData.GetChannelFactoryName(u) + "\r\n" + LanguageAndUIStaticClass.Tr("ChDeviceName") + ": " + SeriesData.GetDeviceName(u) + "\r\n" + LanguageAndUIStaticClass.Tr("ChIDSymbol") + ": " + SeriesData.GetIDSymbol(u) + "\r\n" + LanguageAndUIStaticClass.Tr("Unit") + ": " + SeriesData.GetUnit(u) + "\r\n\r\n";
+                        // The file index is shown only when two files are loaded; with one file it
+                        // tells the user nothing.
+                        if (LoadedFileCount == 2)
+                        {
+                            s += LanguageAndUIStaticClass.Tr("FileIndex") + ": " + SeriesData.GetSide(u).ToString().Trim() + "\r\n\r\n";
+                        }
+
+                        s += LanguageAndUIStaticClass.Tr("Sample_Count") + ": " + Count + "\r\n";
+
+                        var iSIDE = SeriesData.GetSide(u);
+                        // Sampling-rate and value statistics need samples and a positive duration
+                        // for the channel's side.
+                        if (Count > 0 && Duration[(int)iSIDE] > 0d)
+                        {
+                            if (SeriesData.GetSamplingRateIsVariable(u))
+                            {
+                                s += LanguageAndUIStaticClass.Tr("Average_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetAverageSamplingRate(u), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n" + LanguageAndUIStaticClass.Tr("Minimum_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMinimumSamplingRate(u), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n" + LanguageAndUIStaticClass.Tr("Maximum_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMaximumSamplingRate(u), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n";
+                            }
+                            else
+                            {
+                                s += LanguageAndUIStaticClass.Tr("Constant_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMaximumSamplingRate(u), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n";
+                            }
+
+                            s += "\r\n";
+                            s += LanguageAndUIStaticClass.Tr("Minimum_Value") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMinimumValue(u), 6, ".") + "\r\n" + LanguageAndUIStaticClass.Tr("Maximum_Value") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMaximumValue(u), 6, ".") + "\r\n";
+                            s += "\r\n";
+                        }
+                    }
+                    catch
+                    {
+                    }
+                }
+
+                s += "\r\n";
+            }
+
+            // The owner form is disabled while the viewer is open, so the grid cannot change under
+            // the report. It is re-enabled after the viewer exits.
+            OwnerForm.Enabled = false;
+            EvneZa.ShowTemporaryTextContentInDefaultApplicationOrECTRTFEditorAndWaitForExit(s);
+            OwnerForm.Enabled = true;
+        }
+        private void OnCellContentClick(object e, DataGridViewCellEventArgs o)
+        {
+            HandleColorCellClick(o.RowIndex, o.ColumnIndex);
+        }
+
+        private void HandleColorCellClick(int e, int o)
+        {
+            // In case of color cell clicked
+            if (o == seriesDataGrid.Columns["ColorC"].Index)
+            {
+                string GUIDs = Convert.ToString(seriesDataGrid.Rows[e].Cells["GUIDC"].Value);
+                Color c = SeriesData.GetColor(GUIDs);
+                var colorDialog = new ColorDialog() { Color = c };
+                if (colorDialog.ShowDialog(this) == DialogResult.OK)
+                {
+                    c = colorDialog.Color;
+                    SeriesData.SetColor(GUIDs, c);
+                    SetLineColor(GUIDs, c);
+                    int nIndex = GetAssignYAxisIndex(mainChart, GUIDs);
+                    if (nIndex >= 0)
+                    {
+                        // Pure white on a white background, or pure black on a dark background, is
+                        // swapped so the axis stays visible. The chosen colour is still stored
+                        // unchanged.
+                        mainChart.ViewXY.YAxes[nIndex].AxisColor = AdaptColorToBackground(c);
+                    }
+
+                    if (seriesDataGrid.Rows[e].Cells["ColorC"].Style.BackColor != AdaptColorToBackground(c))
+                    {
+                        seriesDataGrid.Rows[e].Cells["ColorC"].Style.BackColor = AdaptColorToBackground(c);
+                    }
+                }
+            }
+
+            BeginChartUpdate();
+            UpdateCursorDisplay(-1); // this refresh bottom grid markers areas/sizes
+            EndChartUpdate();
+
+        }
+
+        /// <summary>
+        /// Only exact White or Black is swapped. Near-white colours pass through unchanged. The
+        /// setting defaults to a white background when it is missing.
+        /// </summary>
+        private Color AdaptColorToBackground(Color e)
+        {
+            Color o = e;
+            if (SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("WhiteBackground", bool.TrueString).settingValue == bool.TrueString)
+            {
+                if (o == Color.White)
+                {
+                    o = Color.Black;
+                }
+            }
+            else if (o == Color.Black)
+            {
+                o = Color.White;
+            }
+
+            return o;
+        }
+        public void RegenChartSeriesAndAxesVisibility_WithChartUpdate()
+        {
+            BeginChartUpdate();
+            BeginOverviewUpdate();
+
+            SyncSeriesAndAxisVisibility();
+            // this allow cursor disposition and adapts colors respect to white background
+
+            FixYAxesPositionMainChart_WithoutMainChartUpdate();
+
+            UpdateCursorDisplay(-1); // this refresh bottom grid markers areas/sizes
+            EndChartUpdate();
+            EndOverviewUpdate();
+        }
+
+        private void SyncSeriesAndAxisVisibility()
+        {
+            // Pushes the visibility stored in SeriesData to the series in both charts and to the
+            // main chart's Y axes. The charts are touched only where their state differs.
+            for (int row = 0; row < seriesDataGrid.Rows.Count; row++)
+            {
+                string GUIDs = Convert.ToString(seriesDataGrid.Rows[row].Cells["GUIDC"].Value);
+                if (GUIDs != "")
+                {
+                    if (GetSeriesVisible(mainChart, GUIDs) != SeriesData.GetSeriesVisible(GUIDs))
+                    {
+                        ResetActiveSegment();
+                        SetSeriesVisible(mainChart, GUIDs, SeriesData.GetSeriesVisible(GUIDs));
+                        SetSeriesVisible(FIrewG9u3lO, GUIDs, SeriesData.GetSeriesVisible(GUIDs));
+                    }
+
+                    int nIndexYAxis = GetAssignYAxisIndex(mainChart, GUIDs);
+                    if (nIndexYAxis >= 0)
+                    {
+                        // An axis is shown only when both the axis and its series are visible, so
+                        // hiding a channel also hides its axis.
+                        if (mainChart.ViewXY.YAxes[nIndexYAxis].Visible != (SeriesData.GetAxisVisible(GUIDs) && SeriesData.GetSeriesVisible(GUIDs)))
+                        {
+                            ResetActiveSegment();
+                            mainChart.ViewXY.YAxes[nIndexYAxis].Visible = SeriesData.GetAxisVisible(GUIDs) && SeriesData.GetSeriesVisible(GUIDs);
+                        }
+                    }
+                }
+            }
+        }
+
+        private void OnCellValueChanged(object e, DataGridViewCellEventArgs o)
+        {
+            ApplyGridCellEdit(o.RowIndex, o.ColumnIndex);
+        }
+    }
+}

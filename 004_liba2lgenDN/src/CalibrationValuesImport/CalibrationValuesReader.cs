@@ -1,0 +1,210 @@
+using lib_a2lgen_DN;
+using static lib_a2lgen_DN.A2LGen;
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Text;
+using System.Text.RegularExpressions;
+
+namespace CalibrationValuesImport
+{
+    /// <summary>
+    /// Reads exportable rows of the "CalibrationValues" table into Characteristic2 items, keyed by
+    /// FactoryName and ordered by ordinal name; every rejected row is reported in messages and
+    /// clears success.
+    /// </summary>
+    class CalibrationValuesReader
+    {
+        /// <summary>
+        /// Collects every group id seen on any row, including rows that are later rejected or not
+        /// exportable.
+        /// </summary>
+        internal readonly HashSet<string> GroupIds;
+        internal readonly Dictionary<string,Characteristic2> CalibrationValues;
+        /// <summary>
+        /// Any row that fails the checks sets success to false, but the remaining rows are still
+        /// read, so all problems are reported in one pass.
+        /// </summary>
+        internal CalibrationValuesReader(DataSet dataSet, int languageIndex, StringBuilder messages, out bool success)
+        {
+            GroupIds = new HashSet<string>();
+            CalibrationValues = new Dictionary<string, Characteristic2>();
+            success = true;
+            var validItems = new Dictionary<string, Characteristic2>();
+            // With languageIndex 2 the localized name and description are taken from columns
+            // "VarNameL2" and "DescL2"; a column absent from the table leaves the matching field
+            // unset.
+            var varNameColumn = "VarNameL" + languageIndex;
+            var descriptionColumn = "DescL" + languageIndex;
+            // The empty filter selects all rows, sorted by FactoryName, so messages come out in
+            // name order.
+            foreach (var row in dataSet.Tables["CalibrationValues"].Select("", "FactoryName"))
+            {
+                // Defaults apply when the table lacks a column; IsDerived starts true, so a table
+                // without "Exportable" treats every row as exportable, and Limit starts null so
+                // the type-based default below can tell it was not supplied.
+                Characteristic2 item = new Characteristic2()
+                {
+                    Tags = new List<string>(),
+                    IsDerived = true,
+                    Group = "",
+                    Comment = "",
+                    Reference = "",
+                    Version = "",
+                    Author = "",
+                    Revision = "",
+                    IsLocked = false,
+                    IsEnabled = false,
+                    IsValid = false,
+                    Timeout = 0,
+                    Category = "",
+                    Limit = null
+                };
+                foreach (DataColumn column in dataSet.Tables["CalibrationValues"].Columns)
+                {
+                    if (column.ColumnName == "FactoryName")
+                        item.Name = (string)row[column];
+                    else if (column.ColumnName == "Address")
+                        item.ColumnCount = Convert.ToUInt32(Convert.ToString(row[column]), 16);
+                    else if (column.ColumnName == varNameColumn)
+                        item.Unit = (string)row[column];
+                    else if (column.ColumnName == descriptionColumn)
+                    {
+                        item.Format2 = (string)row[column];
+                        // Quotes are escaped and line breaks removed because the description is
+                        // written inside a quoted string on one line.
+                        item.Format2 = item.Format2.ReplaceDoubleQuoteWithEscapeSequence().RemoveNewLine();
+                    }
+                    else if (column.ColumnName == "Type")
+                        item.Index = Convert.ToUInt32(row[column]);
+                    else if (column.ColumnName == "Var_Unit")
+                        item.Label = (string)row[column];
+                    else if (column.ColumnName == "NByte")
+                        item.RowCount = Convert.ToUInt32(row[column]);
+                    else if (column.ColumnName == "Var_Min")
+                        item.Min = (double)row[column];
+                    else if (column.ColumnName == "Var_Max")
+                        item.Max = (double)row[column];
+                    else if (column.ColumnName == "Var_MinEdit")
+                        item.Step = (double)row[column];
+                    else if (column.ColumnName == "Var_MaxEdit")
+                        item.DefaultValue = (double)row[column];
+                    else if (column.ColumnName == "Var_Format")
+                        item.Alias = (string)row[column];
+                    else if (column.ColumnName == "Signed")
+                        item.IsFixed = (bool)row[column];
+                    else if (column.ColumnName == "ELFVarType")
+                        item.IsReadOnly = Convert.ToUInt32(row[column]) == 3;
+                    else if (column.ColumnName == "GroupID")
+                    {
+                        // Group ids are separated by ';', so "A;B" gives tags A and B; an empty
+                        // cell adds one empty id.
+                        item.Target = (string)row[column];
+                        var groups = item.Target.Split(';').ToList();
+                        item.Tags.AddRange(groups);
+                        foreach (var group in groups)
+                            GroupIds.Add(group);
+                    }
+                    else if (column.ColumnName == "Var_ScalingID")
+                        item.Source = (string)row[column];
+                    else if (column.ColumnName == "Var_FormulaID")
+                        item.Owner = (string)row[column];
+                    else if (column.ColumnName == "Exportable")
+                        item.IsDerived = (bool)row[column];
+                    else if (column.ColumnName == "Open")
+                        item.IsHidden = (bool)row[column];
+                    else if (column.ColumnName == "SubType")
+                        item.Precision = Convert.ToInt32(row[column]);
+                    else if (column.ColumnName == "Notes")
+                    {
+                        item.Category = (string)row[column];
+                        // Notes keep their line breaks and only have quotes escaped.
+                        item.Category = item.Category.ReplaceDoubleQuoteWithEscapeSequence();
+                    }
+                    else if (column.ColumnName == "ECT_FactoryName")
+                        item.Group = (string)row[column];
+                    else if (column.ColumnName == "ECT_VarName_0")
+                        item.Comment = (string)row[column];
+                    else if (column.ColumnName == "ECT_VarName_1")
+                        item.Reference = (string)row[column];
+                    else if (column.ColumnName == "ECT_Description_0")
+                    {
+                        item.Version = (string)row[column];
+                        item.Version = item.Version.ReplaceDoubleQuoteWithEscapeSequence().RemoveNewLine();
+                    }
+                    else if (column.ColumnName == "ECT_Description_1")
+                    {
+                        item.Author = (string)row[column];
+                        item.Author = item.Author.ReplaceDoubleQuoteWithEscapeSequence().RemoveNewLine();
+                    }
+                    else if (column.ColumnName == "ECT_ASAPName")
+                        item.Revision = (string)row[column];
+                    else if (column.ColumnName == "ASAP3UsesELFAddress")
+                        item.IsLocked = (bool)row[column];
+                    else if (column.ColumnName == "IsArray")
+                        item.IsEnabled = Convert.ToBoolean(row[column]);
+                    else if (column.ColumnName == "UseMaxSize")
+                        item.IsValid = Convert.ToBoolean(row[column]);
+                    else if (column.ColumnName == "NByteSingleValue")
+                        item.Timeout = Convert.ToUInt32(row[column]);
+                    else if (column.ColumnName == "Var_RepresentationType")
+                        item.Limit = Convert.ToUInt32(row[column]);
+                }
+                // The default only applies when "Var_RepresentationType" was missing; a value read
+                // from the table is kept as is.
+                if (item.Limit == null)
+                {
+                    switch (item.Index)
+                    {
+                        // Types 1 and 10 get 256 when IsFixed is set, otherwise 0; types 6 and 50
+                        // always get 1024; any other type keeps a null Limit.
+                        case 10:
+                        case 1:                            
+                            item.Limit = item.IsFixed ? 256u : 0u;                            
+                            break;
+                        case 6:
+                        case 50:
+                            item.Limit = 1024u;                            
+                            break;
+                    }
+                } 
+                // Rows flagged not exportable are skipped entirely: they are neither checked nor
+                // reported.
+                if (item.IsDerived)
+                {
+                    var match = Regex.Match(item.Name, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase);
+                    // A row is rejected when its name is not a valid identifier, its size is 0,
+                    // its type is not 1, 6, 10 or 50, or it has type 1 with no scaling id.
+                    if (!match.Success || item.RowCount == 0 || (item.Index != 1 && item.Index != 6 && item.Index != 10 && item.Index != 50) || (item.Index == 1 && string.IsNullOrEmpty(item.Source)))
+                    {
+                        messages.Append("Sw Name: ").Append(item.Name).Append(" - Type: ").Append(item.Index).Append(" - Size: ").Append(item.RowCount).Append(StaticClass.NewLine);
+                        if (!Regex.Match(item.Name, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
+                            messages.Append("   Factory name is not compliant to ANSI C rule").Append(StaticClass.NewLine);
+                        if (item.RowCount == 0)
+                            messages.Append("   Size is 0.").Append(StaticClass.NewLine);
+                        // A type 1 row with an empty scaling id is rejected, yet none of the lines
+                        // below names that reason.
+                        if (item.Index != 1 && item.Index != 6 && item.Index != 10 && item.Index != 50)
+                            messages.Append($"   Incorrect type, should be {1}, {6}, {10}, {50}.").Append(StaticClass.NewLine);
+                        messages.Append(StaticClass.NewLine);
+                        success = false;
+                    }
+                    else if (!validItems.ContainsKey(item.Name))
+                        validItems.Add(item.Name, item);
+                }
+            }
+            // The names are re-sorted with the ordinal comparer and inserted in that order, so the
+            // dictionary is filled in ordinal order rather than in the culture-based order used by
+            // Select.
+            string[] names = new string[validItems.Count];
+            int i = 0;
+            foreach (var entry in validItems)
+                names[i++] = entry.Key;
+            Array.Sort(names, StringComparer.Ordinal);
+            for (i = 0; i < names.Length; i++)
+                if (validItems.TryGetValue(names[i], out var value))
+                    CalibrationValues.Add(names[i], value);
+        }
+    }
+}

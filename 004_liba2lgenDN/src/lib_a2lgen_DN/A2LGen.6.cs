@@ -1,0 +1,550 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Text.RegularExpressions;
+using static lib_a2lgen_DN.StaticClass;
+
+namespace lib_a2lgen_DN
+{
+    public partial class A2LGen
+    {
+        /// <summary>
+        /// A2Lのテキスト(Characteristick)を作成する
+        /// </summary>
+        private void WriteCharacteristic(Characteristic axis, bool specificKemoku)
+        {
+            // The three COMPU_METHOD blocks are written before the CHARACTERISTIC opens, so they
+            // sit ahead of it in the output. The order of the three calls matters:
+            // WriteValueCompuMethod ends by opening the bkpX COMPU_METHOD header, and
+            // WriteBreakPoint1CompuMethod writes only that block's body and its end. Reordering or
+            // dropping either call leaves an unbalanced block.
+            string recordLayout = "";
+            string n = Indent(0);
+            // The scalings returned here feed the fixed-axis point calculation below. When the
+            // unit is found in compuTabNames, the scaling is the identity (Minimum 1, Maximum 0,
+            // Step 0, Resolution 1), so each point is emitted unchanged.
+            WriteValueCompuMethod(axis, n, out ScalingEntry valueScaling, out string valueFormat);
+            WriteBreakPoint1CompuMethod(axis, n, out ScalingEntry xScaling, out string xFormat);
+            WriteBreakPoint2CompuMethod(axis, n, out ScalingEntry yScaling, out string yFormat);
+
+            output.Append(n).Append("/begin CHARACTERISTIC ");
+            output.Append(axis.FactoryName).Append(NewLine);
+            output.Append(n).Append("\t").Append("\"").Append(axis.VarFormat).Append("\"").Append(NewLine);
+            output.Append(n).Append("\t").Append("MAP").Append(NewLine);
+            output.Append(n).Append("\t").Append("0x").Append(axis.ByteSize.ToString("X")).Append(NewLine);
+
+            // The record layout depends only on ElementSize and IsArray. Size 3 arrays use the
+            // equidistant byte layout, size 3 scalars use byte or signed byte, and size 5 uses
+            // word or signed word. Any other size, such as 8, leaves the layout empty.
+            if (axis.ElementSize == 3 && axis.IsArray)
+            {
+                recordLayout = "MapByteEqui";
+            }
+            else if (axis.ElementSize == 3 && !axis.IsArray)
+            {
+                recordLayout = !axis.IsSigned ? "MapByte" : "MapSignedByte";
+            }
+            else if (axis.ElementSize == 5)
+            {
+                recordLayout = !axis.IsSigned ? "MapWord" : "MapSignedWord";
+            }
+
+            output.Append(n).Append("\t").Append(recordLayout).Append(NewLine);
+            output.Append(n).Append("\t").Append("0").Append(NewLine);
+            output.Append(n).Append("\t").Append(axis.FactoryName).Append(".val.CONV").Append(NewLine);
+            // The edit limits form the normal range. EXTENDED_LIMITS below carries the wider
+            // MinValue and MaxValue range.
+            output.Append(n).Append("\t").Append(FormatDouble(axis.MinEditValue)).Append(NewLine);
+            output.Append(n).Append("\t").Append(FormatDouble(axis.MaxEditValue)).Append(NewLine);
+
+
+            output.Append(n).Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
+            output.Append(n).Append("\t").Append(FormatDouble(axis.MinValue)).Append(NewLine);
+            output.Append(n).Append("\t").Append(FormatDouble(axis.MaxValue)).Append(NewLine);
+            output.Append(n).Append("\t").Append("FORMAT ").Append(valueFormat).Append(NewLine);
+
+            // DISPLAY_IDENTIFIER is written only when VarUnit matches IdentifierPattern, ignoring
+            // case. Otherwise the keyword is omitted entirely.
+            Regex r = new Regex(IdentifierPattern, RegexOptions.IgnoreCase);
+            if (r.Match(axis.VarUnit).Success)
+            {
+                output.Append(n).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(axis.VarUnit).Append(NewLine);
+            }
+
+            output.Append(n).Append("\t").Append("/begin AXIS_DESCR /* bkpX */").Append(NewLine);
+            string strFormerAXis;
+            // The input quantity for the X axis is chosen in this order: an explicit
+            // ReferenceChannel, then the global value looked up from AsapName (only when
+            // specificKemoku is set), then NO_INPUT_QUANTITY. The single & evaluates both
+            // operands, which has no side effect here.
+            if (!string.IsNullOrEmpty(axis.ReferenceChannel))
+            {
+                strFormerAXis = axis.ReferenceChannel;
+            }
+            else if ((!string.IsNullOrEmpty(axis.AsapName)) & specificKemoku)
+            {
+                strFormerAXis = GetMbGlobalValue(axis.AsapName);
+            }
+            else
+            {
+                strFormerAXis = "NO_INPUT_QUANTITY";
+            }
+
+            // The size 3 array case uses FIX_AXIS so it matches the MapByteEqui layout chosen
+            // above. Its axis points are then listed in FIX_AXIS_PAR_LIST instead of being read
+            // from memory.
+            if (axis.ElementSize == 3 && axis.IsArray)
+            {
+                output.Append(n).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
+            }
+            else
+            {
+                output.Append(n).Append("\t").Append("\t").Append("STD_AXIS ").Append(strFormerAXis).Append(NewLine);
+            }
+
+            //ここから軸の処理
+            output.Append(n).Append("\t").Append("\t").Append(axis.FactoryName).Append(".bkpX.CONV").Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(axis.BreakPointCount).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPointMinEdit)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPointMaxEdit)).Append(NewLine);
+
+            output.Append(n).Append("\t").Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPointMin)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPointMax)).Append(NewLine);
+
+            output.Append(n).Append("\t").Append("\t").Append("FORMAT ").Append(xFormat).Append(NewLine);
+            if (axis.ElementSize == 3 && axis.IsArray)
+            {
+                output.Append(n).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
+                // The points are clamped to the integer range that GetIntegerBounds derives from
+                // EndAddress and IsSigned, so an out-of-range value is written at the limit.
+                GetIntegerBounds((int)axis.EndAddress, axis.IsSigned, out double lowerBound, out double upperBound);
+                // The axis points are evenly spaced from BreakPointMin to BreakPointMax. For
+                // example, min 0, max 100 and 5 points give a spacing of 25 and the points 0, 25,
+                // 50, 75, 100. With a count of 1, the division yields an infinite or NaN spacing
+                // in double arithmetic rather than an exception.
+                double distance = (axis.BreakPointMax - axis.BreakPointMin) / (axis.BreakPointCount - 1);
+                for (int i = 0; i < axis.BreakPointCount; i++)
+                {
+                    double fy = axis.BreakPointMin + distance * i;
+                    // This applies the same rational function written as COEFFS: internal =
+                    // (-Resolution*phys + Maximum) / (Step*phys - Minimum). With the identity
+                    // scaling it becomes (-fy + 0) / (0 - 1) = fy. With Resolution 1, Maximum 0,
+                    // Step 0 and Minimum -0.5, the physical value 10 gives 20.
+                    double bkpY = (-xScaling.Resolution * fy + xScaling.Maximum) / (xScaling.Step * fy - xScaling.Minimum);
+                    if (bkpY > upperBound)
+                    {
+                        bkpY = upperBound;
+                    }
+                    else if (bkpY < lowerBound)
+                    {
+                        bkpY = lowerBound;
+                    }
+                    output.Append(n).Append("\t").Append("\t").Append("\t").Append(FormatDouble(bkpY)).Append(NewLine);
+                }
+                output.Append(n).Append("\t").Append("\t").Append("/end FIX_AXIS_PAR_LIST").Append(NewLine);
+            }
+
+            // A Flags value of 0 simply means no MONOTONY entry is written. Only a non-zero value
+            // with no text mapping is counted as an error.
+            string monotony = MonotonyText(axis.Flags);
+            if (!string.IsNullOrEmpty(monotony))
+            {
+                output.Append(n).Append("\t").Append("\t").Append("MONOTONY ").Append(monotony).Append(NewLine);
+            }
+            else if (axis.Flags != 0)
+            {
+                errors.Append("BreakPoint1_Monotonicity out of range! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                errorCount++;
+            }
+            output.Append(n).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
+
+            output.Append(n).Append("\t").Append("/begin AXIS_DESCR /* bkpY */").Append(NewLine);
+            // The Y axis uses the same fallback order as X, with BreakPointReferenceChannel first
+            // and then ElfAddressName.
+            if (!string.IsNullOrEmpty(axis.BreakPointReferenceChannel))
+            {
+                strFormerAXis = axis.BreakPointReferenceChannel;
+            }
+            else if (!string.IsNullOrEmpty(axis.ElfAddressName) & specificKemoku)
+            {
+                strFormerAXis = GetMbGlobalValue(axis.ElfAddressName);
+            }
+            else
+            {
+                strFormerAXis = "NO_INPUT_QUANTITY";
+            }
+
+            if (axis.ElementSize == 3 && axis.IsArray)
+            {
+                output.Append(n).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
+            }
+            else
+            {
+                output.Append(n).Append("\t").Append("\t").Append("STD_AXIS ").Append(strFormerAXis).Append(NewLine);
+            }
+
+            output.Append(n).Append("\t").Append("\t").Append(axis.FactoryName).Append(".bkpY.CONV").Append(NewLine);
+            // For the Y axis, Layout is the point count. BreakPoint2MinEdit and Scale are the edit
+            // limits, and Resolution and Offset are the extended limits. The fixed-point list
+            // below spans Resolution to Offset.
+            output.Append(n).Append("\t").Append("\t").Append(axis.Layout).Append(NewLine);
+
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint2MinEdit)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.Scale)).Append(NewLine);
+
+            output.Append(n).Append("\t").Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.Resolution)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.Offset)).Append(NewLine);
+
+            output.Append(n).Append("\t").Append("\t").Append("FORMAT ").Append(yFormat).Append(NewLine);
+            if (axis.ElementSize == 3 && axis.IsArray)
+            {
+                output.Append(n).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
+                GetIntegerBounds((int)axis.EndAddress, axis.IsSigned, out double lowerBound, out double upperBound);
+                // The spacing is computed as for X but over Resolution to Offset with Layout
+                // points. For example, 10 to 40 with 4 points gives 10, 20, 30, 40.
+                double distance = (axis.Offset - axis.Resolution) / (axis.Layout - 1);
+                for (int i = 0; i < axis.Layout; i++)
+                {
+                    double fy = axis.Resolution + distance * i;
+                    double bkpY = (-yScaling.Resolution * fy + yScaling.Maximum) / (yScaling.Step * fy - yScaling.Minimum);
+                    if (bkpY > upperBound)
+                    {
+                        bkpY = upperBound;
+                    }
+                    else if (bkpY < lowerBound)
+                    {
+                        bkpY = lowerBound;
+                    }
+                    output.Append(n).Append("\t").Append("\t").Append("\t").Append(FormatDouble(bkpY)).Append(NewLine);
+                }
+                output.Append(n).Append("\t").Append("\t").Append("/end FIX_AXIS_PAR_LIST").Append(NewLine);
+            }
+
+            monotony = MonotonyText(axis.Monotonicity);
+            if (!string.IsNullOrEmpty(monotony))
+            {
+                output.Append(n).Append("\t").Append("\t").Append("MONOTONY ").Append(monotony).Append(NewLine);
+            }
+            else if (axis.Monotonicity != 0)
+            {
+                errors.Append("BreakPoint2_Monotonicity out of range! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                errorCount++;
+            }
+            output.Append(n).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
+
+            if (kICFvC9tunk.hasASAP1B == true)
+            {
+                output.Append(n).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(NewLine);
+                // The DP_BLOB holds the size in hex followed by the start address.
+                output.Append(n).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(axis.ByteSize.ToString("X")).Append(" ").Append(FormatPlain(axis.StartAddress)).Append(NewLine);
+                output.Append(n).Append("\t").Append("/end IF_DATA").Append(NewLine);
+            }
+
+            if (kICFvC9tunk.hasCANAPE == true)
+            {
+                output.Append(n).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("100").Append(NewLine);
+                string linkName = axis.FactoryName;
+                // Brackets in the name are rewritten for LINK_MAP, so "a[2]" becomes "a._2_".
+                linkName = linkName.Replace("[", "._");
+                linkName = linkName.Replace("]", "_");
+                output.Append(n).Append("\t").Append("\t").Append("LINK_MAP ").Append(linkName).Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("0x").Append(axis.ByteSize.ToString("X")).Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("0x0").Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("0").Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("0x0").Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("1").Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append(HexCode((int)axis.StartAddress, axis.IsSigned)).Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("0x0").Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(FormatDouble(axis.MinEditValue)).Append(" ").Append(FormatDouble(axis.MaxEditValue)).Append(NewLine);
+                output.Append(n).Append("\t").Append("/end IF_DATA").Append(NewLine);
+            }
+
+            // The false argument selects which of the two TELLARO extension variants
+            // WriteMapTellaRo emits for this map.
+            if (kICFvC9tunk.hasTELLARO == true)
+            {
+                //TELLARO拡張は入りの場合と入らないケースがある
+                WriteMapTellaRo(axis, false, n);
+            }
+
+
+            output.Append(n).Append("/end CHARACTERISTIC").Append(NewLine);
+        }
+        /// <summary>
+        /// 出力因子情報を作成する
+        /// </summary>
+        private void WriteBreakPoint2CompuMethod(Characteristic axis, string n, out ScalingEntry valScal, out string format)
+        {
+            // This identity default stays in place when the scaling lookup fails, so callers still
+            // receive a usable scaling after an error.
+            valScal = new ScalingEntry { Minimum = 1, Maximum = 0, Step = 0, Resolution = 1 };
+
+            output.Append(n).Append("/begin COMPU_METHOD ");
+            output.Append(axis.FactoryName).Append(".bkpY.CONV").Append(NewLine);
+            output.Append(n).Append("\t").Append("\"\"").Append(NewLine);
+
+            ScalingEntry sc;
+            // Names listed in compuTabNames are written as a verbal table reference. For them, the
+            // scaling is forced to the identity so that fixed-axis points are written as raw
+            // values. The indexer throws if such a name is missing from scalingList.
+            if (compuTabNames.Contains(axis.BreakPointUnit))
+            {
+                format = "\"%3.0\"";
+                //固定軸
+                output.Append(n).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
+                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPointUnit).Append(NewLine);
+                sc = new ScalingEntry { Name = axis.BreakPointUnit };
+                valScal = scalingList.Scalings[sc.Name];
+                valScal.Minimum = 1;
+                valScal.Maximum = 0;
+                valScal.Step = 0;
+                valScal.Resolution = 1;
+
+            }
+            else
+            {
+                //他はすべてLinにする
+                format = Format(axis.BreakPointFormulaId);
+                // The six COEFFS written below are 0, -Resolution, Maximum, 0, Step and -Minimum.
+                // These are the same terms used to compute the fixed-axis points in
+                // WriteCharacteristic.
+                output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
+                output.Append(n).Append("\t").Append("\"").Append(axis.BreakPointFactoryName).Append("\"").Append(NewLine);
+                output.Append(n).Append("\t").Append("COEFFS").Append(NewLine);
+                output.Append(n).Append("\t").Append("0").Append(NewLine);
+
+                sc = new ScalingEntry { Name = axis.BreakPointUnit };
+                // A missing scaling is logged and counted. The method then returns before the
+                // coefficients and the end of the block are written.
+                if (!scalingList.Scalings.ContainsKey(sc.Name))
+                {
+                    errors.Append("BreakPoint2_ScalingID >").Append(axis.BreakPointUnit).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                    errorCount++;
+                    return;
+                }
+                valScal = scalingList.Scalings[sc.Name];
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Resolution)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Maximum)).Append(NewLine);
+                output.Append(n).Append("\t").Append("0").Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Step)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Minimum)).Append(NewLine);
+            }
+            output.Append(n).Append("/end COMPU_METHOD").Append(NewLine);
+        }
+        /// <summary>
+        /// 出力因子情報を作成する
+        /// </summary>
+        private void WriteBreakPoint1CompuMethod(Characteristic axis, string n, out ScalingEntry valScal, out string format)
+        {
+            // This method writes no header because WriteValueCompuMethod has already opened the
+            // bkpX block. It must therefore be called immediately after that method.
+            valScal = new ScalingEntry { Minimum = 1, Maximum = 0, Step = 0, Resolution = 1 };
+
+            ScalingEntry sc;
+            if (compuTabNames.Contains(axis.BreakPointLabel))
+            {
+                format = "\"%3.0\"";
+                //固定軸
+                output.Append(n).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
+                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPointLabel).Append(NewLine);
+                sc = new ScalingEntry { Name = axis.BreakPointLabel };
+                valScal = scalingList.Scalings[sc.Name];
+                valScal.Minimum = 1;
+                valScal.Maximum = 0;
+                valScal.Step = 0;
+                valScal.Resolution = 1;
+
+            }
+            else
+            {
+                //他はすべてLinにする
+                format = Format(axis.BreakPointScalingId);
+                output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
+                output.Append(n).Append("\t").Append("\"").Append(axis.BreakPointFormat).Append("\"").Append(NewLine);
+                output.Append(n).Append("\t").Append("COEFFS").Append(NewLine);
+                output.Append(n).Append("\t").Append("0").Append(NewLine);
+
+                sc = new ScalingEntry { Name = axis.BreakPointLabel };
+                if (!scalingList.Scalings.ContainsKey(sc.Name))
+                {
+                    errors.Append("BreakPoint1_ScalingID >").Append(axis.BreakPointLabel).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                    errorCount++;
+                    return;
+                }
+                valScal = scalingList.Scalings[sc.Name];
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Resolution)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Maximum)).Append(NewLine);
+                output.Append(n).Append("\t").Append("0").Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Step)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Minimum)).Append(NewLine);
+            }
+            output.Append(n).Append("/end COMPU_METHOD").Append(NewLine);
+        }
+
+        /// <summary>
+        /// 入出力因子情報を作成する
+        /// </summary>
+        private void WriteValueCompuMethod(Characteristic axis, string n, out ScalingEntry valScal, out string format)
+        {
+            valScal = new ScalingEntry { Minimum = 1, Maximum = 0, Step = 0, Resolution = 1 };
+
+            output.Append(n).Append("/begin COMPU_METHOD ");
+            output.Append(axis.FactoryName).Append(".val.CONV").Append(NewLine);
+            output.Append(n).Append("\t").Append("\"\"").Append(NewLine);
+
+            ScalingEntry sVBw5;
+            if (compuTabNames.Contains(axis.VarScalingId))
+            {
+                //固定軸
+                format = "\"%3.0\"";
+                output.Append(n).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
+                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.VarScalingId).Append(NewLine);
+                sVBw5 = new ScalingEntry { Name = axis.VarScalingId };
+                // TryGetValue is used here instead of the indexer. If the name is absent, valScal
+                // becomes the type's default value before the fields are set.
+                scalingList.Scalings.TryGetValue(sVBw5.Name, out valScal);
+                valScal.Minimum = 1;
+                valScal.Maximum = 0;
+                valScal.Step = 0;
+                valScal.Resolution = 1;
+
+            }
+            else
+            {
+                //他はすべてLinにする
+                format = Format(axis.VarLabel);
+                output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
+                output.Append(n).Append("\t").Append("\"").Append(axis.VarName).Append("\"").Append(NewLine);
+                output.Append(n).Append("\t").Append("COEFFS").Append(NewLine);
+                output.Append(n).Append("\t").Append("0").Append(NewLine);
+
+                sVBw5 = new ScalingEntry { Name = axis.VarScalingId };
+                if (!scalingList.Scalings.ContainsKey(sVBw5.Name))
+                {
+                    errors.Append("Var_ScalingID >").Append(axis.VarScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                    errorCount++;
+                    return;
+                }
+                valScal = scalingList.Scalings[sVBw5.Name];
+
+
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Resolution)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Maximum)).Append(NewLine);
+                output.Append(n).Append("\t").Append("0").Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Step)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Minimum)).Append(NewLine);
+            }
+            output.Append(n).Append("/end COMPU_METHOD").Append(NewLine);
+            // This opens the bkpX COMPU_METHOD whose body WriteBreakPoint1CompuMethod writes next.
+            output.Append(n).Append("/begin COMPU_METHOD ");
+            output.Append(axis.FactoryName).Append(".bkpX.CONV").Append(NewLine);
+            output.Append(n).Append("\t").Append("\"\"").Append(NewLine);
+        }
+        /// <summary>
+        /// この情報を作成する
+        /// </summary>
+        private void WriteCharacteristics(bool specificKemoku, bool toWriteISO)
+        {
+            // Each map is written through exactly one of two paths. Without specificKemoku,
+            // element sizes 3, 5 and 8 go through WriteCharacteristic. With it, sizes 63, 65 and
+            // 68 go through WriteMapCharacteristic.
+            foreach (var keyValue in CalibrationMaps.Entries)
+            {
+                Characteristic axis = keyValue.Value;
+                if (!specificKemoku)
+                {
+                    switch (axis.ElementSize)
+                    {
+                        case 3:
+                        case 8:
+                        case 5:
+                            //２次元Char
+                            WriteCharacteristic(axis, toWriteISO);
+                            output.Append(NewLine);
+                            break;
+                        default:
+                            break;
+                    };
+                }
+                if (specificKemoku)
+                {
+                    switch (axis.ElementSize)
+                    {
+                        case 63:
+                        case 68:
+                        case 65:
+                            WriteMapCharacteristic(axis);
+                            output.Append(NewLine);
+                            break;
+                        default:
+                            break;
+                    };
+                }
+            }
+            output.Append(NewLine);
+        }
+
+        /// <summary>
+        /// A2Lのデータをグループ文型に変換する
+        /// </summary>
+        private void WriteGroups()
+        {
+            // The hierarchy must be ensured before iterating, because HasChildGroups and
+            // WriteSubGroups rely on it.
+            EnsureGroupHierarchy();
+            string indent = Indent(0);
+            List<string> valstr = new List<string>();
+            foreach (var keyValue in CalibrationGroups.Groups)
+            {
+                //すでにデータリストに載ってるものにアクセスする
+                Group axisSetInfo = keyValue.Value;
+                string groupName;
+                // A group is written only when it is referenced by some characteristic, curve,
+                // map, shared axis or measurement, or when it has child groups. Empty leaf groups
+                // are skipped.
+                if (characteristics.GroupIds.Contains(axisSetInfo.FullName)
+                    || CalibrationCurves.GroupIds.Contains(axisSetInfo.FullName)
+                    || CalibrationMaps.GroupIds.Contains(axisSetInfo.FullName)
+                    || CalibrationSharedAxes.GroupIds.Contains(axisSetInfo.FullName)
+                    || measurements.GroupIds.Contains(axisSetInfo.FullName)
+                    || HasChildGroups(axisSetInfo.FullName))
+                {
+                    if (!axisSetInfo.FullName.Contains("."))
+                    {
+                        //.を含まない
+                        groupName = axisSetInfo.FullName;
+                    }
+                    else
+                    {
+                        // For dotted full names, only the last segment becomes the group name. For
+                        // example, "A.B.C" gives "C".
+                        var sspl = axisSetInfo.FullName.Split('.').ToList();
+                        groupName = sspl[sspl.Count - 1];
+                    }
+                    //別名のリストを作ります
+                    if (!valstr.Contains(groupName))
+                    {
+                        output.Append(indent).Append("/begin GROUP ").Append(groupName).Append(" \"").Append(axisSetInfo.SelectedLabel).Append("\"").Append(NewLine);
+                        if (!axisSetInfo.FullName.Contains("."))
+                        {
+                            output.Append(indent).Append("\t").Append("ROOT").Append(NewLine);
+                        }
+                        valstr.Add(groupName);
+                        //グループ情報を出力する
+                        WriteSubGroups(axisSetInfo.FullName, output, indent, 0);
+                        WriteRefCharacteristics(indent, axisSetInfo);
+                        WriteRefMeasurements(indent, axisSetInfo);
+                        if (kICFvC9tunk.hasTELLARO == true)
+                        {
+                            WriteIfData(axisSetInfo, indent);
+                        }
+                        output.Append(indent).Append("/end GROUP").Append(NewLine);
+                        output.Append(NewLine);
+                    }
+                }
+            }
+        }
+    }
+}

@@ -1,0 +1,43 @@
+#Region " Option "
+Option Explicit On
+Option Strict On
+#End Region
+
+#Region " Imports "
+Imports TalvaLor
+Imports AppSession
+
+#End Region
+
+Namespace CalibrationUtilities
+''' <summary>
+''' This module connects the device property lookup to the session values in DeviceSetupModule.
+''' </summary>
+Module DeviceCalibrationBridge
+
+#Region " Linguaggio "
+#End Region
+
+
+#Region " Lettura delle info principali del prodotto "
+    ''' <summary>
+    ''' Restituisce la memory map diprogramamzione del firmware per tutti i dispositivi beta protocol based
+    ''' Il Device posseduto viene catturato direttamente dal processo folante
+    ''' 19/01/2012
+    ''' </summary>
+    ''' <param name="CP3XMLData">DataSet in cui viene caricata la mappa degli indirizzi da programmare</param>
+    ''' <param name="UseExtendedInfo">Integrazione estesa delle info della mappa di programamzione (info di cotrollo)</param>
+    ''' <param name="TargetDeviceExtendedInfo">Dataset in cui il processo folante mette le info ulteriori dell'assetto relativo al device direttamente acceduto</param>
+    ''' <remarks></remarks>
+    Public Sub ReadMainDeviceProgrammingMemoryMap(ByRef CP3XMLData As DataSet, ByVal UseExtendedInfo As Boolean, ByVal TargetDeviceExtendedInfo As String, ByRef tr1Exception As String)
+        Dim RVMDC As Boolean = False
+
+        DeviceProperties.Get_MainDevice_Properties_ByDeviceName(DeviceSetupModule.Remotable32Agent, DeviceSetupModule.DevicesXml, DeviceSetupModule.ServerNodes(0).ECTCommObj, Constants.DeviceHelpers.ErrorMessages, False, RVMDC, False, False, CP3XMLData, UseExtendedInfo, TargetDeviceExtendedInfo, tr1Exception)
+        DeviceSetupModule.CurrentDeviceId = tr1Exception
+
+    End Sub
+
+#End Region
+
+End Module
+End Namespace

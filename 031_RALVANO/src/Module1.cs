@@ -1,0 +1,9 @@
+class Module1
+{
+    /// <summary>
+    /// Has an empty body and does nothing when called.
+    /// </summary>
+    internal static void RunPlaceholder()
+    {
+    }
+}

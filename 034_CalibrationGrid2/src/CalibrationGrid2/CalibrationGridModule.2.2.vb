@@ -1,0 +1,21 @@
+Imports System.Windows.Forms
+
+Imports TalvaLor
+Imports ECTDbClassLibrary
+Imports ZalreTra
+Imports VallaLin
+Imports GallaNor
+Imports Nevron.Chart
+Imports Remotable32AgentInterface
+Imports Remotable32AgentStartStop
+Imports RemotableChartValueGetSetInterface
+Imports RemotableChartValueGetSetStartStop
+Imports RemoteDeviceManagementInterface
+Imports RemoteDeviceManagementStartStop
+
+
+Namespace CalibrationGrid2
+Partial Module CalibrationGridModule
+
+End Module
+End Namespace

@@ -1,0 +1,72 @@
+Namespace DalmeTra
+Partial Class CalibC
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents PARTI As System.Windows.Forms.TabControl
+    Friend WithEvents GENERALE As System.Windows.Forms.TabPage
+    Friend WithEvents GeneraleLayout As System.Windows.Forms.TableLayoutPanel
+    Public WithEvents note_su_tabella_GO As Button
+    Friend WithEvents INFOTABELLACARICATA As GroupBox
+    Public WithEvents Label3 As Label
+    Public WithEvents Label4 As Label
+    Public WithEvents dimcalibration As Label
+    Public WithEvents dimdescriptor As Label
+    Friend WithEvents truncal As Button
+    Friend WithEvents LayoutInfoTabella As TableLayoutPanel
+    Public WithEvents DATA_LABEL As Label
+    Public WithEvents DATA_TITOLO As Label
+    Public WithEvents DESCRITTORE_TITOLO As Label
+    Public WithEvents NOME_TITOLO As Label
+    Public WithEvents NOME_LABEL As Label
+    Public WithEvents DESCRITTORE_LABEL As Label
+    Friend WithEvents ModificaNomeEData As Button
+    Friend WithEvents VARIABILI As TabPage
+    Friend WithEvents MainSplitContainer1 As SplitContainer
+    Friend WithEvents GRANDEZZE As GroupBox
+    Friend WithEvents SplitGruppiEOggetti As SplitContainer
+    Friend WithEvents GroupBoxPrincipaleArrayCalibrazione As GroupBox
+    Friend WithEvents LayOutVettore As TableLayoutPanel
+    Friend WithEvents SplitGridE2D As SplitContainer
+    Friend WithEvents SplitGridE3d As SplitContainer
+    Friend WithEvents Grid_New As DevComponents.DotNetBar.Controls.DataGridViewX
+    Friend WithEvents Column1 As DataGridViewTextBoxColumn
+    Friend WithEvents Column2 As DataGridViewTextBoxColumn
+    Public WithEvents Colors3D As Button
+    Friend WithEvents ContenitoreDeiMenuPrincipali As TableLayoutPanel
+    Friend WithEvents ToolStripVettore As ToolStrip
+    Friend WithEvents modificamenu As ToolStripDropDownButton
+    Friend WithEvents copiatuttomenu As ToolStripMenuItem
+    Friend WithEvents copiasolovalorimenu As ToolStripMenuItem
+    Friend WithEvents incollasolovalorimenu As ToolStripMenuItem
+    Friend WithEvents ContenitorePrincipale As TableLayoutPanel
+    Friend WithEvents MenuStrip2d As ToolStrip
+    Public WithEvents CommonDialogEditorSave As SaveFileDialog
+    Public WithEvents CommonDialogEditorFont As FontDialog
+    Public WithEvents CommonDialogEditorColor As ColorDialog
+    Public WithEvents CommonDialogEditorOpen As OpenFileDialog
+    Public WithEvents PrintDialog1 As PrintDialog
+    Friend WithEvents InfoStatusStrip As StatusStrip
+    Friend WithEvents InfoStatusStrip_Name As ToolStripStatusLabel
+    Friend WithEvents InfoStatusStrip_ProgressBar As ToolStripProgressBar
+    Public WithEvents tutti As Label
+    Friend WithEvents LayoutMenuEGrafico2d As TableLayoutPanel
+    Friend WithEvents Sfondo As Panel
+    Friend WithEvents InfoStatusStrip_CalibrationType As ToolStripStatusLabel
+    Friend WithEvents DataGridViewTextBoxColumn1 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn4 As DataGridViewTextBoxColumn
+    Friend WithEvents InfoStatusStrip_SessionLabel As ToolStripStatusLabel
+    Friend WithEvents CHECKSUM_LABEL0 As Label
+    Friend WithEvents CHECKSUM_LABEL As Label
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents InfoAssiCondivisi As Label
+    Friend WithEvents IllegalName As PictureBox
+    Friend WithEvents Grid_layout As TableLayoutPanel
+    Friend WithEvents BPGrid_Row0 As DevComponents.DotNetBar.Controls.DataGridViewX
+    Friend WithEvents BPGrid_Column0 As DevComponents.DotNetBar.Controls.DataGridViewX
+    Friend WithEvents ListaInfoSplitContainer As SplitContainer
+    Friend WithEvents DataGridView1 As DataGridView
+    Friend WithEvents ChildToolStrip2 As ToolStrip
+End Class
+End Namespace

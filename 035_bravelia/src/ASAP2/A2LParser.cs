@@ -1,0 +1,1750 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using System.Numerics;
+using System.Reflection;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Xml;
+using System.Linq;
+using System.Xml.Serialization;
+using bravelia.Helpers;
+using bravelia.Logging;
+using bravelia.ASAP2.Helpers;
+using bravelia;
+using bravelia.ASAP2.CCP;
+using bravelia.ASAP2.Formulas;
+using bravelia.ASAP2.XCP;
+using bravelia.ASAP2.Properties;
+
+namespace bravelia.ASAP2
+{
+	public sealed partial class A2LParser: IDisposable
+	{
+		private int mBufferSize = (65536);
+		private A2LPROJECT mProject;
+		private IDictionary<string,A2LMEASUREMENT> mMeasDict;
+		private IDictionary<string,A2LRECORD_LAYOUT_REF> mCharDict;
+		private IDictionary<string,A2LREFBASE> mFuncDict;
+		private IDictionary<string,A2LREFBASE> mGroupDict;
+		private IDictionary<string,A2LCOMPU_METHOD> mCompDict;
+		private IDictionary<string,A2LRECORD_LAYOUT> mRecLayDict;
+		private IDictionary<string,A2LCOMPU_TAB> mCompTabDict;
+		private IDictionary<string,A2LCOMPU_VTAB> mCompVTabDict;
+		private IDictionary<string,A2LUNIT> mUnitDict;
+		private IDictionary<string,A2LVIRTUAL> mVirtualDict;
+		private IDictionary<string,A2LBLOB> mBlobDict;
+		private IDictionary<string,A2LTYPEDEF> mTypeDefDict;
+		private IDictionary<string,A2LINSTANCE> mInstanceDict;
+		private IDictionary<string,A2LTRANSFORMER> mTransformerDict;
+		private IDictionary<string,A2LCOMPU_VTAB_RANGE> mCompVTabRangeDict;
+		private int mChildren;
+		private int mMajorVersion = (-1),mMinorVersion = (-1);
+		private EventHandler<A2LParserProgressEventArgs> mProgressChanged;
+		private EventHandler<bravelia.Helpers.ParserEventArgs> mParserMessage;
+		private string mTempFile;
+		private string mMacroFile;
+		private List<string> mIncludedFiles;
+		private static string mVersionString;
+		private string mFileName;
+		private int mCountErrors=(0),mCountWarnings=(0);
+		private bool mStrictParsing=(true);
+		private bool mKeepDuplicateNodes=(false);
+		private bool mLogUnsupportedNodes=(true);
+
+		public event EventHandler<A2LParserProgressEventArgs> ProgressChanged
+		{
+			add
+			{
+				EventHandler<A2LParserProgressEventArgs> eventHandler = mProgressChanged;
+				EventHandler<A2LParserProgressEventArgs> eventHandler2;
+				do
+				{
+					eventHandler2 = eventHandler;
+					EventHandler<A2LParserProgressEventArgs> value2 = (EventHandler<A2LParserProgressEventArgs>)Delegate.Combine(eventHandler2, value);
+					eventHandler = System.Threading.Interlocked.CompareExchange(ref mProgressChanged, value2, eventHandler2);
+				}
+				while ((object)eventHandler != eventHandler2);
+			}
+			remove
+			{
+				EventHandler<A2LParserProgressEventArgs> eventHandler = mProgressChanged;
+				EventHandler<A2LParserProgressEventArgs> eventHandler2;
+				do
+				{
+					eventHandler2 = eventHandler;
+					EventHandler<A2LParserProgressEventArgs> value2 = (EventHandler<A2LParserProgressEventArgs>)Delegate.Remove(eventHandler2, value);
+					eventHandler = System.Threading.Interlocked.CompareExchange(ref mProgressChanged, value2, eventHandler2);
+				}
+				while ((object)eventHandler != eventHandler2);
+			}
+		}
+
+		public event EventHandler<bravelia.Helpers.ParserEventArgs> ParserMessage
+		{
+			add
+			{
+				EventHandler<bravelia.Helpers.ParserEventArgs> eventHandler = mParserMessage;
+				EventHandler<bravelia.Helpers.ParserEventArgs> eventHandler2;
+				do
+				{
+					eventHandler2 = eventHandler;
+					EventHandler<bravelia.Helpers.ParserEventArgs> value2 = (EventHandler<bravelia.Helpers.ParserEventArgs>)Delegate.Combine(eventHandler2, value);
+					eventHandler = System.Threading.Interlocked.CompareExchange(ref mParserMessage, value2, eventHandler2);
+				}
+				while ((object)eventHandler != eventHandler2);
+			}
+			remove
+			{
+				EventHandler<bravelia.Helpers.ParserEventArgs> eventHandler = mParserMessage;
+				EventHandler<bravelia.Helpers.ParserEventArgs> eventHandler2;
+				do
+				{
+					eventHandler2 = eventHandler;
+					EventHandler<bravelia.Helpers.ParserEventArgs> value2 = (EventHandler<bravelia.Helpers.ParserEventArgs>)Delegate.Remove(eventHandler2, value);
+					eventHandler = System.Threading.Interlocked.CompareExchange(ref mParserMessage, value2, eventHandler2);
+				}
+				while ((object)eventHandler != eventHandler2);
+			}
+		}
+
+		public string TmpFileName
+		{
+			get
+			{
+				return this.mTempFile;
+			}
+			private set
+			{
+				this.mTempFile = value;
+			}
+		}
+
+		internal string MacroFileName
+		{
+			get
+			{
+				return this.mMacroFile;
+			}
+			set
+			{
+				this.mMacroFile = value;
+			}
+		}
+
+		public List<string> IncludedFiles
+		{
+			get
+			{
+				return this.mIncludedFiles;
+			}
+			private set
+			{
+				this.mIncludedFiles = value;
+			}
+		}
+
+		public static string Version
+		{
+			get
+			{
+				return mVersionString;
+			}
+			private set
+			{
+				mVersionString = value;
+			}
+		}
+
+		public string FileName
+		{
+			get
+			{
+				return this.mFileName;
+			}
+			private set
+			{
+				this.mFileName = value;
+			}
+		}
+
+		public A2LPROJECT Project
+		{
+			get
+			{
+				return this.mProject;
+			}
+			set
+			{
+				this.mProject = value;
+			}
+		}
+
+		public int CountErrors
+		{
+			get
+			{
+				return this.mCountErrors;
+			}
+			private set
+			{
+				this.mCountErrors = value;
+			}
+		}
+
+		public int CountWarnings
+		{
+			get
+			{
+				return this.mCountWarnings;
+			}
+			private set
+			{
+				this.mCountWarnings = value;
+			}
+		}
+
+		public int MajorVersion
+		{
+			get
+			{
+				return this.mMajorVersion;
+			}
+		}
+
+		public int MinorVersion
+		{
+			get
+			{
+				return this.mMinorVersion;
+			}
+		}
+
+		public bool StrictParsing
+		{
+			get
+			{
+				return this.mStrictParsing;
+			}
+			set
+			{
+				this.mStrictParsing = value;
+			}
+		}
+
+		public bool KeepDuplicateNodes
+		{
+			get
+			{
+				return this.mKeepDuplicateNodes;
+			}
+			set
+			{
+				this.mKeepDuplicateNodes = value;
+			}
+		}
+
+		public bool LogUnsupportedNodes
+		{
+			get
+			{
+				return this.mLogUnsupportedNodes;
+			}
+			set
+			{
+				this.mLogUnsupportedNodes = value;
+			}
+		}
+
+		static A2LParser()
+		{
+			System.Version v = bravelia.Helpers.Extensions.AppVersion;
+			Version=$"{v?.Major}.{v?.MajorRevision}.{v?.Build}";
+		}
+
+		public A2LParser()
+		{
+			this.mBufferSize = (65536);
+			this.mMajorVersion = (-1);
+			this.mMinorVersion = (-1);
+			this.mStrictParsing = (true);
+			this.mLogUnsupportedNodes = (true);
+			this.mIncludedFiles = new List<string>();
+			StringComparer stringComparer = this.StrictParsing ? StringComparer.Ordinal : StringComparer.OrdinalIgnoreCase;
+			this.mMeasDict = new Dictionary<string, A2LMEASUREMENT>(stringComparer);
+			this.mCharDict = new Dictionary<string, A2LRECORD_LAYOUT_REF>(stringComparer);
+			this.mFuncDict = new Dictionary<string, A2LREFBASE>(stringComparer);
+			this.mGroupDict = new Dictionary<string, A2LREFBASE>(stringComparer);
+			this.mCompDict = new Dictionary<string, A2LCOMPU_METHOD>(stringComparer);
+			this.mRecLayDict = new Dictionary<string, A2LRECORD_LAYOUT>(stringComparer);
+			this.mCompTabDict = new Dictionary<string, A2LCOMPU_TAB>(stringComparer);
+			this.mCompVTabDict = new Dictionary<string, A2LCOMPU_VTAB>(stringComparer);
+			this.mUnitDict = new Dictionary<string, A2LUNIT>(stringComparer);
+			this.mVirtualDict = new Dictionary<string, A2LVIRTUAL>(stringComparer);
+			this.mBlobDict = new Dictionary<string, A2LBLOB>(stringComparer);
+			this.mTypeDefDict = new Dictionary<string, A2LTYPEDEF>(stringComparer);
+			this.mInstanceDict = new Dictionary<string, A2LINSTANCE>(stringComparer);
+			this.mTransformerDict = new Dictionary<string, A2LTRANSFORMER>(stringComparer);
+			this.mCompVTabRangeDict = new Dictionary<string, A2LCOMPU_VTAB_RANGE>(stringComparer);
+		}
+
+		public bool parse(string filename, bool deleteEmptyNodes = false, Encoding encoding = null, bool createTempFile = false)
+		{
+			using (FileStream stream = new FileStream(filename, FileMode.Open, FileAccess.Read, FileShare.Read, 1048576, FileOptions.SequentialScan))
+			{
+				this.FileName = filename;
+				return this.parse(stream, deleteEmptyNodes, encoding, createTempFile);
+			}
+		}
+
+		public bool parse(Stream stream, bool deleteEmptyNodes = false, Encoding encoding = null, bool createTempFile = false)
+		{
+			int tickCount = Environment.TickCount;
+			int nbLines = this.parseStream(stream, deleteEmptyNodes, encoding ?? Encoding.Default, createTempFile);
+			bool flag = this.finishParsing(nbLines, (uint)(Environment.TickCount - tickCount));
+			if (!flag)
+			{
+				return false;
+			}
+			this.onParserMessage(new bravelia.Helpers.ParserEventArgs(this.mProject, MessageType.Info, string.Format(Properties.Resources.strStartCheckingLinks)));
+			this.checkLinks();
+			return flag;
+		}
+
+		private int parseStream(Stream stream, bool deleteEmptyNodes, Encoding encoding, bool createTempFile)
+		{
+			int num = 0;
+			int num2 = 0;
+			int num3 = 0;
+			Stack<NodeContext> stack = new Stack<NodeContext>();
+			NodeContext item = NodeContext.Empty;
+			List<string> list = new List<string>();
+			StringBuilder stringBuilder = new StringBuilder();
+			StringBuilder stringBuilder2 = new StringBuilder();
+			bool flag = false;
+			bool flag2 = false;
+			bool flag3 = false;
+			bool flag4 = false;
+			bool flag5 = false;
+			bool flag6 = false;
+			bool flag7 = false;
+			int num4 = 0;
+			int num5 = 0;
+			int num6 = 0;
+			int num7 = 0;
+			int num8 = 0;
+			int num9 = 0;
+			Dictionary<int, int> dictionary = new Dictionary<int, int>();
+			char c = '\0';
+			ParseState state = ParseState.Idle;
+			char[] array = new char[mBufferSize];
+			StreamWriter streamWriter = null;
+			string text;
+			string text2;
+			FileStream stream2;
+			char c2;
+			int num10;
+			if (createTempFile)
+			{
+				text = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+				stream2 = new FileStream(text, FileMode.Create, FileAccess.Write, FileShare.None, 1048576);
+				TmpFileName = text;
+				streamWriter = new StreamWriter(stream2, encoding);
+			}
+			try
+			{
+
+				StreamReader streamReader = new StreamReader(stream, encoding, detectEncodingFromByteOrderMarks: true);
+				num5 = (int)streamReader.BaseStream.Length;
+
+				while (num6 <= num8)
+				{
+					if (num6 == num8)
+					{
+						num8 = streamReader.Read(array, 0, mBufferSize);
+						if (num8 == 0)
+						{
+							break;
+						}
+						num6 = 0;
+					}
+					c2 = c;
+					c = array[num6];
+					num6++;
+					num7++;
+					if (num7 % 1048576 == 0)
+					{
+						this.onProgressChanged(new A2LParserProgressEventArgs(num7, num5));
+					}
+					if (item.Node is A2LUNSUPPORTEDNODE && flag)
+					{
+						item.append(c);
+					}
+					if (!flag5)
+					{
+						if (c == '\r' || (c == '\n' && c2 != '\r'))
+						{
+							num3++;
+							if (stringBuilder2.Length == 0)
+							{
+								streamWriter?.WriteLine();
+							}
+							else
+							{
+								int num12 = ((stringBuilder2[0] == '\n') ? 1 : 0);
+								streamWriter?.WriteLine(stringBuilder2.ToString(num12, stringBuilder2.Length - num12));
+							}
+							stringBuilder2.Clear();
+							if (state == ParseState.LineComment)
+							{
+								state = ParseState.Idle;
+							}
+						}
+						else
+						{
+							stringBuilder2.Append(c);
+						}
+					}
+					if (state == ParseState.LineComment)
+					{
+						continue;
+					}
+					if (state == ParseState.StringEnd)
+					{
+						if (c == '"')
+						{
+							state = ParseState.StringLiteral;
+							stringBuilder.Append(c);
+							continue;
+						}
+						state = ParseState.Idle;
+					}
+					else
+					{
+						bool skipAppend = false;
+						switch (c)
+						{
+							case '*':
+								if (c2 != '/' || state == ParseState.StringLiteral)
+								{
+									break;
+								}
+								num2 = ((!flag7) ? (num2 + 1) : 1);
+								if (stringBuilder.Length > 0)
+								{
+									stringBuilder.Remove(stringBuilder.Length - 1, 1);
+								}
+								if (state == ParseState.BlockComment && !flag7)
+								{
+									if (mStrictParsing)
+									{
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, string.Format(Properties.Resources.strNestedCommentNotAllowed, num3 + 1)));
+										return 0;
+									}
+									if (!dictionary.ContainsKey(num2))
+									{
+										dictionary[num2] = num3 + 1;
+									}
+								}
+								state = ParseState.BlockComment;
+								skipAppend = true;
+								break;
+							case '/':
+								if (state == ParseState.StringLiteral)
+								{
+									break;
+								}
+								if (c2 == '*')
+								{
+									num2--;
+									if (num2 > 0)
+									{
+										break;
+									}
+									state = ParseState.Idle;
+									skipAppend = true;
+									break;
+								}
+								if (c2 == '/' && state != ParseState.BlockComment)
+								{
+									state = ParseState.LineComment;
+									stringBuilder.Clear();
+									continue;
+								}
+								break;
+							case '\\':
+								if (state == ParseState.StringLiteral && c2 == '\\')
+								{
+									c = '\0';
+									continue;
+								}
+								break;
+							case '"':
+								if (state == ParseState.BlockComment)
+								{
+									continue;
+								}
+								if (c2 == '\\')
+								{
+									if (stringBuilder.Length > 0)
+									{
+										stringBuilder.Remove(stringBuilder.Length - 1, 1);
+									}
+								}
+								else
+								{
+									if (state == ParseState.StringLiteral)
+									{
+										state = ParseState.StringEnd;
+										flag4 = true;
+										continue;
+									}
+									state = ParseState.StringLiteral;
+									skipAppend = true;
+								}
+								break;
+							case '\t':
+							case '\n':
+							case '\r':
+							case ' ':
+								if (state == ParseState.Token)
+								{
+									state = ParseState.Idle;
+								}
+								if (state != ParseState.StringLiteral)
+								{
+									skipAppend = true;
+								}
+								break;
+						}
+						if (!skipAppend)
+						{
+							if (state == ParseState.Idle)
+							{
+								state = ParseState.Token;
+							}
+							if (state == ParseState.StringLiteral || state == ParseState.Token)
+							{
+								stringBuilder.Append(c);
+							}
+						}
+					}
+					if (state != ParseState.Idle)
+					{
+						continue;
+					}
+					if (stringBuilder.Length == 0 && !flag4)
+					{
+						continue;
+					}
+					flag4 = false;
+					text2 = stringBuilder.ToString();
+					if (stack.Count == 0 && text2 == "ASAP2_VERSION")
+					{
+						flag3 = true;
+					}
+					else if (flag3 && mMajorVersion == -1)
+					{
+						int.TryParse(text2, out mMajorVersion);
+					}
+					else if (flag3 && mMajorVersion != -1)
+					{
+						int.TryParse(text2, out mMinorVersion);
+						flag3 = false;
+					}
+					else
+					{
+						switch (text2)
+						{
+							case "/include":
+								stringBuilder2.Clear();
+								flag5 = true;
+								break;
+							case "/begin":
+								mChildren++;
+								num++;
+								flag2 = true;
+								num4 = num3;
+								break;
+							case "/end":
+								{
+									num--;
+									flag = false;
+									NodeContext item2;
+									if (stack.Count <= 0)
+									{
+										item2 = NodeContext.Empty;
+									}
+									else
+									{
+										item2 = stack.Pop();
+									}
+									item = item2;
+									if (item2.Node != null)
+									{
+										item2.Node.EndLine = num3;
+										if (item2.Node.Type == A2LType.IF_DATA)
+										{
+											num9--;
+										}
+										if (item2.Content != null && item2.Content.Length > 0)
+										{
+											item2.Content.Length -= "/end".Length + 1;
+											int num13 = item2.Content.Length - 1;
+											while (num13 > 0 && char.IsWhiteSpace(item2.Content[num13]))
+											{
+												num13--;
+											}
+											item2.Content.Length = num13 + 1;
+											((A2LUNSUPPORTEDNODE)item2.Node).setContent(this, ref list, item2.ParamStart, item2.Content);
+											item2.Content = null;
+										}
+										bool result = true;
+										try
+										{
+											result = item2.Node.parseParameters(this, ref list, item2.ParamStart);
+										}
+										catch (FormatException exc)
+										{
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(item2.Node, MessageType.Error, string.Format(Properties.Resources.strValueFormatError, exc.Message)));
+										}
+										catch (ArgumentException e)
+										{
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(item2.Node, MessageType.Error, string.Format(Properties.Resources.strValueFormatError, e.Message)));
+										}
+										catch (OverflowException e)
+										{
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(item2.Node, MessageType.Error, string.Format(Properties.Resources.strValueOverflowError, e.Message)));
+										}
+										catch (Exception e)
+										{
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(item2.Node, MessageType.Error, string.Format(Properties.Resources.strValueUnkownError, e.Message)));
+										}
+										list.RemoveRange(item2.ParamStart, list.Count - item2.ParamStart);
+										if (deleteEmptyNodes && !result && (item2.Node.Childs == null || item2.Node.Childs.Count == 0) && item2.Node.Parent != null)
+										{
+											item2.Node.Parent.Childs.Remove(item2.Node);
+											flag6 = true;
+										}
+										else if (!addToDictionaries(item2.Node) && !mKeepDuplicateNodes && item2.Node.Parent != null)
+										{
+											item2.Node.Parent.Childs.Remove(item2.Node);
+											flag6 = true;
+										}
+										flag7 = false;
+										num2 = 0;
+									}
+									break;
+								}
+							default:
+								{
+									if (flag5)
+									{
+										flag5 = false;
+										num10 = includeFile(text2, encoding, item.Node, ref num6, ref num8, ref mBufferSize, ref array);
+										num5 += num10;
+										break;
+									}
+									if (flag2)
+									{
+										flag = true;
+										flag2 = false;
+										if (item.Node != null && item.Content != null && item.Content.Length > 0)
+										{
+											int num14 = item.Content.ToString().IndexOf('/');
+											if (num14 >= 0)
+											{
+												item.Content.Length = num14;
+											}
+										}
+										A2LNODE aLNODE = A2LNODE.createNode(this, item.Node, text2, num4, num9 > 0);
+										item = new NodeContext(aLNODE, list.Count);
+										if (mProject == null && A2LType.PROJECT == aLNODE.Type)
+										{
+											mProject = aLNODE as A2LPROJECT;
+										}
+										flag7 = !(aLNODE is A2LIF_DATA) && aLNODE is A2LUNSUPPORTEDNODE;
+										stack.Push(item);
+										break;
+									}
+									if (flag)
+									{
+										list.Add(text2);
+										if (item.Node != null && item.Node.Type == A2LType.IF_DATA && item.Node.Name == null)
+										{
+											item.Node.Name = text2;
+											num9++;
+										}
+										break;
+									}
+									flag = true;
+									if (!flag6 && item.Node != null)
+									{
+										string text4 = item.Node.Type.ToString();
+										if (!(item.Node is A2LUNSUPPORTEDNODE) && text4 != text2)
+										{
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(item.Node, MessageType.Warning, string.Format(Properties.Resources.strNodeNameNotConform, num3, text4, text2)));
+										}
+									}
+									item = (stack.Count <= 0) ? NodeContext.Empty : stack.Peek();
+									break;
+								}
+						}
+					}
+					stringBuilder.Clear();
+				}
+				if (stringBuilder2.Length > 0)
+				{
+					int num15 = ((stringBuilder2[0] == '\n') ? 1 : 0);
+					string text5 = stringBuilder2.ToString(num15, stringBuilder2.Length - num15);
+					if (text5.Length > 0)
+					{
+						streamWriter?.Write(text5);
+					}
+				}
+			}
+			finally
+			{
+				streamWriter?.Dispose();
+			}
+
+			if (num2 > 0)
+			{
+				StringBuilder stringBuilder3 = new StringBuilder();
+				foreach (int value in dictionary.Values)
+				{
+					stringBuilder3.AppendLine(value.ToString());
+				}
+				onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, string.Format(Properties.Resources.strCommentNotBalanced, stringBuilder3)));
+			}
+			else if (num != 0)
+			{
+				onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, string.Format(Properties.Resources.strNodeNotBalanced)));
+			}
+			onProgressChanged(new A2LParserProgressEventArgs(num5, num5));
+			if (num2 > 0 || num != 0)
+			{
+				return 0;
+			}
+			return num3;
+		}
+
+		private int includeFile(string includeName, Encoding encoding, A2LNODE node, ref int position, ref int length, ref int bufferSize, ref char[] buffer)
+		{
+
+			string currentDirectory = Environment.CurrentDirectory;
+			try
+			{
+				if (!Path.IsPathRooted(includeName))
+				{
+					Environment.CurrentDirectory = Path.GetDirectoryName(FileName);
+				}
+				using (StreamReader streamReader = new StreamReader(includeName, encoding, detectEncodingFromByteOrderMarks: true, mBufferSize))
+				{
+					string text = streamReader.ReadToEnd();
+					int num = length - position;
+					int num2 = (bufferSize = text.Length + 1 + num);
+					char[] array = new char[num2];
+					text.CopyTo(0, array, 0, text.Length);
+					array[text.Length] = '\n';
+					Array.Copy(buffer, position, array, text.Length + 1, num);
+					buffer = array;
+					position = 0;
+					length = array.Length;
+					IncludedFiles.Add(((FileStream)streamReader.BaseStream).Name);
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Info, string.Format(Properties.Resources.strRefIncludedFileMsg, Path.GetFileName(includeName))));
+					return (int)streamReader.BaseStream.Length;
+				}
+			}
+			catch (Exception ex)
+			{
+				onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, string.Format(Properties.Resources.strRefFailedToIncludedMsg, Path.GetFileName(includeName), ex.Message)));
+				return 0;
+			}
+			finally
+			{
+				Environment.CurrentDirectory = currentDirectory;
+			}
+		}
+
+		public bool write(string filename, WriterSortMode sortMode = WriterSortMode.None, bool optimize = false, bool optimizeCaseInsensitive = false, bool useOriginalVersion = true)
+		{
+			if (mProject == null || string.IsNullOrEmpty(filename))
+			{
+				return false;
+			}
+			try
+			{
+				if (optimize)
+				{
+					mProject.optimize(this, optimizeCaseInsensitive);
+				}
+				mProject.sort(sortMode);
+				HashSet<string> hashSet = new HashSet<string>();
+				foreach (A2LNAMEDNODE item in mProject.enumChildNodes<A2LNAMEDNODE>())
+				{
+					if (item.FilterFromWrite)
+					{
+						hashSet.Add(item.Name);
+					}
+				}
+				using (StreamWriter streamWriter = new StreamWriter(filename, append: false, Encoding.Default, 1048576))
+				{
+					mProject.write(streamWriter, "Original file: " + Path.GetFileName(FileName) + (optimize ? "\n   created with optimizing mode" : string.Empty), useOriginalVersion ? mMajorVersion : -1, useOriginalVersion ? mMinorVersion : -1, hashSet);
+				}
+			}
+			catch (WriterException ex)
+			{
+				onParserMessage(new bravelia.Helpers.ParserEventArgs(ex.Node, MessageType.Error, string.Format(Properties.Resources.strWriterFailed, mProject.Name)));
+				return false;
+			}
+			onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Info, string.Format(Properties.Resources.strWriterSuccessful, filename)));
+			return true;
+		}
+
+		private void registerNode(A2LNODE parent, A2LNODE node)
+		{
+			node.Parent = parent;
+			if (node.Childs?.Count == 0)
+			{
+				node.Childs = null;
+			}
+			switch (node.Type)
+			{
+				case A2LType.MEASUREMENT:
+					mProject.MeasDict[node.Name] = node as A2LMEASUREMENT;
+					break;
+				case A2LType.CHARACTERISTIC:
+				case A2LType.AXIS_PTS:
+					mProject.CharDict[node.Name] = node as A2LRECORD_LAYOUT_REF;
+					break;
+				case A2LType.RECORD_LAYOUT:
+					{
+						A2LRECORD_LAYOUT a2LRECORD_LAYOUT = (A2LRECORD_LAYOUT)node;
+						mProject.RecLayDict[node.Name] = a2LRECORD_LAYOUT;
+						if (a2LRECORD_LAYOUT.AxisPts == null)
+						{
+							a2LRECORD_LAYOUT.AxisPts = new A2LRECORD_LAYOUT.AxisPtsLayoutDesc[5];
+						}
+						if (a2LRECORD_LAYOUT.NoAxisPts == null)
+						{
+							a2LRECORD_LAYOUT.NoAxisPts = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						}
+						if (a2LRECORD_LAYOUT.SrcAddress == null)
+						{
+							a2LRECORD_LAYOUT.SrcAddress = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						}
+						if (a2LRECORD_LAYOUT.Offset == null)
+						{
+							a2LRECORD_LAYOUT.Offset = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						}
+						if (a2LRECORD_LAYOUT.DistOp == null)
+						{
+							a2LRECORD_LAYOUT.DistOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						}
+						if (a2LRECORD_LAYOUT.RipAddr == null)
+						{
+							a2LRECORD_LAYOUT.RipAddr = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						}
+						if (a2LRECORD_LAYOUT.ShiftOp == null)
+						{
+							a2LRECORD_LAYOUT.ShiftOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						}
+						break;
+					}
+				case A2LType.FUNCTION:
+					mProject.FuncDict[node.Name] = (A2LREFBASE)node;
+					break;
+				case A2LType.GROUP:
+					mProject.GroupDict[node.Name] = (A2LREFBASE)node;
+					break;
+				case A2LType.COMPU_METHOD:
+					mProject.CompDict[node.Name] = (node as A2LCOMPU_METHOD);
+					break;
+				case A2LType.COMPU_TAB:
+					mProject.CompTabDict[node.Name] = (node as A2LCOMPU_TAB);
+					break;
+				case A2LType.COMPU_VTAB:
+					mProject.CompVTabDict[node.Name] = (node as A2LCOMPU_VTAB);
+					break;
+				case A2LType.COMPU_VTAB_RANGE:
+					mProject.CompVTabRangeDict[node.Name] = (node as A2LCOMPU_VTAB_RANGE);
+					break;
+				case A2LType.UNIT:
+					mProject.UnitDict[node.Name] = (node as A2LUNIT);
+					break;
+				case A2LType.VIRTUAL:
+					mProject.VirtualDict[node.Name] = (node as A2LVIRTUAL);
+					break;
+				case A2LType.BLOB:
+					mProject.BlobDict[node.Name] = (node as A2LBLOB);
+					break;
+				case A2LType.TYPEDEF_STRUCTURE:
+				case A2LType.TYPEDEF_MEASUREMENT:
+				case A2LType.TYPEDEF_BLOB:
+				case A2LType.TYPEDEF_AXIS:
+				case A2LType.TYPEDEF_CHARACTERISTIC:
+					mProject.TypeDefDict[node.Name] = (node as A2LTYPEDEF);
+					break;
+				case A2LType.INSTANCE:
+					mProject.InstanceDict[node.Name] = (node as A2LINSTANCE);
+					break;
+				case A2LType.TRANSFORMER:
+					mProject.TransformerDict[node.Name] = (node as A2LTRANSFORMER);
+					break;
+			}
+			if (node.Childs == null)
+			{
+				return;
+			}
+			foreach (A2LNODE childs in node.Childs)
+			{
+				registerNode(node, childs);
+			}
+		}
+
+		public void readFromXML(Stream stream, string filename = null)
+		{
+			List<Type> source = Assembly.GetAssembly(typeof(A2LNODE)).GetTypes().Where(delegate(Type myType)
+			{
+				if (myType.IsClass && !myType.IsAbstract)
+				{
+					return myType.IsSubclassOf(typeof(A2LNODE));
+				}
+				return false;
+			})
+				.ToList();
+			XmlSerializer xmlSerializer = bravelia.Helpers.Extensions.getXmlSerializer(typeof(A2LPROJECT), source.ToArray());
+			mProject = (A2LPROJECT)xmlSerializer.Deserialize(stream);
+			StringComparer stringComparer = StrictParsing ? StringComparer.Ordinal : StringComparer.OrdinalIgnoreCase;
+			mProject.MeasDict = new Dictionary<string, A2LMEASUREMENT>(stringComparer);
+			mProject.CharDict = new Dictionary<string, A2LRECORD_LAYOUT_REF>(stringComparer);
+			mProject.RecLayDict = new Dictionary<string, A2LRECORD_LAYOUT>(stringComparer);
+			mProject.FuncDict = new Dictionary<string, A2LREFBASE>(stringComparer);
+			mProject.GroupDict = new Dictionary<string, A2LREFBASE>(stringComparer);
+			mProject.CompDict = new Dictionary<string, A2LCOMPU_METHOD>(stringComparer);
+			mProject.CompTabDict = new Dictionary<string, A2LCOMPU_TAB>();
+			mProject.CompVTabDict = new Dictionary<string, A2LCOMPU_VTAB>(stringComparer);
+			mProject.CompVTabRangeDict = new Dictionary<string, A2LCOMPU_VTAB_RANGE>();
+			mProject.UnitDict = new Dictionary<string, A2LUNIT>(stringComparer);
+			mProject.VirtualDict = new Dictionary<string, A2LVIRTUAL>(stringComparer);
+			mProject.BlobDict = new Dictionary<string, A2LBLOB>(stringComparer);
+			mProject.TypeDefDict = new Dictionary<string, A2LTYPEDEF>(stringComparer);
+			mProject.InstanceDict = new Dictionary<string, A2LINSTANCE>(stringComparer);
+			mProject.TransformerDict = new Dictionary<string, A2LTRANSFORMER>(stringComparer);
+			mProject.FormulaDict = new A2LFormulaDict(StrictParsing);
+			registerNode(null, mProject);
+			FileName = filename;
+			((IA2LLinkResolver)mProject)?.resolveLinks(this);
+			foreach (A2LNODE item in mProject.enumChildNodes<A2LNODE>())
+			{
+				(item as IA2LLinkResolver)?.resolveLinks(this);
+			}
+		}
+
+		public void readFromXML(string filename)
+		{
+			using (FileStream stream = new FileStream(filename, FileMode.Open, FileAccess.Read, FileShare.None, 1048576))
+			{
+				readFromXML(stream, filename);
+			}
+		}
+
+		public bool writeToXML(Stream stream, WriterSortMode sortMode = WriterSortMode.None, bool optimize = false, bool optimizeCaseInsensitive = false)
+		{
+			if (mProject == null)
+			{
+				return false;
+			}
+			Dictionary<A2LNODE, A2LNODE> dictionary = new Dictionary<A2LNODE, A2LNODE>();
+			A2LMOD_PAR a2LMOD_PAR = null;
+			try
+			{
+				if (optimize)
+				{
+					mProject.optimize(this, optimizeCaseInsensitive);
+				}
+				foreach (A2LNODE item in mProject.enumChildNodes<A2LNODE>())
+				{
+					switch (item.Type)
+					{
+						case A2LType.UNSUPPORTED:
+						case A2LType.A2ML:
+							dictionary[item] = item.Parent;
+							continue;
+						case A2LType.IF_DATA:
+							if (!item.Name.Contains("ASAP1B_CCP") && !item.Name.Contains("ASAP1B_KWP2000") && !item.Name.Contains("XCP") && !item.Name.Contains("XCPplus") && !item.Name.Contains("CANAPE_ADDRESS_UPDATE"))
+							{
+								dictionary[item] = item.Parent;
+							}
+							break;
+					}
+					if ((item as A2LADDRESS)?.IsInstanced ?? false)
+					{
+						dictionary[item] = item.Parent;
+					}
+				}
+				foreach (KeyValuePair<A2LNODE, A2LNODE> item2 in dictionary)
+				{
+					item2.Value.Childs.Remove(item2.Key);
+				}
+				foreach (A2LADDRESS item3 in mProject.enumChildNodes<A2LADDRESS>())
+				{
+					if (item3.DisplayName.Equals(item3.Name))
+					{
+						item3.DisplayName = null;
+					}
+				}
+				foreach (A2LCONVERSION_REF item4 in mProject.enumChildNodes<A2LCONVERSION_REF>())
+				{
+					if (!(item4.Format != item4.RefCompuMethod?.Format))
+					{
+						item4.Format = null;
+					}
+				}
+				a2LMOD_PAR = mProject.getNode<A2LMODULE>(false)?.RefModPar;
+				if (a2LMOD_PAR?.Childs != null)
+				{
+					foreach (A2LNODE child in a2LMOD_PAR.Childs)
+					{
+						if (child is IA2LMemory iA2LMemory && iA2LMemory.Offsets.SequenceEqual(A2LNODE.DefaultIntArray))
+						{
+							iA2LMemory.Offsets = null;
+						}
+					}
+				}
+				foreach (A2LRECORD_LAYOUT item5 in mProject.enumChildNodes<A2LRECORD_LAYOUT>())
+				{
+					if (item5.AxisPts[0] == null)
+					{
+						item5.AxisPts = null;
+					}
+					if (item5.NoAxisPts[0] == null)
+					{
+						item5.NoAxisPts = null;
+					}
+					if (item5.SrcAddress[0] == null)
+					{
+						item5.SrcAddress = null;
+					}
+					if (item5.Offset[0] == null)
+					{
+						item5.Offset = null;
+					}
+					if (item5.DistOp[0] == null)
+					{
+						item5.DistOp = null;
+					}
+					if (item5.RipAddr[0] == null)
+					{
+						item5.RipAddr = null;
+					}
+					if (item5.ShiftOp[0] == null)
+					{
+						item5.ShiftOp = null;
+					}
+					int[] fixNoAxisPts = item5.FixNoAxisPts;
+					if (fixNoAxisPts != null && fixNoAxisPts.SequenceEqual(A2LNODE.DefaultIntArray))
+					{
+						item5.FixNoAxisPts = null;
+					}
+					if (item5.Reserved.Count == 0)
+					{
+						item5.Reserved = null;
+					}
+				}
+				mProject.sort(sortMode);
+				using (XmlTextWriter xmlTextWriter = new XmlTextWriter(stream, Encoding.UTF8))
+				{
+					xmlTextWriter.Formatting = Formatting.Indented;
+					switch (Settings.Default.WriterIndent)
+					{
+						case WriterIndent.Tab:
+							xmlTextWriter.Indentation = 1;
+							xmlTextWriter.IndentChar = '\t';
+							break;
+						case WriterIndent.Space:
+							xmlTextWriter.Indentation = 2;
+							xmlTextWriter.IndentChar = ' ';
+							break;
+					}
+					XmlSerializer xmlSerializer = bravelia.Helpers.Extensions.getXmlSerializer(typeof(A2LPROJECT), mProject.getChildTypes());
+					XmlSerializerNamespaces xmlSerializerNamespaces = new XmlSerializerNamespaces();
+					xmlSerializerNamespaces.Add("", "");
+					xmlSerializer.Serialize(xmlTextWriter, mProject, xmlSerializerNamespaces);
+				}
+				return true;
+			}
+			catch (Exception ex){
+				LogManager.GetLogger(typeof(A2LParser)).Fatal("Caught exception", ex);
+				onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, string.Format(Properties.Resources.strWriterXMLFailed, mProject.Name, ex.InnerException?.Message ?? ex.Message)));
+				return false;
+			}
+			finally
+			{
+				foreach (A2LADDRESS item6 in mProject.enumChildNodes<A2LADDRESS>())
+				{
+					if (item6.DisplayName == null)
+					{
+						item6.DisplayName = string.Empty;
+					}
+				}
+				foreach (A2LCONVERSION_REF item7 in mProject.enumChildNodes<A2LCONVERSION_REF>())
+				{
+					if (item7.Format == null)
+					{
+						item7.Format = string.Empty;
+					}
+				}
+				foreach (A2LRECORD_LAYOUT item8 in mProject.enumChildNodes<A2LRECORD_LAYOUT>())
+				{
+					if (item8.AxisPts == null)
+					{
+						item8.AxisPts = new A2LRECORD_LAYOUT.AxisPtsLayoutDesc[5];
+					}
+					if (item8.NoAxisPts == null)
+					{
+						item8.NoAxisPts = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+					}
+					if (item8.SrcAddress == null)
+					{
+						item8.SrcAddress = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+					}
+					if (item8.Offset == null)
+					{
+						item8.Offset = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+					}
+					if (item8.DistOp == null)
+					{
+						item8.DistOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+					}
+					if (item8.RipAddr == null)
+					{
+						item8.RipAddr = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+					}
+					if (item8.ShiftOp == null)
+					{
+						item8.ShiftOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+					}
+					if (item8.FixNoAxisPts == null)
+					{
+						item8.FixNoAxisPts = (int[])A2LNODE.DefaultIntArray.Clone();
+					}
+					if (item8.Reserved == null)
+					{
+						item8.Reserved = new List<A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc>();
+					}
+				}
+				if (a2LMOD_PAR?.Childs != null)
+				{
+					foreach (A2LNODE child2 in a2LMOD_PAR.Childs)
+					{
+						if (child2 is IA2LMemory iA2LMemory2 && iA2LMemory2.Offsets == null)
+						{
+							iA2LMemory2.Offsets = A2LNODE.DefaultIntArray;
+						}
+					}
+				}
+				foreach (KeyValuePair<A2LNODE, A2LNODE> item9 in dictionary)
+				{
+					item9.Value.Childs.Add(item9.Key);
+				}
+			}
+		}
+
+		public bool writeToXML(string filename, WriterSortMode sortMode = WriterSortMode.None, bool optimize = false, bool optimizeCaseInsensitive = false)
+		{
+			bool result = false;
+			using (FileStream stream = new FileStream(filename, FileMode.Create, FileAccess.ReadWrite, FileShare.None, 1048576))
+			{
+				result = writeToXML(stream, sortMode, optimize, optimizeCaseInsensitive);
+				if (result)
+				{
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Info, string.Format(Properties.Resources.strWriterSuccessful, filename)));
+				}
+			}
+			return result;
+		}
+
+		private void checkLinks()
+		{
+			TimeSpan elapsed = TimeBase.Elapsed;
+			int num = 0;
+			((IA2LLinkResolver)mProject)?.resolveLinks(this);
+			foreach (A2LNODE item in mProject.enumChildNodes<A2LNODE>())
+			{
+				try
+				{
+					num++;
+					(item as IA2LLinkResolver)?.resolveLinks(this);
+					if (item is A2LNAMEDNODE)
+					{
+						if (!string.IsNullOrEmpty(item.Name) && !isValidIdentifier(item.Name))
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Warning, string.Format(Properties.Resources.strInvalidIdentifier, item.Name)));
+						}
+						if (!string.IsNullOrEmpty(CToCSharpMath.getFunction(item.Name)))
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Warning, string.Format(Properties.Resources.strIdentIsReserved, item.Name)));
+						}
+					}
+					if (item is A2LCONVERSION_REF a2LCONVERSION_REF)
+					{
+						if (a2LCONVERSION_REF.RefCompuMethod == A2LCOMPU_METHOD.NotFound)
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCONVERSION_REF, MessageType.Error, string.Format(Properties.Resources.strMissingCompuMethod, a2LCONVERSION_REF.Conversion)));
+						}
+						if (!string.IsNullOrEmpty(a2LCONVERSION_REF.Format))
+						{
+							Match match = A2LCOMPU_METHOD.FormatMatcher.Match(a2LCONVERSION_REF.Format);
+							if (!match.Success || match.Value.Length != a2LCONVERSION_REF.Format.Length)
+							{
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCONVERSION_REF, MessageType.Warning, string.Format(Properties.Resources.strInvalidFormatStr, a2LCONVERSION_REF.Format)));
+							}
+						}
+					}
+					if (item is A2LMOD_PAR)
+					{
+						foreach (string key in (item as A2LMOD_PAR).SystemConstants.Keys)
+						{
+							if (!string.IsNullOrEmpty(CToCSharpMath.getFunction(key)))
+							{
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Warning, string.Format(Properties.Resources.strConstNameIsReserved, item.Name)));
+							}
+						}
+					}
+					else if (item is A2LAXIS_DESCR a2LAXIS_DESCR)
+					{
+						if (a2LAXIS_DESCR.RefCompuMethod == A2LCOMPU_METHOD.NotFound)
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strMissingCompuMethod, a2LAXIS_DESCR.Conversion)));
+						}
+						if (!string.IsNullOrEmpty(a2LAXIS_DESCR.InputQuantity) && a2LAXIS_DESCR.InputQuantity != "NO_INPUT_QUANTITY" && a2LAXIS_DESCR.RefMeasurement == null)
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strMissingInputQuantity, a2LAXIS_DESCR.InputQuantity)));
+						}
+						switch (a2LAXIS_DESCR.AxisType)
+						{
+							case AXIS_TYPE.COM_AXIS:
+							case AXIS_TYPE.RES_AXIS:
+								if (a2LAXIS_DESCR.RefAxisPtsRef == null)
+								{
+									onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strMissingAxisPtsRef, a2LAXIS_DESCR.AxisPtsRef)));
+								}
+								break;
+							case AXIS_TYPE.CURVE_AXIS:
+								if (a2LAXIS_DESCR.RefCurveAxisRef == null)
+								{
+									onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strMissingCurveAxisRef, a2LAXIS_DESCR.CurveAxisRef)));
+								}
+								break;
+						}
+					}
+					else if (item is A2LAXIS_PTS a2LAXIS_PTS)
+					{
+						if (!string.IsNullOrEmpty(a2LAXIS_PTS.InputQuantity) && a2LAXIS_PTS.InputQuantity != "NO_INPUT_QUANTITY" && a2LAXIS_PTS.RefMeasurement == null)
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LAXIS_PTS, MessageType.Error, string.Format(Properties.Resources.strMissingInputQuantity, a2LAXIS_PTS.InputQuantity)));
+						}
+						A2LRECORD_LAYOUT refRecordLayout = a2LAXIS_PTS.RefRecordLayout;
+						if (refRecordLayout == null)
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LAXIS_PTS, MessageType.Error, string.Format(Properties.Resources.strMissingRecordLayout, a2LAXIS_PTS.RecordLayout)));
+							continue;
+						}
+						if (refRecordLayout.AxisPts[0] == null && refRecordLayout.AxisRescaleX == null)
+						{
+							int num2 = refRecordLayout.AxisPts.ToList().FindIndex(0, (x) => x != null);
+							if (num2 > 0)
+							{
+								A2LRECORD_LAYOUT.AxisPtsLayoutDesc val = refRecordLayout.AxisPts[num2];
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(refRecordLayout, MessageType.Warning, string.Format(Properties.Resources.strMissingAxis2Layout, "X", val.Name)));
+								val.Name = "AXIS_PTS_X";
+								refRecordLayout.AxisPts = new A2LRECORD_LAYOUT.AxisPtsLayoutDesc[5]
+								{
+							val,
+							null,
+							null,
+							null,
+							null
+								};
+								int[] fixNoAxisPts = refRecordLayout.FixNoAxisPts;
+								refRecordLayout.FixNoAxisPts = (int[])A2LNODE.DefaultIntArray.Clone();
+								refRecordLayout.FixNoAxisPts[0] = fixNoAxisPts[num2];
+							}
+							else
+							{
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(refRecordLayout, MessageType.Error, string.Format(Properties.Resources.strMissingAxisLayout, "X")));
+							}
+						}
+					}
+					else if (item is A2LCOMPU_METHOD a2LCOMPU_METHOD)
+					{
+						if (!string.IsNullOrEmpty(a2LCOMPU_METHOD.Format))
+						{
+							Match match2 = A2LCOMPU_METHOD.FormatMatcher.Match(a2LCOMPU_METHOD.Format);
+							if (!match2.Success || match2.Value.Length != a2LCOMPU_METHOD.Format.Length)
+							{
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCOMPU_METHOD, MessageType.Warning, string.Format(Properties.Resources.strInvalidFormatStr, a2LCOMPU_METHOD.Format)));
+							}
+						}
+						switch (a2LCOMPU_METHOD.ConversionType)
+						{
+							case CONVERSION_TYPE.TAB_INTP:
+							case CONVERSION_TYPE.TAB_NOINTP:
+							case CONVERSION_TYPE.TAB_VERB:
+								if (a2LCOMPU_METHOD.RefCompuTab == null)
+								{
+									onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCOMPU_METHOD, MessageType.Error, string.Format(Properties.Resources.strMissingTabConversion, a2LCOMPU_METHOD.CompuTabRef)));
+								}
+								break;
+						}
+					}
+					else if (item is A2LREFERENCE a2LREFERENCE)
+					{
+						try
+						{
+							_ = a2LREFERENCE.ReferencedNodes;
+						}
+						catch (ParserException ex)
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, ex.Message));
+						}
+					}
+					else if (item is A2LVARIANT_CODING)
+					{
+						checkVariantCoding(item as A2LVARIANT_CODING);
+					}
+					else if (item is A2LXCP_ON_CAN)
+					{
+						A2LXCP_ON_CAN a2LXCP_ON_CAN = (item as A2LXCP_ON_CAN);
+						checkCANId(item, a2LXCP_ON_CAN.CANIDCmd);
+						checkCANId(item, a2LXCP_ON_CAN.CANIDResp);
+						checkCANId(item, a2LXCP_ON_CAN.CANIDBroadcast);
+					}
+					else if (item is A2LXCP_DAQ_LIST_CAN_ID)
+					{
+						A2LXCP_DAQ_LIST_CAN_ID aLXCP_DAQ_LIST_CAN_ID = (item as A2LXCP_DAQ_LIST_CAN_ID);
+						checkCANId(item, aLXCP_DAQ_LIST_CAN_ID.CANId);
+					}
+					else if (item is A2LCCP_TP_BLOB)
+					{
+						A2LCCP_TP_BLOB aLCCP_TP_BLOB = (item as A2LCCP_TP_BLOB);
+						checkCANId(item, aLCCP_TP_BLOB.CANIDCmd);
+						checkCANId(item, aLCCP_TP_BLOB.CANIDResp);
+					}
+					else if (item is A2LCCP_QP_BLOB)
+					{
+						A2LCCP_QP_BLOB aLCCP_QP_BLOB = (item as A2LCCP_QP_BLOB);
+						checkCANId(item, aLCCP_QP_BLOB.CANId);
+					}
+					else if (item is A2LRECORD_LAYOUT_REF)
+					{
+						A2LRECORD_LAYOUT_REF aLRECORD_LAYOUT_REF = (item as A2LRECORD_LAYOUT_REF);
+						A2LRECORD_LAYOUT refRecordLayout2 = aLRECORD_LAYOUT_REF.RefRecordLayout;
+						if (refRecordLayout2 == null)
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(aLRECORD_LAYOUT_REF, MessageType.Error, string.Format(Properties.Resources.strMissingRecordLayout, aLRECORD_LAYOUT_REF.RecordLayout)));
+						}
+						A2LCHARACTERISTIC a2LCHARACTERISTIC = item as A2LCHARACTERISTIC;
+						if (a2LCHARACTERISTIC != null)
+						{
+							if (refRecordLayout2 != null && refRecordLayout2.FncValues == null)
+							{
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(refRecordLayout2, MessageType.Error, Properties.Resources.strMissingFncValuesInRecordLayout));
+							}
+							if (a2LCHARACTERISTIC.UpperLimitEx < a2LCHARACTERISTIC.UpperLimit)
+							{
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Warning, string.Format(Properties.Resources.strUpperLimitViolation, a2LCHARACTERISTIC.ToString())));
+							}
+							if (a2LCHARACTERISTIC.LowerLimitEx > a2LCHARACTERISTIC.LowerLimit)
+							{
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Warning, string.Format(Properties.Resources.strLowerLimitViolation, a2LCHARACTERISTIC.ToString())));
+							}
+							List<A2LAXIS_DESCR> nodeList = a2LCHARACTERISTIC.getNodeList<A2LAXIS_DESCR>(false);
+							switch (a2LCHARACTERISTIC.CharType)
+							{
+								case CHAR_TYPE.VAL_BLK:
+								case CHAR_TYPE.ASCII:
+									if (a2LCHARACTERISTIC.Number == 0 && a2LCHARACTERISTIC.MatrixDim == null)
+									{
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingCountElements, a2LCHARACTERISTIC.ToString())));
+									}
+									break;
+								case CHAR_TYPE.CURVE:
+									if (nodeList.Count != 1)
+									{
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+									}
+									break;
+								case CHAR_TYPE.MAP:
+									if (nodeList.Count != 2)
+									{
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+									}
+									break;
+								case CHAR_TYPE.CUBOID:
+									if (nodeList.Count != 3)
+									{
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+									}
+									break;
+								case CHAR_TYPE.CUBE_4:
+									if (nodeList.Count != 4)
+									{
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+									}
+									break;
+								case CHAR_TYPE.CUBE_5:
+									if (nodeList.Count != 5)
+									{
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+									}
+									break;
+							}
+							if (refRecordLayout2 != null)
+							{
+								for (int i = 0; i < nodeList.Count; i++)
+								{
+									if (nodeList[i].AxisType == AXIS_TYPE.STD_AXIS && refRecordLayout2.AxisPts[i] == null)
+									{
+										string text;
+										A2LRECORD_LAYOUT a2LRECORD_LAYOUT = refRecordLayout2;
+										MessageType messageType = MessageType.Error;
+										string strMissingAxisLayout = Properties.Resources.strMissingAxisLayout;
+										switch (i)
+										{
+											case 0:
+												text = "X";
+												break;
+											case 1:
+												text = "Y";
+												break;
+											case 2:
+												text = "Z";
+												break;
+											case 3:
+												text = "4";
+												break;
+											default:
+												text = "5";
+												break;
+										}
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LRECORD_LAYOUT, messageType, string.Format(strMissingAxisLayout, text)));
+									}
+								}
+							}
+						}
+					}
+					else if (item is A2LSTRUCTURE_COMPONENT)
+					{
+						A2LSTRUCTURE_COMPONENT a2LSTRUCTURE_COMPONENT = item as A2LSTRUCTURE_COMPONENT;
+						if (a2LSTRUCTURE_COMPONENT.RefTypedef == null)
+						{
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LSTRUCTURE_COMPONENT, MessageType.Error, string.Format(Properties.Resources.strMissingTypedef, a2LSTRUCTURE_COMPONENT.TypedefName)));
+						}
+					}
+				}
+				catch (ArgumentNullException ex2)
+				{
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strNullArgumentErr, ex2.Message)));
+				}
+			}
+			onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Info, string.Format(Properties.Resources.strNodeCompletedMsg, num, (TimeBase.Elapsed - elapsed).TotalMilliseconds)));
+		}
+
+		private void checkVariantCoding(A2LVARIANT_CODING variantCoding)
+		{
+			Dictionary<string, A2LVAR_CRITERION> dictionary = new Dictionary<string, A2LVAR_CRITERION>();
+			foreach (A2LVAR_CRITERION item2 in variantCoding.enumChildNodes<A2LVAR_CRITERION>())
+			{
+				dictionary[item2.Name] = item2;
+				if (!string.IsNullOrEmpty(item2.VarSelectionCharacteristic) && item2.RefVarSelectionCharacteristic == null)
+				{
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(item2, MessageType.Warning, string.Format(Properties.Resources.strMissingVarSelectionCharacteristic, item2.VarSelectionCharacteristic)));
+				}
+				if (!string.IsNullOrEmpty(item2.VarMeasurement) && item2.RefVarMeasurement == null)
+				{
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(item2, MessageType.Warning, string.Format(Properties.Resources.strMissingVarMeasurement, item2.VarMeasurement)));
+				}
+				if (item2.RefVarMeasurement != null && item2.RefVarSelectionCharacteristic != null)
+				{
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(item2, MessageType.Warning, string.Format(Properties.Resources.strVarMeasurementSelection, item2.VarMeasurement, item2.VarSelectionCharacteristic)));
+				}
+			}
+			foreach (A2LVAR_CHARACTERISTIC nodeList in variantCoding.getNodeList<A2LVAR_CHARACTERISTIC>(false))
+			{
+				if (!mProject.CharDict.ContainsKey(nodeList.Name))
+				{
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(nodeList, MessageType.Error, string.Format(Properties.Resources.strMissingVarCharacteristic, nodeList.Name)));
+				}
+				foreach (string criterionValue in nodeList.CriterionValues)
+				{
+					if (!dictionary.ContainsKey(criterionValue))
+					{
+						onParserMessage(new bravelia.Helpers.ParserEventArgs(nodeList, MessageType.Error, string.Format(Properties.Resources.strMissingCriterion, criterionValue)));
+					}
+				}
+			}
+			foreach (A2LVAR_FORBIDDEN_COMB item3 in variantCoding.enumChildNodes<A2LVAR_FORBIDDEN_COMB>())
+			{
+				foreach (KeyValuePair<string, string> forbiddenDict in item3.ForbiddenDict)
+				{
+					if (!dictionary.TryGetValue(forbiddenDict.Key, out A2LVAR_CRITERION value))
+					{
+						onParserMessage(new bravelia.Helpers.ParserEventArgs(item3, MessageType.Error, string.Format(Properties.Resources.strMissingCriterion, forbiddenDict.Key)));
+					}
+					else if (!value.CriterionValues.Contains(forbiddenDict.Value))
+					{
+						onParserMessage(new bravelia.Helpers.ParserEventArgs(value, MessageType.Error, string.Format(Properties.Resources.strMissingCriterionValue, forbiddenDict.Value)));
+					}
+				}
+			}
+		}
+
+		private void checkCANId(A2LNODE node, uint canId)
+		{
+			if (canId != uint.MaxValue)
+			{
+				bool flag = (canId & 0x80000000u) != 0;
+				uint num = canId & 0x1FFFFFFFu;
+				if (!flag && num > 2047)
+				{
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, string.Format(Properties.Resources.strWrongExtCANIdDef, canId)));
+				}
+			}
+		}
+
+		private bool finishParsing(int lines, uint elapsedMs)
+		{
+			bool num = mProject != null && lines > 0;
+			if (!num)
+			{
+				onParserMessage(new bravelia.Helpers.ParserEventArgs(null, MessageType.Error, Properties.Resources.strNotAnA2LFile));
+			}
+			else
+			{
+				A2LMODULE node;
+				if ((node = mProject.getNode<A2LMODULE>(false)) == null)
+				{
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, Properties.Resources.strInvalidPrjMissingModule));
+					return false;
+				}
+				mProject.MeasDict = mMeasDict;
+				mProject.CharDict = mCharDict;
+				mProject.RecLayDict = mRecLayDict;
+				mProject.FuncDict = mFuncDict;
+				mProject.GroupDict = mGroupDict;
+				mProject.CompDict = mCompDict;
+				mProject.CompTabDict = mCompTabDict;
+				mProject.CompVTabDict = mCompVTabDict;
+				mProject.CompVTabRangeDict = mCompVTabRangeDict;
+				mProject.UnitDict = mUnitDict;
+				mProject.VirtualDict = mVirtualDict;
+				mProject.BlobDict = mBlobDict;
+				mProject.TypeDefDict = mTypeDefDict;
+				mProject.InstanceDict = mInstanceDict;
+				mProject.TransformerDict = mTransformerDict;
+				mProject.FormulaDict = new A2LFormulaDict(StrictParsing);
+			}
+			onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Info, string.Format(Properties.Resources.strParsingCompleted, (mMajorVersion > -1) ? $"{mMajorVersion}.{mMinorVersion}" : "Unknown", lines, mChildren, elapsedMs)));
+			return num;
+		}
+
+		private void throwNonCompliant(string message)
+		{
+			mProject = null;
+			throw new NonCompliantException(message);
+		}
+
+		private void throwNonCompliant(int line, string message)
+		{
+			throwNonCompliant($"Line {line + 1}: {message}");
+		}
+
+		internal static int[] parseIntArray(ref int index, ref List<string> parameters)
+		{
+			List<int> list = new List<int>();
+			long result = 0;
+			while (list.Count < 5 && index < parameters.Count)
+			{
+				if (!parameters[index].tryParse2IntVal(ref result))
+				{
+					break;
+				}
+				list.Add((int)result);
+				index++;
+			}
+			if (list.Count == 0)
+			{
+				return null;
+			}
+			return list.ToArray();
+		}
+
+		private static bool isValidIdentifier(string name)
+		{
+			if (string.IsNullOrEmpty(name))
+			{
+				return false;
+			}
+			bool result = true;
+			for (int i = 0; result && i < name.Length; i++)
+			{
+				char c = name[i];
+				if (i > 0)
+				{
+					result = ((c >= 'A' && c <= 'Z') || (c >= 'a' && c <= 'z') || (c >= '0' && c <= '9') || c == '_' || c == ']' || c == '[' || c == '.');
+				}
+				else
+				{
+					result = ((c >= 'A' && c <= 'Z') || (c >= 'a' && c <= 'z') || c == '_');
+				}
+			}
+			return result;
+		}
+
+		private bool addToDictionaries(A2LNODE node)
+		{
+			try
+			{
+				switch (node.Type)
+				{
+					case A2LType.MEASUREMENT:
+						mMeasDict.Add(node.Name, node as A2LMEASUREMENT);
+						break;
+					case A2LType.AXIS_PTS:
+					case A2LType.CHARACTERISTIC:
+						mCharDict.Add(node.Name, node as A2LRECORD_LAYOUT_REF);
+						break;
+					case A2LType.FUNCTION:
+						mFuncDict.Add(node.Name, node as A2LFUNCTION);
+						break;
+					case A2LType.GROUP:
+						mGroupDict.Add(node.Name, node as A2LGROUP);
+						break;
+					case A2LType.COMPU_METHOD:
+						mCompDict.Add(node.Name, node as A2LCOMPU_METHOD);
+						break;
+					case A2LType.COMPU_TAB:
+						mCompTabDict.Add(node.Name, node as A2LCOMPU_TAB);
+						break;
+					case A2LType.COMPU_VTAB:
+						mCompVTabDict.Add(node.Name, node as A2LCOMPU_VTAB);
+						break;
+					case A2LType.COMPU_VTAB_RANGE:
+						mCompVTabRangeDict.Add(node.Name, node as A2LCOMPU_VTAB_RANGE);
+						break;
+					case A2LType.RECORD_LAYOUT:
+						mRecLayDict.Add(node.Name, node as A2LRECORD_LAYOUT);
+						break;
+					case A2LType.UNIT:
+						mUnitDict.Add(node.Name, node as A2LUNIT);
+						break;
+					case A2LType.BLOB:
+						mBlobDict.Add(node.Name, node as A2LBLOB);
+						break;
+					case A2LType.TYPEDEF_STRUCTURE:
+					case A2LType.TYPEDEF_MEASUREMENT:
+					case A2LType.TYPEDEF_BLOB:
+					case A2LType.TYPEDEF_AXIS:
+					case A2LType.TYPEDEF_CHARACTERISTIC:
+						mTypeDefDict.Add(node.Name, node as A2LTYPEDEF);
+						break;
+					case A2LType.INSTANCE:
+						mInstanceDict.Add(node.Name, node as A2LINSTANCE);
+						break;
+					case A2LType.TRANSFORMER:
+						mTransformerDict.Add(node.Name, node as A2LTRANSFORMER);
+						break;
+				}
+				return true;
+			}
+			catch (ArgumentException)
+			{
+				onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Warning, string.Format(Properties.Resources.strRefAlreadyExisting, node.Type.ToString(), node.Name)));
+				return false;
+			}
+		}
+
+		public void onParserMessage(bravelia.Helpers.ParserEventArgs e)
+		{
+			switch (e.Type)
+			{
+				case MessageType.Error:
+					CountErrors++;
+					break;
+				case MessageType.Warning:
+					CountWarnings++;
+					break;
+			}
+			mParserMessage?.Invoke(this, e);
+		}
+
+		private void onProgressChanged(A2LParserProgressEventArgs e)
+		{
+			mProgressChanged?.Invoke(this, e);
+		}
+
+		public void Dispose()
+		{
+			if (!string.IsNullOrEmpty(TmpFileName) && File.Exists(TmpFileName))
+			{
+				try
+				{
+					File.Delete(TmpFileName);
+				}
+				catch
+				{
+				}
+			}
+			if (!string.IsNullOrEmpty(MacroFileName))
+			{
+				if (!File.Exists(MacroFileName))
+				{
+					return;
+				}
+				try
+				{
+					File.Delete(MacroFileName);
+				}
+				catch
+				{
+				}
+			}
+		}
+
+		private sealed class NodeContext
+		{
+			internal readonly A2LNODE Node;
+
+			internal StringBuilder Content;
+
+			internal readonly int ParamStart;
+
+			internal static readonly NodeContext Empty;
+
+			static NodeContext()
+			{
+				Empty = new NodeContext();
+			}
+
+			internal NodeContext(A2LNODE node, int paramStart)
+			{
+				Node = node;
+				ParamStart = paramStart;
+				Content = new StringBuilder(1024 * 4);
+			}
+
+			private NodeContext()
+			{
+			}
+
+			internal void append(char c)
+			{
+				Content?.Append(c);
+			}
+		}
+	}
+}

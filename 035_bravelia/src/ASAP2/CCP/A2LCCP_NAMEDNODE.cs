@@ -1,0 +1,77 @@
+using System;
+using System.ComponentModel;
+using System.IO;
+using System.Xml.Serialization;
+
+namespace bravelia.ASAP2.CCP
+{
+	/// <summary>
+	/// A2L CCP named node
+	/// </summary>
+	public abstract class A2LCCP_NAMEDNODE : A2LCCP_NODE
+	{
+        /// <summary>
+        /// A2LCCP_NAMEDNODE instance
+        /// </summary>
+        protected internal A2LCCP_NAMEDNODE() { }
+        protected internal A2LCCP_NAMEDNODE(A2LCCP_NAMEDNODE node, A2LNODE parent) : base(node, parent)
+        {
+            // Copies keep the subtype, and with it the derived Name.
+            SubType = node.SubType;
+        }
+
+        /// <summary>
+        /// Override WriteStart method for named node
+        /// </summary>
+        /// <param name="wr"></param>
+        internal override void writeStart(StreamWriter wr)
+		{
+			base.writeStart(wr);
+			// The name follows the block keyword on the same line, separated by a single space.
+			wr.Write(" " + Name);
+		}
+
+        /// <summary>
+        /// Override to WriteEnd method for named node
+        /// </summary>
+        /// <param name="wr"></param>
+        internal sealed override void writeEnd(StreamWriter wr)
+		{
+			// Sealed, so every named CCP block closes with "/end" and its Type, whatever a
+			// subclass writes between start and end.
+			wr.WriteLine(string.Format("{0} {1}", "/end", Type));
+		}
+
+        /// <summary>
+        /// A2LCCP_NAMEDNODE
+        /// </summary>
+        protected A2LCCP_NAMEDNODE(A2LNODE parent, int startLine, int endLine, A2LType subType) : base(startLine)
+        {
+            Parent = parent;
+            // Blocks built by the parser always get IF_DATA as Type. The kind of block is held in
+            // SubType.
+            Type = A2LType.IF_DATA;
+            EndLine = endLine;
+            SubType = subType;
+        }
+
+        #region Properties
+        /// <summary>
+        /// The unique name of the A2LCCP_NAMEDNODE.
+        /// </summary>
+        [Category("Data"), Description("The unique name of the A2LCCP_NAMEDNODE."), ReadOnly(true), XmlAttribute]
+        public sealed override string Name {
+            // The name is always built from SubType. A value passed to the setter is stored in the
+            // base but never returned here.
+            get { return "ASAP1B_CCP " + SubType.ToString(); }
+            set { base.Name = value; }
+        }
+
+        /// <summary>
+        /// Gets/Sets the subtype of A2LCCP_NAMEDNODE.
+        /// </summary>
+        [Category("Data"), XmlAttribute]
+        public A2LType SubType { get; set; }
+        #endregion
+    }
+}

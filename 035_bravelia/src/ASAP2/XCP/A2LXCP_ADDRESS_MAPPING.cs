@@ -1,0 +1,100 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.IO;
+using System.Xml.Serialization;
+using bravelia.ASAP2.Helpers;
+using bravelia.Helpers;
+
+namespace bravelia.ASAP2.XCP
+{
+    /// <summary>
+    /// One address mapping, stored as three positional values: source address, destination address
+    /// and length.
+    /// </summary>
+    public sealed class A2LXCP_ADDRESS_MAPPING : A2LXCP_NODE
+    {
+        private uint srcAddress;
+
+        private uint dstAddress;
+
+        private uint length;
+
+        [TypeConverter(typeof(TCHexType))]
+        [Category("Data")]
+        [XmlAttribute]
+        public uint SrcAddress
+        {
+            get
+            {
+                return srcAddress;
+            }
+            set
+            {
+                srcAddress = value;
+            }
+        }
+
+        [XmlAttribute]
+        [TypeConverter(typeof(TCHexType))]
+        [Category("Data")]
+        public uint DstAddress
+        {
+            get
+            {
+                return dstAddress;
+            }
+            set
+            {
+                dstAddress = value;
+            }
+        }
+
+        [Category("Data")]
+        [TypeConverter(typeof(TCHexType))]
+        [XmlAttribute]
+        public uint Length
+        {
+            get
+            {
+                return length;
+            }
+            set
+            {
+                length = value;
+            }
+        }
+
+        public A2LXCP_ADDRESS_MAPPING()
+        {
+            ASAP2StringExtension.SetupCI();
+            Type = A2LType.ADDRESS_MAPPING;
+        }
+
+        internal override void Write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        {
+            string text = GetLevelIndent(this, true);
+            wr.WriteLine();
+            // All three values go on one line in hex, separated by spaces, in the order
+            // ParseParameter reads them back.
+            writeValue(wr, text, null, toHex(SrcAddress) + " " + toHex(DstAddress) + " " + toHex(Length));
+            base.Write(wr, major, minor, filteredNodes);
+        }
+
+        internal A2LXCP_ADDRESS_MAPPING(int startLine) : base(startLine)
+        {
+            ASAP2StringExtension.SetupCI();
+        }
+
+        internal override bool ParseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        {
+            int num = startIndex;
+            // Exactly three tokens are expected. Fewer than three makes the list indexer throw
+            // ArgumentOutOfRangeException.
+            SrcAddress = (uint)parameterList[num++].parse2IntVal();
+            DstAddress = (uint)parameterList[num++].parse2IntVal();
+            Length = (uint)parameterList[num++].parse2IntVal();
+            return true;
+        }
+    }
+}

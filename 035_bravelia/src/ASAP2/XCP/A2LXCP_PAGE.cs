@@ -1,0 +1,132 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.IO;
+using System.Linq;
+using System.Xml.Serialization;
+using bravelia.ASAP2.Helpers;
+using bravelia.Helpers;
+
+namespace bravelia.ASAP2.XCP
+{
+    /// <summary>
+    /// One memory page of a segment, stored as four positional values: page number, ECU access,
+    /// read access and write access.
+    /// </summary>
+    public sealed class A2LXCP_PAGE : A2LXCP_NODE
+    {
+        private byte pageNo;
+
+        private XCP_ECU_ACCESS accessECU;
+
+        private XCP_READ_WRITE_ACCESS accessRead;
+
+        private XCP_READ_WRITE_ACCESS accessWrite;
+
+        [Description("Page number for this segment.")]
+        [Category("Data")]
+        [XmlAttribute]
+        public byte PageNo
+        {
+            get
+            {
+                return pageNo;
+            }
+            set
+            {
+                pageNo = value;
+            }
+        }
+
+        [Category("Data")]
+        [Description("ECU Access type.")]
+        [TypeConverter(typeof(EnumConverter))]
+        [XmlAttribute]
+        public XCP_ECU_ACCESS AccessECU
+        {
+            get
+            {
+                return accessECU;
+            }
+            set
+            {
+                accessECU = value;
+            }
+        }
+
+        [Category("Data")]
+        [Description("Read Access type.")]
+        [TypeConverter(typeof(EnumConverter))]
+        [XmlAttribute]
+        public XCP_READ_WRITE_ACCESS AccessRead
+        {
+            get
+            {
+                return accessRead;
+            }
+            set
+            {
+                accessRead = value;
+            }
+        }
+
+        [TypeConverter(typeof(EnumConverter))]
+        [Category("Data")]
+        [XmlAttribute]
+        [Description("Write Access type.")]
+        public XCP_READ_WRITE_ACCESS AccessWrite
+        {
+            get
+            {
+                return accessWrite;
+            }
+            set
+            {
+                accessWrite = value;
+            }
+        }
+
+        public A2LXCP_PAGE()
+        {
+            ASAP2StringExtension.SetupCI();
+            Type = A2LType.PAGE;
+        }
+
+        internal override void Write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        {
+            // Write and ParseParameter use the same fixed value order and the same token prefixes,
+            // so a change to one must be matched in the other.
+            string text = GetLevelIndent(this, true);
+            wr.WriteLine();
+            writeValue(wr, text, null, toHex(PageNo));
+            writeValue(wr, text, null, "ECU_ACCESS_" + AccessECU);
+            writeValue(wr, text, null, "XCP_READ_ACCESS_" + AccessRead);
+            writeValue(wr, text, null, "XCP_WRITE_ACCESS_" + AccessWrite);
+            base.Write(wr, major, minor, filteredNodes);
+        }
+
+        internal A2LXCP_PAGE(int startLine) : base(startLine)
+        {
+            ASAP2StringExtension.SetupCI();
+        }
+
+        internal override bool ParseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        {
+            int num = startIndex;
+            // Page numbers above 255 are clamped to 255 instead of wrapping, e.g. 300 is stored as
+            // 255.
+            PageNo = (byte)Math.Min(parameterList[num++].parse2IntVal(), 255);
+            // Skips the 11-character "ECU_ACCESS_" prefix that Write puts in front of the enum
+            // name. A shorter token throws ArgumentOutOfRangeException.
+            string str = parameterList[num++].Substring(11);
+            AccessECU = str.fromXmlEnumValue<XCP_ECU_ACCESS>(parser, this, false);
+            // Skips the 16-character "XCP_READ_ACCESS_" prefix written by Write.
+            string str2 = parameterList[num++].Substring(16);
+            AccessRead = str2.fromXmlEnumValue<XCP_READ_WRITE_ACCESS>(parser, this, false);
+            // Skips the 17-character "XCP_WRITE_ACCESS_" prefix written by Write.
+            string str3 = parameterList[num++].Substring(17);
+            AccessWrite = str3.fromXmlEnumValue<XCP_READ_WRITE_ACCESS>(parser, this, false);
+            return true;
+        }
+    }
+}

@@ -1,0 +1,151 @@
+namespace bravelia.BLF {
+    /// <summary>
+    /// Values are record kind numbers stored in the log, so members must keep their numbers.
+    /// Numbering starts at 1, so default(ObjectType), which is 0, has no member.
+    /// </summary>
+    public enum ObjectType : uint {
+        CAN_MESSAGE = 1,
+        CAN_ERROR = 2,
+        CAN_OVERLOAD = 3,
+        CAN_STATISTIC = 4,
+        APP_TRIGGER = 5,
+        ENV_INTEGER = 6,
+        ENV_DOUBLE = 7,
+        ENV_STRING = 8,
+        ENV_DATA = 9,
+        LOG_CONTAINER = 10,
+        LIN_MESSAGE = 11,
+        LIN_CRC_ERROR = 12,
+        LIN_DLC_INFO = 13,
+        LIN_RCV_ERROR = 14,
+        LIN_SND_ERROR = 15,
+        LIN_SLV_TIMEOUT = 16,
+        LIN_SCHED_MODCH = 17,
+        LIN_SYN_ERROR = 18,
+        LIN_BAUDRATE = 19,
+        LIN_SLEEP = 20,
+        LIN_WAKEUP = 21,
+        MOST_SPY = 22,
+        MOST_CTRL = 23,
+        MOST_LIGHTLOCK = 24,
+        MOST_STATISTIC = 25,
+        /// <summary>
+        /// 26 to 28 have no member. A record of such a kind casts to an unnamed value that
+        /// Enum.IsDefined rejects.
+        /// </summary>
+        FLEXRAY_DATA = 29,
+        FLEXRAY_SYNC = 30,
+        CAN_DRIVER_ERROR = 31,
+        MOST_PKT = 32,
+        MOST_PKT2 = 33,
+        MOST_HWMODE = 34,
+        MOST_REG = 35,
+        MOST_GENREG = 36,
+        MOST_NETSTATE = 37,
+        MOST_DATALOST = 38,
+        MOST_TRIGGER = 39,
+        FLEXRAY_CYCLE = 40,
+        FLEXRAY_MESSAGE = 41,
+        LIN_CHECKSUM_INFO = 42,
+        LIN_SPIKE_EVENT = 43,
+        CAN_DRIVER_SYNC = 44,
+        FLEXRAY_STATUS = 45,
+        GPS_EVENT = 46,
+        FR_ERROR = 47,
+        FR_STATUS = 48,
+        FR_STARTCYCLE = 49,
+        FR_RCVMESSAGE = 50,
+        REALTIMECLOCK = 51,
+        /// <summary>
+        /// 52 and 53 have no member.
+        /// </summary>
+        LIN_STATISTIC = 54,
+        J1708_MESSAGE = 55,
+        J1708_VIRTUAL_MSG = 56,
+        /// <summary>
+        /// LIN_MESSAGE2 (57) is a separate kind from LIN_MESSAGE (11), so handling one does not
+        /// cover the other.
+        /// </summary>
+        LIN_MESSAGE2 = 57,
+        LIN_SND_ERROR2 = 58,
+        LIN_SYN_ERROR2 = 59,
+        LIN_CRC_ERROR2 = 60,
+        LIN_RCV_ERROR2 = 61,
+        LIN_WAKEUP2 = 62,
+        LIN_SPIKE_EVENT2 = 63,
+        LIN_LONG_DOM_SIG = 64,
+        APP_TEXT = 65,
+        FR_RCVMESSAGE_EX = 66,
+        MOST_STATISTICEX = 67,
+        MOST_TXLIGHT = 68,
+        MOST_ALLOCTAB = 69,
+        MOST_STRESS = 70,
+        ETHERNET_FRAME = 71,
+        SYS_VARIABLE = 72,
+        CAN_ERROR_EXT = 73,
+        CAN_DRIVER_ERROR_EXT = 74,
+        LIN_LONG_DOM_SIG2 = 75,
+        MOST_150_MESSAGE = 76,
+        MOST_150_PKT = 77,
+        MOST_ETHERNET_PKT = 78,
+        MOST_150_MESSAGE_FRAGMENT = 79,
+        MOST_150_PKT_FRAGMENT = 80,
+        MOST_ETHERNET_PKT_FRAGMENT = 81,
+        MOST_SYSTEM_EVENT = 82,
+        MOST_150_ALLOCTAB = 83,
+        MOST_50_MESSAGE = 84,
+        MOST_50_PKT = 85,
+        CAN_MESSAGE2 = 86,
+        LIN_UNEXPECTED_WAKEUP = 87,
+        LIN_SHORT_OR_SLOW_RESPONSE = 88,
+        LIN_DISTURBANCE_EVENT = 89,
+        SERIAL_EVENT = 90,
+        OVERRUN_ERROR = 91,
+        EVENT_COMMENT = 92,
+        WLAN_FRAME = 93,
+        WLAN_STATISTIC = 94,
+        MOST_ECL = 95,
+        GLOBAL_MARKER = 96,
+        AFDX_FRAME = 97,
+        AFDX_STATISTIC = 98,
+        KLINE_STATUSEVENT = 99,
+        /// <summary>
+        /// CAN_FD_MESSAGE (100) and CAN_FD_MESSAGE_64 (101) are distinct kinds as well.
+        /// </summary>
+        CAN_FD_MESSAGE = 100,
+        CAN_FD_MESSAGE_64 = 101,
+        ETHERNET_RX_ERROR = 102,
+        ETHERNET_STATUS = 103,
+        CAN_FD_ERROR_64 = 104,
+        LIN_SHORT_OR_SLOW_RESPONSE2 = 105,
+        AFDX_STATUS = 106,
+        AFDX_BUS_STATISTIC = 107,
+        /// <summary>
+        /// 108 has no member.
+        /// </summary>
+        AFDX_ERROR_EVENT = 109,
+        A429_ERROR = 110,
+        A429_STATUS = 111,
+        A429_BUS_STATISTIC = 112,
+        A429_MESSAGE = 113,
+        ETHERNET_STATISTIC = 114,
+        RESTOREPOINT_CONTAINER = 115,
+        /// <summary>
+        /// 116 and 117 have no member.
+        /// </summary>
+        TEST_STRUCTURE = 118,
+        DIAG_REQUEST_INTERPRETATION = 119,
+        ETHERNET_FRAME_EX = 120,
+        ETHERNET_FRAME_FORWARDED = 121,
+        ETHERNET_ERROR_EX = 122,
+        ETHERNET_ERROR_FORWARDED = 123,
+        FUNCTION_BUS = 124,
+        DATA_LOST_BEGIN = 125,
+        DATA_LOST_END = 126,
+        WATER_MARK_EVENT = 127,
+        TRIGGER_CONDITION = 128,
+        CAN_SETTING_CHANGED = 129,
+        DISTRIBUTED_OBJECT_MEMBER = 130,
+        ATTRIBUTE_EVENT = 131
+    }
+}

@@ -1,0 +1,8 @@
+using System.Xml.Serialization;
+namespace bravelia.Diagnose.ODX
+{
+    /// <summary>
+    /// The XmlEnum maps the XML value HEX-FF, since C# identifiers cannot contain hyphens.
+    /// </summary>
+    public enum TerminationType { [XmlEnum("HEX-FF")] HEX_FF, ZERO, END_OF_PDU }
+}

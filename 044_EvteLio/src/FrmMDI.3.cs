@@ -1,0 +1,748 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+using DevComponents.DotNetBar.SuperGrid;
+using DevComponents.DotNetBar.SuperGrid.Style;
+using DevComponents.DotNetBar;
+using TorriRix;
+using ElneTix;
+using ZentaRio;
+using LandaVik;
+using System.Linq;
+
+namespace EvteLio
+{
+    public partial class FrmMDI : System.Windows.Forms.Form
+    {
+        /// <summary>
+        /// Turns the acquisition controls on only when a device is set and its configuration is
+        /// loaded. Connect and start also need between 1 and MaximumChannelCount selected channels.
+        /// </summary>
+        private void ApplyPropertiesToGraphMenu()
+        {
+            if (ProjectLibrary.deviceIsSet && ProjectLibrary.oscilloscopeConfigurationIsLoaded)
+            {
+                basePeriodItem.Enabled = true;
+                dataPercentageItem.Enabled = true;
+                dataPercentageAfterTriggerItem.Enabled = true;
+                connectButton.Enabled = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0 && ProjectLibrary.MyOscilloscope.
+                    selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
+                startStopButton.Enabled =ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0 && ProjectLibrary.MyOscilloscope.
+                    selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
+                // Over the limit, the label shows the selected count and the maximum as
+                // translation parameters, in that order. The label is hidden again once the count
+                // is back within range.
+                if ( ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > ProjectLibrary.MyOscilloscope.MaximumChannelCount)
+                {
+
+                    string[] param = new string[] {ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count .ToString()
+                    ,ProjectLibrary.MyOscilloscope.MaximumChannelCount .ToString()};
+                    progressLabel.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("TooManyChannelsSelected", param);
+                    progressLabel.Visible = true;
+                    // Refresh repaints at once instead of waiting for the message loop, so the
+                    // label updates even while the UI thread stays busy.
+                    progressLabel.Refresh();
+                    toolBar.Refresh();
+                }
+                else
+                {
+                    progressLabel.Text = "";
+                    progressLabel.Visible = false;
+                    progressLabel.Refresh();
+                    toolBar.Refresh();
+                }
+                sideItem.Enabled = true;
+                noteTextItem.Enabled = true;
+                channelCountItem.Enabled = true;
+            }
+            else
+            {
+                basePeriodItem.Enabled = false;
+                dataPercentageItem.Enabled = false;
+                dataPercentageAfterTriggerItem.Enabled = false;
+                connectButton.Enabled = false;
+                startStopButton.Enabled = false;
+                sideItem.Enabled = false;
+                noteTextItem.Enabled = false;
+                channelCountItem.Enabled = false;
+            }
+        }
+
+        /// <summary>
+        /// Applies saved display preferences to the menu check marks and the chart. Each setting
+        /// falls back to the default given in its GetGeneralSetting call.
+        /// </summary>
+        private void LoadDisplaySettings()
+        {
+
+
+            // Matches against true.ToString(), which is "True", the same form that
+            // SetWhiteBackground stores. Any other text gives the dark background.
+            if (SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "WhiteBackground","True").settingValue == true.ToString())
+            {
+                SetWhiteBackground();
+            }
+            else
+            {
+                SetDarkBackground();
+            }
+         
+
+
+            // This writes CommonLayout = True to the settings on every load.
+            EnableCommonLayout();
+
+
+
+            // TryParse writes 0 on failure, so the initial 1 is lost; an unparsable value falls to
+            // the default branch, which rewrites the setting to "1".
+            int tempint = 1;
+            int.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "Cursorwidth", "1").settingValue, out tempint);
+            // Only widths 1, 3 and 5 have a menu item. The run, stop and single items stand for
+            // widths 1, 3 and 5, and exactly one of them ends up checked.
+            switch (tempint)
+            {
+                case 1:
+                    stopMenuItem.Checked = false;
+                    singleMenuItem.Checked = false;
+                    runMenuItem.Checked = true;
+                    break;
+                case 3:
+                    runMenuItem.Checked = false;
+                    singleMenuItem.Checked = false;
+                    stopMenuItem.Checked = true;
+                    break;
+                case 5:
+                    runMenuItem.Checked = false;
+                    stopMenuItem.Checked = false;
+                    singleMenuItem.Checked = true;
+                    break;
+                default:
+                    SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting(  "Cursorwidth"
+                        , new AppLevelECTSetting("1"));
+                    stopMenuItem.Checked = false;
+                    singleMenuItem.Checked = false;
+                    runMenuItem.Checked = true;
+                    break;
+            }
+
+            // This re-reads the setting after the switch, so a value that the default branch
+            // replaced comes back as 1 here, not as the bad value.
+            int.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "Cursorwidth", "1").settingValue, out selectedTimebaseIndex);
+            chart.RigeneraCursori(selectedTimebaseIndex);
+
+
+
+            // Any value other than 2, including one that fails to parse, gives single-cursor mode.
+            // The setting itself is left unchanged.
+            int.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "Cursorcount", "1").settingValue, out selectedChannelIndex);
+            if (selectedChannelIndex == 2)
+            {
+                connectMenuItem.Checked = false;
+                disconnectMenuItem.Checked = true;
+                chart.SetCursorsCount(2);
+            }
+            else
+            {
+                connectMenuItem.Checked = true;
+                disconnectMenuItem.Checked = false;
+                chart.SetCursorsCount(1);
+            }
+
+
+            // On an unparsable value bool.TryParse yields false, not the default passed in. The
+            // same holds for every bool setting read below.
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("ChartToolTip", bool.TrueString).settingValue, out isTriggered);
+            aboutMenuItem.Checked = isTriggered;
+           
+                chart.SetToolTips(isTriggered);
+           
+          
+
+
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("YValuesAreInterpolated", bool.TrueString).settingValue, out autoScaleEnabled);
+            contextMenuItem.Checked = autoScaleEnabled;
+           
+                chart.SetYValuesAreInterpolated(autoScaleEnabled);
+          
+
+
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CurrentValuesOnChartBackground", bool.FalseString).settingValue, out isCalibrated);
+            helpTopicsMenuItem.Checked = isCalibrated;
+           
+             chart.SetCurrentValuesOnChartBackground(isCalibrated);
+          
+
+
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "CurrentValuesOnBalloon", bool.FalseString).settingValue, out showGrid);
+            updateMenuItem.Checked = showGrid;
+           
+                chart.SetCurrentValuesOnBalloon(showGrid);
+          
+
+
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "AutoSplitPosition", bool.TrueString).settingValue, out showLegend);
+            AutoSplit_item.Checked = showLegend;
+           
+                chart.SetAutoSplitPosition(showLegend);
+          
+
+
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ApplySavedChannelProperties", bool.TrueString).settingValue, out showMarkers);
+            licenseMenuItem.Checked = showMarkers;
+           
+                chart.SetApplySavedChannelProperties(showMarkers);
+          
+
+
+            // The colour is stored as an OLE colour integer in decimal text. The default is the
+            // OLE value of light gray.
+            string myStringColor = SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting(
+                "AxisGridLineColor", Convert.ToInt32(ColorTranslator.ToOle(Color.LightGray)).ToString()).settingValue;
+            // A value that is not numeric throws in Convert.ToInt32. The catch keeps the previous
+            // chartBackColor, and that colour is still applied below.
+            try
+            {
+                chartBackColor = ColorTranslator.FromOle(Convert.ToInt32(myStringColor));
+            }
+            catch { }
+           
+                chart.AxisGridLineColor = chartBackColor;
+           
+
+
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ShowXAxisGridLines", bool.TrueString).settingValue, out isGridVisible);
+            timeoutMenuItem.Checked = isGridVisible;
+           
+                chart.ShowXAxisGridLines = isGridVisible;
+            
+
+
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ShowYAxesGridLines", bool.TrueString).settingValue, out isAutoRangeEnabled);
+            retryMenuItem.Checked = isAutoRangeEnabled;
+           
+                chart.ShowYAxesGridLines = isAutoRangeEnabled;
+
+
+                // Changing the grid line flags or colour has no visible effect until the lines are
+                // regenerated. These calls come after all the grid settings are assigned.
+                chart.RegenXAxisGridLines();
+                chart.RegenYAxesGridLines();
+            chart.SetSeriesSegment(); 
+        }
+
+        /// <summary>
+        /// Recomputes menu availability from the chart state. The view and zoom-out items need a
+        /// positive first duration, equal sampling rates on all channels and aligned sampling
+        /// times.
+        /// </summary>
+        private void UpdateChartStatus()
+        {
+            bool anyChart = chart.GetSeriesCount() > 0;
+            bool sameFrequency = chart.AllChannelsHaveTheSameSamplingRate();
+
+            bool timesAreAllignedWithSamplingRate = chart.SamplignTimesAreAlignedCode();
+            bool noChannelIsFloat = chart.NoFloatChannel();
+
+            instrumentMenuButton.Visible = anyChart;
+
+            undoMenuItem.Enabled = anyChart;
+
+            redoMenuItem.Enabled = anyChart
+                && chart.GetSideCount() == 1;
+
+            // Non-short-circuit & means all three checks are evaluated, though they are already
+            // computed booleans. chart.Duration is indexed before the null checks below, so chart
+            // must be non-null here.
+            viewMenuItem.Enabled = chart.Duration[0] > 0.0 &
+                sameFrequency
+                & timesAreAllignedWithSamplingRate;
+
+            zoomOutMenuItem.Enabled = chart.Duration[0] > 0.0
+              & sameFrequency
+              & timesAreAllignedWithSamplingRate;
+
+            if (chart != null)
+            {
+                viewMenuItem.ToolTipText = "1) " + 
+                    LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined") + " : " 
+                    + (ProjectLibrary.CheckSymbol( chart.Duration[0]>0.0)) + Environment.NewLine
+                    + "2) " + LanguageAndUIStaticClass.Tooltip_tr("allchannelshavethesamesamplingrate") + " : " +
+                    ProjectLibrary.CheckSymbol(sameFrequency )  + Environment.NewLine
+                    + "3) " + LanguageAndUIStaticClass.Tooltip_tr("samplingtimesarealigned") + " : " +
+                    ProjectLibrary.CheckSymbol(timesAreAllignedWithSamplingRate); 
+            }
+
+            if (chart != null)
+            {
+                zoomInMenuItem.ToolTipText = "1) " + 
+                    LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined") + " : "
+                    + (ProjectLibrary.CheckSymbol(chart.Duration[0] > 0.0)) + Environment.NewLine
+                    + "2) " + LanguageAndUIStaticClass.Tooltip_tr("allchannelshavethesamesamplingrate") + " : " +
+                    ProjectLibrary.CheckSymbol(sameFrequency) + Environment.NewLine
+                    + "3) " + LanguageAndUIStaticClass.Tooltip_tr("samplingtimesarealigned") + " : " +
+                    ProjectLibrary.CheckSymbol(timesAreAllignedWithSamplingRate);
+            }
+
+            if (chart != null)
+            {
+                zoomOutMenuItem.ToolTipText = "1) " +
+                    LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined") + " : "
+                    + (ProjectLibrary.CheckSymbol(chart.Duration[0] > 0.0)) + Environment.NewLine
+                    + "2) " + LanguageAndUIStaticClass.Tooltip_tr("allchannelshavethesamesamplingrate") + " : " +
+                   ProjectLibrary.CheckSymbol(sameFrequency) + Environment.NewLine
+                    + "3) " + LanguageAndUIStaticClass.Tooltip_tr("samplingtimesarealigned") + " : " +
+                    ProjectLibrary.CheckSymbol(timesAreAllignedWithSamplingRate);
+            }
+
+            if (chart != null)
+            {
+                // Fit-to-window lists a fourth condition, no float channel. Its Enabled state is
+                // not set in this method.
+                fitToWindowMenuItem.ToolTipText = "1) " +
+                    LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined") + " : "
+                                        + (ProjectLibrary.CheckSymbol(chart.Duration[0] > 0.0)) + Environment.NewLine
+                    + "2) " + LanguageAndUIStaticClass.Tooltip_tr("allchannelshavethesamesamplingrate") + " : " +
+                    ProjectLibrary.CheckSymbol(sameFrequency) + Environment.NewLine
+                    + "3) " + LanguageAndUIStaticClass.Tooltip_tr("samplingtimesarealigned") + " : " +
+                    ProjectLibrary.CheckSymbol(timesAreAllignedWithSamplingRate) + Environment.NewLine
+                    + "4) "+ LanguageAndUIStaticClass.Tooltip_tr("nofloatchannel") + " : " + ProjectLibrary.CheckSymbol(noChannelIsFloat);
+            }
+
+            // The zoom history keeps the initial view as its first entry. Previous zoom appears
+            // only when there is at least one step to undo, and it shows the count minus one, e.g.
+            // 3 entries show "(2)".
+            stopToolButton.Visible = chart.ZoomHandler.GetZoomCount() > 1;
+
+            stopToolButton.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom")
+                + "(" + (chart.ZoomHandler.GetZoomCount() - 1).ToString() + ")";
+
+            runToolButton.Visible = chart.ZoomHandler.GetZoomCount() > 1;
+        }
+
+        private void W_WHite_ItemClick(System.Object sender, System.EventArgs e)
+        {
+            SetWhiteBackground();
+        }
+
+        private void SetWhiteBackground()
+        {
+            W_WHite_Item.Checked = true;
+            B_blak_Item.Checked = false;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting( "WhiteBackground", new LandaVik.AppLevelECTSetting(true.ToString()));
+                chart.SetBackgroundColor();
+           
+        }
+
+        private void OnDarkBackgroundClicked(System.Object sender, System.EventArgs e)
+        {
+            SetDarkBackground();
+        }
+
+        private void SetDarkBackground()
+        {
+            B_blak_Item.Checked = true;
+            W_WHite_Item.Checked = false;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting(  "WhiteBackground", new LandaVik.AppLevelECTSetting(false.ToString()));
+                chart.SetBackgroundColor();
+           
+        }
+
+        private void OnCommonLayoutClicked(System.Object sender, System.EventArgs e)
+        {
+            EnableCommonLayout();
+        }
+
+        private void EnableCommonLayout()
+        {
+            preferencesMenuItem.Checked = false;
+            commonlayoutItem.Checked = true;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting( "CommonLayout", new LandaVik.AppLevelECTSetting(true.ToString()));
+        }
+
+
+
+        private void OnIgnoredEvent(object sender, EventArgs e)
+        {
+        }
+
+        private void OnAcquireClicked(object sender, EventArgs e)
+        {
+            if (!configItem.Enabled)
+                return;
+
+            ChooseDevice();
+        }
+
+        private void OnChannelGridCellValueChanged(object sender 
+            , GridCellValueChangedEventArgs e)
+        {
+
+            // Enabling a channel or changing auto-scale reloads the chart configuration. The grid
+            // is disabled during the reload so no further edits arrive mid-reload.
+            if (channelGrid.PrimaryGrid.Columns[e.GridCell.ColumnIndex].Name == "EnabledChannel" ||
+            channelGrid.PrimaryGrid.Columns[e.GridCell.ColumnIndex].Name == "AutoScale")
+            {
+                channelGrid.Enabled = false;
+                LoadChartConfiguration();
+                channelGrid.Enabled = true;
+            }
+
+            if (channelGrid.PrimaryGrid.Columns[e.GridCell.ColumnIndex].Name == "EnabledChannel")
+            {
+                RefreshStartButton();
+            }
+
+
+            // Any cell change clears the file list and disables clear-history.
+            fileGrid.PrimaryGrid.Rows.Clear();
+            clearHistoryItem.Enabled = false;
+
+
+        }
+
+        /// <summary>
+        /// Resets the elapsed count and auto-restart before sending. The button switches to Stop
+        /// only if the refresh timer is running after the send.
+        /// </summary>
+        private void OnStartAcquisitionClicked(object sender, System.EventArgs e)
+        {
+            elapsedTicks = UInt64.MinValue;
+            autoRestart = false;
+            SendAcquisitionSettings();
+            if (refreshTimer.Enabled)
+            {
+                connectButton.Enabled = false;
+                startStopButton.Symbol = "\uF04D";
+                startStopButton.Text = "Stop";
+            }
+        }
+
+        /// <summary>
+        /// If acquisition is already running, this only sets the flag and sends nothing. Otherwise
+        /// it clears earlier errors, opens communication, then sends trigger, period and buffer
+        /// usage, and channel list, in that order. It stops at the first reported failure.
+        /// </summary>
+        private void SendAcquisitionSettings()
+        {
+            if (refreshTimer.Enabled)
+            {
+                isAcquiring2 = true;
+                return;
+            }
+            ProjectLibrary.OscilloscopeErrorList = new List<ProjectLibrary.OscilloscopeError>();
+            isAcquiring2 = false;
+
+            if (!ProjectLibrary.ApriComunicazione())
+            {
+                ProjectLibrary.ShowErrors(this);
+                return;
+            }
+            string tempvalstr = "";
+            // The device answers "#" when it cannot be read. That marker is recorded as an error
+            // and shown in the box as it is.
+            ProjectLibrary.ectserver.ReadChannelValue(ProjectLibrary.MyOscilloscope.DeviceFullName, ProjectLibrary.MyOscilloscope.XA_PediodAddress.name, ref tempvalstr);
+            scanProgress = 0.0;
+            if (tempvalstr == "#")
+            {
+                ProjectLibrary.OscilloscopeErrorList.Add(ProjectLibrary.OscilloscopeError.UnableToCommunicateWithTheDevice);
+                filePrefixBox.Text = "#";
+            }
+            else
+            {
+                bool errconversion = false;
+                // The raw period value is divided by 1000 and displayed to 2 significant decimals,
+                // e.g. "2500" gives 2.5.
+                scanProgress = LandaVik.StringModule.ValVirgoleDouble(tempvalstr, ref errconversion) / 1000.0;
+                filePrefixBox.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(scanProgress, 2, ".");
+            }
+            // The selected index is cast to byte, so it must be non-negative; an unselected combo
+            // (-1) would wrap to 255.
+            if (!ProjectLibrary.MyOscilloscope.SendTrigger(sideItem.Text, (byte)channelCountItem.SelectedIndex,
+                noteTextItem.Text))
+            {
+                ProjectLibrary.ShowErrors(this);
+                return;
+            }
+            // Convert.ToInt32 throws on empty or non-numeric text in these boxes, and nothing here
+            // catches it. This call's result is not checked.
+            ProjectLibrary.MyOscilloscope.SendPeriodAndDataBufferUsage(Convert.ToInt32(basePeriodItem.Text), Convert.ToInt32(dataPercentageItem.Text)
+                , Convert.ToInt32(dataPercentageAfterTriggerItem.Text));
+            if (ProjectLibrary.MyOscilloscope.SendAcquiredChannelsList())
+            {
+                BeginAcquisitionUi();
+                return;
+            }
+            else
+            {
+                ProjectLibrary.ShowErrors(this);
+            }
+
+        }
+
+        private void OnPreviousZoomClicked(object sender, EventArgs e)
+        {
+            UndoLastZoom();
+        }
+
+        /// <summary>
+        /// The first zoom entry is never removed, so undo stops at the original full view.
+        /// </summary>
+        private void UndoLastZoom()
+        {
+            if (chart.ZoomHandler.GetZoomCount() > 1)
+            {
+                double Zoom_XleftVal = 0.0;
+                double Zoom_XrightVal = 0.0;
+                // RemoveLastZoom returns, through the refs, the X range to go back to, and that
+                // range is then applied to the chart.
+                chart.ZoomHandler.RemoveLastZoom(ref Zoom_XleftVal, ref Zoom_XrightVal);
+                chart.PerformProgrammaticMainChartXRange(Zoom_XleftVal, Zoom_XrightVal);
+                stopToolButton.Visible = chart.ZoomHandler.GetZoomCount() > 1;
+                stopToolButton.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom")
+                    + "(" + ( chart.ZoomHandler.GetZoomCount() - 1).ToString() + ")";
+                runToolButton.Visible = chart.ZoomHandler.GetZoomCount() > 1;
+            }
+        }
+
+        private void OnFullViewClicked(object sender, EventArgs e)
+        {
+            chart.ResetFullView(chart.GetSideCount()==2);
+
+        }
+
+        /// <summary>
+        /// The sender is cast to ELVENOChart, so this handler must be attached only to ELVENOChart
+        /// events.
+        /// </summary>
+        private void OnChartZoomChanged(object sender, EventArgs e)
+        {
+            stopToolButton.Visible = ((ELVENOChart)sender).ZoomHandler.GetZoomCount()>1;
+            stopToolButton.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom")
+                + "(" + (((ELVENOChart)sender).ZoomHandler.GetZoomCount()-1).ToString()+ ")";
+            runToolButton.Visible = ((ELVENOChart)sender).ZoomHandler.GetZoomCount()>1;
+        }
+
+        private void OnApplyLayoutClicked(object sender, EventArgs e)
+        {
+            ((ELVENOChart)sender).Apply_CurrentFormLayout();
+        }
+
+        private void OnChartStatusRefresh(object sender, EventArgs e)
+        {
+            
+            UpdateChartStatus();
+
+        }
+
+        /// <summary>
+        /// The isGridVisible field holds the X-axis grid state. The new state is saved as "True" or
+        /// "False", the same form LoadDisplaySettings parses.
+        /// </summary>
+        private void OnToggleXAxisGridLines(object sender, EventArgs e)
+        {
+            isGridVisible = !isGridVisible;
+            string tempstr;
+            if (isGridVisible)
+            { tempstr = true.ToString(); }
+            else
+            { tempstr = false.ToString(); }
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting( "ShowXAxisGridLines", new LandaVik.AppLevelECTSetting(tempstr));
+                chart.ShowXAxisGridLines = isGridVisible;
+                chart.RegenXAxisGridLines();
+        }
+
+        /// <summary>
+        /// The isAutoRangeEnabled field holds the Y-axes grid visibility, not an auto-range
+        /// setting.
+        /// </summary>
+        private void OnToggleYAxesGridLines(object sender, EventArgs e)
+        {
+            isAutoRangeEnabled = !isAutoRangeEnabled;
+            string tempstr;
+            if (isAutoRangeEnabled)
+            { tempstr = true.ToString(); }
+            else
+            { tempstr = false.ToString(); }
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting( "ShowYAxesGridLines", new LandaVik.AppLevelECTSetting(tempstr));
+                chart.ShowYAxesGridLines = isAutoRangeEnabled;
+                chart.RegenYAxesGridLines();
+           
+        }
+
+        /// <summary>
+        /// The chosen colour is used even if the dialog is cancelled. In that case it is the
+        /// starting colour, so nothing changes.
+        /// </summary>
+        private void OnAxisGridLineColorClicked(object sender, EventArgs e)
+        {
+            ColorDialog MyDialog = new ColorDialog();
+            MyDialog.Color = chartBackColor;
+
+            MyDialog.ShowDialog(OscilloscopeLauncher.Program.MainForm);
+            chartBackColor = MyDialog.Color;
+
+            // Saved in the same OLE integer form that LoadDisplaySettings parses back.
+            string tempstr = Convert.ToInt32(ColorTranslator.ToOle(chartBackColor)).ToString();
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("AxisGridLineColor", new LandaVik.AppLevelECTSetting(tempstr));
+                chart.AxisGridLineColor = chartBackColor;
+                chart.RegenXAxisGridLines();
+                chart.RegenYAxesGridLines();
+           
+        }
+
+        private void OnToggleYValuesInterpolated(object sender, EventArgs e)
+        {
+            autoScaleEnabled = !autoScaleEnabled;
+            if (autoScaleEnabled)
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("YValuesAreInterpolated", new LandaVik.AppLevelECTSetting(true.ToString()));
+            }
+            else
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("YValuesAreInterpolated", new LandaVik.AppLevelECTSetting(false.ToString()));
+            }
+            chart.SetYValuesAreInterpolated(autoScaleEnabled);
+        }
+
+        private void OnToggleCurrentValuesOnChart(object sender, EventArgs e)
+        {
+            isCalibrated = !isCalibrated;
+            if (isCalibrated)
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CurrentValuesOnChartBackground", new LandaVik.AppLevelECTSetting(true.ToString()));
+            }
+            else
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CurrentValuesOnChartBackground", new LandaVik.AppLevelECTSetting(false.ToString()));
+            }
+            chart.SetCurrentValuesOnChartBackground(isCalibrated);
+        }
+
+        private void OnToggleCurrentValuesOnBalloon(object sender, EventArgs e)
+        {
+            showGrid = !showGrid;
+            if (showGrid)
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CurrentValuesOnBalloon", new LandaVik.AppLevelECTSetting(true.ToString()));
+            }
+            else
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CurrentValuesOnBalloon", new LandaVik.AppLevelECTSetting(false.ToString()));
+            }
+            chart.SetCurrentValuesOnBalloon(showGrid);
+        }
+
+        private void OnToggleAutoSplitPosition(object sender, EventArgs e)
+        {
+            showLegend = !showLegend;
+            if (showLegend)
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("AutoSplitPosition", new LandaVik.AppLevelECTSetting(true.ToString()));
+            }
+            else
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("AutoSplitPosition", new LandaVik.AppLevelECTSetting(false.ToString()));
+            }
+            chart.SetAutoSplitPosition(showLegend);
+        }
+
+        private void OnToggleApplySavedChannelProperties(object sender, EventArgs e)
+        {
+            showMarkers = !showMarkers;
+            if (showMarkers)
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("ApplySavedChannelProperties", new LandaVik.AppLevelECTSetting(true.ToString()));
+            }
+            else
+            {
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("ApplySavedChannelProperties", new LandaVik.AppLevelECTSetting(false.ToString()));
+            }
+            chart.SetApplySavedChannelProperties(showMarkers);
+        }
+
+        private void OnClearHistoryClicked(object sender, EventArgs e)
+        {
+            chart.ClearChannelHistoy();
+        }
+
+        /// <summary>
+        /// Unlike the other toggles, this reads the menu item's Checked state, which must already
+        /// reflect the click, instead of inverting the field.
+        /// </summary>
+        private void OnToggleChartToolTip(object sender, EventArgs e)
+        {
+            if (aboutMenuItem.Checked)
+            {
+                isTriggered = true;
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("ChartToolTip", new LandaVik.AppLevelECTSetting(true.ToString()));
+            }
+            else
+            {
+                isTriggered = false;
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("ChartToolTip", new LandaVik.AppLevelECTSetting(false.ToString()));
+            }
+            chart.SetToolTips(isTriggered);
+        }
+
+       
+
+        /// <summary>
+        /// Width 1 checks the run item, width 3 the stop item, and width 5 the single item,
+        /// matching the switch in LoadDisplaySettings.
+        /// </summary>
+        private void OnCursorWidthOneClicked(object sender, EventArgs e)
+        {
+            runMenuItem.Checked = true;
+            stopMenuItem.Checked = false;
+            singleMenuItem.Checked = false;
+            selectedTimebaseIndex = 1;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(selectedTimebaseIndex));
+
+            chart.RigeneraCursori(selectedTimebaseIndex);
+        }
+
+        private void OnCursorWidthThreeClicked(object sender, EventArgs e)
+        {
+            runMenuItem.Checked = false;
+            stopMenuItem.Checked = true;
+            singleMenuItem.Checked = false;
+            selectedTimebaseIndex = 3;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(selectedTimebaseIndex));
+
+            chart.RigeneraCursori(selectedTimebaseIndex);
+        }
+
+        private void OnCursorWidthFiveClicked(object sender, EventArgs e)
+        {
+            runMenuItem.Checked = false;
+            stopMenuItem.Checked = false;
+            singleMenuItem.Checked = true;
+            selectedTimebaseIndex = 5;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(selectedTimebaseIndex));
+
+            chart.RigeneraCursori(selectedTimebaseIndex);
+        }
+
+
+
+        private void OnSingleCursorClicked(object sender, EventArgs e)
+        {
+            SetSingleCursorMode();
+        }
+
+        /// <summary>
+        /// Any Cursorcount value other than 2 loads as single-cursor mode. Copy is disabled here
+        /// because it depends on the two-cursor mode.
+        /// </summary>
+        private void SetSingleCursorMode()
+        {
+            disconnectMenuItem.Checked = false;
+            connectMenuItem.Checked = true;
+            chart.SetCursorsCount(1);
+            copyMenuItem.Enabled = false;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorcount", new LandaVik.AppLevelECTSetting(1));
+        }
+    }
+}

@@ -1,0 +1,767 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Diagnostics;
+using System.Drawing;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using DevComponents.DotNetBar;
+using DevComponents.DotNetBar.SuperGrid;
+using DevComponents.DotNetBar.SuperGrid.Style;
+using ElneTix;
+using ZentaRio;
+using ECTDbClassLibrary;
+using GallaNor;
+using LandaVik;
+using ECTServer;
+using LightningChartLib.WinForms.Charting;
+
+namespace EvteLio
+{
+    public partial class FrmMDI : Form
+    {
+        void OnTwoCursorsMenuClick(object m, EventArgs o)
+        {
+            SetTwoCursorMode();
+        }
+
+        void SetTwoCursorMode()
+        {
+            connectMenuItem.Checked = false;
+            disconnectMenuItem.Checked = true;
+            chart.SetCursorsCount(2);
+            copyMenuItem.Enabled = true;
+
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorcount", new AppLevelECTSetting(2));
+        }
+
+        void OnPrintMenuClick(object m, EventArgs o)
+        {
+            chart.PrintChart();
+        }
+
+        void OnExportMdfClick(object m, EventArgs o)
+        {
+            chart.ExportToMDFFile("", false);
+        }
+
+        void OnExportCsvClick(object m, EventArgs o)
+        {
+            chart.ExportToCSVFile(closeAllMenuItem.Checked, "", false);
+        }
+
+        void OnExportImageClick(object m, EventArgs o)
+        {
+            chart.ExportImage();
+        }
+
+        void HandleShortcutKeys(object m, KeyEventArgs o)
+        {
+            switch (o.KeyCode)
+            {
+                case Keys.O:
+                    if (o.Control)
+                        chart.ResetFullView(chart.GetSideCount() == 2);
+                    break;
+                case Keys.P:
+                    if (o.Control)
+                        UndoLastZoom();
+                    break;
+                case Keys.R:
+                    if (o.Control)
+                    {
+                        if (chart.GetCursorsCount() == 1)
+                        {
+                            SetTwoCursorMode();
+                        }
+                        else if (chart.GetCursorsCount() == 2)
+                        {
+                            SetSingleCursorMode();
+                        }
+                    }
+                    break;
+                case Keys.V:
+                    if (o.Control)
+                        chart.ChangeVisibilityOfSelectedChannels();
+                    break;
+                case Keys.D1:
+                case Keys.NumPad1:
+                    if (o.Control)
+                        chart.MoveSelectedChannelsToSegment(1);
+                    break;
+                case Keys.D2:
+                case Keys.NumPad2:
+                    if (o.Control)
+                        chart.MoveSelectedChannelsToSegment(2);
+                    break;
+                case Keys.D3:
+                case Keys.NumPad3:
+                    if (o.Control)
+                        chart.MoveSelectedChannelsToSegment(3);
+                    break;
+                case Keys.D4:
+                case Keys.NumPad4:
+                    if (o.Control)
+                        chart.MoveSelectedChannelsToSegment(4);
+                    break;
+                case Keys.D5:
+                case Keys.NumPad5:
+                    if (o.Control)
+                        chart.MoveSelectedChannelsToSegment(5);
+                    break;
+                case Keys.F3:
+                    chart.CercaTesto();
+                    break;
+            }
+        }
+
+        #region buffer reading
+
+        /// <summary>
+        /// Runs on the worker thread: it starts the device, then polls the recording status until
+        /// the status reaches 4 or the worker is cancelled. An unparsable status counts as 0, so
+        /// polling simply continues.
+        /// </summary>
+        void PollAcquisitionStatus(object m, DoWorkEventArgs o)
+        {
+            ProjectLibrary.MyOscilloscope.SendStartCommand();
+            while (!acquisitionWorker.CancellationPending)
+            {
+                string rs = "";
+                ProjectLibrary.ectserver.ReadChannelValue(ProjectLibrary.MyOscilloscope.DeviceFullName, ProjectLibrary.MyOscilloscope.XA_RecordingStatusAddress.name, ref rs);
+                int i = 0;
+                try
+                {
+                    i = Convert.ToInt32(rs);
+                }
+                catch { }
+                if (i >= 4) break;
+
+                // UI refresh must be marshalled to the form thread, because this method runs on
+                // the worker. Invoke blocks the loop until the refresh finishes.
+                Invoke(refreshCallback);
+            }
+            // A cancelled run is marked GracefulEnding, so OnAcquisitionCompleted skips the data
+            // transfer for it.
+            if (acquisitionWorker.CancellationPending)
+            {
+                acquisitionMode = AcquisitionMode.GracefulEnding;
+            }
+        }
+
+        /// <summary>
+        /// Only a run that ended by itself, still in Running mode, reads the captured block and
+        /// then returns to Idle.
+        /// </summary>
+        void OnAcquisitionCompleted(object m, RunWorkerCompletedEventArgs o)
+        {
+            if (acquisitionMode == AcquisitionMode.Running)
+            {
+                RunDataTransfer();
+                acquisitionMode = AcquisitionMode.Idle;
+            }
+        }
+
+        /// <summary>
+        /// While acquiring, a stop request cancels a busy worker; otherwise it goes straight to
+        /// GracefulEnding. The switch below then either starts the next run or tears down the UI.
+        /// </summary>
+        void OnToggleAcquisitionClick(object m, EventArgs o)
+        {
+            if (isAcquiring2)
+            {
+                if (acquisitionWorker != null)
+                {
+                    if (acquisitionWorker.IsBusy)
+                    {
+                        acquisitionWorker.CancelAsync();
+                    }
+                    else
+                    {
+                        acquisitionMode = AcquisitionMode.GracefulEnding;
+                    }
+                }
+                else
+                {
+                    acquisitionMode = AcquisitionMode.GracefulEnding;
+                }
+            }
+            switch (acquisitionMode)
+            {
+                case AcquisitionMode.Idle:
+                    // With autoRestart set, only the first pass (elapsedTicks == 0) starts a run,
+                    // and any later pass ends the acquisition. Without autoRestart, every Idle
+                    // pass starts another run.
+                    if (!autoRestart || elapsedTicks == 0)
+                    {
+                        elapsedTicks++;
+                        acquisitionMode = AcquisitionMode.Running;
+                        // Mode is set to Running before the worker starts, so
+                        // OnAcquisitionCompleted sees Running when the run ends normally.
+                        acquisitionWorker.RunWorkerAsync();
+                    }
+                    else
+                    {
+                        acquisitionMode = AcquisitionMode.GracefulEnding;
+                    }
+                    if (captureHistory.Count > 0)
+                        RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
+                    break;
+                case AcquisitionMode.GracefulEnding:
+                    EndAcquisitionUi();
+                    break;
+            }
+        }
+
+        void BeginAcquisitionUi()
+        {
+            // A new acquisition drops all history. The list and the grid are cleared together,
+            // because grid row indexes are used as indexes into captureHistory.
+            captureHistory = new List<CaptureRecord>();
+            fileGrid.PrimaryGrid.Rows.Clear();
+            clearHistoryItem.Enabled = false;
+            channelGrid.Enabled = false;
+
+            configItem.Enabled = false;
+            addButton.Enabled = false;
+            basePeriodItem.Enabled = false;
+            dataPercentageItem.Enabled = false;
+            dataPercentageAfterTriggerItem.Enabled = false;
+            channelCountItem.Enabled = false;
+            sideItem.Enabled = false;
+            noteTextItem.Enabled = false;
+
+            countLabel2.Text = "0";
+            statusLabelB.Text = "0s";
+
+            lastSampleTicks = 0;
+
+            countLabel2.Visible = true;
+            statusLabelB.Visible = true;
+            progressItem.Visible = true;
+            progressItem.Refresh();
+            toolBar.RecalcLayout();
+            toolBar.Refresh();
+
+            elapsedTimer = new System.Diagnostics.Stopwatch();
+            elapsedTimer.Start();
+            refreshTimer.Enabled = true;
+        }
+
+        /// <summary>
+        /// Restores the controls that BeginAcquisitionUi disabled and sends the reset command.
+        /// Start and connect are re-enabled only when the selected channel count is between 1 and
+        /// MaximumChannelCount.
+        /// </summary>
+        void EndAcquisitionUi()
+        {
+            countLabel2.Visible = false;
+            statusLabelB.Visible = false;
+
+            lastSampleTicks = 0;
+
+            progressItem.Visible = false;
+            progressItem.Refresh();
+            toolBar.RecalcLayout();
+            toolBar.Refresh();
+
+            elapsedTimer.Stop();
+            refreshTimer.Enabled = false;
+
+            channelGrid.Enabled = true;
+
+            configItem.Enabled = true;
+            addButton.Enabled = true;
+            basePeriodItem.Enabled = true;
+            dataPercentageItem.Enabled = true;
+            dataPercentageAfterTriggerItem.Enabled = true;
+            channelCountItem.Enabled = true;
+            sideItem.Enabled = true;
+            noteTextItem.Enabled = true;
+
+            startStopButton.Symbol = "\uF04B";
+            startStopButton.Text = "Start";
+
+            // Idle and isAcquiring2 = false must both be set here, otherwise the next toggle click
+            // would go through the stop branch again.
+            acquisitionMode = AcquisitionMode.Idle;
+
+            isAcquiring2 = false;
+
+            if (captureHistory.Count > 0)
+                RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
+
+            ProjectLibrary.MyOscilloscope.SendResetCommand();
+
+            UpdateChartStatus();
+
+            connectButton.Enabled = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0
+                                && ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
+            startStopButton.Enabled = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0
+                                && ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
+        }
+
+        /// <summary>
+        /// isRecording brackets the whole block read so that other code can tell a transfer is in
+        /// progress.
+        /// </summary>
+        void RunDataTransfer()
+        {
+            isRecording = true;
+            progressItem.Value = 0;
+            progressItem.Refresh();
+
+            ReadCapturedBlock();
+
+            progressItem.Value = 0;
+            progressItem.Refresh();
+            isRecording = false;
+        }
+
+        /// <summary>
+        /// Reads the record count, the raw sample memory and the trigger index. It gives up
+        /// silently if any read fails to parse, returns too few bytes, or reports an empty capture.
+        /// </summary>
+        void ReadCapturedBlock()
+        {
+            DateTime triggerDateTime = DateTime.Now;
+            string rs = "";
+
+            ProjectLibrary.ectserver.ReadChannelValue(ProjectLibrary.MyOscilloscope.DeviceFullName, ProjectLibrary.MyOscilloscope.XA_RecordCountAddress.name, ref rs);
+            int numberOfBuffers;
+            try
+            {
+                numberOfBuffers = Convert.ToInt32(rs);
+            }
+            catch
+            {
+                return;
+            }
+
+            if (numberOfBuffers == 0) return;
+            // Each record reserves 4 bytes per selected channel. For example, 1000 records with 3
+            // channels gives 12000 bytes.
+            uint bufferLength = (uint)(numberOfBuffers * (4 * ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count));
+            byte[] bufferData = new byte[0];
+            Array.Resize(ref bufferData, (int)bufferLength);
+            ProjectLibrary.ectserver.ReadMemoryArea(ProjectLibrary.MyOscilloscope.DeviceFullName, ProjectLibrary.MyOscilloscope.XA_DataAddress.name, bufferLength, ref bufferData);
+            // A short read would make the per-sample copies run past the end of the array, so the
+            // block is discarded.
+            if (bufferData.Length < bufferLength)
+            {
+                return;
+            }
+
+            ProjectLibrary.ectserver.ReadChannelValue(ProjectLibrary.MyOscilloscope.DeviceFullName, ProjectLibrary.MyOscilloscope.XA_RecordIndexAddress.name, ref rs);
+            int triggerPositionInBufferCount;
+            try
+            {
+                triggerPositionInBufferCount = Convert.ToInt32(rs);
+            }
+            catch
+            {
+                return;
+            }
+            // The trigger index must fall inside the record range, because it is used as the split
+            // point of the ring buffer.
+            if (triggerPositionInBufferCount >= numberOfBuffers) return;
+
+            ProcessCapturedBlock(triggerDateTime, numberOfBuffers, triggerPositionInBufferCount, bufferData);
+        }
+
+        /// <summary>
+        /// Unrolls the circular device buffer so that the trigger record becomes sample 0, scales
+        /// each channel, and appends the result to the history.
+        /// </summary>
+        void ProcessCapturedBlock(DateTime triggerDateTime, int numberOfBuffers, int triggerPositionInBufferCount, byte[] bufferData)
+        {
+            bool conversionError = false;
+            // The base period is in microseconds and is multiplied by scanProgress to give seconds
+            // per sample. For example, scanProgress 2 with a period of 10 gives 20e-6 s, so
+            // samplingRate is 50000.
+            double timeStep = scanProgress * StringModule.ValVirgoleDouble(basePeriodItem.Text, ref conversionError) / 1e+06;
+            double samplingRate = 1d / timeStep;
+            bool lsbMsb = ProjectLibrary.ectserver.GetLSBMSB(ProjectLibrary.MyOscilloscope.DeviceFullName);
+            CaptureRecord record = new CaptureRecord(ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count, numberOfBuffers);
+            // Records are interleaved: channel i of record k starts at byte k * rowSize + i * 4.
+            // With 3 channels, record 5 of channel 1 is at 5 * 12 + 4 = 64.
+            int rowSize = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count * 4;
+
+            for (int i = 0; i < ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count; i++)
+            {
+                string chartChannelName = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList[i];
+                // Quotes are doubled so that a channel name containing ' does not break the
+                // DataTable filter expression.
+                DataRow[] channelRows = ProjectLibrary.ActiveConfigurationChannelTable.Select("Name = '" + chartChannelName.Replace("'", "''") + "'");
+                // A channel with no configuration row, or with duplicate rows, is left with its
+                // default buffer contents.
+                if (channelRows.Length == 1)
+                {
+                    double g1 = Convert.ToDouble(channelRows[0]["G1"], CultureInfo.InvariantCulture);
+                    double o1 = Convert.ToDouble(channelRows[0]["O1"], CultureInfo.InvariantCulture);
+                    double g2 = Convert.ToDouble(channelRows[0]["G2"], CultureInfo.InvariantCulture);
+                    double o2 = Convert.ToDouble(channelRows[0]["O2"], CultureInfo.InvariantCulture);
+                    double g3 = Convert.ToDouble(channelRows[0]["G3"], CultureInfo.InvariantCulture);
+                    double o3 = Convert.ToDouble(channelRows[0]["O3"], CultureInfo.InvariantCulture);
+                    ScaleConverter scaleConverter = new ScaleConverter(g1, o1, g2, o2, g3, o3, 1, 0, 0, 0, 0);
+                    int channelSize = Convert.ToInt32(channelRows[0]["Size"]);
+                    bool signed = Convert.ToBoolean(channelRows[0]["Signed"]);
+                    bool isFloating = Convert.ToBoolean(channelRows[0]["IsFloat"]);
+                    double minimum = double.MaxValue;
+                    double maximum = double.MinValue;
+
+                    int sampleIndex = 0;
+                    // The first pass copies from the trigger to the end. With 1000 records and a
+                    // trigger at 300, records 300..999 become samples 0..699.
+                    for (int k = triggerPositionInBufferCount; k < numberOfBuffers; k++)
+                    {
+                        // Values receives the time axis and Times receives the scaled sample.
+                        // RenderCaptureRecord reads them back in the same roles.
+                        record.Buffers[i].Values[sampleIndex] = sampleIndex * timeStep;
+                        double value = DecodeSample(bufferData, channelSize, k * rowSize + i * 4, lsbMsb, signed, isFloating, scaleConverter);
+                        record.Buffers[i].Times[sampleIndex] = value;
+                        UpdateMinMax(value, ref minimum, ref maximum);
+                        sampleIndex++;
+                    }
+                    // The second pass wraps around: records 0..299 become samples 700..999 in the
+                    // example above.
+                    sampleIndex = numberOfBuffers - triggerPositionInBufferCount;
+                    for (int k = 0; k < triggerPositionInBufferCount; k++)
+                    {
+                        record.Buffers[i].Values[sampleIndex] = sampleIndex * timeStep;
+                        double value = DecodeSample(bufferData, channelSize, k * rowSize + i * 4, lsbMsb, signed, isFloating, scaleConverter);
+                        record.Buffers[i].Times[sampleIndex] = value;
+                        UpdateMinMax(value, ref minimum, ref maximum);
+                        sampleIndex++;
+                    }
+                    // Scale carries the channel minimum and Offset the maximum.
+                    // RenderCaptureRecord passes them on as min and max.
+                    record.Buffers[i].Scale = minimum;
+                    record.Buffers[i].Offset = maximum;
+                }
+            }
+
+            // StartTime carries the sampling rate and TimeStep carries the capture duration. For
+            // example, 1000 samples at 20e-6 s gives (1000 - 1) * 20e-6 = 0.01998 s.
+            record.StartTime = samplingRate;
+            record.TimeStep = (numberOfBuffers - 1) * timeStep;
+
+            // History is capped at 50 entries. The oldest entry is dropped from the list and from
+            // the grid together, so that row index i still matches captureHistory[i].
+            if (captureHistory.Count == 50)
+            {
+                captureHistory.RemoveAt(0);
+                fileGrid.PrimaryGrid.Rows.RemoveAt(0);
+            }
+            captureHistory.Add(record);
+
+            if (!countLabel2.Visible)
+                countLabel2.Visible = true;
+            if (!statusLabelB.Visible)
+                statusLabelB.Visible = true;
+
+            lastSampleTicks++;
+            countLabel2.Text = " | " + lastSampleTicks.ToString();
+
+            GridRow row = fileGrid.PrimaryGrid.NewRow();
+            row["Index"].Value = lastSampleTicks;
+            row["DateAndTime"].Value = triggerDateTime.ToString("yyyy/MM/dd HH:mm:ss.fff");
+            fileGrid.PrimaryGrid.Rows.Add(row);
+            clearHistoryItem.Enabled = fileGrid.PrimaryGrid.Rows.Count > 0;
+
+            // The status shows the time since the previous capture, or since the start for the
+            // first one; the stopwatch restarts for the next interval.
+            elapsedTimer.Stop();
+            double elapsedMilliseconds = elapsedTimer.ElapsedMilliseconds;
+            statusLabelB.Text = " | " + (elapsedMilliseconds / 1000d).ToString("0.000") + "s";
+            elapsedTimer.Reset();
+            elapsedTimer.Start();
+        }
+
+        #endregion buffer reading
+
+        /// <summary>
+        /// Pushes one capture into the chart. When the X range is unchanged, the two cursors keep
+        /// their previous positions; otherwise the view is reset and the cursors are centred.
+        /// </summary>
+        private void RenderCaptureRecord(CaptureRecord bufferLists)
+        {
+            // These limits are captured before the series change so they can be compared with the
+            // new range afterwards.
+            double ySxMinALC = 0;
+            double ySxMaxALC = 0;
+            chart.GeSideCalculatedXLimits(CommonEnums.SIDE.SX, ref ySxMinALC, ref ySxMaxALC);
+
+            double cSX = chart.GetCursorOnViewX(0);
+            double cDX = chart.GetCursorOnViewX(1);
+
+            chart.SuperPreSeriesChange(true);
+
+            for (int i = 0; i < ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count; i++)
+            {
+                string chartChannelName = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList[i];
+                string chartChannelGUID;
+                // A missing name leaves the GUID null; the chart calls then receive null.
+                ProjectLibrary.MyOscilloscope.chartChannelsGUIDFormFactoryNameDictionary.TryGetValue(chartChannelName, out chartChannelGUID);
+
+                SeriesPoint[] streamingDataForSeriesCPoints = new SeriesPoint[bufferLists.ColumnCount];
+                double[] streamingDataForSeriesCPointsX = new double[bufferLists.ColumnCount];
+                double[] streamingDataForSeriesCPointsY = new double[bufferLists.ColumnCount];
+
+                for (int k = 0; k < bufferLists.ColumnCount; k++)
+                {
+                    streamingDataForSeriesCPoints[k].X = bufferLists.Buffers[i].Values[k];
+                    streamingDataForSeriesCPointsX[k] = bufferLists.Buffers[i].Values[k];
+                    streamingDataForSeriesCPoints[k].Y = bufferLists.Buffers[i].Times[k];
+                    streamingDataForSeriesCPointsY[k] = bufferLists.Buffers[i].Times[k];
+                }
+
+                chart.SeriesData.SetMinimumValue(chartChannelGUID, bufferLists.Buffers[i].Scale);
+                chart.SeriesData.SetMaximumValue(chartChannelGUID, bufferLists.Buffers[i].Offset);
+
+                // A single capture has one fixed rate, so the average, minimum and maximum rates
+                // are all the same value.
+                chart.SeriesData.SetAverageSamplingRate(chartChannelGUID, bufferLists.StartTime);
+                chart.SeriesData.SetMinimumSamplingRate(chartChannelGUID, bufferLists.StartTime);
+                chart.SeriesData.SetMaximumSamplingRate(chartChannelGUID, bufferLists.StartTime);
+
+                chart.SetSeriesPointToMemoryChannel(chartChannelGUID, streamingDataForSeriesCPointsX, streamingDataForSeriesCPointsY);
+
+                chart.SetSeriesPoint2(chartChannelGUID, streamingDataForSeriesCPoints);
+
+                bool appoBool;
+                // A channel absent from autoScaleByChannel counts as false and keeps its current Y
+                // scale.
+                autoScaleByChannel.TryGetValue(chartChannelName, out appoBool);
+
+                if (appoBool)
+                {
+                    chart.AutoMinMaxGuids(chartChannelGUID, true);
+                }
+
+                chart.SeriesDataGrid_SelectionChanged_ForQuickGrid_Code();
+            }
+
+            chart.RicalcoloLimitiX(CommonEnums.SIDE.SX);
+            double ySxMin = 0;
+            double ySxMax = bufferLists.TimeStep;
+            // The X axis spans 0 to the capture duration.
+            chart.Duration[0] = ySxMax;
+            chart.GeSideCalculatedXLimits(CommonEnums.SIDE.SX, ref ySxMin, ref ySxMax);
+
+            //tolleranza = 0.000001 secondi (1 uSec ovvero 5 campioni su una forma d'onda campionata a 5 MSamples/Sec ovvero un campione ogni 0.2 uSec)
+            if (!MathModule.UguaglianzaTollerante(ySxMin, ySxMinALC, 1e-06) ||
+                !MathModule.UguaglianzaTollerante(ySxMax, ySxMaxALC, 1e-06))
+            {
+                chart.ResetFullView(false);
+                chart.RecalcActiveChannelCount();
+                chart.UpdateSeriesDataGrid(false);
+
+                chart.RisistemazioneAssiY();
+                chart.RicalcoloLimitiX(CommonEnums.SIDE.SX);
+                chart.RisistemazioneCursoriAlCentroDellAsseX(CommonEnums.SIDE.SX);
+            }
+            else
+            {
+                chart.RecalcActiveChannelCount();
+                chart.UpdateSeriesDataGrid(false);
+
+                chart.RisistemazioneAssiY();
+
+                chart.AdjustCursorPositionOnActuallyUsedX(0, cSX, true);
+                chart.AdjustCursorPositionOnActuallyUsedX(1, cDX, true);
+            }
+
+            chart.FixYAxesPositionMainChart_WithoutMainChartUpdate();
+            chart.SuperPostSeriesChange();
+            chart.RegenChartSeriesAndAxesVisibility_WithChartUpdate();
+
+            RefreshStartButton();
+        }
+
+        /// <summary>
+        /// Copies channelPaddedSize bytes from the offset and scales them. Sizes other than 1, 2 or
+        /// 4 bytes on an integer channel give 0. The size must not exceed 4, or the copy reads into
+        /// the next channel's slot.
+        /// </summary>
+        private double DecodeSample(byte[] singleChannelsBytes, int channelPaddedSize, int offset, bool LsbMsb, bool signed, bool isFloating, ScaleConverter scaleConverter)
+        {
+            double valYdouble = 0;
+
+            byte[] valbytes = new byte[channelPaddedSize];
+            Array.Copy(singleChannelsBytes, offset, valbytes, 0, channelPaddedSize);
+
+            // BitConverter uses machine byte order, so the bytes are reversed when the device does
+            // not report LSB-first order.
+            if (!LsbMsb)
+            {
+                Array.Reverse(valbytes);
+            }
+
+            // The float check comes first, so a float channel ignores the size branches.
+            // BitConverter.ToSingle needs at least 4 bytes.
+            if (isFloating)
+            {
+                float Valf = BitConverter.ToSingle(valbytes, 0);
+                valYdouble = scaleConverter.IngOrigToScaledIng_X_Single(Valf);
+            }
+            else if (channelPaddedSize == sizeof(byte))
+            {
+                byte Valu8 = valbytes[0];
+                valYdouble = scaleConverter.BintoingDouble_X(Valu8, sizeof(byte), signed);
+            }
+            else if (channelPaddedSize == sizeof(ushort))
+            {
+                ushort Valu16 = BitConverter.ToUInt16(valbytes, 0);
+                valYdouble = scaleConverter.BintoingDouble_X(Valu16, sizeof(ushort), signed);
+            }
+            else if (channelPaddedSize == sizeof(uint))
+            {
+                uint Valu32 = BitConverter.ToUInt32(valbytes, 0);
+                valYdouble = scaleConverter.BintoingDouble_X(Valu32, sizeof(uint), signed);
+            }
+
+            return valYdouble;
+        }
+
+        /// <summary>
+        /// Starting from double.MaxValue and double.MinValue means the first sample always sets
+        /// both bounds.
+        /// </summary>
+        private void UpdateMinMax(double value, ref double minimum, ref double maximum)
+        {
+            if (value < minimum)
+                minimum = value;
+            if (value > maximum)
+                maximum = value;
+        }
+
+        private void OnReservedClick(object m, EventArgs o)
+        {
+        }
+
+        private void OnOpenConfigClick(object m, EventArgs o)
+        {
+            // Blocks reconfiguration while an acquisition has the config item disabled, even when
+            // the handler is reached through a shortcut.
+            if (!configItem.Enabled) return;
+            ChooseDevice();
+        }
+
+        private void OnAboutClick(object m, EventArgs o)
+        {
+            ProjectLibrary.AboutCode(this.GetType().Assembly);
+        }
+
+        void OnHistorySelectionChanged(object m, GridEventArgs o)
+        {
+            // History selection is ignored while acquiring, so a click cannot replace the live
+            // capture on the chart.
+            if (!refreshTimer.Enabled)
+            {
+                int rowClicked = -1;
+                if (fileGrid.PrimaryGrid.ActiveRow != null)
+                {
+                    rowClicked = fileGrid.PrimaryGrid.ActiveRow.Index;
+                }
+                else if (fileGrid.PrimaryGrid.ActiveCell != null)
+                {
+                    rowClicked = fileGrid.PrimaryGrid.ActiveCell.RowIndex;
+                }
+
+                // The row must exist in both the grid and the list; the two can differ in length
+                // while a capture is being added.
+                if (rowClicked <= -1 || rowClicked >= fileGrid.PrimaryGrid.Rows.Count || rowClicked >= captureHistory.Count) return;
+
+                try
+                {
+                    CaptureRecord appo_bufferLists = captureHistory[rowClicked];
+                    RenderCaptureRecord(appo_bufferLists);
+                }
+                catch
+                {
+                    return;
+                }
+            }
+        }
+
+        void OnEmptyWorkerStart(object m, DoWorkEventArgs o)
+        {
+        }
+
+        private void btnStart_Click(object m, EventArgs o)
+        {
+            // Resetting elapsedTicks and setting autoRestart means only one run is started by the
+            // next Idle pass of the toggle.
+            elapsedTicks = 0;
+            autoRestart = true;
+            SendAcquisitionSettings();
+
+            startStopButton.Enabled = !refreshTimer.Enabled;
+        }
+
+        /// <summary>
+        /// Exports the chart as it is now, which is the last rendered capture, to a temp MDF file
+        /// named after the row timestamp, then opens it in the external tool.
+        /// </summary>
+        void OpenSelectedCapture()
+        {
+            if (refreshTimer.Enabled) return;
+
+            int rowClicked = -1;
+            if (fileGrid.PrimaryGrid.ActiveRow != null)
+            {
+                rowClicked = fileGrid.PrimaryGrid.ActiveRow.Index;
+            }
+            else if (fileGrid.PrimaryGrid.ActiveCell != null)
+            {
+                rowClicked = fileGrid.PrimaryGrid.ActiveCell.RowIndex;
+            }
+
+            if (rowClicked <= -1 || rowClicked >= fileGrid.PrimaryGrid.Rows.Count || rowClicked >= captureHistory.Count) return;
+
+            try
+            {
+                string choosenFileName = (string)((GridRow)fileGrid.PrimaryGrid.Rows[rowClicked]).Cells[dateColumn].Value;
+                // Slashes, dots and colons are replaced to make a valid file name. For example,
+                // 2000/01/02 03:04:05.678 becomes 2000_01_02 03_04_05_678.MDF.
+                choosenFileName = choosenFileName.Replace("/", "_").Replace(".", "_").Replace(":", "_") + ".MDF";
+                string aviFileName = Path.Combine(Path.GetTempPath(), choosenFileName);
+
+                chart.ExportToMDFFile(aviFileName, true);
+
+                OpenInChartingTool(aviFileName);
+            }
+            catch (Exception e)
+            {
+                CommonModuleAC.SuperDebugPrint(e.Message);
+            }
+        }
+
+        private void OnHistoryDoubleClick(object m, GridCellDoubleClickEventArgs o)
+        {
+            OpenSelectedCapture();
+        }
+
+        /// <summary>
+        /// Any key pressed in the history grid opens the selected capture.
+        /// </summary>
+        void OnHistoryKeyDown(object m, KeyEventArgs o)
+        {
+            OpenSelectedCapture();
+        }
+
+        private void OpenInChartingTool(string choosenFileName)
+        {
+            // When the tool is not installed, nothing happens and no message is shown.
+            if (File.Exists(Path.Combine(Folders.GET_Directory_Installation_ECT("Bin"), "ECTChartingTool.exe")))
+            {
+                ProcessAndWindowModule.ExecProcess(Path.Combine(Folders.GET_Directory_Installation_ECT("Bin"), "ECTChartingTool.exe"), "\"" + choosenFileName + "\"", false);
+            }
+        }
+    }
+}

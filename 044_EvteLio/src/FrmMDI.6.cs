@@ -1,0 +1,77 @@
+using OscilloscopeLauncher;
+using System;
+using System.Windows.Forms;
+
+namespace EvteLio
+{
+    // FrmMDI.cs — Parent window form for ECT Oscilloscope
+    // (EvteLio.FrmMDI)
+    public partial class FrmMDI : Form
+    {
+        // ChannelSamples : campioni di un canale acquisito.
+        //   - Values      : array valori
+        //   - Times       : array istanti
+        //   - Offset      : offset del canale
+        //   - Scale       : scala del canale
+        //   - SampleCount : dimensione del buffer (numero di campioni)
+        private class ChannelSamples
+        {
+            /// <summary>
+            /// Each channel keeps parallel Values and Times arrays, both sized to SampleCount by
+            /// the constructor.
+            /// </summary>
+            public double[] Values;
+            public double[] Times;
+            public double Offset;
+            public double Scale;
+            public int SampleCount;
+
+            /// <summary>
+            /// m is the sample count. Array.Resize on a null field allocates a new zero-filled
+            /// array of length m, so both arrays start at zero.
+            /// </summary>
+            public ChannelSamples(int m)
+            {
+                Array.Resize(ref Values, m);
+                Array.Resize(ref Times, m);
+                SampleCount = m;
+            }
+        }
+
+        // CaptureRecord : registrazione acquisita
+        // Contiene:
+        //   - Buffers     : array di canali, ciascuno con buffer di campioni
+        //   - RowCount    : numero di canali (m)
+        //   - ColumnCount : numero di campioni per canale (o)
+        //   - StartTime   : istante iniziale
+        //   - TimeStep    : passo temporale
+        private class CaptureRecord
+        {
+            public ChannelSamples[] Buffers;
+            public int RowCount;
+            public int ColumnCount;
+            public double StartTime;
+            public double TimeStep;
+
+            /// <summary>
+            /// m channels of o samples each. RowCount and ColumnCount mirror the constructor
+            /// arguments and are not updated if Buffers is resized later.
+            /// </summary>
+            public CaptureRecord(int m, int o)
+            {
+                Array.Resize(ref Buffers, m);
+                for (int q = 0; q < m; q++)
+                {
+                    Buffers[q] = new ChannelSamples(o);
+                }
+                RowCount = m;
+                ColumnCount = o;
+            }
+        }
+
+        /// <summary>
+        /// Used with Control.Invoke to run a refresh on the UI thread.
+        /// </summary>
+        private delegate void RefreshCallback();
+    }
+}
