@@ -21,6 +21,12 @@ Public Class GenericObjectTree
 	Public Property Data As Object
 	Public Property FirstKey As String
 	Public Property LastKey As String
+
+	Public Enum ShouldDisplayLastReturn
+		Display
+		DoNotDisplay
+		Unknown
+	End Enum
 #End Region
 
 #Region "Constructors"

@@ -1006,7 +1006,7 @@ Public Module StringModule
         terminatorio = Array.IndexOf(hx, CByte(0), 1)
         If terminatorio < 0 Then terminatorio = hx.Length
 
-        MyMain = New Text.UTF8Encoding(False).GetString(hx, 0, terminatorio)
+        MyMain = New System.Text.UTF8Encoding(False).GetString(hx, 0, terminatorio)
         Return MyMain
 
     End Function
@@ -1016,7 +1016,7 @@ Public Module StringModule
         terminatorio = Array.IndexOf(buffer, CByte(0), 1)
         If terminatorio < 0 Then terminatorio = buffer.Length
 
-        Return New Text.UTF8Encoding(False).GetString(buffer, 0, terminatorio)
+        Return New System.Text.UTF8Encoding(False).GetString(buffer, 0, terminatorio)
 
     End Function
 

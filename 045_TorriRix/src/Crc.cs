@@ -1,0 +1,18 @@
+namespace TorriRix
+{
+    public static class Crc
+    {
+        /// <summary>CRC-16 CCITT (polynomial 0x1021, initial value 0xFFFF) over the first length bytes.</summary>
+        public static int Crc16_CCITT_1021(byte[] buffer, uint length)
+        {
+            int crc = 0xFFFF;
+            for (uint i = 0; i < length && i < buffer.Length; i++)
+            {
+                crc ^= buffer[i] << 8;
+                for (int bit = 0; bit < 8; bit++)
+                    crc = (crc & 0x8000) != 0 ? ((crc << 1) ^ 0x1021) & 0xFFFF : (crc << 1) & 0xFFFF;
+            }
+            return crc;
+        }
+    }
+}

@@ -1,0 +1,36 @@
+#!/usr/bin/env bash
+# Builds the whole suite into install/Bin and runs the tests under Mono.
+#   ./build.sh                 build everything, run every test project
+#   ./build.sh LandaVik.Tests  build everything, run only the named test project(s)
+set -u
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build ECT.sln -c Release -nologo -v q -clp:ErrorsOnly || { echo "BUILD FAILED"; echo "0 passed, 1 failed"; exit 1; }
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe 2>/dev/null | head -1)
+[ -n "$runner" ] || { echo "xunit.console.exe not restored"; exit 1; }
+projects=("$@")
+[ ${#projects[@]} -gt 0 ] || projects=($(ls -d tests/*.Tests | xargs -n1 basename))
+passed=0; failed=0
+mkdir -p tests/results
+for p in "${projects[@]}"; do
+  dll="tests/$p/bin/$p.dll"
+  [ -f "$dll" ] || { echo "missing $dll"; failed=$((failed+1)); continue; }
+  xml="tests/results/$p.xml"
+  rm -f "$xml"
+  # Forms tests need a display: use the one given, else a private Xvfb.
+  if [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null; then
+    xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
+  else
+    mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
+  fi
+  if [ -f "$xml" ]; then
+    t=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*' | head -1)
+    f=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*' | head -1)
+    e=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' errors="[0-9]*"' | grep -o '[0-9]*' | head -1)
+    passed=$((passed+${t:-0})); failed=$((failed+${f:-0}+${e:-0}))
+  else
+    echo "$p: the runner wrote no result"; failed=$((failed+1))
+  fi
+done
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ]

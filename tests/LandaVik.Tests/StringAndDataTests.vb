@@ -1,0 +1,62 @@
+Imports System.Data
+Imports LandaVik
+
+Public Class StringAndDataTests
+
+    <Fact>
+    Public Sub HexAndBinaryStringsAreParsedAndFormatted()
+        Assert.Equal(31UL, ValEsa("0x1F"))
+        Assert.Equal(31UL, ValEsa("1fh"))
+        Assert.Equal(255UL, ValEsa("0xFF(comment)"))
+        Assert.Equal(0UL, ValEsa("12"))
+        Assert.Equal("A3", BIN_TO_ESA("1010.0011b"))
+        Assert.Equal("3", BIN_TO_ESA("11b").TrimStart("0"c))
+        Assert.Equal("", BIN_TO_ESA("1010.011b"))
+        Assert.Equal("1010.0011b", BIN_FROM_HEX("0xA3"))
+        Assert.Equal("1F", HEX_From_Dec(31UL))
+        Assert.Equal("0", HEX_From_Dec(0UL))
+    End Sub
+
+    <Fact>
+    Public Sub TolerantValueTakesBinaryHexAndDecimalWithComma()
+        Dim err As Boolean
+        Assert.Equal(10.0, ValTollerante_BinEsaDecSeparatori("1010b", err))
+        Assert.Equal(16.0, ValTollerante_BinEsaDecSeparatori("0x10", err))
+        Assert.Equal(2.5, ValTollerante_BinEsaDecSeparatori("2,5", err))
+        Assert.False(err)
+        Assert.Equal(0.0, ValVirgoleDouble("abc", err))
+        Assert.False(err)
+        ValVirgoleDouble(Nothing, err)
+        Assert.True(err)
+    End Sub
+
+    <Fact>
+    Public Sub MultiDeviceSuffixIsRemoved()
+        Assert.Equal("ABC.hex", CleanMultiDeviceSuffix("ABC#0x1F.hex"))
+        Assert.Equal("", CleanMultiDeviceSuffix("  "))
+    End Sub
+
+    <Fact>
+    Public Sub FormalFieldCheckFillsNullsAndAlterColumnTypeConverts()
+        Dim ds As New DataSet
+        Dim t = ds.Tables.Add("T")
+        t.Columns.Add("S", GetType(String))
+        t.Columns.Add("B", GetType(Boolean))
+        t.Rows.Add(Nothing, Nothing)
+        VerificaFormaleCampiDelleTabelleDelDataset(ds)
+        Assert.Equal("", t.Rows(0)("S"))
+        Assert.Equal(False, t.Rows(0)("B"))
+        Dim n As New DataTable
+        n.Columns.Add("A", GetType(String))
+        n.Columns.Add("N", GetType(String))
+        n.Rows.Add("a", "12")
+        AlterColumnType(n, "N", GetType(Integer))
+        Assert.Equal(GetType(Integer), n.Columns("N").DataType)
+        Assert.Equal(12, n.Rows(0)("N"))
+        Dim bad As New DataTable
+        bad.Columns.Add("N", GetType(String))
+        bad.Rows.Add("x")
+        Assert.ThrowsAny(Of Exception)(Sub() AlterColumnType(bad, "N", GetType(Integer)))
+    End Sub
+
+End Class
