@@ -11,7 +11,10 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 projects=("$@")
 [ ${#projects[@]} -gt 0 ] || projects=($(ls -d tests/*.Tests | xargs -n1 basename))
 passed=0; failed=0
-mkdir -p tests/results
+mkdir -p tests/results/home
+# The tests keep the registry (machine and user) and the user's folders inside this checkout.
+export MONO_REGISTRY_PATH="$PWD/tests/results/registry"
+runhome="$PWD/tests/results/home"
 for p in "${projects[@]}"; do
   dll="tests/$p/bin/$p.dll"
   [ -f "$dll" ] || { echo "missing $dll"; failed=$((failed+1)); continue; }
@@ -19,9 +22,9 @@ for p in "${projects[@]}"; do
   rm -f "$xml"
   # Forms tests need a display: use the one given, else a private Xvfb.
   if [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null; then
-    xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
+    HOME="$runhome" xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
   else
-    mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
+    HOME="$runhome" mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
   fi
   if [ -f "$xml" ]; then
     t=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*' | head -1)
