@@ -14,5 +14,13 @@ namespace TorriRix
             }
             return crc;
         }
+
+        /// <summary>CRC-16 CCITT of the first length bytes, handed back as its high (crc1) and low (crc2) byte.</summary>
+        public static void Crc16(byte[] buffer, int length, ref byte crc1, ref byte crc2)
+        {
+            int crc = Crc16_CCITT_1021(buffer, (uint)length);
+            crc1 = (byte)(crc >> 8);
+            crc2 = (byte)(crc & 0xFF);
+        }
     }
 }
