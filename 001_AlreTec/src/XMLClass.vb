@@ -564,7 +564,8 @@ Public Class XMLClass
             End If
         End While
         MyStream.Lock(0, 1)
-        Dim MyWriter As New XmlTextWriter(MyStream, Encoding.GetEncoding(EncodingCode))
+        ' The signature comment is read back as the last 20 bytes (vbCrLf and the comment), so lines end in vbCrLf on every platform.
+        Dim MyWriter As New XmlTextWriter(New StreamWriter(MyStream, Encoding.GetEncoding(EncodingCode)) With {.NewLine = vbCrLf})
         MyWriter.Formatting = Formatting.Indented
         MyWriter.WriteStartDocument(True)
         databaseDataset.WriteXml(MyWriter, XmlWriteMode.WriteSchema)
@@ -574,6 +575,8 @@ Public Class XMLClass
                 MyWriter.WriteComment("CP[" & EncryptionPassword.PadRight(32) & "]")
             End If
         End If
+        ' The signature covers the password comment too, so it must be in the stream before the read.
+        MyWriter.Flush()
         MyStream.Position = 0
         Dim Buffer(MyStream.Length - 1) As Byte
         MyStream.Read(Buffer, 0, MyStream.Length)
