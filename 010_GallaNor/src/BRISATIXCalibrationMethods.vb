@@ -8,7 +8,7 @@ Partial Public Module BRISATIXCalibrationMethods
     ''' return; ExactSpelling stops lookup of A/W-suffixed names.
     ''' </summary>
     <DllImport("lib_s19tobin.dll", SetLastError:=True, CharSet:=System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, EntryPoint:="s19tobin_doConversionEB")>
-    Private Function S19ToBinDoConversion(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef p0 As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef p1 As String, p2 As Byte, ByRef p3 As UInt32, ByRef p4 As UInt32) As Integer
+    Friend Function s19tobin_doConversionEB(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef p0 As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef p1 As String, p2 As Byte, ByRef p3 As UInt32, ByRef p4 As UInt32) As Integer
     End Function
 
     ''' <summary>
@@ -16,7 +16,7 @@ Partial Public Module BRISATIXCalibrationMethods
     ''' the call.
     ''' </summary>
     <DllImport("lib_s19tobin.dll", SetLastError:=True, CharSet:=System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, EntryPoint:="s19tobin_getErrorMsg")>
-    Private Function S19ToBinGetErrorMsg(p0 As Integer, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef p1 As String, p2 As Integer) As Integer
+    Friend Function s19tobin_getErrorMsg(p0 As Integer, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef p1 As String, p2 As Integer) As Integer
     End Function
 
 End Module

@@ -26,7 +26,7 @@ Public Module BriraLix
 
             Dim varname As String = ""
 
-            LandaVik.EstrapolaStringaFraDelimitatori(1, stringa, "{", "}", varname, start, finish)
+            LandaVik.EstrapolaStringaFraDelimitatori(1, stringa, "{", "}", varname, start, finish, StringComparison.Ordinal)
             ' Example: "{Dir}\a.bin" becomes the registry setting named "Dir" followed by
             ' "\a.bin".
             stringa = Replace(stringa, "{" & varname & "}", LandaVik.CaricaSettaggioGenericoDaRegistro(varname))

@@ -128,7 +128,7 @@ Public Module CommonModuleAC
     ''' nothing, the first non-empty argument is appended on a new line so it is not lost.
     ''' </summary>
     Public Function DatoCondito(ByVal DATO As String, ByVal Arg As String()) As String
-        Dim objLibStringa As New LandaVik.Stringclass()
+        Dim objLibStringa As New Stringclass()
         Dim valore As String
         Dim formato As String = DATO
 

@@ -306,7 +306,7 @@ Partial Public Module ECTCalibrationMethods
         Dim kTemp As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         If File.Exists(kTemp) Then SafeKill(kTemp)
         Using obj As New HybridData(readableOriginalCalibrationBuffer)
-            rc = s19tobin_doConversionEB(obj(False, ""), kTemp, 0, memStartAddress, memEndAddress)
+            rc = s19tobin_doConversionEB(obj.Filename(False, ""), kTemp, 0, memStartAddress, memEndAddress)
 
             Try
                 ' Hiding the temp file is best effort. It may not exist after a failed conversion,

@@ -292,6 +292,12 @@ Public Module LorneNex
         SetupCalibration = 3
         CustomCalibration = 4
         CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING = 5
+        ' Other names of the categories: .TAB main, .LRN learn, .ECF setup files, and the custom
+        ' category whose calibrations use the descriptor's own extension.
+        Calibrations = MainCalibration
+        Descriptors = LearnCalibration
+        Parameters = SetupCalibration
+        CUSTOM_DESCRIPTOR_CALIBRATION_FILE_EXTENSION = CustomCalibration
     End Enum
 
 #End Region
