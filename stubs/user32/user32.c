@@ -1,0 +1,47 @@
+/*
+ * Stands in for the Windows user32.dll entry points GallaNor declares, which Mono lacks. There are
+ * no other windows here: finding a window finds none, sending a message reaches nobody (0), window
+ * texts are empty. RegisterWindowMessage does the real thing within the process: each distinct
+ * name gets its own message id from 0xC000 on, the same name the same id.
+ */
+#include <stdint.h>
+#include <string.h>
+#include <strings.h>
+#include <pthread.h>
+
+#define MAX_MESSAGES 512
+#define NAME_LEN 128
+
+static char names[MAX_MESSAGES][NAME_LEN];
+static int count;
+static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
+
+unsigned int RegisterWindowMessageA(const char *name)
+{
+    unsigned int id = 0;
+    if (name == NULL || name[0] == '\0') return 0;
+    pthread_mutex_lock(&lock);
+    for (int i = 0; i < count && id == 0; i++)
+        if (strcasecmp(names[i], name) == 0) id = 0xC000u + (unsigned int)i;
+    if (id == 0 && count < MAX_MESSAGES) {
+        strncpy(names[count], name, NAME_LEN - 1);
+        id = 0xC000u + (unsigned int)count++;
+    }
+    pthread_mutex_unlock(&lock);
+    return id;
+}
+
+void *FindWindowA(const char *className, const char *windowName) { return NULL; }
+void *GetDesktopWindow(void) { return NULL; }
+void *GetWindow(void *hwnd, unsigned int cmd) { return NULL; }
+int GetClassNameA(void *hwnd, char *buffer, int max) { if (buffer && max > 0) buffer[0] = '\0'; return 0; }
+int GetWindowTextA(void *hwnd, char *buffer, int max) { if (buffer && max > 0) buffer[0] = '\0'; return 0; }
+int GetWindowTextLengthA(void *hwnd) { return 0; }
+intptr_t SendMessageA(void *hwnd, int msg, intptr_t wParam, intptr_t lParam) { return 0; }
+intptr_t SendMessage(void *hwnd, int msg, intptr_t wParam, void *lParam) { return 0; }
+intptr_t SendMessageW(void *hwnd, int msg, intptr_t wParam, void *lParam) { return 0; }
+intptr_t SendMessageTimeoutA(void *hwnd, int msg, intptr_t wParam, intptr_t lParam, int flags, int timeout, intptr_t *result)
+{
+    if (result) *result = 0;
+    return 0;
+}
