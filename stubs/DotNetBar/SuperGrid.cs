@@ -1,0 +1,289 @@
+// Stand-in for DevComponents DotNetBar SuperGrid: a grid of the given columns and rows kept in GridPanel,
+// shown and edited through a WinForms DataGridView.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Linq;
+using System.Windows.Forms;
+
+namespace DevComponents.DotNetBar.SuperGrid
+{
+    public enum ColumnAutoSizeMode { NotSet, None, ColumnHeader, Fill }
+    public enum ColumnSortMode { None, Single, Multiple }
+    public enum SortDirection { None, Ascending, Descending }
+    public enum TabSelection { Cell, CurrentElement }
+
+    public class GridEventArgs : EventArgs
+    {
+        public GridPanel GridPanel { get; }
+        public GridEventArgs(GridPanel panel) { GridPanel = panel; }
+    }
+
+    public class GridCellValueChangedEventArgs : GridEventArgs
+    {
+        public GridCell GridCell { get; }
+        public object OldValue { get; }
+        public object NewValue { get; }
+        public GridCellValueChangedEventArgs(GridPanel panel, GridCell cell, object oldValue, object newValue) : base(panel)
+        { GridCell = cell; OldValue = oldValue; NewValue = newValue; }
+    }
+
+    /// <summary>Edit controls a column names by type.</summary>
+    public class GridLabelXEditControl : Label { }
+    public class GridNumericUpDownEditControl : NumericUpDown { }
+
+    public class FilterExprColors { public Color SysFunction { get; set; } }
+
+    public class CellVisualStyle { public Font Font { get; set; } }
+    public class CellVisualStyles { public CellVisualStyle Default { get; } = new CellVisualStyle(); }
+
+    public abstract class GridElement
+    {
+        public GridPanel GridPanel { get; internal set; }
+    }
+
+    public class GridColumn : GridElement
+    {
+        private string headerText;
+        private bool visible = true;
+        private Control editControl;
+        internal DataGridViewColumn View;
+
+        public GridColumn() { }
+        public GridColumn(string name) { Name = name; }
+
+        public string Name { get; set; }
+        public string HeaderText { get => headerText ?? Name; set { headerText = value; if (View != null) View.HeaderText = HeaderText; } }
+        public bool Visible { get => visible; set { visible = value; if (View != null) View.Visible = value; } }
+        public ColumnAutoSizeMode AutoSizeMode { get; set; }
+        public int FillWeight { get; set; } = 100;
+        public ColumnSortMode ColumnSortMode { get; set; } = ColumnSortMode.Single;
+        public SortDirection SortDirection { get; set; }
+        public Type EditorType { get; set; }
+        public Type RenderType { get; set; }
+        public int ColumnIndex => GridPanel == null ? -1 : GridPanel.Columns.IndexOf(this);
+
+        /// <summary>The control of the column's EditorType, which sets how typed values are taken.</summary>
+        public Control EditControl => editControl ?? (editControl = EditorType == null ? null : (Control)Activator.CreateInstance(EditorType));
+    }
+
+    public class GridColumnCollection : List<GridColumn>
+    {
+        private readonly GridPanel panel;
+        internal GridColumnCollection(GridPanel panel) { this.panel = panel; }
+
+        public GridColumn this[string name] => Find(c => c.Name == name);
+
+        public new void Add(GridColumn column)
+        {
+            column.GridPanel = panel;
+            base.Add(column);
+            panel.Grid?.AddViewColumn(column);
+        }
+    }
+
+    public class GridCell : GridElement
+    {
+        private object value;
+        public GridRow GridRow { get; internal set; }
+        public GridColumn GridColumn { get; internal set; }
+        public int RowIndex => GridRow.RowIndex;
+        public int ColumnIndex => GridColumn.ColumnIndex;
+
+        public object Value
+        {
+            get => value;
+            set
+            {
+                object old = this.value;
+                this.value = value;
+                if (GridRow?.GridPanel?.Grid != null) GridRow.GridPanel.Grid.CellChanged(this, old);
+            }
+        }
+    }
+
+    public class GridCellCollection
+    {
+        private readonly GridRow row;
+        internal GridCellCollection(GridRow row) { this.row = row; }
+        internal readonly Dictionary<GridColumn, GridCell> Cells = new Dictionary<GridColumn, GridCell>();
+
+        public GridCell this[string name] => this[row.GridPanel.Columns[name]];
+        public GridCell this[int index] => this[row.GridPanel.Columns[index]];
+
+        private GridCell this[GridColumn column]
+        {
+            get
+            {
+                if (!Cells.TryGetValue(column, out GridCell cell))
+                    Cells[column] = cell = new GridCell { GridRow = row, GridColumn = column, GridPanel = row.GridPanel };
+                return cell;
+            }
+        }
+
+        public int Count => row.GridPanel.Columns.Count;
+    }
+
+    public class GridContainer : GridElement
+    {
+        public GridItemsCollection Rows { get; }
+        public GridContainer() { Rows = new GridItemsCollection(this); }
+    }
+
+    public class GridRow : GridContainer
+    {
+        public GridCellCollection Cells { get; }
+        public int RowHeight { get; set; }
+        public int RowIndex => GridPanel == null ? -1 : GridPanel.Rows.IndexOf(this);
+        public GridRow() { Cells = new GridCellCollection(this); }
+    }
+
+    public class GridItemsCollection : List<GridElement>
+    {
+        private readonly GridContainer owner;
+        internal GridItemsCollection(GridContainer owner) { this.owner = owner; }
+
+        public new void Add(GridElement item)
+        {
+            base.Add(item);
+            if (owner is GridPanel panel) { item.GridPanel = panel; panel.Grid?.AddViewRow((GridRow)item); }
+        }
+
+        public new void Clear()
+        {
+            base.Clear();
+            if (owner is GridPanel panel) panel.Grid?.View.Rows.Clear();
+        }
+    }
+
+    public class GridPanel : GridContainer
+    {
+        internal SuperGridControl Grid;
+        private readonly List<GridCell> selected = new List<GridCell>();
+
+        public GridPanel() { Columns = new GridColumnCollection(this); GridPanel = this; }
+
+        public GridColumnCollection Columns { get; }
+        public CellVisualStyles CellStyles { get; } = new CellVisualStyles();
+        public bool ShowRowHeaders { get; set; } = true;
+        public bool AllowNullCellMerge { get; set; }
+        public bool AutoHideDeletedRows { get; set; }
+        public int DefaultRowHeight { get; set; } = 20;
+        public GridCell ActiveCell { get; private set; }
+
+        public GridRow NewRow() { var row = new GridRow { GridPanel = this }; return row; }
+
+        public bool SetActiveCell(GridCell cell)
+        {
+            ActiveCell = cell;
+            Grid?.ShowActive(cell);
+            return true;
+        }
+
+        public void ClearSelectedCells() { selected.Clear(); Grid?.View.ClearSelection(); }
+
+        public void Select(GridCell cell)
+        {
+            selected.Add(cell);
+            Grid?.ShowSelected(cell);
+        }
+
+        public int SelectedCellCount => selected.Count;
+        public List<GridCell> GetSelectedCells() { return new List<GridCell>(selected); }
+
+        internal void TakeSelection(IEnumerable<GridCell> cells) { selected.Clear(); selected.AddRange(cells); }
+    }
+
+    /// <summary>The grid control: its PrimaryGrid holds the data, a DataGridView inside shows and edits it.</summary>
+    public class SuperGridControl : Control
+    {
+        internal readonly DataGridView View = new DataGridView
+        {
+            Dock = DockStyle.Fill, AllowUserToAddRows = false, AllowUserToDeleteRows = false, AllowUserToResizeRows = false,
+            SelectionMode = DataGridViewSelectionMode.CellSelect,
+        };
+        private bool syncing;
+
+        public event EventHandler<GridEventArgs> SelectionChanged;
+        public event EventHandler<GridCellValueChangedEventArgs> CellValueChanged;
+        public event EventHandler<GridEventArgs> SortChanged;
+
+        public SuperGridControl()
+        {
+            PrimaryGrid = new GridPanel { Grid = this };
+            Controls.Add(View);
+            View.CellValueChanged += (s, e) =>
+            {
+                if (syncing || e.RowIndex < 0) return;
+                GridCell cell = CellAt(e.RowIndex, e.ColumnIndex);
+                cell.Value = Taken(cell.GridColumn, View.Rows[e.RowIndex].Cells[e.ColumnIndex].Value);
+            };
+            View.SelectionChanged += (s, e) =>
+            {
+                if (syncing) return;
+                PrimaryGrid.TakeSelection(View.SelectedCells.Cast<DataGridViewCell>().Select(c => CellAt(c.RowIndex, c.ColumnIndex)));
+                SelectionChanged?.Invoke(this, new GridEventArgs(PrimaryGrid));
+            };
+            View.ColumnHeaderMouseClick += (s, e) => SortBy(PrimaryGrid.Columns[e.ColumnIndex]);
+        }
+
+        public GridPanel PrimaryGrid { get; }
+        public string LicenseKey { get; set; }
+        public TabSelection TabSelection { get; set; }
+        public FilterExprColors FilterExprColors { get; } = new FilterExprColors();
+
+        private GridCell CellAt(int row, int column) { return ((GridRow)PrimaryGrid.Rows[row]).Cells[column]; }
+
+        /// <summary>A typed value as the column's edit control takes it: a number within its limits.</summary>
+        private static object Taken(GridColumn column, object typed)
+        {
+            if (column.EditControl is NumericUpDown limits && decimal.TryParse(Convert.ToString(typed), out decimal d))
+                return Math.Round(Math.Max(limits.Minimum, Math.Min(limits.Maximum, d)), limits.DecimalPlaces).ToString();
+            return typed;
+        }
+
+        internal void AddViewColumn(GridColumn column)
+        {
+            column.View = new DataGridViewTextBoxColumn
+            {
+                Name = column.Name, HeaderText = column.HeaderText, Visible = column.Visible,
+                ReadOnly = column.EditorType == typeof(GridLabelXEditControl),
+                SortMode = DataGridViewColumnSortMode.Programmatic,
+                AutoSizeMode = column.AutoSizeMode == ColumnAutoSizeMode.Fill ? DataGridViewAutoSizeColumnMode.Fill : DataGridViewAutoSizeColumnMode.ColumnHeader,
+            };
+            View.Columns.Add(column.View);
+        }
+
+        internal void AddViewRow(GridRow row)
+        {
+            syncing = true;
+            View.Rows.Add(PrimaryGrid.Columns.Select(c => row.Cells[c.Name].Value).ToArray());
+            syncing = false;
+        }
+
+        internal void CellChanged(GridCell cell, object old)
+        {
+            int r = cell.RowIndex;
+            if (r < 0 || r >= View.Rows.Count) return;
+            syncing = true;
+            View.Rows[r].Cells[cell.ColumnIndex].Value = cell.Value;
+            syncing = false;
+            if (!Equals(old, cell.Value)) CellValueChanged?.Invoke(this, new GridCellValueChangedEventArgs(PrimaryGrid, cell, old, cell.Value));
+        }
+
+        internal void ShowActive(GridCell cell) { if (cell.RowIndex >= 0) View.CurrentCell = View.Rows[cell.RowIndex].Cells[cell.ColumnIndex]; }
+        internal void ShowSelected(GridCell cell) { if (cell.RowIndex >= 0) View.Rows[cell.RowIndex].Cells[cell.ColumnIndex].Selected = true; }
+
+        /// <summary>A header click turns the column's sort None/Descending to Ascending, Ascending to Descending.</summary>
+        private void SortBy(GridColumn column)
+        {
+            if (column.ColumnSortMode == ColumnSortMode.None) return;
+            column.SortDirection = column.SortDirection == SortDirection.Ascending ? SortDirection.Descending : SortDirection.Ascending;
+            var rows = PrimaryGrid.Rows.Cast<GridRow>().OrderBy(r => r.Cells[column.Name].Value as IComparable).ToList();
+            if (column.SortDirection == SortDirection.Descending) rows.Reverse();
+            PrimaryGrid.Rows.Clear();
+            foreach (GridRow row in rows) PrimaryGrid.Rows.Add(row);
+            SortChanged?.Invoke(this, new GridEventArgs(PrimaryGrid));
+        }
+    }
+}
