@@ -12,7 +12,6 @@ Public Class Evaluator
         If errors Is Nothing Then errors = New List(Of String)
         Try
             Dim context As New ExpressionContext(functions)
-            context.Imports.AddType(GetType(Math))
             Return context.CompileDynamic(formula).Evaluate()
         Catch ex As Exception
             errors.Add(ex.Message)

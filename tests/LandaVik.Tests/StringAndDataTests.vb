@@ -60,3 +60,21 @@ Public Class StringAndDataTests
     End Sub
 
 End Class
+
+Public Class VersionTests
+
+    <Fact>
+    Public Sub MainComparisonLeavesOutTheRevision()
+        Dim program As New VersionModule.ECTVersion(4, 12, 459, 0)
+        Dim device As New VersionModule.ECTVersion With {.Major = 4, .Minor = 12, .Build = 459, .Revision = 3}
+        Assert.True(VersionModule.VersioneMaggioreOUguale_Main(program, device))
+        Assert.False(VersionModule.VersioneMaggioreOUguale_COMPLETA(program, device))
+        Assert.True(VersionModule.VersioneMinore_COMPLETA(program, device))
+        Assert.False(VersionModule.VersioneMaggioreOUguale_Main(program, New VersionModule.ECTVersion(4, 13, 0, 0)))
+        ' the old name reads a version text and compares as the new one
+        Dim old As New VersionModule.BRISATIXVersion
+        old.AssegnaDaStringa("4.12.460", ".")
+        Assert.True(VersionModule.VersioneMinoreOUguale_COMPLETA(program, old))
+    End Sub
+
+End Class
