@@ -34,6 +34,12 @@ Public Class CtrlWinClass : Implements ICloneable, IDisposable
     Private _Autorizzato As Boolean
 
     'NEW VARIABLES
+    ''' <summary>Control types (tipo); 6 is the potentiometer.</summary>
+    Public Enum Types As Int16
+        MisuratorePotenziometro = 6
+    End Enum
+    ''' <summary>Which address and size set of VarSource the conversions use: on-line (True) or off-line.</summary>
+    Public ComLanguage As Boolean
     Public Enum GaugeTypeEnum
         Circular
         Linear

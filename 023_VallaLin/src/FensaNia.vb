@@ -4,7 +4,7 @@ Public Class IxraDex
     Implements IDisposable
 
     Public Property Connected As Boolean = False
-    Public PelveDex As SyneBex
+    Public ECTCommObj As SyneBex
     Dim disposed As Boolean = False
 
     Public Sub New(ip As String, debugfile As Boolean)
@@ -13,11 +13,11 @@ Public Class IxraDex
             Dim status As IPStatus = pingSender.Send(ip, 500).Status
         Catch
         End Try
-        PelveDex = New SyneBex(ip, debugfile)
+        ECTCommObj = New SyneBex(ip, debugfile)
     End Sub
     
     Public Function CloseCommunicationWithTheNode() As Boolean
-        Dim a = PelveDex.LiberaClientEChiudiServer
+        Dim a = ECTCommObj.LiberaClientEChiudiServer
 
         ' Cleared whatever the close call returned.
         Connected = False
@@ -26,11 +26,11 @@ Public Class IxraDex
     End Function
 
     Protected Overridable Sub Dispose(disposing As Boolean)
-        ' Repeated calls return here, so PelveDex is disposed only once.
+        ' Repeated calls return here, so ECTCommObj is disposed only once.
         If disposed Then Exit Sub
 
-        PelveDex.Dispose()
-        PelveDex = Nothing
+        ECTCommObj.Dispose()
+        ECTCommObj = Nothing
 
         disposed = True
     End Sub

@@ -148,7 +148,7 @@ Public Class SyneBex
         End Set
     End Property
 
-    Private Declare Sub GetLocalTime Lib "kernel32" Alias "GetLocalTime" (ByRef lpSystemTime As SYSTEMTIME)
+    Private Declare Sub GetLocalTime Lib "kernel32" Alias "GetLocalTime" (ByRef lpSystemTime As TimeModule.SYSTEMTIME)
     Private Declare Function ecbObj_getCANBitRateList Lib "EcbClientDLL.dll" (ByRef numBitRates As Integer) As IntPtr
     Private Declare Function ecbObj_listaServerRemotiAttivi Lib "EcbClientDLL.dll" (ByRef numServers As Integer) As IntPtr
     Private Declare Function ecbObj_interfaceIsPresent Lib "EcbClientDLL.dll" () As Byte
@@ -3018,10 +3018,10 @@ Error2:
         ' The server process is started here only for an old client DLL with a local server. Every
         ' other setup returns True without any check.
         If FileModule.OldEcbClientDll() And NomeCosaCollegata = "127.0.0.1" Then
-            If Not ProcessAndWindowModule.ProcessDefinedByWindowNameExists(winToFind) Then
+            If Not LandaVik.ProcessAndWindowModule.ProcessDefinedByWindowNameExists(winToFind) Then
                 ' Waits 1 s after launch, then up to 5 s more for the server window to appear.
                 If File.Exists(fileNameToExec) Then
-                    ProcessAndWindowModule.ExecProcess(fileNameToExec, "", False)
+                    LandaVik.ProcessAndWindowModule.ExecProcess(fileNameToExec, "", False)
                     msPause(1000)
                 Else
                     SendDebugMessage(0, "Can't find server executable file name")
@@ -3030,7 +3030,7 @@ Error2:
             End If
             Dim giv As Long = My.Computer.Clock.TickCount
             Do
-                If ProcessAndWindowModule.ProcessDefinedByWindowNameExists(winToFind) Then
+                If LandaVik.ProcessAndWindowModule.ProcessDefinedByWindowNameExists(winToFind) Then
                     SendDebugMessage(0, winToFind & " up and running")
                     Return True
                 End If
@@ -3353,7 +3353,7 @@ Error2:
                     Return True
                 End If
             Else
-                EstrapolaStringaFraDelimitatori(1, ValoreTotale, "v(", ")", appo_add, startIndex, lengthofstartpercentagedef)
+                EstrapolaStringaFraDelimitatori(1, ValoreTotale, "v(", ")", appo_add, startIndex, lengthofstartpercentagedef, StringComparison.OrdinalIgnoreCase)
                 If appo_add <> "" Then
                     Dim ch_name As String = ""
                     Dim ch_offline_vallue As Long = 0
@@ -3646,46 +3646,46 @@ Error2:
         ' Menu entries are keyed per language as "L" plus the number, e.g. "L2".
         Dim Ln As String = "L" & Trim(Str(Selected_Language))
 
-        Dim title As String = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "Title", "")
+        Dim title As String = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "Title", "")
         Dim tmpstr As String
 
         If Not InterfaceIsPresent Then
-            tmpstr = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "InterfaceIsPresent", "")
+            tmpstr = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "InterfaceIsPresent", "")
             msg &= vbCrLf & tmpstr
         End If
 
         If Not ClientIsConnectedToServer Then
-            tmpstr = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "ClientIsConnectedToServer", "")
+            tmpstr = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "ClientIsConnectedToServer", "")
             msg &= vbCrLf & tmpstr
         End If
 
         If Not DialogueWithServerIsAllowed Then
-            tmpstr = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "DialogueWithServerIsAllowed", "")
+            tmpstr = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "DialogueWithServerIsAllowed", "")
             msg &= vbCrLf & tmpstr
         End If
 
         If Not LineStatus Then
-            tmpstr = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "LineStatus", "")
+            tmpstr = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "LineStatus", "")
             msg &= vbCrLf & tmpstr
         End If
 
         If Not BitRateStatus Then
-            tmpstr = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "BitRateStatus", "")
+            tmpstr = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "BitRateStatus", "")
             msg &= vbCrLf & tmpstr
         End If
 
         If Not StaticTableStartAddressStatus Then
-            tmpstr = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "StaticTableStartAddressStatus", "")
+            tmpstr = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "StaticTableStartAddressStatus", "")
             msg &= vbCrLf & tmpstr
         End If
 
         If Not ELFStatus Then
-            tmpstr = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "ELFStatus", "")
+            tmpstr = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "ELFStatus", "")
             msg &= vbCrLf & tmpstr
         End If
 
         If ELFError <> "" Then
-            tmpstr = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "ELFError", "", New String() {ELFError})
+            tmpstr = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "ELFError", "", New String() {ELFError})
             msg &= vbCrLf & tmpstr
         End If
 
@@ -3694,7 +3694,7 @@ Error2:
         End If
 
         If msg = "" Then
-            tmpstr = GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "UnknownError", "")
+            tmpstr = EvneZa.GetMenuItem(CommonMenu, "CommunicationErrorMessages", Ln, "UnknownError", "")
             msg &= vbCrLf & tmpstr
         End If
 
@@ -4157,7 +4157,7 @@ Error2:
 
         Dim Logfname As String = Directory_Log_File_ECT() & "\ServerDebug.log"
         Dim TimestampString As String
-        Dim t As SYSTEMTIME
+        Dim t As TimeModule.SYSTEMTIME
         Call GetLocalTime(t)
         TimestampString = VB6_Formatxx(t.wHour, "00") & ":" & VB6_Formatxx(t.wMinute, "00") & ":" & VB6_Formatxx(t.wSecond, "00") &
         "." & VB6_Formatxx(t.wMilliseconds, "000")
@@ -4202,7 +4202,7 @@ Error2:
     Public Sub ServerCallResult(ByVal functionName As String, ByVal arg() As Object)
         Dim Logfname As String = Directory_Log_File_ECT() & "\ServerDebug.log"
         Dim TimestampString As String
-        Dim t As SYSTEMTIME
+        Dim t As TimeModule.SYSTEMTIME
         Call GetLocalTime(t)
         TimestampString = VB6_Formatxx(t.wHour, "00") & ":" & VB6_Formatxx(t.wMinute, "00") & ":" & VB6_Formatxx(t.wSecond, "00") &
         "." & VB6_Formatxx(t.wMilliseconds, "000")

@@ -718,9 +718,21 @@ Public Module LorneNex
         K_LINE_CODE = 1
         ETHERNET_LINE_CODE = 4
         ISO_CAN_FD_LINE_CODE = 8
+        ' The same codes under the names VallaLin's line setup and line list use.
+        noLine = 0
+        kline = 1
+        isocan = 4
+        isoCanFd = 8
+        LINEA_125K = 0
+        LINEA_250K = 1
+        LINEA_1000K = 4
+        CAN_FD = 8
 
 
     End Enum
+
+    ' The RP1210 line is the CAN FD line code.
+    Public Const CommunicationLine_RP1210 As CommunicationLineType = CommunicationLineType.ISO_CAN_FD_LINE_CODE
 
     Public Enum K_BITRATE As Integer
         ''' <summary>
@@ -830,6 +842,7 @@ Public Module LorneNex
         UnKnown = 0
         Direct = 1
         StaticTable = 2
+        STATIC_TABLE_VAR = 2
         FactoryNameInDb = 3
         CalibrationAddressAndOffset = 4
     End Enum
@@ -1121,6 +1134,9 @@ Public Module LorneNex
         MaxSpeed
 
         Custom
+
+        CON_AD_OGNI_GIRO = MaxSpeed
+        PER_PASSO = Custom
 
     End Enum
 

@@ -1,0 +1,109 @@
+Imports LandaVik.LorneNex
+Imports GallaNor
+
+''' <summary>
+''' Where the variable of a display control lives in the device and how many bytes it has.
+''' VarSource says how the address is found (static-table index or factory name) and keeps the
+''' address and sizes found, one set for on-line use (True) and one for off-line use (False).
+''' </summary>
+Public Class MyVarAddressAndSize
+    Implements ICloneable
+
+    Public VarSource As New VariableSource
+
+    Public Class VariableSource
+        Implements ICloneable
+
+        Public Type As AddressType
+        Public StaticTableIndex As Integer
+        Public FactoryName As String
+
+        Private Addresses() As AddressS
+        Private DesignedSizes() As Integer
+        Private CustomSizes() As Integer
+
+        Public Sub New()
+            Initialize()
+        End Sub
+
+        Public Sub Initialize()
+            Type = AddressType.UnKnown
+            StaticTableIndex = -1
+            FactoryName = ""
+            Addresses = New AddressS() {New AddressS, New AddressS}
+            DesignedSizes = New Integer(1) {}
+            CustomSizes = New Integer(1) {}
+        End Sub
+
+        Public ReadOnly Property FullAddressProperty(ByVal online As Boolean) As AddressS
+            Get
+                Return Addresses(If(online, 1, 0))
+            End Get
+        End Property
+
+        ''' <summary>The size of the variable as the device describes it.</summary>
+        Public Property VariableDesignedSize(ByVal online As Boolean) As Integer
+            Get
+                Return DesignedSizes(If(online, 1, 0))
+            End Get
+            Set(value As Integer)
+                DesignedSizes(If(online, 1, 0)) = value
+            End Set
+        End Property
+
+        ''' <summary>The size the control reads and shows.</summary>
+        Public Property CustomSize(ByVal online As Boolean) As Integer
+            Get
+                Return CustomSizes(If(online, 1, 0))
+            End Get
+            Set(value As Integer)
+                CustomSizes(If(online, 1, 0)) = value
+            End Set
+        End Property
+
+        ''' <summary>True when the source names no variable, so there is nothing to read.</summary>
+        Public Function Illeggibile() As Boolean
+            Return Type = AddressType.UnKnown
+        End Function
+
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Dim copy As VariableSource = DirectCast(MemberwiseClone(), VariableSource)
+            copy.Addresses = New AddressS() {DirectCast(Addresses(0).Clone, AddressS), DirectCast(Addresses(1).Clone, AddressS)}
+            copy.DesignedSizes = DirectCast(DesignedSizes.Clone, Integer())
+            copy.CustomSizes = DirectCast(CustomSizes.Clone, Integer())
+            Return copy
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' Finds the address and size again through the communication object: by static-table index
+    ''' or, for a factory name, by the device's variable map. A size the control has not chosen
+    ''' follows the size found. When nothing is found the address is left not valid.
+    ''' </summary>
+    Public Sub RicalcolaIndirizzoASize(ByVal comm As SyneBex, ByVal DeviceName As String, ByVal online As Boolean)
+        Dim riferimento As String
+        Select Case VarSource.Type
+            Case AddressType.StaticTable
+                riferimento = CStr(VarSource.StaticTableIndex)
+            Case AddressType.FactoryNameInDb
+                riferimento = VarSource.FactoryName
+            Case Else
+                Exit Sub
+        End Select
+        Dim found As New AddressS
+        Dim nbyte As Integer
+        If comm.SCO_get_indirizzo_reale_da_Riferimento(online, DeviceName, riferimento, found, nbyte) AndAlso found.IsOK Then
+            VarSource.FullAddressProperty(online).SetAddress(found.ReadOnlyAddressValue)
+            VarSource.VariableDesignedSize(online) = nbyte
+            If VarSource.CustomSize(online) <= 0 Then VarSource.CustomSize(online) = nbyte
+        Else
+            VarSource.FullAddressProperty(online).Initialize()
+        End If
+    End Sub
+
+    Public Function Clone() As Object Implements ICloneable.Clone
+        Dim copy As MyVarAddressAndSize = DirectCast(MemberwiseClone(), MyVarAddressAndSize)
+        copy.VarSource = DirectCast(VarSource.Clone, VariableSource)
+        Return copy
+    End Function
+End Class
