@@ -62,36 +62,36 @@ namespace bravelia.Helpers
                 dst2[i] = src2[i];
         }
 
-        public static unsafe void fillMemory(byte[] dst, byte fillByte)
+        public static unsafe void fillMemory(this byte[] dst, byte fillByte)
         {
             fixed (byte* dst2 = dst)
                 for (int i = 0; i < dst.Length; i++)
                     dst2[i] = fillByte;
         }
 
-        public static UInt64 changeEndianess(UInt64 value)
+        public static UInt64 changeEndianess(this UInt64 value)
         {
             // Swaps each 32-bit half, then exchanges the halves. For example, 0x0102030405060708
             // becomes 0x0807060504030201.
             return ((UInt64)changeEndianess((UInt32)value) << 32) | (UInt64)changeEndianess((UInt32)(value >> 32));
         }
 
-        public static UInt32 changeEndianess(UInt32 value)
+        public static UInt32 changeEndianess(this UInt32 value)
         {
             return ((UInt32)changeEndianess((UInt16)value) << 16) | (UInt32)changeEndianess((UInt16)(value >> 16));
         }
 
-        public static UInt16 changeEndianess(UInt16 value)
+        public static UInt16 changeEndianess(this UInt16 value)
         {
             return (UInt16)(((UInt16)((byte)value << 8)) | ((byte)(value >> 8)));
         }
 
-        public static float changeEndianess(float value)
+        public static float changeEndianess(this float value)
         {
             return BitConverter.ToSingle(changeEndianess(BitConverter.GetBytes(value), 0, 4), 0);
         }
 
-        public static double changeEndianess(double value)
+        public static double changeEndianess(this double value)
         {
             return BitConverter.ToDouble(changeEndianess(BitConverter.GetBytes(value), 0, 8), 0);
         }
@@ -100,7 +100,7 @@ namespace bravelia.Helpers
         /// Only lengths 4 and 8 are supported. The result is a new array, and the input is left
         /// unchanged.
         /// </summary>
-        public static byte[] changeEndianess(byte[] data, int offset, int len)
+        public static byte[] changeEndianess(this byte[] data, int offset, int len)
         {
             switch (len)
             {
@@ -115,14 +115,14 @@ namespace bravelia.Helpers
             }
         }
 
-        public static int alignUp(int address, int dataSize)
+        public static int alignUp(this int address, int dataSize)
         {
             // dataSize must be a power of two for this mask trick. For example, alignUp(5, 4) = (5
             // + 3) & ~3 = 8, and an already aligned 8 stays 8.
             return (address + (dataSize - 1)) & ~(dataSize - 1);
         }
 
-        public static int alignDown(int address, int dataSize)
+        public static int alignDown(this int address, int dataSize)
         {
             // Clears the low bits. For example, alignDown(7, 4) = 4. dataSize must be a power of
             // two.
@@ -135,7 +135,7 @@ namespace bravelia.Helpers
         /// </summary>
         public static int getByteLenFromBitLen(int bitLength) => (bitLength / 8) + ((bitLength % 8) > 0 ? 1 : 0);
 
-        public static byte toByte(string s, int offset)
+        public static byte toByte(this string s, int offset)
         {
             return (byte)fromHexStr(s, ref offset, 2);
         }
@@ -254,7 +254,7 @@ namespace bravelia.Helpers
             }
         }
 
-        public static string toDecimalString(double rawValue, DATA_TYPE dataType)
+        public static string toDecimalString(this double rawValue, DATA_TYPE dataType)
         {
             // NaN is rejected before casting, because its integer conversion is not meaningful.
             if (Double.IsNaN(rawValue))
@@ -270,12 +270,12 @@ namespace bravelia.Helpers
             }
         }
 
-        public static string toDecimalString(ulong rawValue, DATA_TYPE dataType)
+        public static string toDecimalString(this ulong rawValue, DATA_TYPE dataType)
         {
             return rawValue.ToString();
         }
 
-        public static string toHexString(double rawValue, DATA_TYPE dataType, bool removeLeadingZeros)
+        public static string toHexString(this double rawValue, DATA_TYPE dataType, bool removeLeadingZeros)
         {
             if (Double.IsNaN(rawValue))
                 return "NaN";
@@ -290,7 +290,7 @@ namespace bravelia.Helpers
             }
         }
 
-        public static string toHexString(ulong rawValue, bool removeLeadingZeros)
+        public static string toHexString(this ulong rawValue, bool removeLeadingZeros)
         {
             var s = new StringBuilder($"0x{rawValue:X}");
             if (removeLeadingZeros)
@@ -307,7 +307,7 @@ namespace bravelia.Helpers
             return s.ToString();
         }
 
-        public static string toBinaryString(double rawValue, DATA_TYPE dataType, bool removeLeadingZeros)
+        public static string toBinaryString(this double rawValue, DATA_TYPE dataType, bool removeLeadingZeros)
         {
             if (Double.IsNaN(rawValue))
                 return "NaN";
@@ -322,7 +322,7 @@ namespace bravelia.Helpers
             }
         }
 
-        public static string toBinaryString(ulong rawValue, DATA_TYPE dataType, bool removeLeadingZeros)
+        public static string toBinaryString(this ulong rawValue, DATA_TYPE dataType, bool removeLeadingZeros)
         {
             var s = new StringBuilder();
             ulong bit = 1;
@@ -354,7 +354,7 @@ namespace bravelia.Helpers
         private static bool isHexString(string par)
             => (par.Length > 2) && ((par[1] & 0x5F) == 'X');
 
-        public static float parse2SingleVal(string par)
+        public static float parse2SingleVal(this string par)
         {
             if (isHexString(par))
             {
@@ -367,7 +367,7 @@ namespace bravelia.Helpers
                 return float.Parse(par, NumberStyles.Float, CultureInfo.InvariantCulture);
         }
 
-        public static double parse2DoubleVal(string par, bool odx = false)
+        public static double parse2DoubleVal(this string par, bool odx = false)
         {
             if (isHexString(par))
             {
@@ -385,7 +385,7 @@ namespace bravelia.Helpers
                 return double.Parse(par, NumberStyles.Float, CultureInfo.InvariantCulture);
         }
 
-        public static bool tryParse2DoubleVal(string par, out double result)
+        public static bool tryParse2DoubleVal(this string par, out double result)
         {
             if (isHexString(par))
             {
@@ -399,7 +399,7 @@ namespace bravelia.Helpers
                 return double.TryParse(par, NumberStyles.Float, CultureInfo.InvariantCulture, out result);
         }
 
-        public static long parse2IntVal(string par)
+        public static long parse2IntVal(this string par)
         {
             if (isHexString(par))
             {
@@ -410,7 +410,7 @@ namespace bravelia.Helpers
                 return long.Parse(par, NumberStyles.Integer, CultureInfo.InvariantCulture);
         }
 
-        public static bool tryParse2IntVal(string par, out long result)
+        public static bool tryParse2IntVal(this string par, out long result)
         {
             var ns = NumberStyles.Integer;
             if (isHexString(par))
@@ -426,7 +426,7 @@ namespace bravelia.Helpers
 
         #region Byte conversion
 
-        public static int getShiftCount(ulong bitmask)
+        public static int getShiftCount(this ulong bitmask)
         {
             int sCount = 0;
             // The count is bounded at 64 so that a zero mask ends the loop and returns 64 instead
@@ -456,7 +456,7 @@ namespace bravelia.Helpers
             return result;
         }
 
-        public static string getTrimmedText(string text, int maxColumns)
+        public static string getTrimmedText(this string text, int maxColumns)
         {
             if (string.IsNullOrEmpty(text))
                 return string.Empty;
@@ -483,12 +483,12 @@ namespace bravelia.Helpers
             return str.ToString().Trim();
         }
 
-        public static bool convertToReference<T>(byte[] data, out T result) where T : class
+        public static bool convertToReference<T>(this byte[] data, out T result) where T : class
         {
             return convertToReference(data, 0, out result);
         }
 
-        public static bool convertToReference<T>(byte[] data, int offset, out T result) where T : class
+        public static bool convertToReference<T>(this byte[] data, int offset, out T result) where T : class
         {
             unsafe
             {
@@ -502,7 +502,7 @@ namespace bravelia.Helpers
             return true;
         }
 
-        public static bool convertToReference<T>(List<byte> data, out T result, out byte[] additionalData) where T : class
+        public static bool convertToReference<T>(this List<byte> data, out T result, out byte[] additionalData) where T : class
         {
             var bytes    = data.ToArray();
             additionalData = null;
@@ -520,7 +520,7 @@ namespace bravelia.Helpers
             return true;
         }
 
-        public static byte[] convertToByte<T>(T instance, byte[] additionalBytes = null) where T : class
+        public static byte[] convertToByte<T>(this T instance, byte[] additionalBytes = null) where T : class
         {
             IntPtr ptr = IntPtr.Zero;
             try
@@ -598,7 +598,7 @@ namespace bravelia.Helpers
         /// On big-endian hosts the least significant byte comes first. For example,
         /// numToArray(0x0102, 2) gives {01, 02} on a little-endian host.
         /// </summary>
-        public static byte[] numToArray(long num, int size)
+        public static byte[] numToArray(this long num, int size)
         {
             var result = new byte[size];
             if (BitConverter.IsLittleEndian)
@@ -613,7 +613,7 @@ namespace bravelia.Helpers
             return result;
         }
 
-        public static long arrayToNum(IList<byte> data, ref int offset, int size)
+        public static long arrayToNum(this IList<byte> data, ref int offset, int size)
         {
             ulong addr = 0;
             var pos = size - 1;
@@ -672,7 +672,7 @@ namespace bravelia.Helpers
             return i64Value;
         }
 
-        public static double getSingleRawValue(IntPtr buffer, int offset, DATA_TYPE dt, BYTEORDER_TYPE bo, UInt64 bm = UInt64.MaxValue)
+        public static double getSingleRawValue(this IntPtr buffer, int offset, DATA_TYPE dt, BYTEORDER_TYPE bo, UInt64 bm = UInt64.MaxValue)
         {
             // Swapping is only considered on little-endian hosts; on a big-endian host the bytes
             // are used as read, whatever the byte order.
@@ -741,7 +741,7 @@ namespace bravelia.Helpers
             return setBitmask(i64Value, dt, true, bm);
         }
 
-        public static double getSingleRawValue(byte[] buffer, int offset, DATA_TYPE dt, BYTEORDER_TYPE bo, UInt64 bm = UInt64.MaxValue, int bitfieldLen = 1)
+        public static double getSingleRawValue(this byte[] buffer, int offset, DATA_TYPE dt, BYTEORDER_TYPE bo, UInt64 bm = UInt64.MaxValue, int bitfieldLen = 1)
         {
             // Same rule as the IntPtr overload: swap only when a little-endian host reads
             // MSB_FIRST data.
@@ -818,7 +818,7 @@ namespace bravelia.Helpers
             return setBitmask(i64Value, dt, true, bm);
         }
 
-        public static byte[] getSingleRawValueBuffer(double rawValue, DATA_TYPE dt, BYTEORDER_TYPE bo, UInt64 bm = UInt64.MaxValue, int bitfieldLen = 1)
+        public static byte[] getSingleRawValueBuffer(this double rawValue, DATA_TYPE dt, BYTEORDER_TYPE bo, UInt64 bm = UInt64.MaxValue, int bitfieldLen = 1)
         {
             // Mirrors the read path: bitfield lengths map onto the same unsigned carrier types, so
             // a written buffer reads back with the same width.
@@ -910,7 +910,7 @@ namespace bravelia.Helpers
         /// to a plain FileStream opened without sharing, and the caller owns and must dispose both
         /// the stream and any handle.
         /// </summary>
-        public static Stream tryGetMemoryMappedStream(string file, out MemoryMappedFile mmHandle)
+        public static Stream tryGetMemoryMappedStream(this string file, out MemoryMappedFile mmHandle)
         {
             mmHandle = null;
             try

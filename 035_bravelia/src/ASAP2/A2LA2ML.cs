@@ -21,7 +21,11 @@ namespace bravelia.ASAP2
             Type = A2LType.A2ML;
         }
 
-        internal override bool BaseWriterEnabled()
+        internal A2LA2ML(int startLine) : base(startLine)
+        {
+        }
+
+        internal override bool isForWriting()
         {
             return Settings.Default.WriteA2ML;
         }

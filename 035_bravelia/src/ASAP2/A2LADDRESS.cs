@@ -237,7 +237,7 @@ namespace bravelia.ASAP2
         /// Reads Name from parameterList[startIndex] and the unescaped Description from the next
         /// entry. At least two entries must follow startIndex. This always returns true.
         /// </summary>
-        internal override bool lNkF3IhpKyo(A2LParser parser, ref System.Collections.Generic.List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref System.Collections.Generic.List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             this.Name = parameterList[i++];

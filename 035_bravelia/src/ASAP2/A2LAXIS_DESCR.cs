@@ -67,11 +67,11 @@ namespace bravelia.ASAP2
         /// written rather than properties, so a byte order, deposit, format or unit that was
         /// inherited is never written out as if it were explicit.
         /// </summary>
-        internal override void WriteContent(StreamWriter wr, int major, int minor, HashSet<String> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<String> filteredNodes)
         {
             try
             {
-                String tab = GetContentIndentTab(this, true);
+                String tab = getContextIndent(this, true);
                 wr.WriteLine();
                 writeValue(wr, tab, null, AxisType.ToString());
                 // If the referenced measurement is filtered out of the output, the reserved name
@@ -112,7 +112,7 @@ namespace bravelia.ASAP2
                         CultureInfo.InvariantCulture, "{0} {1} {2}", FixAxisParDist.Offset, FixAxisParDist.Distance, FixAxisParDist.Numberapo));
             }
             catch (Exception ex) { throw new WriterException(this, String.Empty, ex); }
-            finally { base.WriteContent(wr, major, minor, filteredNodes); }
+            finally { base.writeNode(wr, major, minor, filteredNodes); }
         }
         internal A2LAXIS_DESCR(int startLine)
             : base(startLine)
@@ -174,7 +174,7 @@ namespace bravelia.ASAP2
         {
             // Also true when the conversion method is the default or identity method, since
             // neither counts as a real format source.
-            get { return String.IsNullOrEmpty(_format_) && (String.IsNullOrEmpty(RefCompuMethod?.Format) || RefCompuMethod == A2LCOMPU_METHOD.mDefaultCompuMethod || RefCompuMethod == A2LCOMPU_METHOD.mIdent); }
+            get { return String.IsNullOrEmpty(_format_) && (String.IsNullOrEmpty(RefCompuMethod?.Format) || RefCompuMethod == A2LCOMPU_METHOD.mDefaultCompuMethod || RefCompuMethod == A2LCOMPU_METHOD.mDefaultCompuMethod); }
         }
         [Category("Data")]
         [XmlAttribute]
@@ -305,10 +305,10 @@ namespace bravelia.ASAP2
         /// Precondition: parameterList holds at least the six positional values from startIndex,
         /// and every keyword is followed by all of its arguments. There is no bounds check.
         /// </summary>
-        internal override bool Parse(A2LParser parser, ref List<String> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<String> parameterList, int startIndex)
         {
             int i = startIndex;
-            AxisType = parameterList[i++].toEnumValue<AXIS_TYPE>(parser, this);
+            AxisType = parameterList[i++].parseEnum<AXIS_TYPE>(parser, this);
             InputQuantity = parameterList[i++];
             Conversion = parameterList[i++];
             MaxAxisPoints = (int)parameterList[i++].parse2IntVal();
@@ -328,8 +328,8 @@ namespace bravelia.ASAP2
                     case A2LC_ReadOnly: ReadOnly = true; break;
                     // Goes through the setter, so the value becomes explicit and the cached
                     // resolution is reset.
-                    case A2LC_ByteOrder: ByteOrder = parameterList[i++].toEnumValue<BYTEORDER_TYPE>(parser, this, true); break;
-                    case A2LC_Monotony: Monotony = parameterList[i++].toEnumValue<MONOTONY_TYPE>(parser, this); break;
+                    case A2LC_ByteOrder: ByteOrder = parameterList[i++].parseEnum<BYTEORDER_TYPE>(parser, this, true); break;
+                    case A2LC_Monotony: Monotony = parameterList[i++].parseEnum<MONOTONY_TYPE>(parser, this); break;
                     case A2LC_Format: Format = parameterList[i++]; break;
                     case A2LC_PhysUnit: Unit = parameterList[i++]; break;
                     case A2LC_AxisPtsRef: AxisPtsRef = parameterList[i++]; break;
@@ -344,7 +344,7 @@ namespace bravelia.ASAP2
                     case A2LC_CurveAxisRef: CurveAxisRef = parameterList[i++]; break;
                     case A2LC_StepSize: StepSize = parameterList[i++].parse2DoubleVal(); break;
                     case A2LC_MaxGrad: MaxGrad = parameterList[i++].parse2DoubleVal(); break;
-                    case A2LC_Deposit: Deposit = parameterList[i++].toEnumValue<DEPOSIT_TYPE>(parser, this); break;
+                    case A2LC_Deposit: Deposit = parameterList[i++].parseEnum<DEPOSIT_TYPE>(parser, this); break;
                     // C# evaluates arguments left to right, so the three tokens are read as
                     // offset, shift and count, in that order.
                     case A2LC_FixAxisPar: FixAxisPar = new FIX_AXIS_PAR(parameterList[i++].parse2DoubleVal(), parameterList[i++].parse2DoubleVal(), (int)parameterList[i++].parse2IntVal()); break;

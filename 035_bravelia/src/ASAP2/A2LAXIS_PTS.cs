@@ -1,6 +1,5 @@
 namespace bravelia.ASAP2
 {
-    using bravelia.ASAP2.Events;
     using bravelia.ASAP2.Helpers;
     using bravelia.Helpers;
 
@@ -32,11 +31,11 @@ namespace bravelia.ASAP2
             Monotony = node.Monotony;
         }
 
-        internal override void nxnF3Ph96rw(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = IGmECJm7m8t(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 write(wr, indent, true, null, escapeStr(Description));
                 writeValue(wr, indent, null, toHex(Address));
@@ -59,7 +58,7 @@ namespace bravelia.ASAP2
             {
                 // The base write runs even when writing these fields fails, before the wrapped
                 // exception leaves.
-                base.nxnF3Ph96rw(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -150,7 +149,7 @@ namespace bravelia.ASAP2
             List<A2LNODE> nodes = new List<A2LNODE>();
             // Only characteristics of type CURVE or above are searched. Each one is added at most
             // once because of the break.
-            foreach (A2LCHARACTERISTIC cr in project.CharDict.Values.Where(x => x as A2LCHARACTERISTIC != null && ((A2LCHARACTERISTIC)x).CharType >= CharacteristicType.CURVE))
+            foreach (A2LCHARACTERISTIC cr in project.CharDict.Values.Where(x => x as A2LCHARACTERISTIC != null && ((A2LCHARACTERISTIC)x).CharType >= CHAR_TYPE.CURVE))
             {
                 foreach (A2LAXIS_DESCR axis in cr.enumChildNodes<A2LAXIS_DESCR>())
                 {
@@ -166,12 +165,12 @@ namespace bravelia.ASAP2
 
         public override int getSize()
         {
-            return FRwEUDpJvQS(int.MaxValue, RefRecordLayout, null, MaxAxisPoints);
+            return calculateSize(int.MaxValue, RefRecordLayout, null, MaxAxisPoints);
         }
 
-        internal override bool lNkF3IhpKyo(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.lNkF3IhpKyo(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             // The fixed positional values start two entries after startIndex; those first two are
             // left to the base parse.
             int R = startIndex + 2;
@@ -201,9 +200,9 @@ namespace bravelia.ASAP2
                     case A2LC_PhysUnit: this.mPhysUnit = parameterList[R++]; break;
                     // The raw field is set, so an entry without this keyword keeps NotSet and
                     // falls back to the inherited deposit.
-                    case A2LC_Deposit: mDeposit = parameterList[R++].fglFgW2Xhhw<DEPOSIT_TYPE>(parser, this, false); break;
-                    case A2LC_Monotony: Monotony = parameterList[R++].fglFgW2Xhhw<MONOTONY_TYPE>(parser, this, false); break;
-                    case A2LC_ByteOrder: this.mByteOrder = parameterList[R++].fglFgW2Xhhw<BYTEORDER_TYPE>(parser, this, true); break;
+                    case A2LC_Deposit: mDeposit = parameterList[R++].parseEnum<DEPOSIT_TYPE>(parser, this, false); break;
+                    case A2LC_Monotony: Monotony = parameterList[R++].parseEnum<MONOTONY_TYPE>(parser, this, false); break;
+                    case A2LC_ByteOrder: this.mByteOrder = parameterList[R++].parseEnum<BYTEORDER_TYPE>(parser, this, true); break;
                     case A2LC_EcuAdrExt: AddressExtension = (int)parameterList[R++].parse2IntVal(); break;
                     case A2LC_DisplayId: this.mDisplayName = parameterList[R++]; break;
                     case A2LC_StepSize: StepSize = parameterList[R++].parse2DoubleVal(false); break;
@@ -226,7 +225,7 @@ namespace bravelia.ASAP2
                         ModelLink = parameterList[R++];
                         break;
                     case A2LC_RefMemSeg: this.mMemorySegmentRef = parameterList[R++]; break;
-                    case A2LC_CalAccess: CalibAccess = parameterList[R++].fglFgW2Xhhw<CALIBRATION_ACCESS>(parser, this, false); break;
+                    case A2LC_CalAccess: CalibAccess = parameterList[R++].parseEnum<CALIBRATION_ACCESS>(parser, this, false); break;
                 }
             }
 

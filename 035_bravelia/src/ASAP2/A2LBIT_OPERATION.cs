@@ -18,11 +18,11 @@ namespace bravelia.ASAP2
     {
         public A2LBIT_OPERATION() : base() { Type = A2LType.BIT_OPERATION; }
 
-        internal override void doWriteBase(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = GetIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 // Only the two shift types are written, each with its count. Any other
                 // BitOperation value writes no shift line.
@@ -43,7 +43,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.doWriteBase(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -54,22 +54,22 @@ namespace bravelia.ASAP2
         /// No-operation (zero-shift) may be used for SIGN_EXTEND only. The shift operation is only applicable to integer-type
         /// (unsigned and signed) arithmetic.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         public BITOPERATION_TYPE BitOperation { get; set; }
         /// <summary>
         /// Attribute describing the number of steps for the bit shift operation.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         public int Count { get; set; }
         /// <summary>
         /// Attribute keyword to perform a sign-extend operation on a bitwise shifted integer numerical value. Shifting and extending occur within the numerical space and
         /// lead to an integer number to be converted into the physical conversion unit (e.g. BIT_MASK 7 → RIGHT_SHIFT 5 → SIGN_EXTEND).
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         public bool SignExtend { get; set; }
 
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int offset = startIndex;
             // A shift keyword consumes the following token as its count. A later shift keyword

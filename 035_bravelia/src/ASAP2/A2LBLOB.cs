@@ -23,7 +23,7 @@ namespace bravelia.ASAP2
         {
             try
             {
-                string s = getCaption(true);
+                string s = getContextIndent(this, true);
 
                 wr.WriteLine();
                 write(wr, s, true, null, escapeStr(Description));
@@ -70,9 +70,9 @@ namespace bravelia.ASAP2
         [XmlAttribute]
         public ADDR_TYPE AddrType { get; set; }
 
-        internal override bool processTokens(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.processTokens(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             // Address and Size are the first fixed fields, two tokens after startIndex.
             int i = startIndex + 2;
 
@@ -103,10 +103,10 @@ namespace bravelia.ASAP2
                         ModelLink = parameterList[i++];
                         break;
                     case A2LC_CalAccess:
-                        CalibAccess = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<CALIBRATION_ACCESS>(parameterList[i++], parser, this);
+                        CalibAccess = bravelia.ASAP2.Helpers.Extensions.parseEnum<CALIBRATION_ACCESS>(parameterList[i++], parser, this);
                         break;
                     case A2LC_ADDRESS_TYPE:
-                        AddrType = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<ADDR_TYPE>(parameterList[i++], parser, this);
+                        AddrType = bravelia.ASAP2.Helpers.Extensions.parseEnum<ADDR_TYPE>(parameterList[i++], parser, this);
                         break;
                 }
             }

@@ -22,11 +22,11 @@ namespace bravelia.ASAP2
             Type = A2LType.CALIBRATION_HANDLE;
         }
 
-        internal override void doWriteBase(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = GetIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 if (!string.IsNullOrEmpty(this.Text))
                     write(wr, indent, true, "CALIBRATION_HANDLE_TEXT", Text);
@@ -52,7 +52,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.doWriteBase(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -61,16 +61,16 @@ namespace bravelia.ASAP2
         /// <summary>
         /// Description of a calibration handle .
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         public List<uint> Handles { get; set; }
         /// <summary>
         /// Description of a calibration handle .
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         public string Text { get; set; }
 
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int offset = startIndex;
             // The text keyword consumes itself and the next token. Every other token is parsed as

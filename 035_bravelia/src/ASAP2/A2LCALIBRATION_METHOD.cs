@@ -20,11 +20,11 @@ namespace bravelia.ASAP2
             Type = A2LType.CALIBRATION_METHOD;
         }
 
-        internal override void doWriteBase(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = GetIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 write(wr, indent, true, null, Method);
                 // The version is written with ToString in decimal, even though the property grid
@@ -37,19 +37,19 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.doWriteBase(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
         internal A2LCALIBRATION_METHOD(int startLine) : base(startLine) {}
 
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         public string Method { get; set; }
-        [Category(Category.Data), TypeConverter(typeof(TCHexType))]
+        [Category(Constants.CATData), TypeConverter(typeof(TCHexType))]
         public int Version { get; set; }
 
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int offset = startIndex;
             // Only the first two tokens are used; any further tokens are ignored.

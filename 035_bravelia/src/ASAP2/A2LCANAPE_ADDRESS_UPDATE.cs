@@ -92,7 +92,7 @@ namespace bravelia.ASAP2
 
         #region Methods
 
-        internal override bool parseInternal(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // The node name is the token just before startIndex, so startIndex must be at least 1.
             Name = parameterList[startIndex - 1];
@@ -133,7 +133,7 @@ namespace bravelia.ASAP2
             return true;
         }
 
-        internal override void WriteBody(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
@@ -162,7 +162,7 @@ namespace bravelia.ASAP2
             {
                 // This runs whether or not the body succeeded, so the base part is always written.
                 // An exception thrown here replaces the WriterException already in flight.
-                base.WriteBody(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -200,7 +200,7 @@ namespace bravelia.ASAP2
 
             #region Methods
 
-            internal override bool parseInternal(A2LParser parser, ref List<string> parameterList, int startIndex)
+            internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
             {
                 int i = startIndex;
                 while (i < parameterList.Count)
@@ -259,7 +259,7 @@ namespace bravelia.ASAP2
                 return true;
             }
 
-            internal override void WriteBody(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+            internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
             {
                 try
                 {
@@ -305,7 +305,7 @@ namespace bravelia.ASAP2
                 }
                 finally
                 {
-                    base.WriteBody(wr, major, minor, filteredNodes);
+                    base.writeNode(wr, major, minor, filteredNodes);
                 }
             }
 
@@ -354,7 +354,7 @@ namespace bravelia.ASAP2
 
             #region Methods
 
-            internal override bool parseInternal(A2LParser parser, ref List<string> parameterList, int startIndex)
+            internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
             {
                 int i = startIndex;
                 List<AdrMapType> mappings = new List<AdrMapType>();
@@ -392,7 +392,7 @@ namespace bravelia.ASAP2
                 return true;
             }
 
-            internal override void WriteBody(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+            internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
             {
                 try
                 {
@@ -426,7 +426,7 @@ namespace bravelia.ASAP2
                 }
                 finally
                 {
-                    base.WriteBody(wr, major, minor, filteredNodes);
+                    base.writeNode(wr, major, minor, filteredNodes);
                 }
             }
             #endregion

@@ -55,7 +55,7 @@ namespace bravelia.ASAP2
         /// <summary>
         /// This block has no children; everything is written by writeNode.
         /// </summary>
-        internal sealed override void writeChild(StreamWriter wr)
+        internal sealed override void beginWrite(StreamWriter wr)
         {
             // n/a
         }
@@ -135,7 +135,7 @@ namespace bravelia.ASAP2
         /// skipped one at a time. A repeated keyword replaces the earlier one. A truncated list
         /// throws from the indexer.
         /// </summary>
-        internal override bool readAttributes(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             Version = (ushort)parameterList[i++].parse2IntVal();

@@ -62,11 +62,11 @@ namespace bravelia.ASAP2
         /// base.write sits in finally, so it runs even when writing these fields fails and the
         /// failure is rethrown as a WriterException.
         /// </summary>
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = getIndentation(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 write(wr, indent, true, null, escapeStr(Description));
                 writeValue(wr, indent, null, ConversionType.ToString());
@@ -121,7 +121,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -155,7 +155,7 @@ namespace bravelia.ASAP2
         /// Scans in the dictionary's order and stops at this instance, so only entries enumerated
         /// before it can match. The first match wins.
         /// </summary>
-        internal bool findEqual(IDictionary<string, A2LCOMPU_METHOD> dict, StringComparison strComp, out string equalKey)
+        internal bool tryOptimize(IDictionary<string, A2LCOMPU_METHOD> dict, StringComparison strComp, out string equalKey)
         {
             equalKey = null;
             foreach (var eqPair in dict)
@@ -185,7 +185,7 @@ namespace bravelia.ASAP2
         /// </summary>
         public static readonly Regex FormatMatcher = new Regex(@"%(?:\d+.\d+|.\d+)", RegexOptions.CultureInvariant);
         public static readonly A2LCOMPU_METHOD mDefaultCompuMethod = new A2LCOMPU_METHOD(-2) { Name = NoCompuMethod, Format = "%8.3" };
-        internal static readonly A2LCOMPU_METHOD mEmptyCompuMethod = new A2LCOMPU_METHOD(-1) { Format = "%8.3" };
+        internal static readonly A2LCOMPU_METHOD NotFound = new A2LCOMPU_METHOD(-1) { Format = "%8.3" };
 
         private string fDesc = null; // optional
         [Category("Data"), XmlAttribute]
@@ -337,7 +337,7 @@ namespace bravelia.ASAP2
         /// Name, description, conversion type, format and unit come first in fixed order. Optional
         /// keywords follow in any order, and an unmatched token is skipped on its own.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, Int32 startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, Int32 startIndex)
         {
             int i = startIndex;
             Name = parameterList[i++];
@@ -511,7 +511,6 @@ namespace bravelia.ASAP2
             {
                 // These types return the decimal step. All others return the physical distance of
                 // one raw step, |toPhysical(1) - toPhysical(0)|; for example, IDENTICAL gives 1.
-                case DATA_TYPE.ASCII:
                 case DATA_TYPE.ULONG:
                 case DATA_TYPE.SLONG:
                 {
@@ -534,7 +533,7 @@ namespace bravelia.ASAP2
                 // Relies on enum order: every characteristic type numerically at or above CURVE is
                 // searched for axis descriptions using this method. A characteristic is listed
                 // once, even if several of its axes match.
-                if (ch is A2LCHARACTERISTIC c && ((uint)c.CharType >= (uint)A2LCHARACTERISTIC.CharacteristicType.CURVE))
+                if (ch is A2LCHARACTERISTIC c && ((uint)c.CharType >= (uint)CHAR_TYPE.CURVE))
                 {
                     if (ch.enumChildNodes<A2LAXIS_DESCR>().Any(a => a.RefCompuMethod == this))
                     {

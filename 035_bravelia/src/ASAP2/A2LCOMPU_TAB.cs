@@ -28,12 +28,12 @@ namespace bravelia.ASAP2
             DefaultValueNumeric = node.DefaultValueNumeric;
         }
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
                 writeBase(wr);
-                string indent = getIndentation(this, true);
+                string indent = getContextIndent(this, true);
                 // The pair count comes before the pairs. parse checks it against the number of
                 // pairs it read.
                 writeValue(wr, indent, null, Values.Count.ToString());
@@ -56,7 +56,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
         #endregion
@@ -87,9 +87,9 @@ namespace bravelia.ASAP2
             set { value.getDict(this.Values); }
         }
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, Int32 startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, Int32 startIndex)
         {
-            base.parse(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             // Skips name, description and conversion type, which the base parser has already read.
             int i = startIndex + 3;
             long count = parameterList[i++].parse2IntVal();
@@ -133,7 +133,7 @@ namespace bravelia.ASAP2
             if (Values.Count != count)
             {
                 // count mismatch
-                parser.onParserMessage(new ParserEventArgs(this, MessageType.Critical, 
+                parser.onParserMessage(new ParserEventArgs(this, MessageType.Error, 
                     string.Format(Properties.Resources.strNumberValuePairsInvalid, count, Values.Count)));
             }
             return true;

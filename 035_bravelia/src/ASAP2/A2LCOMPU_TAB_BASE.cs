@@ -33,7 +33,7 @@ namespace bravelia.ASAP2
         /// </summary>
         protected internal void writeBase(StreamWriter wr)
         {
-            string indent = getIndentation(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
             write(wr, indent, true, null, escapeStr(Description));
             if (!(this is A2LCOMPU_VTAB_RANGE))
@@ -59,7 +59,7 @@ namespace bravelia.ASAP2
         /// <summary>
         /// Reads only the three leading tokens. Derived parsers continue at startIndex + 3.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, Int32 startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, Int32 startIndex)
         {
             int i = startIndex;
             Name = parameterList[i++];

@@ -53,13 +53,13 @@ namespace bravelia.ASAP2
 
 		#region IA2LWriter
 
-		internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+		internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
 		{
 			try
 			{
 				writeBase(wr);
 
-				string line = GetIndent(true);
+				string line = getContextIndent(this, true);
 				// The pair count goes first, then one key/verb pair per entry.
 				writeValue(wr, line, null, Verbs.Count.ToString());
 				foreach (var dic in Verbs)
@@ -76,7 +76,7 @@ namespace bravelia.ASAP2
 			{
 				// This runs even when the body throws, before the WriterException reaches the
 				// caller.
-				base.write(wr, major, minor, filteredNodes);
+				base.writeNode(wr, major, minor, filteredNodes);
 			}
 		}
 
@@ -115,7 +115,7 @@ namespace bravelia.ASAP2
         /// Only entries enumerated before this node are candidates. The first of several equal
         /// tables gets no equivalent, and later ones get the key of the earliest match.
         /// </summary>
-        internal bool getEquivalentDeclaration(IDictionary<string, A2LCOMPU_VTAB> col, StringComparison comparison, out string equalDecl)
+        internal bool tryOptimize(IDictionary<string, A2LCOMPU_VTAB> col, StringComparison comparison, out string equalDecl)
         {
             equalDecl = null;
 
@@ -173,9 +173,9 @@ namespace bravelia.ASAP2
 
         #region IA2LNode
 
-        internal override bool parseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.parseNode(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             // The pair count is the fourth parameter, after the three read by base.parseNode.
             int nIndex = startIndex + 3;
             long count = parameterList[nIndex++].parse2IntVal();

@@ -54,13 +54,13 @@ namespace bravelia.ASAP2
 
         #region IA2LWriter
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
                 writeBase(wr);
 
-                string line = GetIndent(true);
+                string line = getContextIndent(this, true);
                 // The count written is the total number of ranges, not of verbs. For example,
                 // verbs with 2 and 1 ranges give 3.
                 int count = 0;
@@ -83,7 +83,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -126,7 +126,7 @@ namespace bravelia.ASAP2
 
         #region IA2LNode
 
-        internal override bool parseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // Name, description and count are read here directly, so the count is the third
             // parameter.

@@ -116,7 +116,7 @@ namespace bravelia.ASAP2
             // A non-empty own format always counts as set. Without one, the format counts as not
             // set when the compu method's format is empty or the compu method is
             // mDefaultCompuMethod or h7IEZ4SCkWw.
-            get { return string.IsNullOrEmpty(mFormat) ? string.IsNullOrEmpty(this.RefCompuMethod?.Format) || this.RefCompuMethod == A2LCOMPU_METHOD.mDefaultCompuMethod || this.RefCompuMethod == A2LCOMPU_METHOD.h7IEZ4SCkWw : false; }
+            get { return string.IsNullOrEmpty(mFormat) ? string.IsNullOrEmpty(this.RefCompuMethod?.Format) || this.RefCompuMethod == A2LCOMPU_METHOD.mDefaultCompuMethod || this.RefCompuMethod == A2LCOMPU_METHOD.mDefaultCompuMethod : false; }
         }
 
         /// <summary>
@@ -300,7 +300,7 @@ namespace bravelia.ASAP2
         {
             bool checkHex = false;
             // The same variable receives both violation flags, and its value is discarded.
-            return toStringValue(physValue, ValueObjectFormat.Phys, default(DATA_TYPE), this.RefCompuMethod, this.DecimalCount, this.LowerLimit, this.UpperLimit, out checkHex, out checkHex);
+            return toStringValue(physValue, ValueObjectFormat.Physical, default(DATA_TYPE), this.RefCompuMethod, this.DecimalCount, this.LowerLimit, this.UpperLimit, out checkHex, out checkHex);
 		}
 		/// <summary>
 		/// Calculate value as a string statisfying format and conversion rule.
@@ -335,7 +335,7 @@ namespace bravelia.ASAP2
             decimalCount = Math.Min(15, decimalCount);	// maximum 15
             lowerLimitViolated = upperLimitViolated = false;
 			// VTAB
-			if (compuMethod.ConversionType == CONVERSION_TYPE.TAB_VERB && format == ValueObjectFormat.Phys)
+			if (compuMethod.ConversionType == CONVERSION_TYPE.TAB_VERB && format == ValueObjectFormat.Physical)
 			{
 				switch(compuMethod.RefCompuTab)
                 {
@@ -350,7 +350,7 @@ namespace bravelia.ASAP2
 
 			switch(format)
 			{
-				case ValueObjectFormat.Phys:	// float
+				case ValueObjectFormat.Physical:	// float
 					// Limits are checked against the rounded value. For example, 10.004 with 2
 					// decimals rounds to 10.00, which does not exceed an upper limit of 10.
 					double d = decimalCount < 0 ? value : Math.Round(value, decimalCount);
@@ -358,11 +358,11 @@ namespace bravelia.ASAP2
 					upperLimitViolated = d > upperLimit;
 					// A count of 2 gives format "f2", so 3.14159 is printed as "3.14".
 					return decimalCount < 0 ? d.ToString(CultureInfo.InvariantCulture) : d.ToString(string.Format("f{0}", decimalCount), CultureInfo.InvariantCulture);
-				case ValueObjectFormat.Dec:
+				case ValueObjectFormat.Raw:
 					return value.toDecimalString(dataType);
-				case ValueObjectFormat.Hex:
+				case ValueObjectFormat.RawHex:
 					return value.toHexString(dataType, false);
-				case ValueObjectFormat.Bin:
+				case ValueObjectFormat.RawBin:
 					return value.toBinaryString(dataType, false);
 			}
 			throw new NotSupportedException(format.ToString());

@@ -52,11 +52,11 @@ namespace bravelia.ASAP2
         /// that parse reads them in. Optional keywords are written only when they differ from their
         /// defaults.
         /// </summary>
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = getIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 // Positional order here is description, type, address, record layout, max diff,
                 // conversion, then the base values. Changing it breaks re-reading the file.
@@ -92,7 +92,7 @@ namespace bravelia.ASAP2
             {
                 // Runs in finally, so base.write runs even when writing this node's own fields
                 // threw. The WriterException then carries on after it.
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -132,7 +132,7 @@ namespace bravelia.ASAP2
                         // typedef.
                         if (!string.IsNullOrEmpty(ow.InputQuantity))
                             axis[i - 1].InputQuantity = ow.InputQuantity;
-                        if (ow.Monotony != MonotonyType.None)
+                        if (ow.Monotony != MONOTONY_TYPE.NotSet)
                             axis[i - 1].Monotony = ow.Monotony;
                         break;
                     }
@@ -273,7 +273,7 @@ namespace bravelia.ASAP2
         {
             var axis = this.getNodeList<A2LAXIS_DESCR>(false);
 
-            int ret = A2LRECORD_LAYOUT_REF.getSize(int.MaxValue, RefRecordLayout, axis, 0);
+            int ret = A2LRECORD_LAYOUT_REF.calculateSize(int.MaxValue, RefRecordLayout, axis, 0);
             switch (CharType)
             {
                 case CHAR_TYPE.ASCII:
@@ -298,12 +298,12 @@ namespace bravelia.ASAP2
         /// until the list ends. Each case must consume exactly its own arguments, or the following
         /// tokens are misread as keywords.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.parse(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
 
             var index = startIndex + 2;
-            CharType = parameterList[index++].parse2EnumVal<CHAR_TYPE>(parser, this);
+            CharType = parameterList[index++].parseEnum<CHAR_TYPE>(parser, this);
             Address = (UInt32)parameterList[index++].parse2IntVal();
             mRecordLayout = parameterList[index++];
             MaxDiff = parameterList[index++].parse2DoubleVal();
@@ -334,13 +334,13 @@ namespace bravelia.ASAP2
                         mPhysUnit = parameterList[index++];
                         break;
                     case A2LC_ByteOrder:
-                        mByteOrder = parameterList[index++].parse2EnumVal<BYTEORDER_TYPE>(parser, this, true);
+                        mByteOrder = parameterList[index++].parseEnum<BYTEORDER_TYPE>(parser, this, true);
                         break;
                     case A2LC_StepSize:
                         StepSize = parameterList[index++].parse2DoubleVal();
                         break;
                     case A2LC_ENCODING:
-                        Encoding = parameterList[index++].parse2EnumVal<EncodingType>(parser, this);
+                        Encoding = parameterList[index++].parseEnum<EncodingType>(parser, this);
                         break;
                     // Takes two arguments: the scaling unit first, then the rate.
                     case A2LC_MaxRefresh:
@@ -371,7 +371,7 @@ namespace bravelia.ASAP2
                         Bitmask = (UInt64)(parameterList[index++].parse2IntVal());
                         break;
                     case A2LC_CalAccess:
-                        CalibAccess = parameterList[index++].parse2EnumVal<CALIBRATION_ACCESS>(parser, this);
+                        CalibAccess = parameterList[index++].parseEnum<CALIBRATION_ACCESS>(parser, this);
                         break;
                     case A2LC_DisplayId:
                         mDisplayName = parameterList[index++];
@@ -384,7 +384,7 @@ namespace bravelia.ASAP2
                         break;
                     case A2LC_MatrixDim:
                         // parseMatrixDim advances index past all the dimensions itself.
-                        mMatrixDim = A2LParser.parseMatrixDim(ref index, ref parameterList);
+                        mMatrixDim = A2LParser.parseIntArray(ref index, ref parameterList);
                         break;
                     default:
                         break;
@@ -522,7 +522,7 @@ namespace bravelia.ASAP2
                         ret.Append(string.Format("Limits(ext):\t{0}..{1} {2}\n", LowerLimitEx, UpperLimitEx, unit));
                 // The conversion is listed only when the compu method is neither the default nor
                 // the "no conversion" method.
-                if (A2LCOMPU_METHOD.mDefaultCompuMethod != this.RefCompuMethod && A2LCOMPU_METHOD.NoCompuMethod != this.RefCompuMethod)
+                if (A2LCOMPU_METHOD.mDefaultCompuMethod != this.RefCompuMethod && A2LCOMPU_METHOD.mDefaultCompuMethod != this.RefCompuMethod)
                     ret.Append("Conversion:\t" + mConversion + "\n");
                 // The rate multiplier is appended only above 1, e.g. rate 10 prints "*10" after
                 // the unit.

@@ -23,11 +23,11 @@ namespace bravelia.ASAP2
             Type = A2LType.FIX_AXIS_PAR_LIST;
         }
 
-        internal override void doWriteBase(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = GetIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 // Each value is written on its own line.
                 foreach (double d in this.Values)
@@ -41,7 +41,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.doWriteBase(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -50,11 +50,11 @@ namespace bravelia.ASAP2
         /// <summary>
         /// List of values of the distribution.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         public List<double> Values { get; private set; }
 
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int offset = startIndex;
             // Every remaining token must parse as a double. Values are appended, so a second parse

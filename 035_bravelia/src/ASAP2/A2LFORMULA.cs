@@ -16,11 +16,11 @@ namespace bravelia.ASAP2
     {
         public A2LFORMULA() : base() { Type = A2LType.FORMULA; }
 
-        internal override void doWriteBase(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = GetIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 // Empty or null formulas are omitted rather than written as empty strings.
                 if (!String.IsNullOrEmpty(Formula)) write(wr, indent, true, null, Formula);
@@ -32,7 +32,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.doWriteBase(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -42,16 +42,16 @@ namespace bravelia.ASAP2
         /// <summary>
         /// String describing the conversion formula.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(bravelia.Helpers.Constants.CATData)]
         public string Formula { get; set; }
         /// <summary>
         /// Attribute StringSymbol describing the inverse conversion formula.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(bravelia.Helpers.Constants.CATData)]
         public string FormulaInv { get; set; }
 
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int offset = startIndex;
             this.Formula = parameterList[offset++];

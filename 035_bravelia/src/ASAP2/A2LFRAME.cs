@@ -18,13 +18,13 @@ namespace bravelia.ASAP2
     {
         public A2LFRAME() : base() { Type = A2LType.FRAME; }
 
-        internal override void doWriteBase(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = GetIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
-                write(wr, indent, true, null, Description.escapeStr());
+                write(wr, indent, true, null, escapeStr(Description));
                 writeValue(wr, indent, null, ScalingUnit.ToString());
                 writeValue(wr, indent, null, Rate.ToString());
                 if (null != References)
@@ -43,7 +43,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.doWriteBase(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -52,31 +52,31 @@ namespace bravelia.ASAP2
         /// <summary>
         /// Attribute describing the comment set in dedicated fields in the A2L interface.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         [XmlAttribute]
         [Editor(typeof(MultilineStringEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public string Description { get; set; }
         /// <summary>
         /// Attribute describing the scaling unit of the rate.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         [XmlAttribute]
         public int ScalingUnit { get; set; }
         ///<summary>
         /// Attribute describing the rate in units of the scaling unit.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         [XmlAttribute]
         public long Rate { get; set; }
         /// <summary>
         /// List of the names of the measurements contained in the frame.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         public List<string> References { get; set; }
         /// <summary>
         /// Gets references nodes for this node type within the ASAP2 hierarchy.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         [XmlIgnore]
         [Description("The list of refenced nodes within the ASAP2 hierarchy.")]
         public A2LNODE[] ReferencedNodes
@@ -104,7 +104,7 @@ namespace bravelia.ASAP2
         }
 
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int offset = startIndex;
             // Name, description, scaling unit and rate are positional and must come first, in this
@@ -131,6 +131,6 @@ namespace bravelia.ASAP2
         }
 
         public string getDescriptionAndAnnotation(bool addUserObjects, int maxLines)
-            => A2LNODE.getDescriptionAndAnnotation(this.Description, addUserObjects, maxLines);
+            => getDescriptionAndAnnotation(this.Description, addUserObjects, maxLines);
     }
 }

@@ -26,11 +26,11 @@ namespace bravelia.ASAP2
         {
             Version   = node.Version;  
         }
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string tabs = getTabs(this, true);
+                string tabs = getContextIndent(this, true);
                 wr.WriteLine();
                 // The description is written first and without a keyword. The version is written
                 // only when non-empty, under the FUNCTION_VERSION keyword that parse looks for.
@@ -44,7 +44,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
         internal A2LFUNCTION(int startLine) : base(startLine)
@@ -83,7 +83,7 @@ namespace bravelia.ASAP2
                 return mReferencedNodes;
             }
         }
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             Name = parameterList[i++];

@@ -40,11 +40,11 @@ namespace bravelia.ASAP2
         /// The comment is always written. VERSION and PROJECT_NO follow, in that order, only when
         /// they are non-empty.
         /// </summary>
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                var lineIndent = getLineIndent(this, true);
+                var lineIndent = getContextIndent(this, true);
                 wr.WriteLine();
                 write(wr, lineIndent, true, null, escapeStr(Comment));
                 if (!string.IsNullOrEmpty(VERSION))
@@ -62,7 +62,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -107,7 +107,7 @@ namespace bravelia.ASAP2
         /// repeated keyword keeps its last value. The loop needs a token after each keyword, so a
         /// trailing single token is ignored.
         /// </summary>
-        internal override bool ParseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             var index = startIndex;
             Comment = parameterList[index++];
@@ -155,10 +155,10 @@ namespace bravelia.ASAP2
 
         public A2LMOD_COMMON()
         {
-            byteOrder = BYTEORDER_TYPE.UNDEFINED;
+            byteOrder = BYTEORDER_TYPE.NotSet;
             deposit = DEPOSIT_TYPE.ABSOLUTE;
             // Cloned so that parsing into Alignments[i] never changes ALIGNMENTS itself.
-            alignments = (int[])ALIGNMENTS.Clone();
+            alignments = (int[])A2LNODE.Alignments.Clone();
             Type = A2LType.MOD_COMMON;
         }
 
@@ -168,16 +168,16 @@ namespace bravelia.ASAP2
         /// <param name="node"></param>
         public A2LMOD_COMMON(A2LMOD_COMMON node, A2LNODE parent) : base(node, parent)
         {
-            byteOrder = BYTEORDER_TYPE.UNDEFINED;
+            byteOrder = BYTEORDER_TYPE.NotSet;
             deposit = DEPOSIT_TYPE.ABSOLUTE;
-            alignments = (int[])ALIGNMENTS.Clone();
+            alignments = (int[])A2LNODE.Alignments.Clone();
         }
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                var lineIndent = getLineIndent(this, true);
+                var lineIndent = getContextIndent(this, true);
                 wr.WriteLine();
                 write(wr, lineIndent, true, null, Comment);
                 // BYTE_ORDER is written even when UNDEFINED. DEPOSIT and DATA_SIZE are left out at
@@ -196,15 +196,15 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
         internal A2LMOD_COMMON(int startLine) : base(startLine)
         {
-            byteOrder = BYTEORDER_TYPE.UNDEFINED;
+            byteOrder = BYTEORDER_TYPE.NotSet;
             deposit = DEPOSIT_TYPE.ABSOLUTE;
-            alignments = (int[])ALIGNMENTS.Clone();
+            alignments = (int[])A2LNODE.Alignments.Clone();
         }
 
         #endregion
@@ -219,7 +219,7 @@ namespace bravelia.ASAP2
             set { comment = value; }
         }
 
-        [DefaultValue(BYTEORDER_TYPE.UNDEFINED)]
+        [DefaultValue(BYTEORDER_TYPE.NotSet)]
         [TypeConverter(typeof(TCByteOrder))]
         [Category("Data")]
         public BYTEORDER_TYPE BYTE_ORDER
@@ -238,11 +238,11 @@ namespace bravelia.ASAP2
                 if (parent == null) return;
                 foreach (var c in parent.getNodeList<A2LCONVERSION_REF>(false))
                 {
-                    c.getNewValueDict();
+                    c.resetByteOrderOverride();
                 }
                 foreach (var c in parent.getNodeList<A2LAXIS_DESCR>(false))
                 {
-                    c.cbNewValue();
+                    c.UnRefByteOrder();
                 }
             }
         }
@@ -287,7 +287,7 @@ namespace bravelia.ASAP2
         /// Uses the same keyword/value pairing as HEADER. The byte order goes straight into the
         /// field, so the BYTE_ORDER setter's recalculation does not run while parsing.
         /// </summary>
-        internal override bool ParseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             var index = startIndex;
             Comment = parameterList[index++];
@@ -298,12 +298,12 @@ namespace bravelia.ASAP2
                 switch (param)
                 {
                     case A2LC_ByteOrder:
-                        byteOrder = Helpers.Extensions.convertToEnum<BYTEORDER_TYPE>(val, 
+                        byteOrder = Helpers.Extensions.parseEnum<BYTEORDER_TYPE>(val, 
                             parser, this, true);
                         break;
 
                     case A2LC_Deposit:
-                        DEPOSIT = Helpers.Extensions.convertToEnum<DEPOSIT_TYPE>(val, 
+                        DEPOSIT = Helpers.Extensions.parseEnum<DEPOSIT_TYPE>(val, 
                             parser, this, false);
                         break;
 

@@ -74,7 +74,7 @@ namespace bravelia.ASAP2
                             // Only a successful typed parse replaces this node. Parent must be
                             // non-null here, since nothing in this branch catches the resulting
                             // exception.
-                            if (current != null && current.parseInternal(parser, ref parameterList, i))
+                            if (current != null && current.parseParameterList(parser, ref parameterList, i))
                             {
                                 // Replace if
                                 Parent.Childs.Remove(this);
@@ -101,7 +101,7 @@ namespace bravelia.ASAP2
                                         break;
                                 }
                             }
-                            if (current != null && current.parseInternal(parser, ref parameterList, i))
+                            if (current != null && current.parseParameterList(parser, ref parameterList, i))
                             {
                                 // Replace if
                                 Parent.Childs.Remove(this);
@@ -117,7 +117,7 @@ namespace bravelia.ASAP2
                                 var ext = new A2LCANAPE_EXT(Parent, StartLine, EndLine);
                                 // The parse result is ignored, so only an exception keeps this
                                 // node as generic IF_DATA.
-                                ext.parseInternal(parser, ref parameterList, i);
+                                ext.parseParameterList(parser, ref parameterList, i);
                                 Parent.Childs.Remove(this);
                                 Parent.Childs.Add(ext);
                             }
@@ -132,7 +132,7 @@ namespace bravelia.ASAP2
                             try
                             {
                                 var adrupd = new A2LCANAPE_ADDRESS_UPDATE(Parent, StartLine, EndLine);
-                                if (adrupd.parseInternal(parser, ref parameterList, i))
+                                if (adrupd.parseParameterList(parser, ref parameterList, i))
                                 {
                                     // Only this branch carries existing children over to the
                                     // replacement; the other replacements start without them.

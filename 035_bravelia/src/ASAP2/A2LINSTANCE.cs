@@ -27,7 +27,7 @@ namespace bravelia.ASAP2
         {
             try
             {
-                string s = getCaption(true);
+                string s = getContextIndent(this, true);
 
                 wr.WriteLine();
                 write(wr, s, true, null, escapeStr(Description));
@@ -95,9 +95,9 @@ namespace bravelia.ASAP2
             }
         }
 
-        internal override bool processTokens(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.processTokens(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             int i = startIndex + 2;
 
             // Sets the field directly, so the setter's cache reset does not run here.
@@ -111,7 +111,7 @@ namespace bravelia.ASAP2
                 switch (token)
                 {
                     case A2LC_Layout:
-                        Layout = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<INDEX_MODE>(parameterList[i++], parser, this);
+                        Layout = bravelia.ASAP2.Helpers.Extensions.parseEnum<INDEX_MODE>(parameterList[i++], parser, this);
                         break;
                     case A2LC_EcuAdrExt:
                         AddressExtension = (int)parameterList[i++].parse2IntVal();
@@ -131,13 +131,13 @@ namespace bravelia.ASAP2
                         ModelLink = parameterList[i++];
                         break;
                     case A2LC_CalAccess:
-                        CalibAccess = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<CALIBRATION_ACCESS>(parameterList[i++], parser, this);
+                        CalibAccess = bravelia.ASAP2.Helpers.Extensions.parseEnum<CALIBRATION_ACCESS>(parameterList[i++], parser, this);
                         break;
                     case A2LC_ReadWrite:
                         ReadWrite = true;
                         break;
                     case A2LC_MatrixDim:
-                        MatrixDim = A2LParser.getMatrixDim(ref i, ref parameterList); ;
+                        MatrixDim = A2LParser.parseIntArray(ref i, ref parameterList); ;
                         break;
                 }
             }

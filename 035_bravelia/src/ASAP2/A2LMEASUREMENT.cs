@@ -57,13 +57,13 @@ namespace bravelia.ASAP2
                 MatrixDim = (int[])node.MatrixDim.Clone();
         }
 
-        internal override void writeIntern(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             // The base part is written in the finally block, so it is still written after a
             // failure here, before the WriterException leaves this method.
             try
             {
-                string offset = getOffsetStr(true);
+                string offset = getContextIndent(this, true);
                 wr.WriteLine();
                 write(wr, offset, true, null, escapeStr(Description));
                 writeValue(wr, offset, null, DataType.ToString());
@@ -96,7 +96,7 @@ namespace bravelia.ASAP2
                 // being written.
                 throw new WriterException(this, string.Empty, ex);
             }
-            finally { base.writeIntern(wr, major, minor, filteredNodes); }
+            finally { base.writeNode(wr, major, minor, filteredNodes); }
         }
 
         #endregion
@@ -210,16 +210,16 @@ namespace bravelia.ASAP2
 
         #region Methods
 
-        internal override bool readIntern(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.readIntern(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
 
             // The first two parameters from startIndex are left to the base. The positional fields
             // follow in fixed order: data type, conversion, resolution, accuracy, then the two
             // limits.
             int i = startIndex + 2;  //Define member
 
-            DataType = parameterList[i++].parse2Enum<DATA_TYPE>(parser, this);
+            DataType = parameterList[i++].parseEnum<DATA_TYPE>(parser, this);
             mConversion = parameterList[i++];
             Resolution = (int)parameterList[i++].parse2IntVal();
             Accuracy = parameterList[i++].parse2DoubleVal();
@@ -240,8 +240,8 @@ namespace bravelia.ASAP2
                 {
                     case A2LC_Format: mFormat = parameterList[i++]; break;
                     case A2LC_PhysUnit: mPhysUnit = parameterList[i++]; break;
-                    case A2LC_ByteOrder: mByteOrder = parameterList[i++].parse2Enum<BYTEORDER_TYPE>(parser, this, true); break;
-                    case A2LC_Layout: Layout = parameterList[i++].parse2Enum<INDEX_MODE>(parser, this); break;
+                    case A2LC_ByteOrder: mByteOrder = parameterList[i++].parseEnum<BYTEORDER_TYPE>(parser, this, true); break;
+                    case A2LC_Layout: Layout = parameterList[i++].parseEnum<INDEX_MODE>(parser, this); break;
                     case A2LC_MaxRefresh: 
                         MaxRefreshUnit = (ScalingUnits)parameterList[i++].parse2IntVal(); 
                         MaxRefreshRate = (int)parameterList[i++].parse2IntVal(); 
@@ -255,14 +255,14 @@ namespace bravelia.ASAP2
                     case A2LC_EcuAdrExt: AddressExtension = (int)parameterList[i++].parse2IntVal(); break;
                     case A2LC_BitMask: BitMask = (ulong)parameterList[i++].parse2IntVal(); break;
                     case A2LC_ErrorMask: ErrorMask = (ulong)parameterList[i++].parse2IntVal(); break;
-                    case A2LC_CalAccess: CalibAccess = parameterList[i++].parse2Enum<CALIBRATION_ACCESS>(parser, this); break;
+                    case A2LC_CalAccess: CalibAccess = parameterList[i++].parseEnum<CALIBRATION_ACCESS>(parser, this); break;
                     case A2LC_Discrete: Discrete = true; break;
                     case A2LC_ReadWrite: ReadWrite = true; break;
                     case A2LC_DisplayId: mDisplayName = parameterList[i++]; break;
                     case A2LC_RefMemSeg: mMemorySegmentRef = parameterList[i++]; break;
                     case "ARRAY_SIZE": arraySize = (int)parameterList[i++].parse2IntVal(); break;
-                    case A2LC_MatrixDim: MatrixDim = A2LParser.parseMatrixDim(ref i, ref parameterList); break;
-                    case A2LC_ADDRESS_TYPE: AddrType = parameterList[i++].parse2Enum<ADDR_TYPE>(parser, this); break;
+                    case A2LC_MatrixDim: MatrixDim = A2LParser.parseIntArray(ref i, ref parameterList); break;
+                    case A2LC_ADDRESS_TYPE: AddrType = parameterList[i++].parseEnum<ADDR_TYPE>(parser, this); break;
                 }
             }
             // ARRAY_SIZE only applies when no MATRIX_DIM was read and its value exceeds 1.
@@ -469,7 +469,7 @@ namespace bravelia.ASAP2
                 txt.Append($"Limits:\t\t{LowerLimit}..{UpperLimit} {unit}\n");
                 // The conversion is listed only when it is neither the default nor the
                 // no-conversion method.
-                if (A2LCOMPU_METHOD.mDefaultCompuMethod != RefCompuMethod && A2LCOMPU_METHOD.noConversion != RefCompuMethod)
+                if (A2LCOMPU_METHOD.mDefaultCompuMethod != RefCompuMethod && A2LCOMPU_METHOD.mDefaultCompuMethod != RefCompuMethod)
                     txt.Append($"Conversion:\t{mConversion}\n");
 
                 if (MatrixDim != null)

@@ -22,15 +22,15 @@ namespace bravelia.ASAP2
         {
             // Each instance needs its own copy of the shared default offsets, because parse
             // overwrites the array element by element.
-            Offsets = (int[])A2LNODE.DEFAULT_OFFSET.Clone();
+            Offsets = (int[])A2LNODE.DefaultIntArray.Clone();
             Type = A2LType.MEMORY_LAYOUT;
         }
 
-        internal override void doWriteBase(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = GetIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 StringBuilder sb = new StringBuilder();
                 // The trailing space is intentional. Each offset also appends one, so the last
@@ -52,18 +52,18 @@ namespace bravelia.ASAP2
             {
                 // The base writer runs in finally, so it runs even after a failure. The original
                 // exception still surfaces wrapped in a WriterException.
-                base.doWriteBase(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
-        internal A2LMEMORY_LAYOUT(int startLine) : base(startLine) { Offsets = (int[])DEFAULT_OFFSET.Clone(); }
+        internal A2LMEMORY_LAYOUT(int startLine) : base(startLine) { Offsets = (int[])DefaultIntArray.Clone(); }
 
         internal A2LMEMORY_LAYOUT(A2LParser parser, int startLine, List<string> parameterList, ref int offset) : base(startLine)
         {
-            Offsets = (int[])DEFAULT_OFFSET.Clone();
+            Offsets = (int[])DefaultIntArray.Clone();
             EndLine = startLine;
             Type = A2LType.MEMORY_SEGMENT;
-            PrgType = parameterList[offset++].ParseEnum<PRG_TYPE>(parser, null, false);
+            PrgType = parameterList[offset++].parseEnum<PRG_TYPE>(parser, null, false);
             Address = (uint)parameterList[offset++].parse2IntVal();
             Size = (uint)parameterList[offset++].parse2IntVal();
             // This constructor consumes exactly five offset tokens after program type, address and
@@ -77,34 +77,34 @@ namespace bravelia.ASAP2
         /// <summary>
         /// Attribute describing the memory section type. Use the keyword data instead of data_page.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         [XmlAttribute]
         public PRG_TYPE PrgType { get; set; }
         /// <summary>
         /// Attribute describing the address of the memory segment (start address).
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         [XmlAttribute]
         [TypeConverter(typeof(TCHexType))]
         public uint Address { get; set; }
         /// <summary>
         /// Attribute describing the size of the memory segment .
         /// </summary>
-        [Category(Category.Data)]
+        [Category(Constants.CATData)]
         [XmlAttribute]
         [TypeConverter(typeof(TCHexType))]
         public uint Size { get; set; }
         /// <summary>
         /// Offsets of the memory layout.
         /// </summary>
-        [Category(Category.Data), DefaultValue(null)]
+        [Category(Constants.CATData), DefaultValue(null)]
         public int[] Offsets { get; set; }
 
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int offset = startIndex;
-            PrgType = parameterList[offset++].ParseEnum<PRG_TYPE>(parser, null, false);
+            PrgType = parameterList[offset++].parseEnum<PRG_TYPE>(parser, null, false);
             Address = (uint)parameterList[offset++].parse2IntVal();
             Size = (uint)parameterList[offset++].parse2IntVal();
             // Unlike the constructor, this reads as many tokens as Offsets already holds. The

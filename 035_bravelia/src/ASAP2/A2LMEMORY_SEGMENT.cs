@@ -43,7 +43,7 @@ namespace bravelia.ASAP2
         {
             // Each instance starts from its own clone, because parseNode writes into Offsets in
             // place and would otherwise alter the shared defaults.
-            _Offsets = (int[])_defaultOffsets.Clone();
+            _Offsets = (int[])DefaultIntArray.Clone();
             Address = node.Address;
             Size = node.Size;
             PrgType = node.PrgType;
@@ -62,7 +62,7 @@ namespace bravelia.ASAP2
         public A2LMEMORY_SEGMENT()
             : base()
         {
-            _Offsets = (int[])_defaultOffsets.Clone();
+            _Offsets = (int[])DefaultIntArray.Clone();
             Type = A2LType.MEMORY_SEGMENT;
         }
 
@@ -70,11 +70,11 @@ namespace bravelia.ASAP2
 
 		#region IA2LWriter
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string line = GetIndent(true);
+                string line = getContextIndent(this, true);
 
                 wr.WriteLine();
                 write(wr, line, true, null, escapeStr(Description));
@@ -102,7 +102,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -115,7 +115,7 @@ namespace bravelia.ASAP2
         {
             // Each instance gets its own array, because parseNode fills Offsets element by
             // element.
-            _Offsets = (int[])_defaultOffsets.Clone();
+            _Offsets = (int[])DefaultIntArray.Clone();
         }
 
 		#endregion
@@ -198,15 +198,15 @@ namespace bravelia.ASAP2
 
 		#region IA2LNode
 
-		internal override bool parseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+		internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
 		{
 			int nIndex = startIndex;
 
 			Name = parameterList[nIndex++];
             Description = parameterList[nIndex++].unescapeStr();
-            PrgType = parameterList[nIndex++].toEnum<MEMORYPRG_TYPE>(parser, this, false);
-            MemoryType = parameterList[nIndex++].toEnum<MEMORY_TYPE>(parser, this, false);
-            MemoryAttribute = parameterList[nIndex++].toEnum<MEMORY_ATTRIBUTE>(parser, this, false);
+            PrgType = parameterList[nIndex++].parseEnum<MEMORYPRG_TYPE>(parser, this, false);
+            MemoryType = parameterList[nIndex++].parseEnum<MEMORY_TYPE>(parser, this, false);
+            MemoryAttribute = parameterList[nIndex++].parseEnum<MEMORY_ATTRIBUTE>(parser, this, false);
             // The tokens must follow the write order: type, memory type, attribute, address, size,
             // then offsets.
             Address = (uint)parameterList[nIndex++].parse2IntVal();
@@ -257,9 +257,8 @@ namespace bravelia.ASAP2
                 // reports read-only.
                 switch (PrgType)
                 {
-                    case MEMORYPRG_TYPE.PRG_ALL:
-                    case MEMORYPRG_TYPE.PRG_CODE:
-                    case MEMORYPRG_TYPE.PRG_DATA:
+                    case MEMORYPRG_TYPE.CODE:
+                    case MEMORYPRG_TYPE.DATA:
                         return false;
                     default:
                         return true;

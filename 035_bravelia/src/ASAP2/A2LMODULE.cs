@@ -46,11 +46,11 @@ namespace bravelia.ASAP2
         /// The description line is written first; base.write sits in the finally block, so it still
         /// runs when writing the description throws.
         /// </summary>
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             { 
-                var lineIndent = getLineIndent(this, true);
+                var lineIndent = getContextIndent(this, true);
                 wr.WriteLine();
                 write(wr, lineIndent, true, null, escapeStr(Description));
             }
@@ -60,7 +60,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -96,7 +96,7 @@ namespace bravelia.ASAP2
         /// Expects the name and the quoted description at startIndex and startIndex + 1; fewer
         /// parameters throw ArgumentOutOfRangeException.
         /// </summary>
-        internal override bool ParseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             Name = parameterList[startIndex];
             Description = parameterList[startIndex + 1].unescapeStr();
@@ -197,7 +197,7 @@ namespace bravelia.ASAP2
                         if (ccpPage.Length == 0) continue;
                         // PageType is a flag set, so any page with the RAM bit is skipped, even
                         // one also flagged ROM.
-                        if (excludeRAM && ((ccpPage.PageType & CCP_MEMORY_PAGE_TYPE.CCP_MPT_RAM) > 0))
+                        if (excludeRAM && ((ccpPage.PageType & CCP_MEMORY_PAGE_TYPE.RAM) > 0))
                             continue;
                         memoryTypeDict[ccpPage.Address] = convPrgType(ccpPage.PageType);
                         memoryRanges.Add(new MemoryRange(ccpPage.Address, ccpPage.Address + ccpPage.Length));
@@ -261,7 +261,7 @@ namespace bravelia.ASAP2
                     }
                 }
 
-                memoryRanges.reduce(8);
+                memoryRanges.reduce(8, 0);
             }
 
             if (memoryRanges.Count == 0) return null;
@@ -272,7 +272,7 @@ namespace bravelia.ASAP2
                 // A range with no entry gets the enum's default value; NOT_SET is reported as
                 // DATA.
                 memoryTypeDict.TryGetValue(memoryRange.Start, out MEMORYPRG_TYPE memoryType);
-                var prgType = (memoryType == MEMORYPRG_TYPE.NOT_SET) ? MEMORYPRG_TYPE.DATA : memoryType;
+                var prgType = (memoryType == MEMORYPRG_TYPE.UNKNOWN) ? MEMORYPRG_TYPE.DATA : memoryType;
                 segmentList.Add(new MemorySegment(memoryRange.Start, memoryRange.Next - memoryRange.Start, prgType));
             }
             return new MemorySegmentList(segmentList);
@@ -298,7 +298,7 @@ namespace bravelia.ASAP2
         /// </summary>
         static MEMORYPRG_TYPE convPrgType(CCP_MEMORY_PAGE_TYPE pageType)
         {
-            if ((pageType & CCP_MEMORY_PAGE_TYPE.CCP_MPT_ROM) > 0)
+            if ((pageType & CCP_MEMORY_PAGE_TYPE.ROM) > 0)
                 return MEMORYPRG_TYPE.CODE;
             return MEMORYPRG_TYPE.DATA;
         }

@@ -18,7 +18,7 @@ namespace bravelia.ASAP2
     /// characters.
     /// <br/>It is the parent node of all <see cref="A2LMEMORY_SEGMENT"/> nodes.
     /// </summary>
-    public sealed class A2LMOD_PAR : A2LNODE, IA2LDescription, IFormulaDictUpdater
+    public sealed class A2LMOD_PAR : A2LNODE, IA2LDescription, ParserInterfaces.IA2LRefBuilder
     {
         public A2LMOD_PAR()
         {
@@ -36,12 +36,12 @@ namespace bravelia.ASAP2
             EPKAddress = uint.MaxValue;
             mSysConstDict = new Dictionary<string, string>();
         }
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
 
             try
             {
-                string tabs = getTabs(this, true);
+                string tabs = getContextIndent(this, true);
                 wr.WriteLine();
                 // The description is written first and without a keyword, because parse takes it
                 // from the first token.
@@ -84,7 +84,7 @@ namespace bravelia.ASAP2
             {
                 // base.write runs in finally, so it also runs when writing the fields above fails,
                 // before the WriterException propagates.
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
         internal A2LMOD_PAR(int startLine) : base(startLine)
@@ -172,7 +172,7 @@ namespace bravelia.ASAP2
             set { value.getDict(SystemConstants); }
         }
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // Parsing replaces the dictionary, so any earlier constants are dropped. Outside
             // strict parsing, names that differ only in case share one entry, and the later value
@@ -323,7 +323,7 @@ namespace bravelia.ASAP2
         {
             return getDescriptionAndAnnotation(Description, addUserObjects, maxLines);
         }
-        void IFormulaDictUpdater.update(A2LParser parser)
+        void ParserInterfaces.IA2LRefBuilder.buildRefs(A2LParser parser)
         {
             Dictionary<string, string> consts = new Dictionary<string, string>();
             var refs = new List<A2LFORMULA>();

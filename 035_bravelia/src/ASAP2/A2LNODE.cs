@@ -311,7 +311,7 @@ namespace bravelia.ASAP2
         /// </summary>
         public const int mFilterLine = int.MaxValue - 10;
         public const string NoCompuMethod = "NO_COMPU_METHOD";
-        internal static int[] TypeSizes = { -1, -1, -1, -1, -1 };
+        internal static int[] DefaultIntArray = { -1, -1, -1, -1, -1 };
         /// <summary>
         /// Indices follow mMappedAlignDesc, with index 6 for FLOAT16_IEEE. writeAlignments names
         /// the entries by index, so this order must stay.
@@ -740,7 +740,7 @@ namespace bravelia.ASAP2
             set 
             {
                 mChangeType = value;
-                getParent<A2LPROJECT>()?.NodeChanged(A2LChangedType.Changed, this);
+                getParent<A2LPROJECT>()?.checkModelChanged(A2LChangedType.Changed, this);
             } 
         }
 
@@ -774,7 +774,7 @@ namespace bravelia.ASAP2
                 return;
 
             childNode.ChangedType = A2LChangedType.Added;
-            getParent<A2LPROJECT>()?.NodeChanged(A2LChangedType.Added, childNode);
+            getParent<A2LPROJECT>()?.checkModelChanged(A2LChangedType.Added, childNode);
         }
 
         /// <summary>
@@ -786,12 +786,12 @@ namespace bravelia.ASAP2
         {
             A2LUNSUPPORTEDNODE unsupportedNode = new A2LUNSUPPORTEDNODE(startLine, subNodeTag);
 
-            if (parent != null && parent.Type == A2LType.UNKNONW) // more than one unsupported level does not make sense
+            if (parent != null && parent.Type == A2LType.UNSUPPORTED) // more than one unsupported level does not make sense
                 return unsupportedNode;
 
             if (parser.LogUnsupportedNodes)
                 parser.onParserMessage(
-                    new ParserEventArgs(unsupportedNode, MessageType.Informational, 
+                    new ParserEventArgs(unsupportedNode, MessageType.Info, 
                     string.Format(Resources.strCreateUnsupportedNode, parent?.getContext('/') ?? "root")));
 
             return unsupportedNode;
@@ -808,7 +808,7 @@ namespace bravelia.ASAP2
         {
             A2LNODE child = null;
 
-            A2LType childType = subNodeTag.strToEnum<A2LType>(parser, null, false);
+            A2LType childType = subNodeTag.parseEnum<A2LType>(parser, null, false);
 
             if (isSubNode)
             {
@@ -1362,7 +1362,7 @@ namespace bravelia.ASAP2
         /// <typeparam name="T">Type of node to find.</typeparam>
         /// <param name="recursive">Indicates if the search is to be done recursively.</param>
         /// <returns>The node found if any meets the given <typeparamref name="T"/>, otherwise <value>null</value>.</returns>
-        public T getNode<T>(bool recursive) where T : A2LNODE
+        public T getNode<T>(bool recursive = false) where T : A2LNODE
         {
             // Depth-first: each child is tested before its own descendants, and those before the
             // next sibling.
@@ -1564,7 +1564,7 @@ namespace bravelia.ASAP2
                 compuMethodDict.TryGetValue(conversionName, out compuMethod);
 
                 if (compuMethod == null)
-                    compuMethod = A2LCOMPU_METHOD.NotAvailable;
+                    compuMethod = A2LCOMPU_METHOD.NotFound;
             }
         }
 
@@ -1611,7 +1611,7 @@ namespace bravelia.ASAP2
                 A2LPROJECT p = getParent<A2LPROJECT>();
                 if (p != null)
                 {
-                    string content = p.getReferencedBy(this);
+                    string content = p.getAdditionalInfo(this);
                     if (!string.IsNullOrEmpty(content))
                     {
                         sb.Append("\n\n" + content);
@@ -1750,7 +1750,7 @@ namespace bravelia.ASAP2
         internal static string getContextIndent(A2LNODE node, bool addTabs)
         {
             StringBuilder sb = new StringBuilder();
-            string tabString = Settings.Default.WriterIndent switch { IndentType.Space => "  ", _ => "\t" };
+            string tabString = Settings.Default.WriterIndent switch { WriterIndent.Space => "  ", _ => "\t" };
             if (addTabs)
                 sb.Append(tabString);
 
@@ -1769,7 +1769,7 @@ namespace bravelia.ASAP2
         {
             bool removed = node?.Parent?.Childs?.Remove(node) == true;
             if (removed)
-                node.getParent<A2LPROJECT>()?.NodeChanged(A2LChangedType.Removed, node);
+                node.getParent<A2LPROJECT>()?.checkModelChanged(A2LChangedType.Removed, node);
 
             // Removing the node from Childs does not clear its Parent, so node.Parent and
             // getParent below still reach the module and the project.

@@ -26,7 +26,7 @@ namespace bravelia.ASAP2
         {
             try
             {
-                string s = getCaption(true);
+                string s = getContextIndent(this, true);
 
                 wr.WriteLine();
                 // The axis number is the single positional value. Everything after it is written
@@ -108,7 +108,7 @@ namespace bravelia.ASAP2
         [DefaultValue(MONOTONY_TYPE.NotSet)]
         public MONOTONY_TYPE Monotony { get; set; }
 
-        internal override bool processTokens(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // Unlike other nodes, this does not call base.processTokens. It reads the name itself,
             // starting at startIndex.
@@ -141,7 +141,7 @@ namespace bravelia.ASAP2
                         InputQuantity = parameterList[i++];
                         break;
                     case A2LC_Monotony:
-                        Monotony = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<MONOTONY_TYPE>(parameterList[i++], parser, this);
+                        Monotony = bravelia.ASAP2.Helpers.Extensions.parseEnum<MONOTONY_TYPE>(parameterList[i++], parser, this);
                         break;
                     case A2LC_LIMITS:
                         double l1 = (parameterList[i++]).parse2DoubleVal();

@@ -13,7 +13,7 @@ using System.Xml.Serialization;
 
 namespace bravelia.ASAP2
 {
-    public sealed class A2LPROJECT : A2LNAMEDNODE, IA2LDescription, IAfterParseInternal
+    public sealed class A2LPROJECT : A2LNAMEDNODE, IA2LDescription, ParserInterfaces.IA2LRefBuilder
     {
         public A2LPROJECT()
         {
@@ -98,7 +98,7 @@ namespace bravelia.ASAP2
         [Description("Maps characteristics to it's defining function.")]
         public IDictionary<A2LRECORD_LAYOUT_REF, A2LFUNCTION> DefFunctionDict;
 
-        internal override bool interpretNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // PROJECT  ::=
             // /begin PROJECT name_project long_identifier
@@ -157,7 +157,7 @@ namespace bravelia.ASAP2
                     // contribute symbols. The set drops duplicates across modules.
                     if (!addr.IsInstanced)
                     {
-                        symbols.Add(addr.getSymbol(out _));
+                        symbols.Add(addr.getOffsetLinkName(out _));
                     }
                 }
             }
@@ -169,7 +169,7 @@ namespace bravelia.ASAP2
             return this.getDescriptionAndAnnotation(Description, addUserObjects, maxLines);
         }
 
-        void IAfterParseInternal.afterParse(A2LParser parser)
+        void ParserInterfaces.IA2LRefBuilder.buildRefs(A2LParser parser)
         {
             foreach (var module in getNodeList<A2LMODULE>())
             {
@@ -197,7 +197,7 @@ namespace bravelia.ASAP2
                         }
                     }
                 }
-                module.checkModPars(parser, modPar, modCommon, varCoding);
+                module.initModPar(parser, modPar, modCommon, varCoding);
             }
 
             DefFunctionDict = new Dictionary<A2LRECORD_LAYOUT_REF, A2LFUNCTION>();
@@ -332,7 +332,7 @@ namespace bravelia.ASAP2
             }
         }
 
-        internal void nodeCollection(StreamWriter sw, string infoDetails, int rounding, int decimalPlaces, HashSet<string> refBlocks)
+        internal void write(StreamWriter sw, string infoDetails, int rounding, int decimalPlaces, HashSet<string> refBlocks)
         {
             try
             {
@@ -354,8 +354,8 @@ namespace bravelia.ASAP2
                     rounding,
                     decimalPlaces);
 
-                base.nodeCollection_Header(sw);
-                string description = getKeywordString(this, true);
+                base.beginWrite(sw);
+                string description = getContextIndent(this, true);
                 // The description is escaped on output, reversing the unescapeStr applied in
                 // interpretNode.
                 A2LNODE.write(sw, description, true, null, A2LNODE.escapeStr(Description));
@@ -368,7 +368,7 @@ namespace bravelia.ASAP2
             {
                 // Child nodes are written in the finally block, so this runs whether or not the
                 // header write threw, and before any WriterException propagates.
-                base.nodeCollection(sw, rounding, decimalPlaces, refBlocks);
+                base.writeNode(sw, rounding, decimalPlaces, refBlocks);
             }
         }
 
@@ -428,14 +428,14 @@ namespace bravelia.ASAP2
                     node.Parent.Childs.Remove(node);
                     nameDict.Remove(node.Name);
                     parser.onParserMessage(new ParserEventArgs(
-                        node, MessageType.Information, string.Format(Properties.Resources.strOptimizeRemoveUnref, node.Name)));
+                        node, MessageType.Info, string.Format(Properties.Resources.strOptimizeRemoveUnref, node.Name)));
                     continue;
                 }
 
                 if (node.tryOptimize(nameDict, strComp, out var replaceCompRef))
                 {
                     parser.onParserMessage(new ParserEventArgs(
-                        node, MessageType.Information, string.Format(Properties.Resources.strOptimizeReplaced, replaceCompRef)));
+                        node, MessageType.Info, string.Format(Properties.Resources.strOptimizeReplaced, replaceCompRef)));
 
                     foreach (A2LCONVERSION_REF refNode in refNodes)
                     {
@@ -486,7 +486,7 @@ namespace bravelia.ASAP2
                     node.Parent.Childs.Remove(node);
                     nameDict.Remove(node.Name);
                     parser.onParserMessage(new ParserEventArgs(
-                       node, MessageType.Information, string.Format(Properties.Resources.strOptimizeRemoveUnref, recp.Key)));
+                       node, MessageType.Info, string.Format(Properties.Resources.strOptimizeRemoveUnref, recp.Key)));
 
                     continue;
                 }
@@ -494,7 +494,7 @@ namespace bravelia.ASAP2
                 if (node.tryOptimize(nameDict, strComp, out var replaceRecRef))
                 {
                     parser.onParserMessage(new ParserEventArgs(
-                        node, MessageType.Information, string.Format(Properties.Resources.strOptimizeReplaced, replaceRecRef)));
+                        node, MessageType.Info, string.Format(Properties.Resources.strOptimizeReplaced, replaceRecRef)));
 
                     // Every referencing node is expected to be an A2LRECORD_LAYOUT_REF; any other
                     // type gives null from the as-cast.
@@ -522,14 +522,14 @@ namespace bravelia.ASAP2
                     node.Parent.Childs.Remove(node);
                     nameDict.Remove(node.Name);
                     parser.onParserMessage(new ParserEventArgs(
-                        node, MessageType.Information, string.Format(Properties.Resources.strOptimizeRemoveUnref, node.Name)));
+                        node, MessageType.Info, string.Format(Properties.Resources.strOptimizeRemoveUnref, node.Name)));
                     continue;
                 }
 
                 if (node.tryOptimize(nameDict, strComp, out var replaceVTabRef))
                 {
                     parser.onParserMessage(new ParserEventArgs(
-                        node, MessageType.Information, string.Format(Properties.Resources.strOptimizeReplaced, replaceVTabRef)));
+                        node, MessageType.Info, string.Format(Properties.Resources.strOptimizeReplaced, replaceVTabRef)));
 
                     // Only compu methods are expected to reference a value table, so each
                     // reference is redirected through CompuTabRef.

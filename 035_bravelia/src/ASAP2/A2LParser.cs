@@ -603,7 +603,7 @@ namespace bravelia.ASAP2
 										bool result = true;
 										try
 										{
-											result = item2.Node.parseParameters(this, ref list, item2.ParamStart);
+											result = item2.Node.parseParameterList(this, ref list, item2.ParamStart);
 										}
 										catch (FormatException exc)
 										{
@@ -780,7 +780,7 @@ namespace bravelia.ASAP2
 				{
 					mProject.optimize(this, optimizeCaseInsensitive);
 				}
-				mProject.sort(sortMode);
+				mProject.sortforWriting(sortMode);
 				HashSet<string> hashSet = new HashSet<string>();
 				foreach (A2LNAMEDNODE item in mProject.enumChildNodes<A2LNAMEDNODE>())
 				{
@@ -936,10 +936,10 @@ namespace bravelia.ASAP2
 			mProject.FormulaDict = new A2LFormulaDict(StrictParsing);
 			registerNode(null, mProject);
 			FileName = filename;
-			((IA2LLinkResolver)mProject)?.resolveLinks(this);
+			((ParserInterfaces.IA2LRefBuilder)mProject)?.buildRefs(this);
 			foreach (A2LNODE item in mProject.enumChildNodes<A2LNODE>())
 			{
-				(item as IA2LLinkResolver)?.resolveLinks(this);
+				(item as ParserInterfaces.IA2LRefBuilder)?.buildRefs(this);
 			}
 		}
 
@@ -1054,7 +1054,7 @@ namespace bravelia.ASAP2
 						item5.Reserved = null;
 					}
 				}
-				mProject.sort(sortMode);
+				mProject.sortforWriting(sortMode);
 				using (XmlTextWriter xmlTextWriter = new XmlTextWriter(stream, Encoding.UTF8))
 				{
 					xmlTextWriter.Formatting = Formatting.Indented;
@@ -1069,7 +1069,7 @@ namespace bravelia.ASAP2
 							xmlTextWriter.IndentChar = ' ';
 							break;
 					}
-					XmlSerializer xmlSerializer = bravelia.Helpers.Extensions.getXmlSerializer(typeof(A2LPROJECT), mProject.getChildTypes());
+					XmlSerializer xmlSerializer = bravelia.Helpers.Extensions.getXmlSerializer(typeof(A2LPROJECT), mProject.UsedTypes());
 					XmlSerializerNamespaces xmlSerializerNamespaces = new XmlSerializerNamespaces();
 					xmlSerializerNamespaces.Add("", "");
 					xmlSerializer.Serialize(xmlTextWriter, mProject, xmlSerializerNamespaces);
@@ -1171,13 +1171,13 @@ namespace bravelia.ASAP2
 		{
 			TimeSpan elapsed = TimeBase.Elapsed;
 			int num = 0;
-			((IA2LLinkResolver)mProject)?.resolveLinks(this);
+			((ParserInterfaces.IA2LRefBuilder)mProject)?.buildRefs(this);
 			foreach (A2LNODE item in mProject.enumChildNodes<A2LNODE>())
 			{
 				try
 				{
 					num++;
-					(item as IA2LLinkResolver)?.resolveLinks(this);
+					(item as ParserInterfaces.IA2LRefBuilder)?.buildRefs(this);
 					if (item is A2LNAMEDNODE)
 					{
 						if (!string.IsNullOrEmpty(item.Name) && !isValidIdentifier(item.Name))
@@ -1569,7 +1569,7 @@ namespace bravelia.ASAP2
 			long result = 0;
 			while (list.Count < 5 && index < parameters.Count)
 			{
-				if (!parameters[index].tryParse2IntVal(ref result))
+				if (!parameters[index].tryParse2IntVal(out result))
 				{
 					break;
 				}

@@ -60,14 +60,14 @@ namespace bravelia.ASAP2
                 target[i] = source[i] != null ? (T)Activator.CreateInstance(source[i].GetType(), source[i]) : default(T);
         }
 
-        internal override void writerContent(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
                 // The body runs inside try so that any write failure is reported as a
                 // WriterException naming this node. base.writerContent sits in finally, so it runs
                 // whether or not the body throws.
-                string prefix = getPrefix(this, true);
+                string prefix = getContextIndent(this, true);
                 wr.WriteLine();
 
                 // Alignments_ is null when the file gave no alignment keywords for this layout.
@@ -97,7 +97,7 @@ namespace bravelia.ASAP2
                 if (StaticAddressOffsets) writeValue(wr, prefix, null, A2LC_STATIC_ADDRESS_OFFSETS);
             }
             catch (Exception exc) { throw new WriterException(this, string.Empty, exc); }
-            finally { base.writerContent(wr, major, minor, filteredNodes); }
+            finally { base.writeNode(wr, major, minor, filteredNodes); }
         }
 
         private bool equals(A2LRECORD_LAYOUT other, StringComparison comparison)
@@ -129,7 +129,7 @@ namespace bravelia.ASAP2
         /// this instance's own entry, so only entries enumerated before it are compared, and
         /// reaching itself returns false. On a match, equalName receives that entry's key.
         /// </summary>
-        internal bool equals(IDictionary<string, A2LRECORD_LAYOUT> list, StringComparison c, out string equalName)
+        internal bool tryOptimize(IDictionary<string, A2LRECORD_LAYOUT> list, StringComparison c, out string equalName)
         {
             equalName = null;
             foreach (KeyValuePair<string, A2LRECORD_LAYOUT> r in list)
@@ -158,7 +158,7 @@ namespace bravelia.ASAP2
                 if (m_Alignments == null)
                 {
                     if (Alignments_ != null) m_Alignments = Alignments_;
-                    else m_Alignments = getParent<A2LMODULE>().RefModCommon?.Alignments ?? Alignment;
+                    else m_Alignments = getParent<A2LMODULE>().RefModCommon?.Alignments ?? A2LNODE.Alignments;
                 }
                 return m_Alignments;
             }
@@ -182,7 +182,7 @@ namespace bravelia.ASAP2
         public NoAxisPtsLayoutDesc[] NoAxisPts { get; set; } = new NoAxisPtsLayoutDesc[5];
 
         [Category("Data"), ReadOnly(true), Description("Indizes mapped to: X=0, Y=1, Z=2, _4=3, _5=4.")]
-        public int[] FixNoAxisPts { get; set; } = (int[])DefaultFixNoAxisPts.Clone();
+        public int[] FixNoAxisPts { get; set; } = (int[])DefaultIntArray.Clone();
 
         [Category("Data"), ReadOnly(true), Description("Indizes mapped to: X=0, Y=1, Z=2, _4=3, _5=4.")]
         public NoAxisPtsLayoutDesc[] SrcAddress { get; set; } = new NoAxisPtsLayoutDesc[5];
@@ -290,7 +290,7 @@ namespace bravelia.ASAP2
         /// Parses the keyword list that follows the layout name. Each keyword consumes its own
         /// fixed number of following tokens, so a wrong count shifts every later keyword.
         /// </summary>
-        internal override bool tryParse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             Name = parameterList[index++];
@@ -326,7 +326,7 @@ namespace bravelia.ASAP2
                         INDEX_MODE indexMode = A2LExtensions.parseEnum<INDEX_MODE>(parameterList[index++], parser, this, false);
                         // Under strict parsing, an index mode of NONE for FNC_VALUES is turned
                         // into COLUMN_DIR.
-                        if (indexMode == INDEX_MODE.NONE && parser.StrictParsing) indexMode = INDEX_MODE.COLUMN_DIR;
+                        if (indexMode == INDEX_MODE.NotSet && parser.StrictParsing) indexMode = INDEX_MODE.COLUMN_DIR;
                         ADDR_TYPE adressType = A2LExtensions.parseEnum<ADDR_TYPE>(parameterList[index++], parser, this, false);
                         FncValues = new FncValuesLayoutDesc(position, dataType, indexMode, adressType);
                         break;
@@ -443,8 +443,8 @@ namespace bravelia.ASAP2
                 case DATA_TYPE.FLOAT16_IEEE: return aligns[6]; // A2LC_AlFloat16;
                 case DATA_TYPE.FLOAT32_IEEE: return aligns[3]; // A2LC_AlFloat32;
                 case DATA_TYPE.FLOAT64_IEEE: return aligns[4]; // A2LC_AlFloat64;
-                case DATA_TYPE.S64:
-                case DATA_TYPE.U64: return aligns[5]; // A2LC_AlInt64;
+                case DATA_TYPE.A_INT64:
+                case DATA_TYPE.A_UINT64: return aligns[5]; // A2LC_AlInt64;
                 default: throw new NotSupportedException(dataType.ToString());
             }
         }

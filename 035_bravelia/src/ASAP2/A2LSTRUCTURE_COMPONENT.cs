@@ -38,11 +38,11 @@ namespace bravelia.ASAP2
         /// Writes the typedef name and the offset as positional values before any keyword.
         /// ParseCore reads them back in that order.
         /// </summary>
-        internal override void WriteCore(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                var indent = A2LNODE.getIndent(this, true);
+                var indent = getContextIndent(this, true);
                 wr.WriteLine();
                 writeValue(wr, indent, null, m_TypedefName);
                 writeValue(wr, indent, null, A2LNODE.toHex(AddressOffset));
@@ -61,7 +61,7 @@ namespace bravelia.ASAP2
             {
                 // This runs in finally, so base output is still written when a WriterException is
                 // thrown here.
-                base.WriteCore(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -143,7 +143,7 @@ namespace bravelia.ASAP2
         }
 
 
-        internal override bool ParseCore(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             // There must be at least three tokens from startIndex, in fixed order: name, typedef
@@ -159,11 +159,11 @@ namespace bravelia.ASAP2
                 switch (parameterList[i++])
                 {
                     case A2LC_Layout:
-                        Layout = parameterList[i++].CheckValue<INDEX_MODE>(parser, this, false);
+                        Layout = parameterList[i++].parseEnum<INDEX_MODE>(parser, this, false);
                         break;
                     case A2LC_MatrixDim:
                         // GetMatrixDim moves i past the dimension values through its ref argument.
-                        MatrixDim = A2LParser.GetMatrixDim(ref i, ref parameterList);
+                        MatrixDim = A2LParser.parseIntArray(ref i, ref parameterList);
                         break;
                     case A2LC_SymbolTypeLink:
                         SymbolTypeLink = parameterList[i++];

@@ -42,7 +42,7 @@ namespace bravelia.ASAP2
         /// <summary>
         /// Reads only name and description. Derived parsers continue at startIndex + 2.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int pos = startIndex;
             this.Name = parameterList[pos++];

@@ -34,11 +34,11 @@ namespace bravelia.ASAP2
         /// The write order mirrors ParseCore, from description through to the limits written by
         /// writeBaseValues.
         /// </summary>
-        internal override void WriteCore(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                var indent = A2LNODE.getIndent(this, true);
+                var indent = getContextIndent(this, true);
                 wr.WriteLine();
                 write(wr, indent, true, null, A2LNODE.escapeStr(Description));
                 writeValue(wr, indent, null, InputQuantity);
@@ -60,7 +60,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.WriteCore(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -120,9 +120,9 @@ namespace bravelia.ASAP2
         }
 
 
-        internal override bool ParseCore(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.ParseCore(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
 
             // Positional fields start two tokens past startIndex, after the tokens that base
             // parsing handles.
@@ -154,13 +154,13 @@ namespace bravelia.ASAP2
                     case A2LC_Deposit:
                         // This sets the field directly, so parsing never triggers the module
                         // fallback.
-                        m_Deposit = parameterList[i++].CheckValue<DEPOSIT_TYPE>(parser, this, false);
+                        m_Deposit = parameterList[i++].parseEnum<DEPOSIT_TYPE>(parser, this, false);
                         break;
                     case A2LC_Monotony:
-                        Monotony = parameterList[i++].CheckValue<MONOTONY_TYPE>(parser, this, false);
+                        Monotony = parameterList[i++].parseEnum<MONOTONY_TYPE>(parser, this, false);
                         break;
                     case A2LC_ByteOrder:
-                        ByteOrder =parameterList[i++].CheckValue<BYTEORDER_TYPE>(parser, this, true);
+                        ByteOrder =parameterList[i++].parseEnum<BYTEORDER_TYPE>(parser, this, true);
                         break;
                     case A2LC_StepSize:
                         StepSize = parameterList[i++].parse2DoubleVal(false);

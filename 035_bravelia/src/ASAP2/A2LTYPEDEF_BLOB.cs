@@ -29,24 +29,24 @@ namespace bravelia.ASAP2
         /// The writeBaseValues hook runs before the size, so a structure's own keywords are written
         /// between the description and the size.
         /// </summary>
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = base.getIDString();
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
-                base.write(wr, indent, true, null, this.Description.escapeStr());
+                write(wr, indent, true, null, escapeStr(this.Description));
                 this.writeBaseValues(wr, indent);
-                base.writeValue(wr, indent, null, this.Size.toHex());
+                writeValue(wr, indent, null, toHex(this.Size));
                 // DIRECT is the DefaultValue, so it is left out and only other address types are
                 // written.
                 if (this.AddrType != ADDR_TYPE.DIRECT)
-                    base.write(wr, indent, false, A2LC_ADDRESS_TYPE, this.AddrType.ToString());
+                    write(wr, indent, false, A2LC_ADDRESS_TYPE, this.AddrType.ToString());
             }
             catch (System.Exception ex)
             { throw new WriterException(this, string.Empty, ex); }
             finally
-            { base.write(wr, major, minor, filteredNodes); }
+            { base.writeNode(wr, major, minor, filteredNodes); }
         }
 
         internal A2LTYPEDEF_BLOB(int startLine) : base(startLine) { }
@@ -71,9 +71,9 @@ namespace bravelia.ASAP2
         /// Size is the third positional token, after the name and description read by the base
         /// class. Unknown tokens after it are skipped one by one.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.parse(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             int pos = startIndex + 2;
             this.Size = (uint)parameterList[pos++].parse2IntVal();
             while (pos < parameterList.Count)
@@ -81,7 +81,7 @@ namespace bravelia.ASAP2
                 switch (parameterList[pos++])
                 {
                     case A2LC_ADDRESS_TYPE:
-                        this.AddrType = parameterList[pos++].align2Eunum<ADDR_TYPE>(parser, this);
+                        this.AddrType = parameterList[pos++].parseEnum<ADDR_TYPE>(parser, this);
                         break;
                 }
             }

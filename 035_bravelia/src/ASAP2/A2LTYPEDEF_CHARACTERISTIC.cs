@@ -27,7 +27,7 @@ namespace bravelia.ASAP2
         {
             try
             {
-                string s = getCaption(true);
+                string s = getContextIndent(this, true);
 
                 wr.WriteLine();
                 write(wr, s, true, null, escapeStr(Description));
@@ -103,15 +103,15 @@ namespace bravelia.ASAP2
         [Category("Data")]
         public int[] MatrixDim { get; set; }
 
-        internal override bool processTokens(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.processTokens(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             // The fixed fields start two tokens after startIndex. Their order must match the order
             // in writeNode.
             int i = startIndex + 2;
 
             // type
-            CharType = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<CHAR_TYPE>(parameterList[i++], parser, this);
+            CharType = bravelia.ASAP2.Helpers.Extensions.parseEnum<CHAR_TYPE>(parameterList[i++], parser, this);
 
             // Deposit (RecordLayout)
             RecordLayout = parameterList[i++];
@@ -150,13 +150,13 @@ namespace bravelia.ASAP2
                         PhysUnit = parameterList[i++];
                         break;
                     case A2LC_ByteOrder:
-                        ByteOrder = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<bravelia.Helpers.BYTEORDER_TYPE>(parameterList[i++], parser, this, true);
+                        ByteOrder = bravelia.ASAP2.Helpers.Extensions.parseEnum<bravelia.Helpers.BYTEORDER_TYPE>(parameterList[i++], parser, this, true);
                         break;
                     case A2LC_StepSize:
                         StepSize = parameterList[i++].parse2DoubleVal();
                         break;
                     case A2LC_ENCODING:
-                        Encoding = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<EncodingType>(parameterList[i++], parser, this);
+                        Encoding = bravelia.ASAP2.Helpers.Extensions.parseEnum<EncodingType>(parameterList[i++], parser, this);
                         break;
                     case A2LC_ExLimits:
                         l1 = (parameterList[i++]).parse2DoubleVal();
@@ -174,7 +174,7 @@ namespace bravelia.ASAP2
                         DisplayName = parameterList[i++];
                         break;
                     case A2LC_MatrixDim:
-                        MatrixDim = A2LParser.getMatrixDim(ref i, ref parameterList); ;
+                        MatrixDim = A2LParser.parseIntArray(ref i, ref parameterList); ;
                         break;
                 }
             }

@@ -38,7 +38,7 @@ namespace bravelia.ASAP2
             if (!string.IsNullOrEmpty(PhysUnit))
                 write(wr, indent, true, A2LC_PhysUnit, PhysUnit);
             // NOT_SET means the BYTE_ORDER keyword is left out completely.
-            if (ByteOrder != BYTEORDER_TYPE.NOT_SET)
+            if (ByteOrder != BYTEORDER_TYPE.NotSet)
                 write(wr, indent, false, A2LC_ByteOrder, ByteOrder.ToString());
         }
 

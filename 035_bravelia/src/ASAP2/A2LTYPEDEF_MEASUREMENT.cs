@@ -43,11 +43,11 @@ namespace bravelia.ASAP2
         /// The write order mirrors ParseCore: description, data type, conversion, resolution and
         /// accuracy, limits, then keywords.
         /// </summary>
-        internal override void WriteCore(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                var indent = A2LNODE.getIndent(this, true);
+                var indent = getContextIndent(this, true);
                 wr.WriteLine();
                 write(wr, indent, true, null, A2LNODE.escapeStr(Description));
                 writeValue(wr, indent, null, DataType.ToString());
@@ -81,7 +81,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.WriteCore(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -183,14 +183,14 @@ namespace bravelia.ASAP2
         }
 
 
-        internal override bool ParseCore(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // Base parsing handles the two tokens before startIndex + 2. The fields of this type
             // start there.
-            base.ParseCore(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
 
             int i = startIndex + 2;
-            DataType = parameterList[i++].CheckValue<DATA_TYPE>(parser, this, false);
+            DataType = parameterList[i++].parseEnum<DATA_TYPE>(parser, this, false);
             Conversion = parameterList[i++];
             Resolution = (int)parameterList[i++].parse2IntVal();
             Accuracy = parameterList[i++].parse2DoubleVal(false);
@@ -214,7 +214,7 @@ namespace bravelia.ASAP2
                         PhysUnit = parameterList[i++];
                         break;
                     case A2LC_ByteOrder:
-                        ByteOrder = parameterList[i++].CheckValue<BYTEORDER_TYPE>(parser, this, true);
+                        ByteOrder = parameterList[i++].parseEnum<BYTEORDER_TYPE>(parser, this, true);
                         break;
                     case A2LC_BitMask:
                         // The parsed integer is cast to UInt64 for the 64-bit mask.
@@ -227,13 +227,13 @@ namespace bravelia.ASAP2
                         Discrete = true;
                         break;
                     case A2LC_Layout:
-                        Layout = parameterList[i++].CheckValue<INDEX_MODE>(parser, this, false);
+                        Layout = parameterList[i++].parseEnum<INDEX_MODE>(parser, this, false);
                         break;
                     case A2LC_ADDRESS_TYPE:
-                        AddrType = parameterList[i++].CheckValue<ADDR_TYPE>(parser, this, false);
+                        AddrType = parameterList[i++].parseEnum<ADDR_TYPE>(parser, this, false);
                         break;
                     case A2LC_MatrixDim:
-                        MatrixDim = A2LParser.GetMatrixDim(ref i, ref parameterList);
+                        MatrixDim = A2LParser.parseIntArray(ref i, ref parameterList);
                         break;
                 }
             }

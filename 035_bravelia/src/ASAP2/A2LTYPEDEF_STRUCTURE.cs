@@ -30,9 +30,9 @@ namespace bravelia.ASAP2
         {
             base.writeBaseValues(wr, indent);
             if (this.ConsistentExchange)
-                base.write(wr, indent, false, null, A2LC_CONSISTENT_EXCHANGE);
+                write(wr, indent, false, null, A2LC_CONSISTENT_EXCHANGE);
             if (!string.IsNullOrEmpty(this.SymbolTypeLink))
-                base.write(wr, indent, false, A2LC_SymbolTypeLink, this.SymbolTypeLink);
+                write(wr, indent, false, A2LC_SymbolTypeLink, this.SymbolTypeLink);
         }
 
         internal A2LTYPEDEF_STRUCTURE(int startLine) : base(startLine) { }
@@ -59,9 +59,9 @@ namespace bravelia.ASAP2
         /// tail again from the size token, which matches no case here, and picks out only the
         /// structure keywords.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.parse(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             int pos = startIndex + 2;
             while (pos < parameterList.Count)
             {

@@ -66,11 +66,11 @@ namespace bravelia.ASAP2 {
 		internal A2LTRANSFORMER(int startLine) : base(startLine) { }
 
 		// Methods
-		internal override void nxnF3Ph96rw(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+		internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
 		{
 			try
 			{
-				var ga = IGmECJm7m8t(this, true);
+				var ga = getContextIndent(this, true);
 				wr.WriteLine();
 				write(wr, ga, true, null, Version);
 				write(wr, ga, true, null, Executable32);
@@ -89,13 +89,13 @@ namespace bravelia.ASAP2 {
 			{
 				// The base writer runs even when a field write throws, before the WriterException
 				// propagates.
-				base.nxnF3Ph96rw(wr, major, minor, filteredNodes);
+				base.writeNode(wr, major, minor, filteredNodes);
 			}
 		}
 		/// <summary>
 		/// Reads seven consecutive values from startIndex, in the order the writer emits them.
 		/// </summary>
-		internal override bool lNkF3IhpKyo(A2LParser parser, ref List<string> parameterList, int startIndex)
+		internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
 		{
 			int argIdx = startIndex;
 			Name = parameterList[argIdx++];
@@ -103,7 +103,7 @@ namespace bravelia.ASAP2 {
 			Executable32 = parameterList[argIdx++];
 			Executable64 = parameterList[argIdx++];
 			Timeout = (uint)parameterList[argIdx++].parse2IntVal();
-			Trigger = bravelia.ASAP2.Helpers.Extensions.fglFgW2Xhhw<TriggerType>(parameterList[argIdx++], parser, this, false);
+			Trigger = bravelia.ASAP2.Helpers.Extensions.parseEnum<TriggerType>(parameterList[argIdx++], parser, this, false);
 			InverseTransformer = parameterList[argIdx++];
 			return true;
 		}

@@ -34,21 +34,21 @@ namespace bravelia.ASAP2
         /// needs at least two entries and SIExponents at least seven, because those indices are
         /// read directly.
         /// </summary>
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = base.getIDString();
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
-                base.write(wr, indent, true, null, this.Description.escapeStr());
-                base.write(wr, indent, true, null, this.Display);
-                base.writeValue(wr, indent, null, this.UnitType.ToString());                
+                write(wr, indent, true, null, escapeStr(this.Description));
+                write(wr, indent, true, null, this.Display);
+                writeValue(wr, indent, null, this.UnitType.ToString());                
                 if (!string.IsNullOrEmpty(this.RefUnit))
-                    base.writeValue(wr, indent, A2LC_RefUnit, this.RefUnit);
+                    writeValue(wr, indent, A2LC_RefUnit, this.RefUnit);
                 if (this.UnitConversion != null)
-                    base.writeValue(wr, indent, A2LC_UnitConv, this.UnitConversion[0].toDec() + " " + this.UnitConversion[1].toDec());
+                    writeValue(wr, indent, A2LC_UnitConv, toDec(this.UnitConversion[0]) + " " + toDec(this.UnitConversion[1]));
                 if (this.SIExponents != null)
-                    base.writeValue(wr, indent, A2LC_SIExponents, string.Format("{0} {1} {2} {3} {4} {5} {6}",
+                    writeValue(wr, indent, A2LC_SIExponents, string.Format("{0} {1} {2} {3} {4} {5} {6}",
                         this.SIExponents[0], this.SIExponents[1], this.SIExponents[2], this.SIExponents[3],
                         this.SIExponents[4], this.SIExponents[5], this.SIExponents[6]));
 
@@ -56,7 +56,7 @@ namespace bravelia.ASAP2
             catch (System.Exception ex)
             { throw new WriterException(this, string.Empty, ex); }
             finally
-            { base.write(wr, major, minor, filteredNodes); }
+            { base.writeNode(wr, major, minor, filteredNodes); }
         }
 
         internal A2LUNIT(int startLine) : base(startLine) { }
@@ -112,13 +112,13 @@ namespace bravelia.ASAP2
         /// Name, description, display and unit type are positional. The optional keywords follow in
         /// any order. A token that is not a known keyword is skipped on its own.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int pos = startIndex;
             this.Name = parameterList[pos++];
             this.Description = parameterList[pos++].unescapeStr();
             this.Display = parameterList[pos++];
-            this.UnitType = parameterList[pos++].align2Eunum<UNIT_TYPE>(parser, this);
+            this.UnitType = parameterList[pos++].parseEnum<UNIT_TYPE>(parser, this);
             while (pos < parameterList.Count)
             {
                 switch (parameterList[pos++])

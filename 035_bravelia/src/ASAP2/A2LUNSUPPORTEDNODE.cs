@@ -22,21 +22,21 @@ namespace bravelia.ASAP2
         /// This overload writes nothing. The opening line and content come from the overload with
         /// version arguments.
         /// </summary>
-        internal override void write(StreamWriter wr)
+        internal override void beginWrite(StreamWriter wr)
         {
         }
-        internal override void writeEnd(StreamWriter wr)
+        internal override void endWrite(StreamWriter wr)
         {
-            wr.WriteLine(getTabs(this, false) + "/end " + (this.Type == A2LType.NONE ? Name : Type.ToString()));
+            wr.WriteLine(getContextIndent(this, false) + "/end " + (this.Type == A2LType.UNSUPPORTED ? Name : Type.ToString()));
         }
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
                 // For nodes typed NONE the stored Name is the keyword, so keywords this library
                 // does not know are written back under their own name. The trailing space lets the
                 // content follow on the same line. With no content, no line break is written here.
-                wr.Write(getTabs(this, false) + "/begin " + (this.Type == A2LType.NONE ? Name : Type.ToString()) + " ");
+                wr.Write(getContextIndent(this, false) + "/begin " + (this.Type == A2LType.UNSUPPORTED ? Name : Type.ToString()) + " ");
                 if (Content != null && Content.Length > 0)
                     wr.WriteLine(Content);
             }
@@ -46,7 +46,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
         protected A2LUNSUPPORTEDNODE(int startLine) : base(startLine)
@@ -65,7 +65,7 @@ namespace bravelia.ASAP2
         /// <summary>
         /// No parameters are read here. The raw text reaches the node through setContent instead.
         /// </summary>
-        internal sealed override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal sealed override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             return true;
         }

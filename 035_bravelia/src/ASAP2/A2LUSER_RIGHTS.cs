@@ -16,11 +16,11 @@ namespace bravelia.ASAP2
     {
         public A2LUSER_RIGHTS() : base() { Type = A2LType.USER_RIGHTS; }
 
-        internal override void doWriteBase(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = GetIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 // False is written as the absence of the keyword, which parse reads back as false.
                 if (this.ReadOnly)
@@ -32,7 +32,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.doWriteBase(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -41,11 +41,11 @@ namespace bravelia.ASAP2
         /// <summary>
         /// Keyword marking a user group that is allowed to read only but not write to an assigned function.
         /// </summary>
-        [Category(Category.Data)]
+        [Category(bravelia.Helpers.Constants.CATData)]
         public bool ReadOnly { get; set; }
 
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int offset = startIndex;
             base.Name = parameterList[offset++];

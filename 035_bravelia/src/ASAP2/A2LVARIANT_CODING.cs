@@ -15,17 +15,17 @@ namespace bravelia.ASAP2
     {
         public A2LVARIANT_CODING() : base() { Type = A2LType.VARIANT_CODING; }
 
-        internal override void doWriteBase(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = GetIndent(this, true);
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 // A null or empty separator and a naming value of None are both omitted from the
                 // output.
                 if (!string.IsNullOrEmpty(this.VAR_SEPARATOR))
                     write(wr, indent, true, A2LC_VAR_SEPARATOR, VAR_SEPARATOR);
-                if (this.VAR_NAMING != VarNamingType.None)
+                if (this.VAR_NAMING != VarNamingType.NotSet)
                     writeValue(wr, indent, A2LC_VAR_NAMING, this.VAR_NAMING.ToString());
             }
             catch (Exception ex)
@@ -34,7 +34,7 @@ namespace bravelia.ASAP2
             }
             finally
             {
-                base.doWriteBase(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -50,7 +50,7 @@ namespace bravelia.ASAP2
         public VarNamingType VAR_NAMING { get; set; }
 
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int offset = startIndex;
             // Each keyword consumes the token that follows it as its value. Unrecognised tokens
@@ -63,7 +63,7 @@ namespace bravelia.ASAP2
                         VAR_SEPARATOR = parameterList[offset++];
                         break;
                     case A2LC_VAR_NAMING:
-                        VAR_NAMING = parameterList[offset++].ParseEnum<VarNamingType>(parser, this, false);
+                        VAR_NAMING = parameterList[offset++].parseEnum<VarNamingType>(parser, this, false);
                         break;
                 }
             }

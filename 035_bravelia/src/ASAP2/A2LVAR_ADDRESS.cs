@@ -26,20 +26,20 @@ namespace bravelia.ASAP2
         /// Each address is written as hex and without a keyword. When the list is null, only the
         /// base part is written.
         /// </summary>
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = base.getIDString();
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 if (this.Addresses != null)
                     for (int i = 0; i < this.Addresses.Count; i++)
-                        base.writeValue(wr, indent, null, this.Addresses[i].toHex());
+                        writeValue(wr, indent, null, toHex(this.Addresses[i]));
             }
             catch (System.Exception ex)
             { throw new WriterException(this, string.Empty, ex); }
             finally
-            { base.write(wr, major, minor, filteredNodes); }
+            { base.writeNode(wr, major, minor, filteredNodes); }
         }
         
         internal A2LVAR_ADDRESS(int startLine) : base(startLine) { }
@@ -55,7 +55,7 @@ namespace bravelia.ASAP2
         /// This node has no name, so every token from startIndex on is an address. Each parsed
         /// value is cast to uint.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int pos = startIndex;
             while (pos < parameterList.Count)

@@ -24,20 +24,20 @@ namespace bravelia.ASAP2
         /// Writes each criterion value without a keyword. When the list is null, only the base part
         /// is written.
         /// </summary>
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = base.getIDString();
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 if (this.CriterionValues != null)
                     for (int i = 0; i < this.CriterionValues.Count; i++)
-                        base.writeValue(wr, indent, null, this.CriterionValues[i]);
+                        writeValue(wr, indent, null, this.CriterionValues[i]);
             }
             catch (System.Exception ex)
             { throw new WriterException(this, string.Empty, ex); }
             finally
-            { base.write(wr, major, minor, filteredNodes); }
+            { base.writeNode(wr, major, minor, filteredNodes); }
         }
 
         internal A2LVAR_CHARACTERISTIC(int startLine) : base(startLine) { }
@@ -53,7 +53,7 @@ namespace bravelia.ASAP2
         /// After the name, every remaining token is a criterion value. For example, [V, A, B] gives
         /// values A and B. The list stays null when no tokens follow.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int pos = startIndex;
             this.Name = parameterList[pos++];

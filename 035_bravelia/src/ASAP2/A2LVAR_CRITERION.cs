@@ -40,25 +40,25 @@ namespace bravelia.ASAP2
         /// Writes the description, the optional selection keywords and then the criterion values.
         /// Any failure is rethrown as a WriterException that carries this node.
         /// </summary>
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = base.getIDString();
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 // A null description is written as an empty string.
-                base.write(wr, indent, true, null, string.IsNullOrEmpty(this.Description) ? string.Empty : this.Description.escapeStr());
+                write(wr, indent, true, null, string.IsNullOrEmpty(this.Description) ? string.Empty : escapeStr(this.Description));
                 if (!string.IsNullOrEmpty(this.VarMeasurement))
-                    base.writeValue(wr, indent, A2LC_VAR_MEASUREMENT, this.VarMeasurement);
+                    writeValue(wr, indent, A2LC_VAR_MEASUREMENT, this.VarMeasurement);
                 if (!string.IsNullOrEmpty(this.VarSelectionCharacteristic))
-                    base.writeValue(wr, indent, A2LC_VAR_SELECTION_CHARACTERISTIC, this.VarSelectionCharacteristic);
+                    writeValue(wr, indent, A2LC_VAR_SELECTION_CHARACTERISTIC, this.VarSelectionCharacteristic);
                 // Criterion values are written as plain references after the keyword lines.
-                base.writeReferences(wr, indent, this.CriterionValues, filteredNodes);
+                writeReferences(wr, indent, this.CriterionValues, filteredNodes);
             }
             catch (System.Exception ex)
             { throw new WriterException(this, string.Empty, ex); }
             finally
-            { base.write(wr, major, minor, filteredNodes); }
+            { base.writeNode(wr, major, minor, filteredNodes); }
         }
 
         internal A2LVAR_CRITERION(int startLine) : base(startLine) { }
@@ -126,7 +126,7 @@ namespace bravelia.ASAP2
         /// any other token is a criterion value. For example, tokens [C, "d", A, B,
         /// VAR_MEASUREMENT, m] give values A and B and measurement m.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int pos = startIndex;
             this.Name = parameterList[pos++];

@@ -27,19 +27,19 @@ namespace bravelia.ASAP2
             this.Type = A2LType.VAR_FORBIDDEN_COMB;
         }
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string indent = base.getIDString();
+                string indent = getContextIndent(this, true);
                 wr.WriteLine();
                 foreach (var fa in this.ForbiddenDict)
-                    base.writeValue(wr, indent, fa.Key, fa.Value);
+                    writeValue(wr, indent, fa.Key, fa.Value);
             }
             catch (System.Exception ex)
             { throw new WriterException(this, string.Empty, ex); }
             finally
-            { base.write(wr, major, minor, filteredNodes); }
+            { base.writeNode(wr, major, minor, filteredNodes); }
         }
 
         internal A2LVAR_FORBIDDEN_COMB(int startLine) : base(startLine) { this.forbiddenAlts = new Dictionary<string, string>(); }
@@ -62,7 +62,7 @@ namespace bravelia.ASAP2
         /// Tokens are read in pairs of criterion name and value. A repeated name keeps the last
         /// value. An odd token count leaves the last name without a value, and the indexer throws.
         /// </summary>
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int pos = startIndex;
             while (pos < parameterList.Count)

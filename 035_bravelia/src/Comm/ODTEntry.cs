@@ -42,7 +42,7 @@ namespace bravelia.Comm
         /// <summary>
         /// Physical value at the current DAQ time. getCurrentValue instead passes NaN as the time.
         /// </summary>
-        public double Value => DAQList.DataBuffer.GetValue(this, ValueObjectFormat.PHYS, TimeBase.getDAQTime());
+        public double Value => DAQList.DataBuffer.GetValue(this, ValueObjectFormat.Physical, TimeBase.getDAQTime());
         public byte BitOffset => bitOffset;
 
         public void getData(ValueObjectFormat format, IList<double> xValues, IList<double> yValues, double start = Double.MinValue, double end = Double.MaxValue, bool append = false)

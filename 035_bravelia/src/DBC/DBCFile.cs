@@ -764,11 +764,11 @@ namespace bravelia.DBC
                         {
                             switch (sig.DataType)
                             {
-                                case DATA_TYPE.DT_SINGLE:
-                                case DATA_TYPE.DT_DOUBLE:
+                                case DATA_TYPE.FLOAT32_IEEE:
+                                case DATA_TYPE.FLOAT64_IEEE:
                                     // Only float signals need a SIG_VALTYPE_ line: 1 for single, 2
                                     // for double, matching what open parses.
-                                    writer.WriteLine($"SIG_VALTYPE_ {msg.ID} {sig.Name}: {(sig.DataType == DATA_TYPE.DT_SINGLE ? "1" : "2")};");
+                                    writer.WriteLine($"SIG_VALTYPE_ {msg.ID} {sig.Name}: {(sig.DataType == DATA_TYPE.FLOAT32_IEEE ? "1" : "2")};");
                                     break;
                                 default:
                                     break;
@@ -2450,8 +2450,8 @@ namespace bravelia.DBC
                     // A float type set by SIG_VALTYPE_ takes precedence over the length.
                     switch (_floatType)
                     {
-                        case SignalFloatType.IEEEFloat32: return DATA_TYPE.DT_SINGLE;
-                        case SignalFloatType.IEEEFloat64: return DATA_TYPE.DT_DOUBLE;
+                        case SignalFloatType.IEEEFloat32: return DATA_TYPE.FLOAT32_IEEE;
+                        case SignalFloatType.IEEEFloat64: return DATA_TYPE.FLOAT64_IEEE;
                         default:
                             break;
                     }
@@ -2461,13 +2461,13 @@ namespace bravelia.DBC
                     switch (_len)
                     {
                         case 8:
-                            return IsSigned ? DATA_TYPE.DT_INT8 : DATA_TYPE.DT_UINT8;
+                            return IsSigned ? DATA_TYPE.SBYTE : DATA_TYPE.UBYTE;
                         case 16:
-                            return IsSigned ? DATA_TYPE.DT_INT16 : DATA_TYPE.DT_UINT16;
+                            return IsSigned ? DATA_TYPE.SWORD : DATA_TYPE.UWORD;
                         case 32:
-                            return IsSigned ? DATA_TYPE.DT_INT32 : DATA_TYPE.DT_UINT32;
+                            return IsSigned ? DATA_TYPE.SLONG : DATA_TYPE.ULONG;
                         case 64:
-                            return IsSigned ? DATA_TYPE.DT_INT64 : DATA_TYPE.DT_UINT64;
+                            return IsSigned ? DATA_TYPE.A_INT64 : DATA_TYPE.A_UINT64;
                         default:
                             return DATA_TYPE.DT_BOOLEAN;
                     }
@@ -2529,22 +2529,22 @@ namespace bravelia.DBC
                     {
                         switch (DataType)
                         {
-                            case DATA_TYPE.DT_INT8:
-                            case DATA_TYPE.DT_UINT8:
+                            case DATA_TYPE.SBYTE:
+                            case DATA_TYPE.UBYTE:
                                 _mask = byte.MaxValue;
                                 break;
-                            case DATA_TYPE.DT_INT16:
-                            case DATA_TYPE.DT_UINT16:
+                            case DATA_TYPE.SWORD:
+                            case DATA_TYPE.UWORD:
                                 _mask = ushort.MaxValue;
                                 break;
-                            case DATA_TYPE.DT_INT32:
-                            case DATA_TYPE.DT_UINT32:
-                            case DATA_TYPE.DT_SINGLE:
+                            case DATA_TYPE.SLONG:
+                            case DATA_TYPE.ULONG:
+                            case DATA_TYPE.FLOAT32_IEEE:
                                 _mask = uint.MaxValue;
                                 break;
-                            case DATA_TYPE.DT_INT64:
-                            case DATA_TYPE.DT_UINT64:
-                            case DATA_TYPE.DT_DOUBLE:
+                            case DATA_TYPE.A_INT64:
+                            case DATA_TYPE.A_UINT64:
+                            case DATA_TYPE.FLOAT64_IEEE:
                                 _mask = ulong.MaxValue;
                                 break;
                             case DATA_TYPE.DT_BOOLEAN:
@@ -2683,25 +2683,25 @@ namespace bravelia.DBC
                             else if (_len > 8)
                                 ui64 = Extensions.changeEndianess((ushort)ui64) >> 16 - _len;
                             break;
-                        case DATA_TYPE.DT_INT16:
-                        case DATA_TYPE.DT_UINT16:
+                        case DATA_TYPE.SWORD:
+                        case DATA_TYPE.UWORD:
                             ui64 = Extensions.changeEndianess((ushort)ui64);
                             break;
-                        case DATA_TYPE.DT_INT32:
-                        case DATA_TYPE.DT_UINT32:
+                        case DATA_TYPE.SLONG:
+                        case DATA_TYPE.ULONG:
                             ui64 = Extensions.changeEndianess((uint)ui64);
                             break;
-                        case DATA_TYPE.DT_INT64:
-                        case DATA_TYPE.DT_UINT64:
+                        case DATA_TYPE.A_INT64:
+                        case DATA_TYPE.A_UINT64:
                             ui64 = Extensions.changeEndianess(ui64);
                             break;
-                        case DATA_TYPE.DT_SINGLE:
+                        case DATA_TYPE.FLOAT32_IEEE:
                             // A single occupies only the low 4 bytes, so only those are reversed
                             // before being read back as a uint.
                             byte[] buf = Extensions.changeEndianess(BitConverter.GetBytes(ui64), 0, 4);
                             ui64 = BitConverter.ToUInt32(buf, 0);
                             break;
-                        case DATA_TYPE.DT_DOUBLE:
+                        case DATA_TYPE.FLOAT64_IEEE:
                             buf = Extensions.changeEndianess(BitConverter.GetBytes(ui64), 0, 8);
                             ui64 = BitConverter.ToUInt64(buf, 0);
                             break;
@@ -2720,7 +2720,7 @@ namespace bravelia.DBC
                 // Inverse of toPhyical: with factor 0.1 and offset -40, physical 10 becomes raw
                 // 500 before it is packed into _len bits.
                 value = (value - _offset) / _factor;
-                return Extensions.getSingleRawValueBuffer(value, DataType, IsLittleEndian ? BYTEORDER_TYPE.BO_LITTLE_ENDIAN : BYTEORDER_TYPE.BO_BIG_ENDIAN, _len, 1);
+                return Extensions.getSingleRawValueBuffer(value, DataType, IsLittleEndian ? BYTEORDER_TYPE.LITTLE_ENDIAN : BYTEORDER_TYPE.BIG_ENDIAN, _len, 1);
             }
 
             /// <summary>
@@ -2733,19 +2733,19 @@ namespace bravelia.DBC
                 double val;
                 switch (DataType)
                 {
-                    case DATA_TYPE.DT_SINGLE:
+                    case DATA_TYPE.FLOAT32_IEEE:
                         val = BitConverter.ToSingle(BitConverter.GetBytes(rawValue), 0);
                         break;
-                    case DATA_TYPE.DT_DOUBLE:
+                    case DATA_TYPE.FLOAT64_IEEE:
                         val = BitConverter.ToDouble(BitConverter.GetBytes(rawValue), 0);
                         break;
                     // Signed types reinterpret the low bits through the cast; for example, raw
                     // 0xFF as DT_INT8 is -1.
-                    case DATA_TYPE.DT_INT8: val = (sbyte)rawValue; break;
-                    case DATA_TYPE.DT_INT16: val = (short)rawValue; break;
-                    case DATA_TYPE.DT_INT32: val = (int)rawValue; break;
-                    case DATA_TYPE.DT_INT64: val = (long)rawValue; break;
-                    case DATA_TYPE.DT_UINT8:
+                    case DATA_TYPE.SBYTE: val = (sbyte)rawValue; break;
+                    case DATA_TYPE.SWORD: val = (short)rawValue; break;
+                    case DATA_TYPE.SLONG: val = (int)rawValue; break;
+                    case DATA_TYPE.A_INT64: val = (long)rawValue; break;
+                    case DATA_TYPE.UBYTE:
                     // Bit fields of other lengths land here and are used as unsigned values,
                     // whatever IsSigned says.
                     case DATA_TYPE.DT_BOOLEAN:
@@ -2811,11 +2811,11 @@ namespace bravelia.DBC
                             // long.MaxValue.
                             return Enums.TryGetValue(Convert.ToInt64(rawValue), out string sigEnum) ? sigEnum : "default value (" + rawValue.ToString() + ")";
                         }
-                    case ValueObjectFormat.Decimal:
+                    case ValueObjectFormat.Raw:
                         return toDecimalString(rawValue, DataType);
-                    case ValueObjectFormat.Hex:
+                    case ValueObjectFormat.RawHex:
                         return toHexString(rawValue, DataType);
-                    case ValueObjectFormat.Binary:
+                    case ValueObjectFormat.RawBin:
                         return toBinaryString(rawValue, DataType);
                     default:
                         throw new NotSupportedException(format.ToString());
@@ -2825,7 +2825,7 @@ namespace bravelia.DBC
             private static string toDecimalString(ulong e, DATA_TYPE f)
             {
                 // Bit fields are printed as unsigned 64-bit decimals.
-                return Extensions.toDecimalString(e, f == DATA_TYPE.DT_BOOLEAN ? DATA_TYPE.DT_UINT64 : f);
+                return Extensions.toDecimalString(e, f == DATA_TYPE.DT_BOOLEAN ? DATA_TYPE.A_UINT64 : f);
             }
 
             private string toHexString(ulong e, DATA_TYPE f)
@@ -2840,20 +2840,20 @@ namespace bravelia.DBC
                     switch (maxBit)
                     {
                         case 1:
-                            hex = Extensions.toHexString(e, DATA_TYPE.DT_UINT8, true);
+                            hex = Extensions.toHexString(e, DATA_TYPE.UBYTE, true);
                             break;
                         case 2:
-                            hex = Extensions.toHexString(e, DATA_TYPE.DT_UINT16, true);
+                            hex = Extensions.toHexString(e, DATA_TYPE.UWORD, true);
                             break;
                         case 3:
                         case 4:
-                            hex = Extensions.toHexString(e, DATA_TYPE.DT_UINT32, true);
+                            hex = Extensions.toHexString(e, DATA_TYPE.ULONG, true);
                             break;
                         case 5:
                         case 6:
                         case 7:
                         case 8:
-                            hex = Extensions.toHexString(e, DATA_TYPE.DT_UINT64, true);
+                            hex = Extensions.toHexString(e, DATA_TYPE.A_UINT64, true);
                             break;
                         default:
                             throw new NotSupportedException(maxBit.ToString());
@@ -2876,20 +2876,20 @@ namespace bravelia.DBC
                     switch (maxBit)
                     {
                         case 1:
-                            bin = Extensions.toBinaryString(e, DATA_TYPE.DT_UINT8, true);
+                            bin = Extensions.toBinaryString(e, DATA_TYPE.UBYTE, true);
                             break;
                         case 2:
-                            bin = Extensions.toBinaryString(e, DATA_TYPE.DT_UINT16, true);
+                            bin = Extensions.toBinaryString(e, DATA_TYPE.UWORD, true);
                             break;
                         case 3:
                         case 4:
-                            bin = Extensions.toBinaryString(e, DATA_TYPE.DT_UINT32, true);
+                            bin = Extensions.toBinaryString(e, DATA_TYPE.ULONG, true);
                             break;
                         case 5:
                         case 6:
                         case 7:
                         case 8:
-                            bin = Extensions.toBinaryString(e, DATA_TYPE.DT_UINT64, true);
+                            bin = Extensions.toBinaryString(e, DATA_TYPE.A_UINT64, true);
                             break;
                         default:
                             throw new NotSupportedException(maxBit.ToString());

@@ -7,6 +7,11 @@ using System.Text;
 namespace bravelia.MDF
 {
 
+    /// <summary>
+    /// Index of the rational conversion parameters P1 to P6.
+    /// </summary>
+    internal enum RationFormulaCoeffs { cfdprbP1, cfdprbP2, cfdprbP3, cfdprbP4, cfdprbP5, cfdprbP6 }
+
     internal static class Common
     {
         #region Fields

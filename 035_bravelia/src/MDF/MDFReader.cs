@@ -60,15 +60,15 @@ namespace bravelia.MDF {
                 }
                 if (Header is V4.HDBLOCKV4 header) {
                     foreach (V4.CHBLOCKV4 cn in header.CHBlocks)
-                        cn.createDependencies(blockRefs);
+                        ((IDependencyBlock)cn).createDependencies(blockRefs);
                 }
                 foreach (ICNBLOCK cn in OpenChannels) {
                     if (cn is V4.CNBLOCKV4 cn4)
-                        cn4.AbstractChannelCreateDependencies(blockRefs);
+                        cn4.resolveAttachments(blockRefs);
                     if (cn.CDBlock is IDependencyBlock dbcn)
                         dbcn.createDependencies(blockRefs);
                 }
-                mathParser.buildAssembly();
+                mathParser.buildAssembly(null, null);
                 OnParserEvent(new ParserEventArgs(this, MessageType.Info, Resources.strMDFOpenedMsg));
             } catch {
                 mf4Stream?.Dispose();
@@ -403,7 +403,7 @@ namespace bravelia.MDF {
                 int startCN = 0;
                 if (masterLast == master) {
                     limitsX[j] = limitsX[j - 1];
-                    Extensions.copyMemory(points[j], points[j - 1], (uint)(maxPoints[j - 1] * dataSize));
+                    bravelia.Helpers.Extensions.copyMemory(points[j], points[j - 1], (uint)(maxPoints[j - 1] * dataSize));
                     startCN = 1;
                 }
                 long i = mStart;
@@ -452,7 +452,7 @@ namespace bravelia.MDF {
             int absOffs = (int)cn.AddOffset + cn.BitOffset / 8;
             absOffs += byteOffset;
             if (cn.BitmaskCache == 0)
-                cn.BitmaskCache = (ulong)(cn.NoOfBits % 8 > 0 ? (long)Extensions.buildBitmask((int)cn.NoOfBits) : -1);
+                cn.BitmaskCache = (ulong)(cn.NoOfBits % 8 > 0 ? (long)bravelia.Helpers.Extensions.buildBitmask((int)cn.NoOfBits) : -1);
             int len = Math.Max(1, (int)cn.NoOfBits / 8);
             bool swapBytes = len > 1 && isBytesNeedFlip(cn.ChannelType == ChannelType.VirtualData ? SignalType.UINT_LE : cn.SignalType);
             byte[] arr = new byte[len];
@@ -605,7 +605,7 @@ namespace bravelia.MDF {
             newPtrOffs += cn.AddOffset + cn.BitOffset / 8;
             byte[] rec = new byte[cn.NoOfBits / 8];
             cn.CGBlock.DGBlock.readData(newPtrOffs, rec);
-            return rec.convertToString(encodingFoundInIDBLOCK);
+            return Common.getEncodedString(rec, encodingFoundInIDBLOCK);
         }
 
         private void initChannels(IEnumerable<ICNBLOCK> cnBlocks) {
@@ -631,9 +631,9 @@ namespace bravelia.MDF {
         /// </summary>
         /// <returns>-2: Creator MDF not suppored, -1: Files already fixed, 0..n: Count of fixed conversion blocks</returns>
         public int fixRationalParameters() {
-            if (!A2LConstants.asamMDFIDs.Contains(ID.ProgramId))
+            if (!Common.exclude.Contains(ID.ProgramId))
                 return -2;
-            string asamCreatorID = A2LConstants.asamMDFIDs.Last();
+            string asamCreatorID = Common.exclude.Last();
             if (ID.ProgramId == asamCreatorID)
                 return -1;
             ID.ProgramId = asamCreatorID;
@@ -643,7 +643,7 @@ namespace bravelia.MDF {
                 if (cc == null || cc.ConversionType != ConversionType.Rational)
                     continue;
                 var ccParams = cc.Params;
-                if (ccParams != null && !ccParams.SequenceEqual(RationalCoeffs.cceqn0)) {
+                if (ccParams != null && !ccParams.SequenceEqual(RationalCoeffs.IdentityCoeffs)) {
                     var param = (double[])ccParams.Clone();
                     param[(int)RationFormulaCoeffs.cfdprbP6] = 1 / ccParams[(int)RationFormulaCoeffs.cfdprbP2];
                     param[(int)RationFormulaCoeffs.cfdprbP2] = 1 / ccParams[(int)RationFormulaCoeffs.cfdprbP6];

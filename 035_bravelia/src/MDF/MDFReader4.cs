@@ -76,7 +76,7 @@ namespace bravelia.MDF
         }
 
         private BinaryReader getBinaryReader(string fileName, bool memoryMapped = true) => 
-            new BinaryReader(memoryMapped ? fileName.tryGetMemoryMappedStream(ref memoryMappedFile) :
+            new BinaryReader(memoryMapped ? fileName.tryGetMemoryMappedStream(out memoryMappedFile) :
             new FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.None, 8, FileOptions.RandomAccess));
 
         /// <summary>

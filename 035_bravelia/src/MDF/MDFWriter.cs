@@ -52,7 +52,7 @@ namespace bravelia.MDF
 			string headerComment = "", MDFType type = MDFType.V4, bool compress = false, Encoding encoding = null)
 		{
 			mChannelGroups = new Dictionary<int/*handle*/, ChannelGroup>();
-			mDataBlockLookup = new Dictionary<IDGBLOCK, List<ZippedData>>();
+			mDataBlockLookup = new Dictionary<IDGBLOCK, List<MDFZipWriter>>();
             // Starting at int.MinValue makes the first automatic handle int.MinValue + 1. Key
             // int.MinValue stays free for the annotation group that addAnnotation creates.
             mLastHandle = int.MinValue;
@@ -66,7 +66,7 @@ namespace bravelia.MDF
 			mType = type;
 			mCompress = compress;
 
-            string tool = ToolInfo.Current.Names.Last();
+            string tool = Common.exclude.Last();
 
 			switch (Type)
 			{
@@ -218,18 +218,18 @@ namespace bravelia.MDF
 			switch (ccType)
 			{
 				case ConversionType.ParametricLinear:
-					ccBlock.Params = para ?? RationalCoeffs.FW;
+					ccBlock.Params = para ?? RationalCoeffs.IdentityCoeffs;
 					ccBlock.recalcCoeffs();
 					
 					break;                   
 				
                 case ConversionType.Rational:
-					ccBlock.Params = para ?? RationalCoeffs.FW;
+					ccBlock.Params = para ?? RationalCoeffs.IdentityCoeffs;
 					ccBlock.recalcCoeffs();
 
 					// The default coefficient set is kept as is; only caller-supplied sets are
 					// rearranged.
-					if (!ccBlock.Params.SequenceEqual(RationalCoeffs.FW))
+					if (!ccBlock.Params.SequenceEqual(RationalCoeffs.IdentityCoeffs))
 					{
 						// invert P3 and P6
 						double[] tmp = ccBlock.Params;
@@ -320,7 +320,7 @@ namespace bravelia.MDF
 
 		private void OnWriteDataV4(WriteRawDataEventArgs e)
 		{
-            List<ZippedData> zippedData;
+            List<MDFZipWriter> zippedData;
             V4.DGBLOCKV4 dg = (V4.DGBLOCKV4)e.Block;
             if (mDataBlockLookup.TryGetValue(dg, out zippedData))
             {
@@ -336,11 +336,11 @@ namespace bravelia.MDF
 				HLBLOCKV4 hl = null;
 				long fPos = e.Bw.BaseStream.Position;
 
-				foreach (ZippedData zd in zippedData) {
-					zd.setIsFileComplete(false);
+				foreach (MDFZipWriter zd in zippedData) {
+					zd.Finish(false);
 					// Blocks until the chunk's background work is done, polling every 10 ms with
 					// no timeout.
-					while (!zd.IsFinished())
+					while (!zd.Done)
 						Thread.Sleep(10);
 					// Only groups with several chunks get an HL/DL pair ahead of the data. A
 					// single chunk becomes one DT or DZ block. blockSize comes from the first
@@ -348,12 +348,12 @@ namespace bravelia.MDF
 					if (dl == null && zippedData.Count > 1) {
 						// reserve space for the list blocks, actual values are written later
 						dl = new DLBLOCKV4(DataBlockFlags.EqualLength, zippedData.Count);
-						hl = new HLBLOCKV4(zd.getZipType(), DataBlockFlags.EqualLength);
+						hl = new HLBLOCKV4(zd.ZipType, DataBlockFlags.EqualLength);
 						e.Bw.BaseStream.Position += dl.BlockSize + hl.BlockSize;
-						blockSize = zd.getDefaultBlockSize();
+						blockSize = zd.UncompressedSize;
 					}
 
-					using (FileStream fs = new FileStream(zd.getFile(), FileMode.Open, FileAccess.Read,
+					using (FileStream fs = new FileStream(zd.TempFileName, FileMode.Open, FileAccess.Read,
 						FileShare.None, 1048576/*1024 * 1024*/, FileOptions.SequentialScan)) 
 					{
 						// write data block and copy zipped content afterwards
@@ -361,10 +361,10 @@ namespace bravelia.MDF
 						BLOCKBASEV4 db;
 						// The chunk file length is passed as the DZ data size; uncompressed chunks
 						// get a plain DT header.
-						if (zd.getZipType() != ZipType.None) {
-							db = new DZBLOCKV4((ulong) fs.Length, zd.getDefaultBlockSize(), zd.getZipType(), zd.getTransposeSize(), "DT");
+						if (zd.ZipType != ZipType.None) {
+							db = new DZBLOCKV4((ulong) fs.Length, zd.UncompressedSize, zd.ZipType, zd.ZipParameter, "DT");
 						}
-						else db = new DTBLOCKV4(zd.getDefaultBlockSize());
+						else db = new DTBLOCKV4(zd.UncompressedSize);
 
 						long start = db.writeBlock(e.Bw, true);
 						// Each block start is collected for the DL links.
@@ -380,7 +380,7 @@ namespace bravelia.MDF
 				if (zippedData.Count > 1) {
 					// DL must be written before modifying the HL startpos
 					long[] linkArray = links.ToArray();
-					dl.addStaticLinks((ulong)blockSize, ref linkArray);
+					dl.writeDataInfo((ulong)blockSize, ref linkArray);
 					long fPos2 = e.Bw.BaseStream.Position;
 					// Seek back to the reserved area and fill HL, then DL. Then return to the end
 					// so later blocks follow the data.
@@ -405,15 +405,15 @@ namespace bravelia.MDF
 		private void OnWriteDataV3(WriteRawDataEventArgs e)
 		{
 			V3.DGBLOCK dg = (V3.DGBLOCK) e.Block;
-            List<ZippedData> zippedData;
+            List<MDFZipWriter> zippedData;
 			if (mDataBlockLookup.TryGetValue(dg, out zippedData))
 			{
                 if (zippedData == null) return;
                 // V3 groups are never compressed, and chunks are only split for compressed data,
                 // so the list holds exactly one file.
-                ZippedData lastZip = zippedData[zippedData.Count - 1];
-                lastZip.setIsFileComplete(false);
-                using (FileStream fsw = new FileStream(lastZip.getFile(), FileMode.Open, FileAccess.Read,
+                MDFZipWriter lastZip = zippedData[zippedData.Count - 1];
+                lastZip.Finish(false);
+                using (FileStream fsw = new FileStream(lastZip.TempFileName, FileMode.Open, FileAccess.Read,
                     FileShare.None, 1048576/*1024 * 1024*/, FileOptions.SequentialScan))
                     fsw.CopyTo(e.Bw.BaseStream, 1048576/*1024 * 1024*/);
                 lastZip.Dispose();
@@ -522,7 +522,7 @@ namespace bravelia.MDF
 
 			ICGBLOCK cg = this[handle];
 			IDGBLOCK dg = cg.DGBlock;
-			List<ZippedData> zippedData;
+			List<MDFZipWriter> zippedData;
 			// A non-null chunk list means the group already holds records, so its layout can no
 			// longer change.
 			if (mDataBlockLookup.TryGetValue(dg, out zippedData) && zippedData != null)
@@ -602,13 +602,13 @@ namespace bravelia.MDF
                     case SignalType.UINT_BE:
                     case SignalType.SINT_BE:
                     case SignalType.FLOAT_BE:
-						values.Add(MDFReader.getFloatingPointValue(
+						values.Add(MDFReader.convertAsDouble(
 							cn, ValueObjectFormat.Physical, null, bytes, start, true));
 						break;
                     case SignalType.UINT_LE:
                     case SignalType.SINT_LE:
                     case SignalType.FLOAT_LE:
-						values.Add(MDFReader.getFloatingPointValue(
+						values.Add(MDFReader.convertAsDouble(
 								cn, ValueObjectFormat.Physical, null, bytes, start, true));
 						break;
                     // Other signal types add NaN, so the list keeps one entry per data channel, in
@@ -670,7 +670,7 @@ namespace bravelia.MDF
 				case CONVERSION_TYPE.TAB_INTP:
 				case CONVERSION_TYPE.TAB_NOINTP:
 					ConversionType ccType = meas.RefCompuMethod.ConversionType == CONVERSION_TYPE.TAB_INTP
-						? ConversionType.TabIntp : ConversionType.TabNoIntp;
+						? ConversionType.TabInt : ConversionType.Tab;
 					var table = new Dictionary<double, double>();
                     foreach (var kvp in ((A2LCOMPU_TAB) meas.RefCompuMethod.RefCompuTab).Values)
                         table[kvp.Key] = kvp.Value;
@@ -918,11 +918,11 @@ namespace bravelia.MDF
 				ZipType zip = Compress ? ZipType.TransposeAndDeflate : ZipType.None;
 				uint ts = zip == ZipType.TransposeAndDeflate ? (uint)cg.getRecordSize() : 0;
 				mDataBlockLookup[cg.DGBlock] = 
-					new List<ZippedData>(new[] { new ZippedData(zip, ts) });
+					new List<MDFZipWriter>(new[] { new MDFZipWriter(zip, ts) });
 			}
 
-			List<ZippedData> zds = mDataBlockLookup[cg.DGBlock];
-			ZippedData zd = zds[zds.Count - 1];
+			List<MDFZipWriter> zds = mDataBlockLookup[cg.DGBlock];
+			MDFZipWriter zd = zds[zds.Count - 1];
             // The stored time is relative to the writer-wide base. The group's last value feeds
             // the jump check.
             grp.mLastTimestamp = getTimestampDiff(timestamp, grp.mLastTimestamp);
@@ -941,13 +941,13 @@ namespace bravelia.MDF
             
 			// Example: with 100-byte records, a new chunk starts once more than 4,194,204
 			// uncompressed bytes are buffered, so the next record still fits.
-			if (zd.getZipType() != ZipType.None && zd.getUncompressedDataSize() >
+			if (zd.ZipType != ZipType.None && zd.Position >
 			  4194304/*4 * 1024 * 1024*/ - cg.RecordSize)
 			{
 				// V4.1 specification allows a maximum of 4 mb for DT blocks,
 				// thus split the file into smaller chunks (see db field at DZBLOCK)
-				zd.setIsFileComplete(true);
-				zds.Add(new ZippedData(zd));
+				zd.Finish(true);
+				zds.Add(new MDFZipWriter(zd));
 			}
 			// Incremented only after the checks above, which compare it with 0 for the first
 			// record.
@@ -1081,9 +1081,9 @@ namespace bravelia.MDF
         private readonly Dictionary<int, ChannelGroup> mChannelGroups;
 
         /// <summary>
-        /// Dictionary of IDGBLOCK versus list of created ZippedData files.
+        /// Dictionary of IDGBLOCK versus list of created MDFZipWriter files.
         /// </summary>
-        private readonly Dictionary<IDGBLOCK, List<ZippedData>> mDataBlockLookup;
+        private readonly Dictionary<IDGBLOCK, List<MDFZipWriter>> mDataBlockLookup;
 
         private AnnotationList mAnnotations;
 

@@ -14,4 +14,14 @@ namespace bravelia.MDF
 		InvalLengthLastDT = 4,
 		InvalVLSDCGBlockSDLength = 32
 	}
+
+	/// <summary>
+	/// The writer-specific unfinalized flags of the ID block (bits defined by the tool that
+	/// wrote the file); kept as read.
+	/// </summary>
+	[Flags]
+	public enum CustomFlagsType : ushort
+	{
+		None = 0
+	}
 }

@@ -25,7 +25,14 @@ namespace bravelia.Comm.CAN
     /// </summary>
     public sealed class J1939Frame : CANFrame
     {
-        public byte Priority => (byte)((ID >> 26) & 0x7);
+        public J1939Frame(CANFrame frame) : base(ref frame.BusID, frame.ID, frame.Data, frame.IsMasterFrame, frame.Type)
+        {
+            Elapsed = frame.Elapsed;
+        }
+
+        public static byte getPriority(uint id) => (byte)((id >> 26) & 0x7);
+
+        public byte Priority => getPriority(ID);
         public byte ExDataPage => (byte)((ID >> 25) & 0x1);
         public byte DataPage => (byte)((ID >> 24) & 0x1);
         /// <summary>

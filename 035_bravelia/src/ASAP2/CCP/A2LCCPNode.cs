@@ -14,7 +14,7 @@ namespace bravelia.ASAP2.CCP {
     /// Holds the CCP transport settings and maps addresses between the memory pages defined beneath
     /// it.
     /// </summary>
-    public sealed class A2LCCP_TP_BLOB : A2LCCP_NODE, IAfterParserHook
+    public sealed class A2LCCP_TP_BLOB : A2LCCP_NODE, ParserInterfaces.IA2LRefBuilder
     {
         #region Data
         #region Private Fields
@@ -45,11 +45,11 @@ namespace bravelia.ASAP2.CCP {
             this.Type = A2LType.TP_BLOB;
         }
 
-        internal override void writeAML(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string spaces = writeStart(this, true);
+                string spaces = getContextIndent(this, true);
                 wr.WriteLine();
                 writeValue(wr, spaces, null, toHex(Version));
                 writeValue(wr, spaces, null, toHex(BlobVersion));
@@ -79,7 +79,7 @@ namespace bravelia.ASAP2.CCP {
             {
                 // Runs in finally, so the base writer is called even while a WriterException is
                 // being thrown.
-                base.writeAML(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -94,7 +94,7 @@ namespace bravelia.ASAP2.CCP {
         #region Properties
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCHexType))]
         public ushort Version
         {
@@ -103,7 +103,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCHexType))]
         public ushort BlobVersion
         {
@@ -112,7 +112,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCHexType))]
         public uint CANIDCmd
         {
@@ -121,7 +121,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCHexType))]
         public uint CANIDResp
         {
@@ -130,7 +130,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCHexType))]
         public ushort StationAddress
         {
@@ -139,7 +139,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCByteOrder))]
         public BYTEORDER_TYPE ByteOrder
         {
@@ -148,7 +148,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [DefaultValue(CCP_DAQ_MODE.NotSet)]
         public CCP_DAQ_MODE DAQMode
         {
@@ -157,7 +157,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [DefaultValue(CCP_ADDRESS_MODE.NotSet)]
         public CCP_ADDRESS_MODE Consistency
         {
@@ -166,7 +166,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [DefaultValue(CCP_ADDRESS_MODE.NotSet)]
         public CCP_ADDRESS_MODE AddressExt
         {
@@ -174,7 +174,7 @@ namespace bravelia.ASAP2.CCP {
             set => _addressMode = value;
         }
 
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         public HashSet<byte> OptionalCmds
         {
             get => _optionalCommands;
@@ -182,7 +182,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [DefaultValue(0u)]
         public uint Baudrate
         {
@@ -203,7 +203,7 @@ namespace bravelia.ASAP2.CCP {
 
         #region Methods
 
-        internal override bool setAML(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // The first six values are positional and must be read in the same order writeAML
             // writes them.
@@ -222,13 +222,13 @@ namespace bravelia.ASAP2.CCP {
                 switch (parameterList[index++])
                 {
                     case A2LC_DAQ_MODE:
-                        DAQMode = parameterList[index++].toEnum<CCP_DAQ_MODE>(parser, this);
+                        DAQMode = parameterList[index++].parseEnum<CCP_DAQ_MODE>(parser, this);
                         break;
                     case A2LC_CONSISTENCY:
-                        Consistency = parameterList[index++].toEnum<CCP_ADDRESS_MODE>(parser, this);
+                        Consistency = parameterList[index++].parseEnum<CCP_ADDRESS_MODE>(parser, this);
                         break;
                     case A2LC_AdrExt:
-                        AddressExt = parameterList[index++].toEnum<CCP_ADDRESS_MODE>(parser, this);
+                        AddressExt = parameterList[index++].parseEnum<CCP_ADDRESS_MODE>(parser, this);
                         break;
                     case A2LC_OPTIONAL_CMD:
                         // The set collapses duplicate command codes.
@@ -420,7 +420,7 @@ namespace bravelia.ASAP2.CCP {
         /// Runs only after parsing is complete, because fill reads SOURCE and RASTER siblings that
         /// may come after this node in the file.
         /// </summary>
-        void IAfterParserHook.afterParserHook(A2LParser parser) => fill();
+        void ParserInterfaces.IA2LRefBuilder.buildRefs(A2LParser parser) => fill();
         #endregion
     }
 
@@ -449,11 +449,11 @@ namespace bravelia.ASAP2.CCP {
             Type = A2LType.DEFINED_PAGES;
         }
 
-        internal override void writeAML(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string spaces = writeStart(this, true);
+                string spaces = getContextIndent(this, true);
                 wr.WriteLine();
                 writeValue(wr, spaces, null, toHex(No));
                 write(wr, spaces, true, null, PageName);
@@ -475,7 +475,7 @@ namespace bravelia.ASAP2.CCP {
             }
             finally
             {
-                base.writeAML(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -488,7 +488,7 @@ namespace bravelia.ASAP2.CCP {
         #region Properties
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         public ushort No
         {
             get => _pageNo;
@@ -496,7 +496,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         public string PageName
         {
             get => _pageName;
@@ -504,7 +504,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCHexType))]
         public uint Address
         {
@@ -513,7 +513,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         public byte AddressExt
         {
             get => _addressExt;
@@ -521,7 +521,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCHexType))]
         public uint Length
         {
@@ -530,7 +530,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         public CCP_MEMORY_PAGE_TYPE PageType
         {
             get => _pageType;
@@ -542,7 +542,7 @@ namespace bravelia.ASAP2.CCP {
 
         #region Methods
 
-        internal override bool setAML(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             var pageNo = parameterList[index++].parse2IntVal();
@@ -558,7 +558,7 @@ namespace bravelia.ASAP2.CCP {
             // Every remaining token is ORed in as one page type flag, so the order of the flags
             // does not matter.
             while (index < parameterList.Count)
-                PageType |= parameterList[index++].toEnum<CCP_MEMORY_PAGE_TYPE>(parser, this);
+                PageType |= parameterList[index++].parseEnum<CCP_MEMORY_PAGE_TYPE>(parser, this);
             return true;
         }
 
@@ -599,11 +599,11 @@ namespace bravelia.ASAP2.CCP {
             Type = A2LType.CHECKSUM;
         }
 
-        internal override void writeAML(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string spaces = writeStart(this, true);
+                string spaces = getContextIndent(this, true);
                 wr.WriteLine();
                 if (Dll != null)
                     write(wr, spaces, true, null, Dll);
@@ -614,7 +614,7 @@ namespace bravelia.ASAP2.CCP {
             }
             finally
             {
-                base.writeAML(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -627,7 +627,7 @@ namespace bravelia.ASAP2.CCP {
         #region Properties
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         public string Dll
         {
             get => _dll;
@@ -638,7 +638,7 @@ namespace bravelia.ASAP2.CCP {
         #endregion
 
         #region Methods
-        internal override bool setAML(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // The library name is optional. When it is absent, Dll stays null and writeAML writes
             // nothing for it.
@@ -668,11 +668,11 @@ namespace bravelia.ASAP2.CCP {
             Type = A2LType.CHECKSUM_PARAM;
         }
 
-        internal override void writeAML(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string spaces = writeStart(this, true);
+                string spaces = getContextIndent(this, true);
                 wr.WriteLine();
                 writeValue(wr, spaces, null, toHex(Procedure));
                 writeValue(wr, spaces, null, toHex(Limit));
@@ -685,7 +685,7 @@ namespace bravelia.ASAP2.CCP {
             }
             finally
             {
-                base.writeAML(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -698,7 +698,7 @@ namespace bravelia.ASAP2.CCP {
         #region Properties
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCHexType))]
         public ushort Procedure
         {
@@ -707,7 +707,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [TypeConverter(typeof(TCHexType))]
         public uint Limit
         {
@@ -716,7 +716,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [DefaultValue(CCP_CHECKSUM_CALC_TYPE.NotSet)]
         public CCP_CHECKSUM_CALC_TYPE CalcType
         {
@@ -725,7 +725,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         [DefaultValue(ChecksumType.NotSet)]
         public ChecksumType ChecksumType
         {
@@ -744,7 +744,7 @@ namespace bravelia.ASAP2.CCP {
 
         #region Methods
 
-        internal override bool setAML(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             Procedure = (ushort)parameterList[index++].parse2IntVal();
@@ -754,7 +754,7 @@ namespace bravelia.ASAP2.CCP {
             if (parameterList.Count - 1 > index)
             {
                 index++;
-                CalcType = parameterList[index++].toEnum<CCP_CHECKSUM_CALC_TYPE>(parser, this);
+                CalcType = parameterList[index++].parseEnum<CCP_CHECKSUM_CALC_TYPE>(parser, this);
             }
             return true;
         }
@@ -780,11 +780,11 @@ namespace bravelia.ASAP2.CCP {
             Type = A2LType.SEED_KEY;
         }
 
-        internal override void writeAML(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string spaces = writeStart(this, true);
+                string spaces = getContextIndent(this, true);
                 wr.WriteLine();
                 // Null names are skipped, so the write order must stay Cal, Daq, Pgm to match
                 // setAML.
@@ -801,7 +801,7 @@ namespace bravelia.ASAP2.CCP {
             }
             finally
             {
-                base.writeAML(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -814,7 +814,7 @@ namespace bravelia.ASAP2.CCP {
         #region Properties
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         public string CalDll
         {
             get => _calDll;
@@ -822,7 +822,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         public string DaqDll
         {
             get => _daqDll;
@@ -830,7 +830,7 @@ namespace bravelia.ASAP2.CCP {
         }
 
         [XmlAttribute]
-        [Category(nameof(CATEGORY.Data))]
+        [Category(nameof(Constants.CATData))]
         public string PgmDll
         {
             get => _pgmDll;
@@ -842,7 +842,7 @@ namespace bravelia.ASAP2.CCP {
 
         #region Methods
 
-        internal override bool setAML(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // The names are positional in the order Cal, Daq, Pgm. Names that are absent stay
             // null.

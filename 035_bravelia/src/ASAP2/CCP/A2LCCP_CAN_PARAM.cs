@@ -14,11 +14,11 @@ namespace bravelia.ASAP2.CCP
             base.Type = A2LType.CAN_PARAM;
         }
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string ind = getIndentationStr(this, true);
+                string ind = getContextIndent(this, true);
                 wr.WriteLine();
                 // All three values are written in hex on one line, in the order parseKeyword reads
                 // them back: frequency, BTR0, BTR1.
@@ -32,7 +32,7 @@ namespace bravelia.ASAP2.CCP
             {
                 // Runs from finally, so the base output is still written after a failed value
                 // line, before the WriterException propagates.
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -57,7 +57,7 @@ namespace bravelia.ASAP2.CCP
         /// <summary>
         /// Expects three values from startIndex on; with fewer, the list indexer throws.
         /// </summary>
-        internal override bool parseKeyword(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             long a = parameterList[idx++].parse2IntVal();

@@ -83,7 +83,7 @@ namespace bravelia.ASAP2.CCP
         public uint Size { get; set; }
         #endregion
 
-        internal override bool parseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             // Three entries are read from startIndex, with no bounds check. A shorter list makes

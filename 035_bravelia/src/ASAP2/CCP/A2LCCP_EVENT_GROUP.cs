@@ -13,11 +13,11 @@ namespace bravelia.ASAP2.CCP
             base.Type = A2LType.EVENT_GROUP;
         }
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string ind = getIndentationStr(this, true);
+                string ind = getContextIndent(this, true);
                 wr.WriteLine();
                 // The long name comes before the short name, the same order parseKeyword reads
                 // them in. Both are escaped on output.
@@ -32,7 +32,7 @@ namespace bravelia.ASAP2.CCP
             {
                 // Runs from finally, so the base output is still written when a name fails to
                 // write, before the WriterException propagates.
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -53,7 +53,7 @@ namespace bravelia.ASAP2.CCP
         /// <summary>
         /// Takes two consecutive values from startIndex: long name, then short name.
         /// </summary>
-        internal override bool parseKeyword(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             NameLong = parameterList[idx++];

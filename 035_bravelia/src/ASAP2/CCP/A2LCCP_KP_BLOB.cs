@@ -35,7 +35,7 @@ namespace bravelia.ASAP2.CCP
         /// <summary>
         /// Writes the node details.
         /// </summary>
-        internal override void Write_internal(StreamWriter wr, int major, int minor,
+        internal override void writeNode(StreamWriter wr, int major, int minor,
             HashSet<string> filteredNodes)
         {
             try
@@ -60,7 +60,7 @@ namespace bravelia.ASAP2.CCP
             {
                 // Runs even when formatting throws, so the node end is written before the
                 // WriterException propagates.
-                WriteNodeEnd(wr);
+                endWrite(wr);
             }
         }
 
@@ -82,9 +82,9 @@ namespace bravelia.ASAP2.CCP
         /// <summary>
         /// Parses the specified parser.
         /// </summary>
-        internal override bool Parse_internal(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.Parse_internal(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             // Skips the three leading values, which the writer emits as extension, address and
             // size.
             int i = startIndex + 3;

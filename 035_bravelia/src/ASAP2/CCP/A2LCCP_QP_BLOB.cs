@@ -30,12 +30,12 @@ namespace bravelia.ASAP2.CCP
         /// <summary>
         /// Writes the node details.
         /// </summary>
-        internal override void Write_internal(System.IO.StreamWriter wr, int major, int minor,
+        internal override void writeNode(System.IO.StreamWriter wr, int major, int minor,
             HashSet<string> filteredNodes)
         {
             try
             {
-                var prefix = A2LNODE.GetDefaultPrefix(this, true);
+                var prefix = getContextIndent(this, true);
                 wr.WriteLine();
                 // The DAQ number is the only positional value and has no keyword; everything after
                 // it is a keyword followed by its value.
@@ -69,7 +69,7 @@ namespace bravelia.ASAP2.CCP
             {
                 // Runs even when a value fails to write, so the node is still closed before the
                 // WriterException propagates.
-                base.Write_internal(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -148,7 +148,7 @@ namespace bravelia.ASAP2.CCP
         /// <summary>
         /// Parses the specified parser.
         /// </summary>
-        internal override bool Parse_internal(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             DAQNo = (ushort)parameterList[i++].parse2IntVal();

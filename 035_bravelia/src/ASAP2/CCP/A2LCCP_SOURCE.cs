@@ -28,12 +28,12 @@ namespace bravelia.ASAP2.CCP
         /// <summary>
         /// Writes the node details.
         /// </summary>
-        internal override void Write_internal(System.IO.StreamWriter wr, int major, int minor,
+        internal override void writeNode(System.IO.StreamWriter wr, int major, int minor,
             HashSet<string> filteredNodes)
         {
             try
             {
-                var prefix = A2LNODE.GetDefaultPrefix(this, true);
+                var prefix = getContextIndent(this, true);
                 wr.WriteLine();
                 A2LNODE.write(wr, prefix, true, null, A2LNODE.escapeStr(NameLong));
                 // Written as its number, because parsing turns a number back into the enum.
@@ -48,7 +48,7 @@ namespace bravelia.ASAP2.CCP
             {
                 // Runs even when a value fails to write, so the node is still closed before the
                 // WriterException propagates.
-                base.Write_internal(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -111,7 +111,7 @@ namespace bravelia.ASAP2.CCP
         /// <summary>
         /// Parses the specified parser.
         /// </summary>
-        internal override bool Parse_internal(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // Values are positional: long name, scaling unit, rate, the same order the writer
             // uses. Fewer than three values throws from the list indexer.

@@ -31,7 +31,7 @@ namespace bravelia.ASAP2.Formulas
             if (_evaluatorInv == null)
                 return string.Format("f(1)={0}", toPhysical(1));
             else
-                return string.Format("f(1)={0}, finv({1})={2}", toPhysical(1), toPhysical(1), toRaw(DATA_TYPE.UINT32, toPhysical(1)));
+                return string.Format("f(1)={0}, finv({1})={2}", toPhysical(1), toPhysical(1), toRaw(DATA_TYPE.ULONG, toPhysical(1)));
 
         }
     }

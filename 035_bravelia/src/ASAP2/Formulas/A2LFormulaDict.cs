@@ -177,7 +177,7 @@ namespace bravelia.ASAP2.Formulas
                     }
                 }
                 if (parser != null)
-                    parser.onParserMessage(new ParserEventArgs(parser.Project, MessageType.Information, string.Format(Resources.strFormulaCompileMsg, (Environment.TickCount - ticks))));
+                    parser.onParserMessage(new ParserEventArgs(parser.Project, MessageType.Info, string.Format(Resources.strFormulaCompileMsg, (Environment.TickCount - ticks))));
             }
             finally
             {
@@ -273,7 +273,7 @@ namespace bravelia.ASAP2.Formulas
                 var m = CONSTANTS_REGEX.Match(kvp.Key);
                 if (m.Success && m.Length == kvp.Key.Length)
                 {
-                    if (kvp.Value.tryParse2DoubleVal(ref d))
+                    if (kvp.Value.tryParse2DoubleVal(out d))
                         sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "internal static readonly double {0} = {1};\r\n", kvp.Key, d);
                     else
                     {
@@ -300,6 +300,15 @@ namespace bravelia.ASAP2.Formulas
         }
 
         #region Ctors
+
+        /// <summary>
+        /// Identifiers compare case-sensitive only with strict parsing.
+        /// </summary>
+        public A2LFormulaDict(bool strictParsing) : base(strictParsing ? StringComparer.Ordinal : StringComparer.OrdinalIgnoreCase)
+        {
+            _dictFormulaIdentMap = new Dictionary<string, string>();
+            _dictFormulaIdents = new Dictionary<string, FormulaIdentifier>(Comparer);
+        }
 
         static A2LFormulaDict()
         {

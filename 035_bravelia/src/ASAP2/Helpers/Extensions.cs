@@ -32,7 +32,7 @@ namespace bravelia.ASAP2.Helpers {
 		/// <param name="n">parser node</param>
 		/// <param name="ignoreCase">ignore character case</param>
 		/// <returns>value of specified enum type</returns>
-		internal static T parseEnum<T>(string str, A2LParser parser, A2LNODE n = null, bool ignoreCase = false) where T : struct {
+		internal static T parseEnum<T>(this string str, A2LParser parser, A2LNODE n = null, bool ignoreCase = false) where T : struct {
 			if (ignoreCase) {
 				// This path bypasses the cache, and case is ignored only when parsing is not
 				// strict.
@@ -69,11 +69,16 @@ namespace bravelia.ASAP2.Helpers {
 		}
 
 		/// <summary>
+		/// True for the characteristic types without axes (VALUE, ASCII, VAL_BLK).
+		/// </summary>
+		public static bool HasOneDim(this CHAR_TYPE charType) => charType < CHAR_TYPE.CURVE;
+
+		/// <summary>
 		/// Remove escape characters from input string
 		/// </summary>
 		/// <param name="input">input string</param>
 		/// <returns>unescaped string</returns>
-		public static string unescapeStr(string input) {
+		public static string unescapeStr(this string input) {
 			// The builder is created at the first escape, so input without backslashes comes back
 			// as the same instance.
 			StringBuilder sb = null;
@@ -137,7 +142,7 @@ namespace bravelia.ASAP2.Helpers {
 
 				if (results.Errors?.Count > 0) {
 					File.WriteAllText(path, source);
-					parser?.addTempFile(path);
+					if (parser != null) parser.MacroFileName = path;
 					foreach (CompilerError err in results.Errors)
 						parser?.onParserMessage(new ParserEventArgs(parser.Project, MessageType.Warning, String.Format(Properties.Resources.strFormulaCompError, err.ErrorText, err.Line, err.Column, path)));
 					return null;

@@ -144,7 +144,7 @@ namespace bravelia.ASAP2.Helpers {
 			if (format[0] == '%')
 				format = format.Substring(1);
 
-			string[] formatSplits = format.ToLower().Split(A2LCONVERSION_REF.FormatSplitChars);
+			string[] formatSplits = format.ToLower().Split(A2LCONVERSION_REF.FMT_SEPARATORS);
 			if (formatSplits.Length < 1 || formatSplits.Length > 2)
 				throw new FormatException(Resources.strInvalidValueFormat);
 
@@ -158,5 +158,55 @@ namespace bravelia.ASAP2.Helpers {
 		}
 
 		#endregion
+	}
+
+	/// <summary>
+	/// Drop-down for a reference by name to one of the project's nodes; the extra null entry
+	/// clears the reference.
+	/// </summary>
+	public abstract class TCNodeRef : TypeConverter {
+		protected abstract IEnumerable<string> getNames(A2LPROJECT project);
+
+		public override bool GetStandardValuesSupported(ITypeDescriptorContext context) { return true; }
+
+		public override StandardValuesCollection GetStandardValues(ITypeDescriptorContext context) {
+			List<string> values = new List<string>(getNames(((A2LNODE)context.Instance).getParent<A2LPROJECT>())) { null };
+			values.Sort();
+			return new StandardValuesCollection(values.ToArray());
+		}
+	}
+
+	/// <summary>
+	///   type converter for the COMPU_METHOD reference of a conversion
+	/// </summary>
+	public sealed class TCConversionRef : TCNodeRef {
+		protected override IEnumerable<string> getNames(A2LPROJECT project) => project.CompDict.Keys;
+	}
+
+	/// <summary>
+	///   type converter for the TYPEDEF reference of an instance or structure component
+	/// </summary>
+	public sealed class TCTypedefRef : TCNodeRef {
+		protected override IEnumerable<string> getNames(A2LPROJECT project) => project.TypeDefDict.Keys;
+	}
+
+	/// <summary>
+	///   type converter for the inverse transformer reference
+	/// </summary>
+	public sealed class TCTransformerRef : TCNodeRef {
+		protected override IEnumerable<string> getNames(A2LPROJECT project) => project.TransformerDict.Keys;
+	}
+
+	/// <summary>
+	/// Expands an object in the property grid with its properties in declaration order.
+	/// </summary>
+	public sealed class PropertySorter : ExpandableObjectConverter {
+		public override bool GetPropertiesSupported(ITypeDescriptorContext context) { return true; }
+
+		public override PropertyDescriptorCollection GetProperties(ITypeDescriptorContext context, object value, Attribute[] attributes) {
+			var order = value.GetType().GetProperties().Select(p => p.Name).ToList();
+			var props = TypeDescriptor.GetProperties(value, attributes).Cast<PropertyDescriptor>().OrderBy(p => order.IndexOf(p.Name));
+			return new PropertyDescriptorCollection(props.ToArray());
+		}
 	}
 }

@@ -73,7 +73,7 @@ namespace bravelia.ASAP2.KWP
         public uint Length { get; set; }
         #endregion
 
-        internal override bool parseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             // Exactly three entries are read from startIndex, with no bounds check. A shorter list

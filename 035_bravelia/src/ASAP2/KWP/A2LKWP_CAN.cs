@@ -141,11 +141,11 @@ namespace bravelia.ASAP2.KWP
         /// The six timing values have no keywords, so they must be written in exactly the order
         /// setNode reads them.
         /// </summary>
-        internal override void writeNodeToStream(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                System.String prefix = getIndent(this);
+                System.String prefix = getContextIndent(this, true);
                 wr.WriteLine();
                 writeValue(wr, prefix, null, this.Baudrate.ToString());
                 writeValue(wr, prefix, null, this.SamplePoints.ToString());
@@ -159,8 +159,8 @@ namespace bravelia.ASAP2.KWP
                 var address = this.getNode<A2LKWP_ADDRESS>();
                 if (address != null)
                 {
-                    address.writeSupplements(wr);
-                    address.writeNodeToStream(wr, major, minor, filteredNodes);
+                    address.beginWrite(wr);
+                    address.writeNode(wr, major, minor, filteredNodes);
                 }
                     
                 // The NETWORK_LIMITS keyword and its two values are written only when the block
@@ -184,12 +184,12 @@ namespace bravelia.ASAP2.KWP
             finally
             {
                 // Runs in finally, so the base content is written even if a value above throws.
-                base.writeNodeToStream(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
             return;
         }
 
-        internal override bool setNode(A2LParser parser, ref List<System.String> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<System.String> parameterList, int startIndex)
         {
             // The first six parameters are read by position. A list shorter than startIndex + 6
             // throws from the List indexer.

@@ -74,7 +74,7 @@ namespace bravelia.ASAP2.KWP
         public uint Size { get; set; }
         #endregion
 
-        internal override bool parseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             Address = (uint)parameterList[i++].parse2IntVal();

@@ -17,11 +17,11 @@ namespace bravelia.ASAP2.KWP
 		#endregion
 
         #region A2LNODE
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string tab = getIndent(this, true);
+                string tab = getContextIndent(this, true);
                 wr.WriteLine();
                 // <stimulation mode>
                 writeValue(wr, tab, null, StimulationMode.ToString().Substring(1));
@@ -36,7 +36,7 @@ namespace bravelia.ASAP2.KWP
             }
             finally
             {
-                base.write(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
         #endregion
@@ -86,10 +86,10 @@ namespace bravelia.ASAP2.KWP
 		#endregion
 		
 		#region A2LNODE
-		internal override bool processData(A2LParser parser, ref List<string> parameterList, int startIndex)
+		internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
 		{
 			int i = startIndex;
-			StimulationMode = ("_" + parameterList[i++]).parse2Enum<KWP_STIMULATION_MODE>(parser, this, false);
+			StimulationMode = ("_" + parameterList[i++]).parseEnum<KWP_STIMULATION_MODE>(parser, this, false);
 			ECUAddress = (ushort)parameterList[i++].parse2IntVal();
 			TesterAddress = (ushort)parameterList[i++].parse2IntVal();
             return true;

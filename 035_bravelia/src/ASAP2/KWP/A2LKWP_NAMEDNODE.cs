@@ -16,9 +16,9 @@ namespace bravelia.ASAP2.KWP
         /// Override WriteStart method for named node
         /// </summary>
         /// <param name="wr"></param>
-        internal override void writeStart(StreamWriter wr)
+        internal override void beginWrite(StreamWriter wr)
 		{
-			base.writeStart(wr);
+			base.beginWrite(wr);
             // The name follows the block keyword on the same line, separated by a single space.
             wr.Write(" " + Name);
         }
@@ -27,7 +27,7 @@ namespace bravelia.ASAP2.KWP
         /// Override to WriteEnd method for named node
         /// </summary>
         /// <param name="wr"></param>
-        internal sealed override void writeEnd(StreamWriter wr)
+        internal sealed override void endWrite(StreamWriter wr)
 		{
 			// Sealed, so every named KWP block closes with "/end" and its Type, whatever a
 			// subclass writes between start and end.

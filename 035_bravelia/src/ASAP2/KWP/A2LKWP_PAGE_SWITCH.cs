@@ -81,11 +81,11 @@ namespace bravelia.ASAP2.KWP
         /// The mode is written first without a keyword. Each array follows its own keyword, so the
         /// order of the three arrays here need not match the order in the source.
         /// </summary>
-        internal override void writeNodeToStream(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
 		{
 			try
 			{
-				System.String prefix = getIndent(this);
+				System.String prefix = getContextIndent(this, true);
 				wr.WriteLine();
 
                 writeValue(wr, prefix, null, this.mode.ToString());
@@ -101,16 +101,16 @@ namespace bravelia.ASAP2.KWP
 			{
 				// Runs in finally, so the base content is written even when a value above throws,
 				// before the WriterException propagates.
-				base.writeNodeToStream(wr, major, minor, filteredNodes);
+				base.writeNode(wr, major, minor, filteredNodes);
 			}
 			return ;
 		}
 
-        internal override bool setNode(A2LParser parser, ref List<System.String> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<System.String> parameterList, int startIndex)
         {
             int pos = startIndex;
             // The first parameter is always the mode; everything after it is keyword-driven.
-            this.Mode = parameterList[pos++].toEnum<KWP_PAGE_SWITCH_MODE>(parser, this);
+            this.Mode = parameterList[pos++].parseEnum<KWP_PAGE_SWITCH_MODE>(parser, this);
 
             var escape_code_para_get = new List<byte>();
             var escape_code_para_set = new List<byte>();

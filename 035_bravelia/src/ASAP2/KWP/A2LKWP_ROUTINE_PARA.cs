@@ -33,7 +33,7 @@ namespace bravelia.ASAP2.KWP
 			{
                 // The line break ends the opening line before the values follow at this node's tab
                 // level.
-                string tab = getTagLevel(this, true);
+                string tab = getContextIndent(this, true);
 				wr.WriteLine();
                 writeValue(wr, tab, null, Result.ToString());
                 writeValue(wr, tab, null, LocalRoutineNo.ToString());
@@ -79,7 +79,7 @@ namespace bravelia.ASAP2.KWP
         public byte[] RNC_RESULT { get; set; }
         #endregion
 
-        internal override bool parseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
 

@@ -83,11 +83,11 @@ namespace bravelia.ASAP2.KWP
 
         #region Methods
 
-        internal override void writeNodeToStream(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
 		{
 			try
 			{
-				System.String prefix = getIndent(this);
+				System.String prefix = getContextIndent(this, true);
 				wr.WriteLine();
 				// The name is escaped and quoted on write.
 				writeValue(wr, prefix, null , "\"" + escapeStr(this.NameLong) + "\"");
@@ -133,12 +133,12 @@ namespace bravelia.ASAP2.KWP
 			}
 			finally
 			{
-				base.writeNodeToStream(wr, major, minor, filteredNodes);
+				base.writeNode(wr, major, minor, filteredNodes);
 			}
 			return ;
 		}
 
-        internal override bool setNode(A2LParser parser, ref List<System.String> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<System.String> parameterList, int startIndex)
 		{
             int pos = startIndex;
             this.NameLong = parameterList[pos++];
@@ -157,13 +157,13 @@ namespace bravelia.ASAP2.KWP
                     // '+' becomes '_' because a C# enum member name cannot contain '+', so a token
                     // with '+' maps to the member spelled with '_'.
                     string v_layer = value.Replace('+', '_');
-                    this.QPBlob.PhysicalLayer = v_layer.toEnum<KWP_PHYSICAL_LAYER>(parser, this);
+                    this.QPBlob.PhysicalLayer = v_layer.parseEnum<KWP_PHYSICAL_LAYER>(parser, this);
                     // The layout is chosen by the first blob token itself. A physical layer above
                     // zero selects the seven-value layout; otherwise the five-value layout is
                     // read.
                     if (this.QPBlob.PhysicalLayer > 0)
                     {
-                        this.QPBlob.MeasuremntMode = parameterList[pos++].toEnum<KWP_MEASUREMENT_MODE>(parser, this);
+                        this.QPBlob.MeasuremntMode = parameterList[pos++].parseEnum<KWP_MEASUREMENT_MODE>(parser, this);
                         this.QPBlob.BlockModeID = (ushort)parameterList[pos++].parse2IntVal();
                         this.QPBlob.MaxNoOfSignals = (ushort)parameterList[pos++].parse2IntVal();
                         this.QPBlob.MaxNoOfBytes = (ushort)parameterList[pos++].parse2IntVal();
@@ -177,7 +177,7 @@ namespace bravelia.ASAP2.KWP
                         this.QPBlob.NoOfSamplings = (ushort)value.parse2IntVal();
                         // Each remaining value consumes one token. A blob shorter than its layout
                         // throws from the List indexer.
-                        this.QPBlob.MeasuremntMode = parameterList[pos++].toEnum<KWP_MEASUREMENT_MODE>(parser, this);
+                        this.QPBlob.MeasuremntMode = parameterList[pos++].parseEnum<KWP_MEASUREMENT_MODE>(parser, this);
                         this.QPBlob.BlockModeID = (ushort)parameterList[pos++].parse2IntVal();
                         this.QPBlob.MaxSamplingRate = (ushort)parameterList[pos++].parse2IntVal();
                         this.QPBlob.MaxNoOfSignals = (ushort)parameterList[pos++].parse2IntVal();

@@ -33,11 +33,11 @@ namespace bravelia.ASAP2.KWP
         /// Writes the block in the layout chosen by kwpVersion, with tokens in exactly the order
         /// ReadFile consumes them, so that a file reads back unchanged.
         /// </summary>
-        internal override void WriteToStream(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                var wo = getWriteObject();
+                var wo = getContextIndent(this, true);
                 wr.WriteLine();
                 // Version is the first token in both layouts, matching the first read in ReadFile.
                 writeValue(wr, wo, null, toHex(Version));
@@ -133,8 +133,8 @@ namespace bravelia.ASAP2.KWP
                         {
                             // The CAN node is a child node fetched with getNode, and it writes its
                             // own interface and contents.
-                            canObj.WriteInterface(wr);
-                            canObj.WriteToStream(wr, major, minor, filteredNodes);
+                            canObj.beginWrite(wr);
+                            canObj.writeNode(wr, major, minor, filteredNodes);
                         }
 
                         // DATA_ACCESS
@@ -174,7 +174,7 @@ namespace bravelia.ASAP2.KWP
             finally
             {
                 // Runs whether or not the block above threw.
-                base.WriteToStream(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -353,7 +353,7 @@ namespace bravelia.ASAP2.KWP
 
         #endregion
 
-        internal override bool ReadFile(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             // Version is the first token in both layouts.
@@ -371,7 +371,7 @@ namespace bravelia.ASAP2.KWP
             {
                 // The byte order comes right after the version token in the newer layout. In the
                 // older layout it sits fourth, after the two addresses and the stimulation token.
-                ByteOrder = parameterList[i++].parse<BYTEORDER_TYPE>(parser, this, false);
+                ByteOrder = parameterList[i++].parseEnum<BYTEORDER_TYPE>(parser, this, false);
 
                 while (i < parameterList.Count)
                 {
@@ -443,7 +443,7 @@ namespace bravelia.ASAP2.KWP
                 // The stimulation token is skipped without being looked at, so the older layout
                 // always reads back as _WuP.
                 StimulationMode = KWP_STIMULATION_MODE._WuP; i++;
-                ByteOrder = parameterList[i++].parse<BYTEORDER_TYPE>(parser, this, false);
+                ByteOrder = parameterList[i++].parseEnum<BYTEORDER_TYPE>(parser, this, false);
                 // Only "1" counts as true.
                 StartDiagWithoutBdSwitch = parameterList[i++] == "1";
                 ProjectBaseAdress = (uint)parameterList[i++].parse2IntVal();

@@ -28,11 +28,11 @@ namespace bravelia.ASAP2.KWP
             Type = A2LType.TIME_DEF;
         }
 
-        internal override void WriteValue(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string prefix = GetValuePrefix(true);
+                string prefix = getContextIndent(this, true);
                 wr.WriteLine();
                 StringBuilder sb = new StringBuilder();
                 if (TimeDefs != null && TimeDefs.Length>0)
@@ -69,7 +69,7 @@ namespace bravelia.ASAP2.KWP
             {
                 // This runs even when the body threw, so the base output is attempted before the
                 // WriterException leaves this method.
-                base.WriteValue(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -93,7 +93,7 @@ namespace bravelia.ASAP2.KWP
         /// Never returns false. Malformed input shows up as exceptions from indexing or from value
         /// parsing.
         /// </summary>
-        internal override bool Parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             List<KWP_TIME_DEF> timeDefs = new List<KWP_TIME_DEF>();
@@ -150,11 +150,11 @@ namespace bravelia.ASAP2.KWP
             Type = A2LType.COPY;
         }
 
-        internal override void WriteValue(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string prefix = GetValuePrefix(true);
+                string prefix = getContextIndent(this, true);
                 wr.WriteLine();
                 A2LNODE.writeValue(wr, prefix, null, FLASHToRAMMode.ToString());                
                 A2LNODE.writeValue(wr, prefix, null, toHex(FLASHToRAMDiagMode));
@@ -166,7 +166,7 @@ namespace bravelia.ASAP2.KWP
             }
             finally
             {
-                base.WriteValue(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -196,12 +196,12 @@ namespace bravelia.ASAP2.KWP
             set { mCOPY_PARA = value; }
         }
 
-        internal override bool Parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // The first two tokens are positional: copy mode, then diagnostic mode. This is the
             // same order WriteValue emits them in.
-            FLASHToRAMMode = parameterList[index++].checkSpecialLabel<KWP_COPY_MODE>(parser, this, false);
+            FLASHToRAMMode = parameterList[index++].parseEnum<KWP_COPY_MODE>(parser, this, false);
             FLASHToRAMDiagMode = (byte)parameterList[index++].parse2IntVal();
             if (index < parameterList.Count)
             {
@@ -239,11 +239,11 @@ namespace bravelia.ASAP2.KWP
             Type = A2LType.FLASH;
         }
 
-        internal override void WriteValue(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string prefix = GetValuePrefix(true);
+                string prefix = getContextIndent(this, true);
                 wr.WriteLine();
                 A2LNODE.writeValue(wr, prefix, null, RAMToFLASHMode.ToString());
                 A2LNODE.writeValue(wr, prefix, null, RAMToFLASHRoutineNo.ToString());
@@ -260,7 +260,7 @@ namespace bravelia.ASAP2.KWP
             }
             finally
             {
-                base.WriteValue(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -314,12 +314,12 @@ namespace bravelia.ASAP2.KWP
             set { mCOPY_PARA = value; }
         }
 
-        internal override bool Parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
-            RAMToFLASHMode = parameterList[index++].checkSpecialLabel<KWP_FLASH_MODE>(parser, this, false);
+            RAMToFLASHMode = parameterList[index++].parseEnum<KWP_FLASH_MODE>(parser, this, false);
             RAMToFLASHRoutineNo = (ushort)parameterList[index++].parse2IntVal();
-            Result = parameterList[index++].checkSpecialLabel<KWP_FLASH_RESULT>(parser, this, false);
+            Result = parameterList[index++].parseEnum<KWP_FLASH_RESULT>(parser, this, false);
             List<byte> frame = new List<byte>();
             List<byte> result = new List<byte>();
             List<byte> para = new List<byte>();
@@ -366,11 +366,11 @@ namespace bravelia.ASAP2.KWP
             Type = A2LType.FLASH_COPY;
         }
 
-        internal override void WriteValue(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string prefix = GetValuePrefix(true);
+                string prefix = getContextIndent(this, true);
                 wr.WriteLine();
                 A2LNODE.writeValue(wr, prefix, null, RAMToFLASHMode.ToString());
                 A2LNODE.writeValue(wr, prefix, null, RAMToFLASHRoutineNo.ToString());
@@ -387,7 +387,7 @@ namespace bravelia.ASAP2.KWP
             }
             finally
             {
-                base.WriteValue(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -407,16 +407,16 @@ namespace bravelia.ASAP2.KWP
             set { mFLASHToRAMDiagMode = value; }
         }
 
-        internal override bool Parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // The positional fields follow the A2LKWP_FLASH order and then add copy mode and
             // diagnostic mode. WriteValue above uses the same order, and Parse needs it to read
             // the file back.
-            RAMToFLASHMode = parameterList[index++].checkSpecialLabel<KWP_FLASH_MODE>(parser, this, false);
+            RAMToFLASHMode = parameterList[index++].parseEnum<KWP_FLASH_MODE>(parser, this, false);
             RAMToFLASHRoutineNo = (ushort)parameterList[index++].parse2IntVal();
-            Result = parameterList[index++].checkSpecialLabel<KWP_FLASH_RESULT>(parser, this, false);
-            FLASHToRAMMode = parameterList[index++].checkSpecialLabel<KWP_COPY_MODE>(parser, this, false);
+            Result = parameterList[index++].parseEnum<KWP_FLASH_RESULT>(parser, this, false);
+            FLASHToRAMMode = parameterList[index++].parseEnum<KWP_COPY_MODE>(parser, this, false);
             FLASHToRAMDiagMode = (byte)parameterList[index++].parse2IntVal();
             List<byte> frame = new List<byte>();
             List<byte> result = new List<byte>();
@@ -464,11 +464,11 @@ namespace bravelia.ASAP2.KWP
             Type = A2LType.ADDRESS;
         }
 
-        internal override void WriteValue(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string prefix = GetValuePrefix(true);
+                string prefix = getContextIndent(this, true);
                 wr.WriteLine();
                 A2LNODE.writeValue(wr, prefix, null, toHex(CANIdECU));
                 A2LNODE.writeValue(wr, prefix, null, toHex(CANIdTester));
@@ -479,7 +479,7 @@ namespace bravelia.ASAP2.KWP
             }
             finally
             {
-                base.WriteValue(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -499,7 +499,7 @@ namespace bravelia.ASAP2.KWP
             set { mCANIdTester = value; }
         }
 
-        internal override bool Parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // Both identifiers are positional, unit first and tester second, matching the order
@@ -527,11 +527,11 @@ namespace bravelia.ASAP2.KWP
             Type = A2LType.CHECKSUM;
         }
 
-        internal override void WriteValue(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             try
             {
-                string prefix = GetValuePrefix(true);
+                string prefix = getContextIndent(this, true);
                 wr.WriteLine();
                 A2LNODE.writeValue(wr, prefix, null, toHex(ChkSumType));
                 A2LNODE.writeValue(wr, prefix, null, OnlyOnActivePage ? "1" : "0");
@@ -545,7 +545,7 @@ namespace bravelia.ASAP2.KWP
             }
             finally
             {
-                base.WriteValue(wr, major, minor, filteredNodes);
+                base.writeNode(wr, major, minor, filteredNodes);
             }
         }
 
@@ -589,7 +589,7 @@ namespace bravelia.ASAP2.KWP
             set { mRNC_RESULT = value; }
         }
 
-        internal override bool Parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // The four leading fields are positional and must come in the order WriteValue writes
@@ -599,7 +599,7 @@ namespace bravelia.ASAP2.KWP
             // writes "1" or "0", so the flag round-trips.
             OnlyOnActivePage = parameterList[index++] == "1";
             LocalRoutineNo = (ushort)parameterList[index++].parse2IntVal();
-            Result = parameterList[index++].checkSpecialLabel<KWP_FLASH_RESULT>(parser, this, false);
+            Result = parameterList[index++].parseEnum<KWP_FLASH_RESULT>(parser, this, false);
             List<byte> list = new List<byte>();
             // This is null until RNC_RESULT appears, so tokens before it are dropped. After that
             // it refers to the same list that ends up in RNC_RESULT.

@@ -497,7 +497,7 @@ namespace bravelia.ASAP2.Values
             }
 
             mValue = data;
-            return CharacteristicValue.writeToDataFile(dataFile, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
+            return CharacteristicValue.setCharacteristicValue(dataFile, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
         }
 
         /// <summary>
@@ -534,7 +534,7 @@ namespace bravelia.ASAP2.Values
             }
 
             mValue = data;
-            return CharacteristicValue.writeToDataFile(dataFile, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
+            return CharacteristicValue.setCharacteristicValue(dataFile, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
         }
 
         /// <summary>
@@ -572,7 +572,7 @@ namespace bravelia.ASAP2.Values
             }
 
             mValue = data;
-            return CharacteristicValue.writeToDataFile(dataFile, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
+            return CharacteristicValue.setCharacteristicValue(dataFile, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
         }
 
         /// <summary>
@@ -585,9 +585,9 @@ namespace bravelia.ASAP2.Values
             var charType = ((ICharValue)this).CharType;
             // Relies on CHAR_TYPE declaring the axis-less types before CURVE, and on AxisValueType
             // ordering X, Y, Z, A. The requested axis must exist for the type.
-            if ((int)charType < (int)CHAR_TYPE.CURVE || (axis > AxisValueType.X && charType == CHAR_TYPE.CURVE) ||
-                (axis > AxisValueType.Y && charType == CHAR_TYPE.MAP) || (axis > AxisValueType.Z && charType == CHAR_TYPE.CUBOID) ||
-                (axis > AxisValueType.A && charType == CHAR_TYPE.CUBE_4))
+            if ((int)charType < (int)CHAR_TYPE.CURVE || (axis > AxisValueType.XAxis && charType == CHAR_TYPE.CURVE) ||
+                (axis > AxisValueType.YAxis && charType == CHAR_TYPE.MAP) || (axis > AxisValueType.ZAxis && charType == CHAR_TYPE.CUBOID) ||
+                (axis > AxisValueType._4Axis && charType == CHAR_TYPE.CUBE_4))
                 throw new InvalidOperationException(charType.ToString());
 
             var recLayout = mCharacteristic.RefRecordLayout;
@@ -644,7 +644,7 @@ namespace bravelia.ASAP2.Values
 
             // Only at this point does the stepped copy replace the stored axis.
             mAxisValue[(int)axis] = axisValue;
-            return CharacteristicValue.writeToDataFile(file, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
+            return CharacteristicValue.setCharacteristicValue(file, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
         }
 
         #endregion Methods

@@ -55,7 +55,7 @@ namespace bravelia.ASAP2.Values
 			}
 			var functions = exportFunctions ? ((A2LPROJECT)module.Parent).FuncDict.Values.Cast<A2LFUNCTION>() : null;
 			// Only this overload replaces the description through getChildDescription.
-			description = getChildDescription(module, description);
+			description = addEPKMsg(module, description);
 			return save(path, description, a2LSource, dataFile.SourceFilename, values, functions, addParameterDesc);
 		}
 
@@ -228,7 +228,7 @@ namespace bravelia.ASAP2.Values
 								{
 									// Verbal axes are written through toSingleValue instead of the
 									// numeric point.
-									adl[j] = c1.ConversionType == CONVERSION_TYPE.TAB_VERB ? value.toSingleValue(j) : (object)axis[j];
+									adl[j] = c1.ConversionType == CONVERSION_TYPE.TAB_VERB ? value.toSingleValue(i == 0 ? j : -1, i == 1 ? j : -1, i == 2 ? j : 0) : (object)axis[j];
 								}
 								if (!string.IsNullOrEmpty(value.UnitAxis[i]))
 								{
@@ -299,7 +299,7 @@ namespace bravelia.ASAP2.Values
 				{
 					return null;
 				}
-				var values = msrsw.getValues();
+				var values = msrsw.GetInstances();
 				var characteristicDict = module.getParent<A2LPROJECT>().CharDict;
 				ICharValue value = null;
 				// Instances are walked from last to first, so Values and SkippedValues end up in
@@ -318,7 +318,7 @@ namespace bravelia.ASAP2.Values
 						conversation.SkippedValues.Add(new Tuple<string, ErrorType>(instance.SHORTNAME, ErrorType.NotFound));
 						continue;
 					}
-					getAxisValues(characteristic, out var axisDescs, out var axisDescStds);
+					getAxisInfoFromRecordLayout(characteristic, out var axisDescs, out var axisDescStds);
 					try
 					{
 						var compuTab = characteristic.RefCompuMethod.RefCompuTab as A2LCOMPU_VTAB;
@@ -360,7 +360,7 @@ namespace bravelia.ASAP2.Values
 								}
 							case CHAR_TYPE.CURVE:
 								{
-									if (0 == (count[cntIndex] = checkAxisLength(axisDescs, axisDescStds, cntIndex,
+									if (0 == (count[cntIndex] = getNoOfValuesToCopy(axisDescs, axisDescStds, cntIndex,
 										instance.SWVALUECONT.Vs.Length)))
 									{
 										conversation.SkippedValues.Add(new Tuple<string, ErrorType>(instance.SHORTNAME,
@@ -378,7 +378,7 @@ namespace bravelia.ASAP2.Values
 								{
 									// X length is the size of the first group, Y length is the
 									// number of groups, as written by save for maps.
-									if (0 == (count[cntIndex] = checkAxisLength(axisDescs, axisDescStds, cntIndex,
+									if (0 == (count[cntIndex] = getNoOfValuesToCopy(axisDescs, axisDescStds, cntIndex,
 										(instance.SWVALUECONT.Vs[0] as VG)?.Vs.Length ?? 0)))
 									{
 										conversation.SkippedValues.Add(new Tuple<string, ErrorType>(instance.SHORTNAME,
@@ -387,7 +387,7 @@ namespace bravelia.ASAP2.Values
 									}
 									cntIndex++;
 									if (0 == (count[cntIndex] =
-										checkAxisLength(axisDescs, axisDescStds, cntIndex, instance.SWVALUECONT.Vs?.Length ?? 0)))
+										getNoOfValuesToCopy(axisDescs, axisDescStds, cntIndex, instance.SWVALUECONT.Vs?.Length ?? 0)))
 									{
 										conversation.SkippedValues.Add(new Tuple<string, ErrorType>(instance.SHORTNAME,
 											ErrorType.YAxisInvalid));
@@ -403,7 +403,7 @@ namespace bravelia.ASAP2.Values
 								{
 									// X comes from the innermost group, Y from the first layer's
 									// group count, Z from the number of layers.
-									if (0 == (count[cntIndex] = checkAxisLength(axisDescs, axisDescStds, cntIndex,
+									if (0 == (count[cntIndex] = getNoOfValuesToCopy(axisDescs, axisDescStds, cntIndex,
 										((instance.SWVALUECONT.Vs[0] as VG).Vs[0] as VG).Vs?.Length ?? 0)))
 									{
 										conversation.SkippedValues.Add(new Tuple<string, ErrorType>(instance.SHORTNAME,
@@ -411,7 +411,7 @@ namespace bravelia.ASAP2.Values
 										continue;
 									}
 									cntIndex++;
-									if (0 == (count[cntIndex] = checkAxisLength(axisDescs, axisDescStds, cntIndex,
+									if (0 == (count[cntIndex] = getNoOfValuesToCopy(axisDescs, axisDescStds, cntIndex,
 										(instance.SWVALUECONT.Vs[0] as VG)?.Vs.Length ?? 0)))
 									{
 										conversation.SkippedValues.Add(new Tuple<string, ErrorType>(instance.SHORTNAME,
@@ -420,7 +420,7 @@ namespace bravelia.ASAP2.Values
 									}
 									cntIndex++;
 									if (0 == (count[cntIndex] =
-											checkAxisLength(axisDescs, axisDescStds, cntIndex, instance.SWVALUECONT.Vs?.Length ?? 0)))
+											getNoOfValuesToCopy(axisDescs, axisDescStds, cntIndex, instance.SWVALUECONT.Vs?.Length ?? 0)))
 									{
 										conversation.SkippedValues.Add(new Tuple<string, ErrorType>(instance.SHORTNAME,
 											ErrorType.ZAxisInvalid));

@@ -62,9 +62,9 @@ namespace bravelia.ASAP2.Values
         }
 
         private static void writeValues(int count, ValueAccess f, double[] values)
-            => writeValuesOrdered(count, f, INDEX_ORDER.INDEX_INCR, A2LDEPOSIT_REF.DEPOSIT_TYPE.ABSOLUTE, values);
+            => writeValuesOrdered(count, f, INDEX_ORDER.INDEX_INCR, DEPOSIT_TYPE.ABSOLUTE, values);
 
-        private static void writeValuesOrdered(int count, ValueAccess f, INDEX_ORDER indexOrder, A2LDEPOSIT_REF.DEPOSIT_TYPE deposit, double[] values)
+        private static void writeValuesOrdered(int count, ValueAccess f, INDEX_ORDER indexOrder, DEPOSIT_TYPE deposit, double[] values)
         {
             f.align();
 
@@ -79,7 +79,7 @@ namespace bravelia.ASAP2.Values
                 double raw = f.CompuMethod.toRaw(f.DataType, values[idx]);
                 // For DIFFERENCE deposit, every element after the first stores its raw value minus
                 // the value written in the previous step.
-                if (deposit == A2LDEPOSIT_REF.DEPOSIT_TYPE.DIFFERENCE && i > 0)
+                if (deposit == DEPOSIT_TYPE.DIFFERENCE && i > 0)
                     raw -= prev;
                 writeRaw(f, raw);
                 prev = raw;
@@ -88,9 +88,9 @@ namespace bravelia.ASAP2.Values
         }
 
         private static void readValues(int count, ValueAccess f, double[] values)
-            => readValuesOrdered(count, f, INDEX_ORDER.INDEX_INCR, A2LDEPOSIT_REF.DEPOSIT_TYPE.ABSOLUTE, values);
+            => readValuesOrdered(count, f, INDEX_ORDER.INDEX_INCR, DEPOSIT_TYPE.ABSOLUTE, values);
 
-        private static void readValuesOrdered(int count, ValueAccess objData, INDEX_ORDER indexOrder, A2LDEPOSIT_REF.DEPOSIT_TYPE deposit, double[] values)
+        private static void readValuesOrdered(int count, ValueAccess objData, INDEX_ORDER indexOrder, DEPOSIT_TYPE deposit, double[] values)
         {
             objData.align();
 
@@ -98,7 +98,7 @@ namespace bravelia.ASAP2.Values
             for (int i = 0; i < count; i++)
             {
                 double raw = readRaw(objData);
-                if (deposit == A2LDEPOSIT_REF.DEPOSIT_TYPE.DIFFERENCE && i > 0)
+                if (deposit == DEPOSIT_TYPE.DIFFERENCE && i > 0)
                 {
                     // For DIFFERENCE deposit, the element decoded in the previous step is added.
                     // With INDEX_DECR that element sits one index higher (count - i), otherwise
@@ -119,7 +119,7 @@ namespace bravelia.ASAP2.Values
             try
             {
                 var value = new T() { Characteristic = axisPts, ValueFormat = format };
-                if (format == ValueObjectFormat.PHYSICAL)
+                if (format == ValueObjectFormat.Physical)
                 {
                     value.DecimalCount = axisPts.DecimalCount;
                     value.Unit = axisPts.Unit;
@@ -147,7 +147,7 @@ namespace bravelia.ASAP2.Values
             {
                 MemSeg = memSeg,
                 RecordLayout = record.RefRecordLayout,
-                Offset = (int)((ulong)record.getAddress(addressCheck) - memSeg.Address),
+                Offset = (int)((long)record.getAddress(addressCheck) - memSeg.Address),
                 ByteOrder = record.ByteOrder
             };
 
@@ -173,7 +173,7 @@ namespace bravelia.ASAP2.Values
                 }
                 else if (layoutItem.Position == objData.RecordLayout.AxisPts[0]?.Position)
                 {
-                    objData.CompuMethod = (format == ValueObjectFormat.PHYSICAL) ? record.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod;
+                    objData.CompuMethod = (format == ValueObjectFormat.Physical) ? record.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod;
                     values = new double[(int)count[0]];
                     readValuesOrdered((int)count[0], objData, objData.RecordLayout.AxisPts[0].IndexOrder, record.Deposit, values);
                 }
@@ -186,7 +186,7 @@ namespace bravelia.ASAP2.Values
                 }
                 else if (layoutItem.Position == objData.RecordLayout.AxisRescaleX?.Position)
                 {
-                    objData.CompuMethod = (format == ValueObjectFormat.PHYSICAL) ? record.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod;
+                    objData.CompuMethod = (format == ValueObjectFormat.Physical) ? record.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod;
                     // Each rescale pair takes two values, so n pairs take 2n elements.
                     values = new double[(int)count[0] * 2];
                     readValuesOrdered(values.Length, objData, objData.RecordLayout.AxisRescaleX.IndexOrder, record.Deposit, values);
@@ -202,7 +202,7 @@ namespace bravelia.ASAP2.Values
             {
                 MemSeg = memSeg,
                 RecordLayout = record.RefRecordLayout,
-                Offset = (int)((ulong)record.getAddress(addressCheck) - memSeg.Address),
+                Offset = (int)((long)record.getAddress(addressCheck) - memSeg.Address),
                 ByteOrder = record.ByteOrder
             };
 
@@ -219,7 +219,7 @@ namespace bravelia.ASAP2.Values
                 }
                 else if (layoutItem.Position == objData.RecordLayout.AxisPts[0]?.Position)
                 {
-                    objData.CompuMethod = (format == ValueObjectFormat.PHYSICAL) ? record.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod;
+                    objData.CompuMethod = (format == ValueObjectFormat.Physical) ? record.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod;
                     writeValuesOrdered((int)dcount[0], objData, objData.RecordLayout.AxisPts[0].IndexOrder, record.Deposit, count);
                 }
             }
@@ -235,7 +235,7 @@ namespace bravelia.ASAP2.Values
         {
             var compuList = new List<A2LCOMPU_METHOD>();
             foreach (var rawAxis in axisDesc)
-                compuList.Add((format == ValueObjectFormat.PHYSICAL) ? rawAxis.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod);
+                compuList.Add((format == ValueObjectFormat.Physical) ? rawAxis.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod);
 
             foreach (var layoutItem in objData.RecordLayout.LayoutEntries)
             {
@@ -375,10 +375,10 @@ namespace bravelia.ASAP2.Values
                         // The offset and shift operands are fetched from the data at the index
                         // A2LRECORD_LAYOUT_REF.FRwEUDpJvQS returns for their layout positions,
                         // unmasked and in the characteristic's byte order.
-                        int index = A2LRECORD_LAYOUT_REF.FRwEUDpJvQS(offset.Position, objData.RecordLayout, axisDesc, 0);
+                        int index = A2LRECORD_LAYOUT_REF.calculateSize(offset.Position, objData.RecordLayout, axisDesc, 0);
                         double attribOffset = objData.MemSeg.Data.getSingleRawValue(index, offset.DataType, objData.ByteOrder, ulong.MaxValue);
                         var shiftOp = objData.RecordLayout.ShiftOp[i];
-                        index = A2LRECORD_LAYOUT_REF.FRwEUDpJvQS(shiftOp.Position, objData.RecordLayout, axisDesc, 0);
+                        index = A2LRECORD_LAYOUT_REF.calculateSize(shiftOp.Position, objData.RecordLayout, axisDesc, 0);
                         double shift = objData.MemSeg.Data.getSingleRawValue(index, shiftOp.DataType, objData.ByteOrder, ulong.MaxValue);
                         double attribShift = System.Math.Pow(2.0, shift);
                         for (int x = 0; x < countArray[i]; x++)
@@ -397,11 +397,11 @@ namespace bravelia.ASAP2.Values
                         else if (objData.RecordLayout.DistOp != null && objData.RecordLayout.DistOp[i] != null)
                         {
                             var offset = objData.RecordLayout.Offset[i];
-                            int index = A2LRECORD_LAYOUT_REF.FRwEUDpJvQS(offset.Position, objData.RecordLayout, axisDesc, 0);
+                            int index = A2LRECORD_LAYOUT_REF.calculateSize(offset.Position, objData.RecordLayout, axisDesc, 0);
                             double attribOffset = objData.MemSeg.Data.getSingleRawValue(index, offset.DataType, objData.ByteOrder, ulong.MaxValue);
 
                             var distOp = objData.RecordLayout.DistOp[i];
-                            index = A2LRECORD_LAYOUT_REF.FRwEUDpJvQS(distOp.Position, objData.RecordLayout, axisDesc, 0);
+                            index = A2LRECORD_LAYOUT_REF.calculateSize(distOp.Position, objData.RecordLayout, axisDesc, 0);
                             double attribShift = objData.MemSeg.Data.getSingleRawValue(index, distOp.DataType, objData.ByteOrder, ulong.MaxValue);
 
                             for (int x = 0; x < countArray[i]; x++)
@@ -424,15 +424,15 @@ namespace bravelia.ASAP2.Values
         private static T readCharacteristicValue<T>(MemorySegment memSeg, A2LCHARACTERISTIC characteristic, ValueObjectFormat format, IList<string> addressCheck) where T : ICharValue, new()
         {
             var value = new T() { Characteristic = characteristic, ValueFormat = format };
-            value.Unit = (format == ValueObjectFormat.PHYSICAL) ? characteristic.Unit : string.Empty;
-            value.DecimalCount = (format == ValueObjectFormat.PHYSICAL) ? characteristic.DecimalCount : 0;
+            value.Unit = (format == ValueObjectFormat.Physical) ? characteristic.Unit : string.Empty;
+            value.DecimalCount = (format == ValueObjectFormat.Physical) ? characteristic.DecimalCount : 0;
 
             var objData = new ValueAccess
             {
                 MemSeg = memSeg,
                 RecordLayout = characteristic.RefRecordLayout,
-                CompuMethod = (format == ValueObjectFormat.PHYSICAL) ? characteristic.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod,
-                Offset = (int)((ulong)characteristic.getAddress(addressCheck) - memSeg.Address),
+                CompuMethod = (format == ValueObjectFormat.Physical) ? characteristic.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod,
+                Offset = (int)((long)characteristic.getAddress(addressCheck) - memSeg.Address),
                 Bitmask = characteristic.Bitmask,
                 ByteOrder = characteristic.ByteOrder,
                 DataType = characteristic.RefRecordLayout.FncValues.DataType,
@@ -447,7 +447,7 @@ namespace bravelia.ASAP2.Values
                 case CHAR_TYPE.ASCII:
                     byte[] data = objData.MemSeg.getDataBytes(memSeg.Address + objData.Offset, (uint)characteristic.getNumberOfElements());
                     // Text is always reported as PHYSICAL, whatever format was requested.
-                    value.ValueFormat = ValueObjectFormat.PHYSICAL;
+                    value.ValueFormat = ValueObjectFormat.Physical;
                     var encoding = characteristic.Encoding switch
                     {
                         EncodingType.UTF8 => System.Text.Encoding.UTF8,
@@ -478,8 +478,8 @@ namespace bravelia.ASAP2.Values
                     for (int i = 0; i < axisDesc.Count; i++)
                     {
                         var rawAxis = axisDesc[i];
-                        unitAxis.Add((format == ValueObjectFormat.PHYSICAL) ? rawAxis.Unit : string.Empty);
-                        decimalCountAxis.Add((format == ValueObjectFormat.PHYSICAL) ? A2LCONVERSION_REF.getDecimalCount(rawAxis.Format) : 0);
+                        unitAxis.Add((format == ValueObjectFormat.Physical) ? rawAxis.Unit : string.Empty);
+                        decimalCountAxis.Add((format == ValueObjectFormat.Physical) ? A2LCONVERSION_REF.getDecimalCount(rawAxis.Format) : 0);
                         switch (rawAxis.AxisType)
                         {
                             case AXIS_TYPE.COM_AXIS:
@@ -497,7 +497,7 @@ namespace bravelia.ASAP2.Values
                                 var ms1 = memSeg.DataFile.findMemSeg(ca.getAddress(addressCheck));
                                 // A curve axis is the X axis of the referenced curve, read
                                 // recursively with the same format.
-                                value.AxisValue[i] = ((CurveValue)readCharacteristicValue<CurveValue>(ms1, ca, format, addressCheck)).AxisValue[0];
+                                value.AxisValue[i] = ((ICharValue)readCharacteristicValue<CurveValue>(ms1, ca, format, addressCheck)).AxisValue[0];
                                 countArray[i] = value.AxisValue[i].Length;
                                 break;
                             default:
@@ -860,7 +860,7 @@ namespace bravelia.ASAP2.Values
             }
         }
 
-        public static T getValue<T>(IDataFile dataFile, A2LAXIS_PTS axisPts, ValueObjectFormat format = ValueObjectFormat.PHYSICAL, IList<string> criterionValues = null) where T : ICharValue, new()
+        public static T getValue<T>(IDataFile dataFile, A2LAXIS_PTS axisPts, ValueObjectFormat format = ValueObjectFormat.Physical, IList<string> criterionValues = null) where T : ICharValue, new()
         {
             // Axis point objects are only exposed as ValBlkValue.
             if (typeof(T) != typeof(ValBlkValue))
@@ -873,7 +873,7 @@ namespace bravelia.ASAP2.Values
             return readAxisPtsValue<T>(memSeg, axisPts, format, criterionValues);
         }
 
-        public static T getValue<T>(IDataFile dataFile, A2LCHARACTERISTIC characteristic, ValueObjectFormat format = ValueObjectFormat.PHYSICAL, IList<string> criterionValues = null) where T : ICharValue, new()
+        public static T getValue<T>(IDataFile dataFile, A2LCHARACTERISTIC characteristic, ValueObjectFormat format = ValueObjectFormat.Physical, IList<string> criterionValues = null) where T : ICharValue, new()
         {
             var memSeg = dataFile.findMemSeg(characteristic.getAddress(criterionValues));
             if (memSeg == null)
@@ -988,10 +988,10 @@ namespace bravelia.ASAP2.Values
             var objData = new ValueAccess
             {
                 MemSeg = memSeg,
-                Offset = (int)((ulong)addr - memSeg.Address),
+                Offset = (int)((long)addr - memSeg.Address),
                 ByteOrder = characteristic.ByteOrder,
                 Bitmask = characteristic.Bitmask,
-                CompuMethod = (value.ValueFormat == ValueObjectFormat.PHYSICAL) ? characteristic.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod,
+                CompuMethod = (value.ValueFormat == ValueObjectFormat.Physical) ? characteristic.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod,
                 RecordLayout = characteristic.RefRecordLayout,
                 DataType = characteristic.RefRecordLayout.FncValues.DataType,
                 ShiftCount = (characteristic.Bitmask != ulong.MaxValue) ? characteristic.Bitmask.getShiftCount() : 0
@@ -1042,7 +1042,7 @@ namespace bravelia.ASAP2.Values
                 var axisDesc = characteristic.getNodeList<A2LAXIS_DESCR>();
                 var compuList = new List<A2LCOMPU_METHOD>();
                 foreach (var prop in axisDesc)
-                    compuList.Add((value.ValueFormat == ValueObjectFormat.PHYSICAL) ? prop.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod);
+                    compuList.Add((value.ValueFormat == ValueObjectFormat.Physical) ? prop.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod);
 
                 foreach (var layoutItem in objData.RecordLayout.LayoutEntries)
                 {
@@ -1054,7 +1054,7 @@ namespace bravelia.ASAP2.Values
                     {
                         // Axis entries change conversion, byte order and mask, so the function
                         // values restore the characteristic's own settings.
-                        objData.CompuMethod = (value.ValueFormat == ValueObjectFormat.PHYSICAL) ? characteristic.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod;
+                        objData.CompuMethod = (value.ValueFormat == ValueObjectFormat.Physical) ? characteristic.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod;
                         objData.ByteOrder = characteristic.ByteOrder;
                         objData.Bitmask = characteristic.Bitmask;
                         switch (axisDesc.Count)
@@ -1092,7 +1092,7 @@ namespace bravelia.ASAP2.Values
                         {
                             // Axis points that are not at an absolute position are passed over
                             // without moving the cursor.
-                            if (axisPts.AdressType != ADDR_TYPE.ABSOLUTE)
+                            if (axisPts.AdressType != ADDR_TYPE.DIRECT)
                                 continue;
 
                             var axisValue = axisValues[idx];
@@ -1109,7 +1109,7 @@ namespace bravelia.ASAP2.Values
                             objData.skipUnused(axisValue, new[] { rawAxis });
                         }
                         else
-                            objData.Offset = A2LRECORD_LAYOUT_REF.FRwEUDpJvQS(layoutItem.Position + 1, objData.RecordLayout, axisDesc, 0);
+                            objData.Offset = A2LRECORD_LAYOUT_REF.calculateSize(layoutItem.Position + 1, objData.RecordLayout, axisDesc, 0);
                     }
                     else if (layoutItem is A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc na)
                     {
@@ -1125,7 +1125,7 @@ namespace bravelia.ASAP2.Values
                             writeValues(1, objData, count);
                         }
                         else
-                            objData.Offset = A2LRECORD_LAYOUT_REF.FRwEUDpJvQS(layoutItem.Position + 1, objData.RecordLayout, axisDesc, 0);
+                            objData.Offset = A2LRECORD_LAYOUT_REF.calculateSize(layoutItem.Position + 1, objData.RecordLayout, axisDesc, 0);
                     }
                 }
                 if (axisDesc != null)
@@ -1168,14 +1168,14 @@ namespace bravelia.ASAP2.Values
             // Mark target memory block as modified
             if (memSeg.DataFile != null)
                 foreach (var layoutRef in changedLayoutRef)
-                    ((DataFile)dataFile).VreFitedh5P(layoutRef);
+                    ((DataFile)dataFile).recordChanged(layoutRef);
 
             // True only when every shared or rescale axis with supplied values was found and
             // written.
             return isAllDataChanged;
         }
 
-        public static ICharValue createValue(IDataFile dataFile, A2LRECORD_LAYOUT_REF recordLayoutRef, ValueObjectFormat format = ValueObjectFormat.PHYSICAL, IList<string> criterionValues = null)
+        public static ICharValue createValue(IDataFile dataFile, A2LRECORD_LAYOUT_REF recordLayoutRef, ValueObjectFormat format = ValueObjectFormat.Physical, IList<string> criterionValues = null)
         {
             // Anything that is not a characteristic is taken as axis points and read as
             // ValBlkValue.

@@ -2,11 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text.RegularExpressions;
-using bravelia.ASAP2.COMPU;
 using System.IO;
 using System.Text;
-using bravelia.ASAP2.GroupObjects;
-using bravelia.ASAP2.Objects;
 using bravelia.Logging;
 using bravelia.Helpers;
 
@@ -60,7 +57,7 @@ namespace bravelia.ASAP2.Values {
 				chars.Add(CharacteristicValue.createValue(dataFile, c));
 
 			var functions = exportFunctions ? ((A2LPROJECT)module.Parent).FuncDict.Values.Cast<A2LFUNCTION>() : null;
-			description = makeDescription(module, description);
+			description = addEPKMsg(module, description);
 			return save(path, description, chars.ToArray(), functions, encoding, forceFmt);
 		}
 
@@ -339,8 +336,8 @@ namespace bravelia.ASAP2.Values {
 								if (!canValueBeCreated(file, charDict, name, hasFormat, type, ref charValue))
 									continue;
 
-								getCharacteristicAxes(charValue, out axes, out fixAxes);
-								if ((numX = getAxisSize(axes, fixAxes, 0, (int)split[2].parse2IntVal())) == 0) { // kein Eintrag
+								getAxisInfoFromRecordLayout(charValue, out axes, out fixAxes);
+								if ((numX = getNoOfValuesToCopy(axes, fixAxes, 0, (int)split[2].parse2IntVal())) == 0) { // kein Eintrag
 									file.SkippedValues.Add(new Tuple<string, ErrorType>(name, ErrorType.XAxisInvalid));
 									continue;
 								}
@@ -356,12 +353,12 @@ namespace bravelia.ASAP2.Values {
 								if (!canValueBeCreated(file, charDict, name, hasFormat, type, ref charValue))
 									continue;
 
-								getCharacteristicAxes(charValue, out axes, out fixAxes);
-								if ((numX = getAxisSize(axes, fixAxes, 0, (int)split[2].parse2IntVal())) == 0) {
+								getAxisInfoFromRecordLayout(charValue, out axes, out fixAxes);
+								if ((numX = getNoOfValuesToCopy(axes, fixAxes, 0, (int)split[2].parse2IntVal())) == 0) {
 									file.SkippedValues.Add(new Tuple<string, ErrorType>(name, ErrorType.XAxisInvalid));
 									continue;
 								}
-								if ((numY = getAxisSize(axes, fixAxes, 1, (int)split[3].parse2IntVal())) == 0) {
+								if ((numY = getNoOfValuesToCopy(axes, fixAxes, 1, (int)split[3].parse2IntVal())) == 0) {
 									file.SkippedValues.Add(new Tuple<string, ErrorType>(name, ErrorType.XAxisInvalid));
 									continue;
 								}
@@ -555,7 +552,7 @@ namespace bravelia.ASAP2.Values {
 				return ctValue.toRaw(value);
 			if (tab is A2LCOMPU_VTAB_RANGE ctRangeValue)
 				return ctRangeValue.toRaw(value);
-			return value.parse2DblVal();
+			return value.parse2DoubleVal();
 		}
 		#endregion
 	}

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Globalization;
 using System.Linq;
+using bravelia.ASAP2.Helpers;
 
 namespace bravelia.ASAP2.Values
 {

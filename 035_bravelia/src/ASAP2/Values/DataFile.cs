@@ -229,7 +229,7 @@ public abstract class DataFile : ICloneable
     {
         if (string.IsNullOrEmpty(expectedEPK))
             return true;
-        return findMemSeg(epkAddress, expectedEPK.Length)?.EPKCheck(epkAddress, expectedEPK) ?? false;
+        return findMemSeg(epkAddress, expectedEPK.Length)?.matchesString(epkAddress, expectedEPK) ?? false;
     }
     protected bool setEPK(uint epkAddress, string epkToSet)
     {

@@ -205,7 +205,7 @@ namespace bravelia.ASAP2.Values
             DataBytesPerLine = 0;
 
             var reader = new StreamReader(fs);
-            var list = new List<QESegmentRecord>();
+            var list = new List<Tuple<uint, byte[]>>();
 
             int lineNo = 1;
             // lineNo counts every physical line, including skipped ones, so the checksum error
@@ -328,11 +328,11 @@ namespace bravelia.ASAP2.Values
                 if (checksum != line.toByte(end))
                     throw new Exception(string.Format(Properties.Resources.strDataFileChecksumFailure, lineNo));
 
-                list.Add(new QESegmentRecord(address, data));
+                list.Add(Tuple.Create(address, data));
             }
 
             // All records are handed over in one call after the file was parsed.
-            addSegments(list);
+            generateMemSegsFromData(list);
         }
 
         public override void load(string fileName)

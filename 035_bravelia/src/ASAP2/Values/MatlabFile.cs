@@ -32,21 +32,21 @@ namespace bravelia.ASAP2.Values
                 ICharValue val = null;
                 if (parameter is A2LAXIS_PTS axis)
                 {
-                    val = ValBlkValue.getValue<ValBlkValue>(dataFile, axis);
+                    val = CharacteristicValue.getValue<ValBlkValue>(dataFile, axis);
                 }
                 else
                 {
                     var characteristic = parameter as A2LCHARACTERISTIC;
                     switch (characteristic.CharType)
                     {
-                        case CHAR_TYPE.VALUE:       val = SingleValue.getValue<SingleValue>(dataFile, characteristic); break;
-                        case CHAR_TYPE.ASCII:       val = ASCIIValue.getValue<ASCIIValue>(dataFile, characteristic);break;
-                        case CHAR_TYPE.VAL_BLK:     val = ValBlkValue.getValue<ValBlkValue>(dataFile, characteristic);break;
-                        case CHAR_TYPE.CURVE:       val = CurveValue.getValue<CurveValue>(dataFile, characteristic);break;
-                        case CHAR_TYPE.MAP:         val = MapValue.getValue<MapValue>(dataFile, characteristic);break;
-                        case CHAR_TYPE.CUBOID:      val = CuboidValue.getValue<CuboidValue>(dataFile, characteristic);break;
-                        case CHAR_TYPE.CUBE_4:      val = Cube4Value.getValue<Cube4Value>(dataFile, characteristic);break;
-                        case CHAR_TYPE.CUBE_5:      val = Cube5Value.getValue<Cube5Value>(dataFile, characteristic);break;
+                        case CHAR_TYPE.VALUE:       val = CharacteristicValue.getValue<SingleValue>(dataFile, characteristic); break;
+                        case CHAR_TYPE.ASCII:       val = CharacteristicValue.getValue<ASCIIValue>(dataFile, characteristic);break;
+                        case CHAR_TYPE.VAL_BLK:     val = CharacteristicValue.getValue<ValBlkValue>(dataFile, characteristic);break;
+                        case CHAR_TYPE.CURVE:       val = CharacteristicValue.getValue<CurveValue>(dataFile, characteristic);break;
+                        case CHAR_TYPE.MAP:         val = CharacteristicValue.getValue<MapValue>(dataFile, characteristic);break;
+                        case CHAR_TYPE.CUBOID:      val = CharacteristicValue.getValue<CuboidValue>(dataFile, characteristic);break;
+                        case CHAR_TYPE.CUBE_4:      val = CharacteristicValue.getValue<Cube4Value>(dataFile, characteristic);break;
+                        case CHAR_TYPE.CUBE_5:      val = CharacteristicValue.getValue<Cube5Value>(dataFile, characteristic);break;
                         // Any characteristic type not listed here stops the whole export with an
                         // exception, rather than skipping that one entry.
                         default: throw new NotSupportedException(characteristic.CharType.ToString());
@@ -81,7 +81,7 @@ namespace bravelia.ASAP2.Values
                 values.Add(CharacteristicValue.createValue(dataFile, characteristic));
             }
             var functions = ((A2LPROJECT)module.Parent).FuncDict.Values.Cast<A2LFUNCTION>();
-            description = CreateDescription(module, description);
+            description = addEPKMsg(module, description);
             return save(path, description, values, functions, addParameterDesc);
         }
 
@@ -96,7 +96,7 @@ namespace bravelia.ASAP2.Values
             {
                 // Any existing file is overwritten. The reader uses the same Encoding.Default, so
                 // text written here reads back with the same code page.
-                using (var sw = new StreamWriter(path, false, Encoding.Default, Constants.MB))
+                using (var sw = new StreamWriter(path, false, Encoding.Default, Constants.FILE_CACHE))
                 {
                     int num = 0;
 
@@ -456,7 +456,7 @@ namespace bravelia.ASAP2.Values
         {
             // The file is opened read-only and others may still read it. SequentialScan suits the
             // single forward pass.
-            using (var fs = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.Read, Constants.MB, FileOptions.SequentialScan))
+            using (var fs = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.Read, Constants.FILE_CACHE, FileOptions.SequentialScan))
             {
                 return open(fs, module);
             }
@@ -535,7 +535,7 @@ namespace bravelia.ASAP2.Values
                                 var values = new double[axesDigits.Length];
                                 for (int k = 0; k < axesDigits.Length; k++)
                                 {
-                                    values[k] = mtlbToDbl(axesDigits[k]);
+                                    values[k] = getDouble(axesDigits[k]);
                                 }
                                 // Axis lines are collected apart from the values and attached
                                 // after the whole file is read, so their order in the file does
@@ -546,7 +546,7 @@ namespace bravelia.ASAP2.Values
                     }
                     else
                     {
-                        getAxisDimension1(recordLayout, out var a2l_axisDescrs, out var exchangeable);
+                        getAxisInfoFromRecordLayout(recordLayout, out var a2l_axisDescrs, out var exchangeable);
                         var a2l_char = recordLayout as A2LCHARACTERISTIC;
                         ICharValue charValue; 
                         // Axis points records are not A2LCHARACTERISTIC. The null CharType then
@@ -555,7 +555,7 @@ namespace bravelia.ASAP2.Values
                         {
                             case CHAR_TYPE.VALUE:
                                 charValue = new SingleValue(a2l_char);
-                                charValue.Value = mtlbToDbl(match.Groups[2].Value);
+                                charValue.Value = getDouble(match.Groups[2].Value);
                                 break;
 
                             case CHAR_TYPE.ASCII:
@@ -579,7 +579,7 @@ namespace bravelia.ASAP2.Values
                                 var doubles1 = new double[digits.Length];
                                 for (int k = 0; k < digits.Length; k++)
                                 {
-                                    doubles1[k] = mtlbToDbl(digits[k]);
+                                    doubles1[k] = getDouble(digits[k]);
                                 }
                                 charValue.Value = doubles1;
                                 break;
@@ -588,7 +588,7 @@ namespace bravelia.ASAP2.Values
                                 charValue = new CurveValue(a2l_char);
                                 text = match.Groups[2].Value.Trim(ARRAY_CHAR);
                                 digits = text.Split(Constants.WS_DELIMITER);
-                                int num2 = getColumns(a2l_axisDescrs, exchangeable, 0, digits.Length);
+                                int num2 = getNoOfValuesToCopy(a2l_axisDescrs, exchangeable, 0, digits.Length);
                                 // If there is no valid column count, the value is recorded as
                                 // skipped with XAxisInvalid instead of being imported.
                                 if (num2 == 0)
@@ -606,7 +606,7 @@ namespace bravelia.ASAP2.Values
                                 var curve = new double[num2];
                                 for (int k = 0; k < digits.Length; k++)
                                 {
-                                    curve[k] = mtlbToDbl(digits[k]);
+                                    curve[k] = getDouble(digits[k]);
                                 }
                                 charValue.Value = curve;
                                 break;
@@ -631,7 +631,7 @@ namespace bravelia.ASAP2.Values
                                 {
                                     for (int k = 0; k < x2; k++)
                                     {
-                                        map[k, j3] = mtlbToDbl(digits[i3++]);
+                                        map[k, j3] = getDouble(digits[i3++]);
                                     }
                                 }
                                 charValue.Value = map;
@@ -656,7 +656,7 @@ namespace bravelia.ASAP2.Values
                                     {
                                         for (int k = 0; k < x2; k++)
                                         {
-                                            doubles2[k, j3, k2] = mtlbToDbl(digits[i3++]);
+                                            doubles2[k, j3, k2] = getDouble(digits[i3++]);
                                         }
                                     }
                                 }
@@ -685,7 +685,7 @@ namespace bravelia.ASAP2.Values
                                         {
                                             for (int k = 0; k < x2; k++)
                                             {
-                                                doubles3[k, j3, l, k2] = mtlbToDbl(digits[i3++]);
+                                                doubles3[k, j3, l, k2] = getDouble(digits[i3++]);
                                             }
                                         }
                                     }
@@ -720,7 +720,7 @@ namespace bravelia.ASAP2.Values
                                             {
                                                 for (int k = 0; k < x2; k++)
                                                 {
-                                                    doubles4[k, m, l, j3, k2] = mtlbToDbl(digits[i3++]);
+                                                    doubles4[k, m, l, j3, k2] = getDouble(digits[i3++]);
                                                 }
                                             }
                                         }
@@ -738,7 +738,7 @@ namespace bravelia.ASAP2.Values
                                 var doubles = new double[digits.Length];
                                 for (int k = 0; k < digits.Length; k++)
                                 {
-                                    doubles[k] = mtlbToDbl(digits[k]);
+                                    doubles[k] = getDouble(digits[k]);
                                 }
                                 charValue.Value = doubles;
                                 break;

@@ -75,7 +75,7 @@ namespace bravelia.ASAP2.Values
 
             foreach (A2LCHARACTERISTIC c in chars)
             {
-                values.Add(CharacteristicValue.createValue(dataFile, c, ValueObjectFormat.SCALE));
+                values.Add(CharacteristicValue.createValue(dataFile, c, ValueObjectFormat.Physical));
                 // Axis references are collected only for characteristic types at or after CUBOID
                 // in CHAR_TYPE order.
                 if (c.CharType < CHAR_TYPE.CUBOID)
@@ -102,11 +102,11 @@ namespace bravelia.ASAP2.Values
 
             foreach (A2LRECORD_LAYOUT_REF clref in calibRecLayRef)
             {
-                values.Add(CharacteristicValue.createValue(dataFile, clref, ValueObjectFormat.SCALE));
+                values.Add(CharacteristicValue.createValue(dataFile, clref, ValueObjectFormat.Physical));
             }
             
 
-            description = normalizeDescription(module, description);
+            description = addEPKMsg(module, description);
             return save(path, description, a2LSource, dataFile.SourceFilename, values, encoding, type, deviceNumber, onlyCurrentVariant, user, department, project, subject);
         }
 
@@ -364,7 +364,7 @@ namespace bravelia.ASAP2.Values
                                 switch (ct)
                                 {
                                     case CHAR_TYPE.VALUE:
-                                        value.Value = normalizeStringValue(valueStr);
+                                        value.Value = getDouble(valueStr);
                                         break;
                                     case CHAR_TYPE.ASCII:
                                         string[] ascii = valueStr.Split(Constants.WS_DELIMITER, StringSplitOptions.RemoveEmptyEntries);
@@ -381,12 +381,12 @@ namespace bravelia.ASAP2.Values
                                         double[] vals = new double[dimensions[1]];
                                         int j = 0;
                                         if (!string.IsNullOrEmpty(valueStr))
-                                            vals[j++] = normalizeStringValue(valueStr);
+                                            vals[j++] = getDouble(valueStr);
                                         for (; j < vals.Length; j++)
                                         {
                                             line = readValueLine(reader);
                                             var valParts = line.Split(delimiter);
-                                            vals[j] = normalizeStringValue(valParts[1].Trim());
+                                            vals[j] = getDouble(valParts[1].Trim());
                                         }
                                         value.Value = vals;
                                         break;
@@ -397,14 +397,14 @@ namespace bravelia.ASAP2.Values
                                         var vals2 = new double[dimensions[1], dimensions[0]];
                                         j = 0;
                                         if (!string.IsNullOrEmpty(valueStr))
-                                            vals2[0, j++] = normalizeStringValue(valueStr);
+                                            vals2[0, j++] = getDouble(valueStr);
                                         for (int k = 0; k < vals2.GetLength(1); k++)
                                         {
                                             for (int l = j; l < vals2.GetLength(0); l++)
                                             {
                                                 line = readValueLine(reader);
                                                 var valParts = line.Split(delimiter);
-                                                vals2[l, k] = normalizeStringValue(valParts[1].Trim());
+                                                vals2[l, k] = getDouble(valParts[1].Trim());
                                             }
                                             j = 0;
                                         }
@@ -417,7 +417,7 @@ namespace bravelia.ASAP2.Values
                                         var vals3 = new double[dimensions[2], dimensions[1], dimensions[0]];
                                         j = 0;
                                         if (!string.IsNullOrEmpty(valueStr))
-                                            vals3[0, 0, j++] = normalizeStringValue(valueStr);
+                                            vals3[0, 0, j++] = getDouble(valueStr);
                                         for (int k = 0; k < vals3.GetLength(2); k++)
                                         {
                                             for (int l = 0; l < vals3.GetLength(1); l++)
@@ -426,7 +426,7 @@ namespace bravelia.ASAP2.Values
                                                 {
                                                     line = readValueLine(reader);
                                                     var valParts = line.Split(delimiter);
-                                                    vals3[o, l, k] = normalizeStringValue(valParts[1].Trim());
+                                                    vals3[o, l, k] = getDouble(valParts[1].Trim());
                                                 }
                                                 j = 0;
                                             }
@@ -453,7 +453,7 @@ namespace bravelia.ASAP2.Values
                                             // A line whose letter does not match the expected axis
                                             // is consumed but not stored.
                                             if (valParts[0].Trim() == axisType)
-                                                value.AxisValue[i][j] = normalizeStringValue(valParts[1].Trim());
+                                                value.AxisValue[i][j] = getDouble(valParts[1].Trim());
                                         }
                                     }
                                 }
@@ -664,7 +664,7 @@ namespace bravelia.ASAP2.Values
             }
 
             if (value != null)
-                value.ValueFormat = ValueObjectFormat.SCALE;
+                value.ValueFormat = ValueObjectFormat.Physical;
 
             return value;
         }

@@ -35,7 +35,7 @@ namespace bravelia.ASAP2.Values
             }
             // Limits are applied only to internal-format values, so at a limit the value stops
             // moving.
-            if (mValueFormat == bravelia.Helpers.ValueObjectFormat.Internal)
+            if (mValueFormat == bravelia.Helpers.ValueObjectFormat.Physical)
             {
                 value = Math.Min(mCharacteristic.UpperLimit, Math.Max(mCharacteristic.LowerLimit, value));
             }
@@ -43,7 +43,7 @@ namespace bravelia.ASAP2.Values
             // false.
             if (value == (double)mValue) return false;
             mValue = value;
-            return CharacteristicValue.setValue(dataFile, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
+            return CharacteristicValue.setCharacteristicValue(dataFile, (A2LCHARACTERISTIC)mCharacteristic, this, criterionValues);
         }
 
         public override PasteResult pasteClipboardString(string cbString, IDataFile dataFile,

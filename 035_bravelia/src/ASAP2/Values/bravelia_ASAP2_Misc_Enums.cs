@@ -13,6 +13,19 @@ namespace bravelia.ASAP2.Values
         Binary
     }
 
+    /// <summary>
+    /// Record type of an Intel HEX line (the byte after the load offset).
+    /// </summary>
+    public enum HEX_LINE_RECORD_TYPE : byte
+    {
+        Data = 0,
+        End_Of_File = 1,
+        Extended_Segment_Address = 2,
+        Start_Segment_Address = 3,
+        Extended_Linear_Address = 4,
+        Start_Linear_Address = 5
+    }
+
     public enum MotorolaFileType
     {
         /// <summary>

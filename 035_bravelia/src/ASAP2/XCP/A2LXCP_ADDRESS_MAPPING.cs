@@ -67,26 +67,26 @@ namespace bravelia.ASAP2.XCP
 
         public A2LXCP_ADDRESS_MAPPING()
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
             Type = A2LType.ADDRESS_MAPPING;
         }
 
-        internal override void Write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = GetLevelIndent(this, true);
+            string text = getContextIndent(this, true);
             wr.WriteLine();
             // All three values go on one line in hex, separated by spaces, in the order
             // ParseParameter reads them back.
             writeValue(wr, text, null, toHex(SrcAddress) + " " + toHex(DstAddress) + " " + toHex(Length));
-            base.Write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_ADDRESS_MAPPING(int startLine) : base(startLine)
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
         }
 
-        internal override bool ParseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int num = startIndex;
             // Exactly three tokens are expected. Fewer than three makes the list indexer throw

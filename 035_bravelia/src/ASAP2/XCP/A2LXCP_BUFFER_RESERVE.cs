@@ -19,15 +19,15 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.BUFFER_RESERVE_EVENT;
         }
 
-        internal override void save(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getTabs(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             // The write order must match the read order in parseParameter, because nothing in the
             // output names the values.
             writeValue(wr, tab, null, _ODT_DAQ.ToString());
             writeValue(wr, tab, null, _ODT_STIM.ToString());
-            base.save(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         // node attributes
@@ -60,7 +60,7 @@ namespace bravelia.ASAP2.XCP
         }
 
 
-        internal override bool parseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             // Values above 255 are clamped, e.g. 300 becomes 255.

@@ -25,9 +25,9 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.writeToA2L(StreamWriter, int, int, HashSet{string})"/>
         /// </summary>
-        internal override void writeToA2L(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getIndent(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             // MAX_DLC is always written and never below 8. A stored 0 or 4 is written as 8, and 64
             // is written as 64.
@@ -50,7 +50,7 @@ namespace bravelia.ASAP2.XCP
                 writeValue(wr, tab, A2LC_SECONDARY_SAMPLE_POINT, SecondarySamplePoint.ToString());
             if (TransceiverDelayCompensation != XCP_TRANSCEIVER_DELAY_COMPENSATION.NotSet)
                 writeValue(wr, tab, A2LC_TRANSCEIVER_DELAY_COMPENSATION, TransceiverDelayCompensation.ToString());
-            base.writeToA2L(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         /// <summary>
@@ -185,7 +185,7 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.parseNode(A2LParser, ref List{string}, int)"/>
         /// </summary>
-        internal override bool parseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             // Tokens may come in any order. Unknown tokens are skipped one at a time, and each
@@ -219,10 +219,10 @@ namespace bravelia.ASAP2.XCP
                         break;
                     case A2LC_SYNC_EDGE:
                         // The enum keywords read the next token as the enum value.
-                        SyncEdge = parameterList[idx++].toEnum<XCP_SYNCEDGE>(parser, this, false);
+                        SyncEdge = parameterList[idx++].parseEnum<XCP_SYNCEDGE>(parser, this, false);
                         break;
                     case A2LC_TRANSCEIVER_DELAY_COMPENSATION:
-                        TransceiverDelayCompensation = parameterList[idx++].toEnum<XCP_TRANSCEIVER_DELAY_COMPENSATION>(parser, this, false);
+                        TransceiverDelayCompensation = parameterList[idx++].parseEnum<XCP_TRANSCEIVER_DELAY_COMPENSATION>(parser, this, false);
                         break;
                     // This is a flag keyword, so no value token is consumed.
                     case A2LC_MAX_DLC_REQUIRED:

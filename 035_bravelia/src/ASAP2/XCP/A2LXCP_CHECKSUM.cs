@@ -92,16 +92,16 @@ namespace bravelia.ASAP2.XCP
 
         public A2LXCP_CHECKSUM()
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
             // Both constructors set this default, so new and parsed nodes agree with the
             // DefaultValue attribute.
             maxBlockSize = uint.MaxValue;
             Type = A2LType.CHECKSUM;
         }
 
-        internal override void Write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = GetLevelIndent(this, true);
+            string text = getContextIndent(this, true);
             wr.WriteLine();
             // Enum value 0 counts as "not set" and produces no checksum token.
             if (CheckSum != 0)
@@ -121,16 +121,16 @@ namespace bravelia.ASAP2.XCP
             {
                 write(wr, text, true, A2LC_MTA_BLOCK_SIZE_ALIGN, MTABlockSizeAlign.ToString());
             }
-            base.Write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_CHECKSUM(int startLine) : base(startLine)
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
             maxBlockSize = uint.MaxValue;
         }
 
-        internal override bool ParseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int num = startIndex;
             while (num < parameterList.Count)
@@ -145,7 +145,7 @@ namespace bravelia.ASAP2.XCP
                         // Removes the four-character "XCP_" prefix that Write adds before the
                         // checksum type name.
                         string xmlEnum3 = parameterList[num - 1].Substring(4, parameterList[num - 1].Length - 4);
-                        CheckSum = xmlEnum3.fromXmlEnumValue<ChecksumType>(parser, this, false);
+                        CheckSum = xmlEnum3.parseEnum<ChecksumType>(parser, this, false);
                         break;
                     }
                     // The MAX, EXT/DLL and MTA keywords take the following token as their value,

@@ -136,13 +136,13 @@ namespace bravelia.ASAP2.XCP
 
         public A2LXCP_CLOCK()
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
             Type = A2LType.CLOCK;
         }
 
-        internal override void Write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = GetLevelIndent(this, true);
+            string text = getContextIndent(this, true);
             wr.WriteLine();
             StringBuilder stringBuilder = new StringBuilder();
             byte[] array = UUID;
@@ -163,15 +163,15 @@ namespace bravelia.ASAP2.XCP
             writeValue(wr, text, null, Quality.ToString());
             writeValue(wr, text, null, MaxTimestmampValueBeforeWraparound.ToString());
             writeValue(wr, text, null, Epoch.ToString());
-            base.Write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_CLOCK(int startLine) : base(startLine)
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
         }
 
-        internal override bool ParseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int num = startIndex;
             for (int i = 0; i < UUID.Length; i++)
@@ -180,12 +180,12 @@ namespace bravelia.ASAP2.XCP
             }
             // After the UUID bytes, the remaining six tokens are read strictly by position with no
             // keywords, so a missing or extra token shifts every later field.
-            Mode = parameterList[num++].fromXmlEnumValue<XCP_CLOCK_MODE>(parser, this, false);
-            Readability = parameterList[num++].fromXmlEnumValue<XCP_CLOCK_READABILITY>(parser, this, false);
-            Feature = parameterList[num++].fromXmlEnumValue<XCP_CLOCK_SYNC_FEATURE>(parser, this, false);
+            Mode = parameterList[num++].parseEnum<XCP_CLOCK_MODE>(parser, this, false);
+            Readability = parameterList[num++].parseEnum<XCP_CLOCK_READABILITY>(parser, this, false);
+            Feature = parameterList[num++].parseEnum<XCP_CLOCK_SYNC_FEATURE>(parser, this, false);
             Quality = Math.Min((byte)parameterList[num++].parse2IntVal(), (byte)255);
             MaxTimestmampValueBeforeWraparound = (ulong)parameterList[num++].parse2IntVal();
-            Epoch = parameterList[num++].fromXmlEnumValue<XCP_CLOCK_EPOCH>(parser, this, false);
+            Epoch = parameterList[num++].parseEnum<XCP_CLOCK_EPOCH>(parser, this, false);
             return true;
         }
     }

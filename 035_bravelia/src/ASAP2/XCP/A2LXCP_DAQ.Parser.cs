@@ -5,15 +5,18 @@ using bravelia.Helpers;
 
 namespace bravelia.ASAP2.XCP
 {
-    public sealed partial class A2LXCP_DAQ : A2LXCP_NODE, IParsable
+    public sealed partial class A2LXCP_DAQ : A2LXCP_NODE, ParserInterfaces.IA2LRefBuilder
     {
         internal A2LXCP_DAQ(int startLine) : base(startLine) { }
+
+        /// <summary>Merges a global and a local DAQ (see A2LXCP_NODE).</summary>
+        internal A2LXCP_DAQ(A2LXCP_DAQ global, A2LXCP_DAQ local) : base(global, local) { }
 
         /// <summary>
         /// Expects at least the ten positional values in this order. Fewer makes the list indexer
         /// throw. Optional keywords may follow.
         /// </summary>
-        internal override bool processParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             Mode = Helpers.Extensions.parseEnum<XCP_DAQ_MODE>(parameterList[idx++], parser, this, false);
@@ -119,7 +122,7 @@ namespace bravelia.ASAP2.XCP
         /// Rebuilds DAQAndEvtMap so each DAQ or DAQ_STIM event gets up to MaxDAQList lists. Lists
         /// fixed to that event come first, then unbound ones, then generated ones in dynamic mode.
         /// </summary>
-        void IParsable.OnParsed(A2LParser parser)
+        void ParserInterfaces.IA2LRefBuilder.buildRefs(A2LParser parser)
         {
             // A dynamic configuration sets no upper bound on list numbers, while a static one uses
             // MaxDAQ.

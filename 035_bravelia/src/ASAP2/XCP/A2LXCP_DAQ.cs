@@ -11,9 +11,9 @@ namespace bravelia.ASAP2.XCP
         /// reordering either side breaks the round trip. Optional keywords follow, and only those
         /// holding a set value are written.
         /// </summary>
-        internal override void writeCode(System.IO.StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(System.IO.StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = getIndent(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, prefix, null, Mode.ToString());
             writeValue(wr, prefix, null, toHex(MaxDAQ));
@@ -68,7 +68,7 @@ namespace bravelia.ASAP2.XCP
                 write(wr, prefix, false, A2LC_CPU_LOAD_MAX_TOTAL, toDec(CpuLoadMaxTotal));
             if (CoreLoadMaxTotal > 0)
                 write(wr, prefix, false, A2LC_CORE_LOAD_MAX_TOTAL, toDec(CoreLoadMaxTotal));
-            base.writeCode(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
     }
 }

@@ -21,9 +21,9 @@ namespace bravelia.ASAP2.XCP
                 Events = (ushort[])node.Events.Clone();
         }
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string ind = getIndentationStr(this, true);
+            string ind = getContextIndent(this, true);
             wr.WriteLine();
             if (Events != null && Events.Length > 0)
             {
@@ -32,7 +32,7 @@ namespace bravelia.ASAP2.XCP
                     wr.WriteLine(String.Format("{0}{1} {2}", ind, A2LC_EVENT, evt));
                 }
             }
-            base.write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_DAQ_EVENT(int startLine) :
@@ -46,9 +46,9 @@ namespace bravelia.ASAP2.XCP
         public ushort[] Events
         { get; set; }
 
-        internal override bool parseKeyword(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.parseKeyword(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             // A name equal to the variable keyword has no fixed event list. The name comparison
             // ignores case unless parsing is strict.
             if(this.Name.Equals(A2LC_VARIABLE,

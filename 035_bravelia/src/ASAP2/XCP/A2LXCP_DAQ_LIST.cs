@@ -144,6 +144,12 @@ namespace bravelia.ASAP2.XCP
             }
         }
 
+        /// <summary>
+        /// Set for the lists the DAQ node creates for dynamic DAQ, which the file does not hold.
+        /// </summary>
+        [XmlIgnore, Browsable(false)]
+        public bool Generated { get; set; }
+
         [XmlIgnore]
         [DefaultValue(true)]
         [Description("Used from the XCPMaster to mark as available for online measuring.")]
@@ -177,9 +183,9 @@ namespace bravelia.ASAP2.XCP
             }
         }
 
-        internal override void Write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = GetLevelIndent(this, true);
+            string text = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, text, null, DAQNo.ToString());
             // List type 0 is treated as the default and is not written.
@@ -204,12 +210,12 @@ namespace bravelia.ASAP2.XCP
             {
                 writeValue(wr, text, null, A2LC_PACKED_MODE_SUPPORTED);
             }
-            base.Write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         public A2LXCP_DAQ_LIST()
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
             eventFixed = ushort.MaxValue;
             active = true;
             Type = A2LType.DAQ_LIST;
@@ -217,12 +223,12 @@ namespace bravelia.ASAP2.XCP
 
         internal A2LXCP_DAQ_LIST(int startLine) : base(startLine)
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
             eventFixed = ushort.MaxValue;
             active = true;
         }
 
-        internal override bool ParseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int num = startIndex;
             // The first token is always the list number. The rest are keyword/value pairs or flags
@@ -233,7 +239,7 @@ namespace bravelia.ASAP2.XCP
                 switch (parameterList[num++])
                 {
                     case A2LC_DAQ_LIST_TYPE:
-                        DAQListType = parameterList[num++].fromXmlEnumValue<XCP_DAQ_LIST_TYPE>(parser, this, false);
+                        DAQListType = parameterList[num++].parseEnum<XCP_DAQ_LIST_TYPE>(parser, this, false);
                         break;
                     case A2LC_MAX_ODT:
                         // Values above 255 are clamped, e.g. 300 becomes 255. The same applies to

@@ -26,9 +26,9 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.writeToA2L(StreamWriter, int, int, HashSet{string})"/>
         /// </summary>
-        internal override void writeToA2L(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getIndent(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             // The DAQ list number is written first and without a keyword, because the parser takes
             // the first token as that number.
@@ -45,7 +45,7 @@ namespace bravelia.ASAP2.XCP
                     break;
             }
 
-            base.writeToA2L(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         /// <summary>
@@ -95,7 +95,7 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.parseNode(A2LParser, ref List{string}, int)"/>
         /// </summary>
-        internal override bool parseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             // The first token is always the DAQ number; the cast keeps its low 16 bits.

@@ -28,9 +28,9 @@ namespace bravelia.ASAP2.XCP
             endpointNo = byte.MaxValue; // not set
             Type = A2LType.DAQ_LIST_USB_ENDPOINT;
         }
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string spaces = toString(this, true);
+            string spaces = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, spaces, null, toHex(DAQNo));
             // Only IN and OUT produce a line. For any other endpoint type, only the DAQ number is
@@ -44,7 +44,7 @@ namespace bravelia.ASAP2.XCP
                     writeValue(wr, spaces, null, string.Format("FIXED_OUT {0}", EPNo));
                     break;
             }
-            base.write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
         internal A2LXCP_DAQ_LIST_USB_ENDPOINT(int startLine) : base(startLine)
         {
@@ -64,7 +64,7 @@ namespace bravelia.ASAP2.XCP
         [Category("Data")]
         [DefaultValue(XCP_ENDPOINT.NotSet)]
         public XCP_ENDPOINT EPType { get => endpointType; set => endpointType = value; }
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // This value is masked, not clamped: 0x10002 becomes 2.
@@ -76,7 +76,7 @@ namespace bravelia.ASAP2.XCP
                 // prefix written above before enum conversion.
                 if (parameterList[index++].Length >= 6)
                 {
-                    EPType = parameterList[index - 1].Substring(6).toEnum<XCP_ENDPOINT>(parser, this, false);
+                    EPType = parameterList[index - 1].Substring(6).parseEnum<XCP_ENDPOINT>(parser, this, false);
                     switch (EPType)
                     {
                         case XCP_ENDPOINT.IN:

@@ -25,9 +25,9 @@ namespace bravelia.ASAP2.XCP
         /// Writes the values as decimal, each through its own writeValue call, before the base
         /// content, in the order parseParameter reads them.
         /// </summary>
-        internal override void save(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getTabs(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, tab, null, DAQMemoryLimit.ToString());
             writeValue(wr, tab, null, DAQSize.ToString());
@@ -35,7 +35,7 @@ namespace bravelia.ASAP2.XCP
             writeValue(wr, tab, null, ODTEntrySize.ToString());
             writeValue(wr, tab, null, ODTDAQBufferElementSize.ToString());
             writeValue(wr, tab, null, ODTSTIMBufferElementSize.ToString());
-            base.save(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         // node attributes
@@ -126,7 +126,7 @@ namespace bravelia.ASAP2.XCP
             }
         }
 
-        internal override bool parseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             // The limit goes through Math.Min against the 32-bit maximum before the cast to uint.

@@ -16,15 +16,15 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.MEMORY_ACCESS;
         }
 
-        internal override void save(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getTabs(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             // The prefixes are added here and stripped on parsing, so the enum names must equal
             // the text after "READ_ACCESS_" or "WRITE_ACCESS_".
             writeValue(wr, tab, null, "READ_ACCESS_" + ReadAccess.ToString());
             writeValue(wr, tab, null, "WRITE_ACCESS_" + WriteAccess.ToString());
-            base.save(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         // node attributes
@@ -49,15 +49,15 @@ namespace bravelia.ASAP2.XCP
             set { m_WriteAccess = value; }
         }
 
-        internal override bool parseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             // Skips the 12 characters of "READ_ACCESS_", e.g. "READ_ACCESS_NOT_ALLOWED" gives
             // "NOT_ALLOWED". The prefix is not checked, and a token shorter than 12 characters
             // makes Substring throw.
-            ReadAccess = parameterList[idx++].Substring(12).getEnum<XCP_MEMORY_ACCESS>(parser, this, false);
+            ReadAccess = parameterList[idx++].Substring(12).parseEnum<XCP_MEMORY_ACCESS>(parser, this, false);
             // Skips the 13 characters of "WRITE_ACCESS_". The same position rule applies.
-            WriteAccess = parameterList[idx++].Substring(13).getEnum<XCP_MEMORY_ACCESS>(parser, this, false);
+            WriteAccess = parameterList[idx++].Substring(13).parseEnum<XCP_MEMORY_ACCESS>(parser, this, false);
             return true;
         }
     }

@@ -21,9 +21,9 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.STATE;
         }
 
-        internal override void save(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getTabs(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             // Same order as parseParameter. The name is escaped on output, while parsing stores
             // the token as it comes.
@@ -33,7 +33,7 @@ namespace bravelia.ASAP2.XCP
             writeValue(wr, tab, null, DAQ.ToString());
             writeValue(wr, tab, null, STIM.ToString());
             writeValue(wr, tab, null, PGM.ToString());
-            base.save(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         // node attributes
@@ -92,7 +92,7 @@ namespace bravelia.ASAP2.XCP
             set { _PGM = value; }
         }
 
-        internal override bool parseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             // Numbers above 255 are clamped to 255.
@@ -100,10 +100,10 @@ namespace bravelia.ASAP2.XCP
             StateName = parameterList[idx++];
             // The four resource states are read in the fixed order CAL_PAG, DAQ, STIM, PGM,
             // matching save.
-            CAL_PAG = parameterList[idx++].getEnum<XCP_RESOURCE_STATE>(parser, this, false);
-            DAQ = parameterList[idx++].getEnum<XCP_RESOURCE_STATE>(parser, this, false);
-            STIM = parameterList[idx++].getEnum<XCP_RESOURCE_STATE>(parser, this, false);
-            PGM = parameterList[idx++].getEnum<XCP_RESOURCE_STATE>(parser, this, false);
+            CAL_PAG = parameterList[idx++].parseEnum<XCP_RESOURCE_STATE>(parser, this, false);
+            DAQ = parameterList[idx++].parseEnum<XCP_RESOURCE_STATE>(parser, this, false);
+            STIM = parameterList[idx++].parseEnum<XCP_RESOURCE_STATE>(parser, this, false);
+            PGM = parameterList[idx++].parseEnum<XCP_RESOURCE_STATE>(parser, this, false);
             return true;
         }
     }

@@ -30,9 +30,9 @@ namespace bravelia.ASAP2.XCP
             alignment = XCP_ALIGNMENT._8_BIT;
             hostBufSize = 255;
         }
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string spaces = toString(this, true);
+            string spaces = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, spaces, null, toHex(EPNo));
             writeValue(wr, spaces, null, TransferType.ToString());
@@ -44,7 +44,7 @@ namespace bravelia.ASAP2.XCP
             writeValue(wr, spaces, null, "ALIGNMENT" + Alignment.ToString());
             if (HostBufferSize != 65535)
                 writeValue(wr, spaces, A2LC_RECOMMENDED_HOST_BUFSIZE, toHex(HostBufferSize));
-            base.write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
         internal A2LXCP_ENDPOINT(int startLine) : base(startLine)
         {
@@ -81,17 +81,17 @@ namespace bravelia.ASAP2.XCP
         [TypeConverter(typeof(TCHexType))]
         [DefaultValue(typeof(ushort), "0xFF")]
         public ushort HostBufferSize { get => hostBufSize; set => hostBufSize = value; }
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // Fixed fields are read by position in the order write emits them. Numbers above the
             // type range clamp; for example, a poll interval of 300 becomes 255.
             EPNo = (byte)Math.Min(bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]), 255L);
-            TransferType = parameterList[index++].toEnum<XCP_TRANSFER>(parser, this, false);
+            TransferType = parameterList[index++].parseEnum<XCP_TRANSFER>(parser, this, false);
             MaxPktSize = (ushort)Math.Min(bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]), 65535L);
             EPPollInterval = (byte)Math.Min(bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]), 255L);
-            Packing = parameterList[index++].Substring(16).toEnum<XCP_MESSAGE_PACKING>(parser, this, false);
-            Alignment = parameterList[index++].Substring(9).toEnum<XCP_ALIGNMENT>(parser, this, false);
+            Packing = parameterList[index++].Substring(16).parseEnum<XCP_MESSAGE_PACKING>(parser, this, false);
+            Alignment = parameterList[index++].Substring(9).parseEnum<XCP_ALIGNMENT>(parser, this, false);
             // Optional keywords are scanned up to, but excluding, the last parameter. Unknown ones
             // are skipped one token at a time.
             while (index < parameterList.Count - 1)

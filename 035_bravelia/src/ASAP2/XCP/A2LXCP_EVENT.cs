@@ -46,9 +46,9 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.EVENT;
         }
         
-        internal override void GenerateASAP2(StreamWriter wr, int  major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int  major, int minor, HashSet<string> filteredNodes)
         {
-            string indent = GetIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
             write(wr, indent, true, null, escapeStr(NameLong));
             write(wr, indent, true, null, escapeStr(NameShort));
@@ -92,7 +92,7 @@ namespace bravelia.ASAP2.XCP
                 if (CPU_LOAD_MAX > 0)
                     writeValue(wr, indent, A2LC_CPU_LOAD_MAX, toDec(CPU_LOAD_MAX));
             }
-            base.GenerateASAP2(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         /// <summary>
@@ -204,13 +204,13 @@ namespace bravelia.ASAP2.XCP
         [Description("Requires IF_DATA defined as XCPplus")]
         public float CPU_LOAD_MAX { get { return CpuLoadMaxField; } set { CpuLoadMaxField = value; } }
 
-        internal override bool ParseContent(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             var index = startIndex;
             NameLong = parameterList[index++]; // --> NAME_LONG
             NameShort = parameterList[index++]; // --> NAME_SHORT
             Id = (ushort)bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]); // --> EVENT_ID
-            DAQListType = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<XCP_DAQ_LIST_TYPE>(parameterList[index++], parser, this, false);
+            DAQListType = bravelia.ASAP2.Helpers.Extensions.parseEnum<XCP_DAQ_LIST_TYPE>(parameterList[index++], parser, this, false);
             // Byte fields are clamped rather than wrapped. For example, 1000 becomes 255.
             MaxDAQList = (byte)Math.Min(bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]), 255L); // --> MAX_DAQ_LIST
             TimeCycle = (byte)Math.Min(bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]), 255L);
@@ -231,7 +231,7 @@ namespace bravelia.ASAP2.XCP
                         COMPLEMENTARY_BYPASS_EVENT_CHANNEL_NUMBER = (ushort)Math.Min(bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]), 65535L);
                         break;
                     case A2LC_CONSISTENCY:
-                        Consistency = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<XCP_ADDRESS_MODE>(parameterList[index++], parser, this, false);
+                        Consistency = bravelia.ASAP2.Helpers.Extensions.parseEnum<XCP_ADDRESS_MODE>(parameterList[index++], parser, this, false);
                         break;
                     case A2LC_EVENT_COUNTER_PRESENT:
                         EVENT_COUNTER_PRESENT = true;
@@ -243,13 +243,13 @@ namespace bravelia.ASAP2.XCP
                         RELATED_EVENT_CHANNEL_NUMBER_FIXED = true;
                         break;
                     case A2LC_DTO_CTR_DAQ_MODE:
-                        this.DTO_CTR_DAQ_MODE = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<DTO_CTR_DAQ_MODE>(parameterList[index++], parser, this, false);
+                        this.DTO_CTR_DAQ_MODE = bravelia.ASAP2.Helpers.Extensions.parseEnum<DTO_CTR_DAQ_MODE>(parameterList[index++], parser, this, false);
                         break;
                     case A2LC_DTO_CTR_DAQ_MODE_FIXED:
                         this.DTO_CTR_DAQ_MODE_FIXED = true;
                         break;
                     case A2LC_DTO_CTR_STIM_MODE:
-                        this.DTO_CTR_STIM_MODE = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<DTO_CTR_STIM_MODE>(parameterList[index++], parser, this, false);
+                        this.DTO_CTR_STIM_MODE = bravelia.ASAP2.Helpers.Extensions.parseEnum<DTO_CTR_STIM_MODE>(parameterList[index++], parser, this, false);
                         break;
                     case A2LC_DTO_CTR_STIM_MODE_FIXED:
                         this.DTO_CTR_STIM_MODE_FIXED = true;

@@ -25,9 +25,9 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.writeToA2L(StreamWriter, int, int, HashSet{string})"/>
         /// </summary>
-        internal override void writeToA2L(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getIndent(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, tab, null, EvtNo.ToString());
             // A null or empty list writes no FIXED lines, only the event number.
@@ -40,7 +40,7 @@ namespace bravelia.ASAP2.XCP
                 }
             }
 
-            base.writeToA2L(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         /// <summary>
@@ -71,7 +71,7 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.parseNode(A2LParser, ref List{string}, int)"/>
         /// </summary>
-        internal override bool parseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             EvtNo = (ushort)parameterList[idx++].parse2IntVal();

@@ -23,9 +23,9 @@ namespace bravelia.ASAP2.XCP
             Events = new List<ushort>(node.Events);
         }
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string ind = getIndentationStr(this, true);
+            string ind = getContextIndent(this, true);
             wr.WriteLine();
             // The setter is public and may leave Events null, so null is skipped here.
             if (Events?.Count > 0)
@@ -35,7 +35,7 @@ namespace bravelia.ASAP2.XCP
                     wr.WriteLine(String.Format("{0}{1} {2}", ind, A2LC_EVENT, evt));
                 }
             }
-            base.write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_EVENT_LIST(int startLine) :
@@ -48,7 +48,7 @@ namespace bravelia.ASAP2.XCP
         public List<ushort> Events
         { get; set; }
 
-        internal override bool parseKeyword(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             // The bound keeps a value after every EVENT keyword. Contains drops duplicates while

@@ -24,15 +24,15 @@ namespace bravelia.ASAP2.XCP
         {
         }
 
-        internal override void GenerateASAP2(StreamWriter wr, int  major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int  major, int minor, HashSet<string> filteredNodes)
         {
-            string indent = GetIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, indent, null, TimeCycle.ToString());
             // The unit is written as its number so that ParseContent can read it back with the
             // same cast it uses for the cycle.
             writeValue(wr, indent, null, ((byte)TimeUnit).ToString());
-            base.GenerateASAP2(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         /// <summary>
@@ -55,7 +55,7 @@ namespace bravelia.ASAP2.XCP
         [XmlAttribute()]
         public XCP_TIMESTAMP_RESOLUTION TimeUnit { get { return TimeUnitField; } set { TimeUnitField = value; } }
 
-        internal override bool ParseContent(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             var index = startIndex;
             // Both values are required. A list shorter than two tokens from startIndex throws when

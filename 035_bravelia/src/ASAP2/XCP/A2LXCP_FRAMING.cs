@@ -22,15 +22,15 @@ namespace bravelia.ASAP2.XCP
         {
             Type = A2LType.FRAMING;
         }
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string spaces = toString(this, true);
+            string spaces = getContextIndent(this, true);
             wr.WriteLine();
             // These bytes are written in hex, but the property grid shows them in decimal because
             // they have no TCHexType converter.
             writeValue(wr, spaces, null, toHex(SYNC));
             writeValue(wr, spaces, null, toHex(ESC));
-            base.write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
         [XmlAttribute]
         [Category("Data")]
@@ -41,7 +41,7 @@ namespace bravelia.ASAP2.XCP
         internal A2LXCP_FRAMING(int startLine) : base(startLine)
         {
         }
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // Only the low byte is kept, so 0x1AB becomes 0xAB. Parameters past the second are

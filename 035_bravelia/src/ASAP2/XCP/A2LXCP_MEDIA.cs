@@ -36,9 +36,9 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.XCP_ON_SxI;
         }
 
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = getPrefix(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             // Version is written in hex and baud rate in decimal; parse reads both back through
             // parse2IntVal.
@@ -77,7 +77,7 @@ namespace bravelia.ASAP2.XCP
             }
             // Own values are written before the base output, so the fixed fields precede any child
             // nodes.
-            base.write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_ON_SxI(int startLine) : base(startLine)
@@ -164,7 +164,7 @@ namespace bravelia.ASAP2.XCP
 
         #region Protected Methods
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             // Version and baud rate are positional. They must be the first two tokens, in the same
@@ -415,12 +415,29 @@ namespace bravelia.ASAP2.XCP
         {
         }
 
+        /// <summary>
+        /// Builds a node from the global settings and the local ones of a transport layer: each
+        /// property the local node sets (other than a new node's value) wins, the others come
+        /// from the global node.
+        /// </summary>
+        protected internal A2LXCP_NODE(A2LXCP_NODE global, A2LXCP_NODE local) : base(local, global.Parent)
+        {
+            var fresh = System.Activator.CreateInstance(GetType());
+            foreach (var p in GetType().GetProperties(System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance))
+            {
+                if (!p.CanRead || !p.CanWrite || p.GetIndexParameters().Length > 0 || !typeof(A2LXCP_NODE).IsAssignableFrom(p.DeclaringType))
+                    continue;
+                object localValue = p.GetValue(local);
+                p.SetValue(this, Equals(localValue, p.GetValue(fresh)) ? p.GetValue(global) : localValue);
+            }
+        }
+
         #endregion
 
 
         #region Protected Methods
 
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             // The base node accepts its parameters without consuming any.
             return true;

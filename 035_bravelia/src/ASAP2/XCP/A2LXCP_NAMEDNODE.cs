@@ -22,9 +22,9 @@ namespace bravelia.ASAP2.XCP
             Name = node.Name;
         }
 
-        internal override void writeType(StreamWriter wr)
+        internal override void beginWrite(StreamWriter wr)
         {
-            base.writeType(wr);
+            base.beginWrite(wr);
             // The name sits on the keyword's line, separated by a single space.
             wr.Write(" " + this.Name);
         }
@@ -39,9 +39,9 @@ namespace bravelia.ASAP2.XCP
         [Category("Data"), Description("The unique name of the A2LXCP_NAMEDNODE.")]
         public sealed override string Name { get; set; }
 
-        internal override bool parseKeyword(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            base.parseKeyword(parser, ref parameterList, startIndex);
+            base.parseParameterList(parser, ref parameterList, startIndex);
             // The base class parses first, and the name is then taken from the first parameter at
             // startIndex.
             this.Name = parameterList[startIndex];

@@ -30,9 +30,9 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.writeToA2L(StreamWriter, int, int, HashSet{string})"/>
         /// </summary>
-        internal override void writeToA2L(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getIndent(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, tab, null, ODTNo.ToString());
             if (ODTEntries?.Count > 0)
@@ -45,7 +45,7 @@ namespace bravelia.ASAP2.XCP
                     write(wr, tab, false, A2LC_ODT_ENTRY, $"{item.OdtEntryNo} 0x{item.Address:X} 0x{item.AddressExtension:X} 0x{item.Size:X} 0x{item.BitOffset:X}");
                 }
             }
-            base.writeToA2L(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         /// <summary>
@@ -72,7 +72,7 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.parseNode(A2LParser, ref List{string}, int)"/>
         /// </summary>
-        internal override bool parseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             ODTNo = (byte)parameterList[idx++].parse2IntVal();

@@ -35,72 +35,72 @@ namespace bravelia.ASAP2.XCP
 
         /// <summary>CAN id RESP [0xffffffff = NOT SET].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data)]
+        [Category(Constants.CATData)]
         [TypeConverter(typeof(TCHexType)), DefaultValue(typeof(uint), "0xFFFFFFFF")]
         public uint CANIDResp { get { return _CANIDResp; } set { _CANIDResp = value; } }
         /// <summary>CAN id CMD [0xffffffff = NOT SET].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data)]
+        [Category(Constants.CATData)]
         [TypeConverter(typeof(TCHexType)), DefaultValue(typeof(uint), "0xFFFFFFFF")]
         public uint CANIDCmd { get { return _CANIDCmd; } set { _CANIDCmd = value; } }
         /// <summary>All CAN id's of all slaves on the bus are incremental like id_slave_n = id_master + 1.</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data)]
+        [Category(Constants.CATData)]
         public bool CANIDMasterIncremental { get { return _CANIDMasterIncremental; } set { _CANIDMasterIncremental = value; } }
         /// <summary>CAN id Broadcast.</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data)]
+        [Category(Constants.CATData)]
         [TypeConverter(typeof(TCHexType)), DefaultValue(typeof(uint), "0xFFFFFFFF")]
         public uint CANIDBroadcast { get { return _CANIDBroadcast; } set { _CANIDBroadcast = value; } }
         /// <summary>CAN id ID_MASTER_GET_DAQ_CLOCK_MULTICAST [0xffffffff = NOT SET].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data)]
+        [Category(Constants.CATData)]
         [TypeConverter(typeof(TCHexType)), DefaultValue(typeof(uint), "0xFFFFFFFF")]
         public uint CANIDGetDAQClockMulticast { get { return _CANIDGetDAQClockMulticast; } set { _CANIDGetDAQClockMulticast = value; } }
         /// <summary>CAN bitrate [Hz].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data)]
+        [Category(Constants.CATData)]
         public uint Baudrate { get; set; }
         /// <summary>Sample point receiver [% complete bit time].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data)]
+        [Category(Constants.CATData)]
         [DefaultValue(typeof(byte), "0"), Description("Sample point receiver [% complete bit time].")]
         public byte SamplePoint { get { return _SamplePoint; } set { _SamplePoint = value; } }
         /// <summary>Sampling of the DAQ list [SAMPLE_1_S = single sampling or SAMPLE 3 S = multiple sampling].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data)]
+        [Category(Constants.CATData)]
         [DefaultValue(XCP_DAQ_LIST_CAN_SAMPLE_RATE.NotSet)]
         public XCP_DAQ_LIST_CAN_SAMPLE_RATE SampleRate { get; set; }
         /// <summary>BTL_CYCLES [slots per bit time].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data), Description("BTL_CYCLES [slots per bit time].")]
+        [Category(Constants.CATData), Description("BTL_CYCLES [slots per bit time].")]
         [DefaultValue(typeof(byte), "0")]
         public byte BTLCycles { get { return _bTLCycles; } set { _bTLCycles = value; } }
         /// <summary>SJW.</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data), Description("length synchr. segment [BTL_CYCLES].")]
+        [Category(Constants.CATData), Description("length synchr. segment [BTL_CYCLES].")]
         [DefaultValue(typeof(byte), "0")]
         public byte SJW { get { return _SJW; } set { _SJW = value; } }
         /// <summary>OPTIONAL Master to slave frames always to have DLC = MAX_DLC_for CAN - FD(only VALID if both MAX_DLC_REQUIRED AND ON_CAN_FD set).</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data), Description("Master to slave frames always to have DLC = MAX_DLC_for CAN - FD.")]
+        [Category(Constants.CATData), Description("Master to slave frames always to have DLC = MAX_DLC_for CAN - FD.")]
         [DefaultValue(false)]
         public bool MaxDLCRequired { get { return _MaxDLCRequired; } set { _MaxDLCRequired = value; } }
         /// <summary>OPTIONAL rx edge of CAN receiver for synchronisation [DOMINANT_EDGE | RECESSIVE_EDGE | BOTH_EDGES].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data), DefaultValue(XCP_SYNCEDGE.NotSet)]
+        [Category(Constants.CATData), DefaultValue(XCP_SYNCEDGE.NotSet)]
         public XCP_SYNCEDGE SyncEdge { get { return _SyncEdge; } set { _SyncEdge = value; } }
         /// <summary>If the optional keyword is present this indicates that 32 bit CAN identifiers may be segmented across multiple DAQ lists if enough ODT entries are left in a DAQ list.</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data), DefaultValue(false)]
+        [Category(Constants.CATData), DefaultValue(false)]
         public bool MeasurementSplitAllowed { get { return _bStimAllowed; } set { _bStimAllowed = value; } }
         /// <summary>True if all slaves for broad cast.</summary>
         [Browsable(false)]
         public bool RequestIDsByBroadcast => (_CANIDCmd == 0xffffffff || _CANIDResp == 0xffffffff) && _CANIDBroadcast != 0xffffffff;
         /// <summary>Writes the configuration to stream.</summary>
-        internal override void writeToStream(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string node_name = getNodeName(this, true);
+            string node_name = getContextIndent(this, true);
             wr.WriteLine();
             // Only the version is positional here, with no port as on Ethernet. parseParameters
             // reads it as the first parameter.
@@ -144,7 +144,7 @@ namespace bravelia.ASAP2.XCP
                 write(wr, node_name, true, A2LC_TRANSPORT_LAYER_INSTANCE, TransportLayerInstance);
             foreach (var optCmd in OptionalTLCmds)
                 writeValue(wr, node_name, A2LC_OPTIONAL_CMD, optCmd);
-            base.writeToStream(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
         /// <summary> Initializes a new instance of the <see cref="A2LXCP_ON_CAN"/> class.</summary>
         public A2LXCP_ON_CAN()
@@ -178,7 +178,7 @@ namespace bravelia.ASAP2.XCP
             Childs = src.Childs;
         }
         /// <summary>Reads the configuration from stream.</summary>
-        internal override bool parseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             Version = (ushort)parameterList[index++].parse2IntVal();

@@ -12,32 +12,32 @@ namespace bravelia.ASAP2.XCP
     {
         /// <summary>Ethernet port to connect to [1,65535].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data), Description("The ethernet port to connect to.")]
+        [Category(Constants.CATData), Description("The ethernet port to connect to.")]
         public ushort Port { get; set; }
         /// <summary>Ethernet address to connect to [max. 15 chars].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data), Description("The ethernet address to connect to. May be an IP(V4) address or a host name.")]
+        [Category(Constants.CATData), Description("The ethernet address to connect to. May be an IP(V4) address or a host name.")]
         public string Address { get; set; }
         /// <summary>IP(V6) address.</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data), Description("IPV6 address.")]
+        [Category(Constants.CATData), Description("IPV6 address.")]
         public string IPV6 { get; set; }
         /// <summary>Ethernet name to connect to [max. 15 chars].</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data), Description("The ethernet host to connect to.")]
+        [Category(Constants.CATData), Description("The ethernet host to connect to.")]
         public string HostName { get; set; }
         /// <summary>Network speed which is the base for MAX_BUS_LOAD in Mbit.</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data_XCPpLus), DefaultValue(typeof(uint), "0"), Description("Network speed which is the base for MAX_BUS_LOAD in Mbit.")]
+        [Category(Constants.CATDataXCPplus), DefaultValue(typeof(uint), "0"), Description("Network speed which is the base for MAX_BUS_LOAD in Mbit.")]
         public uint MaxBitRate { get; set; }
         /// <summary>Defines the XCP on UDP/TCP packet alignment if not NotSet.</summary>
         [Browsable(true), XmlAttribute]
-        [Category(A2LNODE.PropGroup_Data_XCPpLus), DefaultValue(XCP_PACKET_ALIGMENT.NotSet)]
+        [Category(Constants.CATDataXCPplus), DefaultValue(XCP_PACKET_ALIGMENT.NotSet)]
         public XCP_PACKET_ALIGMENT PacketAlignment { get; set; } = XCP_PACKET_ALIGMENT.NotSet;
         /// <summary>Writes the configuration to stream.</summary>
-        internal override void writeToStream(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string node_name = getNodeName(this, true);
+            string node_name = getContextIndent(this, true);
             wr.WriteLine();
             // Version and port are written without keywords and in this order, because
             // parseParameters reads the first two parameters by position.
@@ -59,7 +59,7 @@ namespace bravelia.ASAP2.XCP
             foreach (var optCmd in OptionalTLCmds)
                 writeValue(wr, node_name, A2LC_OPTIONAL_CMD, optCmd);
             // The base class writes its own content after the Ethernet parameters.
-            base.writeToStream(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
         /// <summary> Initializes a new instance of the <see cref="A2LXCP_ON_ETHERNET"/> class.</summary>
         protected A2LXCP_ON_ETHERNET() : base() { }
@@ -73,7 +73,7 @@ namespace bravelia.ASAP2.XCP
             Port = src.Port;
         }
         /// <summary>Reads the configuration from stream.</summary>
-        internal override bool parseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // The first two parameters are positional. The ushort casts keep only the low 16 bits

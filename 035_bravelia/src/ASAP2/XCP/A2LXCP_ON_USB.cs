@@ -30,9 +30,9 @@ namespace bravelia.ASAP2.XCP
             alternateSettingNo = byte.MaxValue; // not set
             Type = A2LType.XCP_ON_USB;
         }
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string spaces = toString(this, true);
+            string spaces = getContextIndent(this, true);
             wr.WriteLine();
             // The first five values are positional and must stay in the order parse reads them.
             writeValue(wr, spaces, null, toHex(Version));
@@ -48,7 +48,7 @@ namespace bravelia.ASAP2.XCP
                 write(wr, spaces, true, A2LC_TRANSPORT_LAYER_INSTANCE, TransportLayerInstance);
             foreach (string tlsubCmd in OptionalTLCmds)
                 writeValue(wr, spaces, A2LC_OPTIONAL_TL_SUBCMD, tlsubCmd);
-            base.write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_ON_USB(int startLine) : base(startLine)
@@ -91,7 +91,7 @@ namespace bravelia.ASAP2.XCP
         [XmlAttribute]
         [Category("Data")]
         public string InterfaceDescriptor { get => interfaceDescriptor; set => interfaceDescriptor = value; }
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // Numbers above the type range clamp to its maximum; for example, a vendor ID of 70000
@@ -102,7 +102,7 @@ namespace bravelia.ASAP2.XCP
             NumberOfIF = (byte)Math.Min(bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]), 255L);
             // Substring(11) must equal the length of the A2LC_HEADER_LEN_ prefix that write puts
             // before the enum name.
-            HeaderLen = parameterList[index++].Substring(11).toEnum<XCP_HEADER_LEN>(parser, this, false); 
+            HeaderLen = parameterList[index++].Substring(11).parseEnum<XCP_HEADER_LEN>(parser, this, false); 
             while (index < parameterList.Count - 1)
             {
                 // An unrecognized keyword advances one token and is otherwise ignored. The last

@@ -88,29 +88,29 @@ namespace bravelia.ASAP2.XCP
 
         public A2LXCP_PAGE()
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
             Type = A2LType.PAGE;
         }
 
-        internal override void Write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
             // Write and ParseParameter use the same fixed value order and the same token prefixes,
             // so a change to one must be matched in the other.
-            string text = GetLevelIndent(this, true);
+            string text = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, text, null, toHex(PageNo));
             writeValue(wr, text, null, "ECU_ACCESS_" + AccessECU);
             writeValue(wr, text, null, "XCP_READ_ACCESS_" + AccessRead);
             writeValue(wr, text, null, "XCP_WRITE_ACCESS_" + AccessWrite);
-            base.Write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_PAGE(int startLine) : base(startLine)
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
         }
 
-        internal override bool ParseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int num = startIndex;
             // Page numbers above 255 are clamped to 255 instead of wrapping, e.g. 300 is stored as
@@ -119,13 +119,13 @@ namespace bravelia.ASAP2.XCP
             // Skips the 11-character "ECU_ACCESS_" prefix that Write puts in front of the enum
             // name. A shorter token throws ArgumentOutOfRangeException.
             string str = parameterList[num++].Substring(11);
-            AccessECU = str.fromXmlEnumValue<XCP_ECU_ACCESS>(parser, this, false);
+            AccessECU = str.parseEnum<XCP_ECU_ACCESS>(parser, this, false);
             // Skips the 16-character "XCP_READ_ACCESS_" prefix written by Write.
             string str2 = parameterList[num++].Substring(16);
-            AccessRead = str2.fromXmlEnumValue<XCP_READ_WRITE_ACCESS>(parser, this, false);
+            AccessRead = str2.parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
             // Skips the 17-character "XCP_WRITE_ACCESS_" prefix written by Write.
             string str3 = parameterList[num++].Substring(17);
-            AccessWrite = str3.fromXmlEnumValue<XCP_READ_WRITE_ACCESS>(parser, this, false);
+            AccessWrite = str3.parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
             return true;
         }
     }

@@ -22,24 +22,24 @@ namespace bravelia.ASAP2.XCP
         internal static void writeCommMode(StreamWriter wr, string tab, XCPCommModes commModes)
         {
             // Without any mode flag nothing is written, not even the keyword.
-            if (commModes.CommMode == CommModeExtended.NotSet)
+            if (commModes.CommMode == XCP_BLOCK_MODE.STANDARD)
                 return;
             StringBuilder sb = new StringBuilder("BLOCK ");
             // Flags combine. Each one set adds its part in the fixed order SLAVE, MASTER,
             // INTERLEAVED, and numbers are two-digit hex. For example, MASTER with MaxBS 8 and
             // MinST 0 gives "BLOCK MASTER 0x08 0x00 ".
-            if ((commModes.CommMode & CommModeExtended.SlaveBlockMode) > 0)
+            if ((commModes.CommMode & XCP_BLOCK_MODE.SLAVE) > 0)
                 sb.Append($"{XCP_BLOCK_MODE.SLAVE} ");
-            if ((commModes.CommMode & CommModeExtended.MasterBlockMode) > 0)
+            if ((commModes.CommMode & XCP_BLOCK_MODE.MASTER) > 0)
                 sb.Append($"{XCP_BLOCK_MODE.MASTER} 0x{commModes.MaxBS:X2} 0x{commModes.MinST:X2} ");
-            if ((commModes.CommMode & CommModeExtended.InterleavedMode) > 0)
+            if ((commModes.CommMode & XCP_BLOCK_MODE.INTERLEAVED) > 0)
                 sb.Append($"{XCP_BLOCK_MODE.INTERLEAVED} 0x{commModes.QueueSize:X2} ");
             writeValue(wr, tab, A2LC_COMM_MODE_SUPPORTED, sb.ToString());
         }
 
-        internal override void save(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getTabs(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             // Version, MaxCTO and MaxDTO are written as hex and timings as decimal. The first
             // entries stay positional and must keep this order.
@@ -53,7 +53,7 @@ namespace bravelia.ASAP2.XCP
             writeValue(wr, tab, null, sb.ToString());
             writeValue(wr, tab, null, toHex(MaxCTO));
             writeValue(wr, tab, null, toHex(MaxDTO));
-            writeValue(wr, tab, null, ByteOrder == BYTEORDER_TYPE.BYTEORDER_BIG_ENDIAN ? A2LC_MSB_FIRST : A2LC_MSB_LAST);
+            writeValue(wr, tab, null, ByteOrder == BYTEORDER_TYPE.BIG_ENDIAN ? A2LC_MSB_FIRST : A2LC_MSB_LAST);
             // WORD is tested before DWORD, so with both flags set only WORD is written. With
             // neither set, the granularity is written as BYTE.
             if ((CommModeBasic & CommModeBasic.AddressGranularityWORD) > 0)
@@ -75,7 +75,7 @@ namespace bravelia.ASAP2.XCP
             // explicit 0xFFFF in a parsed file is not written back.
             if (MaxDTOStim != 0xFFFF)
                 writeValue(wr, tab, A2LC_MAX_DTO_STIM, toHex(MaxDTOStim));
-            base.save(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_PROTOCOL_LAYER(A2LXCP_PROTOCOL_LAYER src)
@@ -107,6 +107,9 @@ namespace bravelia.ASAP2.XCP
         string _SeedAndKeyExternalFunction;
 
         internal A2LXCP_PROTOCOL_LAYER(int startLine) : base(startLine) { }
+
+        /// <summary>Merges a global and a local protocol layer (see A2LXCP_NODE).</summary>
+        internal A2LXCP_PROTOCOL_LAYER(A2LXCP_PROTOCOL_LAYER global, A2LXCP_PROTOCOL_LAYER local) : base(global, local) { }
 
         [XmlAttribute]
         [TypeConverter(typeof(TCHexType))]
@@ -161,7 +164,7 @@ namespace bravelia.ASAP2.XCP
         [XmlIgnore]
         [TypeConverter(typeof(TCByteOrder))]
         [Category("Data")]
-        public BYTEORDER_TYPE ByteOrder => (_CommModeBasic & CommModeBasic.BigEndian) > 0 ? BYTEORDER_TYPE.BYTEORDER_BIG_ENDIAN : BYTEORDER_TYPE.BYTEORDER_LITTLE_ENDIAN;
+        public BYTEORDER_TYPE ByteOrder => (_CommModeBasic & CommModeBasic.BigEndian) > 0 ? BYTEORDER_TYPE.BIG_ENDIAN : BYTEORDER_TYPE.LITTLE_ENDIAN;
         [XmlAttribute]
         [DefaultValue(bravelia.ASAP2.XCP.CommModeBasic.NotSet)]
         [Category("Data")]
@@ -197,7 +200,7 @@ namespace bravelia.ASAP2.XCP
             set { _SeedAndKeyExternalFunction = value; }
         }
 
-        internal override bool parseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             // Version and timings are cast directly, without the clamping used for MaxCTO and

@@ -26,9 +26,9 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.writeToA2L(StreamWriter, int, int, HashSet{string})"/>
         /// </summary>
-        internal override void writeToA2L(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string tab = getIndent(this, true);
+            string tab = getContextIndent(this, true);
             wr.WriteLine();
             // The five leading values have no keywords and must stay in this order, because the
             // parser reads them positionally. All five are written in hex.
@@ -46,7 +46,7 @@ namespace bravelia.ASAP2.XCP
             if (DefaultPageNumber != 0xFF)
                 writeValue(wr, tab, A2LC_DEFAULT_PAGE_NUMBER, DefaultPageNumber.ToString());
 
-            base.writeToA2L(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         /// <summary>
@@ -157,7 +157,7 @@ namespace bravelia.ASAP2.XCP
         /// <summary>
         /// <see cref="A2LNODE.parseNode(A2LParser, ref List{string}, int)"/>
         /// </summary>
-        internal override bool parseNode(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int idx = startIndex;
             // Positional values are clamped to 255 before the byte cast, so 300 becomes 255 rather

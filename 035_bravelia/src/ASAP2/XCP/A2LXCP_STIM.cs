@@ -30,9 +30,9 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.STIM;
         }
 
-        internal override void GenerateASAP2(StreamWriter wr, int  major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int  major, int minor, HashSet<string> filteredNodes)
         {
-            string indent = GetIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
             // ParseContent keeps only the text after the last underscore. Each XCP_ODT_ENTRY_SIZE
             // name must therefore be exactly the suffix written here for the value to survive a
@@ -47,7 +47,7 @@ namespace bravelia.ASAP2.XCP
             {
                 writeValue(wr, indent, A2LC_MIN_ST_STIM, MinSTSTIM.ToString());
             }
-            base.GenerateASAP2(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         /// <summary>
@@ -85,13 +85,13 @@ namespace bravelia.ASAP2.XCP
         [XmlAttribute()]
         public byte MinSTSTIM { get { return MinSTSTIMField; } set { MinSTSTIMField = value; } }
 
-        internal override bool ParseContent(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             var index = startIndex;
             // If the token has no underscore, LastIndexOf returns -1 and the whole token is passed
             // to the enum parse.
             var listOffsetIndex = parameterList[index].LastIndexOf('_');
-            ODTEntrySize = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<XCP_ODT_ENTRY_SIZE>(parameterList[index++].Substring(listOffsetIndex + 1), parser, this, false);
+            ODTEntrySize = bravelia.ASAP2.Helpers.Extensions.parseEnum<XCP_ODT_ENTRY_SIZE>(parameterList[index++].Substring(listOffsetIndex + 1), parser, this, false);
             
             // Values above a byte are clamped, not wrapped. For example, 300 is stored as 255.
             MaxODTEntrySize = (byte)Math.Min(bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]), 255L);

@@ -23,15 +23,15 @@ namespace bravelia.ASAP2.XCP
         {
             Type = A2LType.TIMESTAMP_CHARACTERIZATION;
         }
-        internal override void write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string spaces = toString(this, true);
+            string spaces = getContextIndent(this, true);
             wr.WriteLine();
             // The order must stay ticks, resolution, size, because parse reads these by position.
             writeValue(wr, spaces, null, TimestampTicks.ToString());
             writeValue(wr, spaces, null, "UNIT" + Resolution.ToString());
             writeValue(wr, spaces, null, "SIZE_" + Size.ToString());
-            base.write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
         internal A2LXCP_TIMESTAMP_CHARACTERIZATION(int startLine) : base(startLine) { }
         [XmlAttribute]
@@ -44,7 +44,7 @@ namespace bravelia.ASAP2.XCP
         [XmlAttribute]
         [Category("Data")]
         public XCP_NATIVE_TIMESTAMP_SIZE Size { get => natSize; set => natSize = value; }
-        internal override bool parse(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int index = startIndex;
             // Masking keeps the low 32 bits instead of clamping, so an out-of-range value wraps:
@@ -52,10 +52,10 @@ namespace bravelia.ASAP2.XCP
             TimestampTicks = (uint)(bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]) & 0xFFFFFFFF);
             // Substring(4) strips the "UNIT" prefix that write puts before the enum name. That
             // prefix and this length must change together.
-            Resolution = parameterList[index++].Substring(4).toEnum<XCP_TIMESTAMP_RESOLUTION>(parser, this, false);
+            Resolution = parameterList[index++].Substring(4).parseEnum<XCP_TIMESTAMP_RESOLUTION>(parser, this, false);
             // Substring(5) strips the "SIZE_" prefix the same way. Values are read by position, so
             // a short list or a short token throws here.
-            Size = parameterList[index++].Substring(5).toEnum<XCP_NATIVE_TIMESTAMP_SIZE>(parser, this, false);
+            Size = parameterList[index++].Substring(5).parseEnum<XCP_NATIVE_TIMESTAMP_SIZE>(parser, this, false);
             return true;
         }
     }

@@ -26,9 +26,9 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.TIMESTAMP_SUPPORTED;
         }
 
-        internal override void GenerateASAP2(StreamWriter wr, int  major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int  major, int minor, HashSet<string> filteredNodes)
         {
-            string indent = GetIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
             writeValue(wr, indent, null, toHex(Ticks));
             // A zero size is written as the NO_ form, and parsing a NO_ token leaves Size at zero.
@@ -42,7 +42,7 @@ namespace bravelia.ASAP2.XCP
             if (IsFixed)
                 writeValue(wr, indent, null, A2LC_TIMESTAMP_FIXED);
 
-            base.GenerateASAP2(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         /// <summary>
@@ -75,15 +75,15 @@ namespace bravelia.ASAP2.XCP
         [XmlAttribute()]
         public bool IsFixed { get { return IsFixedField; } set { IsFixedField = value; } }
 
-        internal override bool ParseContent(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             var index = startIndex;
             Ticks = (ushort)bravelia.Helpers.Extensions.parse2IntVal(parameterList[index++]); // --> TICKS
             var size = parameterList[index++];
             // Substring(5) removes the five characters of "SIZE_" written by GenerateASAP2.
             if (!size.StartsWith("NO_"))
-                Size = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<XCP_TIMESTAMP_SIZE>(size.Substring(5), parser, this, false);
-            Resolution = bravelia.ASAP2.Helpers.Extensions.parse2EnumVal<XCP_TIMESTAMP_RESOLUTION>(parameterList[index++].Substring(4), parser, this, false);
+                Size = bravelia.ASAP2.Helpers.Extensions.parseEnum<XCP_TIMESTAMP_SIZE>(size.Substring(5), parser, this, false);
+            Resolution = bravelia.ASAP2.Helpers.Extensions.parseEnum<XCP_TIMESTAMP_RESOLUTION>(parameterList[index++].Substring(4), parser, this, false);
             // Only one trailing token is examined. Any other word there is consumed and leaves
             // IsFixed false.
             if (parameterList.Count > index)

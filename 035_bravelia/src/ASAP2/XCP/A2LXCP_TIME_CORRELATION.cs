@@ -31,25 +31,25 @@ namespace bravelia.ASAP2.XCP
 
         public A2LXCP_TIME_CORRELATION()
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
             Type = A2LType.TIME_CORRELATION;
         }
 
-        internal override void Write(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = GetLevelIndent(this, true);
+            string text = getContextIndent(this, true);
             wr.WriteLine();
             // The keyword is always written, even for the default enum value.
             writeValue(wr, text, A2LC_DAQ_TIMESTAMPS_RELATE_TO, TimestampsRelateTo.ToString());
-            base.Write(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
         internal A2LXCP_TIME_CORRELATION(int startLine) : base(startLine)
         {
-            ASAP2StringExtension.SetupCI();
+            Startup.Initializer.Initialize();
         }
 
-        internal override bool ParseParameter(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int num = startIndex;
             // Stopping one token before the end guarantees that a value follows a matched keyword.
@@ -59,7 +59,7 @@ namespace bravelia.ASAP2.XCP
             {
                 if (parameterList[num++] == A2LC_DAQ_TIMESTAMPS_RELATE_TO)
                 {
-                    TimestampsRelateTo = parameterList[num++].fromXmlEnumValue<XCP_TS_RELATION>(parser, this, false);
+                    TimestampsRelateTo = parameterList[num++].parseEnum<XCP_TS_RELATION>(parser, this, false);
                 }
             }
             return true;

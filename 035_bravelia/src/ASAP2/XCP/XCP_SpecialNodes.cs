@@ -22,9 +22,9 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.DAQ_PACKED_MODE;
         }
 
-        internal override void ToWrFilteredRecursively(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = A2LNODE.getIndentation(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             // The output order must match the order ParseParameters reads: group, STS, pack,
             // sample count, then the alternates.
@@ -36,7 +36,7 @@ namespace bravelia.ASAP2.XCP
             {
                 A2LNODE.writeValue(wr, prefix, A2LC_ALT_SAMPLE_COUNT, alt.ToString());
             }
-            base.ToWrFilteredRecursively(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
 
@@ -69,7 +69,7 @@ namespace bravelia.ASAP2.XCP
             set { alternateSampleCounts = value; }
         }
 
-        internal override bool ParseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
 
@@ -102,14 +102,14 @@ namespace bravelia.ASAP2.XCP
         {
         }
 
-        internal override void ToWrFilteredRecursively(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = A2LNODE.getIndentation(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toDec(DAQ_FACTOR));
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toDec(ODT_FACTOR));
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toDec(ODT_ENTRY_FACTOR));
-            base.ToWrFilteredRecursively(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
 
@@ -129,7 +129,7 @@ namespace bravelia.ASAP2.XCP
         [Category("Data")]
         public float ODT_ENTRY_FACTOR { get; set; }
 
-        internal override bool ParseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             // Three tokens are read from startIndex in DAQ, ODT, ODT-entry order. With fewer
@@ -150,13 +150,13 @@ namespace bravelia.ASAP2.XCP
         {
         }
 
-        internal override void ToWrFilteredRecursively(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = A2LNODE.getIndentation(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toDec(ODT_FACTOR));
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toDec(ODT_ELEMENT_LOAD));
-            base.ToWrFilteredRecursively(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
 
@@ -172,7 +172,7 @@ namespace bravelia.ASAP2.XCP
         [XmlAttribute]
         public float ODT_ELEMENT_LOAD { get; set; }
 
-        internal override bool ParseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             // Two tokens are read in the same order the writer emits them.
@@ -192,13 +192,13 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.ODT_ENTRY_SIZE_FACTOR_TABLE;
         }
 
-        internal override void ToWrFilteredRecursively(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = A2LNODE.getIndentation(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             A2LNODE.writeValue(wr, prefix, null, SIZE.ToString());
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toDec(SIZE_FACTOR));
-            base.ToWrFilteredRecursively(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
 
@@ -212,7 +212,7 @@ namespace bravelia.ASAP2.XCP
         [Category("Data")]
         public float SIZE_FACTOR { get; set; }
 
-        internal override bool ParseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             // The size comes first, then the factor, matching the write order.
@@ -232,13 +232,13 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.CORE_LOAD_EP;
         }
 
-        internal override void ToWrFilteredRecursively(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = A2LNODE.getIndentation(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             A2LNODE.writeValue(wr, prefix, null, CORE_NR.ToString());
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toDec(CORE_LOAD));
-            base.ToWrFilteredRecursively(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
 
@@ -254,7 +254,7 @@ namespace bravelia.ASAP2.XCP
         [XmlAttribute]
         public float CORE_LOAD { get; set; }
 
-        internal override bool ParseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             CORE_NR = (uint)parameterList[i++].parse2IntVal();
@@ -273,9 +273,9 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.PAG;
         }
 
-        internal override void ToWrFilteredRecursively(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = A2LNODE.getIndentation(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             // MaxSegments is written in hex.
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toHex(MaxSegments));
@@ -283,13 +283,16 @@ namespace bravelia.ASAP2.XCP
             // write/read cycle.
             if ((Properties & PAGProperties.FreezeSupported) > 0)
                 A2LNODE.writeValue(wr, prefix, null, A2LC_FREEZE_SUPPORTED);
-            base.ToWrFilteredRecursively(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
 
         internal A2LXCP_PAG(int startLine) : base(startLine)
         {
         }
+
+        /// <summary>Merges a global and a local PAG (see A2LXCP_NODE).</summary>
+        internal A2LXCP_PAG(A2LXCP_PAG global, A2LXCP_PAG local) : base(global, local) { }
 
         [XmlAttribute]
         [Category("Data")]
@@ -300,7 +303,7 @@ namespace bravelia.ASAP2.XCP
         [XmlAttribute]
         public PAGProperties Properties { get; set; }
 
-        internal override bool ParseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             MaxSegments = (byte)parameterList[i++].parse2IntVal();
@@ -326,9 +329,9 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.PGM;
         }
 
-        internal override void ToWrFilteredRecursively(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = A2LNODE.getIndentation(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             // A Mode outside these three combinations writes no mode token. When parsing, the
             // first token is consumed even if it matches none of the three keywords, and Mode then
@@ -347,10 +350,13 @@ namespace bravelia.ASAP2.XCP
             }
             // Both limits go on one line in hex, in the order the parser reads them.
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toHex(MaxSectors) + " " + A2LNODE.toHex(MaxCTO));
-            A2LXCP_PROTOCOL_LAYER.writeCommModes(wr, prefix, CommModesSupported);
-            base.ToWrFilteredRecursively(wr, major, minor, filteredNodes);
+            A2LXCP_PROTOCOL_LAYER.writeCommMode(wr, prefix, CommModesSupported);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
+
+        /// <summary>Merges a global and a local PGM (see A2LXCP_NODE).</summary>
+        internal A2LXCP_PGM(A2LXCP_PGM global, A2LXCP_PGM local) : base(global, local) { }
 
         internal A2LXCP_PGM(int startLine) : base(startLine)
         {
@@ -374,7 +380,7 @@ namespace bravelia.ASAP2.XCP
         [Description("Supported communication modes")]
         public XCPCommModes CommModesSupported { get; set; }
 
-        internal override bool ParseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             string token = parameterList[i++];
@@ -411,16 +417,16 @@ namespace bravelia.ASAP2.XCP
             Type = A2LType.SECTOR;
         }
 
-        internal override void ToWrFilteredRecursively(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
+        internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string prefix = A2LNODE.getIndentation(this, true);
+            string prefix = getContextIndent(this, true);
             wr.WriteLine();
             A2LNODE.write(wr, prefix, true, null, A2LNODE.escapeStr(NameLong));
             // These two lines hold the six numeric fields in exactly the order ParseParameters
             // reads them after the name.
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toHex(Number) + " " + A2LNODE.toHex(Address) + " " + A2LNODE.toHex(Length));
             A2LNODE.writeValue(wr, prefix, null, A2LNODE.toHex(ClearSeqNo) + " " + A2LNODE.toHex(PgmSeqNo) + " " + A2LNODE.toHex(PgmMethod));
-            base.ToWrFilteredRecursively(wr, major, minor, filteredNodes);
+            base.writeNode(wr, major, minor, filteredNodes);
         }
 
 
@@ -458,7 +464,7 @@ namespace bravelia.ASAP2.XCP
         [Category("Data")]
         public byte PgmMethod { get; set; }
 
-        internal override bool ParseParameters(A2LParser parser, ref List<string> parameterList, int startIndex)
+        internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
             int i = startIndex;
             // The name is taken as the raw token, while the writer escapes it on output.

@@ -64,7 +64,7 @@ namespace bravelia.Comm.XCP
             {
                 var response = ConnectResponse;
                 // A set BYTEORDER bit means Intel byte order. NONE is reported until connected.
-                return response == null ? BYTEORDER_TYPE.NONE : ((response.CommModeBasic & CommModeBasic.BYTEORDER) > 0 ? BYTEORDER_TYPE.INTEL : BYTEORDER_TYPE.MOTOROLA);
+                return response == null ? BYTEORDER_TYPE.NotSet : ((response.CommModeBasic & CommModeBasic.BYTEORDER) > 0 ? BYTEORDER_TYPE.LITTLE_ENDIAN : BYTEORDER_TYPE.BIG_ENDIAN);
             }
         }
 

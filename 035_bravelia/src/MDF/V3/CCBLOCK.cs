@@ -111,7 +111,7 @@ namespace bravelia.MDF.V3
             }
             byte[] buffer = new byte[20];
             br.Read(buffer, 0, buffer.Length);
-            this.unit = buffer.GetASCIIString(encoding);
+            this.unit = Common.getEncodedString(buffer, encoding);
             this.convType = (ConversionType)br.ReadUInt16();
             // TabSize means different things per type: the coefficient count, the formula length,
             // the table entry count, or the range count including the default entry.
@@ -130,7 +130,7 @@ namespace bravelia.MDF.V3
                 case ConversionType.TextFormula:
                     buffer = new byte[this.TabSize];
                     br.Read(buffer, 0, buffer.Length);
-                    this.Formula = buffer.GetASCIIString(MDFReader.encodingFoundInIDBLOCK);
+                    this.Formula = Common.getEncodedString(buffer, MDFReader.encodingFoundInIDBLOCK);
                     break;
                 case ConversionType.TabInt:
                 case ConversionType.Tab:
@@ -151,7 +151,7 @@ namespace bravelia.MDF.V3
                             double key = br.ReadDouble();
                             buffer = new byte[32];
                             br.Read(buffer, 0, buffer.Length);
-                            this.keyValuePairs[key] = buffer.GetASCIIString(MDFReader.encodingFoundInIDBLOCK);
+                            this.keyValuePairs[key] = Common.getEncodedString(buffer, MDFReader.encodingFoundInIDBLOCK);
                         }
                         break;
                     }
@@ -182,12 +182,14 @@ namespace bravelia.MDF.V3
                         this.time = new TimeType(br.ReadUInt32(), br.ReadByte());
                     }
                     break;
+                case ConversionType.None:   // 1:1, no parameters
+                    break;
                 default:
                     throw new NotSupportedException(this.ConversionType.ToString());
             }
             // ReadParams also fills rational, so toPhysical works right after reading.
             if (paramCount > 0)
-                this.Params = br.ReadParams(paramCount, out this.rational);
+                this.Params = Common.getCoefficients(br, paramCount, out this.rational);
         }
 
         /// <summary>
@@ -313,6 +315,8 @@ namespace bravelia.MDF.V3
                     // A uint plus one byte, matching TimeType.write.
                     BlockSize += 5;
                     break;
+                case ConversionType.None:   // 1:1, no parameters
+                    break;
                 default:
                     throw new NotSupportedException(this.ConversionType.ToString());
             }
@@ -323,7 +327,7 @@ namespace bravelia.MDF.V3
             bw.Write(this.Min);
             bw.Write(this.Max);
             // Padded or cut to the fixed 20-byte unit field.
-            bw.Write(this.Unit.GetASCIIBytes(20));
+            Common.setStringBytes(out var ascii20, 20, this.Unit); bw.Write(ascii20);
             bw.Write((UInt16)this.ConversionType);
             bw.Write(this.TabSize);
             switch (this.ConversionType)
@@ -339,7 +343,7 @@ namespace bravelia.MDF.V3
                     }
                     break;
                 case ConversionType.TextFormula:
-                    bw.Write(this.Formula.GetASCIIBytes(256));
+                    Common.setStringBytes(out var ascii256, 256, this.Formula); bw.Write(ascii256);
                     break;
                 case ConversionType.TabInt:
                 case ConversionType.Tab:
@@ -355,7 +359,7 @@ namespace bravelia.MDF.V3
                     foreach (KeyValuePair<object, object> kv in this.KeyValuePairs)
                     {
                         bw.Write((double)kv.Key);
-                        bw.Write(((string)kv.Value).GetASCIIBytes(32));
+                        Common.setStringBytes(out var ascii32, 32, ((string)kv.Value)); bw.Write(ascii32);
                     }
                     break;
                 case ConversionType.TextRange:
@@ -381,6 +385,8 @@ namespace bravelia.MDF.V3
                 case ConversionType.Time:
                     this.Time.write(bw);
                     break;
+                case ConversionType.None:   // 1:1, no parameters
+                    break;
                 default:
                     throw new NotSupportedException(this.ConversionType.ToString());
             }
@@ -393,7 +399,7 @@ namespace bravelia.MDF.V3
         /// </summary>
         void ICCBLOCK.recalcCoeffs()
         {
-            this.rational = this.Params.CalcCoeffs();
+            this.rational = Common.getCompuCoeffs(this.Params);
         }
 
         /// <summary>
@@ -408,11 +414,11 @@ namespace bravelia.MDF.V3
                 switch (ConversionType)
                 {
                     case ConversionType.ParametricLinear:
-                        value = V4.ASAP2Helpers.InverseRationalConversion(rawValue, rational, useInversed);
+                        value = Common.toValue(rawValue, rational, useInversed);
                         break;
                     case ConversionType.Rational:
                         // The inverse flag is passed negated, unlike the linear case above.
-                        value = V4.ASAP2Helpers.InverseRationalConversion(rawValue, rational, !useInversed);
+                        value = Common.toValue(rawValue, rational, !useInversed);
                         break;
                     case ConversionType.Tab:
                         // Exact key match only. A raw value not in the table is returned

@@ -101,10 +101,10 @@ namespace bravelia.MDF.V3
             // aligned.
             byte[] array = new byte[32];
             br.Read(array, 0, array.Length);
-            this.Name = a70xlgEwN5JJKkPXjUMa.BptYqUEwRTg0fqonOfQf.mP5EwMbQnZy(array, MDFReader.encodingFoundInIDBLOCK);
+            this.Name = Common.getEncodedString(array, MDFReader.encodingFoundInIDBLOCK);
             byte[] array2 = new byte[128];
             br.Read(array2, 0, array2.Length);
-            this.description = a70xlgEwN5JJKkPXjUMa.BptYqUEwRTg0fqonOfQf.mP5EwMbQnZy(array2, MDFReader.encodingFoundInIDBLOCK);
+            this.description = Common.getEncodedString(array2, MDFReader.encodingFoundInIDBLOCK);
             this.BitOffset = br.ReadUInt16();
             this.NoOfBits = (uint)br.ReadUInt16();
             this.signalType = CNBLOCK.toSignalType((DataType)br.ReadUInt16(), byteOrder);
@@ -529,9 +529,9 @@ namespace bravelia.MDF.V3
             bw.Write(this.commentLink);
             bw.Write(this.ChannelType == ChannelType.Master ? (ushort)1 : (ushort)0);
             byte[] bytes;
-            a70xlgEwN5JJKkPXjUMa.BptYqUEwRTg0fqonOfQf.PnbEwuuFaX9(out bytes, 32, this.Name, true);
+            Common.setStringBytes(out bytes, 32, this.Name, true);
             bw.Write(bytes);
-            a70xlgEwN5JJKkPXjUMa.BptYqUEwRTg0fqonOfQf.PnbEwuuFaX9(out bytes, 128, this.Description, true);
+            Common.setStringBytes(out bytes, 128, this.Description, true);
             bw.Write(bytes);
             bw.Write(this.BitOffset);
             bw.Write((ushort)this.NoOfBits);
@@ -603,14 +603,14 @@ namespace bravelia.MDF.V3
                     return SignalType.BYTE_ARRAY;
 
                 case DataType.UINT:
-                    if (byteOrder != BYTEORDER_TYPE.BigEndian)
+                    if (byteOrder != BYTEORDER_TYPE.BIG_ENDIAN)
                     {
                         return SignalType.UINT_LE;
                     }
                     return SignalType.UINT_BE;
 
                 case DataType.SINT:
-                    if (byteOrder != BYTEORDER_TYPE.BigEndian)
+                    if (byteOrder != BYTEORDER_TYPE.BIG_ENDIAN)
                     {
                         return SignalType.SINT_LE;
                     }
@@ -618,7 +618,7 @@ namespace bravelia.MDF.V3
 
                 case DataType.FLOAT:
                 case DataType.DOUBLE:
-                    if (byteOrder != BYTEORDER_TYPE.BigEndian)
+                    if (byteOrder != BYTEORDER_TYPE.BIG_ENDIAN)
                     {
                         return SignalType.FLOAT_LE;
                     }

@@ -102,7 +102,7 @@ namespace bravelia.MDF.V3
 
             mDate = Encoding.ASCII.GetBytes(dateTime.ToString("dd:MM:yyyy", CultureInfo.InvariantCulture));
             mTime = Encoding.ASCII.GetBytes(dateTime.ToString("HH:mm:ss", CultureInfo.InvariantCulture));
-            TimeSpan ts = dateTime.Subtract(Converter.OriginDate);
+            TimeSpan ts = dateTime.Subtract(Common.Epoch);
             // The stored timestamp is in nanoseconds since OriginDate. One tick is 100 ns, so 1 s
             // is 10,000,000 ticks, stored as 1,000,000,000.
             mTimeStamp = (ulong)(ts.Ticks * 100);
@@ -110,11 +110,11 @@ namespace bravelia.MDF.V3
             // ignored. For example, +5:30 gives 5.5, which rounds to 6.
             mUTCOffset = Convert.ToInt16(Math.Round(TimeZoneInfo.Local.BaseUtcOffset.TotalHours));
             mTimeQuality = timeQuality;
-            Converter.StringToByteArray(out mAuthor, 32, _author, true);
-            Converter.StringToByteArray(out mOrganization, 32, _organization, true);
-            Converter.StringToByteArray(out mProject, 32, _project, true);
-            Converter.StringToByteArray(out mSubject, 32, _subject, true);
-            Converter.StringToByteArray(out mTimerID, 32, Resources.strMDFRefTime, true);
+            Common.setStringBytes(out mAuthor, 32, _author, true);
+            Common.setStringBytes(out mOrganization, 32, _organization, true);
+            Common.setStringBytes(out mProject, 32, _project, true);
+            Common.setStringBytes(out mSubject, 32, _subject, true);
+            Common.setStringBytes(out mTimerID, 32, Resources.strMDFRefTime, true);
             Comment = comment;
             ProgramSpecificData = programSpecificData;
         }
@@ -136,35 +136,35 @@ namespace bravelia.MDF.V3
 
         [Category("Data")]
         [ReadOnly(false)]
-        public string Author { get => Converter.ByteArrayToString(mAuthor, MDFReader.encodingFoundInIDBLOCK); set => Converter.StringToByteArray(out mAuthor, 32, value, true); }
+        public string Author { get => Common.getEncodedString(mAuthor, MDFReader.encodingFoundInIDBLOCK); set => Common.setStringBytes(out mAuthor, 32, value, true); }
 
         [Category("Data")]
         [ReadOnly(false)]
-        public string Organization { get => Converter.ByteArrayToString(mOrganization, MDFReader.encodingFoundInIDBLOCK); set => Converter.StringToByteArray(out mOrganization, 32, value, true); }
+        public string Organization { get => Common.getEncodedString(mOrganization, MDFReader.encodingFoundInIDBLOCK); set => Common.setStringBytes(out mOrganization, 32, value, true); }
 
         [Category("Data")]
         [ReadOnly(false)]
-        public string Project { get => Converter.ByteArrayToString(mProject, MDFReader.encodingFoundInIDBLOCK); set => Converter.StringToByteArray(out mProject, 32, value, true); }
+        public string Project { get => Common.getEncodedString(mProject, MDFReader.encodingFoundInIDBLOCK); set => Common.setStringBytes(out mProject, 32, value, true); }
 
         [Category("Data")]
         [ReadOnly(false)]
-        public string Subject { get => Converter.ByteArrayToString(mSubject, MDFReader.encodingFoundInIDBLOCK); set => Converter.StringToByteArray(out mSubject, 32, value, true); }
+        public string Subject { get => Common.getEncodedString(mSubject, MDFReader.encodingFoundInIDBLOCK); set => Common.setStringBytes(out mSubject, 32, value, true); }
 
         /// <summary>
         /// Dates written here use ':' separators. They are changed to '.' so RecordingTime can
         /// parse "dd.MM.yyyy".
         /// </summary>
         [Browsable(false)]
-        public string Date => Converter.ByteArrayToString(mDate, MDFReader.encodingFoundInIDBLOCK).Replace(':', '.');
+        public string Date => Common.getEncodedString(mDate, MDFReader.encodingFoundInIDBLOCK).Replace(':', '.');
 
         [Browsable(false)]
-        public string Time => Converter.ByteArrayToString(mTime, MDFReader.encodingFoundInIDBLOCK);
+        public string Time => Common.getEncodedString(mTime, MDFReader.encodingFoundInIDBLOCK);
 
         /// <summary>
         /// This reverses the nanosecond conversion. Anything finer than one 100 ns tick is dropped.
         /// </summary>
         [Browsable(false)]
-        public DateTime TimeStamp => Converter.OriginDate.AddTicks((long)(mTimeStamp / 100));
+        public DateTime TimeStamp => Common.Epoch.AddTicks((long)(mTimeStamp / 100));
 
         [Category("Data")]
         public Int16 UTCOffset => mUTCOffset;
@@ -174,7 +174,7 @@ namespace bravelia.MDF.V3
         public TimeQualityType TimeQuality => mTimeQuality;
 
         [Category("Data")]
-        public string TimerID => Converter.ByteArrayToString(mTimerID, MDFReader.encodingFoundInIDBLOCK);
+        public string TimerID => Common.getEncodedString(mTimerID, MDFReader.encodingFoundInIDBLOCK);
 
         [Category("Data")]
         public string Comment { get => mComment; set { mComment = value; } }

@@ -54,13 +54,13 @@ namespace bravelia.MDF.V3
             byte[] data = new byte[8];
             br.Read(data, 0, data.Length);
             // Each string is taken from the shared buffer before the next Read overwrites it.
-            fileId = data.GetString();
+            fileId = Common.getString(data);
             br.Read(data, 0, data.Length);
-            formatId = data.GetString();
+            formatId = Common.getString(data);
             br.Read(data, 0, data.Length);
-            ProgramId = data.GetString();
+            ProgramId = Common.getString(data);
             // Any nonzero value counts as big endian, not just 1.
-            byteOrder = (br.ReadUInt16() > 0 ? bravelia.Helpers.BYTEORDER_TYPE.BigEndian : bravelia.Helpers.BYTEORDER_TYPE.LittleEndian);
+            byteOrder = (br.ReadUInt16() > 0 ? bravelia.Helpers.BYTEORDER_TYPE.BIG_ENDIAN : bravelia.Helpers.BYTEORDER_TYPE.LITTLE_ENDIAN);
             fpFormat = (FPFormatType)br.ReadUInt16();
             version = br.ReadUInt16();
             codePage = br.ReadUInt16();
@@ -117,11 +117,11 @@ namespace bravelia.MDF.V3
         public long writeBlock(BinaryWriter bw, bool isLast = true)
         {
             byte[] dat;
-            Extensions.getBytes(out dat, 8, FileID, false);
+            Common.setStringBytes(out dat, 8, FileID, false);
             bw.Write(dat);
-            Extensions.getBytes(out dat, 8, FormatId, false);
+            Common.setStringBytes(out dat, 8, FormatId, false);
             bw.Write(dat);
-            Extensions.getBytes(out dat, 8, ProgramId, false);
+            Common.setStringBytes(out dat, 8, ProgramId, false);
             bw.Write(dat);
             // The reader maps 0 to little endian.
             bw.Write((UInt16)0);    // byte order, currently w/o further differentiation
@@ -212,7 +212,12 @@ namespace bravelia.MDF.V3
         /// A link of 0 means there is no text block, and Text stays empty. A block that fails to
         /// read also leaves Text empty, unless the failure comes after Text has already been set.
         /// </summary>
-        internal TXBLOCK(BinaryReader br, uint link, Encoding encoding)
+        internal TXBLOCK(string text) : base("TX", 4 + (string.IsNullOrEmpty(text) ? 0 : Encoding.Default.GetByteCount(text)) + 1)
+        {
+            this.text = text;
+        }
+
+        internal TXBLOCK(BinaryReader br, long link, Encoding encoding)
         {
             this.text = string.Empty;
 
@@ -234,7 +239,7 @@ namespace bravelia.MDF.V3
                 {
                     byte[] data = new byte[count];
                     br.Read(data, 0, count); // Text
-                    Text = data.GetString(encoding);
+                    Text = Common.getEncodedString(data, encoding);
                 }
             }
             catch (Exception)
@@ -293,7 +298,7 @@ namespace bravelia.MDF.V3
                     br.Read(desc, 0, desc.Length);
                     byte[] ecuid = new byte[32];
                     br.Read(ecuid, 0, ecuid.Length);
-                    DIM = new DIMType(mod, addr, desc.GetString(MDFReader.encodingFoundInIDBLOCK), ecuid.GetString(MDFReader.encodingFoundInIDBLOCK));
+                    DIM = new DIMType(mod, addr, Common.getEncodedString(desc, MDFReader.encodingFoundInIDBLOCK), Common.getEncodedString(ecuid, MDFReader.encodingFoundInIDBLOCK));
                     break;
 
                 // VectorCAN body: 4 + 4 + 36 + 36 = 80 bytes after the type word.
@@ -304,7 +309,7 @@ namespace bravelia.MDF.V3
                     br.Read(nampe, 0, nampe.Length);
                     byte[] manu = new byte[36];
                     br.Read(manu, 0, manu.Length);
-                    VectorCAN = new VectorCANType(id, index, nampe.GetString(MDFReader.encodingFoundInIDBLOCK), manu.GetString(MDFReader.encodingFoundInIDBLOCK));
+                    VectorCAN = new VectorCANType(id, index, Common.getEncodedString(nampe, MDFReader.encodingFoundInIDBLOCK), Common.getEncodedString(manu, MDFReader.encodingFoundInIDBLOCK));
                     break;
             }
         }
@@ -346,17 +351,17 @@ namespace bravelia.MDF.V3
                     bw.Write((UInt16)DIM.Module);
                     bw.Write((UInt32)DIM.Address);
                     // The field widths 80/32 and 36/36 must match the widths the reader consumes.
-                    Extensions.getBytes(out data, 80, DIM.Description, fill: true);
+                    Common.setStringBytes(out data, 80, DIM.Description, true);
                     bw.Write(data);
-                    Extensions.getBytes(out data, 32, DIM.ECUId, fill: true);
+                    Common.setStringBytes(out data, 32, DIM.ECUId, true);
                     bw.Write(data);
                     break;
                 case ExtensionType.VectorCAN:
                     bw.Write((UInt32)VectorCAN.Id);
                     bw.Write((UInt32)VectorCAN.Index);
-                    Extensions.getBytes(out data, 36, VectorCAN.Message, fill: true);
+                    Common.setStringBytes(out data, 36, VectorCAN.Message, true);
                     bw.Write(data);
-                    Extensions.getBytes(out data, 36, VectorCAN.Sender, fill: true);
+                    Common.setStringBytes(out data, 36, VectorCAN.Sender, true);
                     bw.Write(data);
                     break;
                 // Reached by blocks read with an extension type other than DIM or VectorCAN.
@@ -477,7 +482,7 @@ namespace bravelia.MDF.V3
         {
             for (int i = this.Dependencies.Count - 1; i >= 0; i--)
             {
-                if (!this.Dependencies[i].createReferences(references))
+                if (!this.Dependencies[i].TryMapBlocks(references))
                     this.Dependencies.RemoveAt(i);
             }
         }

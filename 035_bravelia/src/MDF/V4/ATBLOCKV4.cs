@@ -22,7 +22,7 @@ namespace bravelia.MDF.V4
             fileNameText = string.Empty;
             mimeTypeText = string.Empty;
             commentText = string.Empty;
-            readBlock(br);
+            readHeader(br);
 
             long fileName = 0L, mimeType = 0L, comment = 0L;
             // Slot order: 0 next attachment, 1 file name, 2 MIME type, 3 comment. Further slots
@@ -45,12 +45,9 @@ namespace bravelia.MDF.V4
             attachmentFlags = (AttachmentFlags)br.ReadUInt16();
             creatorIndex = br.ReadUInt16();
             br.ReadUInt32();
-            fileNameText = new TextBlocks.
-                TXBlock(br, fileName).GetText();
-            mimeTypeText = new TextBlocks.
-                TXBlock(br, mimeType).GetText();
-            Comment = new TextBlocks.
-                TXBlock(br, comment).GetText();
+            fileNameText = new TXBLOCKV4(br, fileName).Text;
+            mimeTypeText = new TXBLOCKV4(br, mimeType).Text;
+            Comment = new TXBLOCKV4(br, comment).Text;
         }
 
         [Category("Data"), ReadOnly(true)]

@@ -25,7 +25,7 @@ namespace bravelia.MDF.V4
         /// </summary>
         internal CABLOCKV4(BinaryReader br)
         {
-            readBlock(br);
+            readHeader(br);
 
             Type = (CAType)br.ReadByte();
             TemplateType = (CATemplate)br.ReadByte();

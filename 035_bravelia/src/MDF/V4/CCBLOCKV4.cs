@@ -33,11 +33,11 @@ namespace bravelia.MDF.V4
             KeyValuePairs = new SortedList<object, object>();
             DefaultText = string.Empty;
             Formula = string.Empty;
-            readBlock(br);
+            readHeader(br);
 
             // The first four links have fixed roles. Any links from index 4 onward belong to the
             // conversion type and are read in the switch below.
-            long[] addrs = Links;
+            long[] addrs = this.links;
             for (int i = 0; i < addrs.Length; i++)
             {
                 long link = addrs[i];
@@ -87,8 +87,8 @@ namespace bravelia.MDF.V4
                     break;
                 case ConversionType.TextFormula:
                     // The formula text is the fifth link.
-                    if (Links.Length > 4)
-                        Formula = new TXBLOCKV4(br, Links[4]).Text;
+                    if (this.links.Length > 4)
+                        Formula = new TXBLOCKV4(br, this.links[4]).Text;
                     break;
                 case ConversionType.TabInt:
                 case ConversionType.Tab:
@@ -101,11 +101,11 @@ namespace bravelia.MDF.V4
                     double[] keys = new double[TabSize];
                     for (int i = 0; i < TabSize; i++)
                         keys[i] = br.ReadDouble();
-                    // Links from index 4 hold one text per key plus a final default text. For
+                    // this.links from index 4 hold one text per key plus a final default text. For
                     // example, TabSize 3 gives 7 links: 4 fixed, 3 texts and 1 default.
-                    string[] vals = new string[Links.Length - 4];
+                    string[] vals = new string[this.links.Length - 4];
                     for (int i = 0; i < vals.Length; i++)
-                        vals[i] = new TXBLOCKV4(br, Links[i + 4]).Text;
+                        vals[i] = new TXBLOCKV4(br, this.links[i + 4]).Text;
                     for (int i = 0; i < TabSize; i++)
                         KeyValuePairs[keys[i]] = vals[i];
                     DefaultText = vals[vals.Length - 1];
@@ -115,9 +115,9 @@ namespace bravelia.MDF.V4
                     sRange[] keys_range = new sRange[TabSize / 2];
                     for (int i=0, l=0; i < TabSize; i+=2, l++)
                         keys_range[l] = new sRange() { Min = br.ReadDouble(), Max = br.ReadDouble() };
-                    vals = new string[Links.Length - 4];
+                    vals = new string[this.links.Length - 4];
                     for (int i = 0; i < vals.Length; i++)
-                        vals[i] = new TXBLOCKV4(br, Links[i + 4]).Text;
+                        vals[i] = new TXBLOCKV4(br, this.links[i + 4]).Text;
                     // Here the text is the key and the range is the value. The last text is the
                     // default and is not added. A repeated text keeps the later range.
                     for (int i = 0; i < vals.Length-1; i++)
@@ -133,7 +133,7 @@ namespace bravelia.MDF.V4
                     throw new NotSupportedException(ConversionType.ToString());
             }
             if (paramLen > 0)
-                Params = Coeffs.Read(br, paramLen, out coeffs);
+                Params = Common.getCoefficients(br, paramLen, out coeffs);
             // Linked texts are resolved only after all of this block's own fields have been read.
             Name = new TXBLOCKV4(br, addrNamePtr).Text;
             Unit = new TXBLOCKV4(br, addrUnitPtr).Text;
@@ -189,10 +189,10 @@ namespace bravelia.MDF.V4
         public override long writeBlock(BinaryWriter bw, bool isLast = true)
         {
             TabSize = 0;
-            // 80 bytes cover the header and fixed fields before any type-specific data. Rg1 starts
+            // 80 bytes cover the header and fixed fields before any type-specific data. this.lenLinks starts
             // at the 4 fixed links.
             BlockSize = 80;
-            Rg1 = 4;    // Links Count
+            this.lenLinks = 4;    // this.links Count
             List<long> links = new List<long>();
 
             long pos = bw.BaseStream.Position;
@@ -227,7 +227,7 @@ namespace bravelia.MDF.V4
                     TabSize = (ushort)KeyValuePairs.Count;
                     // Each entry needs one key double and one text link, plus one default link.
                     // For example, 3 entries add 3*16+8 = 56 bytes.
-                    BlockSize += (TabSize << 1) * 8 + 8;    // TXBLOCK Links
+                    BlockSize += (TabSize << 1) * 8 + 8;    // TXBLOCK this.links
                     bw.BaseStream.Position = pos + BlockSize;
                     foreach (string txt in KeyValuePairs.Values)
                         links.Add(new TXBLOCKV4(txt, false).writeBlock(bw));
@@ -248,7 +248,7 @@ namespace bravelia.MDF.V4
             }
 
             // Sub Blocks
-            if (Links == null)
+            if (this.links == null)
             {
                 // Empty texts are not written and keep link address 0.
                 if (!string.IsNullOrEmpty(Name))
@@ -260,9 +260,9 @@ namespace bravelia.MDF.V4
             }
             else
             {
-                TXBLOCKV4.Write(bw, Name, false);
-                TXBLOCKV4.Write(bw, Unit, false);
-                TXBLOCKV4.Write(bw, Comment, false);
+                TXBLOCKV4.skipBlock(bw, Name, false);
+                TXBLOCKV4.skipBlock(bw, Unit, false);
+                TXBLOCKV4.skipBlock(bw, Comment, false);
             }
             if (InvCCBlock != null)
                 addrInvCCBlockPtr = ((IMDFBlock) InvCCBlock).writeBlock(bw);
@@ -271,10 +271,10 @@ namespace bravelia.MDF.V4
             long curPos = bw.BaseStream.Position;
             bw.BaseStream.Position = pos;
             // The link count includes the per-type links, such as the formula or table texts.
-            Rg1 += (ulong) links.Count;
+            this.lenLinks += (ulong) links.Count;
             base.writeBlock(bw);
-            // Links from index 4 are written in the order they were collected above.
-            for (ulong i = 0; i < Rg1 && Links == null; i++) {
+            // this.links from index 4 are written in the order they were collected above.
+            for (ulong i = 0; i < this.lenLinks && this.links == null; i++) {
                 switch (i) {
                     case 0: bw.Write(addrNamePtr); break;
                     case 1: bw.Write(addrUnitPtr); break;
@@ -392,7 +392,7 @@ namespace bravelia.MDF.V4
         /// <summary>
         /// Call this after changing Params, or toPhysical keeps using the old coefficients.
         /// </summary>
-        void ICCBLOCK.recalcCoeffs() => coeffs = Coeffs.Calc(Params);
+        void ICCBLOCK.recalcCoeffs() => coeffs = Common.getCompuCoeffs(Params);
         public double toPhysical(double rawValue, bool useInversed = false)
         {
             double res = rawValue;
@@ -401,10 +401,10 @@ namespace bravelia.MDF.V4
                 switch (ConversionType)
                 {
                     case ConversionType.ParametricLinear:
-                        res = Coeffs.toPhysical(rawValue, coeffs, useInversed);
+                        res = Common.toValue(rawValue, coeffs, useInversed);
                         break;
                     case ConversionType.Rational:
-                        res = Coeffs.toPhysical(rawValue, coeffs, !useInversed);
+                        res = Common.toValue(rawValue, coeffs, !useInversed);
                         break;
                     // Only an exact key match converts. Any other value is returned raw.
                     case ConversionType.Tab:

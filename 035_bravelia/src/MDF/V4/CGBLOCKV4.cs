@@ -39,7 +39,7 @@ namespace bravelia.MDF.V4
             cnBlocks = new List<ICNBLOCK>();
             srBlocks = new List<ISRBLOCK>();
             Parent = dgBlock;
-            readBlock(br);
+            readHeader(br);
 
             long comment = 0L, acquisitionSrc = 0L,
                 sr = 0L, cn = 0L, tx = 0L;
@@ -83,7 +83,7 @@ namespace bravelia.MDF.V4
                 // through the shared dictionary.
                 references[nextReference] = newCNBlock;
                 CNBlocks.Add(newCNBlock);
-                nextReference = newCNBlock.nextLink;
+                nextReference = newCNBlock.nextBlockLink;
             }
             // Orders channels by starting byte in the record. Integer division puts bit offsets 0
             // to 7 in the same byte, so AddOffset 4 with BitOffset 17 sorts as byte 6. List.Sort
@@ -94,7 +94,7 @@ namespace bravelia.MDF.V4
                         .CompareTo((y.AddOffset + (y.BitOffset / 8)));
                 });
 
-            AcquisitionName = new TextBlocks.TXBlock(br, comment).GetText();
+            AcquisitionName = new TXBLOCKV4(br, comment).Text;
 
             nextReference = acquisitionSrc;
             // The source is optional. With a zero link, AcquisitionSource stays null.
@@ -111,10 +111,10 @@ namespace bravelia.MDF.V4
                 br.BaseStream.Position = nextReference;
                 SRBLOCKV4 newSRBlock = new SRBLOCKV4(br);
                 SRBlocks.Add(newSRBlock);
-                nextReference = newSRBlock.nextLink;
+                nextReference = newSRBlock.NextLink;
             }
 
-            Comment = new TextBlocks.TXBlock(br, tx).GetText();
+            Comment = new TXBLOCKV4(br, tx).Text;
         }
 
         public CGBLOCKV4(IDGBLOCK dgBlock, string comment = null) : base("CG", 104, 6)
@@ -195,8 +195,7 @@ namespace bravelia.MDF.V4
             }
             if (!string.IsNullOrEmpty(AcquisitionName))
             {
-                acqNamePos = new TextBlocks.
-                    TXBlock(AcquisitionName, false).writeBlock(bw, true);
+                acqNamePos = new TXBLOCKV4(AcquisitionName, false).writeBlock(bw, true);
             }
             if (AcquisitionSource != null)
             {
@@ -214,13 +213,12 @@ namespace bravelia.MDF.V4
             {
                 if (!string.IsNullOrEmpty(Comment))
                 {
-                    commentPos = new TextBlocks.
-                    TXBlock(Comment, false).writeBlock(bw, true);
+                    commentPos = new TXBLOCKV4(Comment, false).writeBlock(bw, true);
                 }
             }
             else
             {
-                TextBlocks.TXBlock.WriteText(bw, Comment, false);
+                TXBLOCKV4.skipBlock(bw, Comment, false);
             }
             endPos = bw.BaseStream.Position;
 

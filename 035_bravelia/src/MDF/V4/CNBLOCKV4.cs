@@ -9,7 +9,7 @@ namespace bravelia.MDF.V4
         internal long nextBlockLink;
         private List<long> attachmentLinks = new List<long>();
         private string unit;
-        private DataCollector dataCollector;
+        private MDFReader4 dataCollector;
         private CNcomment cnComment;
         private string name;
         private string comment = string.Empty;
@@ -80,14 +80,14 @@ namespace bravelia.MDF.V4
         {
             this.cgBlock = cgBlock;
 
-            ReadBlock(br);
+            readHeader(br);
             long cnNext = 0, txName = 0, siAssociatedBlock = 0, ccBlock = 0, sdData = 0, unitTxBlock = 0, commentBlock = 0;
             // The link order is: 0 next, 1 composition (CA or CN), 2 name, 3 source, 4 conversion,
             // 5 signal data, 6 unit, 7 comment. Nonzero links from slot 8 onward are kept as
             // attachment positions until resolveAttachments runs.
-            for (var i = 0; i < this.Links.Length; i++)
+            for (var i = 0; i < this.links.Length; i++)
             {
-                var l = this.Links[i];
+                var l = this.links[i];
                 switch (i)
                 {
                     case 0:
@@ -141,7 +141,7 @@ namespace bravelia.MDF.V4
             // instead.
             br.ReadUInt16();
 
-            if (Flags.HasFlag(ChannelFlags.RawValueRangeValid))
+            if (Flags.HasFlag(ChannelFlags.ValueRangeValid))
             {
                 minRaw = br.ReadDouble();
                 maxRaw = br.ReadDouble();
@@ -225,16 +225,16 @@ namespace bravelia.MDF.V4
                 }
             }
 
-            name = new TXBlock(br, txName).Text;
+            name = new TXBLOCKV4(br, txName).Text;
 
-            unit = new TXBlock(br, unitTxBlock).Text;
+            unit = new TXBLOCKV4(br, unitTxBlock).Text;
 
-            comment = new TXBlock(br, commentBlock).Text;
+            comment = new TXBLOCKV4(br, commentBlock).Text;
             // Text starting with "<" is parsed as an XML comment. If parsing yields null, the raw
             // text becomes the TX. Any other text is wrapped as plain TX.
             if (this.Comment.StartsWith("<"))
             {
-                this.cnComment = string.IsNullOrEmpty(this.Comment) ? null : (CNcomment.parse(this.Comment) ?? new CNcomment() { TX = this.Comment });
+                this.cnComment = string.IsNullOrEmpty(this.Comment) ? null : (CNcomment.Deserialize(this.Comment) ?? new CNcomment() { TX = this.Comment });
             }
             else
             {
@@ -292,14 +292,14 @@ namespace bravelia.MDF.V4
                         SDBlock = new DLBLOCKV4(br, ref dataCollector);
                         break;
                     case "DZ":
-                        SDBlock = new DZBLOCKV4(br, out var data); dataCollector = dataCollector ?? new DataCollector(); dataCollector.AddBlock((DZBLOCKV4)SDBlock, data);
+                        SDBlock = new DZBLOCKV4(br, out var data); dataCollector = dataCollector ?? new MDFReader4(); dataCollector.UnzipDT((DZBLOCKV4)SDBlock, data);
                         break;
                 }
             }
         }
 
         /// <summary>
-        /// Builds a new channel in memory. Links stay null, so writeBlock creates the TX blocks and
+        /// Builds a new channel in memory. this.links stay null, so writeBlock creates the TX blocks and
         /// the link table itself. The bit position is normalised: with addOffset 0 and bitOffset
         /// 19, AddOffset becomes 2 and BitOffset 3.
         /// </summary>
@@ -469,28 +469,28 @@ namespace bravelia.MDF.V4
                 ccBlock = CCBlock.writeBlock(bw, true);
             }
 
-            // A null Links means the block was built in memory: TX blocks are written and their
+            // A null this.links means the block was built in memory: TX blocks are written and their
             // positions go into the link table.
-            if (this.Links == null)
+            if (this.links == null)
             {
                 if (!string.IsNullOrEmpty(Name))
                 {
-                    txName = new TXBlock(Name, false).writeBlock(bw, true);
+                    txName = new TXBLOCKV4(Name, false).writeBlock(bw, true);
                 }
                 if (!string.IsNullOrEmpty(Unit))
                 {
-                    unitTxBlock = new TXBlock(Unit, false).writeBlock(bw, true);
+                    unitTxBlock = new TXBLOCKV4(Unit, false).writeBlock(bw, true);
                 }
                 if (!string.IsNullOrEmpty(Comment))
                 {
-                    commentBlock = new TXBlock(Comment, true).writeBlock(bw, true);
+                    commentBlock = new TXBLOCKV4(Comment, true).writeBlock(bw, true);
                 }
             }
             else
             {
-                TXBlock.writeText(bw, Name, false);
-                TXBlock.writeText(bw, unit, false);
-                TXBlock.writeText(bw, Comment, Comment.Contains("<TX"));
+                TXBLOCKV4.skipBlock(bw, Name, false);
+                TXBLOCKV4.skipBlock(bw, unit, false);
+                TXBLOCKV4.skipBlock(bw, Comment, Comment.Contains("<TX"));
             }
 
             var nextBlockPositon = bw.BaseStream.Position;
@@ -504,9 +504,9 @@ namespace bravelia.MDF.V4
             bw.BaseStream.Position = position;
 
             base.writeBlock(bw, true);
-            // The link table is written here only when Links is null. Slots past 7 are written as
+            // The link table is written here only when this.links is null. Slots past 7 are written as
             // zero.
-            for (ulong i = 0; i < this.LinkCount && this.Links == null; i++)
+            for (ulong i = 0; i < this.lenLinks && this.links == null; i++)
             {
                 switch (i)
                 {
@@ -581,7 +581,7 @@ namespace bravelia.MDF.V4
 
         #region NonPublic Methods
         /// <summary>
-        /// Call only after every block is in e. Links not found, or not pointing at AT blocks, are
+        /// Call only after every block is in e. this.links not found, or not pointing at AT blocks, are
         /// skipped. Each call appends, so a second call adds duplicates. Always returns true.
         /// </summary>
         internal bool resolveAttachments(System.Collections.Generic.IDictionary<long, IMDFBlock> e)

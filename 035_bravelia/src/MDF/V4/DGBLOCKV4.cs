@@ -38,9 +38,9 @@ namespace bravelia.MDF.V4
             long cgAdr = 0;
             // Link 0 is the next data group address, which writeBlock reuses. Only links 1 (first
             // channel group) and 3 (comment) are kept here.
-            for (int i = 1; i < LinkPositions.Length; i++)
+            for (int i = 1; i < this.links.Length; i++)
             {
-                long address = LinkPositions[i];
+                long address = this.links[i];
                 switch (i)
                 {
                     case 1:
@@ -69,9 +69,9 @@ namespace bravelia.MDF.V4
                 // group.
                 references[dataPtr] = b;
                 CGBlocks.Add(b);
-                dataPtr = b.nextCGAddress;
+                dataPtr = b.nextLink;
             }
-            Comment = new TXBLOCKV4(br, cmtAdr).GetDataStringNullTerminated();
+            Comment = new TXBLOCKV4(br, cmtAdr).Text;
         }
 
         public DGBLOCKV4() : base("DG", 64, 4) { }
@@ -149,32 +149,32 @@ namespace bravelia.MDF.V4
 
             // Write or skip comment
             long cmtLink = 0;
-            // A null LinkPositions marks a newly built block, which gets a fresh comment block and
+            // A null this.links marks a newly built block, which gets a fresh comment block and
             // link.
-            if (LinkPositions == null)
+            if (this.links == null)
             {
                 if (!string.IsNullOrEmpty(Comment))
                     cmtLink = new TXBLOCKV4(Comment, false).writeBlock(bw);
             }
             else
             {
-                TXBLOCKV4.writeBlock(bw, Comment, false);
+                TXBLOCKV4.skipBlock(bw, Comment, false);
             }
 
             // An existing non-last group keeps its old next link. Otherwise the next group starts
             // where this one ended.
-            long nextDGPosition = (LinkPositions != null && !isLast) ? LinkPositions[0] : bw.BaseStream.Position;
+            long nextDGPosition = (this.links != null && !isLast) ? this.links[0] : bw.BaseStream.Position;
             if (!isLast)
-                nextAddress = nextDGPosition;
+                NextLink = nextDGPosition;
 
             // save position & return to block end
             bw.BaseStream.Position = result;
             base.writeBlock(bw);              // first block
 
             // The link section is written here only for new blocks.
-            if (LinkPositions == null)
+            if (this.links == null)
             {
-                bw.Write(nextAddress);
+                bw.Write(NextLink);
                 bw.Write(dataLink);
                 bw.Write(dataPtr);
                 bw.Write(cmtLink);

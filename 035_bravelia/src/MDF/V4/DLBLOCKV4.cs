@@ -21,20 +21,20 @@ namespace bravelia.MDF.V4
 
         #region Ctors
 
-        internal DLBLOCKV4(BinaryReader br, ref DZBlockReader reader)
+        internal DLBLOCKV4(BinaryReader br, ref MDFReader4 reader)
         {
-            readBlock(br);
+            readHeader(br);
 
-            nextDLAddress = LinkPositions[0];
+            nextDLAddress = this.links[0];
             flags = (DataBlockFlags)br.ReadByte();
             br.ReadUInt16();    // reserved
             br.ReadByte();
             count = br.ReadUInt32();
             EqualLength = br.ReadUInt64();
 
-            for (int i = 1; i < LinkPositions.Length; i++)
+            for (int i = 1; i < this.links.Length; i++)
             {
-                long address = LinkPositions[i];
+                long address = this.links[i];
                 // Zero links are skipped.
                 if (address <= 0)
                     continue;
@@ -52,14 +52,14 @@ namespace bravelia.MDF.V4
                         DataBlocks.Add(dtb);
                         // DT blocks are cached only if a reader already exists. A DZ block creates
                         // one, and ref hands it back so later lists share it.
-                        reader?.CacheBlock(dtb, br); // optionally cache
+                        reader?.CopyDT(dtb, br); // optionally cache
                         break;
                     case "DZ":
                         var zipped = new DZBLOCKV4(br, out byte[] data);
                         DataBlocks.Add(zipped);
                         if (reader == null)
-                            reader = new DZBlockReader();
-                        reader.CacheBlock(zipped, data);
+                            reader = new MDFReader4();
+                        reader.UnzipDT(zipped, data);
                         break;
                     // Other block types are ignored.
                     default:
@@ -113,7 +113,7 @@ namespace bravelia.MDF.V4
             base.writeBlock(bw);
 
             // The link section is written here only for new blocks.
-            if (LinkPositions == null)
+            if (this.links == null)
             {
                 bw.Write(nextDLAddress);
                 foreach (var o in _offsets)

@@ -12,7 +12,7 @@ namespace bravelia.MDF.V4
         readonly long dataPosition;
         internal DTBLOCKV4(System.IO.BinaryReader br)
         {
-            readBlock(br);
+            readHeader(br);
             // Start of the payload, just after the header.
             dataPosition = br.BaseStream.Position;
         }
@@ -40,7 +40,7 @@ namespace bravelia.MDF.V4
         readonly ulong length;
         internal DZBLOCKV4(System.IO.BinaryReader br, out byte[] compressedData)
         {
-            readBlock(br);
+            readHeader(br);
             zippedBlock = Encoding.ASCII.GetString(br.ReadBytes(2));
             zipType = (ZipType)br.ReadByte();
             // Reserved byte.
@@ -52,7 +52,7 @@ namespace bravelia.MDF.V4
             switch (this.ZipType)
             {
                 case ZipType.Deflate:
-                case ZipType.TransposeDeflate:
+                case ZipType.TransposeAndDeflate:
                     long available = br.BaseStream.Length - br.BaseStream.Position;
                     // Checked before ReadBytes, which takes an int count and would return fewer
                     // bytes at end of stream.

@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using bravelia.MDF.Compression;
-using bravelia.MDF.V4.Compression;
 using System.ComponentModel;
 
 namespace bravelia.MDF.V4
@@ -20,7 +18,7 @@ namespace bravelia.MDF.V4
         /// </summary>
         internal long NextLink;
         protected internal BinaryReader mBr;
-        internal Uncompressor mUncompressor;
+        internal MDFReader4 mUncompressor;
         private readonly List<BLOCKBASEV4> mBlocks;
         /// <summary>
         /// Slice tables are built on the first lookup and reused afterwards. One table serves a DL
@@ -54,8 +52,8 @@ namespace bravelia.MDF.V4
         {
             mBr = br;
             readHeader(br);
-            this.NextLink = mLinks[0];
-            long link = mLinks[dataLinkIdx];
+            this.NextLink = this.links[0];
+            long link = this.links[dataLinkIdx];
             long position = br.BaseStream.Position;
             var visited = new HashSet<long>();
             try
@@ -87,7 +85,7 @@ namespace bravelia.MDF.V4
                         case "DL":
                             DLBLOCKV4 dLBLOCKV4 = new DLBLOCKV4(br, ref this.mUncompressor);
                             this.Blocks.Add(dLBLOCKV4);
-                            link = dLBLOCKV4.NextDLLink;
+                            link = dLBLOCKV4.nextDLAddress;
                             break;
                         case "DZ":
                             link = 0L;
@@ -95,8 +93,8 @@ namespace bravelia.MDF.V4
                             this.Blocks.Add(dZBLOCKV4);
                             // The uncompressor is created on the first DZ block if none exists
                             // yet. Each DZ block's data is added in chain order.
-                            this.mUncompressor = this.mUncompressor ?? new Uncompressor();
-                            this.mUncompressor.addBlock(dZBLOCKV4, data);
+                            this.mUncompressor = this.mUncompressor ?? new MDFReader4();
+                            this.mUncompressor.UnzipDT(dZBLOCKV4, data);
                             break;
                         default:
                             link = 0L;
@@ -104,10 +102,10 @@ namespace bravelia.MDF.V4
                     }
                 }
                 // finish runs once, after every compressed block has been added.
-                Uncompressor uncompressor = this.mUncompressor;
+                MDFReader4 uncompressor = this.mUncompressor;
                 if (uncompressor != null)
                 {
-                    uncompressor.finish(true);
+                    uncompressor.Finish(true);
                 }
             }
             finally
@@ -131,13 +129,13 @@ namespace bravelia.MDF.V4
             maxSize = 0L;
             if (this.mUncompressor != null)
             {
-                maxSize = this.mUncompressor.getReader().BaseStream.Length;
-                if (offset > this.mUncompressor.getReader().BaseStream.Length)
+                maxSize = this.mUncompressor.BinaryReader.BaseStream.Length;
+                if (offset > this.mUncompressor.BinaryReader.BaseStream.Length)
                 {
                     return null;
                 }
-                this.mUncompressor.seek(offset);
-                return this.mUncompressor.getReader();
+                this.mUncompressor.CurrentPosition = offset;
+                return this.mUncompressor.BinaryReader;
             }
             else
             {

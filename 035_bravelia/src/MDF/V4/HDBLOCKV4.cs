@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
-using bravelia.MDF.Helpers;
-using bravelia.MDF.V4.Text;
 namespace bravelia.MDF.V4
 {
     /// <summary>
@@ -85,9 +83,9 @@ namespace bravelia.MDF.V4
             long evLink = 0L;
             long commentLink = 0L;
             long dgLink = 0L;
-            for (int i = 0; i < mLinks.Length; i++)
+            for (int i = 0; i < this.links.Length; i++)
             {
-                long num = mLinks[i];
+                long num = this.links[i];
                 if (i != 0)
                 {
                     if (i != 1)
@@ -170,7 +168,7 @@ namespace bravelia.MDF.V4
                 references[dgPos] = dg;
                 // This adds every entry that getDGBlocks returns for one DG block, so a single
                 // block can add more than one entry.
-                this.DGBlocks.AddRange(dg.getDGBlocks());
+                this.DGBlocks.AddRange(dg.Resort_Remove());
                 dgPos = dg.NextLink;
             }
             long fhPos = fhLink;
@@ -179,7 +177,7 @@ namespace bravelia.MDF.V4
                 br.BaseStream.Position = fhPos;
                 FHBLOCKV4 fh = new FHBLOCKV4(br);
                 this.FHBlocks.Add(fh);
-                fhPos = fh.NextFHLink;
+                fhPos = fh.fhNext;
             }
             long chPos = chLink;
             while (chPos > 0L && visited.Add(chPos))
@@ -187,7 +185,7 @@ namespace bravelia.MDF.V4
                 br.BaseStream.Position = chPos;
                 CHBLOCKV4 ch = new CHBLOCKV4(br);
                 this.CHBlocks.Add(ch);
-                chPos = ch.NextCHLink;
+                chPos = ch.chNext;
             }
             long atPos = atLink;
             while (atPos > 0L && visited.Add(atPos))
@@ -196,7 +194,7 @@ namespace bravelia.MDF.V4
                 ATBLOCKV4 at = new ATBLOCKV4(br);
                 references[atPos] = at;
                 this.ATBlocks.Add(at);
-                atPos = at.NextATLink;
+                atPos = at.nextLink;
             }
             long evPos = evLink;
             while (evPos > 0L && visited.Add(evPos))
@@ -205,9 +203,9 @@ namespace bravelia.MDF.V4
                 EVBLOCKV4 ev = new EVBLOCKV4(br);
                 references[evPos] = ev;
                 this.EVBlocks.Add(ev);
-                evPos = ev.NextEVLink;
+                evPos = ev.evNext;
             }
-            this.Comment = new TextBlockV4(br, commentLink).readText();
+            this.Comment = new TXBLOCKV4(br, commentLink).Text;
         }
         #endregion
 
@@ -240,9 +238,9 @@ namespace bravelia.MDF.V4
             mProgramSpecificData = string.Empty;
 
             // Ticks are 100 ns units, so multiplying by 100 gives nanoseconds since
-            // TimeHelper.Epoch. For example, 1 s gives 10,000,000 ticks, which is 1,000,000,000
+            // Common.Epoch. For example, 1 s gives 10,000,000 ticks, which is 1,000,000,000
             // ns.
-            this.mStartTime = (ulong)(dateTime.Subtract(TimeHelper.Epoch).Ticks * 100);
+            this.mStartTime = (ulong)(dateTime.Subtract(Common.Epoch).Ticks * 100);
             // Only the base offset is stored, with no daylight saving, and mDstOffset stays 0. A
             // zone one hour ahead of UTC gives 60, and one 5:30 ahead gives 330.
             this.mUTCOffset = Convert.ToInt16(TimeZoneInfo.Local.BaseUtcOffset.TotalMinutes);
@@ -276,7 +274,7 @@ namespace bravelia.MDF.V4
         {
             // Nanoseconds are divided by 100 to get ticks, and integer division drops the
             // remainder. For example, 1,234,567,899 ns becomes 12,345,678 ticks.
-            get { return TimeHelper.Epoch.AddTicks((long)(mStartTime / 100)); }
+            get { return Common.Epoch.AddTicks((long)(mStartTime / 100)); }
         }
 
         /// <summary>
@@ -400,7 +398,7 @@ namespace bravelia.MDF.V4
             // An empty or null comment writes no text block and leaves the comment link 0.
             if (!string.IsNullOrEmpty(Comment))
             {
-                commentLink = new TextBlockV4(Comment, false).writeBlock(bw, true);
+                commentLink = new TXBLOCKV4(Comment, false).writeBlock(bw, true);
             }
             // A chain's head is the stream position before its first block is written, or 0 when
             // the list is empty. isLast is true only for the final element of each list.
@@ -434,7 +432,7 @@ namespace bravelia.MDF.V4
             // The link order must match the slot indices the reading constructor uses: DG, FH, CH,
             // AT, EV, comment.
             base.writeBlock(bw, true);
-            if (mLinks == null)
+            if (this.links == null)
             {
                 bw.Write(dgLink);
                 bw.Write(fhLink);

@@ -19,15 +19,15 @@ namespace bravelia.MDF.V4
 
         #region Ctors
 
-        internal HLBLOCKV4(BinaryReader br, ref DZBlockReader mReader)
+        internal HLBLOCKV4(BinaryReader br, ref MDFReader4 mReader)
         {
-            readBlock(br);
+            readHeader(br);
 
             flags = (DataBlockFlags)br.ReadUInt16();
             zipType = (ZipType)br.ReadByte();
 
             // read DL blocks
-            long dataPtr = LinkPositions[0];
+            long dataPtr = this.links[0];
             var visitedDL = new HashSet<long>();
             // Stops at a null link or a repeated address, so a looping chain ends.
             while (dataPtr > 0 && visitedDL.Add(dataPtr))

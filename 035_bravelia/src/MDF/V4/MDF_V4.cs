@@ -3,10 +3,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
 using System.Text;
-using ECTASAP2If;
 using bravelia.Helpers;
-using static ECTASAP2.ASAPHelper;
-using static ECTASAP2.ASAPStringHelper;
 
 namespace bravelia.MDF.V4
 {
@@ -50,11 +47,11 @@ namespace bravelia.MDF.V4
             MDFReader.encodingFoundInIDBLOCK = Encoding.UTF8;
             byte[] Bytes = new byte[8];
             br.Read(Bytes, 0, Bytes.Length);
-            idFileIdentifier = Bytes.ToNullTerminatedString();
+            idFileIdentifier = Common.getString(Bytes);
             br.Read(Bytes, 0, Bytes.Length);
-            idFormatIdentifier = Bytes.ToNullTerminatedString();
+            idFormatIdentifier = Common.getString(Bytes);
             br.Read(Bytes, 0, Bytes.Length);
-            ProgramId = Bytes.ToNullTerminatedString();
+            ProgramId = Common.getString(Bytes);
             br.ReadUInt32();
             idVersionNumber = br.ReadUInt16();
             br.BaseStream.Position += 30;
@@ -72,11 +69,11 @@ namespace bravelia.MDF.V4
 
         public long writeBlock(BinaryWriter bw, bool isLast = true)
         {
-            GetFixedLengthBytes(out byte[] id, 8, FileID);
+            Common.setStringBytes(out byte[] id, 8, FileID, false);
             bw.Write(id);
-            GetFixedLengthBytes(out byte[] format, 8, FormatId);
+            Common.setStringBytes(out byte[] format, 8, FormatId, false);
             bw.Write(format);
-            GetFixedLengthBytes(out byte[] program, 8, ProgramId);
+            Common.setStringBytes(out byte[] program, 8, ProgramId, false);
             bw.Write(program);
             bw.Write((UInt32)0);
             bw.Write((ushort)Version);
@@ -174,7 +171,7 @@ namespace bravelia.MDF.V4
         internal TXBLOCKV4(string text, bool isMetadata = false) : base(text, isMetadata)
         { }
 
-        public string Text => Data.ToText(Encoding.UTF8);
+        public string Text => Common.getEncodedString(Data, Encoding.UTF8);
 
         internal static void skipBlock(System.IO.BinaryWriter bw, string text, bool forceAlign = false)
         {
@@ -463,7 +460,7 @@ namespace bravelia.MDF.V4
         {
             for (int i = Dependencies.Count - 1; i >= 0; i--)
             {
-                if (!Dependencies[i].resolve(references)) Dependencies.RemoveAt(i);
+                if (!Dependencies[i].TryMapBlocks(references)) Dependencies.RemoveAt(i);
             }
 
             foreach (var block in CHBlocks)

@@ -25,15 +25,15 @@ namespace bravelia.MDF.V4
         {
             // Name is not preset here. It always comes from its text block.
             path = comment = string.Empty;
-            readBlock(br);
+            readHeader(br);
 
             long nameAdr = 0;
             long pathAdr = 0;
             long commentAdr = 0;
-            // Links 0, 1 and 2 are name, path and comment; any further links are ignored.
-            for (int i = 0; i < LinkPositions.Length; i++)
+            // this.links 0, 1 and 2 are name, path and comment; any further links are ignored.
+            for (int i = 0; i < this.links.Length; i++)
             {
-                long address = LinkPositions[i];
+                long address = this.links[i];
                 switch (i)
                 {
                     case 0:
@@ -57,9 +57,9 @@ namespace bravelia.MDF.V4
 
             // The text blocks are read only after the fixed bytes, since reading them moves the
             // stream.
-            Name = new TXBLOCKV4(br, nameAdr).GetDataStringNullTerminated();
-            Path = new TXBLOCKV4(br, pathAdr).GetDataStringNullTerminated();
-            Comment = new TXBLOCKV4(br, commentAdr).GetDataStringNullTerminated();
+            Name = new TXBLOCKV4(br, nameAdr).Text;
+            Path = new TXBLOCKV4(br, pathAdr).Text;
+            Comment = new TXBLOCKV4(br, commentAdr).Text;
         }
 
         /// <summary>
@@ -135,7 +135,7 @@ namespace bravelia.MDF.V4
             base.writeBlock(bw);              // first block
 
             // The link section is written here only for new blocks.
-            if (LinkPositions == null)
+            if (this.links == null)
             {
                 bw.Write(nameLink);
                 bw.Write(pathLink);

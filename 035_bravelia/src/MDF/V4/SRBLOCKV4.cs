@@ -107,15 +107,15 @@ namespace bravelia.MDF.V4
                 writeRawData(this, new WriteRawDataEventArgs(this, bw));
                 endPos = bw.BaseStream.Position;
                 if (!isLast)
-                    nextLink = endPos;
+                    NextLink = endPos;
             }
             else
             {
                 // Without a handler nothing is written here. A non-last block uses its stored
-                // nextLink as its end. The last one adds the BlockSize of each entry in Blocks, so
+                // NextLink as its end. The last one adds the BlockSize of each entry in Blocks, so
                 // a start of 1000 with sizes 24 and 40 gives 1064.
                 if (!isLast) // write last block's endposition
-                    endPos = nextLink;
+                    endPos = NextLink;
                 else
                 {// overwrite endPos
                     endPos = saveValsStart;
@@ -127,10 +127,10 @@ namespace bravelia.MDF.V4
             // write header and SRBLOCK part
             bw.BaseStream.Position = startPos;
             base.writeBlock(bw);
-            // Links are written only when the block has none loaded.
+            // this.links are written only when the block has none loaded.
             if (links == null)
             {
-                bw.Write(nextLink);
+                bw.Write(NextLink);
                 bw.Write(saveValsStart);
             }
             bw.Write(NrOfRedSamples);

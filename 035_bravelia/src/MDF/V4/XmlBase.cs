@@ -136,4 +136,14 @@ namespace bravelia.MDF.V4
         [DefaultValue(null)]
         public System.Collections.Generic.List<EBase> common_properties;
     }
+
+    /// <summary>
+    /// An XML reader that ignores namespaces, so comments without the MDF namespace read too.
+    /// </summary>
+    internal sealed class IgnoreNSXmlTextReader : XmlTextReader
+    {
+        public IgnoreNSXmlTextReader(TextReader reader) : base(reader) { Namespaces = false; }
+
+        public override string NamespaceURI => string.Empty;
+    }
 }

@@ -1,0 +1,42 @@
+using System.IO;
+using System.Linq;
+using bravelia.ASAP2;
+using Xunit;
+
+public class A2LTests
+{
+    static string DataFile(string name) => Path.Combine(Path.GetDirectoryName(typeof(A2LTests).Assembly.Location), "data", name);
+
+    static A2LParser Parse(string file)
+    {
+        var parser = new A2LParser();
+        Assert.True(parser.parse(file));
+        return parser;
+    }
+
+    [Fact]
+    public void Parse_Query_WriteBack()
+    {
+        var parser = Parse(DataFile("engine.a2l"));
+        var project = parser.Project;
+        Assert.Equal(0, parser.CountErrors);
+
+        var meas = project.MeasDict["CoolantTemp"];
+        Assert.Equal(0x2000u, meas.Address);
+        var curve = (A2LCHARACTERISTIC)project.CharDict["WarmupCurve"];
+        Assert.Equal(CHAR_TYPE.CURVE, curve.CharType);
+        // UBYTE count, UWORD axis aligned to 2, 3 axis points, 3 values
+        Assert.Equal(14, curve.getSize());
+
+        var group = project.enumChildNodes<A2LGROUP>().Single();
+        Assert.True(group.Root);
+        Assert.Equal(new[] { "IdleTemp", "WarmupCurve", "CoolantTemp" }, group.ReferencedNodes.Select(n => n.Name));
+        Assert.Same(project.FuncDict["Idle"], ((A2LRECORD_LAYOUT_REF)project.CharDict["IdleTemp"]).getDefCharacteristicFunction());
+
+        var copy = Path.GetTempFileName();
+        Assert.True(parser.write(copy));
+        var again = Parse(copy).Project;
+        Assert.Equal(0x1010u, again.CharDict["WarmupCurve"].Address);
+        Assert.Equal(new[] { "IdleTemp", "WarmupCurve", "CoolantTemp" }, again.enumChildNodes<A2LGROUP>().Single().ReferencedNodes.Select(n => n.Name));
+    }
+}
