@@ -31,7 +31,7 @@ namespace bravelia.Helpers
 
         private static readonly char[] sep = new char[] { '.' };
 
-        public static bool isValidDesignator(string name)
+        public static bool isValidDesignator(this string name)
         {
             // Validates dotted names: every part must be non-empty and must match the identifier
             // pattern in full. For example, "a..b" and "1a" fail, while "A.b[2]" passes.
@@ -133,7 +133,7 @@ namespace bravelia.Helpers
         /// Rounds up to whole bytes. For example, 9 bits gives 2 bytes, 16 bits gives 2 bytes, and
         /// 0 bits gives 0 bytes.
         /// </summary>
-        public static int getByteLenFromBitLen(int bitLength) => (bitLength / 8) + ((bitLength % 8) > 0 ? 1 : 0);
+        public static int getByteLenFromBitLen(this int bitLength) => (bitLength / 8) + ((bitLength % 8) > 0 ? 1 : 0);
 
         public static byte toByte(this string s, int offset)
         {

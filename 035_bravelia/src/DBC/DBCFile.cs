@@ -788,6 +788,8 @@ namespace bravelia.DBC
 
         private sealed partial class CustomStreamWriter : StreamWriter
         {
+            public CustomStreamWriter(string path) : base(path) { }
+
             /// <summary>
             /// Numbers the writer formats itself use the invariant culture. Strings built by the
             /// toFileString methods are already text and are written unchanged.
@@ -2469,7 +2471,7 @@ namespace bravelia.DBC
                         case 64:
                             return IsSigned ? DATA_TYPE.A_INT64 : DATA_TYPE.A_UINT64;
                         default:
-                            return DATA_TYPE.DT_BOOLEAN;
+                            return DATA_TYPE.BITFIELD;
                     }
                 }
             }
@@ -2547,7 +2549,7 @@ namespace bravelia.DBC
                             case DATA_TYPE.FLOAT64_IEEE:
                                 _mask = ulong.MaxValue;
                                 break;
-                            case DATA_TYPE.DT_BOOLEAN:
+                            case DATA_TYPE.BITFIELD:
                                 _mask = 0;
                                 // Builds _len one bits: length 12 gives 0xFFF and length 1 gives
                                 // 0x1. Length 0 yields 0 and is recomputed on every access;
@@ -2675,13 +2677,13 @@ namespace bravelia.DBC
                 {
                     switch (DataType)
                     {
-                        case DATA_TYPE.DT_BOOLEAN:
+                        case DATA_TYPE.BITFIELD:
                             if (_len > 32)
                                 ui64 = Extensions.changeEndianess(ui64) >> 64 - _len;
                             else if (_len > 16)
                                 ui64 = Extensions.changeEndianess((uint)ui64) >> 32 - _len;
                             else if (_len > 8)
-                                ui64 = Extensions.changeEndianess((ushort)ui64) >> 16 - _len;
+                                ui64 = (ulong)(Extensions.changeEndianess((ushort)ui64) >> 16 - _len);
                             break;
                         case DATA_TYPE.SWORD:
                         case DATA_TYPE.UWORD:
@@ -2748,7 +2750,7 @@ namespace bravelia.DBC
                     case DATA_TYPE.UBYTE:
                     // Bit fields of other lengths land here and are used as unsigned values,
                     // whatever IsSigned says.
-                    case DATA_TYPE.DT_BOOLEAN:
+                    case DATA_TYPE.BITFIELD:
                     default:
                         val = rawValue;
                         break;
@@ -2825,12 +2827,12 @@ namespace bravelia.DBC
             private static string toDecimalString(ulong e, DATA_TYPE f)
             {
                 // Bit fields are printed as unsigned 64-bit decimals.
-                return Extensions.toDecimalString(e, f == DATA_TYPE.DT_BOOLEAN ? DATA_TYPE.A_UINT64 : f);
+                return Extensions.toDecimalString(e, f == DATA_TYPE.BITFIELD ? DATA_TYPE.A_UINT64 : f);
             }
 
             private string toHexString(ulong e, DATA_TYPE f)
             {
-                if (f == DATA_TYPE.DT_BOOLEAN)
+                if (f == DATA_TYPE.BITFIELD)
                 {
                     // Bytes needed for a bit field, counting one byte more than full bytes: length
                     // 12 gives 2 (16-bit output), length 24 gives 4 and length 63 gives 8. Lengths
@@ -2868,7 +2870,7 @@ namespace bravelia.DBC
 
             private string toBinaryString(ulong e, DATA_TYPE f)
             {
-                if (f == DATA_TYPE.DT_BOOLEAN)
+                if (f == DATA_TYPE.BITFIELD)
                 {
                     // Same width rule as toHexString.
                     int maxBit = _len / 8 + 1;
@@ -2922,7 +2924,7 @@ namespace bravelia.DBC
 
                 sb.AppendFormat("Endianess:\t{0}\nDatatype:\t{1}\nLimits:\t\t{2}..{3} {4}\n",
                     IsLittleEndian ? "Little endian" : "Big endian",
-                    DataType == DATA_TYPE.DT_BOOLEAN ? $"{DataType}({_len})" : DataType.ToString(),
+                    DataType == DATA_TYPE.BITFIELD ? $"{DataType}({_len})" : DataType.ToString(),
                     _min,
                     _max,
                     _unit);

@@ -228,4 +228,13 @@ namespace bravelia.Symbols
 
         #endregion // HEX-PATCHER
     }
+
+    /// <summary>
+    /// One part of a dotted symbol name with the array indices that follow it.
+    /// </summary>
+    internal sealed class SubString
+    {
+        public string Name;
+        public long[] Array;
+    }
 }

@@ -7,7 +7,7 @@ namespace bravelia.Diagnose.ODX
     /// CM-CATEGORIES
     /// </summary>
     [System.ComponentModel.TypeConverter(typeof(System.ComponentModel.ExpandableObjectConverter))]
-    public class CompuMethod : IODXLink
+    public class CompuMethod : ODXInterfaces.IODXRefBuilder
     {
         /// <summary>
         /// COMPU-CATEGORY-XXX

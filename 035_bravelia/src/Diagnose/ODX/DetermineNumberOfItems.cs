@@ -7,7 +7,7 @@ namespace bravelia.Diagnose.ODX
     /// BYTE_POSITION is a byte, so positions are limited to 0–255.
     /// </summary>
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class DetermineNumberOfItems : IOdxWrapper
+    public sealed class DetermineNumberOfItems : ODXInterfaces.IODXRefBuilder
     {
         [XmlElement("BYTE-POSITION")]
         public byte BYTE_POSITION

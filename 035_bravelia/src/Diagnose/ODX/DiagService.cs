@@ -7,7 +7,7 @@ using System.Xml.Serialization;
 namespace bravelia.Diagnose.ODX
 {
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class DiagService : NamedId, IOdxXRef, IODXRef
+    public sealed class DiagService : NamedId, ODXInterfaces.IODXRefBuilder, Internal.IOdxResolvable
     {
         #region Instance Properties
 
@@ -230,7 +230,7 @@ namespace bravelia.Diagnose.ODX
             }
         }
 
-        void IODXRef.ReadRequest(ODXRoot odx)
+        void Internal.IOdxResolvable.resolve(ODXRoot odx)
         {
             // Request and response offsets are counted independently, each from 0.
             int requestDataBytePos, responseDataBytePos;

@@ -8,7 +8,7 @@ namespace bravelia.Diagnose.ODX
     /// <summary>
     /// Diagnose data object for ECU variants (e.g. car types)  
     /// </summary>
-    public class EcuVariant : EcuSharedData, IOdxXRef
+    public class EcuVariant : EcuSharedData, ODXInterfaces.IODXRefBuilder
     {
         #region Instance Properties
 
@@ -95,7 +95,7 @@ namespace bravelia.Diagnose.ODX
     /// <summary>
     /// Base diagnose object for a group of ECU variants, so called car types (e.g. sedan or truck).  
     /// </summary>
-    public sealed class BaseVariant : EcuVariant, IOdxXRef
+    public sealed class BaseVariant : EcuVariant, ODXInterfaces.IODXRefBuilder
     {
         #region Instance Properties
 
@@ -125,7 +125,7 @@ namespace bravelia.Diagnose.ODX
         }
 
         /// <summary>
-        /// Read <see cref="Protocol"/>s for this base variant. IMPORT-REFS are other base variants (<see cref="IOdxXRef.buildRefs"/>)
+        /// Read <see cref="Protocol"/>s for this base variant. IMPORT-REFS are other base variants (<see cref="ODXInterfaces.IODXRefBuilder.buildRefs"/>)
         /// </summary>
         /// <param name="odx"></param>
         public override void buildRefs(ODXRoot odx)

@@ -4,7 +4,7 @@ using System.Xml.Serialization;
 namespace bravelia.Diagnose.ODX
 {
     /// <summary>Diagnose data object for functional groups  </summary>
-    public sealed class FunctionalGroup : EcuSharedData, IOdxXRef
+    public sealed class FunctionalGroup : EcuSharedData, ODXInterfaces.IODXRefBuilder
     {
         [XmlArray("PARENT-REFS"), XmlArrayItem("PARENT-REF")]
         public IdRef[] PARENT_REFS;

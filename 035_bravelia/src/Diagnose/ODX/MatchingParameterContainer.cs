@@ -4,7 +4,7 @@ using System.Xml.Serialization;
 namespace bravelia.Diagnose.ODX
 {
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class MatchingParameterContainer : IOdxWrapper
+    public sealed class MatchingParameterContainer : ODXInterfaces.IODXRefBuilder
     {
         [XmlElement("EXPECTED-VALUE")]
         public string EXPECTED_VALUE { get; set; }

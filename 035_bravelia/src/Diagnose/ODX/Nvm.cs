@@ -6,7 +6,7 @@ using System.Xml.Serialization;
 namespace bravelia.Diagnose.ODX
 {
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class DataBlock : NamedDescId, ISecondPassRequired
+    public sealed class DataBlock : NamedDescId, ODXInterfaces.IODXRefBuilder
     {
         /// <summary>
         /// Raw attribute text, kept so that unknown values survive a load and save; use Type for
@@ -96,7 +96,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class SessionDesc : ISecondPassRequired
+    public sealed class SessionDesc : ODXInterfaces.IODXRefBuilder
     {
         [XmlAttribute]
         public string DIRECTION { get; set; }
@@ -159,7 +159,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class IdentDesc : ISecondPassRequired
+    public sealed class IdentDesc : ODXInterfaces.IODXRefBuilder
     {
         [XmlElement("DIAG-COMM-SNREF")]
         public SnRef DIAG_COMM_SNREF;
@@ -181,7 +181,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class EcuMemConnector : NamedId, ISecondPassRequired
+    public sealed class EcuMemConnector : NamedId, ODXInterfaces.IODXRefBuilder
     {
         [XmlElement("ECU-MEM-REF")]
         public IdRef ECU_MEM_REF;
@@ -272,10 +272,10 @@ namespace bravelia.Diagnose.ODX
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
     [XmlType("MEMBER-LOGICAL-LINK")]
-    public sealed class MemberLogicalLink : LogicalLink, ISecondPassRequired { }
+    public sealed class MemberLogicalLink : LogicalLink, ODXInterfaces.IODXRefBuilder { }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class PkysicalVehicleLink : NamedId, ISecondPassRequired
+    public sealed class PkysicalVehicleLink : NamedId, ODXInterfaces.IODXRefBuilder
     {
         [XmlAttribute]
         public string TYPE { get; set; }

@@ -12,7 +12,7 @@ using static bravelia.Helpers.Extensions;
 namespace bravelia.Diagnose.ODX
 {
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class StaticField : NamedDescId, IODXBuildable
+    public sealed class StaticField : NamedDescId, ODXInterfaces.IODXRefBuilder
     {
         bool _mIsVisible;
         IdRef _mBasicStructureRef;
@@ -34,7 +34,7 @@ namespace bravelia.Diagnose.ODX
         [XmlIgnore]
         public Structure BasicStructureRef;
 
-        void IODXBuildable.buildRefs(ODXRoot odx) =>
+        void ODXInterfaces.IODXRefBuilder.buildRefs(ODXRoot odx) =>
             BasicStructureRef = odx.Resolve<Structure>(BASIC_STRUCTURE_REF);
     }
 
@@ -88,7 +88,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class DtcDop : DataObjectProp, IODXSerializable
+    public sealed class DtcDop : DataObjectProp, Internal.IOdxResolvable
     {
         List<object> _mDTCS;
         Dictionary<int, Dtc> _mDtcs;
@@ -101,7 +101,7 @@ namespace bravelia.Diagnose.ODX
         [XmlIgnore]
         public Dictionary<int, Dtc> Dtcs { get => _mDtcs; private set { _mDtcs = value; } }
 
-        void IODXSerializable.serComplete(ODXRoot odx)
+        void Internal.IOdxResolvable.resolve(ODXRoot odx)
         {
             Dtcs = new Dictionary<int, Dtc>();
             foreach (object o in DTCS_)
@@ -122,7 +122,7 @@ namespace bravelia.Diagnose.ODX
         }
     }
 
-    public class EndOfPDUField : NamedId, IODXBuildable
+    public class EndOfPDUField : NamedId, ODXInterfaces.IODXRefBuilder
     {
         Structure _mBasicStructureRef;
 
@@ -194,7 +194,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public class DataObjectProp : NamedDescId, IODXBuildable
+    public class DataObjectProp : NamedDescId, ODXInterfaces.IODXRefBuilder
     {
         CompuMethod _mCompuMethod;
         DiagCodedTypeBase _mDiagCodedType;
@@ -230,7 +230,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public class DefaultCase : IODXBuildable
+    public class DefaultCase : ODXInterfaces.IODXRefBuilder
     {
         string _mShortName;
 
@@ -261,7 +261,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class SwitchKey : IODXBuildable
+    public sealed class SwitchKey : ODXInterfaces.IODXRefBuilder
     {
         byte _mBytePosition;
 
@@ -306,7 +306,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class TableRow : NamedId, IODXBuildable
+    public sealed class TableRow : NamedId, ODXInterfaces.IODXRefBuilder
     {
         string _mKey;
 
@@ -323,7 +323,7 @@ namespace bravelia.Diagnose.ODX
             StructureRef = odx.Resolve<Structure>(STRUCTURE_REF);
     }
 
-    public sealed class Table : NamedId, IODXBuildable
+    public sealed class Table : NamedId, ODXInterfaces.IODXRefBuilder
     {
         [XmlElement("KEY-DOP-REF")]
         public IdRef KEY_DOP_REF;
@@ -369,7 +369,7 @@ namespace bravelia.Diagnose.ODX
         }
     }
 
-    public sealed class EnvDataDesc : NamedId, IODXBuildable
+    public sealed class EnvDataDesc : NamedId, ODXInterfaces.IODXRefBuilder
     {
         [XmlElement("PARAM-SNREF")]
         public SnRef PARAM_SNREF;

@@ -1,5 +1,3 @@
-using ECTASAP2If;
-using bravelia.SAP;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -110,7 +108,7 @@ namespace bravelia.Diagnose.ODX
 	}
 
 	[TypeConverter(typeof(ExpandableObjectConverter))]
-	public sealed class Sdg : IRefBuildable
+	public sealed class Sdg : ODXInterfaces.IODXRefBuilder
 	{
 		[XmlElement("SDG-CAPTION")]
 		public NamedDescId SDG_CAPTION { get; set; }
@@ -154,7 +152,7 @@ namespace bravelia.Diagnose.ODX
 		public string REASON { get; set; }
 	}
 
-	public sealed class DocRevision : IRefBuildable
+	public sealed class DocRevision : ODXInterfaces.IODXRefBuilder
 	{
 		[XmlElement("TEAM-MEMBER-REF")]
 		public IdRef TEAM_MEMBER_REF;
@@ -311,7 +309,7 @@ namespace bravelia.Diagnose.ODX
     }
 
 	[TypeConverter(typeof(ExpandableObjectConverter))]
-	public sealed class ProtStack : NamedDescId, IRefBuildable
+	public sealed class ProtStack : NamedDescId, ODXInterfaces.IODXRefBuilder
 	{
 		[XmlElement("PDU-PROTOCOL-TYPE")]
 		public string PDU_PROTOCOL_TYPE { get; set; }

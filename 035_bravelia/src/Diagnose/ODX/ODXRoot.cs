@@ -1,6 +1,5 @@
 namespace bravelia.Diagnose.ODX
 {
-	using bravelia.ASAP2.Diagnose;
 	using bravelia.ASAP2.Properties;
 	using bravelia.Helpers;
 	using System;
@@ -536,14 +535,14 @@ namespace bravelia.Diagnose.ODX
 
 		private void refsSetup(object odxChild, ODXRoot odx)
 		{
-			if (odxChild is ILookupClass lookup)
+			if (odxChild is ODXInterfaces.IODXRefBuilder lookup)
 				lookup.buildRefs(odx);
 		}
 
 		private void initProgrammingSpec(object odxChild, ODXRoot odx)
 		{
-			if (odxChild is IFlashMemory flashObject)
-				flashObject.initialize(odx);
+			if (odxChild is Internal.IOdxResolvable flashObject)
+				flashObject.resolve(odx);
 		}
 
 		private void InitializeObjectModel(ODXInitDel del, object o, ODXRoot odx)

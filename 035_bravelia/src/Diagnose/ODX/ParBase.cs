@@ -69,7 +69,7 @@ namespace bravelia.Diagnose.ODX
 
     [XmlType("SYSTEM")]
     [ComponentModel.TypeConverter(typeof(ComponentModel.ExpandableObjectConverter))]
-    public sealed class ParSystem : ParBase, IODXLink
+    public sealed class ParSystem : ParBase, ODXInterfaces.IODXRefBuilder
     {
         [XmlAttribute]
         public SysParmType SYSPARAM { get => msys; set => msys = value; }
@@ -230,7 +230,7 @@ namespace bravelia.Diagnose.ODX
     /// </summary>
     [System.Xml.Serialization.XmlType("VALUE")]
     [ComponentModel.TypeConverter(typeof(ComponentModel.ExpandableObjectConverter))]
-    public class ParValue : ParBaseDef, IODXLink
+    public class ParValue : ParBaseDef, ODXInterfaces.IODXRefBuilder
     {
         [System.Xml.Serialization.XmlElement("DOP-REF")]
         [ComponentModel.Browsable(false)]
@@ -299,7 +299,7 @@ namespace bravelia.Diagnose.ODX
     /// </summary>
     [System.Xml.Serialization.XmlType("LENGTH-KEY")]
     [ComponentModel.TypeConverter(typeof(ComponentModel.ExpandableObjectConverter))]
-    public sealed class ParLength : ParIdBase, IODXLink
+    public sealed class ParLength : ParIdBase, ODXInterfaces.IODXRefBuilder
     {
         [System.Xml.Serialization.XmlElement("DOP-REF")]
         [ComponentModel.Browsable(false)]
@@ -333,7 +333,7 @@ namespace bravelia.Diagnose.ODX
     /// </summary>
     [System.Xml.Serialization.XmlType("TABLE-KEY")]
     [ComponentModel.TypeConverter(typeof(ComponentModel.ExpandableObjectConverter))]
-    public sealed class ParTableKey : ParIdBase, IODXLink
+    public sealed class ParTableKey : ParIdBase, ODXInterfaces.IODXRefBuilder
     {
         [ComponentModel.Browsable(false)]
         [System.Xml.Serialization.XmlElement("TABLE-REF")]
@@ -372,7 +372,7 @@ namespace bravelia.Diagnose.ODX
     /// </summary>
     [System.Xml.Serialization.XmlType("TABLE-ENTRY")]
     [ComponentModel.TypeConverter(typeof(ComponentModel.ExpandableObjectConverter))]
-    public sealed class ParTableEntry : ParIdBase, IODXLink
+    public sealed class ParTableEntry : ParIdBase, ODXInterfaces.IODXRefBuilder
     {
         [ComponentModel.Browsable(false)]
         public string ROW_FRAGMENT_
@@ -408,7 +408,7 @@ namespace bravelia.Diagnose.ODX
 
     [System.ComponentModel.TypeConverter(typeof(System.ComponentModel.ExpandableObjectConverter))]
     [XmlType("TABLE-STRUCT")]
-    public sealed class ParTableStruct : ParBaseDef, IODXLink
+    public sealed class ParTableStruct : ParBaseDef, ODXInterfaces.IODXRefBuilder
     {
         [ComponentModel.Browsable(false)]
         [XmlElement("TABLE-KEY-REF")]
@@ -429,7 +429,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [ComponentModel.TypeConverter(typeof(ComponentModel.ExpandableObjectConverter))]
-    public sealed class COMParamRef : IdRef, IDescription, IODXLink
+    public sealed class COMParamRef : IdRef, IDescription, ODXInterfaces.IODXRefBuilder
     {
         [System.Xml.Serialization.XmlElement("SIMPLE-VALUE")]
         public string SIMPLE_VALUE { get => mSimpleValue; set => mSimpleValue = value; }

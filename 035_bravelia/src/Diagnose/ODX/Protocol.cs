@@ -14,7 +14,7 @@ namespace bravelia.Diagnose.ODX
     /// Communication settings for one protocol, filled from its COMPARAM refs and then its spec
     /// defaults. uint.MaxValue in an identifier means it was never set.
     /// </summary>
-    public sealed class Protocol : EcuSharedData, IOdxWrapper, IComParamInterpreter
+    public sealed class Protocol : EcuSharedData, ODXInterfaces.IODXRefBuilder, Internal.IOdxResolvable
     {
         [XmlAttribute, ReadOnly(true)]
         public string TYPE { get; set; }
@@ -212,7 +212,7 @@ namespace bravelia.Diagnose.ODX
         /// Parameters that belong to another protocol are skipped. Names are matched by suffix and
         /// the first match wins, so the branch order decides which setter runs.
         /// </summary>
-        void IComParamInterpreter.InterpretComParam(ODXRoot odx)
+        void Internal.IOdxResolvable.resolve(ODXRoot odx)
         {
             foreach (COMParamRef cp in this.Parameters)
             {

@@ -62,7 +62,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public sealed class ComParam : ComParamBase, IODXLink
+    public sealed class ComParam : ComParamBase, ODXInterfaces.IODXRefBuilder
     {
         private string m_PHYSICAL_DEFAULT_VALUE;
         [XmlElement("DATA-OBJECT-PROP-REF")] public IdRef DATA_OBJECT_PROP_REF;
@@ -156,7 +156,7 @@ namespace bravelia.Diagnose.ODX
     /// Because this is a struct, buildRefs stores the result only in the instance it runs on. A
     /// copy read out of the list is not written back.
     /// </summary>
-    public struct NotInheritedDiagComm : IODXLink
+    public struct NotInheritedDiagComm : ODXInterfaces.IODXRefBuilder
     {
         [XmlElement("DIAG-COMM-SNREF")] public SnRef DIAG_COMM_SNREF;
 
@@ -193,7 +193,7 @@ namespace bravelia.Diagnose.ODX
     }
 
     [TypeConverter(typeof(ExpandableObjectConverter))]
-    public class Unit : NamedDescId, IODXLink
+    public class Unit : NamedDescId, ODXInterfaces.IODXRefBuilder
     {
         private string m_DISPLAY_NAME;
         private double m_FACTOR;

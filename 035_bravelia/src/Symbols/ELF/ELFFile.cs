@@ -1166,10 +1166,10 @@ namespace bravelia.Symbols.ELF
 
         private UpdaterSymbols getSymbol(A2LADDRESS a2lAddr, out int slack)
         {
-            var idf = parseA2LAddress(a2lAddr.Format(out slack));
+            var idf = splitSymbolName(a2lAddr.getOffsetLinkName(out slack));
             var rootIdf = idf[0].Name;
 
-            UpdaterSymbols varSymbol = (Dwarf?.Symbols.findRangeWithCallback(idf, 0, null, 0));
+            UpdaterSymbols varSymbol = (Dwarf?.Symbols.getChild(idf, 0, null, 0));
             if (varSymbol != null)
             {
                 slack = 0;
@@ -1225,7 +1225,7 @@ namespace bravelia.Symbols.ELF
                     }
                     else
                     {
-                        UpdateType utype = localA2lSize != (long)s.ByteSize ? UpdateType.SizeMismatch : UpdateType.Mismatch;
+                        UpdateType utype = localA2lSize != (long)s.ByteSize ? UpdateType.AdjustAddressAndSize : UpdateType.AdjustAddress;
                         var uData = new UpdateData(a2lAddr, utype, s.Address + (ulong)slack, s.ByteSize);
                         values.Add(uData);
                     }

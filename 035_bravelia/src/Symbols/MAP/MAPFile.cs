@@ -295,7 +295,7 @@ namespace bravelia.Symbols.MAP
             UpdaterSymbols findSymbol(IDictionary<string, int[]> arr, A2LADDRESS addrRef, out int offset)
             {
                 #region GET SYMBOL NAME
-                string symbolName = addrRef.getSymbolName(out offset);
+                string symbolName = addrRef.getOffsetLinkName(out offset);
 
                 offset += getArrayOffset(arr, symbolName, getElementSize(addrRef));
 

@@ -162,11 +162,11 @@ namespace bravelia.Symbols.ELF.DWARF
       {
         case ulong typeHashId:
           TypeUnitHeader tuh;
-          if (dwf.mapTypeUnitHeaders.TryGetValue(typeHashId, out tuh))
+          if (dwf.typeUnitHeaderByTypeSig.TryGetValue(typeHashId, out tuh))
           {
             // The type unit's first root entry is taken, so the unit must have at least one.
             id = tuh.RootEntries[0].RefId;
-            entries = dwf.mapSzOldAbbrevEntries;
+            entries = dwf.abbrevEntryByOffsetTypes;
           }
           // An unknown signature leaves id at -1, and the lookup then finds nothing in the normal
           // case.
@@ -191,9 +191,9 @@ namespace bravelia.Symbols.ELF.DWARF
 			switch ((DW_OP)data[0])
 			{
 				case DW_OP.addr:
-					return (ulong)DWARFInfo.decodeValue(data, 1, cuh.AddressSize, cuh.ChangeEndianess);
+					return (ulong)DWARFInfo.readValue(data, 1, cuh.AddressSize, cuh.ChangeEndianess);
 				case DW_OP.plus_uconst:
-					return DWARFInfo.decodeULEB128(data, 1);
+					return DWARFInfo.readLEB128U(data, 1);
 				case DW_OP.implicit_value:
 					return ulong.MaxValue;
 				case DW_OP.stack_value:
@@ -638,15 +638,15 @@ namespace bravelia.Symbols.ELF.DWARF
       // bytesDone counts only the fields read after the unit length: 2+4+1 = 7 for 32-bit units,
       // 2+8+1 = 11 for 64-bit units.
       bytesDone = 0;
-      this.Length = (ulong)DWARFInfo.readUnitLength(br, changeEndianess, out this.Is64Bit);
-      this.Version = (ushort)DWARFInfo.DecodeIntValue(br, 2, changeEndianess);
+      this.Length = (ulong)DWARFInfo.readOffset(br, changeEndianess, out this.Is64Bit);
+      this.Version = (ushort)DWARFInfo.readValue(br, 2, changeEndianess);
       if (this.Version < 1)
         throw new NotSupportedException(string.Format("Unsupported DWARF Version {0}", this.Version));
       bytesDone += 2;
       // This field's width follows the 32/64-bit format reported by readUnitLength.
-      this.Offset = (ulong)DWARFInfo.DecodeIntValue(br, this.Is64Bit ? 8 : 4, changeEndianess);
+      this.Offset = (ulong)DWARFInfo.readValue(br, this.Is64Bit ? 8 : 4, changeEndianess);
       bytesDone += this.Is64Bit ? 8 : 4;
-      this.AddressSize = (byte)DWARFInfo.DecodeIntValue(br, 1, changeEndianess);
+      this.AddressSize = (byte)DWARFInfo.readValue(br, 1, changeEndianess);
       bytesDone += 1;
     }
   }

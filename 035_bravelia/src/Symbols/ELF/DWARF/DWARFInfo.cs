@@ -4,7 +4,6 @@ using System.IO;
 using System.Linq;
 using System.Text;
 using bravelia.Helpers;
-using bravelia.Symbols.PE.AsmTypes;
 
 namespace bravelia.Symbols.ELF.DWARF
 {
@@ -100,7 +99,7 @@ namespace bravelia.Symbols.ELF.DWARF
             {
                 if (entry.TAG == DW_TAG.array_type)
                 {
-                    ((AbbrevEntryArray)entry).getArrayDimensionSizes(out arrayDimSizes);
+                    ((AbbrevEntryArray)entry).getDimensions(out arrayDimSizes);
                 }
                 if (arrayDimSizes != null)
                 {
@@ -181,7 +180,7 @@ namespace bravelia.Symbols.ELF.DWARF
                             attr.Value = reader.ReadBytes((int)readValue(reader, 4, header.ChangeEndianess));
                             break;
                         case DW_FORM.strng:
-                            attr.Value = ELFFile.readUTF8String(reader);
+                            attr.Value = ELFFile.readZeroTerminatedString(reader);
                             break;
                         case DW_FORM.strp:
                             {
@@ -332,7 +331,7 @@ namespace bravelia.Symbols.ELF.DWARF
                     break;
             }
 
-            AbbrevEntry typeEntry = entry.getTypeEntry(this, ref abbrevDict);
+            AbbrevEntry typeEntry = entry.getTypeRef(this, ref abbrevDict);
             if (typeEntry == null)
             {
                 return null;
@@ -423,7 +422,7 @@ namespace bravelia.Symbols.ELF.DWARF
             {
                 int headerSize = 0;
                 long offsetSet = reader.BaseStream.Position - (long)debugInfo.Section.Ofs;
-                CompilationUnitHeader cuHeader = new CompilationUnitHeader(reader, eLFFile.Magic64, ref headerSize);
+                CompilationUnitHeader cuHeader = new CompilationUnitHeader(reader, BitConverter.IsLittleEndian != eLFFile.IsLittleEndianFile, ref headerSize);
                 CompilationUnits.Add(cuHeader);
                 long offsetDieInfo = reader.BaseStream.Position - (long)debugInfo.Section.Ofs;
                 long offsetDies = reader.BaseStream.Position;
@@ -442,11 +441,11 @@ namespace bravelia.Symbols.ELF.DWARF
             {
                 int headerSize = 0;
                 long offsetSet = reader.BaseStream.Position - (long)debugTypes.Section.Ofs;
-                TypeUnitHeader tuHeader = new TypeUnitHeader(reader, eLFFile.Magic64, ref headerSize);
+                TypeUnitHeader tuHeader = new TypeUnitHeader(reader, BitConverter.IsLittleEndian != eLFFile.IsLittleEndianFile, ref headerSize);
                 typeUnitHeaderByTypeSig[tuHeader.TypeSignature] = tuHeader;
                 CompilationUnits.Add(tuHeader); // for typeref
                 long offsetDieInfo = reader.BaseStream.Position - (long)debugTypes.Section.Ofs;
-                offsetDieInfo += (long)tuHeader.typeOffset;
+                offsetDieInfo += (long)tuHeader.TypeOffset;
                 long offsetDies = reader.BaseStream.Position;
                 int dieStreamLength = (int)tuHeader.Length - headerSize;
                 long dieEndOffset = reader.BaseStream.Position + dieStreamLength;
@@ -824,22 +823,22 @@ namespace bravelia.Symbols.ELF.DWARF
                 }
             }
 
-            internal UpdaterSymbols getChild(IList<UpdaterCommon.DataPathElement> dataPath, int index = 0, IEnumerable<SymbolValue> symbols = null, ulong baseAddress = 0)
+            internal UpdaterSymbols getChild(IList<SubString> dataPath, int index = 0, IEnumerable<SymbolValue> symbols = null, ulong baseAddress = 0)
             {
-                UpdaterCommon.DataPathElement x = dataPath[index];
+                SubString x = dataPath[index];
                 SymbolValue s = getChildByName(x.Name, dataPath, index, symbols);
                 if (s == null)
                 {
                     return null;
                 }
-                long arrayIndex = x.ArrayIndices != null ? s.arrayIndicesToValue(x.ArrayIndices) : 0;
+                long arrayIndex = x.Array != null ? s.arrayIndicesToValue(x.Array) : 0;
                 if (arrayIndex < 0)
                 {
                     return null;
                 }
                 if (++index == dataPath.Count)
                 {
-                    ulong size = x.ArrayIndices != null ? s.EntrySize * 8 : s.Size;
+                    ulong size = x.Array != null ? s.EntrySize * 8 : s.Size;
                     return new UpdaterSymbols(s.Address + (ulong)arrayIndex * s.EntrySize + baseAddress, size, s.BitOffset, arrayIndex, s);
                 }
                 if (!s.IsExpanded)
@@ -853,7 +852,7 @@ namespace bravelia.Symbols.ELF.DWARF
                 return getChild(dataPath, index, s.Childs, baseAddress);
             }
 
-            private SymbolValue getChildByName(string name, IList<UpdaterCommon.DataPathElement> dataPath, int index, IEnumerable<SymbolValue> symbols)
+            private SymbolValue getChildByName(string name, IList<SubString> dataPath, int index, IEnumerable<SymbolValue> symbols)
             {
                 if (index > 0)
                 {

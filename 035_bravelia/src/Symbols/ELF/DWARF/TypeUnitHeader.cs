@@ -20,6 +20,17 @@ namespace bravelia.Symbols.ELF.DWARF
 		/// </summary>
 		internal readonly ulong TypeOffset;
 
+		/// <summary>
+		/// A type unit header: the compilation unit fields, then the 8-byte type signature and the
+		/// offset of the type entry (4 or 8 bytes).
+		/// </summary>
+		internal TypeUnitHeader(System.IO.BinaryReader br, bool changeEndianess, ref int bytesDone) : base(br, changeEndianess, ref bytesDone)
+		{
+			TypeSignature = (ulong)DWARFInfo.readValue(br, 8, changeEndianess);
+			TypeOffset = (ulong)DWARFInfo.readValue(br, Is64Bit ? 8 : 4, changeEndianess);
+			bytesDone += Is64Bit ? 16 : 12;
+		}
+
 		#endregion
 	}
 }
