@@ -274,7 +274,7 @@ namespace TALDARIO.ELF {
             ValoreVariabile = "";
             errordetail = "";
 
-            var result = Consts.DWARF_ANALYSIS_RESULTCODE.UnhandledError;
+            var result = Consts.DWARF_ANALYSIS_RESULTCODE.UNHANDLED_ERROR;
 
             System.Collections.IEnumerator sectionEnumerator = this._elf.Sections.GetEnumerator();
 
@@ -329,11 +329,11 @@ namespace TALDARIO.ELF {
                         unit_GetUnitIndexFromDieAddress = new Dictionary<long, int>();
                         this._ELFLength = buffer.Length;
                         result = GetAbbreviations2(buffer, ref errordetail);
-                        if (result == Consts.DWARF_ANALYSIS_RESULTCODE.Success) {
+                        if (result == Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS) {
                             this._dieIndex = -1;
                             this._varValueLength = -1;
                             result = exploreCUs(buffer, cpf, ref errordetail);
-                            if (result == Consts.DWARF_ANALYSIS_RESULTCODE.Success) {
+                            if (result == Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS) {
                                 if (this._dieIndex >= 0) {
                                     Indirizzovariabile = (uint)this._DiesInfo[this._dieIndex].elfobjecttype.DaDll.Address;
                                     sectionEnumerator.Reset();
@@ -440,7 +440,7 @@ namespace TALDARIO.ELF {
                         }
                     } catch (Exception e) {
                         errordetail = e.Message;
-                        result = Consts.DWARF_ANALYSIS_RESULTCODE.UnhandledError;
+                        result = Consts.DWARF_ANALYSIS_RESULTCODE.UNHANDLED_ERROR;
                     }
                 }
             } else {
@@ -528,7 +528,7 @@ namespace TALDARIO.ELF {
                     break;
                 default:
                     errordetail = Convert.ToString(unitInfo.Version);
-                    return Consts.DWARF_ANALYSIS_RESULTCODE.UnmanagedDWARFVersion;
+                    return Consts.DWARF_ANALYSIS_RESULTCODE.ELF_VERSION_UNMANAGED_ERROR;
                 }
 
                 unitInfo.AbbrevOffset = this.EndianessAwareAssignement_UInt32(buffer);
@@ -567,7 +567,7 @@ namespace TALDARIO.ELF {
                     break;
                 default:
                     errordetail = Convert.ToString(unitInfo.Version);
-                    return Consts.DWARF_ANALYSIS_RESULTCODE.UnmanagedDWARFVersion;
+                    return Consts.DWARF_ANALYSIS_RESULTCODE.ELF_VERSION_UNMANAGED_ERROR;
                 }
 
                 unitInfo.AbbrevOffset = this.EndianessAwareAssignement_UInt32(buffer);
@@ -575,7 +575,7 @@ namespace TALDARIO.ELF {
                 _addressSize = unitInfo.AddressSize;
 
                 Consts.DWARF_ANALYSIS_RESULTCODE exploreResultCode = exploreDies(buffer, unitInfo, cpf, ref lastProgress, ref errordetail);
-                if (exploreResultCode != Consts.DWARF_ANALYSIS_RESULTCODE.Success) {
+                if (exploreResultCode != Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS) {
                     return exploreResultCode;
                 }
             } while (!(buffer.Position >= this._debug_info_section.SectionOffset + this._debug_info_section.SectionSize));
@@ -650,14 +650,14 @@ namespace TALDARIO.ELF {
                 }
             }
 
-            return Consts.DWARF_ANALYSIS_RESULTCODE.Success;
+            return Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS;
         }
 
         /**
          * exploreDies
          **/
         private Consts.DWARF_ANALYSIS_RESULTCODE exploreDies(MemoryStream buffer, UnitInfo unitInfo, ECTSCUILibraryAC.CircularProgressForm cpf, ref int lastProgress, ref string errordetail) {
-            Consts.DWARF_ANALYSIS_RESULTCODE result = Consts.DWARF_ANALYSIS_RESULTCODE.Success;
+            Consts.DWARF_ANALYSIS_RESULTCODE result = Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS;
 
             AbbreviationInfo temp;
             this._AbbreviationEntries.TryGetValue(unitInfo.AbbrevOffset, out temp);
@@ -665,7 +665,7 @@ namespace TALDARIO.ELF {
 
             if (abbrevDef == null) {
                 errordetail = " Abbreviation dictionary is null";
-                return Consts.DWARF_ANALYSIS_RESULTCODE.UnhandledError;
+                return Consts.DWARF_ANALYSIS_RESULTCODE.UNHANDLED_ERROR;
             }
 
             do {
@@ -2593,14 +2593,14 @@ namespace TALDARIO.ELF {
                         currentTable = default(AbbreviationInfo);
                         currentTable.abbrevDef = new Dictionary<uint, AbbreviationAttributes>();
                         if (buffer.Position > sectionEnd) {
-                            return Consts.DWARF_ANALYSIS_RESULTCODE.Success;
+                            return Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS;
                         }
 
                         tableOffset = buffer.Position - sectionStart;
                         while ((code = Unsigned_LEB128(buffer)) == 0) {
                             tableOffset = buffer.Position - sectionStart;
                             if (buffer.Position > sectionEnd) {
-                                return Consts.DWARF_ANALYSIS_RESULTCODE.Success;
+                                return Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS;
                             }
                         }
                     }
@@ -2634,11 +2634,11 @@ namespace TALDARIO.ELF {
                     } while (attributeName > 0);
                 } while (buffer.Position <= sectionEnd);
 
-                return Consts.DWARF_ANALYSIS_RESULTCODE.Success;
+                return Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS;
             } catch (Exception e) {
                 TMPRINTLN("Error in GetAbbreviations2: " + e.Message);
                 errordetail = e.Message;
-                return Consts.DWARF_ANALYSIS_RESULTCODE.UnhandledError;
+                return Consts.DWARF_ANALYSIS_RESULTCODE.UNHANDLED_ERROR;
             }
         }
 

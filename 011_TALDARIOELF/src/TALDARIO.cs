@@ -1,7 +1,6 @@
 using System;
 
 using System.IO;
-using Consts = ecrinfo.Consts;
 using String = System.String;
 
 namespace TALDARIO.ELF
@@ -10,14 +9,14 @@ namespace TALDARIO.ELF
     {
         private static readonly byte[] ELFMagicNumber = { (byte)Convert.ToChar(0x7F), (byte)'E', (byte)'L', (byte)'F', };
 
-        public static ecrinfo.Consts.DWARF_ANALYSIS_RESULTCODE Load2(string fileName, out IELF elf)
+        public static Consts.DWARF_ANALYSIS_RESULTCODE Load2(string fileName, out IELF elf)
         {
             if (!LoadCore(fileName, out elf))
             {
-                return ecrinfo.Consts.DWARF_ANALYSIS_RESULTCODE.NotELFFormat;
+                return Consts.DWARF_ANALYSIS_RESULTCODE.FORMAT_NOTELF_ERROR;
             }
 
-            return ecrinfo.Consts.DWARF_ANALYSIS_RESULTCODE.Success;
+            return Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS;
         }
         private static bool LoadCore(string o, out IELF x)
         {

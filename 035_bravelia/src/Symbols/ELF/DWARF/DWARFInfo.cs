@@ -161,8 +161,11 @@ namespace bravelia.Symbols.ELF.DWARF
                     {
                         case DW_FORM.addr:
                         case DW_FORM.ref_addr:
-                        case DW_FORM.sec_offset:
                             attr.Value = readValue(reader, header.AddressSize, header.ChangeEndianess);
+                            break;
+                        // section offsets have the width of the unit's DWARF format (4 or 8 bytes)
+                        case DW_FORM.sec_offset:
+                            attr.Value = readValue(reader, header.Is64Bit ? 8 : 4, header.ChangeEndianess);
                             break;
                         case DW_FORM.block:
                             {
@@ -184,7 +187,7 @@ namespace bravelia.Symbols.ELF.DWARF
                             break;
                         case DW_FORM.strp:
                             {
-                                long ofs = readValue(reader, header.AddressSize, header.ChangeEndianess);
+                                long ofs = readValue(reader, header.Is64Bit ? 8 : 4, header.ChangeEndianess);
                                 attr.Value = debugStr?.readUTF8String(reader, ofs);
                             }
                             break;
@@ -250,7 +253,7 @@ namespace bravelia.Symbols.ELF.DWARF
             reader.BaseStream.Position = offsetDies;
             while (reader.BaseStream.Position < dieEndOffset)
             {
-                long offsetDie = reader.BaseStream.Position + offsetSet - offsetDies;
+                long offsetDie = reader.BaseStream.Position + offsetDieInfo - offsetDies;
                 ulong abbrevNum = readLEB128U(reader);
                 if (abbrevNum == 0)
                 {
@@ -422,7 +425,7 @@ namespace bravelia.Symbols.ELF.DWARF
             {
                 int headerSize = 0;
                 long offsetSet = reader.BaseStream.Position - (long)debugInfo.Section.Ofs;
-                CompilationUnitHeader cuHeader = new CompilationUnitHeader(reader, BitConverter.IsLittleEndian != eLFFile.IsLittleEndianFile, ref headerSize);
+                CompilationUnitHeader cuHeader = new CompilationUnitHeader(reader, eLFFile.IsLittleEndianFile, ref headerSize);
                 CompilationUnits.Add(cuHeader);
                 long offsetDieInfo = reader.BaseStream.Position - (long)debugInfo.Section.Ofs;
                 long offsetDies = reader.BaseStream.Position;
@@ -441,7 +444,7 @@ namespace bravelia.Symbols.ELF.DWARF
             {
                 int headerSize = 0;
                 long offsetSet = reader.BaseStream.Position - (long)debugTypes.Section.Ofs;
-                TypeUnitHeader tuHeader = new TypeUnitHeader(reader, BitConverter.IsLittleEndian != eLFFile.IsLittleEndianFile, ref headerSize);
+                TypeUnitHeader tuHeader = new TypeUnitHeader(reader, eLFFile.IsLittleEndianFile, ref headerSize);
                 typeUnitHeaderByTypeSig[tuHeader.TypeSignature] = tuHeader;
                 CompilationUnits.Add(tuHeader); // for typeref
                 long offsetDieInfo = reader.BaseStream.Position - (long)debugTypes.Section.Ofs;
