@@ -129,7 +129,7 @@ static class ElfExportProgram
             }
             var analyzer = new Dwarf_analyzer(fileName, elf, excludedPrefixes, use_incl_ranges, includedRanges);
             ECTSharedEnumAndTypes.ElfObjectType_ECT[] initLst = new ECTSharedEnumAndTypes.ElfObjectType_ECT[0];
-            resultCode = analyzer.Analyze(idSymbolName, out idSymbolAddress, out idSymbolValue, out idSymbolInfo, out initLst, show_progress);
+            resultCode = analyzer.Analyze(idSymbolName, ref idSymbolAddress, ref idSymbolValue, ref idSymbolInfo, ref initLst, show_progress);
             // On failure nothing is written back, and the shared memory keeps the input XML.
             if (resultCode == TALDARIO.ELF.Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS)
             { 
