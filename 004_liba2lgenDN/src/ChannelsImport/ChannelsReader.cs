@@ -187,6 +187,7 @@ namespace ChannelsImport
                 }
                 // Rows flagged not exportable are skipped entirely: they are neither checked nor
                 // reported.
+                measurement.JoinReaderFields();
                 if (measurement.IsExportable)
                 {
                     var match = Regex.Match(measurement.FactoryName, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase);

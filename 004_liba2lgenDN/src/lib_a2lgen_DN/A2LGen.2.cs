@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Text.RegularExpressions;
-using INIFileParser.Model;
+using IniParser.Model;
 
 namespace lib_a2lgen_DN
 {
@@ -301,14 +301,14 @@ namespace lib_a2lgen_DN
 
             // IF_DATA order matters: ASAP1B_CCP must come before TELLARO, because the ECT editor
             // reads MOD_PAR and IF_DATA from ASAP1B only.
-            if (mSpecialIfDataFlags.hasASAP1B)
+            if (specialIfDataFlags.hasASAP1B)
             {
                 output.Append(Indent(0)).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(pDao.ColumnCount.ToString("X")).Append(" ").Append(FormatPlain(pDao.RowCount)).Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
 
-            if (mSpecialIfDataFlags.hasCANAPE)
+            if (specialIfDataFlags.hasCANAPE)
             {
                 output.Append(Indent(0)).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("\t").Append("100").Append(StaticClass.NewLine);
@@ -334,7 +334,7 @@ namespace lib_a2lgen_DN
                 output.Append(Indent(0)).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
 
-            if (mSpecialIfDataFlags.hasTELLARO)
+            if (specialIfDataFlags.hasTELLARO)
                 WriteEctIfData(pDao, measurement, false, Indent(0));
 
             output.Append(Indent(0)).Append("/end CHARACTERISTIC").Append(StaticClass.NewLine);
@@ -573,6 +573,11 @@ namespace lib_a2lgen_DN
         /// Both ECT versions currently use the same 256-character limit. Each truncation adds one
         /// warning and increments errorCount. A null text would throw on Length.
         /// </summary>
+        /// <summary>
+        /// Which text TruncateText shortens, for its warning.
+        /// </summary>
+        enum TextKind { Description, Notes }
+
         string TruncateText(string notesOrDescr, string Msg, TextKind pWrings)
         {
             int iMaxNotesLength;
@@ -657,14 +662,14 @@ namespace lib_a2lgen_DN
             if (Regex.Match(pDao.Unit, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
                 output.Append(offset).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(pDao.Unit).Append(StaticClass.NewLine);
 
-            if (mSpecialIfDataFlags.hasASAP1B)
+            if (specialIfDataFlags.hasASAP1B)
             {
                 output.Append(offset).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(pDao.ColumnCount.ToString("X")).Append(" ").Append(FormatPlain(pDao.RowCount)).Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
 
-            if (mSpecialIfDataFlags.hasCANAPE)
+            if (specialIfDataFlags.hasCANAPE)
             {
                 output.Append(offset).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("\t").Append("100").Append(StaticClass.NewLine);
@@ -688,7 +693,7 @@ namespace lib_a2lgen_DN
                 output.Append(offset).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
 
-            if (mSpecialIfDataFlags.hasTELLARO)
+            if (specialIfDataFlags.hasTELLARO)
                 WriteEctIfData(pDao, new Measurement(), true, offset);
 
 

@@ -78,7 +78,7 @@ namespace lib_a2lgen_DN
             }
             else if ((!string.IsNullOrEmpty(f.bT5FhUi6WYT)) & (o))
             {
-                s = oSqFvrlC0rQ(f.bT5FhUi6WYT);
+                s = ResolveInputQuantity(f.bT5FhUi6WYT);
             }
             else
             {
@@ -171,13 +171,13 @@ namespace lib_a2lgen_DN
 
             output.Append(u).Append("	/end AXIS_DESCR").Append(StaticClass.NewLine);//Axis descr
 
-            if (kICFvC9tunk.hasASAP1B)
+            if (specialIfDataFlags.hasASAP1B)
             {
                 output.Append(u).Append("	/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
                 output.Append(u).Append("		DP_BLOB 0x0 0x").Append(f.dnTFhobNNDf.ToString("X")).Append(" ").Append(FormatPlain(f.zrcFhhdpWpc)).Append(StaticClass.NewLine);
                 output.Append(u).Append("	/end IF_DATA").Append(StaticClass.NewLine);
             }
-            if (kICFvC9tunk.hasCANAPE)
+            if (specialIfDataFlags.hasCANAPE)
             {
                 output.Append(u).Append("	/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
                 output.Append(u).Append("		100").Append(StaticClass.NewLine);
@@ -197,7 +197,7 @@ namespace lib_a2lgen_DN
                 output.Append(u).Append("		DISPLAY 0 ").Append(FormatDouble(f.Yv1FhP3wRKe)).Append(" ").Append(FormatDouble(f.d9VFhISv9jp)).Append(StaticClass.NewLine);
                 output.Append(u).Append("	/end IF_DATA").Append(StaticClass.NewLine);
             }
-            if (kICFvC9tunk.hasTELLARO)
+            if (specialIfDataFlags.hasTELLARO)
             {
                 // false skips ECT_ARRAY_EXTRA_PARAMETERS for curves.
                 WriteTellaRo(f, false, u);

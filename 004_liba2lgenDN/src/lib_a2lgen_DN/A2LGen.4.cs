@@ -125,13 +125,13 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(axis.VarUnit).Append(StaticClass.NewLine);
             }
 
-            if (this.kICFvC9tunk.hasASAP1B)
+            if (this.specialIfDataFlags.hasASAP1B)
             {
                 this.output.Append(indent).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(axis.ByteSize.ToString("X")).Append(" ").Append(this.FormatPlain(axis.StartAddress)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
-            if (this.kICFvC9tunk.hasCANAPE)
+            if (this.specialIfDataFlags.hasCANAPE)
             {
                 this.output.Append(indent).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("\t").Append("100").Append(StaticClass.NewLine);
@@ -152,7 +152,7 @@ namespace lib_a2lgen_DN
 
                 this.output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
-            if (this.kICFvC9tunk.hasTELLARO)
+            if (this.specialIfDataFlags.hasTELLARO)
             {
                 // The vendor block is written inside the CHARACTERISTIC, before its end line, so
                 // it must stay ahead of the closing line.
@@ -287,13 +287,13 @@ namespace lib_a2lgen_DN
             {
                 this.output.Append(indent).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(characteristic.VarUnit).Append(StaticClass.NewLine);
             }
-            if (this.kICFvC9tunk.hasASAP1B)
+            if (this.specialIfDataFlags.hasASAP1B)
             {
                 this.output.Append(indent).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(characteristic.ByteSize.ToString("X")).Append(" ").Append(this.FormatPlain(characteristic.StartAddress)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
-            if (this.kICFvC9tunk.hasCANAPE)
+            if (this.specialIfDataFlags.hasCANAPE)
             {
                 this.output.Append(indent).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("\t").Append("100").Append(StaticClass.NewLine);
@@ -312,7 +312,7 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(this.FormatDouble(characteristic.MinEditValue)).Append(" ").Append(this.FormatDouble(characteristic.MaxEditValue)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
-            if (this.kICFvC9tunk.hasTELLARO)
+            if (this.specialIfDataFlags.hasTELLARO)
             {
                 this.WriteMapTellaRo(characteristic, true, indent);
             }
@@ -379,7 +379,7 @@ namespace lib_a2lgen_DN
 
             // A Monotonicity of 0 that has no text simply omits the MONOTONY line. A non-zero
             // value with no text is logged and counted as an error, and the line is also left out.
-            string Monotony = this.MonotonyText(axisInfo.Monotonicity);
+            string Monotony = MonotonyText(axisInfo.Monotonicity);
             if (!string.IsNullOrEmpty(Monotony))
             {
                 this.output.Append(indent).Append("\t").Append("MONOTONY ").Append(Monotony).Append(StaticClass.NewLine);
@@ -391,7 +391,7 @@ namespace lib_a2lgen_DN
             }
 
             // Written last, after MONOTONY, so it stays inside the AXIS_PTS block.
-            if (this.kICFvC9tunk.hasTELLARO)
+            if (this.specialIfDataFlags.hasTELLARO)
             {
                 this.WriteTellaRoData(axisInfo, indent);
             }

@@ -154,14 +154,14 @@ namespace lib_a2lgen_DN
             // Vendor blocks are written independently in this order, ASAP1B, then CANAPE, then
             // TELLARO, each controlled by its own flag, so any combination including none is
             // valid.
-            if (kICFvC9tunk.hasASAP1B)
+            if (specialIfDataFlags.hasASAP1B)
             {
                 _ = output.Append(tabs).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(curve.Address.ToString("X")).Append(" ").Append(FormatPlain(curve.Size)).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("/end IF_DATA").Append(NewLine);
             }
 
-            if (kICFvC9tunk.hasCANAPE)
+            if (specialIfDataFlags.hasCANAPE)
             {
                 _ = output.Append(tabs).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("100").Append(NewLine);
@@ -185,7 +185,7 @@ namespace lib_a2lgen_DN
                 _ = output.Append(tabs).Append("\t").Append("/end IF_DATA").Append(NewLine);
             }
 
-            if (kICFvC9tunk.hasTELLARO)
+            if (specialIfDataFlags.hasTELLARO)
             {
                 // The false argument is passed through as given; the TELLARO block sits inside the
                 // CHARACTERISTIC, before its end keyword.
@@ -392,7 +392,7 @@ namespace lib_a2lgen_DN
             }
             _ = output.Append(tabs).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
 
-            if (kICFvC9tunk.hasASAP1B)
+            if (specialIfDataFlags.hasASAP1B)
             {
                 _ = output.Append(tabs).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(NewLine);
                 // Here the second DP_BLOB field comes from StartAddress, the mirror image of the
@@ -401,7 +401,7 @@ namespace lib_a2lgen_DN
                 _ = output.Append(tabs).Append("\t").Append("/end IF_DATA").Append(NewLine);
             }
 
-            if (kICFvC9tunk.hasCANAPE)
+            if (specialIfDataFlags.hasCANAPE)
             {
                 _ = output.Append(tabs).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("100").Append(NewLine);
@@ -422,7 +422,7 @@ namespace lib_a2lgen_DN
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(FormatDouble(map.MinEditValue)).Append(" ").Append(FormatDouble(map.MaxEditValue)).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("/end IF_DATA").Append(NewLine);
             }
-            if (kICFvC9tunk.hasTELLARO)
+            if (specialIfDataFlags.hasTELLARO)
             {
                 WriteMapTellaRo(map, false, tabs);
             }

@@ -82,7 +82,7 @@ namespace lib_a2lgen_DN
             }
             else if ((!string.IsNullOrEmpty(axis.AsapName)) & specificKemoku)
             {
-                strFormerAXis = GetMbGlobalValue(axis.AsapName);
+                strFormerAXis = ResolveInputQuantity(axis.AsapName);
             }
             else
             {
@@ -167,7 +167,7 @@ namespace lib_a2lgen_DN
             }
             else if (!string.IsNullOrEmpty(axis.ElfAddressName) & specificKemoku)
             {
-                strFormerAXis = GetMbGlobalValue(axis.ElfAddressName);
+                strFormerAXis = ResolveInputQuantity(axis.ElfAddressName);
             }
             else
             {
@@ -233,7 +233,7 @@ namespace lib_a2lgen_DN
             }
             output.Append(n).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
 
-            if (kICFvC9tunk.hasASAP1B == true)
+            if (specialIfDataFlags.hasASAP1B == true)
             {
                 output.Append(n).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(NewLine);
                 // The DP_BLOB holds the size in hex followed by the start address.
@@ -241,7 +241,7 @@ namespace lib_a2lgen_DN
                 output.Append(n).Append("\t").Append("/end IF_DATA").Append(NewLine);
             }
 
-            if (kICFvC9tunk.hasCANAPE == true)
+            if (specialIfDataFlags.hasCANAPE == true)
             {
                 output.Append(n).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(NewLine);
                 output.Append(n).Append("\t").Append("\t").Append("100").Append(NewLine);
@@ -263,7 +263,7 @@ namespace lib_a2lgen_DN
 
             // The false argument selects which of the two TELLARO extension variants
             // WriteMapTellaRo emits for this map.
-            if (kICFvC9tunk.hasTELLARO == true)
+            if (specialIfDataFlags.hasTELLARO == true)
             {
                 //TELLARO拡張は入りの場合と入らないケースがある
                 WriteMapTellaRo(axis, false, n);
@@ -504,39 +504,39 @@ namespace lib_a2lgen_DN
                 // A group is written only when it is referenced by some characteristic, curve,
                 // map, shared axis or measurement, or when it has child groups. Empty leaf groups
                 // are skipped.
-                if (characteristics.GroupIds.Contains(axisSetInfo.FullName)
-                    || CalibrationCurves.GroupIds.Contains(axisSetInfo.FullName)
-                    || CalibrationMaps.GroupIds.Contains(axisSetInfo.FullName)
-                    || CalibrationSharedAxes.GroupIds.Contains(axisSetInfo.FullName)
-                    || measurements.GroupIds.Contains(axisSetInfo.FullName)
-                    || HasChildGroups(axisSetInfo.FullName))
+                if (characteristics.GroupIds.Contains(axisSetInfo.Id)
+                    || CalibrationCurves.GroupIds.Contains(axisSetInfo.Id)
+                    || CalibrationMaps.GroupIds.Contains(axisSetInfo.Id)
+                    || CalibrationSharedAxes.GroupIds.Contains(axisSetInfo.Id)
+                    || measurements.GroupIds.Contains(axisSetInfo.Id)
+                    || HasChildGroups(axisSetInfo.Id))
                 {
-                    if (!axisSetInfo.FullName.Contains("."))
+                    if (!axisSetInfo.Id.Contains("."))
                     {
                         //.を含まない
-                        groupName = axisSetInfo.FullName;
+                        groupName = axisSetInfo.Id;
                     }
                     else
                     {
                         // For dotted full names, only the last segment becomes the group name. For
                         // example, "A.B.C" gives "C".
-                        var sspl = axisSetInfo.FullName.Split('.').ToList();
+                        var sspl = axisSetInfo.Id.Split('.').ToList();
                         groupName = sspl[sspl.Count - 1];
                     }
                     //別名のリストを作ります
                     if (!valstr.Contains(groupName))
                     {
                         output.Append(indent).Append("/begin GROUP ").Append(groupName).Append(" \"").Append(axisSetInfo.SelectedLabel).Append("\"").Append(NewLine);
-                        if (!axisSetInfo.FullName.Contains("."))
+                        if (!axisSetInfo.Id.Contains("."))
                         {
                             output.Append(indent).Append("\t").Append("ROOT").Append(NewLine);
                         }
                         valstr.Add(groupName);
                         //グループ情報を出力する
-                        WriteSubGroups(axisSetInfo.FullName, output, indent, 0);
+                        WriteSubGroups(axisSetInfo.Id, output, indent, 0);
                         WriteRefCharacteristics(indent, axisSetInfo);
                         WriteRefMeasurements(indent, axisSetInfo);
-                        if (kICFvC9tunk.hasTELLARO == true)
+                        if (specialIfDataFlags.hasTELLARO == true)
                         {
                             WriteIfData(axisSetInfo, indent);
                         }

@@ -27,10 +27,10 @@ namespace lib_a2lgen_DN
                 output.Append(indent).Append("\t").Append("/begin IF_DATA TELLARO").Append(StaticClass.NewLine);
                 output.Append(indent).Append("\t").Append("\t").Append(EctVersion.ToString()).Append(StaticClass.NewLine);
                 output.Append(indent).Append("\t").Append("\t").Append("GROUP").Append(StaticClass.NewLine);
-                output.Append(indent).Append("\t").Append("\t").Append(group.Path).Append(StaticClass.NewLine);
-                WriteEctDescription(group.Label0, group.Label1, group.Path, indent);
+                output.Append(indent).Append("\t").Append("\t").Append(group.Id).Append(StaticClass.NewLine);
+                WriteEctDescription(group.Label0, group.Label1, group.Id, indent);
                 WriteGroupVisibility(group.IsVisible, indent);
-                WriteEctNotes(group.Notes, group.Path, indent);
+                WriteEctNotes(group.Notes, group.Id, indent);
                 output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
         }
@@ -53,7 +53,7 @@ namespace lib_a2lgen_DN
             foreach (var kvp in measurements.Channels)
             {
                 Measurement mRec = kvp.Value;
-                if (mRec.ContainedInGroups.Contains(group.Path))
+                if (mRec.ContainedInGroups.Contains(group.Id))
                 {
 
                     // The eligibility rules here must stay in step with the second pass below and
@@ -102,7 +102,7 @@ namespace lib_a2lgen_DN
                 foreach (var kvp in measurements.Channels)
                 {
                     Measurement mRec = kvp.Value;
-                    if (mRec.ContainedInGroups.Contains(group.Path))
+                    if (mRec.ContainedInGroups.Contains(group.Id))
                     {
 
                         // Same filter as the first pass: ASCII and bitfields with an unsupported
@@ -151,7 +151,7 @@ namespace lib_a2lgen_DN
             foreach (KeyValuePair<string, Characteristic2> kvp in characteristics.CalibrationValues)
             {
                 Characteristic2 mRec = kvp.Value;
-                if (mRec.Tags.Contains(group.Path))
+                if (mRec.Tags.Contains(group.Id))
                 {
 
                     output.Append(indent).Append("\t").Append("\t").Append(mRec.Name).Append(StaticClass.NewLine);
@@ -160,7 +160,7 @@ namespace lib_a2lgen_DN
             foreach (KeyValuePair<string, Axis> kvp in CalibrationCurves.Curves)
             {
                 Axis mRec = kvp.Value;
-                if (mRec.ContainedInGroups.Contains(group.Path))
+                if (mRec.ContainedInGroups.Contains(group.Id))
                 {
 
                     output.Append(indent).Append("\t").Append("\t").Append(mRec.Name).Append(StaticClass.NewLine);
@@ -169,7 +169,7 @@ namespace lib_a2lgen_DN
             foreach (KeyValuePair<string, Characteristic> kvp in CalibrationMaps.Entries)
             {
                 Characteristic mRec = kvp.Value;
-                if (mRec.GroupIds.Contains(group.Path))
+                if (mRec.GroupIds.Contains(group.Id))
                 {
 
                     output.Append(indent).Append("\t").Append("\t").Append(mRec.FactoryName).Append(StaticClass.NewLine);
@@ -178,7 +178,7 @@ namespace lib_a2lgen_DN
             foreach (KeyValuePair<string, AxisInfo> kvp in CalibrationSharedAxes.Entries)
             {
                 AxisInfo mRec = kvp.Value;
-                if (mRec.ContainedInGroups.Contains(group.Path))
+                if (mRec.ContainedInGroups.Contains(group.Id))
                 {
 
                     output.Append(indent).Append("\t").Append("\t").Append(mRec.Name).Append(StaticClass.NewLine);
@@ -192,7 +192,7 @@ namespace lib_a2lgen_DN
             foreach (KeyValuePair<string, Measurement> kvp in measurements.Channels)
             {
                 Measurement mRec = kvp.Value;
-                if (mRec.ContainedInGroups.Contains(group.Path))
+                if (mRec.ContainedInGroups.Contains(group.Id))
                 {
 
                     switch (mRec.Datatype)
@@ -243,12 +243,12 @@ namespace lib_a2lgen_DN
                 {
                     repeat = false;
                     Group group = kvp.Value;
-                    if (group.Path.Contains("."))
+                    if (group.Id.Contains("."))
                     {
                         // The prefix is built one segment at a time: "Engine", then "Engine.Fuel",
                         // then "Engine.Fuel.Trim". The last prefix is the group's own path, which
                         // is already in the snapshot.
-                        string[] groups = group.Path.Split('.');
+                        string[] groups = group.Id.Split('.');
                         string groupToAdd = "";
                         for (int i = 0; i < groups.Length; i++)
                         {
@@ -259,7 +259,7 @@ namespace lib_a2lgen_DN
                             {
                                 // Existence is checked against the snapshot, so groups added
                                 // earlier in this same pass are not seen here.
-                                if (kvp2.Value.Path == groupToAdd)
+                                if (kvp2.Value.Id == groupToAdd)
                                 {
                                     exists = true;
                                     break;
@@ -270,7 +270,7 @@ namespace lib_a2lgen_DN
                                 // A created parent uses its full path as label text and is visible
                                 // by default.
                                 var grp = new Group();
-                                grp.Path = groupToAdd;
+                                grp.Id = groupToAdd;
                                 grp.SelectedLabel = groupToAdd;
                                 grp.Label0 = groupToAdd;
                                 grp.Label1 = groupToAdd;
@@ -304,8 +304,8 @@ namespace lib_a2lgen_DN
             foreach (KeyValuePair<string, Group> kvp in CalibrationGroups.Groups)
             {
                 Group subgroup = kvp.Value;
-                int numberOfLevelPoints = subgroup.Path.Count(f => f == '.');
-                if (subgroup.Path.Length > path.Length && subgroup.Path.StartsWith(path + ".") && numberOfLevelPoints == numberOfCharsInName + 1)
+                int numberOfLevelPoints = subgroup.Id.Count(f => f == '.');
+                if (subgroup.Id.Length > path.Length && subgroup.Id.StartsWith(path + ".") && numberOfLevelPoints == numberOfCharsInName + 1)
                 {
                     subgroupExists = true;
                     break;
@@ -331,13 +331,13 @@ namespace lib_a2lgen_DN
             foreach (KeyValuePair<string, Group> kvp in CalibrationGroups.Groups)
             {
                 Group subgroup = kvp.Value;
-                int numberOfLevelPoints  = subgroup.Path.Count(f => f == '.');
+                int numberOfLevelPoints  = subgroup.Id.Count(f => f == '.');
 
                 // Uses the same direct-child test as HasChildGroups, so a SUB_GROUP list written
                 // after a true result from HasChildGroups is never empty.
-                if (subgroup.Path.Length > path.Length && subgroup.Path.StartsWith(path +  ".") && numberOfLevelPoints == levelPoints + 1)
+                if (subgroup.Id.Length > path.Length && subgroup.Id.StartsWith(path +  ".") && numberOfLevelPoints == levelPoints + 1)
                 {
-                    List<string> subsubgroups = subgroup.Path.Split('.').ToList();
+                    List<string> subsubgroups = subgroup.Id.Split('.').ToList();
                     // Only the last path segment is written. For example, "A.B.C" is listed as
                     // "C".
                     string subSubgroup = subsubgroups[subsubgroups.Count - 1];

@@ -7,7 +7,7 @@ namespace lib_a2lgen_DN {
     public partial class A2LGen {
         // There is a blank line after each section
         private void WriteRecordLayouts() {
-            // Writes a fixed block of text to F5UF2Fme9q3 that depends on no input, so every call
+            // Writes a fixed block of text to output that depends on no input, so every call
             // appends the same record layouts and conversion method again. Each block is a /begin
             // line, its member lines, an /end line, then one extra NewLine that leaves the blank
             // separator. Every line starts with the prefix f, and member lines add one tab so they
@@ -16,307 +16,307 @@ namespace lib_a2lgen_DN {
             string f = Indent(0); // indent level 0
             // Each Value* layout describes a single value at position 1. There is one layout for
             // each data type, from UBYTE through FLOAT64_IEEE.
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT ValueUnsignedByte");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT ValueUnsignedByte");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT ValueSignedByte");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT ValueSignedByte");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT ValueUnsignedWord");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT ValueUnsignedWord");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT ValueSignedWord");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT ValueSignedWord");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT ValueUnsignedLong");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 ULONG ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT ValueUnsignedLong");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 ULONG ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT ValueSignedLong");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 SLONG ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT ValueSignedLong");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 SLONG ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT ValueFLOAT32_IEEE");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 FLOAT32_IEEE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT ValueFLOAT32_IEEE");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 FLOAT32_IEEE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT ValueFLOAT64_IEEE");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 FLOAT64_IEEE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT ValueFLOAT64_IEEE");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 FLOAT64_IEEE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
             // The number after AXIS_PTS_X and FNC_VALUES is the position of that item in the
             // record. This layout therefore has the axis points at position 1 and the values at
             // position 2. INDEX_INCR stores axis points in increasing index order, and ROW_DIR
             // stores values row by row.
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT CurveByte");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 2 UBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT CurveByte");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("FNC_VALUES 2 UBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT CurveSignedByte");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 2 SBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT CurveSignedByte");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("FNC_VALUES 2 SBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
             // Unlike CurveByte, this layout has only FNC_VALUES, so the axis points are not part
             // of this record.
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT CurveByteEqui");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT CurveByteEqui");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT CurveWord");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 2 UWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT CurveWord");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("FNC_VALUES 2 UWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT CurveSignedWord");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 2 SWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT CurveSignedWord");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("FNC_VALUES 2 SWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
             // Map layouts hold three items: X axis points at position 1, Y axis points at position
             // 2 and values at position 3. Changing these numbers changes where each item is
             // expected in memory.
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT MapByte");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_Y 2 UBYTE INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 3 UBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT MapByte");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("AXIS_PTS_Y 2 UBYTE INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("FNC_VALUES 3 UBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT MapSignedByte");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_Y 2 SBYTE INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 3 SBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT MapSignedByte");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("AXIS_PTS_Y 2 SBYTE INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("FNC_VALUES 3 SBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT MapByteEqui");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT MapByteEqui");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT MapWord");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_Y 2 UWORD INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 3 UWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT MapWord");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("AXIS_PTS_Y 2 UWORD INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("FNC_VALUES 3 UWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT MapSignedWord");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_Y 2 SWORD INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 3 SWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT MapSignedWord");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("AXIS_PTS_Y 2 SWORD INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("FNC_VALUES 3 SWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
             // This block is a conversion method, not a record layout, although it is written among
             // them. RAT_FUNC with COEFFS a b c d e f computes (a*x*x + b*x + c) / (d*x*x + e*x +
             // f). The values 0 1 0 0 0 1 reduce this to x / 1, so raw and physical values are
             // equal, and 65 stays 65. "%6.2" is the display format with width 6 and 2 decimals.
             // The first empty string is the long identifier and the last one is the unit.
-            F5UF2Fme9q3.Append(f).Append("/begin COMPU_METHOD ASCII_COMPU_METHOD \"\"");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("RAT_FUNC \"%6.2\" \"\"");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("\t").Append("COEFFS 0 1 0 0 0 1");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end COMPU_METHOD");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin COMPU_METHOD ASCII_COMPU_METHOD \"\"");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("RAT_FUNC \"%6.2\" \"\"");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("\t").Append("COEFFS 0 1 0 0 0 1");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end COMPU_METHOD");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
             // Values with this layout are read as UBYTE elements, one byte per character of the
             // string.
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT ValueStringRecordLayout");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT ValueStringRecordLayout");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
             // The *_Com_Ax layouts hold only the values at position 1, with no axis points in the
             // record. The axis data is laid out separately by the Com_Axis_* layouts further down.
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Curve_Byte_Com_Ax");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Curve_Byte_Com_Ax");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Curve_Word_Com_Ax");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Curve_Word_Com_Ax");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Curve_SignedByte_Com_Ax");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Curve_SignedByte_Com_Ax");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Curve_SignedWord_Com_Ax");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Curve_SignedWord_Com_Ax");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Map_Byte_Com_Ax");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Map_Byte_Com_Ax");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Map_Word_Com_Ax");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Map_Word_Com_Ax");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Map_SignedByte_Com_Ax");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Map_SignedByte_Com_Ax");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Map_SignedWord_Com_Ax");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Map_SignedWord_Com_Ax");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
             // Each Com_Axis_* layout holds only AXIS_PTS_X at position 1. There is one for each of
             // the four data types used by the *_Com_Ax value layouts above.
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_Byte");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_Byte");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_Word");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_Word");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_SignedByte");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_SignedByte");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
 
-            F5UF2Fme9q3.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_SignedWord");
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // this defines a new line
-            F5UF2Fme9q3.Append(f).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(f).Append("/end RECORD_LAYOUT");
-            F5UF2Fme9q3.Append(StaticClass.NewLine);
-            F5UF2Fme9q3.Append(StaticClass.NewLine); // add this blank line.
+            output.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_SignedWord");
+            output.Append(StaticClass.NewLine); // this defines a new line
+            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
+            output.Append(StaticClass.NewLine);
+            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(StaticClass.NewLine);
+            output.Append(StaticClass.NewLine); // add this blank line.
         }
         /// <summary>
         /// This function takes in a string and makes sure it's A2L conform.
@@ -437,6 +437,73 @@ namespace lib_a2lgen_DN {
             internal bool IsLocked;
             internal string Revision;
             internal string Timestamp;
+            internal uint Address;
+            internal string ArrayName;
+            internal bool AsapFlag;
+            internal string AsapName;
+            internal bool AsapUsesElfAddress;
+            internal int BreakPointCount;
+            internal string BreakPointFactoryName;
+            internal string BreakPointFormat;
+            internal string BreakPointFormulaId;
+            internal string BreakPointLabel;
+            internal double BreakPointMax;
+            internal double BreakPointMaxEdit;
+            internal double BreakPointMin;
+            internal double BreakPointMinEdit;
+            internal string BreakPointReferenceChannel;
+            internal string BreakPointScalingId;
+            internal string BreakPointUnit;
+            internal string CalibrationTypeId;
+            internal List<string> ContainedInGroups;
+            internal string DescriptionDetail;
+            internal string DisplayIdentifier;
+            internal string DisplayIdentifierExtra;
+            internal uint ElementSize;
+            internal bool ExportFlagA;
+            internal bool ExportFlagB;
+            internal double ExtendedLowerLimit;
+            internal double ExtendedUpperLimit;
+            internal string FactoryName;
+            internal string FormatText;
+            internal string FormulaName;
+            internal string GroupId;
+            internal List<string> GroupIds;
+            internal string InputQuantity;
+            internal string InputVariable;
+            internal bool IsArray;
+            internal bool IsElfVarType3;
+            internal bool IsExportable;
+            internal bool IsOpen;
+            internal string LongIdentifier;
+            internal double LowerLimit;
+            internal uint MaxAxisPoints;
+            internal uint Monotonicity;
+            internal string Name;
+            internal string Notes;
+            internal uint PointCount;
+            internal string ReferenceAsapName;
+            internal string ReferenceBreakPointChannel;
+            internal string ReferenceDescription0;
+            internal string ReferenceDescription1;
+            internal string ReferenceFactoryName;
+            internal string ReferenceVarChannel;
+            internal string ReferenceVarName0;
+            internal string ReferenceVarName1;
+            internal string ScalingId;
+            internal string ScalingName;
+            internal uint SingleValueSize;
+            internal uint Size;
+            internal bool StructureFlagA;
+            internal bool StructureFlagB;
+            internal uint StructureKind;
+            internal uint StructureValue;
+            internal uint Type;
+            internal double UpperLimit;
+            internal bool UseMaxSize;
+            internal string VarName;
+            internal string ostFoU0uq9o;
+            internal string ygxFoxX4w90;
         }
         /// <summary>
         /// Copies of this struct share the same Entries list, because only the reference is copied.
@@ -472,7 +539,7 @@ namespace lib_a2lgen_DN {
             internal string Qualifier;
             internal string Kind;
             internal string Mode;
-            internal string DataType;
+            internal uint DataType;
             internal string Path;
             internal int Index;
             internal double Weight;
@@ -484,6 +551,151 @@ namespace lib_a2lgen_DN {
             internal bool IsCached;
             internal bool IsExported;
             internal bool IsImported;
+            internal uint Address;
+            internal string AsapVariable;
+            internal uint BitCount;
+            internal uint ByteCount;
+            internal uint ByteLength;
+            internal string CalibSysCode;
+            internal List<string> ContainedInGroups;
+            internal int CorrectionType;
+            internal uint DataKind;
+            internal uint Datatype;
+            internal double DefaultValue;
+            internal string Description;
+            internal string DisplayIdentifier;
+            internal double DisplayMaximum;
+            internal double DisplayMinimum;
+            internal string EctAsapName;
+            internal string EctDescription;
+            internal string EctDescription0;
+            internal string EctDescription1;
+            internal string EctDisplayGroup;
+            internal string EctDisplayMask;
+            internal string EctDisplayName;
+            internal string EctFactoryName;
+            internal string EctLabel;
+            internal string EctLongDescription;
+            internal string EctNotes;
+            internal string EctVarName0;
+            internal string EctVarName1;
+            internal bool ExportPrimary;
+            internal bool ExportSecondary;
+            internal double ExtendedLowerLimit;
+            internal double ExtendedUpperLimit;
+            internal string FactoryName;
+            internal string Format;
+            internal string FormatString;
+            internal string FormatText;
+            internal double Gain1;
+            internal double Gain2;
+            internal string GroupId;
+            internal List<string> Groups;
+            internal bool HasMax;
+            internal bool HasMin;
+            internal bool IsArray;
+            internal bool IsEcuCalib;
+            internal bool IsElfVarType3;
+            internal bool IsEnabled;
+            internal bool IsExportable;
+            internal bool IsExternal;
+            internal bool IsFloat;
+            internal bool IsOpen;
+            internal bool IsSigned;
+            internal bool IsValid;
+            internal bool Logger;
+            internal int LoggerByteCount;
+            internal bool LoggerEnabled;
+            internal int LoggerMaxPeriod;
+            internal uint LoggerPriority;
+            internal uint LoggerRate;
+            internal double LowerLimit;
+            internal double Max;
+            internal double MaxGraph;
+            internal string MeasInformalname;
+            internal double Min;
+            internal double MinGraph;
+            internal string Name;
+            internal string Notes;
+            internal string NumberMask;
+            internal double Offset1;
+            internal double Offset2;
+            internal double PhysicalMaximum;
+            internal double PhysicalMinimum;
+            internal uint RepresentationType;
+            internal string Revision;
+            internal double ScaleMaximum;
+            internal double ScaleMinimum;
+            internal double ScaleResolution;
+            internal double ScaleStep;
+            internal string ScalingId;
+            internal string ScalingName;
+            internal uint SingleValueByteCount;
+            internal uint Size;
+            internal uint StructureCount;
+            internal bool StructureFlag;
+            internal bool StructureOption;
+            internal string Target;
+            internal uint Timeout;
+            internal bool TuningEnabled;
+            internal uint TuningMode;
+            internal double TuningStep;
+            internal string Unit;
+            internal double UpperLimit;
+            internal bool UseMaxSize;
+            internal string UserDefineScalingId;
+            internal string VarName;
+            internal bool WriteDefaultValueIfDisabled;
+
+            /// <summary>
+            /// ChannelsReader fills the fields named after the device columns, while the writers
+            /// read the fields named after the A2L items. This copies the first onto the second,
+            /// following WriteMeasurementAsCharacteristic and CalibrationValuesReader, which pair
+            /// each writer field with the same column: NByte gives Size, ByteLength and BitCount,
+            /// Type gives DataKind and Datatype, the localized name gives DisplayIdentifier,
+            /// MinGraph/MaxGraph give the display limits, ELFVarType 3 means float.
+            /// </summary>
+            internal void JoinReaderFields()
+            {
+                Name = FactoryName;
+                MeasInformalname = FactoryName;
+                Size = ByteCount;
+                ByteLength = ByteCount;
+                BitCount = ByteCount;
+                DataKind = DataType;
+                Datatype = DataType;
+                IsFloat = IsElfVarType3;
+                IsEcuCalib = IsExportable;
+                IsExternal = IsOpen;
+                DisplayIdentifier = VarName ?? "";
+                DisplayMinimum = MinGraph;
+                DisplayMaximum = MaxGraph;
+                LowerLimit = MinGraph;
+                UpperLimit = MaxGraph;
+                ExtendedLowerLimit = Min;
+                ExtendedUpperLimit = Max;
+                NumberMask = Unit;
+                FormatString = Format;
+                FormatText = Format;
+                ScalingName = ScalingId;
+                Target = GroupId;
+                ContainedInGroups = Groups;
+                CalibSysCode = EctFactoryName;
+                EctLabel = EctFactoryName;
+                EctDisplayMask = EctVarName0;
+                EctDisplayName = EctVarName0;
+                UserDefineScalingId = EctVarName1;
+                EctDisplayGroup = EctVarName1;
+                EctDescription = EctDescription0;
+                EctLongDescription = EctDescription1;
+                EctNotes = Notes;
+                Revision = EctAsapName;
+                AsapVariable = EctAsapName;
+                IsEnabled = IsArray;
+                IsValid = UseMaxSize;
+                Timeout = SingleValueByteCount;
+                if (Description == null) Description = "";
+            }
         }
         /// <summary>
         /// Copies of this struct share the same Members list, because only the reference is copied.
@@ -540,6 +752,112 @@ namespace lib_a2lgen_DN {
             internal bool IsSerialized;
             internal string Hint;
             internal string Footnote;
+            internal uint Address;
+            internal bool AsapUsesElfAddress;
+            internal string BUUFhr44vXV;
+            internal int BreakPointCount;
+            internal string BreakPointFactoryName;
+            internal string BreakPointFormat;
+            internal string BreakPointFormulaId;
+            internal string BreakPointLabel;
+            internal double BreakPointMax;
+            internal double BreakPointMaxEdit;
+            internal double BreakPointMin;
+            internal double BreakPointMinEdit;
+            internal string BreakPointReferenceChannel;
+            internal string BreakPointScalingId;
+            internal string BreakPointUnit;
+            internal uint ByteSize;
+            internal string ChyFhG2X9MQ;
+            internal List<string> ContainedInGroups;
+            internal string CtaFhWfsODX;
+            internal string D6HFAiWopRi;
+            internal string Da6FAMpX1ZB;
+            internal uint DataType;
+            internal string Description;
+            internal string DisplayIdentifier;
+            internal string EM4FA5l90cP;
+            internal double ExAFhJblp2R;
+            internal double ExtendedLowerLimit;
+            internal double ExtendedUpperLimit;
+            internal string FactoryName;
+            internal string FormatSpec;
+            internal double Gr9FhXp7TWg;
+            internal string GroupId;
+            internal List<string> GroupIds;
+            internal bool IsEquiSpaced;
+            internal bool IsExportable;
+            internal bool IsFloat;
+            internal bool IsOpen;
+            internal bool IsSigned;
+            internal uint JS9FhAPlIS5;
+            internal uint Kind;
+            internal double KneFhxWkBlj;
+            internal string LBEFAasG5Ux;
+            internal string LongIdentifier;
+            internal double MaxEditValue;
+            internal double MaxValue;
+            internal double MinEditValue;
+            internal double MinValue;
+            internal uint Monotonicity;
+            internal string Name;
+            internal string Notes;
+            internal string OeQFAFgYy8e;
+            internal string PgPFhYob7bP;
+            internal bool R6MFANoFFjI;
+            internal string RT8FhK4P2aj;
+            internal string ReferenceAsapName;
+            internal string ReferenceBreakPointChannel;
+            internal string ReferenceDescription0;
+            internal string ReferenceDescription1;
+            internal string ReferenceFactoryName;
+            internal string ReferenceVarChannel;
+            internal string ReferenceVarName0;
+            internal string ReferenceVarName1;
+            internal string ScalingId;
+            internal string SharedAxisName;
+            internal uint Size;
+            internal bool TkTFA09qKir;
+            internal uint Type;
+            internal string UWMFhzXAyA6;
+            internal string Unit;
+            internal bool UseMaxSize;
+            internal string VSWFh84beaT;
+            internal string VarFormat;
+            internal string VarFormulaId;
+            internal string VarIncrementId;
+            internal string VarLabel;
+            internal string VarName;
+            internal string VarReferenceChannel;
+            internal string VarScalingId;
+            internal string VarUnit;
+            internal string WBIFhcm9J82;
+            internal string XgUFAEy7suC;
+            internal double Yv1FhP3wRKe;
+            internal bool a5bFhpINN9C;
+            internal uint aJAFhSevQpy;
+            internal double asqFhlAMu15;
+            internal string bQLFAu9S2fn;
+            internal string bT5FhUi6WYT;
+            internal double d9VFhISv9jp;
+            internal bool dmjFAdb05JZ;
+            internal uint dnTFhobNNDf;
+            internal string gEpFhs7Wq4T;
+            internal double guIFhqPRIxa;
+            internal double jZRFh11cht7;
+            internal string klOFAgitBTF;
+            internal string mkTFhka9uD6;
+            internal string mvGFAOODkvF;
+            internal double nIXFhHgGxci;
+            internal bool oK0FAyq3fa3;
+            internal string oKrFAbxNFtr;
+            internal string qk1Fh4H7pku;
+            internal string sNTFAeVNrXr;
+            internal bool sRJFhfcZD6H;
+            internal string uHwFhZM8Scg;
+            internal int wbhFhw3HgGY;
+            internal bool xOFFAR54jtr;
+            internal double zrcFhhdpWpc;
         }
         /// <summary>
         /// A default instance has all three flags false and foundTELLARO_Version 0. As a value

@@ -80,6 +80,13 @@ namespace lib_a2lgen_DN
             internal string GroupName;
             internal string GroupLabel;
             internal string GroupNotes;
+            internal string BreakPoint1FormulaId;
+            internal string BreakPoint1ReferenceChannel;
+            internal double BreakPoint2MinEdit;
+            internal string NotesText;
+            internal double PR9FAHA4MW1;
+            internal string VRaFoyoHr7F;
+            internal string he4FoadaIPc;
         }
 
         /// <summary>

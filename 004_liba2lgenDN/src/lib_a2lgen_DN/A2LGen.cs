@@ -14,7 +14,7 @@ namespace lib_a2lgen_DN
         private void WriteSections(bool compact)
         {
             output.Append("/* Start Values */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
-            this.GenerateValues();
+            this.writeParams();
             output.Append("/* Start Curves - VAL_BLK */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
             this.WriteAllCharacteristics();
             output.Append("/* Start Maps - VAL_BLK */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
@@ -277,7 +277,7 @@ namespace lib_a2lgen_DN
                 }
 
                 output.Append(indent).Append("\t").Append("READ_WRITE").Append(StaticClass.NewLine);
-                if (this.kICFvC9tunk.hasASAP1B)
+                if (this.specialIfDataFlags.hasASAP1B)
                 {
                     output.Append(indent).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(
                         StaticClass.NewLine);
@@ -287,7 +287,7 @@ namespace lib_a2lgen_DN
                     output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
                 }
 
-                if (this.kICFvC9tunk.hasCANAPE)
+                if (this.specialIfDataFlags.hasCANAPE)
                 {
                     output.Append(indent).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(
                         StaticClass.NewLine);
@@ -314,7 +314,7 @@ namespace lib_a2lgen_DN
                     output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
                 }
 
-                if (this.kICFvC9tunk.hasTELLARO)
+                if (this.specialIfDataFlags.hasTELLARO)
                 {
                     this.WriteTellaRo(measurement, false, indent);
                 }
@@ -337,7 +337,7 @@ namespace lib_a2lgen_DN
                     .Append(StaticClass.NewLine);
                 this.WriteMeasurementType(measurement, indent);
                 output.Append(indent).Append("\t").Append("\t").Append(measurement.EctLabel).Append(StaticClass.NewLine);
-                string text = this.FormatFlags(measurement.StructureFlag, measurement.StructureOption, measurement.StructureCount,
+                string text = FormatFlags(measurement.StructureFlag, measurement.StructureOption, measurement.StructureCount,
                     (int) measurement.Size);
                 this.WriteEctStructure(text, indent);
                 string formato1 = this.FormatQuotedArgs(measurement.FormatString, "", "");
@@ -603,7 +603,7 @@ namespace lib_a2lgen_DN
                     .Append(StaticClass.NewLine);
             }
 
-            if (this.kICFvC9tunk.hasASAP1B)
+            if (this.specialIfDataFlags.hasASAP1B)
             {
                 output.Append(indent).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(
                     StaticClass.NewLine);
@@ -614,7 +614,7 @@ namespace lib_a2lgen_DN
                 output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
 
-            if (this.kICFvC9tunk.hasCANAPE)
+            if (this.specialIfDataFlags.hasCANAPE)
             {
                 output.Append(indent).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(
                     StaticClass.NewLine);
@@ -637,7 +637,7 @@ namespace lib_a2lgen_DN
                 output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
 
-            if (this.kICFvC9tunk.hasTELLARO)
+            if (this.specialIfDataFlags.hasTELLARO)
             {
                 this.WriteTellaRo(measurement, true, indent);
             }

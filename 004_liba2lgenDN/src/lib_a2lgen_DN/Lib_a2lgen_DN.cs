@@ -3,7 +3,6 @@ using System.IO;
 using System.Text;
 using System.Linq;
 using System.Text;
-using ECTLowLevelLibrary;
 using FensaVo;
 using IniParser;
 using IniParser.Model;
