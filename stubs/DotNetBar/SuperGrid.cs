@@ -10,7 +10,8 @@ namespace DevComponents.DotNetBar.SuperGrid
 {
     public enum ColumnAutoSizeMode { NotSet, None, ColumnHeader, Fill }
     public enum ColumnSortMode { None, Single, Multiple }
-    public enum SortDirection { None, Ascending, Descending }
+    /// <summary>The dialogs' default 0 reads as ascending (rows from bit 0 up, read back bottom up).</summary>
+    public enum SortDirection { Ascending, Descending, None }
     public enum TabSelection { Cell, CurrentElement }
 
     public class GridEventArgs : EventArgs
@@ -34,8 +35,19 @@ namespace DevComponents.DotNetBar.SuperGrid
 
     public class FilterExprColors { public Color SysFunction { get; set; } }
 
-    public class CellVisualStyle { public Font Font { get; set; } }
-    public class CellVisualStyles { public CellVisualStyle Default { get; } = new CellVisualStyle(); }
+    /// <summary>A style whose font is applied to the grid's view when set.</summary>
+    public class CellVisualStyle
+    {
+        private Font font;
+        internal Func<DataGridViewCellStyle> Target;
+        public Font Font { get => font; set { font = value; DataGridViewCellStyle t = Target?.Invoke(); if (t != null) t.Font = value; } }
+    }
+
+    public class CellVisualStyles
+    {
+        public CellVisualStyle Default { get; }
+        internal CellVisualStyles(Func<DataGridViewCellStyle> target) { Default = new CellVisualStyle { Target = target }; }
+    }
 
     public abstract class GridElement
     {
@@ -44,27 +56,47 @@ namespace DevComponents.DotNetBar.SuperGrid
 
     public class GridColumn : GridElement
     {
-        private string headerText;
-        private bool visible = true;
+        private string name, headerText;
+        private bool visible = true, allowEdit = true;
+        private ColumnAutoSizeMode autoSizeMode;
+        private int fillWeight = 100;
+        private Type editorType;
         private Control editControl;
         internal DataGridViewColumn View;
 
-        public GridColumn() { }
-        public GridColumn(string name) { Name = name; }
+        public GridColumn()
+        {
+            CellStyles = new CellVisualStyles(() => View?.DefaultCellStyle);
+            HeaderStyles = new CellVisualStyles(() => View?.HeaderCell.Style);
+        }
+        public GridColumn(string name) : this() { Name = name; }
 
-        public string Name { get; set; }
-        public string HeaderText { get => headerText ?? Name; set { headerText = value; if (View != null) View.HeaderText = HeaderText; } }
-        public bool Visible { get => visible; set { visible = value; if (View != null) View.Visible = value; } }
-        public ColumnAutoSizeMode AutoSizeMode { get; set; }
-        public int FillWeight { get; set; } = 100;
+        public string Name { get => name; set { name = value; Sync(); } }
+        public string HeaderText { get => headerText ?? Name; set { headerText = value; Sync(); } }
+        public bool Visible { get => visible; set { visible = value; Sync(); } }
+        public bool AllowEdit { get => allowEdit; set { allowEdit = value; Sync(); } }
+        public bool AllowSelection { get; set; } = true;
+        public ColumnAutoSizeMode AutoSizeMode { get => autoSizeMode; set { autoSizeMode = value; Sync(); } }
+        public int FillWeight { get => fillWeight; set { fillWeight = value; Sync(); } }
+        public Type EditorType { get => editorType; set { editorType = value; editControl = null; Sync(); } }
+        public Type RenderType { get; set; }
         public ColumnSortMode ColumnSortMode { get; set; } = ColumnSortMode.Single;
         public SortDirection SortDirection { get; set; }
-        public Type EditorType { get; set; }
-        public Type RenderType { get; set; }
+        public CellVisualStyles CellStyles { get; }
+        public CellVisualStyles HeaderStyles { get; }
         public int ColumnIndex => GridPanel == null ? -1 : GridPanel.Columns.IndexOf(this);
 
         /// <summary>The control of the column's EditorType, which sets how typed values are taken.</summary>
         public Control EditControl => editControl ?? (editControl = EditorType == null ? null : (Control)Activator.CreateInstance(EditorType));
+
+        /// <summary>Shows the column's settings on its view column.</summary>
+        internal void Sync()
+        {
+            if (View == null) return;
+            View.Name = Name; View.HeaderText = HeaderText; View.Visible = Visible; View.FillWeight = Math.Max(1, FillWeight);
+            View.ReadOnly = !AllowEdit || EditorType == typeof(GridLabelXEditControl);
+            View.AutoSizeMode = AutoSizeMode == ColumnAutoSizeMode.Fill ? DataGridViewAutoSizeColumnMode.Fill : DataGridViewAutoSizeColumnMode.ColumnHeader;
+        }
     }
 
     public class GridColumnCollection : List<GridColumn>
@@ -161,11 +193,15 @@ namespace DevComponents.DotNetBar.SuperGrid
         internal SuperGridControl Grid;
         private readonly List<GridCell> selected = new List<GridCell>();
 
-        public GridPanel() { Columns = new GridColumnCollection(this); GridPanel = this; }
+        public GridPanel()
+        {
+            Columns = new GridColumnCollection(this); GridPanel = this;
+            CellStyles = new CellVisualStyles(() => Grid?.View.DefaultCellStyle);
+        }
 
         public GridColumnCollection Columns { get; }
-        public CellVisualStyles CellStyles { get; } = new CellVisualStyles();
-        public bool ShowRowHeaders { get; set; } = true;
+        public CellVisualStyles CellStyles { get; }
+        public bool ShowRowHeaders { get => Grid == null || Grid.View.RowHeadersVisible; set { if (Grid != null) Grid.View.RowHeadersVisible = value; } }
         public bool AllowNullCellMerge { get; set; }
         public bool AutoHideDeletedRows { get; set; }
         public int DefaultRowHeight { get; set; } = 20;
@@ -244,13 +280,8 @@ namespace DevComponents.DotNetBar.SuperGrid
 
         internal void AddViewColumn(GridColumn column)
         {
-            column.View = new DataGridViewTextBoxColumn
-            {
-                Name = column.Name, HeaderText = column.HeaderText, Visible = column.Visible,
-                ReadOnly = column.EditorType == typeof(GridLabelXEditControl),
-                SortMode = DataGridViewColumnSortMode.Programmatic,
-                AutoSizeMode = column.AutoSizeMode == ColumnAutoSizeMode.Fill ? DataGridViewAutoSizeColumnMode.Fill : DataGridViewAutoSizeColumnMode.ColumnHeader,
-            };
+            column.View = new DataGridViewTextBoxColumn { SortMode = DataGridViewColumnSortMode.Programmatic };
+            column.Sync();
             View.Columns.Add(column.View);
         }
 

@@ -45,3 +45,7 @@ intptr_t SendMessageTimeoutA(void *hwnd, int msg, intptr_t wParam, intptr_t lPar
     if (result) *result = 0;
     return 0;
 }
+
+/* IxneLor (036): no monitor is found for a window, and a window's z-order is not changed. */
+void *MonitorFromWindow(void *hwnd, unsigned int flags) { return NULL; }
+int SetWindowPos(void *hwnd, void *after, int x, int y, int cx, int cy, unsigned int flags) { return 0; }

@@ -86,6 +86,8 @@ Public Class FrmListaStringhePlain
         Dim theDataView As DataView = Me.My_List.DefaultView
         theDataView.RowFilter = Me.My_Rowfilter
         Me.My_BindingSource.DataSource = theDataView
+        ' The same filter on the binding source: Mono's BindingSource puts its own filter on the view.
+        Me.My_BindingSource.Filter = Me.My_Rowfilter
         Me.valori_discreti.DataSource = Me.My_BindingSource
         If Me.My_ColumnNamesToShowInTheVariableList.Length = 0 Then
             ReDim My_ColumnNamesToShowInTheVariableList(0, 0)

@@ -1,0 +1,42 @@
+''' <summary>Drives modal dialogs without a person: a timer on the test's thread acts on the first open form that has what it looks for.</summary>
+Public Module DialogDriver
+
+    ''' <summary>Once a form is open holding a control for which found returns True, runs act on it (once).</summary>
+    Public Sub WhenShown(found As Func(Of Control, Boolean), act As Action(Of Control))
+        Dim t As New Timer With {.Interval = 150}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                   Dim c = AllControls(f).FirstOrDefault(found)
+                                   If c IsNot Nothing Then
+                                       t.Stop()
+                                       t.Dispose()
+                                       act(c)
+                                       Return
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+    End Sub
+
+    ''' <summary>Presses the button of the given name once shown.</summary>
+    Public Sub Press(name As String)
+        WhenShown(Function(c) TypeOf c Is Button AndAlso c.Name = name, Sub(c) CType(c, Button).PerformClick())
+    End Sub
+
+    Public Function AllControls(parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    ''' <summary>A menu DataSet as the language files hold it: one table per section, rows by ID, one column per language.</summary>
+    Public Function Menu(table As String, ParamArray rows()() As String) As DataSet
+        Dim ds As New DataSet
+        Dim t = ds.Tables.Add(table)
+        For Each col In {"ID", "L1", "TYPE", "ICON"}
+            t.Columns.Add(col)
+        Next
+        For Each r In rows
+            t.Rows.Add(r)
+        Next
+        Return ds
+    End Function
+End Module
