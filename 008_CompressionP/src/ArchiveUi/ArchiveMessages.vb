@@ -26,6 +26,7 @@ Public ArgumentErrorText As String
 Public FileNotFoundText As String
 Public FileErrorText As String
 Public CorruptedErrorText As String
+Public ObjectDisposedErrorText As String
 Public FileExistsText As String
 Public ErrorOpeningFileText As String
 Public FileReplaceFormat As String
@@ -64,6 +65,7 @@ ArgumentErrorText = GetString(o,"Compression","ArgumentError")
 FileNotFoundText = GetString(o,"Compression","FileNotFoundError")
 FileErrorText = GetString(o,"Compression","FileError")
 CorruptedErrorText = GetString(o,"Compression","CorruptedError")
+ObjectDisposedErrorText = GetString(o,"Compression","ObjectDisposedError")
 FileExistsText = GetString(o,"Compression","FileExistsError")
 ErrorOpeningFileText = GetString(o,"Compression","ErrorOpeningTheFile")
 FileReplaceFormat = GetString(o,"Compression","FileReplace")
