@@ -821,8 +821,10 @@ Public Module LorneNex
 
         Profile
         ProfileMru
+        IDBX_PROFILE_DBT = ProfileMru ' the profile list User.IDBX (name the main menu uses)
 
         Workspace
+        WorkSpace_DB_Type = Workspace ' (name the main menu uses)
         CalibrationRecentWorkspaces
         Device_settings
 

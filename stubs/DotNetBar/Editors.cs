@@ -6,7 +6,7 @@ namespace DevComponents.DotNetBar
     public enum eCornerType { Square, Rounded, Diagonal }
     public enum eShortcut { None, F2 }
 
-    public class ElementStyle
+    public partial class ElementStyle
     {
         public string Class { get; set; }
         public eCornerType CornerType { get; set; }
@@ -20,10 +20,10 @@ namespace DevComponents.Editors
 {
     using DevComponents.DotNetBar;
 
-    public class InputButtonSettings { public eShortcut Shortcut { get; set; } }
+    public partial class InputButtonSettings { public eShortcut Shortcut { get; set; } }
 
     /// <summary>An integer input: a NumericUpDown of whole numbers between MinValue and MaxValue.</summary>
-    public class IntegerInput : NumericUpDown
+    public partial class IntegerInput : NumericUpDown
     {
         public IntegerInput() { Minimum = int.MinValue; Maximum = int.MaxValue; }
         public ElementStyle BackgroundStyle { get; } = new ElementStyle();

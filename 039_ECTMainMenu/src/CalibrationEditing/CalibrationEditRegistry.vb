@@ -772,9 +772,11 @@ Partial Module CalibrationEditRegistry
 
         Dim VAddressSize As Integer
         Dim VControl As New CtrlWinClass()
-        VControl.VarAddressAndSize.VarSource.FullAddressProperty(True) = MainMenuStartup.ServerNodes(0).ECTCommObj.IndirizzoSToAssolutoDaContenuto(True, _
+        Dim VResetAddress As AddressS = MainMenuStartup.ServerNodes(0).ECTCommObj.IndirizzoSToAssolutoDaContenuto(True, _
                                                                                                                                                   deviceKey, "", "", _
                                                                                                                                                   CStr(Vdrr(0)(VNomeCampoXA_ResetECUAddress)), VAddressSize)
+        VControl.VarAddressAndSize.VarSource.FullAddressProperty(True).SetAddress(VResetAddress.ReadOnlyAddressValue)
+        VControl.VarAddressAndSize.VarSource.FullAddressProperty(True).SetOK(VResetAddress.IsOK)
 
         If Not VControl.VarAddressAndSize.VarSource.FullAddressProperty(True).IsOK Then
             MainMenuStartup.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(deviceKey, _

@@ -206,7 +206,7 @@ Partial Friend Class AssignDeviceForm
                             Dim iii As Integer
                             Dim pp As Integer
                             MyDB.ELVENODtbSetActiveTable("WinCfg")
-                            iii = MyDB.ELVENODtbTableRecordsCount()
+                            iii = MyDB.ELVENODtbTableRecordsCount
                             ' The record pointer is 1-based and runs from 1 to the record count.
                             For pp = 1 To iii
                                 MyDB.ELVENODtbTableRecordsPointerOut = pp
@@ -281,7 +281,7 @@ Partial Friend Class AssignDeviceForm
                             Dim iii As Integer
                             Dim pp As Integer
                             MyDB.ELVENODtbSetActiveTable("WinCfgInfo")
-                            iii = MyDB.ELVENODtbTableRecordsCount()
+                            iii = MyDB.ELVENODtbTableRecordsCount
                             For pp = 1 To iii
                                 MyDB.ELVENODtbTableRecordsPointerOut = pp
 

@@ -59,8 +59,8 @@ Public Class Settings
         Dim IPSTRING2 As String = Trim$(IPTEXT.Text)
         SalvaIP2ClientInRegistro(IPSTRING2)
 
-        MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("PowerOffIfELVENOLoggerIsInContinuousModeAndPCIsOnBattery", New AppLevelECTSetting(PowerOffIfELVENOLoggerIsInContinuousModeAndPCIsOnBattery.Checked))
-        MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("AutomaticallySaveWorkspaceOnExitAndReloadOnStartup", New AppLevelECTSetting(AutomaticallySaveWorkspaceOnExitAndReloadOnStartup.Checked))
+        MainMenuStartup.GeneralSettings.SetGeneralSetting("PowerOffIfELVENOLoggerIsInContinuousModeAndPCIsOnBattery", New AppLevelECTSetting(PowerOffIfELVENOLoggerIsInContinuousModeAndPCIsOnBattery.Checked))
+        MainMenuStartup.GeneralSettings.SetGeneralSetting("AutomaticallySaveWorkspaceOnExitAndReloadOnStartup", New AppLevelECTSetting(AutomaticallySaveWorkspaceOnExitAndReloadOnStartup.Checked))
         MainMenuStartup.LoadPowerOffSetting()
 
         'questo è il settaggio dei proxy
@@ -81,25 +81,25 @@ Public Class Settings
 
         DialogResult = DialogResult.OK
 
-        MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("PROXY_Enabled", New AppLevelECTSetting(ProxyEnable.Checked))
+        MainMenuStartup.GeneralSettings.SetGeneralSetting("PROXY_Enabled", New AppLevelECTSetting(ProxyEnable.Checked))
         ' A failure storing the URI or the port is ignored, and the remaining settings are still
         ' saved.
         Try
-            MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("PROXY_HTTPPROXYURI", New AppLevelECTSetting(HTTPProxyURI.Text))
+            MainMenuStartup.GeneralSettings.SetGeneralSetting("PROXY_HTTPPROXYURI", New AppLevelECTSetting(HTTPProxyURI.Text))
         Catch
         End Try
         Try
-            MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("PROXY_HTTPPROXYPort", New AppLevelECTSetting(HTTPProxyPort.Text))
+            MainMenuStartup.GeneralSettings.SetGeneralSetting("PROXY_HTTPPROXYPort", New AppLevelECTSetting(HTTPProxyPort.Text))
         Catch
         End Try
         If CustomProxyO.Checked Then
-            MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("PROXY_Manual", New AppLevelECTSetting(True))
+            MainMenuStartup.GeneralSettings.SetGeneralSetting("PROXY_Manual", New AppLevelECTSetting(True))
         Else
-            MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("PROXY_Manual", New AppLevelECTSetting(False))
+            MainMenuStartup.GeneralSettings.SetGeneralSetting("PROXY_Manual", New AppLevelECTSetting(False))
         End If
-        MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("AllowDataDownloadToCheckForUpdates", New AppLevelECTSetting(AllowDataDownloadToCheckForUpdates.Checked))
-        MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("MainFormBorderIsVisible", New AppLevelECTSetting(MainWindowBorderIsVisible.Checked))
-        MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("AutoHide", New AppLevelECTSetting(autohide.Checked))
+        MainMenuStartup.GeneralSettings.SetGeneralSetting("AllowDataDownloadToCheckForUpdates", New AppLevelECTSetting(AllowDataDownloadToCheckForUpdates.Checked))
+        MainMenuStartup.GeneralSettings.SetGeneralSetting("MainFormBorderIsVisible", New AppLevelECTSetting(MainWindowBorderIsVisible.Checked))
+        MainMenuStartup.GeneralSettings.SetGeneralSetting("AutoHide", New AppLevelECTSetting(autohide.Checked))
 
         ' BoolToInt01 yields 0 or 1, and the menu buttons below compare against 1. ASAP3,
         ' oscilloscope and ECU logger states go to the per-profile device store; the device editor
@@ -109,7 +109,7 @@ Public Class Settings
         My.Forms.MainMenuForm.ASAP3T.Visible = (MainMenuStartup.Asap3ButtonState = 1)
         My.Forms.MainMenuForm.ASAP3T.Enabled = (MainMenuStartup.Asap3ButtonState = 1)
         MainMenuStartup.DeviceButtonState = MathModule.BoolToInt01(DEVICEEDITORMenu.Checked)
-        MainMenuStartup.ConfigurationXMLManager.SetGeneralSetting("DEVICEEDITORMenu", New AppLevelECTSetting(MainMenuStartup.DeviceButtonState))
+        MainMenuStartup.GeneralSettings.SetGeneralSetting("DEVICEEDITORMenu", New AppLevelECTSetting(MainMenuStartup.DeviceButtonState))
         My.Forms.MainMenuForm.deviceT.Visible = (MainMenuStartup.DeviceButtonState = 1)
         My.Forms.MainMenuForm.deviceT.Enabled = (MainMenuStartup.DeviceButtonState = 1)
         MainMenuStartup.OscilloscopeButtonState = MathModule.BoolToInt01(OSCILLOSCOPEMenu.Checked)
@@ -184,26 +184,26 @@ Public Class Settings
 
         ' Option Compare Text makes this = case-insensitive, so a stored "true" also matches
         ' Boolean.TrueString.
-        ProxyEnable.Checked = (MainMenuStartup.ConfigurationXMLManager.GetGeneralSetting("PROXY_Enabled", False).settingValue = [Boolean].TrueString)
-        Dim PROXY_MANUAL As Boolean = (MainMenuStartup.ConfigurationXMLManager.GetGeneralSetting("PROXY_Manual", False).settingValue = [Boolean].TrueString)
+        ProxyEnable.Checked = (MainMenuStartup.GeneralSettings.GetGeneralSetting("PROXY_Enabled", False).settingValue = [Boolean].TrueString)
+        Dim PROXY_MANUAL As Boolean = (MainMenuStartup.GeneralSettings.GetGeneralSetting("PROXY_Manual", False).settingValue = [Boolean].TrueString)
         Me.CustomProxyO.Checked = PROXY_MANUAL
         Me.DefaultProxyO.Checked = Not PROXY_MANUAL
         'si impostano eventuali proxy http utilizzati in manuale
-        HTTPProxyURI.Text = MainMenuStartup.ConfigurationXMLManager.GetGeneralSetting("PROXY_HTTPPROXYURI", "").settingValue
-        HTTPProxyPort.Text = MainMenuStartup.ConfigurationXMLManager.GetGeneralSetting("PROXY_HTTPPROXYPort", 0).settingValue
+        HTTPProxyURI.Text = MainMenuStartup.GeneralSettings.GetGeneralSetting("PROXY_HTTPPROXYURI", "").settingValue
+        HTTPProxyPort.Text = MainMenuStartup.GeneralSettings.GetGeneralSetting("PROXY_HTTPPROXYPort", 0).settingValue
         Dim result As Boolean
         ' The read-only "D" fields show the system proxy for a fixed public URL, for comparison
         ' with the manual one.
         HTTPProxyURID.Text = NetworkModule.GetProxyServerName("http://www.microsoft.com", result)
         HTTPProxyPortD.Text = CStr(NetworkModule.GetProxyServerPort("http://www.microsoft.com", result))
 
-        AllowDataDownloadToCheckForUpdates.Checked = (MainMenuStartup.ConfigurationXMLManager.GetGeneralSetting("AllowDataDownloadToCheckForUpdates", [Boolean].TrueString).settingValue = [Boolean].TrueString)
-        MainWindowBorderIsVisible.Checked = (MainMenuStartup.ConfigurationXMLManager.GetGeneralSetting("MainFormBorderIsVisible", [Boolean].FalseString).settingValue = [Boolean].TrueString)
+        AllowDataDownloadToCheckForUpdates.Checked = (MainMenuStartup.GeneralSettings.GetGeneralSetting("AllowDataDownloadToCheckForUpdates", [Boolean].TrueString).settingValue = [Boolean].TrueString)
+        MainWindowBorderIsVisible.Checked = (MainMenuStartup.GeneralSettings.GetGeneralSetting("MainFormBorderIsVisible", [Boolean].FalseString).settingValue = [Boolean].TrueString)
 
-        Dim bb As Boolean = (MainMenuStartup.ConfigurationXMLManager.GetGeneralSetting("AutoHide", [Boolean].FalseString).settingValue = [Boolean].TrueString)
+        Dim bb As Boolean = (MainMenuStartup.GeneralSettings.GetGeneralSetting("AutoHide", [Boolean].FalseString).settingValue = [Boolean].TrueString)
         autohide.Checked = bb
-        PowerOffIfELVENOLoggerIsInContinuousModeAndPCIsOnBattery.Checked = (MainMenuStartup.ConfigurationXMLManager.GetGeneralSetting("PowerOffIfELVENOLoggerIsInContinuousModeAndPCIsOnBattery", [Boolean].FalseString).settingValue = [Boolean].TrueString)
-        AutomaticallySaveWorkspaceOnExitAndReloadOnStartup.Checked = (MainMenuStartup.ConfigurationXMLManager.GetGeneralSetting("AutomaticallySaveWorkspaceOnExitAndReloadOnStartup", [Boolean].TrueString).settingValue = [Boolean].TrueString)
+        PowerOffIfELVENOLoggerIsInContinuousModeAndPCIsOnBattery.Checked = (MainMenuStartup.GeneralSettings.GetGeneralSetting("PowerOffIfELVENOLoggerIsInContinuousModeAndPCIsOnBattery", [Boolean].FalseString).settingValue = [Boolean].TrueString)
+        AutomaticallySaveWorkspaceOnExitAndReloadOnStartup.Checked = (MainMenuStartup.GeneralSettings.GetGeneralSetting("AutomaticallySaveWorkspaceOnExitAndReloadOnStartup", [Boolean].TrueString).settingValue = [Boolean].TrueString)
         ' The 9 is always overwritten by the stored size.
         Dim csize As Single = 9.0F
         csize = GetCustomFontSize(MenuHelper.FontScale)

@@ -28,7 +28,7 @@ Public NotInheritable Class ClsWindowMessaging
             Case 16
                 MainMenuStartup.IsVerboseLogging = True
             Case 126
-                ToolWindowController.DisplaySettingsChanged = True
+                ToolWindowController.IsLayoutRefreshRequested = True
             Case LandaVik.LorneNex.WM_ECTDN_NOTIFY_REQUEST
                 Select Case m.WParam.ToInt32
                     Case ECTSBLib2.ECTSBLib2.ECTApplicationTypeID.ECT32_CALIBRATION_MSG_MANAGER
@@ -111,7 +111,7 @@ Public NotInheritable Class ClsWindowMessaging
                         End Select
 
                     Case ECTSBLib2.ECTSBLib2.ECTApplicationTypeID.ECT32_PROGRAMMER_MSG_MANAGER
-                        MainMenuStartup.MemInterfaceRunning = False
+                        MainMenuStartup.IsMinimumVoltageActive = False
                         Select Case m.LParam.ToInt32
                             Case 1
                                 ToolLauncher.SetToolEnabled("ZenteVex", False)
@@ -148,7 +148,7 @@ Public NotInheritable Class ClsWindowMessaging
                         End Select
 
                     Case ECTSBLib2.ECTSBLib2.ECTApplicationTypeID.ECT32_DEVICELIST_EDITOR
-                        MainMenuStartup.DeviceEditorRunning = False
+                        MainMenuStartup.IsMaximumVoltageActive = False
                         Select Case m.LParam.ToInt32
                             Case 1
                                 ToolLauncher.SetToolEnabled("IxdeLio", False)
@@ -200,8 +200,8 @@ Public NotInheritable Class ClsWindowMessaging
                             Dim myBytearray(0 To myCDS.cbData - 1) As Byte
                             Marshal.Copy(myCDS.lpData, myBytearray, 0, myCDS.cbData)
                             Dim myClsModifyInOutItem As New CalibrationEditRegistry.ByteChangeBatch
-                            myClsModifyInOutItem.myByteStrucDataRecord.FromByteArray(myBytearray)
-                            myClsModifyInOutItem.myModificationSender = CalibrationEditRegistry.PacketKind.FromCentringTool
+                            myClsModifyInOutItem.EditData.FromByteArray(myBytearray)
+                            myClsModifyInOutItem.Kind = CalibrationEditRegistry.PacketKind.RegisterEdit
                             CalibrationEditRegistry.ChangeBatches.Add(myClsModifyInOutItem)
                         End If
                     Case 1102, 1103
@@ -209,12 +209,12 @@ Public NotInheritable Class ClsWindowMessaging
                         myCDS = CType(Marshal.PtrToStructure(m.LParam, myCDS.GetType), _
                                        MessageModule.COPYDATASTRUCT)
                         Dim myClsModifyInOutItem As New CalibrationEditRegistry.ByteChangeBatch
-                        If myCDS.cbData > 0 AndAlso myCDS.cbData >= myClsModifyInOutItem.myByteStrucDataRecord.StructureSize Then
+                        If myCDS.cbData > 0 AndAlso myCDS.cbData >= myClsModifyInOutItem.EditData.StructureSize Then
                             Dim myCDSPointer As IntPtr = myCDS.lpData
-                            Dim myBytearray(0 To myClsModifyInOutItem.myByteStrucDataRecord.StructureSize - 1) As Byte
-                            Marshal.Copy(myCDSPointer, myBytearray, 0, myClsModifyInOutItem.myByteStrucDataRecord.StructureSize)
-                            myClsModifyInOutItem.myByteStrucDataRecord.FromByteArray(myBytearray)
-                            myClsModifyInOutItem.myModificationSender = CalibrationEditRegistry.PacketKind.FromEDPRM
+                            Dim myBytearray(0 To myClsModifyInOutItem.EditData.StructureSize - 1) As Byte
+                            Marshal.Copy(myCDSPointer, myBytearray, 0, myClsModifyInOutItem.EditData.StructureSize)
+                            myClsModifyInOutItem.EditData.FromByteArray(myBytearray)
+                            myClsModifyInOutItem.Kind = CalibrationEditRegistry.PacketKind.UnregisterEdit
                             CalibrationEditRegistry.ChangeBatches.Add(myClsModifyInOutItem)
                         End If
                     Case 1152, 1153
@@ -225,8 +225,8 @@ Public NotInheritable Class ClsWindowMessaging
                             Dim myBytearray(0 To myCDS.cbData - 1) As Byte
                             Marshal.Copy(myCDS.lpData, myBytearray, 0, myCDS.cbData)
                             Dim myClsModifyInOutItem As New CalibrationEditRegistry.ByteChangeBatch
-                            myClsModifyInOutItem.myByteStrucDataRecord.FromByteArray(myBytearray)
-                            myClsModifyInOutItem.myModificationSender = CalibrationEditRegistry.PacketKind.FromECTLINX
+                            myClsModifyInOutItem.EditData.FromByteArray(myBytearray)
+                            myClsModifyInOutItem.Kind = CalibrationEditRegistry.PacketKind.UnregisterEditForced
                             CalibrationEditRegistry.ChangeBatches.Add(myClsModifyInOutItem)
                         End If
                     Case 1202, 1203, 1206
@@ -237,8 +237,8 @@ Public NotInheritable Class ClsWindowMessaging
                             Dim myBytearray(0 To myCDS.cbData - 1) As Byte
                             Marshal.Copy(myCDS.lpData, myBytearray, 0, myCDS.cbData)
                             Dim myClsModifyInOutItem As New CalibrationEditRegistry.ByteChangeBatch
-                            myClsModifyInOutItem.myByteStrucDataRecord.FromByteArray(myBytearray)
-                            myClsModifyInOutItem.myModificationSender = CalibrationEditRegistry.PacketKind.FromASAP3
+                            myClsModifyInOutItem.EditData.FromByteArray(myBytearray)
+                            myClsModifyInOutItem.Kind = CalibrationEditRegistry.PacketKind.ResetUndoHistory
                             CalibrationEditRegistry.ChangeBatches.Add(myClsModifyInOutItem)
                         End If
                     Case 1302, 1303
@@ -246,16 +246,16 @@ Public NotInheritable Class ClsWindowMessaging
                         myCDS = CType(Marshal.PtrToStructure(m.LParam, myCDS.GetType), _
                                        MessageModule.COPYDATASTRUCT)
                         Dim myByteArrayCommand As New CalibrationEditRegistry.ByteChangeBatch
-                        If myCDS.cbData > 0 AndAlso myCDS.cbData >= myByteArrayCommand.myByteStrucDataRecord.StructureSize Then
+                        If myCDS.cbData > 0 AndAlso myCDS.cbData >= myByteArrayCommand.EditData.StructureSize Then
                             Dim myBytearray(0 To myCDS.cbData - 1) As Byte
                             Marshal.Copy(myCDS.lpData, myBytearray, 0, myCDS.cbData)
                             Dim myOptionalBytearray(-1) As Byte
-                            Dim lenmyOptionalByteArray As Integer = myCDS.cbData - myByteArrayCommand.myByteStrucDataRecord.StructureSize
+                            Dim lenmyOptionalByteArray As Integer = myCDS.cbData - myByteArrayCommand.EditData.StructureSize
                             If lenmyOptionalByteArray > 0 Then ReDim myOptionalBytearray(0 To lenmyOptionalByteArray - 1)
-                            Dim mybytestuffarray(0 To myByteArrayCommand.myByteStrucDataRecord.StructureSize - 1) As Byte
-                            Array.Copy(myBytearray, mybytestuffarray, myByteArrayCommand.myByteStrucDataRecord.StructureSize)
+                            Dim mybytestuffarray(0 To myByteArrayCommand.EditData.StructureSize - 1) As Byte
+                            Array.Copy(myBytearray, mybytestuffarray, myByteArrayCommand.EditData.StructureSize)
                             If lenmyOptionalByteArray > 0 Then
-                                Array.Copy(myBytearray, myByteArrayCommand.myByteStrucDataRecord.StructureSize, myOptionalBytearray, 0, lenmyOptionalByteArray)
+                                Array.Copy(myBytearray, myByteArrayCommand.EditData.StructureSize, myOptionalBytearray, 0, lenmyOptionalByteArray)
                                 Dim myMainModifiedByteInfo(-1) As EvneZa.ModifiedByteInfo
                                 ReDim myMainModifiedByteInfo(0 To (lenmyOptionalByteArray \ Len(dummymodifiedByteInfo)) - 1)
                                 Dim mypointer As Integer = 0
@@ -268,9 +268,9 @@ Public NotInheritable Class ClsWindowMessaging
                                     mypointer += 1
                                 Next
 
-                                myByteArrayCommand.myByteStrucDataRecord.FromByteArray(mybytestuffarray)
-                                myByteArrayCommand.myModificationSender = CalibrationEditRegistry.PacketKind.FromViakal
-                                If lenmyOptionalByteArray > 0 Then myByteArrayCommand.SetMainModifiedByteInfo(myMainModifiedByteInfo)
+                                myByteArrayCommand.EditData.FromByteArray(mybytestuffarray)
+                                myByteArrayCommand.Kind = CalibrationEditRegistry.PacketKind.RecordEdit
+                                If lenmyOptionalByteArray > 0 Then myByteArrayCommand.SetModifiedBytes(myMainModifiedByteInfo)
                                 CalibrationEditRegistry.ChangeBatches.Add(myByteArrayCommand)
                             Else
                                 CommonModuleAC.SuperDebugPrint("???????")

@@ -26,7 +26,7 @@ Friend Module ToolLauncher
     Public Sub StartEcuLogger()
         ' The owner window is disabled during the launch so the menu cannot start a second launch
         ' meanwhile.
-        MainMenuForm.OwnerWndVis.Enabled = False
+        MainMenuForm.MainTimer.Enabled = False
         SetToolEnabled("ECU_Logger", False)
         If EcuMainMenuApp.MainMenuStartup.EcuLoggerInstalled Then
             ' This tool has no instance flag, so a running instance is detected by its window name
@@ -36,28 +36,28 @@ Friend Module ToolLauncher
                 EcuMainMenuApp.MainMenuStartup.IsStartupCheckDone = GallaNor.ProcessAndWindowModule.ExecProcessAndLetGo(EcuMainMenuApp.MainMenuStartup.EcuLoggerPath, "")
             End If
         End If
-        MainMenuForm.OwnerWndVis.Enabled = True
+        MainMenuForm.MainTimer.Enabled = True
     End Sub
 
     Public Sub StartDeviceEditor(ByVal vCommandLineArguments As String)
         ' The flag is set only after a successful launch, so this guard only stops repeat launches
         ' from this menu.
-        If EcuMainMenuApp.MainMenuStartup.IsDeviceEditorRunning Then Exit Sub 'Let only one instance run
-        MainMenuForm.OwnerWndVis.Enabled = False
+        If EcuMainMenuApp.MainMenuStartup.IsMaximumVoltageActive Then Exit Sub 'Let only one instance run
+        MainMenuForm.MainTimer.Enabled = False
         SetToolEnabled("IxdeLio", False)
         If System.IO.File.Exists(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\IxdeLio.exe") Then
             If GallaNor.ProcessAndWindowModule.ExecProcessAndLetGo(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\IxdeLio.exe", EcuMainMenuApp.MainMenuStartup.OnlineArgument & vCommandLineArguments) Then
                 ' Records the launch time as the system tick count in milliseconds.
                 EcuMainMenuApp.MainMenuStartup.MaximumVoltage = My.Computer.Clock.TickCount
-                EcuMainMenuApp.MainMenuStartup.IsDeviceEditorRunning = True
+                EcuMainMenuApp.MainMenuStartup.IsMaximumVoltageActive = True
             End If
         End If
-        MainMenuForm.OwnerWndVis.Enabled = True
+        MainMenuForm.MainTimer.Enabled = True
     End Sub
 
     Public Sub StartDisplays(ByVal vCommandLineArguments As String)
         If EcuMainMenuApp.MainMenuStartup.IsDataLoggingEnabled Then Exit Sub 'Let only one instance run
-        MainMenuForm.OwnerWndVis.Enabled = False
+        MainMenuForm.MainTimer.Enabled = False
         SetToolEnabled("MelriZa", False)
         If System.IO.File.Exists(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\MelriZa.exe") Then
             If GallaNor.ProcessAndWindowModule.ExecProcessAndLetGo(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\MelriZa.exe", EcuMainMenuApp.MainMenuStartup.OnlineArgument & vCommandLineArguments) Then
@@ -65,12 +65,12 @@ Friend Module ToolLauncher
                 EcuMainMenuApp.MainMenuStartup.IsDataLoggingEnabled = True
             End If
         End If
-        MainMenuForm.OwnerWndVis.Enabled = True
+        MainMenuForm.MainTimer.Enabled = True
     End Sub
 
     Public Sub StartCalibrationEditor(ByVal vCommandLineArguments As String)
         If EcuMainMenuApp.MainMenuStartup.IsAutoSaveEnabled Then Exit Sub 'Let only one instance run
-        MainMenuForm.OwnerWndVis.Enabled = False
+        MainMenuForm.MainTimer.Enabled = False
 
         SetToolEnabled("DalmeTra", False)
         If System.IO.File.Exists(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\DalmeTra.exe") Then
@@ -83,26 +83,26 @@ Friend Module ToolLauncher
                 EcuMainMenuApp.MainMenuStartup.IsAutoSaveEnabled = True
             End If
         End If
-        MainMenuForm.OwnerWndVis.Enabled = True
+        MainMenuForm.MainTimer.Enabled = True
     End Sub
 
     Public Sub StartMemInterface(ByVal vCommandLineArguments As String)
-        If EcuMainMenuApp.MainMenuStartup.IsMemInterfaceRunning Then Exit Sub 'Let only one instance run
-        MainMenuForm.OwnerWndVis.Enabled = False
+        If EcuMainMenuApp.MainMenuStartup.IsMinimumVoltageActive Then Exit Sub 'Let only one instance run
+        MainMenuForm.MainTimer.Enabled = False
 
         SetToolEnabled("ZenteVex", False)
         If System.IO.File.Exists(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\ZenteVex.exe") Then
             If GallaNor.ProcessAndWindowModule.ExecProcessAndLetGo(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\ZenteVex.exe", EcuMainMenuApp.MainMenuStartup.OnlineArgument & " /LINE" & vCommandLineArguments) Then
                 EcuMainMenuApp.MainMenuStartup.MinimumVoltage = My.Computer.Clock.TickCount
-                EcuMainMenuApp.MainMenuStartup.IsMemInterfaceRunning = True
+                EcuMainMenuApp.MainMenuStartup.IsMinimumVoltageActive = True
             End If
         End If
-        MainMenuForm.OwnerWndVis.Enabled = True
+        MainMenuForm.MainTimer.Enabled = True
     End Sub
 
     Public Sub StartAsap3(ByVal vCommandLineArguments As String)
         If EcuMainMenuApp.MainMenuStartup.IsCalibrationLocked Then Exit Sub 'Let only one instance run
-        MainMenuForm.OwnerWndVis.Enabled = False
+        MainMenuForm.MainTimer.Enabled = False
 
         SetToolEnabled("ECTASAP3", False)
 
@@ -112,12 +112,12 @@ Friend Module ToolLauncher
                 EcuMainMenuApp.MainMenuStartup.IsCalibrationLocked = True
             End If
         End If
-        MainMenuForm.OwnerWndVis.Enabled = True
+        MainMenuForm.MainTimer.Enabled = True
     End Sub
 
     Public Sub StartChartingTool()
         If EcuMainMenuApp.MainMenuStartup.IsDeviceConnected Then Exit Sub
-        MainMenuForm.OwnerWndVis.Enabled = False
+        MainMenuForm.MainTimer.Enabled = False
 
         SetToolEnabled("ECTChartingTool", False)
         If System.IO.File.Exists(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\ECTChartingTool.exe") Then
@@ -126,21 +126,21 @@ Friend Module ToolLauncher
                 EcuMainMenuApp.MainMenuStartup.IsDeviceConnected = True
             End If
         End If
-        MainMenuForm.OwnerWndVis.Enabled = True
+        MainMenuForm.MainTimer.Enabled = True
     End Sub
 
     Public Sub StartOscilloscope()
         If EcuMainMenuApp.MainMenuStartup.IsProgrammerBusy Then Exit Sub
-        MainMenuForm.OwnerWndVis.Enabled = False
+        MainMenuForm.MainTimer.Enabled = False
 
         SetToolEnabled("EvteLio", False)
         If System.IO.File.Exists(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\EvteLio.exe") Then
             If GallaNor.ProcessAndWindowModule.ExecProcessAndLetGo(LandaVik.Folders.GET_Directory_Installation_ECT("Bin") & "\EvteLio.exe", "") Then
-                EcuMainMenuApp.MainMenuStartup.OscilloscopeStartTick = My.Computer.Clock.TickCount
+                EcuMainMenuApp.MainMenuStartup.ProgrammerBusyTick = My.Computer.Clock.TickCount
                 EcuMainMenuApp.MainMenuStartup.IsProgrammerBusy = True
             End If
         End If
-        MainMenuForm.OwnerWndVis.Enabled = True
+        MainMenuForm.MainTimer.Enabled = True
     End Sub
 
     Public Function HasDeviceRows() As Boolean

@@ -98,6 +98,13 @@ Namespace EcuMainMenuApp
         Public IsLanguageRightToLeft As Boolean
         Public IsAdminRights As Boolean
         Public IsBatteryPowered As Boolean
+        Public IsMinimumVoltageActive As Boolean
+        Public IsMaximumVoltageActive As Boolean
+        Public ProgrammerBusyTick As Double
+        Public IsDeviceSyncPending As Boolean
+        Public IsInitialized As Boolean
+        Public HeaderUpdateMode As Integer
+        Public NameAndDateChangeEnabled As Short
 
         Public HelpLanguageIndex As Integer
         Public LanguageCode As String
@@ -311,7 +318,7 @@ Namespace EcuMainMenuApp
             GallaNor.MessageModule.SendDebugMessage(1, "after profile check")
 
             ' Runs only after the profile check above has passed or the user chose No.
-            MainMenuForm.Carica()
+            MainMenuForm.LogFirstLoad()
 
             GallaNor.MessageModule.SendDebugMessage(1, "after first load")
 
@@ -335,8 +342,8 @@ Namespace EcuMainMenuApp
             ' Milliseconds since system start, as given by My.Computer.Clock.TickCount.
             StartupTickCount = My.Computer.Clock.TickCount
 
-            MainMenuForm.MonitorTimer.Enabled = True
-            MainMenuForm.AlignTimer.Enabled = True
+            MainMenuForm.TimerVerificaServer.Enabled = True
+            MainMenuForm.MainTimer.Enabled = True
 
             ' The leading space lets it be appended directly to a command line.
             OnlineArgument = " /ONLINE"

@@ -24,8 +24,8 @@ Partial Class MainMenuForm
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(MainMenuForm))
         Me.MenuToolTip = New System.Windows.Forms.ToolTip(Me.components)
         Me.TimerVerificaServer = New System.Windows.Forms.Timer(Me.components)
-        Me.OpenDialog = New System.Windows.Forms.OpenFileDialog()
-        Me.SaveDialog = New System.Windows.Forms.SaveFileDialog()
+        Me.OpenFileDialog2 = New System.Windows.Forms.OpenFileDialog()
+        Me.SaveFileDialog2 = New System.Windows.Forms.SaveFileDialog()
         Me.FontPicker = New System.Windows.Forms.FontDialog()
         Me.ColorPicker = New System.Windows.Forms.ColorDialog()
         Me.PrintSetup = New System.Windows.Forms.PrintDialog()
@@ -544,8 +544,8 @@ Partial Class MainMenuForm
 
     Public MenuToolTip As System.Windows.Forms.ToolTip
     Public WithEvents TimerVerificaServer As System.Windows.Forms.Timer
-    Public OpenDialog As System.Windows.Forms.OpenFileDialog
-    Public SaveDialog As System.Windows.Forms.SaveFileDialog
+    Public OpenFileDialog2 As System.Windows.Forms.OpenFileDialog
+    Public SaveFileDialog2 As System.Windows.Forms.SaveFileDialog
     Public FontPicker As System.Windows.Forms.FontDialog
     Public ColorPicker As System.Windows.Forms.ColorDialog
     Public PrintSetup As System.Windows.Forms.PrintDialog

@@ -208,7 +208,7 @@ Friend Class MainMenuForm
                                     Else
                                         If MainMenuStartup.IsUnitMetric Then
                                             MainMenuStartup.IsUnitMetric = False
-                                            MainMenuStartup.PositionMainWindow(Me)
+                                            MainMenuStartup.PositionCalibrationWindow(Me)
                                         End If
 
                                         ' Display positioning happens only when the display side
@@ -1081,7 +1081,7 @@ Friend Class MainMenuForm
 
                 ' After the user dialog, the menu is rebuilt before the user data are reloaded and
                 ' the window states resynchronised.
-                My.Forms.frmSelUser.ShowDialog(Me)
+                My.Forms.ProfileManagerForm.ShowDialog(Me)
 
                 RebuildProfileMenu()
 

@@ -59,8 +59,8 @@ Module MenuHelper
     End Function
 
     Public Sub LoadProxySettings()
-        Dim adress As String = MainMenuStartup.SettingsStore.GetGeneralSetting("PROXY_HTTPPROXYURI", "").settingValue
-        Dim Port As Integer = CInt(MainMenuStartup.SettingsStore.GetGeneralSetting("PROXY_HTTPPROXYPort", 0).settingValue)
+        Dim adress As String = MainMenuStartup.GeneralSettings.GetGeneralSetting("PROXY_HTTPPROXYURI", "").settingValue
+        Dim Port As Integer = CInt(MainMenuStartup.GeneralSettings.GetGeneralSetting("PROXY_HTTPPROXYPort", 0).settingValue)
     End Sub
 
     Public Sub ApplyMenuSettings()

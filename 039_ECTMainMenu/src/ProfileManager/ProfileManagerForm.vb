@@ -282,7 +282,7 @@ Partial Friend Class ProfileManagerForm
         Do
             ' The prompt repeats until IsValidProfileName accepts the name. An empty answer or
             ' Cancel ends the duplication.
-            CP2_PACON_PROFILE_NAME_NEW_STR = UCase(Trim(IxneLor.FormAndControlModule.Gestione_InputBox(My.Forms.MainMenuForm, My.Application.Info.Title, TelvaVik.MenuItemHelper.MenuData, "LISSELUSER_0177", EcuMainMenuApp.MainMenuStartup.LanguageCode, 0, OptionKey_Str_Array, "", "", User_Canceled, False)))
+            CP2_PACON_PROFILE_NAME_NEW_STR = UCase(Trim(IxneLor.FormAndControlModule.Gestione_InputBox(My.Forms.MainMenuForm, My.Application.Info.Title, TelvaVik.MenuItemHelper.MenuData, TelvaVik.MenuItemHelper.FallbackMenuData, EcuMainMenuApp.MainMenuStartup.LanguageCode, 0, OptionKey_Str_Array, "", "", User_Canceled, False)))
             If CP2_PACON_PROFILE_NAME_NEW_STR = "" Or User_Canceled = True Then
                 Exit Sub
             End If
@@ -356,7 +356,7 @@ Partial Friend Class ProfileManagerForm
 
         Dim User_Canceled As Boolean
         Do
-            CP2_PACON_PROFILE_NAME_NEW_STR = UCase(Trim(IxneLor.FormAndControlModule.Gestione_InputBox(My.Forms.MainMenuForm, My.Application.Info.Title, TelvaVik.MenuItemHelper.MenuData, "LISSELUSER_0178", EcuMainMenuApp.MainMenuStartup.LanguageCode, 1, OptionKey_Str_Array, CP1_PACON_PROFILE_NAME_STR, "", User_Canceled, False)))
+            CP2_PACON_PROFILE_NAME_NEW_STR = UCase(Trim(IxneLor.FormAndControlModule.Gestione_InputBox(My.Forms.MainMenuForm, My.Application.Info.Title, TelvaVik.MenuItemHelper.MenuData, TelvaVik.MenuItemHelper.FallbackMenuData, EcuMainMenuApp.MainMenuStartup.LanguageCode, 1, OptionKey_Str_Array, CP1_PACON_PROFILE_NAME_STR, "", User_Canceled, False)))
             If CP2_PACON_PROFILE_NAME_NEW_STR = "" Or User_Canceled = True Then
                 Exit Sub
             End If
@@ -447,7 +447,7 @@ Partial Friend Class ProfileManagerForm
         End If
 
         ' The active profile cannot be deleted. Message 83 is shown instead.
-        If UserProfiles.ProfileManager2.NormalizeProfileName(EcuMainMenuApp.MainMenuStartup.ActiveProfileName) = UserProfiles.ProfileManager2.NormalizeProfileName(CP1_PACON_PROFILE_NAME_NEW_STR) Then
+        If UserProfiles.ProfileManager2.NormalizeName(EcuMainMenuApp.MainMenuStartup.ActiveProfileName) = UserProfiles.ProfileManager2.NormalizeName(CP1_PACON_PROFILE_NAME_NEW_STR) Then
             Dim OptionKey_Str_Array() As String = {}
             IxneLor.FormAndControlModule.Gestione_MsgBox(My.Forms.MainMenuForm, My.Application.Info.Title, TelvaVik.MenuItemHelper.MenuData, TelvaVik.MenuItemHelper.FallbackMenuData, EcuMainMenuApp.MainMenuStartup.LanguageCode, MsgBoxStyle.OkOnly, 83S, OptionKey_Str_Array)
             Exit Sub
@@ -534,7 +534,7 @@ Partial Friend Class ProfileManagerForm
         ' The form is disabled while device and workspace lists load, so no other button can act
         ' on a half-loaded profile.
         Me.Enabled = False
-        EcuMainMenuApp.MainMenuStartup.LoadProfileDeviceLists(Name_STR, ListaDeviceCtrl, workspaceslistctrl)
+        EcuMainMenuApp.MainMenuStartup.FillDeviceProfileListBoxes(Name_STR, ListaDeviceCtrl, workspaceslistctrl)
 
         Me.Enabled = True
         ' The formula is selected last, after the lists for the same name are loaded.
@@ -617,7 +617,7 @@ Partial Friend Class ProfileManagerForm
         ' Elenco dei nomi dei profili.
         RefreshProfileList()
 
-        My.Forms.MainMenuForm.UpdateProfileMenu()
+        My.Forms.MainMenuForm.RebuildProfileMenu()
 
         ' Closing triggers FormClosing, which stops the timer and refreshes the list again.
         Me.Close()
@@ -689,7 +689,7 @@ Partial Friend Class ProfileManagerForm
 
         If EcuMainMenuApp.MainMenuStartup.LastErrorMessage <> "" Then
             ' Carico la form come oggetto modale.
-            My.Forms.AssignDevice.ShowDialog(My.Forms.MainMenuForm)
+            My.Forms.AssignDeviceForm.ShowDialog(My.Forms.MainMenuForm)
 
             ' Visualizzo uno degli USER salvati.
             LoadProfile()
@@ -728,7 +728,7 @@ Partial Friend Class ProfileManagerForm
         Dim OptionKey_Str_Array() As String = {}
 
         Do
-            Name_STR = UCase(Trim(IxneLor.FormAndControlModule.Gestione_InputBox(My.Forms.MainMenuForm, My.Application.Info.Title, TelvaVik.MenuItemHelper.MenuData, "LISSELUSER_0185", EcuMainMenuApp.MainMenuStartup.LanguageCode, 1, OptionKey_Str_Array, "", "", User_Canceled, False)))
+            Name_STR = UCase(Trim(IxneLor.FormAndControlModule.Gestione_InputBox(My.Forms.MainMenuForm, My.Application.Info.Title, TelvaVik.MenuItemHelper.MenuData, TelvaVik.MenuItemHelper.FallbackMenuData, EcuMainMenuApp.MainMenuStartup.LanguageCode, 1, OptionKey_Str_Array, "", "", User_Canceled, False)))
             ' An empty answer or Cancel ends creation. An invalid name prompts again.
             If Name_STR = "" Or User_Canceled = True Then Exit Sub
         Loop While UserProfiles.ProfileManager2.IsValidProfileName(Name_STR) = False

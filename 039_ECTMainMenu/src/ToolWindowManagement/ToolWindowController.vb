@@ -16,6 +16,8 @@ Module ToolWindowController
     Public ToolStartDelay As Integer
     Public MaxWaitSeconds As Integer
     Public ToolWindowIndex As Integer
+    Public ProgrammerWindowState As Integer
+    Public IsLayoutRefreshRequested As Boolean
     Public ToolPollInterval As Integer
     Public CloseTimeoutMs As Integer
     Public IsCloseRequested As Boolean

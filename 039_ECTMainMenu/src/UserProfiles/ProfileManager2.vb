@@ -199,9 +199,9 @@ Module ProfileManager2
                             Dim ASP3row As DataRow
                             For Each ASP3row In asp3.Rows
                                 iELVENO_DB2.ELVENODtbTableAddRecord(0)
-                                iELVENO_DB2.set_ELVENODtbTableRecordSet("Section", System.Convert.ToString(ASP3row("Section")))
-                                iELVENO_DB2.set_ELVENODtbTableRecordSet("Variable", System.Convert.ToString(ASP3row("Variable")))
-                                iELVENO_DB2.set_ELVENODtbTableRecordSet("Value", System.Convert.ToString(ASP3row("Value")))
+                                iELVENO_DB2.ELVENODtbTableRecordSet("Section") = System.Convert.ToString(ASP3row("Section"))
+                                iELVENO_DB2.ELVENODtbTableRecordSet("Variable") = System.Convert.ToString(ASP3row("Variable"))
+                                iELVENO_DB2.ELVENODtbTableRecordSet("Value") = System.Convert.ToString(ASP3row("Value"))
                             Next
 
                             iELVENO_DB2.ELVENODtbSave()

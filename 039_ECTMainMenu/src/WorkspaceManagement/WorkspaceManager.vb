@@ -702,7 +702,7 @@ Namespace WorkspaceManagement
         ''' </summary>
         Private Sub ExportGuiState(ByVal sWorkspaceDirectory As String, ByVal sInternFormString As String, ByVal sTool As String)
 
-            Dim hWind = ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, sInternFormString)
+            Dim hWind = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, sInternFormString)
             ' A zero handle means no window with this name exists. No request is sent and any
             ' earlier export file for this tool is left in place.
             If hWind.ToInt32 = 0 Then Exit Sub
@@ -718,7 +718,7 @@ Namespace WorkspaceManagement
 
             ' The tool is expected to answer this message by writing its state to ~Export_<tool>.
             ' The loop below treats the file's existence as the reply.
-            MessageModule.SuperSendMessage(hWind, LorneNex.WM_ECTDN_SAVE_WORKSPACE, 0, 0)
+            GallaNor.MessageModule.SuperSendMessage(hWind, LorneNex.WM_ECTDN_SAVE_WORKSPACE, 0, 0)
 
             Dim timerOut As New Stopwatch
             timerOut.Start()
