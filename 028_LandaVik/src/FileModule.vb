@@ -484,6 +484,8 @@ Public Module FileModule
         Mappato
         Rete
         Sconosciuto
+        ' A local path: the file is opened where it is, without a copy in the service folder.
+        relativePathType = Locale
     End Enum
 
     ''' <summary>

@@ -298,6 +298,21 @@ Public Module LorneNex
         Descriptors = LearnCalibration
         Parameters = SetupCalibration
         CUSTOM_DESCRIPTOR_CALIBRATION_FILE_EXTENSION = CustomCalibration
+        ' Names the device database code uses: Main/Setup/Learn/Custom for the descriptor and memory
+        ' map categories (configuration and Learning as the device list counts them), the file
+        ' kinds .TAB LookupCalibration, .LRN NonVolatile, .ECF MachineCalibration, the firmware
+        ' areas ApplicativeSoftware, and free for descriptors stored before categories existed.
+        Main = MainCalibration
+        Setup = SetupCalibration
+        Learn = LearnCalibration
+        Custom = CustomCalibration
+        configuration = SetupCalibration
+        Learning = LearnCalibration
+        LookupCalibration = MainCalibration
+        NonVolatile = LearnCalibration
+        MachineCalibration = SetupCalibration
+        ApplicativeSoftware = NotACalibration
+        free = MainCalibration
     End Enum
 
 #End Region
@@ -706,6 +721,12 @@ Public Module LorneNex
 
         DoNotAlterDevice
 
+        ' The names the device database code uses: a read with ALTER_DEVICE applies the
+        ' conversion formulas; the device editor (DeviceMfcEdit) reads the database as stored.
+        ALTER_DEVICE = CanAlterDevice
+        DO_NOT_ALTER_DEVICE = DoNotAlterDevice
+        DeviceMfcEdit = DoNotAlterDevice
+
     End Enum
 
 
@@ -719,6 +740,14 @@ Public Module LorneNex
         ETHERNET_LINE_CODE = 4
         ISO_CAN_FD_LINE_CODE = 8
 
+        ' Other names of the lines: the default line of a device (ECTC, Standardissima, NONE) is
+        ' CAN, the K-line buses are K-LINE, and a line to a server has no bit rate (ETHERNET).
+        ECTC = CAN_LINE_CODE
+        Standardissima = CAN_LINE_CODE
+        NONE = CAN_LINE_CODE
+        K_LineBidirectional = K_LINE_CODE
+        ELVENO_BUS_OVER_K_LINE_STANDARD = K_LINE_CODE
+        LineTypeServer = ETHERNET_LINE_CODE
 
     End Enum
 
@@ -816,6 +845,26 @@ Public Module LorneNex
 
         ConversionFormulas
 
+        ' Names the device database code uses for the same kinds.
+        DEVICE_TYPE = Device
+        TIPO_DATABASE_DEVICE_XML = Device
+        Database_sorgente = Device
+        Settings = Profile
+        ConversionFormula = ConversionFormulas
+
+    End Enum
+
+    ''' <summary>
+    ''' How a memory-map area reaches the ECU (MemoryMap column ToDeviceVia): 0 memory written by the
+    ''' application, 1 flash through the PC, 2 firmware through the boot loader, 3 parameters sent
+    ''' together with a calibration, 4 image update of the new kernel.
+    ''' </summary>
+    Public Enum ToDeviceVia As Byte
+        l5_fram = 0
+        L5_flash = 1
+        Bootloader = 2
+        ServicesFromAppProcess = 3
+        ApplicationFromAppProcess = 4
     End Enum
 
 
@@ -1250,6 +1299,39 @@ Public Module LorneNex
         MAPPA_NOASSE_BYTE = 73
         CURVA_NOASSE_WORD = 74
         MAPPA_NOASSE_WORD = 75
+
+        ' Names the device validation uses for the same codes: OneDimension/TwoDimension byte
+        ' curves and maps are the byte types, Short the word types, Value the threshold (valori
+        ' soglia) types; Float/ScaledFloat the byte/word types on shared axes; on the shared axes
+        ' and cuboids One is the byte and Two the word type. Single values: HexByte 1, 2 or 4 bytes,
+        ' State bits, Text the string, NecDomain and ValueAndState the byte and bit stubs.
+        CurvesHexByteOneDimensionXAxe = CURVA_BYTE
+        CurvesHexByteTwoDimensionXAxe = CURVA_BYTE
+        CurvesHexShortTwoDimensionXAxe = CURVA_WORD
+        ValueCurvesHexByteOneDimensionXAxe = CURVA_VALORISOGLIA_BYTE
+        ValueCurvesHexByteTwoDimensionXAxe = CURVA_VALORISOGLIA_BYTE
+        ValueCurvesHexShortTwoDimensionXAxe = CURVA_VALORISOGLIA_BYTE
+        CurvesFloatTwoDimensionXAxe = CURVA_ASSICONDIVISI_BYTE
+        CurvesScaledFloatTwoDimensionXAxe = CURVA_ASSICONDIVISI_WORD
+        ValueCurvesHexFloatTwoDimensionXAxe = CURVA_VALORISOGLIA_ASSICONDIVISI_BYTE
+        MapsHexByteOneDimensionXAxe = MAPPA_BYTE
+        MapsHexByteTwoDimensionXAxe = MAPPA_BYTE
+        MapsHexShortTwoDimensionXAxe = MAPPA_WORD
+        ValueMapsHexByteOneDimensionXAxe = MAPPA_VALORISOGLIA_BYTE
+        ValueMapsHexByteTwoDimensionXAxe = MAPPA_VALORISOGLIA_BYTE
+        ValueMapsHexShortTwoDimensionXAxe = MAPPA_VALORISOGLIA_BYTE
+        MapsFloatTwoDimensionXAxe = MAPPA_ASSICONDIVISI_BYTE
+        MapsScaledFloatTwoDimensionXAxe = MAPPA_ASSICONDIVISI_WORD
+        ValueMapsHexFloatTwoDimensionXAxe = MAPPA_VALORISOGLIA_ASSICONDIVISI_BYTE
+        CurvesFloatOneDimensionSharedAxes = ASSE_CONDIVISO_BYTE
+        CurvesFloatTwoDimensionSharedAxes = ASSE_CONDIVISO_WORD
+        CuboidsFloatOneDimensionSharedAxes = MAPPA_BYTE
+        CuboidsFloatTwoDimensionSharedAxes = MAPPA_WORD
+        CalibrationValueHexByte = NUMERO_1_2_4_BYTE
+        CalibrationValueStateHexByte = NUMERO_BIT
+        CalibrationValueText = STRINGA
+        NecDomain = STUB_BYTES
+        CalibrationValueAndStateHexByte = STUB_BITS
     End Enum
 
 #End Region

@@ -205,3 +205,10 @@ Public Module MessageModule
     End Sub
     '
 End Module
+
+''' <summary>
+''' Level (message ID) of a debug message sent with SendDebugMessage.
+''' </summary>
+Public Enum DebugLevelEnum As Integer
+    BasicLevel = 0
+End Enum

@@ -8,7 +8,7 @@ using System.Windows.Forms;
 
 namespace DevComponents.DotNetBar.SuperGrid
 {
-    public enum ColumnAutoSizeMode { NotSet, None, ColumnHeader, Fill }
+    public enum ColumnAutoSizeMode { NotSet, None, ColumnHeader, Fill, AllCells, AllCellsExceptHeader }
     public enum ColumnSortMode { None, Single, Multiple }
     public enum SortDirection { None, Ascending, Descending }
     public enum TabSelection { Cell, CurrentElement }
@@ -37,12 +37,12 @@ namespace DevComponents.DotNetBar.SuperGrid
     public class CellVisualStyle { public Font Font { get; set; } }
     public class CellVisualStyles { public CellVisualStyle Default { get; } = new CellVisualStyle(); }
 
-    public abstract class GridElement
+    public abstract partial class GridElement
     {
         public GridPanel GridPanel { get; internal set; }
     }
 
-    public class GridColumn : GridElement
+    public partial class GridColumn : GridElement
     {
         private string headerText;
         private bool visible = true;
@@ -67,18 +67,19 @@ namespace DevComponents.DotNetBar.SuperGrid
         public Control EditControl => editControl ?? (editControl = EditorType == null ? null : (Control)Activator.CreateInstance(EditorType));
     }
 
-    public class GridColumnCollection : List<GridColumn>
+    public partial class GridColumnCollection : List<GridColumn>
     {
         private readonly GridPanel panel;
         internal GridColumnCollection(GridPanel panel) { this.panel = panel; }
 
         public GridColumn this[string name] => Find(c => c.Name == name);
 
-        public new void Add(GridColumn column)
+        public new int Add(GridColumn column)
         {
             column.GridPanel = panel;
             base.Add(column);
             panel.Grid?.AddViewColumn(column);
+            return Count - 1;
         }
     }
 
@@ -102,7 +103,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         }
     }
 
-    public class GridCellCollection
+    public partial class GridCellCollection
     {
         private readonly GridRow row;
         internal GridCellCollection(GridRow row) { this.row = row; }
@@ -130,7 +131,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public GridContainer() { Rows = new GridItemsCollection(this); }
     }
 
-    public class GridRow : GridContainer
+    public partial class GridRow : GridContainer
     {
         public GridCellCollection Cells { get; }
         public int RowHeight { get; set; }
@@ -138,7 +139,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public GridRow() { Cells = new GridCellCollection(this); }
     }
 
-    public class GridItemsCollection : List<GridElement>
+    public class GridItemsCollection : Primitives.CustomCollection<GridElement>
     {
         private readonly GridContainer owner;
         internal GridItemsCollection(GridContainer owner) { this.owner = owner; }
@@ -156,7 +157,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         }
     }
 
-    public class GridPanel : GridContainer
+    public partial class GridPanel : GridContainer
     {
         internal SuperGridControl Grid;
         private readonly List<GridCell> selected = new List<GridCell>();

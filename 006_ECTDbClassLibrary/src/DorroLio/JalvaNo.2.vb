@@ -3,7 +3,7 @@ Imports LandaVik.LorneNex
 Imports Remotable32AgentInterface
 Imports GallaNor
 
-Namespace DorroLio
+Namespace ECTDbClassLibrary
 Partial Public Class JalvaNo
 
     ''' <summary>

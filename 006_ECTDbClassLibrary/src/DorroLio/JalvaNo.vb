@@ -1,6 +1,6 @@
 Imports LandaVik
 
-Namespace DorroLio
+Namespace ECTDbClassLibrary
 Partial Public Class JalvaNo
     Implements IDisposable
 

@@ -11,7 +11,7 @@ Imports AlreTec
 
 #End Region
 
-Namespace DorroLio
+Namespace ECTDbClassLibrary
 	Partial Public Class ReadVersionAndCheckDevice
 
 		#Region "Declarations"

@@ -1,11 +1,9 @@
 Imports GallaNor
 
 
-Namespace DorroLio
+Namespace ECTDbClassLibrary
 Partial Public Class ReadVersionAndCheckDevice
-    Private SharedVariables As IxdeLioSharedVariablesClass
-    Private _device As BRISATIXDevice
-    Public Sub New(ByVal IN_sharedvars As IxdeLioSharedVariablesClass, ByRef IN_currentLoadedDevice As BRISATIXDevice)
+    Public Sub New(ByVal IN_sharedvars As IxdeLioSharedVariablesClass, ByRef IN_currentLoadedDevice As ECTDevice)
         SharedVariables = IN_sharedvars
         _device = IN_currentLoadedDevice
 

@@ -21,11 +21,11 @@ Public Module ASAPExportModule
         ' specific code. Declining the overwrite prompt exits with noerror.
         local_asap2export_errorcode = Asap2export_errorcode_enum.noerror
 
-        MessageModule.SendDebugMessage(4, "Current directory - asap2 export: " & IO.Directory.GetCurrentDirectory)
+        LandaVik.MessageModule.SendDebugMessage(4, "Current directory - asap2 export: " & IO.Directory.GetCurrentDirectory)
 
 
         If Not IO.File.Exists(source_DeviceDatabaseFullName) Then
-            MessageModule.SendDebugMessage(4, "Device file does not exist! " & source_DeviceDatabaseFullName)
+            LandaVik.MessageModule.SendDebugMessage(4, "Device file does not exist! " & source_DeviceDatabaseFullName)
             local_asap2export_errorcode = Asap2export_errorcode_enum.unableToFindDevice
             Exit Sub
         End If
@@ -33,7 +33,7 @@ Public Module ASAPExportModule
 
         ' Existing on disk is not enough; the device must also be known to JalvaNoObj.
         If SharedVars.JalvaNoObj.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(source_DeviceDatabaseFullName) < 0 Then
-            MessageModule.SendDebugMessage(4, "Device not found ! " & source_DeviceDatabaseFullName)
+            LandaVik.MessageModule.SendDebugMessage(4, "Device not found ! " & source_DeviceDatabaseFullName)
             local_asap2export_errorcode = Asap2export_errorcode_enum.unableToFindDevice
             Exit Sub
         End If
@@ -65,13 +65,13 @@ Public Module ASAPExportModule
                 ' Relative names resolve against the current directory logged above. If expansion
                 ' fails, the original text is kept and checked as is.
                 LABEL_SETTINGSFILE_NAME_Text = IO.Path.GetFullPath(LABEL_SETTINGSFILE_NAME_Text)
-                MessageModule.SendDebugMessage(4, "Full ini file name " & LABEL_SETTINGSFILE_NAME_Text)
+                LandaVik.MessageModule.SendDebugMessage(4, "Full ini file name " & LABEL_SETTINGSFILE_NAME_Text)
             Catch ex As Exception
-                MessageModule.SendDebugMessage(4, "Unable to get full ini file name")
+                LandaVik.MessageModule.SendDebugMessage(4, "Unable to get full ini file name")
             End Try
 
             If Not IO.File.Exists(LABEL_SETTINGSFILE_NAME_Text) Then
-                MessageModule.SendDebugMessage(4, "Ini file not found ! " & LABEL_SETTINGSFILE_NAME_Text)
+                LandaVik.MessageModule.SendDebugMessage(4, "Ini file not found ! " & LABEL_SETTINGSFILE_NAME_Text)
                 local_asap2export_errorcode = Asap2export_errorcode_enum.unableToFindIniFile
                 Exit Sub
             End If
@@ -81,7 +81,7 @@ Public Module ASAPExportModule
         If LABEL_OUTPPUTNAME_Text = "" Then
             ' Message boxes are shown only outside slave mode; in slave mode the caller learns of
             ' the failure through the error code alone.
-            MessageModule.SendDebugMessage(4, "Undefined output file name ! " & LABEL_OUTPPUTNAME_Text)
+            LandaVik.MessageModule.SendDebugMessage(4, "Undefined output file name ! " & LABEL_OUTPPUTNAME_Text)
             local_asap2export_errorcode = Asap2export_errorcode_enum.emptyOutputFilename
             If Not SharedVars.SlaveMode Then Filtered_Gestione_MsgBox(SharedVars.CurrentForm _
                                         , SharedVars.extern_DialogIsActive _
@@ -95,13 +95,13 @@ Public Module ASAPExportModule
         Else
             Try
                 LABEL_OUTPPUTNAME_Text = IO.Path.GetFullPath(LABEL_OUTPPUTNAME_Text)
-                MessageModule.SendDebugMessage(4, "Full ouput file name " & LABEL_OUTPPUTNAME_Text)
+                LandaVik.MessageModule.SendDebugMessage(4, "Full ouput file name " & LABEL_OUTPPUTNAME_Text)
             Catch ex As Exception
-                MessageModule.SendDebugMessage(4, "Unable to get full ouput file name")
+                LandaVik.MessageModule.SendDebugMessage(4, "Unable to get full ouput file name")
             End Try
 
             If Not IsValidFileNameOrPath(LABEL_OUTPPUTNAME_Text) Then
-                MessageModule.SendDebugMessage(4, "Invalid output file name ! " & LABEL_OUTPPUTNAME_Text)
+                LandaVik.MessageModule.SendDebugMessage(4, "Invalid output file name ! " & LABEL_OUTPPUTNAME_Text)
                 local_asap2export_errorcode = Asap2export_errorcode_enum.invalidOutputFilename
                 If Not SharedVars.SlaveMode Then Filtered_Gestione_MsgBox(SharedVars.CurrentForm _
                                             , SharedVars.extern_DialogIsActive _
@@ -117,7 +117,7 @@ Public Module ASAPExportModule
             ' The directory is taken from the expanded path, so a relative output name is checked
             ' against the current directory.
             If Not IO.Directory.Exists(IO.Path.GetDirectoryName(LABEL_OUTPPUTNAME_Text)) Then
-                MessageModule.SendDebugMessage(4, "Invalid output file directory ! " & IO.Path.GetDirectoryName(LABEL_OUTPPUTNAME_Text))
+                LandaVik.MessageModule.SendDebugMessage(4, "Invalid output file directory ! " & IO.Path.GetDirectoryName(LABEL_OUTPPUTNAME_Text))
                 local_asap2export_errorcode = Asap2export_errorcode_enum.outputFilePathDoesNotExist
                 If Not SharedVars.SlaveMode Then Filtered_Gestione_MsgBox(SharedVars.CurrentForm _
                                         , SharedVars.extern_DialogIsActive _
@@ -492,7 +492,7 @@ Public Module ASAPExportModule
         ' This also catches a failed read or write above, since the temporary file only exists if
         ' MyWrite_GENERAL_MACRO created it.
         If Not (IO.File.Exists(localDataBaseName)) Then
-            MessageModule.SendDebugMessage(4, "Temporary file does not exist! " & source_DeviceDatabaseFullName)
+            LandaVik.MessageModule.SendDebugMessage(4, "Temporary file does not exist! " & source_DeviceDatabaseFullName)
             local_asap2export_errorcode = Asap2export_errorcode_enum.temporaryFileDoesNotExists
             Exit Sub
         End If

@@ -23,7 +23,7 @@ Public Module CymeTix
 
     End Function
 
-    Public Function Filtered_Gestione_MsgBox(ByVal CurrentForm As System.Windows.Forms.Form, ByRef extern_DialogIsActive As Boolean, ByVal ApplicationMenu As DataSet, ByVal CommonMenu As DataSet, ByVal LinguaSel As String, ByVal tipo As MsgBoxStyle, ByVal ID As Short, Optional ByVal Arg() As String = Nothing) As MsgBoxResult
+    Public Function Filtered_Gestione_MsgBox(ByVal CurrentForm As System.Windows.Forms.Form, ByRef extern_DialogIsActive As Boolean, ByVal ApplicationMenu As DataSet, ByVal CommonMenu As DataSet, ByVal LinguaSel As String, ByVal tipo As MsgBoxStyle, ByVal ID As Short, ByVal ParamArray Arg() As String) As MsgBoxResult
         Dim old_DialogIsActive As Boolean
         old_DialogIsActive = extern_DialogIsActive
         extern_DialogIsActive = True

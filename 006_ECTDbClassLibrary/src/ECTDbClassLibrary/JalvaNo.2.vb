@@ -57,7 +57,7 @@ Partial Public Class JalvaNo
         Else
             If IO.File.Exists(mp & "\" & fl & ".Mdb") Then  ' Treniamo salvati come MDB
                 If IO.File.Exists(_installDirectory & "\Tools\efidtbconv\efidtbconv.exe") Then
-                    ExecProcess(_installDirectory & "\Tools\efidtbconv\efidtbconv.exe", mp & "\" & fl & ".Mdb", True)
+                    LandaVik.ProcessAndWindowModule.ExecProcess(_installDirectory & "\Tools\efidtbconv\efidtbconv.exe", mp & "\" & fl & ".Mdb", True)
                     SuperDebugPrint("Recupero da MDB: " & fl)
                 Else
                     SuperDebugPrint("Recupero da MDB IMPOSSIBILE a causa mancanza efidtbconv.exe: " & fl)

@@ -51,7 +51,7 @@ Partial Public Class JalvaNo
         ' ResponseExpected is True only when the caller is not one of the two manager windows and
         ' a process owning one of those windows is running.
         If CallerWindowName <> "TELLARODN_DEVICELIST_MSG_MANAGER" And CallerWindowName <> "TELLARODN_DEVICEEDITOR2_MSG_MANAGER" Then
-            If ProcessAndWindowModule.ProcessDefinedByWindowNameExists("TELLARODN_DEVICELIST_MSG_MANAGER") Or ProcessAndWindowModule.ProcessDefinedByWindowNameExists("TELLARODN_DEVICEEDITOR2_MSG_MANAGER") Then
+            If LandaVik.ProcessAndWindowModule.ProcessDefinedByWindowNameExists("TELLARODN_DEVICELIST_MSG_MANAGER") Or LandaVik.ProcessAndWindowModule.ProcessDefinedByWindowNameExists("TELLARODN_DEVICEEDITOR2_MSG_MANAGER") Then
                 ResponseExpected = True
             End If
         End If
@@ -69,16 +69,16 @@ Partial Public Class JalvaNo
             ' A missing database file is seeded from Devices.xml. A failed copy is only logged,
             ' and the existence check below decides what happens next.
             If IO.File.Exists(_deviceDatabasePath) = False Then
-                Call MessageModule.SendDebugMessage(0, _deviceDatabasePath & " does Not exist")
+                Call LandaVik.MessageModule.SendDebugMessage(0, _deviceDatabasePath & " does Not exist")
 
                 If IO.File.Exists(_deviceXmlPath) Then
                     Try
                         IO.File.Copy(_deviceXmlPath, _deviceDatabasePath)
                     Catch ex As Exception
-                        Call MessageModule.SendDebugMessage(0, "catch 1 : " & ex.Message)
+                        Call LandaVik.MessageModule.SendDebugMessage(0, "catch 1 : " & ex.Message)
                     End Try
                 Else
-                    Call MessageModule.SendDebugMessage(0, _deviceXmlPath & " does Not exist")
+                    Call LandaVik.MessageModule.SendDebugMessage(0, _deviceXmlPath & " does Not exist")
                 End If
             End If
 
@@ -101,7 +101,7 @@ Partial Public Class JalvaNo
                         Try
                             IO.File.Delete(_deviceDatabasePath)
                         Catch ex As Exception
-                            Call MessageModule.SendDebugMessage(0, "catch 2 : " & ex.Message)
+                            Call LandaVik.MessageModule.SendDebugMessage(0, "catch 2 : " & ex.Message)
                         End Try
                     End If
                 End If
@@ -131,7 +131,7 @@ Partial Public Class JalvaNo
                     Try
                         IO.File.Copy(_deviceXmlPath, _deviceDatabasePath)
                     Catch ex As Exception
-                        Call MessageModule.SendDebugMessage(0, "catch 3 : " & ex.Message)
+                        Call LandaVik.MessageModule.SendDebugMessage(0, "catch 3 : " & ex.Message)
                     End Try
                 End If
             End If

@@ -166,7 +166,7 @@ Partial Public Class ReadVersionAndCheckDevice
     ''' <summary>
     ''' Returns True when anything in ELFData was added, converted or filled in.
     ''' </summary>
-    Private Function FixELFDAta() As Boolean
+    Private Function ApplyPendingStructureChanges() As Boolean
         Dim Ritorno As Boolean = False
 
         If Not _device.DeviceDataSet.Tables.Contains("ELFData") Then
