@@ -90,9 +90,13 @@ Public Module ProcessAndWindowModule
         Dim ProcessName As String = GetProcessNameFromKnownWindowName(lpWindowName).ToUpper
         '
         For Each item As Process In Process.GetProcesses()
-            If item.ProcessName.ToUpper.StartsWith(ProcessName) Then
-                Return True
-            End If
+            ' A process that ends after the list was taken has no name any more and is skipped.
+            Try
+                If item.ProcessName.ToUpper.StartsWith(ProcessName) Then
+                    Return True
+                End If
+            Catch ex As InvalidOperationException
+            End Try
         Next item
         '
         ProcessDefinedByWindowNameExists = False

@@ -150,9 +150,9 @@ Partial Public Class ECTDevice
         For Each row As DataRow In DeviceDataSet.Tables("CalibrationTypes").Rows
             If row.RowState = DataRowState.Deleted Then Continue For
             Dim range As Range_Type
-            range.id = StringaNonNull(row, "ID")
-            range.partenza = CLng(ValTollerante_BinEsaDecSeparatori(StringaNonNull(row, "Address")))
-            range.arrivo = range.partenza + CLng(ValTollerante_BinEsaDecSeparatori(StringaNonNull(row, "Size"))) - 1
+            range.id = FieldText(row, "ID")
+            range.partenza = CLng(ValTollerante_BinEsaDecSeparatori(FieldText(row, "Address")))
+            range.arrivo = range.partenza + CLng(ValTollerante_BinEsaDecSeparatori(FieldText(row, "Size"))) - 1
             descrittori.Add(range)
         Next
     End Sub
@@ -192,10 +192,10 @@ Partial Public Class ECTDevice
         Dim result As Boolean = True
         For Each row As DataRow In table.Rows
             If row.RowState = DataRowState.Deleted Then Continue For
-            Dim descriptorIndex As Integer = descrittori.FindIndex(Function(d) d.id = StringaNonNull(row, "CalibrationTypeID"))
+            Dim descriptorIndex As Integer = descrittori.FindIndex(Function(d) d.id = FieldText(row, "CalibrationTypeID"))
             If descriptorIndex < 0 Then Continue For
-            Dim start As Long = CLng(ValTollerante_BinEsaDecSeparatori(StringaNonNull(row, "Address")))
-            Dim last As Long = start + CLng(Val(StringaNonNull(row, "NByte"))) - 1
+            Dim start As Long = CLng(ValTollerante_BinEsaDecSeparatori(FieldText(row, "Address")))
+            Dim last As Long = start + CLng(Val(FieldText(row, "NByte"))) - 1
             If start < descrittori(descriptorIndex).partenza Or last > descrittori(descriptorIndex).arrivo Then
                 If descriptorIndex <= UBound(RangeErrors, 2) Then RangeErrors(kind, descriptorIndex) = True
                 result = False
@@ -215,11 +215,11 @@ Partial Public Class ECTDevice
         CreaMappaIndirizziDescrittori(descrittori)
         For Each row As DataRow In table.Rows
             If row.RowState = DataRowState.Deleted Then Continue For
-            Dim id As String = StringaNonNull(row, "CalibrationTypeID")
+            Dim id As String = FieldText(row, "CalibrationTypeID")
             Dim descriptorIndex As Integer = descrittori.FindIndex(Function(d) d.id = id)
             If descriptorIndex < 0 Then Continue For
-            Dim offset As Long = CLng(ValTollerante_BinEsaDecSeparatori(StringaNonNull(row, "Address"))) - descrittori(descriptorIndex).partenza
-            If StringaNonNull(row, "OffsetByte") <> CStr(offset) Then row("OffsetByte") = offset
+            Dim offset As Long = CLng(ValTollerante_BinEsaDecSeparatori(FieldText(row, "Address"))) - descrittori(descriptorIndex).partenza
+            If FieldText(row, "OffsetByte") <> CStr(offset) Then row("OffsetByte") = offset
         Next
     End Sub
 
@@ -230,7 +230,7 @@ Partial Public Class ECTDevice
     Public Function GetExcludedPrefixesList() As List(Of String)
         Dim list As New List(Of String)
         If DeviceDataSet.Tables.Contains("ELFData") AndAlso DeviceDataSet.Tables("ELFData").Rows.Count > 0 Then
-            For Each prefix As String In StringaNonNull(DeviceDataSet.Tables("ELFData").Rows(0), "ExcludedPrefixes").Split({" "c, ","c, ";"c}, StringSplitOptions.RemoveEmptyEntries)
+            For Each prefix As String In FieldText(DeviceDataSet.Tables("ELFData").Rows(0), "ExcludedPrefixes").Split({" "c, ","c, ";"c}, StringSplitOptions.RemoveEmptyEntries)
                 list.Add(prefix)
             Next
         End If
@@ -252,7 +252,7 @@ Partial Public Class ECTDevice
         isError = False
         Dim list As New List(Of AddressRange)
         If Not DeviceDataSet.Tables.Contains("ELFData") OrElse DeviceDataSet.Tables("ELFData").Rows.Count = 0 Then Return list
-        For Each pair As String In StringaNonNull(DeviceDataSet.Tables("ELFData").Rows(0), "IncludedAddressRanges").Split({","c, ";"c}, StringSplitOptions.RemoveEmptyEntries)
+        For Each pair As String In FieldText(DeviceDataSet.Tables("ELFData").Rows(0), "IncludedAddressRanges").Split({","c, ";"c}, StringSplitOptions.RemoveEmptyEntries)
             Dim ends As String() = pair.Split("-"c)
             Dim startError, endError As Boolean
             If ends.Length <> 2 Then
@@ -291,11 +291,11 @@ Partial Public Class ECTDevice
             For Each row As DataRow In table.Rows
                 If row.RowState = DataRowState.Deleted Then Continue For
                 If Not includeArrays AndAlso table.Columns.Contains("IsArray") AndAlso Not IsDBNull(row("IsArray")) AndAlso CBool(row("IsArray")) Then Continue For
-                Dim name As String = StringaNonNull(row, "FactoryName")
+                Dim name As String = FieldText(row, "FactoryName")
                 If name = "" OrElse ContenitoreVolatileGenerale.ContainsKey(name) Then Continue For
                 Dim element As ElementoVolatileInUso
-                element.Address = StringaNonNull(row, "Address")
-                element.NByteSingleValue = CInt(Val(StringaNonNull(row, If(table.Columns.Contains("NByteSingleValue"), "NByteSingleValue", "NByte"))))
+                element.Address = FieldText(row, "Address")
+                element.NByteSingleValue = CInt(Val(FieldText(row, If(table.Columns.Contains("NByteSingleValue"), "NByteSingleValue", "NByte"))))
                 element.UsedInInternalName = table.TableName
                 ContenitoreVolatileGenerale.Add(name, element)
             Next
@@ -313,8 +313,8 @@ Partial Public Class ECTDevice
             If Not DeviceDataSet.Tables.Contains(table) OrElse Not DeviceDataSet.Tables(table).Columns.Contains("TabAdr") Then Continue For
             For Each row As DataRow In DeviceDataSet.Tables(table).Rows
                 If row.RowState = DataRowState.Deleted Then Continue For
-                Dim tabAdr As Integer = CInt(Val(StringaNonNull(row, "TabAdr")))
-                If Not MappaITS.ContainsKey(tabAdr) Then MappaITS.Add(tabAdr, StringaNonNull(row, "FactoryName"))
+                Dim tabAdr As Integer = CInt(Val(FieldText(row, "TabAdr")))
+                If Not MappaITS.ContainsKey(tabAdr) Then MappaITS.Add(tabAdr, FieldText(row, "FactoryName"))
             Next
         Next
     End Sub
@@ -327,7 +327,7 @@ Partial Public Class ECTDevice
         Dim tabAdr As Integer = 0
         For Each row As DataRow In DeviceDataSet.Tables("Channels").Rows
             If row.RowState = DataRowState.Deleted Then Continue For
-            If StringaNonNull(row, "TabAdr") <> CStr(tabAdr) Then row("TabAdr") = tabAdr
+            If FieldText(row, "TabAdr") <> CStr(tabAdr) Then row("TabAdr") = tabAdr
             tabAdr += 1
         Next
         CreaMappaITS()

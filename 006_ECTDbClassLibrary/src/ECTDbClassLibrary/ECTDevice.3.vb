@@ -10,7 +10,7 @@ Partial Public Class ECTDevice
     ''' holds the potentiometer flag.
     ''' </summary>
     Public Function GetRepresentationIndex_WITHOUTPOTFLAG(ByVal row As DataRow, ByVal fieldName As String) As Integer
-        Return (CInt(Val(StringaNonNull(row, fieldName))) And &HFF00) \ 256
+        Return (CInt(Val(FieldText(row, fieldName))) And &HFF00) \ 256
     End Function
 
     ''' <summary>
@@ -25,7 +25,7 @@ Partial Public Class ECTDevice
     End Function
 
     Private Shared Function ByteOf(ByVal row As DataRow, ByVal fieldName As String) As Byte
-        Return CByte(CInt(Val(StringaNonNull(row, fieldName))) And &HFF)
+        Return CByte(CInt(Val(FieldText(row, fieldName))) And &HFF)
     End Function
 
     ''' <summary>
@@ -33,7 +33,7 @@ Partial Public Class ECTDevice
     ''' </summary>
     Private Function ScalingOf(ByVal row As DataRow, ByVal dataSet As DataSet, ByVal scalingField As String) As ScaleConverter
         Dim scaling As ScaleConverter = Nothing
-        If dataSet.Tables.Contains("CalibrationScalings") AndAlso row.Table.Columns.Contains(scalingField) AndAlso StringaNonNull(row, scalingField) <> "" Then
+        If dataSet.Tables.Contains("CalibrationScalings") AndAlso row.Table.Columns.Contains(scalingField) AndAlso FieldText(row, scalingField) <> "" Then
             If EvneZa.GetScalingParameters(row, dataSet.Tables("CalibrationScalings"), scalingField, scaling) Then Return scaling
         End If
         Return New ScaleConverter(1, 0, 1, 0, 1, 0, 1, 0, 0, 0, 0)
@@ -45,8 +45,8 @@ Partial Public Class ECTDevice
     ''' </summary>
     Private Sub SetMinMax(ByVal row As DataRow, ByVal dataSet As DataSet, ByVal scalingField As String, ByVal bytes As Integer, ByVal signed As Boolean, ByVal float As Boolean, ByVal minField As String, ByVal maxField As String, ByRef changed As Boolean)
         If Not (row.Table.Columns.Contains(minField) And row.Table.Columns.Contains(maxField)) Then Return
-        Dim minimo As Double = Val(StringaNonNull(row, minField))
-        Dim massimo As Double = Val(StringaNonNull(row, maxField))
+        Dim minimo As Double = Val(FieldText(row, minField))
+        Dim massimo As Double = Val(FieldText(row, maxField))
         EvneZa.MinMaxIngCalcolato(ScalingOf(row, dataSet, scalingField), bytes, 0, signed, float, minimo, massimo)
         If IsDBNull(row(minField)) OrElse CDbl(row(minField)) <> minimo Then row(minField) = minimo : changed = True
         If IsDBNull(row(maxField)) OrElse CDbl(row(maxField)) <> massimo Then row(maxField) = massimo : changed = True
@@ -56,8 +56,8 @@ Partial Public Class ECTDevice
     ''' Min and Max of a channel from its element size, sign, type and scaling.
     ''' </summary>
     Public Sub RicalcolaMinEMaxInRigaCanale(ByVal elfOrientedIn As Boolean, ByVal row As DataRow, ByVal dataSet As DataSet, ByRef changed As Boolean)
-        Dim bytes As Integer = CInt(Val(StringaNonNull(row, If(row.Table.Columns.Contains("NByteSingleValue"), "NByteSingleValue", "NByte"))))
-        Dim signed As Boolean = FlagOf(row, "Signed") Or EvneZa.IsSigned(CInt(Val(StringaNonNull(row, "Type"))) And &HFF00)
+        Dim bytes As Integer = CInt(Val(FieldText(row, If(row.Table.Columns.Contains("NByteSingleValue"), "NByteSingleValue", "NByte"))))
+        Dim signed As Boolean = FlagOf(row, "Signed") Or EvneZa.IsSigned(CInt(Val(FieldText(row, "Type"))) And &HFF00)
         SetMinMax(row, dataSet, "Channel_ScalingID", bytes, signed, EvneZa.IsFloat(ByteOf(row, "ELFVarType")), "Min", "Max", changed)
     End Sub
 
@@ -66,7 +66,7 @@ Partial Public Class ECTDevice
     ''' the size it declares, when it declares one.
     ''' </summary>
     Public Sub RicalcolaMinEMaxInRigaCanaleVirtuale(ByVal elfOrientedIn As Boolean, ByVal row As DataRow, ByVal dataSet As DataSet, ByRef changed As Boolean)
-        Dim bytes As Integer = CInt(Val(StringaNonNull(row, "NByte")))
+        Dim bytes As Integer = CInt(Val(FieldText(row, "NByte")))
         If bytes <= 0 Then Return
         SetMinMax(row, dataSet, "Channel_ScalingID", bytes, FlagOf(row, "Signed"), False, "Min", "Max", changed)
     End Sub
@@ -76,10 +76,10 @@ Partial Public Class ECTDevice
     ''' </summary>
     Public Sub RicalcolaFormatoInRigaCanale(ByVal elfOrientedIn As Boolean, ByVal row As DataRow, ByRef changed As Boolean, ByVal isCalibrationVariable As Boolean)
         If Not row.Table.Columns.Contains("Format") Then Return
-        Dim format As String = StringaNonNull(row, "Format")
+        Dim format As String = FieldText(row, "Format")
         If format <> "" AndAlso StringModule.FormatoCorretto(format) Then Return
-        Dim bytes As Integer = CInt(Val(StringaNonNull(row, If(row.Table.Columns.Contains("NByteSingleValue"), "NByteSingleValue", "NByte"))))
-        row("Format") = EvneZa.DeterminaFormatDefault(ByteOf(row, "ELFVarType"), CInt(Val(StringaNonNull(row, "Type"))) And &HFF00, bytes)
+        Dim bytes As Integer = CInt(Val(FieldText(row, If(row.Table.Columns.Contains("NByteSingleValue"), "NByteSingleValue", "NByte"))))
+        row("Format") = EvneZa.DeterminaFormatDefault(ByteOf(row, "ELFVarType"), CInt(Val(FieldText(row, "Type"))) And &HFF00, bytes)
         changed = True
     End Sub
 
@@ -88,9 +88,9 @@ Partial Public Class ECTDevice
     ''' </summary>
     Public Sub RicalcolaFormatoInRigaCalibrationValue(ByVal elfOrientedIn As Boolean, ByVal row As DataRow, ByRef changed As Boolean, ByVal forceDefault As Boolean)
         If Not row.Table.Columns.Contains("Var_Format") Then Return
-        Dim format As String = StringaNonNull(row, "Var_Format")
+        Dim format As String = FieldText(row, "Var_Format")
         If Not forceDefault AndAlso format <> "" AndAlso StringModule.FormatoCorretto(format) Then Return
-        Dim newFormat As String = EvneZa.DeterminaFormatDefaultVarCalibrazione(CInt(Val(StringaNonNull(row, "Type"))), ByteOf(row, "ELFVarType"), CInt(Val(StringaNonNull(row, "NByteSingleValue"))))
+        Dim newFormat As String = EvneZa.DeterminaFormatDefaultVarCalibrazione(CInt(Val(FieldText(row, "Type"))), ByteOf(row, "ELFVarType"), CInt(Val(FieldText(row, "NByteSingleValue"))))
         If newFormat <> format Then row("Var_Format") = newFormat : changed = True
     End Sub
 
@@ -110,7 +110,7 @@ Partial Public Class ECTDevice
         Dim changed As Boolean = False
         If row.Table.Columns.Contains("Var_RepresentationType") AndAlso IsDBNull(row("Var_RepresentationType")) Then row("Var_RepresentationType") = 0 : changed = True
         If Not ZenbeDor.RowUsesFormula(row, "Var_") Then
-            SetMinMax(row, DeviceDataSet, "Var_ScalingID", CInt(Val(StringaNonNull(row, "NByteSingleValue"))), Not notSigned, isFloat, "Var_Min", "Var_Max", changed)
+            SetMinMax(row, DeviceDataSet, "Var_ScalingID", CInt(Val(FieldText(row, "NByteSingleValue"))), Not notSigned, isFloat, "Var_Min", "Var_Max", changed)
         End If
         If changed Then LogicallyDeclaredChangeFlag = True
     End Sub
@@ -177,19 +177,19 @@ Partial Public Class ECTDevice
     ''' </summary>
     Public Sub ControlloLoggerNBytes(ByVal row As DataRow, ByRef changed As Boolean)
         If Not row.Table.Columns.Contains("LoggerNBytes") Then Return
-        Dim bytes As Integer = Math.Min(CInt(Val(StringaNonNull(row, "NByteSingleValue"))), 2)
-        If StringaNonNull(row, "LoggerNBytes") <> CStr(bytes) Then row("LoggerNBytes") = bytes : changed = True
+        Dim bytes As Integer = Math.Min(CInt(Val(FieldText(row, "NByteSingleValue"))), 2)
+        If FieldText(row, "LoggerNBytes") <> CStr(bytes) Then row("LoggerNBytes") = bytes : changed = True
     End Sub
 
     ''' <summary>
     ''' A string calibration value (STRINGA) is read byte by byte in hexadecimal.
     ''' </summary>
     Public Sub CalibrationValue_VerificaFormatoStringhe(ByVal row As DataRow)
-        If CInt(Val(StringaNonNull(row, "Type"))) <> LorneNex.CALIBRATION_VARIABLE_ECT_TYPE.STRINGA Then Return
+        If CInt(Val(FieldText(row, "Type"))) <> LorneNex.CALIBRATION_VARIABLE_ECT_TYPE.STRINGA Then Return
         Dim changed As Boolean = False
-        If row.Table.Columns.Contains("NByteSingleValue") AndAlso StringaNonNull(row, "NByteSingleValue") <> "1" Then row("NByteSingleValue") = 1 : changed = True
+        If row.Table.Columns.Contains("NByteSingleValue") AndAlso FieldText(row, "NByteSingleValue") <> "1" Then row("NByteSingleValue") = 1 : changed = True
         If row.Table.Columns.Contains("ASCII") AndAlso Not FlagOf(row, "ASCII") Then row("ASCII") = True : changed = True
-        RecordContentChange(changed, row.Table.TableName & "  " & StringaNonNull(row, "FactoryName"))
+        RecordContentChange(changed, row.Table.TableName & "  " & FieldText(row, "FactoryName"))
     End Sub
 
     ''' <summary>
@@ -199,7 +199,7 @@ Partial Public Class ECTDevice
         If Not row.Table.Columns.Contains("UseMaxSize") Then Return
         If FlagOf(row, "UseMaxSize") AndAlso Not FlagOf(row, "IsArray") Then
             row("UseMaxSize") = False
-            RecordContentChange(True, row.Table.TableName & "  " & StringaNonNull(row, "FactoryName"))
+            RecordContentChange(True, row.Table.TableName & "  " & FieldText(row, "FactoryName"))
         End If
     End Sub
 
@@ -207,8 +207,8 @@ Partial Public Class ECTDevice
     ''' IsArray follows the sizes: more than one element makes an array.
     ''' </summary>
     Public Sub VerificaIsArray(ByVal row As DataRow)
-        Dim elementSize As Integer = CInt(Val(StringaNonNull(row, "NByteSingleValue")))
-        Dim isArray As Boolean = elementSize > 0 AndAlso CInt(Val(StringaNonNull(row, "NByte"))) > elementSize
+        Dim elementSize As Integer = CInt(Val(FieldText(row, "NByteSingleValue")))
+        Dim isArray As Boolean = elementSize > 0 AndAlso CInt(Val(FieldText(row, "NByte"))) > elementSize
         If FlagOf(row, "IsArray") <> isArray Then row("IsArray") = isArray
     End Sub
 
@@ -216,8 +216,8 @@ Partial Public Class ECTDevice
     ''' The size is a whole number of elements, and not zero.
     ''' </summary>
     Public Function SizeArrayValida(ByVal row As DataRow) As Boolean
-        Dim total As Integer = CInt(Val(StringaNonNull(row, "NByte")))
-        Dim elementSize As Integer = CInt(Val(StringaNonNull(row, "NByteSingleValue")))
+        Dim total As Integer = CInt(Val(FieldText(row, "NByte")))
+        Dim elementSize As Integer = CInt(Val(FieldText(row, "NByteSingleValue")))
         If total <= 0 Then Return False
         If elementSize <= 0 Then Return True
         Return total Mod elementSize = 0
@@ -233,7 +233,7 @@ Partial Public Class ECTDevice
     End Function
 
     Public Function GetBpCount(ByVal row As DataRow, ByVal prefix As String) As Integer
-        Return CInt(Val(StringaNonNull(row, prefix & "Count")))
+        Return CInt(Val(FieldText(row, prefix & "Count")))
     End Function
 
     ''' <summary>
@@ -336,7 +336,7 @@ Partial Public Class ECTDevice
             Dim seen As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
             For Each row As DataRow In table.Rows
                 If row.RowState = DataRowState.Deleted Then Continue For
-                Dim id As String = StringaNonNull(row, "ID")
+                Dim id As String = FieldText(row, "ID")
                 If seen.Add(id) Then Continue For
                 Dim n As Integer = 1
                 Do While seen.Contains(id & "_" & n)

@@ -26,19 +26,19 @@ Partial Public Class ECTDevice
             For i As Integer = 0 To table.Rows.Count - 1
                 Dim row As DataRow = table.Rows(i)
                 If row.RowState = DataRowState.Deleted Then Continue For
-                Dim rowDescriptor As String = If(table.Columns.Contains("CalibrationTypeID"), StringaNonNull(row, "CalibrationTypeID"), "")
+                Dim rowDescriptor As String = If(table.Columns.Contains("CalibrationTypeID"), FieldText(row, "CalibrationTypeID"), "")
                 If calibrationTypeID <> "" And rowDescriptor <> "" And rowDescriptor <> calibrationTypeID Then Continue For
                 For d As Integer = 0 To DimensionPrefixes.Length - 1
                     Dim field As String = DimensionPrefixes(d) & fieldSuffix
-                    If Not table.Columns.Contains(field) OrElse Not test(StringaNonNull(row, field)) Then Continue For
+                    If Not table.Columns.Contains(field) OrElse Not test(FieldText(row, field)) Then Continue For
                     Dim fata As Fata
-                    fata.FactoryName = StringaNonNull(row, "FactoryName")
+                    fata.FactoryName = FieldText(row, "FactoryName")
                     fata.TableName = tableName
                     fata.DimensionIndex = d - 1
                     fata.rowIndex = i
                     fata.ChannelIndex = If(tableName = "Channels", i, -1)
                     fata.CalibrationTypeID = rowDescriptor
-                    fata.CalibrationOffset = CInt(Val(StringaNonNull(row, "OffsetByte")))
+                    fata.CalibrationOffset = CInt(Val(FieldText(row, "OffsetByte")))
                     list.Add(fata)
                 Next
             Next
@@ -66,7 +66,7 @@ Partial Public Class ECTDevice
         Dim groups As New HashSet(Of String)
         If DeviceDataSet.Tables.Contains("Groups") Then
             For Each row As DataRow In DeviceDataSet.Tables("Groups").Rows
-                If row.RowState <> DataRowState.Deleted Then groups.Add(StringaNonNull(row, "ID"))
+                If row.RowState <> DataRowState.Deleted Then groups.Add(FieldText(row, "ID"))
             Next
         End If
         ListaOggettiCollegati("GroupID", "", Function(v) Not groups.Contains(v), unused)
@@ -131,10 +131,10 @@ Partial Public Class ECTDevice
     ''' is replaced by it and False is returned.
     ''' </summary>
     Public Function CheckIfCalibrationExtensionMatchesTheCalibrationTypeAndIfItDoesNotSetItToPredefinedValuesInDb(ByVal memoryRow As DataRow) As Boolean
-        Dim category As LorneNex.SoftwareCategory = CType(CInt(Val(StringaNonNull(memoryRow, "Category"))), LorneNex.SoftwareCategory)
+        Dim category As LorneNex.SoftwareCategory = CType(CInt(Val(FieldText(memoryRow, "Category"))), LorneNex.SoftwareCategory)
         If Not IsCalibrationCategory(category) OrElse category = LorneNex.SoftwareCategory.Descriptors Then Return True
         Dim extension As String = ZenbeDor.GetDefaultCalibrationExtensionBasedOnCategoryandExtraCustomExtension(category, "")
-        If StringaNonNull(memoryRow, "Extension").ToUpper = extension Then Return True
+        If FieldText(memoryRow, "Extension").ToUpper = extension Then Return True
         memoryRow("Extension") = extension
         Return False
     End Function
@@ -144,9 +144,9 @@ Partial Public Class ECTDevice
     ''' False is returned.
     ''' </summary>
     Public Function IfMemoryAreaIsIsNotACalibrationAndCheckAndResetCalibrationOnlyParameters(ByVal memoryRow As DataRow) As Boolean
-        Dim category As LorneNex.SoftwareCategory = CType(CInt(Val(StringaNonNull(memoryRow, "Category"))), LorneNex.SoftwareCategory)
+        Dim category As LorneNex.SoftwareCategory = CType(CInt(Val(FieldText(memoryRow, "Category"))), LorneNex.SoftwareCategory)
         If IsCalibrationCategory(category) OrElse Not memoryRow.Table.Columns.Contains("Extension") Then Return True
-        If StringaNonNull(memoryRow, "Extension") = "" Then Return True
+        If FieldText(memoryRow, "Extension") = "" Then Return True
         memoryRow("Extension") = ""
         Return False
     End Function

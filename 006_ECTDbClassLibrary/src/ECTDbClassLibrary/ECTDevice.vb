@@ -154,23 +154,28 @@ Partial Public Class ECTDevice
             jalvano.SetdatabaseIsEncrypted(IndiceDevice, StatoCryptDopoLettura, StatoCPDopoLettura)
         End If
         DatabaseIsEncrypted = StatoCryptDopoLettura
-        If Loaded AndAlso TheCurrentLoadedDbDataSetIsAValidDevice() Then
-            LoadFileVersion()
-            GetDevicePropertiesMACRO()
-        End If
+        If Loaded Then LoadFileVersion()
     End Sub
+
+    ''' <summary>
+    ''' Text of a field, "" when the row's table has no such column (older layouts lack many).
+    ''' </summary>
+    Private Shared Function FieldText(ByVal row As DataRow, ByVal field As String) As String
+        If Not row.Table.Columns.Contains(field) Then Return ""
+        Return StringaNonNull(row, field)
+    End Function
 
     Private Sub LoadFileVersion()
         FileVers.Initialize()
         If DeviceDataSet.Tables.Contains("Version") AndAlso DeviceDataSet.Tables("Version").Rows.Count > 0 Then
             Dim r As DataRow = DeviceDataSet.Tables("Version").Rows(0)
-            FileVers = New ECTVersion(CInt(Val(StringaNonNull(r, "Major"))), CInt(Val(StringaNonNull(r, "Minor"))), CInt(Val(StringaNonNull(r, "Build"))), CInt(Val(StringaNonNull(r, "Revision"))))
+            FileVers = New ECTVersion(CInt(Val(FieldText(r, "Major"))), CInt(Val(FieldText(r, "Minor"))), CInt(Val(FieldText(r, "Build"))), CInt(Val(FieldText(r, "Revision"))))
         End If
     End Sub
 
     ''' <summary>
     ''' A device database has the tables every tool reads by index: TabCan and Microchip with one row
-    ''' each, the memory map and the channels.
+    ''' each, and the channels.
     ''' </summary>
     Public Function TheCurrentLoadedDbDataSetIsAValidDevice() As Boolean
         If DeviceDataSet Is Nothing Then Return False
@@ -178,21 +183,19 @@ Partial Public Class ECTDevice
             If Not DeviceDataSet.Tables.Contains(tableName) Then Return False
             If DeviceDataSet.Tables(tableName).Rows.Count = 0 Then Return False
         Next
-        Return DeviceDataSet.Tables.Contains("MemoryMap") And DeviceDataSet.Tables.Contains("Channels")
+        Return DeviceDataSet.Tables.Contains("Channels")
     End Function
 
     ''' <summary>
-    ''' Brings the data set to the current layout (ReadVersionAndCheckDevice) and reads the device
-    ''' properties again when anything changed.
+    ''' Brings the data set to the current layout (ReadVersionAndCheckDevice), then reads the device
+    ''' properties, which need that layout.
     ''' </summary>
     Public Sub CheckDeviceDatabaseStructure(ByVal MyRemotable32AgentInterfaceObj As Remotable32AgentInterface.IRemotable32AgentInterface, ByVal UltimoIndicelingua As Integer)
         SharedVars.extern_UltimoIndicelingua = UltimoIndicelingua
         Dim check As New ReadVersionAndCheckDevice(SharedVars, Me)
-        If check.DatabaseStructureMainCheck(MyRemotable32AgentInterfaceObj) Then
-            LogicallyDeclaredChangeFlag = True
-            GetDevicePropertiesMACRO()
-        End If
+        If check.DatabaseStructureMainCheck(MyRemotable32AgentInterfaceObj) Then LogicallyDeclaredChangeFlag = True
         LoadFileVersion()
+        GetDevicePropertiesMACRO()
     End Sub
 
     ''' <summary>
@@ -224,10 +227,10 @@ Partial Public Class ECTDevice
             Dim changed As Boolean
             ZenbeDor.AggiungiCampiIdEsteso(DeviceDataSet, changed)
             ZenbeDor.AssegnaFlagIDEsteso(DeviceDataSet, map, lineApp, lineKernel, changed)
-            map.AskBaseCANId_Application = ValEsa(StringaNonNull(canIds, "ToEcu_App_CAN_Id"))
-            map.AnswerBaseCANId_Application = ValEsa(StringaNonNull(canIds, "App_CAN_Id"))
-            map.AskBaseCANId_Kernel = ValEsa(StringaNonNull(canIds, "ToEcu_Kernel_CAN_Id"))
-            map.AnswerBaseCANId_Kernel = ValEsa(StringaNonNull(canIds, "Kernel_CAN_Id"))
+            map.AskBaseCANId_Application = ValEsa(FieldText(canIds, "ToEcu_App_CAN_Id"))
+            map.AnswerBaseCANId_Application = ValEsa(FieldText(canIds, "App_CAN_Id"))
+            map.AskBaseCANId_Kernel = ValEsa(FieldText(canIds, "ToEcu_Kernel_CAN_Id"))
+            map.AnswerBaseCANId_Kernel = ValEsa(FieldText(canIds, "Kernel_CAN_Id"))
             ZenbeDor.EstrapolaDatiDaIdEsteso(map)
         End If
         map.AskBaseCANId_Application_IDEFI = CInt(map.AskBaseCANId_Application / 8)
@@ -235,10 +238,10 @@ Partial Public Class ECTDevice
 
         If DeviceDataSet.Tables.Contains("PrgProgrammerHeader") AndAlso DeviceDataSet.Tables("PrgProgrammerHeader").Rows.Count > 0 Then
             Dim header As DataRow = DeviceDataSet.Tables("PrgProgrammerHeader").Rows(0)
-            map.KernelID = CByte(Val(StringaNonNull(header, "KernelID")) And &HFF)
-            map.ProtocolType = CByte(Val(StringaNonNull(header, "PhysicalLayer")) And &HFF)
-            map.FrameDelay = CInt(Val(StringaNonNull(header, "FrameDelay")))
-            map.EcuInfo = StringaNonNull(header, "EcuInfo")
+            map.KernelID = CByte(Val(FieldText(header, "KernelID")) And &HFF)
+            map.ProtocolType = CByte(Val(FieldText(header, "PhysicalLayer")) And &HFF)
+            map.FrameDelay = CInt(Val(FieldText(header, "FrameDelay")))
+            map.EcuInfo = FieldText(header, "EcuInfo")
             map.NewKernel = True
         Else
             map.NewKernel = False
@@ -309,11 +312,11 @@ Partial Public Class ECTDevice
     Public Function GetCompletoELFESTNameAndData(ByRef DataElf As Date) As String
         If Not DeviceDataSet.Tables.Contains("ELFData") OrElse DeviceDataSet.Tables("ELFData").Rows.Count = 0 Then Return ""
         Dim row As DataRow = DeviceDataSet.Tables("ELFData").Rows(0)
-        Dim name As String = StringaNonNull(row, JalvaNo.ElfEstNameIndevices)
+        Dim name As String = FieldText(row, JalvaNo.ElfEstNameIndevices)
         If name = "" Then Return ""
         Dim fullName As String = GetNomeCompletoELF(name)
-        If row.Table.Columns.Contains("ELFDate") AndAlso StringaNonNull(row, "ELFDate") <> "" Then
-            DataElf = TimeModule.GetDateFromSwedishString(StringaNonNull(row, "ELFDate"))
+        If row.Table.Columns.Contains("ELFDate") AndAlso FieldText(row, "ELFDate") <> "" Then
+            DataElf = TimeModule.GetDateFromSwedishString(FieldText(row, "ELFDate"))
         ElseIf System.IO.File.Exists(fullName) Then
             DataElf = System.IO.File.GetLastWriteTime(fullName)
         End If
@@ -361,7 +364,7 @@ Partial Public Class ECTDevice
     ''' </summary>
     Private Sub SetIfDifferent(ByVal row As DataRow, ByVal field As String, ByVal value As Object, ByVal tableName As String)
         If Not row.Table.Columns.Contains(field) Then row.Table.Columns.Add(CommonModuleAC.AggiungiCampo(field, 10, Nothing))
-        If StringaNonNull(row, field) <> CStr(value) Then
+        If FieldText(row, field) <> CStr(value) Then
             row(field) = value
             LogicallyDeclaredChangeFlag = True
             ModificaInizialeContenuto = True
@@ -374,7 +377,7 @@ Partial Public Class ECTDevice
     ''' </summary>
     Public Sub AggiornaDescrizioneDevice(ByVal descrizione As String)
         Dim row As DataRow = DeviceDataSet.Tables("TabCan").Rows(0)
-        If StringaNonNull(row, "Descrizione") <> StringaNonNull(descrizione) Then
+        If FieldText(row, "Descrizione") <> StringaNonNull(descrizione) Then
             row("Descrizione") = StringaNonNull(descrizione)
             LogicallyDeclaredChangeFlag = True
         End If

@@ -577,9 +577,6 @@ Partial Public Class JalvaNo
         Dim mylist As New List(Of Tuple(Of String, Boolean))
 
         Dim aDatabaseName As String = LandaVik.Folders.GET_Directory_Data_ECT("") & "\User\" & username & ".USR" & "\" & username & ".PDBX"
-        ' Only this read path upper-cases the database path; the write and delete paths build it
-        ' with the case as given.
-        aDatabaseName = aDatabaseName.ToUpper
         Dim myDataSet As New DataSet
 
         Dim Result_Tmp As Boolean = False

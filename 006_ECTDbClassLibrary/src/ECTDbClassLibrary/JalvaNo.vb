@@ -549,7 +549,7 @@ Namespace ECTDbClassLibrary
         Dim ReadFromPc As Boolean
 
         Dim datetime_onmck As Date
-        Dim databaseFullName = CleanMultiDeviceSuffix(in_databaseFullName).ToUpper()
+        Dim databaseFullName = CleanMultiDeviceSuffix(in_databaseFullName)
 
         ReturnValue = False
         ReadFromPc = False
