@@ -31,7 +31,6 @@ namespace DevComponents.DotNetBar.SuperGrid
     {
         public CellMergeMode CellMergeMode { get; set; }
         public Style.Tbool EnableFiltering { get; set; }
-        public CellVisualStyles CellStyles { get; } = new CellVisualStyles();
         public int Width { get => View?.Width ?? 100; set { if (View != null) View.Width = value; } }
     }
 
