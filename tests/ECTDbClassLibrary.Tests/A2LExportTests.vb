@@ -3,6 +3,7 @@ Imports ECTDbClassLibrary
 Imports LandaVik
 
 ' The ASAP2 export of a device database through the A2L generator (004).
+<Collection("Device database")>
 Public Class A2LExportTests
 
     <Fact>

@@ -4,12 +4,46 @@ Imports LandaVik
 Imports Microsoft.Win32
 Imports RemoteDeviceManagementInterface
 
-' The device databases of a data folder made for each test, served by the database manager that 006
-' hosts in process when no database service answers.
-Public Class DeviceDatabaseTests
+' The database manager that 006 hosts in process when no database service answers, and the agent
+' (ECT32Agent.exe) started from the install folder the way the programs start it.
+Public Class DeviceSession
+    Implements IDisposable
 
-    Private Shared starter As RemoteDeviceManagementStartStop.RemoteDeviceManagementStartStopClass
-    Private Shared server As IRemoteDeviceManagementInterface
+    Public Shared Server As IRemoteDeviceManagementInterface
+    Public Shared Agent As Remotable32AgentInterface.IRemotable32AgentInterface
+    Private ReadOnly serverStarter As RemoteDeviceManagementStartStop.RemoteDeviceManagementStartStopClass
+    Private ReadOnly agentStarter As Remotable32AgentStartStop.Remotable32AgentStartStopClass
+    Private ReadOnly agentsBefore As Integer()
+
+    Public Sub New()
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", DeviceDatabaseTests.Install())
+        agentsBefore = RunningAgents()
+        Assert.True(GallaNor.ECT32AgentLibrary.Inizializzazione32AgentRemoting(agentStarter, Agent))
+        Assert.True(ECTDatabaseServerCode.SearchForDatabaseServerAndSetALocalOneIfMissing(False, True, serverStarter, Server))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        agentStarter.EndRemoting()
+        For Each started In RunningAgents().Except(agentsBefore)
+            Process.GetProcessById(started).Kill()
+        Next
+    End Sub
+
+    ' Under Mono the agent's process is named after the runtime: it is found by its command line.
+    Private Shared Function RunningAgents() As Integer()
+        Return Process.GetProcesses().Where(Function(p) File.Exists($"/proc/{p.Id}/cmdline") AndAlso
+                                                File.ReadAllText($"/proc/{p.Id}/cmdline").Contains("ECT32Agent.exe")).Select(Function(p) p.Id).ToArray()
+    End Function
+End Class
+
+<CollectionDefinition("Device database")>
+Public Class DeviceCollection
+    Implements ICollectionFixture(Of DeviceSession)
+End Class
+
+' The device databases of a data folder made for each test.
+<Collection("Device database")>
+Public Class DeviceDatabaseTests
 
     Friend Shared Function Install() As String
         Dim dir = Path.GetDirectoryName(GetType(DeviceDatabaseTests).Assembly.Location)
@@ -21,14 +55,12 @@ Public Class DeviceDatabaseTests
 
     ''' <summary>A new data folder with a DEVICE folder, and the shared variables a tool fills in.</summary>
     Friend Shared Function NewSession() As IxdeLioSharedVariablesClass
-        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", Install())
         Dim data = Path.Combine(Path.GetTempPath(), "ectdb" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(data, "DEVICE"))
         Folders.SET_Directory_Data_ECT(data)
-        If server Is Nothing Then Assert.True(ECTDatabaseServerCode.SearchForDatabaseServerAndSetALocalOneIfMissing(False, True, starter, server))
-        server.ClearDatasetDictionary()
-        Return New IxdeLioSharedVariablesClass With {.JalvaNoObj = New JalvaNo, .MyRemotableDatabaseManagementInterfaceObj = server,
-            .MyRemotable32AgentInterfaceObj = TestAgent.Create(), .SlaveMode = True, .extern_UltimoIndicelingua = 1, .Extern_LinguaSel = "L0"}
+        DeviceSession.Server.ClearDatasetDictionary()
+        Return New IxdeLioSharedVariablesClass With {.JalvaNoObj = New JalvaNo, .MyRemotableDatabaseManagementInterfaceObj = DeviceSession.Server,
+            .MyRemotable32AgentInterfaceObj = DeviceSession.Agent, .SlaveMode = True, .extern_UltimoIndicelingua = 1, .Extern_LinguaSel = "L0"}
     End Function
 
     ''' <summary>A device database in the layout of an older version: no Version table, channels without
@@ -88,7 +120,7 @@ Public Class DeviceDatabaseTests
         Dim sv = NewSession()
         WriteDevice(sv, "ENGINE", OldLayoutDevice())
         WriteDevice(sv, "GEARBOX", OldLayoutDevice())
-        Dim list = sv.JalvaNoObj.LoadDeviceListDataTableFromFileAndAddMultiDevice(server, sv.MyRemotable32AgentInterfaceObj, LorneNex.AlterDeviceEnum.DeviceMfcEdit, "ECTDbClassLibrary.Tests", False, False, False)
+        Dim list = sv.JalvaNoObj.LoadDeviceListDataTableFromFileAndAddMultiDevice(sv.MyRemotableDatabaseManagementInterfaceObj, sv.MyRemotable32AgentInterfaceObj, LorneNex.AlterDeviceEnum.DeviceMfcEdit, "ECTDbClassLibrary.Tests", False, False, False)
         Dim names = list.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("DeviceName")).ToUpper).ToList
         Assert.Contains("ENGINE", names)
         Assert.Contains("GEARBOX", names)
@@ -111,7 +143,7 @@ Public Class DeviceDatabaseTests
         device.AggiornaDescrizioneDevice("Engine ECU v2")
         Assert.True(device.SimpleDeviceDatabaseSave(False, False))
         Assert.False(device.LogicallyDeclaredChangeFlag)
-        server.ClearDatasetDictionary()
+        DeviceSession.Server.ClearDatasetDictionary()
         Dim again = OpenDevice(sv, "ENGINE")
         Assert.Equal("Engine speed (rpm)", again.DeviceDataSet.Tables("Channels").Rows(0)("VarNameL0"))
         Assert.Equal("Engine ECU v2", again.DeviceDataSet.Tables("TabCan").Rows(0)("Descrizione"))
@@ -136,7 +168,7 @@ Public Class DeviceDatabaseTests
         ' the translation of a new language starts from the previous one
         Assert.Equal("Engine speed", device.DeviceDataSet.Tables("Channels").Rows(0)("VarNameL1"))
         Assert.True(device.SimpleDeviceDatabaseSave(False, False))
-        server.ClearDatasetDictionary()
+        DeviceSession.Server.ClearDatasetDictionary()
         Dim again = OpenDevice(sv, "ENGINE")
         Assert.Equal(current.Major, again.FileVers.Major)
         Assert.True(again.DeviceDataSet.Tables("Channels").Columns.Contains("LoggerNBytes"))

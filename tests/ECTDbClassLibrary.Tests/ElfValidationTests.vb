@@ -3,6 +3,7 @@ Imports ECTDbClassLibrary
 Imports LandaVik
 
 ' A device bound to an ELF built from data/engine.c with gcc -g, validated in process (011).
+<Collection("Device database")>
 Public Class ElfValidationTests
 
     ''' <summary>Compiles data/engine.c into the device's ELF folder as name.ELF and returns the symbol

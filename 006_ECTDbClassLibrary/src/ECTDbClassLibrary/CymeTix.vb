@@ -17,7 +17,7 @@ Public Module CymeTix
         ' This overload always shows the box without an icon.
         Icone = MessageBoxIcon.None
 
-        Filtered_Gestione_MsgBox = Gestione_MsgBox(CurrentForm, Title, Prompt, Buttons, Icone)
+        Filtered_Gestione_MsgBox = Dialogs.Gestione_MsgBox(CurrentForm, Title, Prompt, Buttons, Icone)
 
         extern_DialogIsActive = old_DialogIsActive
 
@@ -29,7 +29,7 @@ Public Module CymeTix
         extern_DialogIsActive = True
 
         ' The box title is always the application title.
-        Filtered_Gestione_MsgBox = Gestione_MsgBox(CurrentForm, My.Application.Info.Title, ApplicationMenu, CommonMenu, LinguaSel, tipo, ID, Arg)
+        Filtered_Gestione_MsgBox = Dialogs.Gestione_MsgBox(CurrentForm, My.Application.Info.Title, ApplicationMenu, CommonMenu, LinguaSel, tipo, ID, Arg)
 
         extern_DialogIsActive = old_DialogIsActive
 

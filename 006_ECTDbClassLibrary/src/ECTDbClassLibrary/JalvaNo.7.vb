@@ -40,7 +40,7 @@ ByVal alterParameter As LandaVik.LorneNex.AlterDeviceEnum,
 
             ' The maximum matches the loop, which starts at index 1 and so never processes
             ' fileList(0).
-            progressBar.SetMax(UBound(fileList))
+            progressBar.SetMax(UBound(fileList), False)
             progressBar.MyMessageVisibility(True)
 
         End If
