@@ -56,7 +56,7 @@ Public  Module ProcessAndWindowModule
         processcode = GetProcessNameFromKnownWindowName(lpWindowName).ToUpper
         Dim allProcesses() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcesses()
         For Each proc As System.Diagnostics.Process In allProcesses
-            If proc.ProcessName.ToUpper.StartsWith(processcode) Then Return True
+            If NameOfRunningProcess(proc).ToUpper.StartsWith(processcode) Then Return True
         Next proc
 
         Return False
@@ -73,11 +73,23 @@ Public  Module ProcessAndWindowModule
 
         Dim ps As New System.Diagnostics.Process
         For Each proc As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses
-            If proc.ProcessName.ToUpper.StartsWith(processname.ToUpper) Then Return True
+            If NameOfRunningProcess(proc).ToUpper.StartsWith(processname.ToUpper) Then Return True
         Next proc
 
         Return False
 
+    End Function
+
+    ''' <summary>
+    ''' The process name, or "" for a process that ended since the list was taken: Windows names
+    ''' the processes in the list, Mono reads the name from the live process.
+    ''' </summary>
+    Private Function NameOfRunningProcess(ByVal proc As System.Diagnostics.Process) As String
+        Try
+            Return proc.ProcessName
+        Catch ex As InvalidOperationException
+            Return ""
+        End Try
     End Function
 
     Public Function GetWindowHandlesFromWindowName(lpWindowName As String) As System.Collections.Generic.List(Of IntPtr)
@@ -292,7 +304,9 @@ Public  Module ProcessAndWindowModule
             Do
                 If p.HasExited = False Then
                     p.Refresh()
-                    If p.Responding Then
+                    ' A process without a main window counts as responding, as Windows answers it
+                    ' (Mono has no windows to ask and always answers False).
+                    If p.MainWindowHandle = IntPtr.Zero OrElse p.Responding Then
                         respondedok = True
                         Exit Do
                     End If

@@ -111,8 +111,10 @@ namespace DevComponents.Editors
     }
 
     /// <summary>An IP address input: a TextBox whose Value is its text.</summary>
-    public class IpAddressInput : TextBox
+    public class IpAddressInput : TextBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public bool AutoOverwrite { get; set; }
         public ElementStyle BackgroundStyle { get; } = new ElementStyle();
         public InputButton ButtonClear { get; } = new InputButton();

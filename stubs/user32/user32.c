@@ -49,3 +49,21 @@ intptr_t SendMessageTimeoutA(void *hwnd, int msg, intptr_t wParam, intptr_t lPar
 /* IxneLor (036): no monitor is found for a window, and a window's z-order is not changed. */
 void *MonitorFromWindow(void *hwnd, unsigned int flags) { return NULL; }
 int SetWindowPos(void *hwnd, void *after, int x, int y, int cx, int cy, unsigned int flags) { return 0; }
+
+/* The main menu (039): no key is down, no window is in the foreground, a window has no scroll bar,
+ * the screen is at 96 dpi, system parameters and shutting Windows down are refused, and marking the
+ * process DPI aware succeeds (there is no scaling to turn off). */
+short GetAsyncKeyState(int key) { return 0; }
+short GetKeyState(int key) { return 0; }
+void *GetForegroundWindow(void) { return NULL; }
+int GetScrollRange(void *hwnd, int bar, int *minPos, int *maxPos)
+{
+    if (minPos) *minPos = 0;
+    if (maxPos) *maxPos = 0;
+    return 0;
+}
+int GetScrollPos(void *hwnd, int bar) { return 0; }
+int SystemParametersInfoA(unsigned int action, unsigned int param, void *pvParam, unsigned int winIni) { return 0; }
+unsigned int GetDpiForSystem(void) { return 96; }
+int ExitWindowsEx(unsigned int flags, unsigned int reason) { return 0; }
+int SetProcessDPIAware(void) { return 1; }

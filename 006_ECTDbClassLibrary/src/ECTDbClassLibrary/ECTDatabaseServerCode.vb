@@ -18,6 +18,9 @@ Public Module ECTDatabaseServerCode
         Catch ex As InvalidOperationException
             ' the service is not installed
             b = False
+        Catch ex As NotImplementedException
+            ' no service manager to ask (Mono, whose controller has nothing to close either)
+            Return False
         End Try
         c.Close()
         c.Dispose()

@@ -330,7 +330,7 @@ Namespace EcuMainMenuApp
             'is changed the mappEditor wouldn't find all of then it's sub forms/listBoxes etc
             'so we save the ECT folder in a file during first lancer of the application and we use and update it
             'here until all the application start looking for forms there instead of the setup.
-            MainDirTempFile = UCase(LandaVik.Folders.GET_Directory_Data_ECT("") & "\maindir.tmp")
+            MainDirTempFile = LandaVik.Folders.GET_Directory_Data_ECT("") & "\maindir.tmp"
 
             MainMenuForm.Enabled = True
 
@@ -892,7 +892,7 @@ Namespace EcuMainMenuApp
                 ' Device paths are upper-cased before the duplicate check, so the same file in
                 ' different case is added only once. Missing files are collected and the load
                 ' continues without them.
-                Dim Form_Path_InFullForm_Specific As String = LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(DevicesXmlStore.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(StrSingolaRiga)).ToUpper
+                Dim Form_Path_InFullForm_Specific As String = LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(DevicesXmlStore.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(StrSingolaRiga))
                 If System.IO.File.Exists(Form_Path_InFullForm_Specific) Then
                     If Not ProfilePathList.Contains(Form_Path_InFullForm_Specific) Then ProfilePathList.Add(Form_Path_InFullForm_Specific)
                 Else
@@ -980,7 +980,7 @@ Namespace EcuMainMenuApp
                 If Trim(UCase(File_Name_Path_Main)) <> "" And Trim(UCase(File_Name_Path_Main)) <> "_NOCHANGE" And Trim(UCase(File_Name_Path_Main)) <> "_NODEVICE" Then
                     Dim DevName As String = DevicesXmlStore.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(File_Name_Path_Main)
 
-                    DevName = LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(DevName).ToUpper.Trim
+                    DevName = LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(DevName).Trim
 
                     Dim index As Integer = DevicesXmlStore.GetDevice_BaseIndex_FromDeviceIDInAnyForm(DevName)
                     Dim baseName As String

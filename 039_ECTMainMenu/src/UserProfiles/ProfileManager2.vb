@@ -94,7 +94,7 @@ Module ProfileManager2
         Dim copiedFName As String = ""
 
         Try
-            FileName = UCase(tmpPath)
+            FileName = tmpPath
             If FileName = "" Then
                 Return
             End If
@@ -253,8 +253,7 @@ Module ProfileManager2
                     ' DestList must be an array, not Nothing, for UBound. An empty array has upper
                     ' bound -1, so the first match goes to index 0.
                     ReDim Preserve DestList(UBound(DestList) + 1)
-                    ' Stored as a full upper-case path.
-                    DestList(UBound(DestList)) = UCase(tmpPath & "\" & dFile.Name)
+                    DestList(UBound(DestList)) = tmpPath & "\" & dFile.Name
                 End If
 
             Next

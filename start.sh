@@ -1,0 +1,51 @@
+#!/usr/bin/env bash
+# Starts the suite the way an installed copy starts: builds it if needed, writes the registry values
+# the installer would write, starts the database service (038, under mono-service) where the programs
+# look for it, then the main menu (039) - under a private Xvfb when there is no display.
+#   ./start.sh [main-menu switches, e.g. /DEBUGFILE]
+set -u
+cd "$(dirname "$0")"
+root=$PWD
+install=$root/install
+bin=$install/Bin
+export MONO_IOMAP=all
+
+[ -f "$bin/ECTMainMenu.exe" ] || dotnet build ECT.sln -c Release -nologo -v q -clp:ErrorsOnly || exit 1
+
+# The data folders an installer lays down next to the programs.
+mkdir -p "$install/User" "$install/Device" "$install/Workspace" "$install/lang" "$install/Doc"
+
+# Mono keeps the registry in files (HKLM in /etc/mono/registry, HKCU in ~/.mono/registry). The
+# installer's values: the install folder, its language (1033 English, 1040 Italian), the
+# communication server (here the EcbClientDLL stand-in that plays it) and the installed version.
+lang=${ECT_INSTALLER_LANGUAGE:-1033}
+csharp -e '
+var s = @"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings";
+Microsoft.Win32.Registry.SetValue(s, "Path", "'"$install"'");
+Microsoft.Win32.Registry.SetValue(s, "Version", System.Reflection.AssemblyName.GetAssemblyName("'"$bin"'/ECTMainMenu.exe").Version.ToString());
+if (Microsoft.Win32.Registry.GetValue(s, "Installer Language 1", null) == null) Microsoft.Win32.Registry.SetValue(s, "Installer Language 1", "'"$lang"'");
+var c = @"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommServer";
+Microsoft.Win32.Registry.SetValue(c, "Class", "ECServer");
+Microsoft.Win32.Registry.SetValue(c, "WinName", "ECServer TCP/IP");
+Microsoft.Win32.Registry.SetValue(c, "FileName", "'"$bin"'/EcbClientDLL.so");
+' || exit 1
+
+# The database service: the programs ask for it at ipc://TELLARODbServiceIPCPort/...
+lock=/tmp/ECTDbService.lock
+if ! { [ -f $lock ] && kill -0 "$(cat $lock)" 2>/dev/null; }; then
+  (cd "$bin" && mono-service -l:$lock ECTDbService.exe)
+  sleep 2
+fi
+
+cd "$bin"
+if [ -z "${DISPLAY:-}" ]; then
+  Xvfb :39 -screen 0 1280x800x24 >/dev/null 2>&1 &
+  xvfb=$!
+  export DISPLAY=:39
+  sleep 1
+  echo "main menu on Xvfb display :39 (screenshot: DISPLAY=:39 import -window root shot.png)"
+  mono ECTMainMenu.exe "$@"
+  kill $xvfb
+else
+  exec mono ECTMainMenu.exe "$@"
+fi
