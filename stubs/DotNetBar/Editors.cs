@@ -6,7 +6,7 @@ namespace DevComponents.DotNetBar
     public enum eCornerType { Square, Rounded, Diagonal }
     public enum eShortcut { None, F2 }
 
-    public class ElementStyle
+    public partial class ElementStyle
     {
         public string Class { get; set; }
         public eCornerType CornerType { get; set; }

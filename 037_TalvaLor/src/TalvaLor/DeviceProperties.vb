@@ -1,4 +1,4 @@
-Imports Remotable32AgentInterface.IRemotable32AgentInterface
+Imports Remotable32AgentInterface
 Imports DorroLio.JalvaNo
 Imports VallaLin.SyneBex
 Imports GallaNor

@@ -10,7 +10,7 @@ Public Class FrmInterpInputBox
     Dim qvw_frm_menu_global As DataSet
     Dim cfg_frm_lingua_menu_global As DataSet
     Dim linguaselstringid As String
-    Dim DatiInterpolazione As EvneZa.DatiInterpolazioneType
+    Dim DatiInterpolazione As GallaNor.EvneZa.DatiInterpolazioneType
 
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Sub New()
@@ -24,7 +24,7 @@ Public Class FrmInterpInputBox
     ''' <summary>
     ''' Must be called before the form is shown, because Load reads every field stored here.
     ''' </summary>
-    Public Sub CaricaDati(ByVal IN_ApplicationMenu As DataSet, ByVal IN_CommonMenu As DataSet, ByVal IN_LinguaSelStringID As String, ByVal IN_DatiInterpolazione As EvneZa.DatiInterpolazioneType)
+    Public Sub CaricaDati(ByVal IN_ApplicationMenu As DataSet, ByVal IN_CommonMenu As DataSet, ByVal IN_LinguaSelStringID As String, ByVal IN_DatiInterpolazione As GallaNor.EvneZa.DatiInterpolazioneType)
         qvw_frm_menu_global = IN_ApplicationMenu
         cfg_frm_lingua_menu_global = IN_CommonMenu
         linguaselstringid = IN_LinguaSelStringID
@@ -35,7 +35,7 @@ Public Class FrmInterpInputBox
     ''' Call after the dialog closes. If cancel is True, VALORE_RC1 and VALORE_RC2 still hold the
     ''' values passed in.
     ''' </summary>
-    Public Sub RecuperaDati(ByRef _DatiInterpolazione As EvneZa.DatiInterpolazioneType)
+    Public Sub RecuperaDati(ByRef _DatiInterpolazione As GallaNor.EvneZa.DatiInterpolazioneType)
         _DatiInterpolazione = DatiInterpolazione
     End Sub
 

@@ -17,7 +17,6 @@ Namespace TalvaLor
 	Partial Public Class Programming
 		Implements IDisposable
 
-		Public Const ERRORE_Errore_di_timeout_durante_la_attesa_del_Frame_di_dati As Integer = &H10
 
 		Private Function ParseVersion(b As String, ByRef d As Boolean) As ECTVersion
 			Dim version As New ECTVersion

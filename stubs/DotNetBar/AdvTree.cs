@@ -1,0 +1,38 @@
+// Stand-in for DevComponents AdvTree (Node, Cell) and the DotNetBar ComboTree that shows such nodes:
+// plain data holders, the combo on a WinForms ComboBox.
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace DevComponents.DotNetBar
+{
+    public partial class ElementStyle
+    {
+        public Color TextColor { get; set; }
+        public Font Font { get; set; }
+    }
+}
+
+namespace DevComponents.DotNetBar.Controls
+{
+    /// <summary>A drop-down of tree nodes: a ComboBox.</summary>
+    public class ComboTree : ComboBox { }
+}
+
+namespace DevComponents.AdvTree
+{
+    public class Cell
+    {
+        public string Name { get; set; }
+        public string Text { get; set; }
+        public DevComponents.DotNetBar.ElementStyle StyleNormal { get; set; }
+    }
+
+    /// <summary>A tree node: its cells (the first one always there) and its style.</summary>
+    public class Node
+    {
+        public Node() { Cells = new List<Cell> { new Cell() }; }
+        public List<Cell> Cells { get; }
+        public DevComponents.DotNetBar.ElementStyle Style { get; set; }
+    }
+}
