@@ -1,6 +1,6 @@
 namespace TorriRix
 {
-    public static class Crc
+    public static partial class Crc
     {
         /// <summary>CRC-16 CCITT (polynomial 0x1021, initial value 0xFFFF) over the first length bytes.</summary>
         public static int Crc16_CCITT_1021(byte[] buffer, uint length)
