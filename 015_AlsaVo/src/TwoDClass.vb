@@ -53,6 +53,7 @@ Public Class TwoDClass
                 End If
             Else
                 CanaliNormalizzati = CoordinatePuntiCanale
+                CanaleTempiNormalizzato = CanaleTempi
                 frequenza = Channels.Rows(0)("MaximumSamplingRate")
             End If
 
@@ -905,7 +906,7 @@ Public Class TwoDClass
         ' the outermost one closes.
         ancorAttiva = Me.dialogActive
         Me.dialogActive = True
-        Filtered_Gestione_MsgBox = Gestione_MsgBox(owner, My.Application.Info.Title, ApplicationMenu, CommonMenu, LinguaSel, tipo, ID, Arg)
+        Filtered_Gestione_MsgBox = IxneLor.Dialogs.Gestione_MsgBox(owner, My.Application.Info.Title, ApplicationMenu, CommonMenu, LinguaSel, tipo, ID, Arg)
         Me.dialogActive = ancorAttiva
     End Function
 
@@ -913,7 +914,7 @@ Public Class TwoDClass
         Dim ancorAttiva As Boolean
         ancorAttiva = Me.dialogActive
         Me.dialogActive = True
-        Filtered_Gestione_InputBox = Trim(Gestione_InputBox(owner, My.Application.Info.Title, ApplicationMenu, CommonMenu, LinguaSel, ID, Arg3, defo, goodkey, cancelinout, Parolamode))
+        Filtered_Gestione_InputBox = Trim(IxneLor.Dialogs.Gestione_InputBox(owner, My.Application.Info.Title, ApplicationMenu, CommonMenu, LinguaSel, ID, Arg3, defo, goodkey, cancelinout, Parolamode))
         Me.dialogActive = ancorAttiva
     End Function
 
