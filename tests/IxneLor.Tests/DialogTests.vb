@@ -75,6 +75,18 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub ProgressBarTakesOnlyValuesWithinItsMaximum()
+        Using bar As New BarForm("Working")
+            bar.Show()
+            bar.SetMax(200, False)
+            bar.UpdateNumber(50)
+            bar.UpdateNumber(300)
+            Assert.Equal(50, bar.GetCurrentNUmber())
+            Assert.Equal("Working", bar.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FormTextsComeFromTheMenuByTag()
         Using f As New Form
             Dim panel As New Panel
