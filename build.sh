@@ -15,6 +15,9 @@ mkdir -p tests/results/home
 # The tests keep the registry (machine and user) and the user's folders inside this checkout.
 export MONO_REGISTRY_PATH="$PWD/tests/results/registry"
 runhome="$PWD/tests/results/home"
+# and their temporary files and IPC sockets (Mono puts an IpcChannel's socket in TMPDIR), apart from other checkouts.
+export TMPDIR="$PWD/tests/results/tmp"
+mkdir -p "$TMPDIR"
 for p in "${projects[@]}"; do
   dll="tests/$p/bin/$p.dll"
   [ -f "$dll" ] || { echo "missing $dll"; failed=$((failed+1)); continue; }

@@ -111,6 +111,8 @@ Public Class DatabaseManagerTests
     <Fact>
     Public Sub LockIsHeldUntilUnlockedAndAWriteWaitsForItThenReleasesIt()
         Dim db = Client()
+        ' an empty cache, so that no eviction (20 entries at most) takes the lock away
+        db.ClearDatasetDictionary()
         Dim file = NewFile()
         Dim locked, enc, prot As Boolean
         Assert.True(db.DoLock(file, 1))
