@@ -486,6 +486,7 @@ Partial Public Class JalvaNo
                             cfgDataSet.Tables.Add(DataTableTmp)
 
                             cfgDataSet.WriteXml(databaseFileName, System.Data.XmlWriteMode.WriteSchema)
+                            Result = True
 
                         End If
                     End If
