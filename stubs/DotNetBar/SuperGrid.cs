@@ -8,7 +8,7 @@ using System.Windows.Forms;
 
 namespace DevComponents.DotNetBar.SuperGrid
 {
-    public enum ColumnAutoSizeMode { NotSet, None, ColumnHeader, Fill }
+    public enum ColumnAutoSizeMode { NotSet, None, ColumnHeader, Fill, AllCells, AllCellsExceptHeader }
     public enum ColumnSortMode { None, Single, Multiple }
     /// <summary>The dialogs' default 0 reads as ascending (rows from bit 0 up, read back bottom up).</summary>
     public enum SortDirection { Ascending, Descending, None }
@@ -49,12 +49,12 @@ namespace DevComponents.DotNetBar.SuperGrid
         internal CellVisualStyles(Func<DataGridViewCellStyle> target) { Default = new CellVisualStyle { Target = target }; }
     }
 
-    public abstract class GridElement
+    public abstract partial class GridElement
     {
         public GridPanel GridPanel { get; internal set; }
     }
 
-    public class GridColumn : GridElement
+    public partial class GridColumn : GridElement
     {
         private string name, headerText;
         private bool visible = true, allowEdit = true;
@@ -99,18 +99,19 @@ namespace DevComponents.DotNetBar.SuperGrid
         }
     }
 
-    public class GridColumnCollection : List<GridColumn>
+    public partial class GridColumnCollection : List<GridColumn>
     {
         private readonly GridPanel panel;
         internal GridColumnCollection(GridPanel panel) { this.panel = panel; }
 
         public GridColumn this[string name] => Find(c => c.Name == name);
 
-        public new void Add(GridColumn column)
+        public new int Add(GridColumn column)
         {
             column.GridPanel = panel;
             base.Add(column);
             panel.Grid?.AddViewColumn(column);
+            return Count - 1;
         }
     }
 
@@ -134,7 +135,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         }
     }
 
-    public class GridCellCollection
+    public partial class GridCellCollection
     {
         private readonly GridRow row;
         internal GridCellCollection(GridRow row) { this.row = row; }
@@ -162,7 +163,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public GridContainer() { Rows = new GridItemsCollection(this); }
     }
 
-    public class GridRow : GridContainer
+    public partial class GridRow : GridContainer
     {
         public GridCellCollection Cells { get; }
         public int RowHeight { get; set; }
@@ -170,7 +171,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public GridRow() { Cells = new GridCellCollection(this); }
     }
 
-    public class GridItemsCollection : List<GridElement>
+    public class GridItemsCollection : Primitives.CustomCollection<GridElement>
     {
         private readonly GridContainer owner;
         internal GridItemsCollection(GridContainer owner) { this.owner = owner; }
@@ -188,7 +189,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         }
     }
 
-    public class GridPanel : GridContainer
+    public partial class GridPanel : GridContainer
     {
         internal SuperGridControl Grid;
         private readonly List<GridCell> selected = new List<GridCell>();

@@ -17,19 +17,19 @@ Public Module CymeTix
         ' This overload always shows the box without an icon.
         Icone = MessageBoxIcon.None
 
-        Filtered_Gestione_MsgBox = Gestione_MsgBox(CurrentForm, Title, Prompt, Buttons, Icone)
+        Filtered_Gestione_MsgBox = Dialogs.Gestione_MsgBox(CurrentForm, Title, Prompt, Buttons, Icone)
 
         extern_DialogIsActive = old_DialogIsActive
 
     End Function
 
-    Public Function Filtered_Gestione_MsgBox(ByVal CurrentForm As System.Windows.Forms.Form, ByRef extern_DialogIsActive As Boolean, ByVal ApplicationMenu As DataSet, ByVal CommonMenu As DataSet, ByVal LinguaSel As String, ByVal tipo As MsgBoxStyle, ByVal ID As Short, Optional ByVal Arg() As String = Nothing) As MsgBoxResult
+    Public Function Filtered_Gestione_MsgBox(ByVal CurrentForm As System.Windows.Forms.Form, ByRef extern_DialogIsActive As Boolean, ByVal ApplicationMenu As DataSet, ByVal CommonMenu As DataSet, ByVal LinguaSel As String, ByVal tipo As MsgBoxStyle, ByVal ID As Short, ByVal ParamArray Arg() As String) As MsgBoxResult
         Dim old_DialogIsActive As Boolean
         old_DialogIsActive = extern_DialogIsActive
         extern_DialogIsActive = True
 
         ' The box title is always the application title.
-        Filtered_Gestione_MsgBox = Gestione_MsgBox(CurrentForm, My.Application.Info.Title, ApplicationMenu, CommonMenu, LinguaSel, tipo, ID, Arg)
+        Filtered_Gestione_MsgBox = Dialogs.Gestione_MsgBox(CurrentForm, My.Application.Info.Title, ApplicationMenu, CommonMenu, LinguaSel, tipo, ID, Arg)
 
         extern_DialogIsActive = old_DialogIsActive
 
