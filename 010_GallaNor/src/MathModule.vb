@@ -37,6 +37,9 @@ Public Module MathModule
     Public Enum DirezioniCOnfronto
         DIREZIONE_MAGGIORE = 1
         DIREZIONE_MINORE = 2
+        ' The names TalvaLor's interpolation dialog uses.
+        maggiore = DIREZIONE_MAGGIORE
+        minore = DIREZIONE_MINORE
     End Enum
     Public Function ConfrontoTollerante(primoTermine As Double,
                                         DIREZIONE As DirezioniCOnfronto,

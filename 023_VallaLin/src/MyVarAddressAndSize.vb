@@ -35,10 +35,13 @@ Public Class MyVarAddressAndSize
             CustomSizes = New Integer(1) {}
         End Sub
 
-        Public ReadOnly Property FullAddressProperty(ByVal online As Boolean) As AddressS
+        Public Property FullAddressProperty(ByVal online As Boolean) As AddressS
             Get
                 Return Addresses(If(online, 1, 0))
             End Get
+            Set(value As AddressS)
+                Addresses(If(online, 1, 0)) = value
+            End Set
         End Property
 
         ''' <summary>The size of the variable as the device describes it.</summary>

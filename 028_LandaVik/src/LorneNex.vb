@@ -313,6 +313,20 @@ Public Module LorneNex
         MachineCalibration = SetupCalibration
         ApplicativeSoftware = NotACalibration
         free = MainCalibration
+        ' The names TalvaLor uses: the descriptor categories (Cal, Codi, Appl, Prot), the memory-map
+        ' categories it programs (APP the firmware, EEPROM the main calibration) and the file kinds
+        ' (Calibration/systemArea .TAB, Lrn .LRN, Ecf/software .ECF).
+        Cal = MainCalibration
+        Codi = LearnCalibration
+        Appl = SetupCalibration
+        Prot = CustomCalibration
+        APP = NotACalibration
+        EEPROM = MainCalibration
+        Calibration = MainCalibration
+        systemArea = MainCalibration
+        Lrn = LearnCalibration
+        Ecf = SetupCalibration
+        software = SetupCalibration
     End Enum
 
 #End Region
@@ -726,6 +740,11 @@ Public Module LorneNex
         ALTER_DEVICE = CanAlterDevice
         DO_NOT_ALTER_DEVICE = DoNotAlterDevice
         DeviceMfcEdit = DoNotAlterDevice
+        ' TalvaLor's and ECTServer's names: a reader that does not edit the device (Standard, Void)
+        ' or whose use is not known yet (Unknown) applies the formulas.
+        Standard = CanAlterDevice
+        Unknown = CanAlterDevice
+        Void = CanAlterDevice
 
     End Enum
 
@@ -757,6 +776,23 @@ Public Module LorneNex
         K_LineBidirectional = K_LINE_CODE
         ELVENO_BUS_OVER_K_LINE_STANDARD = K_LINE_CODE
         LineTypeServer = ETHERNET_LINE_CODE
+        ' TalvaLor's names: the lines it offers in the same order as VallaLin's line list (COM, USB,
+        ' ETH, CAN ISO FD; the query lines DISABLED, CAN_ISO, KLINE, CAN_ISO_FD; the limit readers'
+        ' SERIAL, DEBUGGER, CERTIFICATION, CANISOFD), the default line ([Nothing]) and the IDEFI
+        ' protocol's line, which is CAN.
+        SERIAL = CAN_LINE_CODE
+        DEBUGGER = K_LINE_CODE
+        CERTIFICATION = ETHERNET_LINE_CODE
+        CANISOFD = ISO_CAN_FD_LINE_CODE
+        cltCOM = CAN_LINE_CODE
+        cltUSB = K_LINE_CODE
+        cltETH = ETHERNET_LINE_CODE
+        cltCANISOFD = ISO_CAN_FD_LINE_CODE
+        DISABLED = CAN_LINE_CODE
+        CAN_ISO = ETHERNET_LINE_CODE
+        CAN_ISO_FD = ISO_CAN_FD_LINE_CODE
+        [Nothing] = CAN_LINE_CODE
+        IDEFI = CAN_LINE_CODE
 
     End Enum
 

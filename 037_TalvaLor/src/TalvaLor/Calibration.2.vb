@@ -172,7 +172,7 @@ Rileggi:
                             frm1.My_List.Columns().Item(0).Caption = ""
                             frm1.My_List.Columns().Item(1).Caption = "System"
 
-                            frm1.Text = GetMenuItem(_languageDataSet, "frmWinEditor", _languageCode, "CDFXSYSTEMOPTIONS")
+                            frm1.Text = GallaNor.EvneZa.GetMenuItem(_languageDataSet, "frmWinEditor", _languageCode, "CDFXSYSTEMOPTIONS")
 
                             For index_software_systems = 0 To xmlchild2.ChildNodes.Count - 1
 
@@ -479,11 +479,11 @@ trovato_nomevariabileincdfx:
             Dim nomelib As String = ""
             Select Case CDFXKeyFiled
                 Case KeyFieldEnum.FactoryName
-                    nomelib = GetMenuItem(_dictionaryDataSet, "Dictionary", _languageCode, "FactoryName")
+                    nomelib = GallaNor.EvneZa.GetMenuItem(_dictionaryDataSet, "Dictionary", _languageCode, "FactoryName")
                 Case KeyFieldEnum.DisplayName
-                    nomelib = GetMenuItem(_dictionaryDataSet, "Dictionary", _languageCode, "DisplayName")
+                    nomelib = GallaNor.EvneZa.GetMenuItem(_dictionaryDataSet, "Dictionary", _languageCode, "DisplayName")
                 Case KeyFieldEnum.ASAPName
-                    nomelib = GetMenuItem(_dictionaryDataSet, "Dictionary", _languageCode, "ASAPName")
+                    nomelib = GallaNor.EvneZa.GetMenuItem(_dictionaryDataSet, "Dictionary", _languageCode, "ASAPName")
             End Select
             Dim myStrings() As String = New String() {nomelib}
             ' This question ignores silent_mode and is always shown. Yes leads to choosing another

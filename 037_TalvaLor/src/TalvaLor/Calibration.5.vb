@@ -407,7 +407,7 @@ continuaqua:
         Dim erroreDisponibilita As Boolean
         ' Reads its own DataSet for the device. If the read fails the function returns False with
         ' no message.
-        If JalvaNoObj.MyRead_GENERAL_MACRO(_remoteDeviceManager, 1, CInt(_alterDeviceType), appoDB, NomeCompletoFileDeviceTarget, False, databaseIsEncrypted) Then
+        If JalvaNoObj.MyRead_GENERAL_MACRO(_remoteDeviceManager, 1, CInt(_alterDeviceType), appoDB, NomeCompletoFileDeviceTarget, False, databaseIsEncrypted, False) Then
 
             Dim PIECE_OF_CODE As String = ""
             Dim WriteMAC As Boolean

@@ -294,8 +294,8 @@ Partial Public Class Calibration
         If IN_BRISATIXCommObj Is Nothing Then
             ' Servers are discovered only when no communication object is passed. The first node
             ' found becomes the communication object, and an empty list makes the index 0 throw.
-            _serverNodeList = BRISATIXCommLibrary.BRISATIXCommunicationModule.GetIps(_debugFile)
-            _communication = _serverNodeList(0).BRISATIXCommObj
+            _serverNodeList = BRISATIXCommLibrary.ECTCommunicationModule.GetIps(_debugFile)
+            _communication = _serverNodeList(0).ECTCommObj
         Else
             ' A caller-supplied communication object gets an empty node list. Close then disposes
             ' only the nodes this instance found through GetIps, and the caller's object is left
@@ -415,7 +415,7 @@ Partial Public Class Calibration
     ''' In silent mode the answer is chosen from the style flags without showing anything. Otherwise
     ''' the box is shown through Gestione_MsgBox while _isDialogOpen is held True.
     ''' </summary>
-    Public Function Filtered_Gestione_MsgBox(silent_mode As Boolean, owner As Form, ApplicationMenu As DataSet, CommonMenu As DataSet, LinguaSel As String, MyStyle As MsgBoxStyle, ID As Short, Optional Arg As String() = Nothing) As MsgBoxResult
+    Public Function Filtered_Gestione_MsgBox(silent_mode As Boolean, owner As Form, ApplicationMenu As DataSet, CommonMenu As DataSet, LinguaSel As String, MyStyle As MsgBoxStyle, ID As Short, ParamArray Arg As String()) As MsgBoxResult
         If silent_mode Then
             If (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbOKOnly)) = Convert.ToInt32(vbOKOnly) Then
                 Return MsgBoxResult.Ok

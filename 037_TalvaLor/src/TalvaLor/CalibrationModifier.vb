@@ -532,9 +532,9 @@ Public Class CalibrationModifier
     ''' </summary>
     Private Function ChiediValore(ByVal owner As Form, ByVal nome As String, ByVal formato As String, ByVal unita As String,
                                   ByVal minimo As Double, ByVal massimo As Double, ByVal attuale As Double, ByRef annullato As Boolean) As String
-        Dim testo As String = GetMenuItem(_applicationMenu, "CalibrationModifier", _linguaSel, "INPUT_BOX_DESCRIPTION") & " " & nome & vbCrLf & vbCrLf &
-            GetMenuItem(_applicationMenu, "CalibrationModifier", _linguaSel, "INPUT_BOX_RANGE") & " (" & Trim(LandaVik.StringModule.FORMATTA_VALORE(minimo, formato)) & " ; " & Trim(LandaVik.StringModule.FORMATTA_VALORE(massimo, formato)) & ")" & vbCrLf & vbCrLf &
-            GetMenuItem(_applicationMenu, "CalibrationModifier", _linguaSel, "INPUT_BOX_UNIT") & " " & unita
+        Dim testo As String = GallaNor.EvneZa.GetMenuItem(_applicationMenu, "CalibrationModifier", _linguaSel, "INPUT_BOX_DESCRIPTION") & " " & nome & vbCrLf & vbCrLf &
+            GallaNor.EvneZa.GetMenuItem(_applicationMenu, "CalibrationModifier", _linguaSel, "INPUT_BOX_RANGE") & " (" & Trim(LandaVik.StringModule.FORMATTA_VALORE(minimo, formato)) & " ; " & Trim(LandaVik.StringModule.FORMATTA_VALORE(massimo, formato)) & ")" & vbCrLf & vbCrLf &
+            GallaNor.EvneZa.GetMenuItem(_applicationMenu, "CalibrationModifier", _linguaSel, "INPUT_BOX_UNIT") & " " & unita
         Return IxneLor.CustomInputBoxModule.CustomInputBox(owner, _applicationMenu, _linguaSel, testo, nome, "", Trim(LandaVik.StringModule.FORMATTA_VALORE(attuale, formato)), annullato)
     End Function
 

@@ -11,7 +11,7 @@ Public Module EvneZa
     Public Function GetCurrentLanguageIndexCode(ByRef telnerix As Integer) As Boolean ' in english or italian (language name e.g. eng, ita, to be retrieved by get current language name code)
 
         Try
-            If Not Integer.TryParse(RegistryUtilityModule.GetEvviFenRegistryValue(False, "Default Language", 0).ToString, telnerix) Then
+            If Not Integer.TryParse(RegistryUtilityModule.GetECTClientSettingRegistryValue(False, "Default Language", 0).ToString, telnerix) Then
                 telnerix = 0
             End If
 

@@ -64,7 +64,7 @@ Partial Public Class Programming
             aux_mess = StriZeri(CodiceInterfacciaCan, 5)
             aux_act = Trim(Year(Now))
             aux_pred = MeseInglese(Month(Now))
-            aux_test = StriZeri(Val(CStr(Day(Now))), 2)
+            aux_test = StriZeri(Val(CStr(DateAndTime.Day(Now))), 2)
             buf_in = 0
             Buffone2(buf_in) = ASCASCII(Mid(aux_mess, 1, 1))
             buf_in += 1

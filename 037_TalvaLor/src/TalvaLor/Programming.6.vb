@@ -58,7 +58,7 @@ Partial Public Class Programming
 
     End Function
 
-    Function Filtered_Gestione_MsgBox(ByVal owner As Form, ByVal ApplicationMenu As DataSet, ByVal CommonMenu As DataSet, ByVal LinguaSel As String, ByVal tipo As MsgBoxStyle, ByVal ID As Int16, Optional ByVal Arg As String() = Nothing) As MsgBoxResult
+    Function Filtered_Gestione_MsgBox(ByVal owner As Form, ByVal ApplicationMenu As DataSet, ByVal CommonMenu As DataSet, ByVal LinguaSel As String, ByVal tipo As MsgBoxStyle, ByVal ID As Int16, ByVal ParamArray Arg As String()) As MsgBoxResult
 
         ' Same save-and-restore of _dialogActive as in the overload above.
         Dim savedDialogActive As Boolean = _dialogActive
@@ -311,7 +311,7 @@ Partial Public Class Programming
             If Not CalibrationStartAddress.IsOK Then
 
                 If silent = False Then
-                    _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_FirstCalibration_Address", LanguageCode, Nothing), False)
+                    _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, GallaNor.EvneZa.VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_FirstCalibration_Address", LanguageCode, Nothing), False)
                 End If
 
                 Return MEMORYINTERFACEERRORS_enum.UnableToGetPasswordAddress
@@ -357,7 +357,7 @@ Partial Public Class Programming
 
                         If silent = False Then
 
-                            _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_SelectedCalibration_Address", LanguageCode, Nothing), False)
+                            _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, GallaNor.EvneZa.VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_SelectedCalibration_Address", LanguageCode, Nothing), False)
                         End If
 
                         Return MEMORYINTERFACEERRORS_enum.UnableToGetCalibrationAddress
@@ -395,7 +395,7 @@ Partial Public Class Programming
 
                     If silent = False Then
 
-                        _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_CalibrationSize", LanguageCode, Nothing), False)
+                        _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, GallaNor.EvneZa.VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_CalibrationSize", LanguageCode, Nothing), False)
                     End If
 
                     Return MEMORYINTERFACEERRORS_enum.UnableToGetCalibrationSize
@@ -423,7 +423,7 @@ Partial Public Class Programming
 
                         If silent = False Then
 
-                            _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_ReadableCalibration", LanguageCode, Nothing), False)
+                            _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, GallaNor.EvneZa.VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_ReadableCalibration", LanguageCode, Nothing), False)
                         End If
 
                         Return MEMORYINTERFACEERRORS_enum.UnableToAccessProtectedCalibrationMemoryArea
@@ -505,7 +505,7 @@ Partial Public Class Programming
 
                 If silent = False Then
 
-                    _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_SelectedCalibration_Address", LanguageCode, Nothing), False)
+                    _communication.MessaggioProblemaComunicazione(DeviceID, _commonMenu, CommErrorCode, GallaNor.EvneZa.VoceDiDatabaseMenu(_commonMenu, "CommunicationErrorMessages", "DETAILED_ERROR_SelectedCalibration_Address", LanguageCode, Nothing), False)
                 End If
 
                 Return MEMORYINTERFACEERRORS_enum.UnableToGetCalibrationAddress

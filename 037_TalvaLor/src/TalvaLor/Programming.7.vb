@@ -292,7 +292,7 @@ Partial Public Class Programming
                 Dim AlreadyScaledCommandAddressEth As Long = -1
                 ' Whether the reset address counts as specified depends on the area name returned
                 ' here. IndirizzoPuntatoReset is unsigned, so its >= 0 test always holds.
-                LandaVik.BRISATIXDeviceFunctions.GetOfflineAddressFromContent(ComandoResetAsIndirizzoContenuto_Di_Controllo, NomeAreaIndirizzoReset, IndirizzoPuntatoReset, AlreadyScaledCommandAddressEth)
+                LandaVik.ECTDeviceFunctions.GetOfflineAddressFromContent(ComandoResetAsIndirizzoContenuto_Di_Controllo, NomeAreaIndirizzoReset, IndirizzoPuntatoReset, AlreadyScaledCommandAddressEth)
 
                 'controllo che l'indirizzo del comando reset sia specificato
                 ResetAddressSpecified = (Not NomeAreaIndirizzoReset = "") And (IndirizzoPuntatoReset >= 0)
