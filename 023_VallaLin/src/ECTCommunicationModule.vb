@@ -45,7 +45,7 @@ Public Module ECTCommunicationModule
 
     Public Structure ID11BIT_NAMED_DeviceVarLocation
         Public Devicename As String
-        Public SharedLocation As ID11BIT_SHARED_DeviceVarLocation
+        Public DLV As ID11BIT_SHARED_DeviceVarLocation
     End Structure
 
     Public Structure ID11BIT_SHARED_DeviceShortInfoExtended

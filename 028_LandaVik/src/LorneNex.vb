@@ -778,8 +778,9 @@ Public Module LorneNex
         LineTypeServer = ETHERNET_LINE_CODE
         ' TalvaLor's names: the lines it offers in the same order as VallaLin's line list (COM, USB,
         ' ETH, CAN ISO FD; the query lines DISABLED, CAN_ISO, KLINE, CAN_ISO_FD; the limit readers'
-        ' SERIAL, DEBUGGER, CERTIFICATION, CANISOFD), the default line ([Nothing]) and the IDEFI
-        ' protocol's line, which is CAN.
+        ' SERIAL, DEBUGGER, CERTIFICATION, CANISOFD), the default line ([Nothing]), the high-speed
+        ' line (CAN, whose device ids are kept divided by 8) and the IDEFI protocol's line (K-line,
+        ' whose ids are kept whole).
         SERIAL = CAN_LINE_CODE
         DEBUGGER = K_LINE_CODE
         CERTIFICATION = ETHERNET_LINE_CODE
@@ -792,7 +793,8 @@ Public Module LorneNex
         CAN_ISO = ETHERNET_LINE_CODE
         CAN_ISO_FD = ISO_CAN_FD_LINE_CODE
         [Nothing] = CAN_LINE_CODE
-        IDEFI = CAN_LINE_CODE
+        HighSpeed = CAN_LINE_CODE
+        IDEFI = K_LINE_CODE
 
     End Enum
 
