@@ -12,8 +12,11 @@ export MONO_IOMAP=all
 
 [ -f "$bin/ECTMainMenu.exe" ] || dotnet build ECT.sln -c Release -nologo -v q -clp:ErrorsOnly || exit 1
 
-# The data folders an installer lays down next to the programs.
-mkdir -p "$install/User" "$install/Device" "$install/Workspace" "$install/lang" "$install/Doc"
+# The data folders an installer lays down next to the programs. The code names USER and DEVICE in
+# either case (one folder each on Windows): the other spelling is a link.
+mkdir -p "$install/USER" "$install/DEVICE" "$install/Workspace" "$install/lang" "$install/Doc"
+[ -e "$install/User" ] || ln -s USER "$install/User"
+[ -e "$install/Device" ] || ln -s DEVICE "$install/Device"
 
 # Mono keeps the registry in files (HKLM in /etc/mono/registry, HKCU in ~/.mono/registry). The
 # installer's values: the install folder, its language (1033 English, 1040 Italian), the
@@ -28,6 +31,12 @@ var c = @"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommServer";
 Microsoft.Win32.Registry.SetValue(c, "Class", "ECServer");
 Microsoft.Win32.Registry.SetValue(c, "WinName", "ECServer TCP/IP");
 Microsoft.Win32.Registry.SetValue(c, "FileName", "'"$bin"'/EcbClientDLL.so");
+' || exit 1
+
+# The data folder is a machine-wide setting of the suite (kept by LandaVik.Folders, moved from the
+# settings dialog); one that no longer exists (no USER folder) is set back to the install folder.
+csharp -r:"$bin/LandaVik.dll" -e '
+if (!System.IO.Directory.Exists(System.IO.Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT(""), "USER"))) LandaVik.Folders.SET_Directory_Data_ECT("'"$install"'");
 ' || exit 1
 
 # The database service: the programs ask for it at ipc://TELLARODbServiceIPCPort/...

@@ -51,10 +51,11 @@ namespace DevComponents.DotNetBar
         public static void Show(Control parent, string message, Image image, int timeoutInterval, eToastGlowColor glowColor, eToastPosition position)
         {
             var toast = new Form { FormBorderStyle = FormBorderStyle.None, ShowInTaskbar = false, TopMost = true, StartPosition = FormStartPosition.Manual,
-                                   BackColor = ToastBackColor, ForeColor = ToastForeColor, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink };
+                                   BackColor = ToastBackColor, ForeColor = ToastForeColor };
             if (ToastFont != null) toast.Font = ToastFont;
             var label = new Label { Text = message, Image = image, ImageAlign = ContentAlignment.MiddleLeft, TextAlign = ContentAlignment.MiddleRight, AutoSize = true, Padding = new Padding(image == null ? 8 : image.Width + 8, 8, 8, 8) };
             toast.Controls.Add(label);
+            toast.ClientSize = label.PreferredSize;
             toast.Show(parent != null && parent.TopLevelControl is Form owner ? owner : null);
             Rectangle area = parent != null ? parent.RectangleToScreen(parent.ClientRectangle) : Screen.PrimaryScreen.WorkingArea;
             int col = (int)position % 3, row = (int)position / 3;

@@ -56,7 +56,6 @@ namespace DevComponents.DotNetBar
             {
                 form.Text = info.Title; form.TopMost = info.TopMost; form.FormBorderStyle = FormBorderStyle.FixedDialog;
                 form.StartPosition = FormStartPosition.CenterScreen; form.MinimizeBox = false; form.MaximizeBox = false;
-                form.AutoSize = true; form.AutoSizeMode = AutoSizeMode.GrowAndShrink;
                 if (info.DialogColor == eTaskDialogBackgroundColor.Red) form.BackColor = Color.MistyRose;
                 var layout = new FlowLayoutPanel { FlowDirection = FlowDirection.TopDown, AutoSize = true, Padding = new Padding(10) };
                 var icon = IconOf(info.TaskDialogIcon);
@@ -83,6 +82,8 @@ namespace DevComponents.DotNetBar
                 layout.Controls.Add(row);
                 if (!string.IsNullOrEmpty(info.FooterText)) layout.Controls.Add(new Label { Text = info.FooterText, AutoSize = true });
                 form.Controls.Add(layout);
+                // Sized once to its content (a self-sizing dialog lays itself out without end under Mono's X11 driver).
+                form.ClientSize = layout.PreferredSize;
                 form.ShowDialog(owner);
             }
             return result;

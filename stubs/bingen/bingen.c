@@ -79,3 +79,10 @@ void binaryGenerator_getErrorMsg(short errorCode, char *errorMsg, short errorMsg
     memcpy(errorMsg, text, (size_t)n);
     errorMsg[n] = '\0';
 }
+
+/* The library's file-based entry point: the programs only check that it is there (VallaLin's
+ * DllVerify at the main menu's start) and generate from buffers (binaryGeneratorBufferV4). */
+short binaryGenerator(void)
+{
+    return BG_PARAMETERS;
+}

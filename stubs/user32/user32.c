@@ -67,3 +67,9 @@ int SystemParametersInfoA(unsigned int action, unsigned int param, void *pvParam
 unsigned int GetDpiForSystem(void) { return 96; }
 int ExitWindowsEx(unsigned int flags, unsigned int reason) { return 0; }
 int SetProcessDPIAware(void) { return 1; }
+
+/* TorriRix.WindowInfo: there are no top-level windows to enumerate (the callback is never called)
+ * and no window has a title. */
+int EnumWindows(void *enumProc, intptr_t lParam) { return 1; }
+int GetWindowTextW(void *hwnd, uint16_t *buffer, int max) { if (buffer && max > 0) buffer[0] = 0; return 0; }
+int GetWindowTextLengthW(void *hwnd) { return 0; }

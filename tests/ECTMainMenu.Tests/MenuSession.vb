@@ -12,6 +12,7 @@ Public Class MenuSession
     Public Shared Install As String
     Public Shared Data As String
     Private ReadOnly agentsBefore As Integer()
+    Private ReadOnly dataBefore As String
 
     Public Sub New()
         Dim dir = Path.GetDirectoryName(GetType(MenuSession).Assembly.Location)
@@ -26,6 +27,8 @@ Public Class MenuSession
         Directory.CreateDirectory(Path.Combine(Data, "DEVICE"))
         Process.Start("ln", $"-s USER {Data}/User").WaitForExit()
         Process.Start("ln", $"-s DEVICE {Data}/Device").WaitForExit()
+        ' The data folder is a machine-wide setting: it is put back at the end.
+        dataBefore = LandaVik.Folders.GET_Directory_Data_ECT("")
         LandaVik.Folders.SET_Directory_Data_ECT(Data)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Data, "config"))
         agentsBefore = RunningAgents()
@@ -47,6 +50,7 @@ Public Class MenuSession
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        LandaVik.Folders.SET_Directory_Data_ECT(dataBefore)
         MainMenuStartup.Agent32Launcher.EndRemoting()
         For Each started In RunningAgents().Except(agentsBefore)
             Process.GetProcessById(started).Kill()

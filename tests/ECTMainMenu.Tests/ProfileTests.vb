@@ -8,18 +8,24 @@ Public Class ProfileTests
     End Function
 
     <Fact>
-    Public Sub CreatedProfileIsExportedAndImportedBack()
+    Public Sub CreatedProfileIsExportedWithItsWorkspaceAndImportedBack()
         Using manager As New ProfileManager.ProfileManagerForm
             manager.CreateProfile("RIG1")
         End Using
-        Assert.True(File.Exists(Path.Combine(ProfileFolder("RIG1"), "RIG1.PDBX")))
+        Assert.True(UserProfiles.ProfileManager2.SelectProfile("RIG1"))
+        Dim workspace = Path.Combine(LandaVik.Folders.GetWorkspaceDirectory(""), "rig1.XML")
+        WorkspaceManagement.WorkspaceManager.WriteWorkspace(workspace)
+        Dim profile = Path.Combine(ProfileFolder("RIG1"), "RIG1.PDBX")
+        Dim saved = File.ReadAllBytes(profile)
         Dim archive = Path.Combine(MenuSession.Data, "RIG1.XIP")
         MainMenuStartup.LoadProfileAndDevices("RIG1", archive, True)
         Assert.True(File.Exists(archive))
 
         Directory.Delete(ProfileFolder("RIG1"), True)
+        File.Delete(workspace)
         MainMenuStartup.ImportProfileArchive(archive, False, True)
-        Assert.True(File.Exists(Path.Combine(ProfileFolder("RIG1"), "RIG1.PDBX")))
+        Assert.Equal(saved, File.ReadAllBytes(profile))
+        Assert.True(File.Exists(workspace))
     End Sub
 
 End Class

@@ -907,9 +907,9 @@ Namespace EcuMainMenuApp
             For j = 0 To profileList.Items.Count - 1
                 Dim StrSingolaRiga = profileList.Items(j).ToString
 
-                Dim CartellaExtraFiles As String = IO.Path.Combine(LandaVik.Folders.Directory_Workspaces_ECT(), StrSingolaRiga)
+                Dim CartellaExtraFiles As String = LandaVik.Folders.Directory_Workspaces_ECT() & "\" & StrSingolaRiga
                 ' Workspace entries are added without an existence check or a duplicate check.
-                ProfilePathList.Add(UCase(CartellaExtraFiles))
+                ProfilePathList.Add(CartellaExtraFiles)
             Next
 
             If File_Missing.Count > 0 Then
