@@ -11,6 +11,7 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 projects=("$@")
 [ ${#projects[@]} -gt 0 ] || projects=($(ls -d tests/*.Tests | xargs -n1 basename))
 passed=0; failed=0
+rm -rf tests/results
 mkdir -p tests/results/home
 # The tests keep the registry (machine and user) and the user's folders inside this checkout.
 export MONO_REGISTRY_PATH="$PWD/tests/results/registry"

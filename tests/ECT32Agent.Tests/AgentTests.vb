@@ -20,7 +20,7 @@ Public Class AgentFixture
             dir = Path.GetDirectoryName(dir)
         End While
         Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", Path.Combine(dir, "install"))
-        LandaVik.RegistryUtilityModule.SalvaIPClientInRegistro("127.0.0.1")
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
         agentsBefore = RunningAgents()
         Dim startedAgent As IRemotable32AgentInterface = Nothing
         Assert.True(ECT32AgentLibrary.Inizializzazione32AgentRemoting(starter, startedAgent))
