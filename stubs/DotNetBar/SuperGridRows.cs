@@ -85,13 +85,15 @@ namespace DevComponents.DotNetBar.SuperGrid
         public ColumnAutoSizeMode ColumnAutoSizeMode { get; set; }
         public GridRow ActiveRow { get; private set; }
 
+        /// <summary>A hidden row can be neither the active row nor selected.</summary>
         public void SetActiveRow(GridRow row)
         {
+            if (row != null && !row.Visible) return;
             ActiveRow = row;
-            if (row != null && row.Visible && row.Cells.Count > 0) SetActiveCell(row.Cells.First(c => c.GridColumn.Visible));
+            if (row != null && row.Cells.Count > 0) SetActiveCell(row.Cells.First(c => c.GridColumn.Visible));
         }
 
-        public void Select(GridRow row) { row.IsSelected = true; }
+        public void Select(GridRow row) { if (row.Visible) row.IsSelected = true; }
 
         /// <summary>Selects (or clears) the rows startRow to startRow + rowCount - 1.</summary>
         public void SetSelectedCells(int startRow, int startColumn, int rowCount, int columnCount, bool selected)
