@@ -132,6 +132,38 @@ Public Class DeviceDatabaseTests
     End Sub
 
     <Fact>
+    Public Sub LegacyDdbDeviceIsConvertedToXmlAndListed()
+        Dim sv = NewSession()
+        Dim folder = Path.Combine(Folders.GET_Directory_Data_ECT("DEVICE"), "OLDECU.DEV")
+        Directory.CreateDirectory(folder)
+        ' a text table database as older versions kept a device: TabCan (built in), CAN_Id, Channels
+        Dim ddb As New LorneDor.EFITBaseNET
+        Assert.True(ddb.ELVENODtbLoad(""))
+        ddb.ELVENODtbSetDatabaseFileName(Path.Combine(folder, "OLDECU.DDB"))
+        ddb.ELVENODtbSetActiveTable("TabCan")
+        ddb.ELVENODtbTableRecordsPointerOut = 1
+        ddb("Descrizione") = "Old ECU"
+        For Each table In {"CAN_Id|ToEcu_App_CAN_Id|0x7e0", "Channels|FactoryName|rpm"}
+            Dim parts = table.Split("|"c)
+            ddb.ELVENODtbAddTable(parts(0))
+            ddb.ELVENODtbSetActiveTable(parts(0))
+            ddb.ELVENODtbTableAddField(parts(1), 10, 20)
+            ddb.ELVENODtbTableRecordsPointerOut = 1
+            ddb(parts(1)) = parts(2)
+        Next
+        ddb.ELVENODtbTableAddField("Type", 4)
+        ddb.ELVENODtbSave()
+
+        sv.JalvaNoObj.LoadDeviceListDataTableFromFileAndAddMultiDevice(sv.MyRemotableDatabaseManagementInterfaceObj, sv.MyRemotable32AgentInterfaceObj, LorneNex.AlterDeviceEnum.DeviceMfcEdit, "ECTDbClassLibrary.Tests", False, False, False)
+        Assert.True(File.Exists(Path.Combine(folder, "OLDECU.XML")))
+        Dim index = sv.JalvaNoObj.GetDevice_DeviceIndex_FromDeviceIDInAnyForm("OLDECU")
+        Assert.Equal("Old ECU", sv.JalvaNoObj.GetDevice_Description(index))
+        Dim device = New ECTDevice(sv, False, index)
+        Assert.Equal("rpm", device.DeviceDataSet.Tables("Channels").Rows(0)("FactoryName"))
+        Assert.True(device.DeviceDataSet.Tables.Contains("MemoryMap"))
+    End Sub
+
+    <Fact>
     Public Sub DeviceDatabaseIsReadChangedAndSaved()
         Dim sv = NewSession()
         WriteDevice(sv, "ENGINE", OldLayoutDevice())

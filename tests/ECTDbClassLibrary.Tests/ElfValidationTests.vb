@@ -55,6 +55,10 @@ Public Class ElfValidationTests
         ' the identification string found in the ELF becomes the description of the device
         Assert.Equal("ENG-1.0", device.DeviceDataSet.Tables("ELFData").Rows(0)("ELFIDStringValue"))
         Assert.Equal("ENG-1.0", sv.JalvaNoObj.GetDevice_Description(device.IndiceDevice))
+        ' without user interaction the corrected database is saved
+        DeviceSession.Server.ClearDatasetDictionary()
+        Dim saved = DeviceDatabaseTests.OpenDevice(sv, "ENGINE")
+        Assert.Equal(CStr(rpm("Address")), CStr(saved.DeviceDataSet.Tables("Channels").Rows(0)("Address")))
     End Sub
 
 End Class
