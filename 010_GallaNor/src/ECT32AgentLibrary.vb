@@ -5,7 +5,7 @@
 Public Module ECT32AgentLibrary
 
     Private Const AgentProcessName As String = "ECT32Agent"
-    Private Const AgentStartTimeoutms As Integer = 10000
+    Private Const AgentStartTimeoutms As Integer = 30000
 
     ''' <summary>
     ''' Starts the agent when it does not run yet, then connects to it: starter and agent are set. True
