@@ -1016,11 +1016,11 @@ Public Class ECT
 
         Dim deviceKey As String = devicesXml.GetDevice_DeviceKeyWITHMultipleID_FromDeviceIDInAnyForm(deviceName)
         Dim multiDeviceId As String = devicesXml.ExtractMultiDeviceID(deviceKey)
-        Dim devicePath As String = devicesXml.GetDevice_FullPath_InFullForm_WihELF_FromDeviceIndex(deviceIndex).ToUpper.Trim
+        Dim devicePath As String = devicesXml.GetDevice_FullPath_InFullForm_WihELF_FromDeviceIndex(deviceIndex).Trim
         Dim fullDevicePath As String
 
         If multiDeviceId <> "" Then
-            fullDevicePath = devicesXml.InsertMultiDeviceId(devicePath, multiDeviceId).ToUpper.Trim
+            fullDevicePath = devicesXml.InsertMultiDeviceId(devicePath, multiDeviceId).Trim
         Else
             fullDevicePath = devicePath
         End If
