@@ -49,3 +49,9 @@ intptr_t SendMessageTimeoutA(void *hwnd, int msg, intptr_t wParam, intptr_t lPar
 /* IxneLor (036): no monitor is found for a window, and a window's z-order is not changed. */
 void *MonitorFromWindow(void *hwnd, unsigned int flags) { return NULL; }
 int SetWindowPos(void *hwnd, void *after, int x, int y, int cx, int cy, unsigned int flags) { return 0; }
+
+/* TalvaLor's programmer: no window exists (IsWindow 0), a posted message reaches nobody (0), no key is
+   held down (GetKeyState 0). */
+int IsWindow(void *hwnd) { return 0; }
+intptr_t PostMessageA(void *hwnd, int msg, int wParam, int lParam) { return 0; }
+short GetKeyState(int key) { return 0; }

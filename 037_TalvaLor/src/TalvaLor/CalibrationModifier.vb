@@ -39,23 +39,16 @@ Public Class CalibrationModifier
     Private Const TENTATIVI_PAROLA As Integer = 3
     Private Const ID_INPUTBOX_PAROLA As Short = 1
 
-    Private ReadOnly _remoteDeviceManager As RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface
-    Private ReadOnly _remoteAgent As Remotable32AgentInterface.IRemotable32AgentInterface
-    Private ReadOnly _windowName As String
-    Private ReadOnly _clientID As Integer
     Private ReadOnly _passwordComuni As New Dictionary(Of String, String)
 
     Private _finestra As Integer
     Private _info As CalibrationInfoType
     Private _modifiche As ModifiedByteInfo()
     Private _comm As VallaLin.SyneBex
-    Private _devicesXml As ECTDbClassLibrary.JalvaNo
-    Private _editor As Control
     Private _oggetto As OggettoDescrittoreClass
     Private _applicationMenu As DataSet
     Private _commonMenu As DataSet
     Private _linguaSel As String
-    Private _indiceLingua As Integer
     Private _contenuto As ContenutoArray
     Private _tabella As Byte()
     Private _modificato As Boolean
@@ -66,21 +59,20 @@ Public Class CalibrationModifier
     Private _primaColonna As Integer
     Private _righe As Integer
     Private _colonne As Integer
-    Private _bpModificabili As Boolean
-    Private _passo As Integer
-    Private _passaggio As PassaggioDatiEditazioneCalibrazione
 
+    ''' <summary>
+    ''' The database manager, the agent, the calling tool's window name and its client id are the
+    ''' tool's session; the editing needs none of them.
+    ''' </summary>
     Public Sub New(ByVal in_RemoteDeviceManager As RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface, ByVal in_RemoteAgent As Remotable32AgentInterface.IRemotable32AgentInterface, ByVal in_WindowName As String, ByVal in_ClientID As Integer)
-        _remoteDeviceManager = in_RemoteDeviceManager
-        _remoteAgent = in_RemoteAgent
-        _windowName = in_WindowName
-        _clientID = in_ClientID
         _modifiche = New ModifiedByteInfo() {}
         _tabella = New Byte() {}
     End Sub
 
     ''' <summary>
-    ''' Loads the table to edit. The rows and columns from primaRiga/primaColonna up to righe/colonne
+    ''' Loads the table to edit (the device list, the editing control, the language index, the
+    ''' breakpoint flag, the step size and the session data are the grids' own and not needed here).
+    ''' The rows and columns from primaRiga/primaColonna up to righe/colonne
     ''' are the window RIMETTI_VALORI_DI_DEFAULT_ARRAY_IN_SELEZIONE restores; selettorePasso and
     ''' moltiplicatorePasso are the key state of the + and - steps (12 = Shift, then the acceleration).
     ''' </summary>
@@ -96,13 +88,10 @@ Public Class CalibrationModifier
         _info = info
         _modifiche = If(modifiche, New ModifiedByteInfo() {})
         _comm = comm
-        _devicesXml = devicesXml
-        _editor = editor
         _oggetto = oggetto
         _applicationMenu = applicationMenu
         _commonMenu = commonMenu
         _linguaSel = linguaSel
-        _indiceLingua = indiceLingua
         _contenuto = contenuto
         _tabella = If(tabella, New Byte() {})
         _modificato = modificato
@@ -113,9 +102,6 @@ Public Class CalibrationModifier
         _primaColonna = primaColonna
         _righe = righe
         _colonne = colonne
-        _bpModificabili = bpModificabili
-        _passo = passo
-        _passaggio = passaggio
     End Sub
 
     ''' <summary>
