@@ -37,9 +37,10 @@ Public Module MathModule
     Public Enum DirezioniCOnfronto
         DIREZIONE_MAGGIORE = 1
         DIREZIONE_MINORE = 2
-        ' The names TalvaLor's interpolation dialog uses.
-        maggiore = DIREZIONE_MAGGIORE
-        minore = DIREZIONE_MINORE
+        ' The names TalvaLor's interpolation dialog uses, which say how the second term stands to the
+        ' first: maggiore, the limit is above the value (value below the minimum); minore, below it.
+        maggiore = DIREZIONE_MINORE
+        minore = DIREZIONE_MAGGIORE
     End Enum
     Public Function ConfrontoTollerante(primoTermine As Double,
                                         DIREZIONE As DirezioniCOnfronto,

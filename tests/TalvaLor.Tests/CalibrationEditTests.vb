@@ -45,12 +45,12 @@ Public Class CalibrationEditTests
         Return New OggettoDescrittoreClass With {.Bp1Count = 3, .Bp2Count = 2, .BytesSingolaVar = 2, .tipondim = 2, .IncrementoIngBase = 50}
     End Function
 
-    Private Shared Function Load(modifier As CalibrationModifier, comm As SyneBex, content As ContenutoArray, table As Byte(), Optional stepSelector As Integer = 0, Optional acceleration As Integer = 1) As CalibrationInfoType
+    Private Shared Function Load(modifier As CalibrationModifier, comm As SyneBex, content As ContenutoArray, table As Byte(), Optional stepSelector As Integer = 0, Optional acceleration As Integer = 1, Optional menu As DataSet = Nothing) As CalibrationInfoType
         Dim info As New CalibrationInfoType With {.Devicename = Device, .DD_PageSize = 8}
         info.IndirizzoAssolutoInizioTabSelezionata.SetAddress(TableAddress)
         Dim changes As ModifiedByteInfo() = {}
         Dim modified As Boolean
-        modifier.InizializzaDati(0, info, changes, comm, Nothing, Nothing, Map(), Nothing, Nothing, "L1", 0, content, table, modified, True,
+        modifier.InizializzaDati(0, info, changes, comm, Nothing, Nothing, Map(), menu, menu, "L1", 0, content, table, modified, True,
                                  stepSelector, acceleration, 1, 1, 2, 3, False, 0, Nothing)
         Return info
     End Function
@@ -129,5 +129,21 @@ Public Class CalibrationEditTests
         Dim expected = TableBytes()
         Assert.Equal(expected, table)
         Assert.All(changes, Sub(m) Assert.Equal(m.valueBefore, expected(m.offset)))
+    End Sub
+
+    <Fact>
+    Public Sub InterpolationAskedInTheDialogFillsTheRow()
+        Dim modifier As New CalibrationModifier(Nothing, Nothing, "TalvaLor.Tests", 2)
+        Dim table = TableBytes()
+        Dim content = GridFrom(table)
+        Load(modifier, Nothing, content, table, menu:=DialogDriver.Menu("frmInterpInputBox", {"Prompt", "", "", ""}))
+        ' The dialog offers the corner values 1 and 3; the second becomes 31, and the row follows the
+        ' BP1 values 10, 20, 40.
+        DialogDriver.WhenShown(Function(c) c.Name = "TestoRC2", Sub(c)
+                                                                c.Text = "31"
+                                                                CType(DialogDriver.AllControls(c.FindForm()).First(Function(b) b.Name = "_comandi_0"), Button).PerformClick()
+                                                            End Sub)
+        Assert.True(Edit(modifier, 1, {(1, 1), (1, 2), (1, 3)}, bp1:={10, 20, 40}))
+        Assert.Equal({1, 11, 31}, {1, 2, 3}.Select(Function(c) content.Vettore_visualizzato(0, 1, c)).ToArray())
     End Sub
 End Class
