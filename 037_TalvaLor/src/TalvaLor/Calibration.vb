@@ -22,7 +22,7 @@ Partial Public Class Calibration
     Private _remotable32Agent As Remotable32AgentInterface.IRemotable32AgentInterface
     Public JalvaNoObj As BRISATIXDbClassLibrary.JalvaNo
 #Region "Properties"
-    Public ReadOnly Property BRISATIXCommObj As BRISATIXCommLibrary.SyneBex
+    Public ReadOnly Property ECTCommObj As BRISATIXCommLibrary.SyneBex
         Get
             Return _communication
         End Get
