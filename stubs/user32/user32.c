@@ -50,11 +50,10 @@ intptr_t SendMessageTimeoutA(void *hwnd, int msg, intptr_t wParam, intptr_t lPar
 void *MonitorFromWindow(void *hwnd, unsigned int flags) { return NULL; }
 int SetWindowPos(void *hwnd, void *after, int x, int y, int cx, int cy, unsigned int flags) { return 0; }
 
-/* The main menu (039): no key is down, no window is in the foreground, a window has no scroll bar,
+/* The main menu (039): no key is down (GetKeyState as for TalvaLor), no window is in the foreground, a window has no scroll bar,
  * the screen is at 96 dpi, system parameters and shutting Windows down are refused, and marking the
  * process DPI aware succeeds (there is no scaling to turn off). */
 short GetAsyncKeyState(int key) { return 0; }
-short GetKeyState(int key) { return 0; }
 void *GetForegroundWindow(void) { return NULL; }
 int GetScrollRange(void *hwnd, int bar, int *minPos, int *maxPos)
 {
@@ -73,3 +72,9 @@ int SetProcessDPIAware(void) { return 1; }
 int EnumWindows(void *enumProc, intptr_t lParam) { return 1; }
 int GetWindowTextW(void *hwnd, uint16_t *buffer, int max) { if (buffer && max > 0) buffer[0] = 0; return 0; }
 int GetWindowTextLengthW(void *hwnd) { return 0; }
+
+/* TalvaLor's programmer: no window exists (IsWindow 0), a posted message reaches nobody (0), no key is
+   held down (GetKeyState 0). */
+int IsWindow(void *hwnd) { return 0; }
+intptr_t PostMessageA(void *hwnd, int msg, int wParam, int lParam) { return 0; }
+short GetKeyState(int key) { return 0; }
