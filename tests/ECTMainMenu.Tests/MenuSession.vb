@@ -36,7 +36,7 @@ Public Class MenuSession
         Assert.True(ECTDbClassLibrary.ECTDatabaseServerCode.SearchForDatabaseServerAndSetALocalOneIfMissing(False, True, MainMenuStartup.DeviceManagementLauncher, MainMenuStartup.DeviceManagementService))
         MainMenuStartup.GeneralSettings = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "ECTMainMenu")
         MainMenuStartup.DevicesXmlStore = New ECTDbClassLibrary.JalvaNo()
-        LandaVik.RegistryUtilityModule.SalvaIPClientInRegistro("127.0.0.1")
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
         MainMenuStartup.ServerNodes = VallaLin.ECTCommunicationModule.GetIps(False)
         MainMenuStartup.FreezeRayName = ""
         MainMenuStartup.MainDirTempFile = Data & "\maindir.tmp"

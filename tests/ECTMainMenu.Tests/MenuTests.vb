@@ -38,7 +38,7 @@ Public Class MenuTests
             Menu.RunMenuCommand(87)
             Menu.RunMenuCommand(87)
             Dim watch = Stopwatch.StartNew()
-            While Not File.Exists(args) AndAlso watch.ElapsedMilliseconds < 5000
+            While (Not File.Exists(args) OrElse New FileInfo(args).Length = 0) AndAlso watch.ElapsedMilliseconds < 5000
                 Threading.Thread.Sleep(100)
             End While
             Assert.Equal({"/ONLINE /LA"}, File.ReadAllLines(args))
@@ -94,6 +94,17 @@ Public Class MenuTests
             CalibrationEditing.CalibrationEditRegistry.ChangeBatches.Clear()
             handler.Dispose()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub BarSpansTheWidthOfItsScreen()
+        Using bar As New MainMenu.MainMenuForm
+            bar.Show()
+            For i = 1 To 20
+                Application.DoEvents()
+            Next
+            Assert.Equal(Screen.FromControl(bar).WorkingArea.Width, bar.Width)
+        End Using
     End Sub
 
 End Class
