@@ -31,8 +31,11 @@ Public Class AgentFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         Agent.DisconnectFromCommunicationServer()
         starter.EndRemoting()
+        ' the agent is gone (its IPC socket closed) before the next test project starts its own
         For Each started In RunningAgents().Except(agentsBefore)
-            Process.GetProcessById(started).Kill()
+            Dim p = Process.GetProcessById(started)
+            p.Kill()
+            p.WaitForExit()
         Next
     End Sub
 

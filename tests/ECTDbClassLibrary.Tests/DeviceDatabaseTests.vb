@@ -25,7 +25,9 @@ Public Class DeviceSession
     Public Sub Dispose() Implements IDisposable.Dispose
         agentStarter.EndRemoting()
         For Each started In RunningAgents().Except(agentsBefore)
-            Process.GetProcessById(started).Kill()
+            Dim p = Process.GetProcessById(started)
+            p.Kill()
+            p.WaitForExit()
         Next
     End Sub
 
