@@ -105,9 +105,11 @@ Public Class AutomationTests
         End Try
     End Sub
 
-    ' Under Mono the agent's process is named after the runtime: it is found by its command line.
+    ' Under Mono the agent's process is named after the runtime: it is found by its command line, this
+    ' checkout's agent only.
     Private Shared Function RunningAgents() As Integer()
-        Return Process.GetProcesses().Where(Function(p) CommandLine(p.Id).Contains("ECT32Agent.exe")).Select(Function(p) p.Id).ToArray()
+        Dim agent = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(AutomationTests).Assembly.Location), "..", "..", "..", "install"))
+        Return Process.GetProcesses().Where(Function(p) CommandLine(p.Id).Contains(agent) AndAlso CommandLine(p.Id).Contains("ECT32Agent.exe")).Select(Function(p) p.Id).ToArray()
     End Function
 
     Private Shared Function CommandLine(id As Integer) As String
