@@ -103,6 +103,11 @@ Public Class SyneBex
         DLL = -1000
         CAUSA_INDETERMINATA = 100 '09/04/2023
         CHECKSUM_ERRATA = 101 '09/04/2024
+        ' Reasons the ASAP3 server tells apart (messages 1401-1404).
+        ASAP3_READ_WRITE = 102
+        AUTHORIZATION_DENIED = 103
+        PASSWORD_ERRATA = 104
+        READ_DISABLED = 105
     End Enum
     Public RisultatoLetturaAutorizzazioni_RagioneFallimento As RAGIONE_FALLIMENTO
     ''' <summary>

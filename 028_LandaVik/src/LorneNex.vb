@@ -327,6 +327,8 @@ Public Module LorneNex
         Lrn = LearnCalibration
         Ecf = SetupCalibration
         software = SetupCalibration
+        ' The ASAP3 server opens the main calibration (table 1).
+        Asap3 = MainCalibration
     End Enum
 
 #End Region
@@ -795,6 +797,12 @@ Public Module LorneNex
         [Nothing] = CAN_LINE_CODE
         HighSpeed = CAN_LINE_CODE
         IDEFI = K_LINE_CODE
+        K = K_LINE_CODE
+        ' The ASAP3 server's names of the lines it offers, in the same order as VallaLin's line list.
+        RS232 = CAN_LINE_CODE
+        TCP = K_LINE_CODE
+        AGENT = ETHERNET_LINE_CODE
+        CANBUSISOFD = ISO_CAN_FD_LINE_CODE
 
     End Enum
 
@@ -934,6 +942,9 @@ Public Module LorneNex
         STATIC_TABLE_VAR = 2
         FactoryNameInDb = 3
         CalibrationAddressAndOffset = 4
+        ' The ASAP3 server's names: the static-table index and the factory name.
+        StaticTableIndex = StaticTable
+        Factory = FactoryNameInDb
     End Enum
 
 #End Region

@@ -13,7 +13,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A tool bar: a ToolStrip.</summary>
-    public class Bar : ToolStrip { }
+    public partial class Bar : ToolStrip { }
 }
 
 namespace DevComponents.Editors

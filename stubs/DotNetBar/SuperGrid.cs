@@ -115,7 +115,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         }
     }
 
-    public class GridCell : GridElement
+    public partial class GridCell : GridElement
     {
         private object value;
         public GridRow GridRow { get; internal set; }
@@ -149,7 +149,7 @@ namespace DevComponents.DotNetBar.SuperGrid
             get
             {
                 if (!Cells.TryGetValue(column, out GridCell cell))
-                    Cells[column] = cell = new GridCell { GridRow = row, GridColumn = column, GridPanel = row.GridPanel };
+                    Cells[column] = cell = Added(column) ?? new GridCell { GridRow = row, GridColumn = column, GridPanel = row.GridPanel };
                 return cell;
             }
         }

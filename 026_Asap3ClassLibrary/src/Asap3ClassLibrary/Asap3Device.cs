@@ -1,6 +1,7 @@
-using BRISATIXCommLibrary;
+using VallaLin;
 using GallaNor;
-using LandaVik.LorneNex;
+using static LandaVik.LorneNex;
+using BRISATIXCommunicationModule = VallaLin.ECTCommunicationModule;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -782,11 +783,11 @@ namespace Asap3ClassLibrary
                     {
                         if (calibrationItem.ASAP3UsesELFAddress)
                         {
-                            GallaNor.BRISATIXCalibrationMethods.GetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, Calibration[calibrationItem.CalibrationTypeIndex].ramData, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
+                            GallaNor.ECTCalibrationMethods.GetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, Calibration[calibrationItem.CalibrationTypeIndex].ramData, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
                         }
                         else
                         {
-                            GallaNor.BRISATIXCalibrationMethods.GetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, Calibration[calibrationItem.CalibrationTypeIndex].e4Data, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
+                            GallaNor.ECTCalibrationMethods.GetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, Calibration[calibrationItem.CalibrationTypeIndex].e4Data, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
                         }
 
                         Array.Resize(ref xValues, ((GallaNor.OggettoDescrittoreClass)calibrationItem.DescriptorItem).Bp1Count);
@@ -818,11 +819,11 @@ namespace Asap3ClassLibrary
                     {
                         if (calibrationItem.ASAP3UsesELFAddress)
                         {
-                            GallaNor.BRISATIXCalibrationMethods.GetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, Calibration[calibrationItem.CalibrationTypeIndex].ramData, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
+                            GallaNor.ECTCalibrationMethods.GetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, Calibration[calibrationItem.CalibrationTypeIndex].ramData, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
                         }
                         else
                         {
-                            GallaNor.BRISATIXCalibrationMethods.GetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, Calibration[calibrationItem.CalibrationTypeIndex].e4Data, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
+                            GallaNor.ECTCalibrationMethods.GetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, Calibration[calibrationItem.CalibrationTypeIndex].e4Data, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
                         }
 
                         Array.Resize(ref xValues, ((GallaNor.OggettoDescrittoreClass)calibrationItem.DescriptorItem).Bp1Count);
@@ -903,11 +904,11 @@ namespace Asap3ClassLibrary
                         {
                             // This only changes the local buffer. The device is updated only by
                             // WriteCalibrationVariableFromUpdatedCalibrationBuffer.
-                            GallaNor.BRISATIXCalibrationMethods.SetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, ref Calibration[calibrationItem.CalibrationTypeIndex].ramData, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
+                            GallaNor.ECTCalibrationMethods.SetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, ref Calibration[calibrationItem.CalibrationTypeIndex].ramData, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
                         }
                         else
                         {
-                            GallaNor.BRISATIXCalibrationMethods.SetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, ref Calibration[calibrationItem.CalibrationTypeIndex].e4Data, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
+                            GallaNor.ECTCalibrationMethods.SetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, ref Calibration[calibrationItem.CalibrationTypeIndex].e4Data, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
                         }
                         boolreturn = true;
                     }
@@ -947,11 +948,11 @@ namespace Asap3ClassLibrary
 
                         if (calibrationItem.ASAP3UsesELFAddress)
                         {
-                            GallaNor.BRISATIXCalibrationMethods.SetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, ref Calibration[calibrationItem.CalibrationTypeIndex].ramData, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB,  ref ingmatrix,  ref FormattedStringValuesMatrix,  ref ingmatrixDivErrored);
+                            GallaNor.ECTCalibrationMethods.SetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, ref Calibration[calibrationItem.CalibrationTypeIndex].ramData, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB,  ref ingmatrix,  ref FormattedStringValuesMatrix,  ref ingmatrixDivErrored);
                         }
                         else
                         {
-                            GallaNor.BRISATIXCalibrationMethods.SetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, ref Calibration[calibrationItem.CalibrationTypeIndex].e4Data, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
+                            GallaNor.ECTCalibrationMethods.SetIngMatrixOfCalibrationArray(calibrationItem.DescriptorItem, Calibration[calibrationItem.CalibrationTypeIndex].OGGETTI_ARRAY, ref Calibration[calibrationItem.CalibrationTypeIndex].e4Data, myBRISATIXCommObj.DevIDVAR[DeviceKey].LSBMSB, ref ingmatrix, ref FormattedStringValuesMatrix, ref ingmatrixDivErrored);
                         }
                         boolreturn = true;
                     }

@@ -17,7 +17,12 @@ namespace Asap3ClassLibrary
         {
             UNDEFINED = -1,
             RS232 = 0,
-            TCPIP = 1
+            TCPIP = 1,
+            // The same transports under the names the ASAP3 server (029) uses; _Remoting has no sender here.
+            ComPort = RS232,
+            TCP_IP = TCPIP,
+            NetTCP = TCPIP,
+            _Remoting = 2
         }
 
         public enum Asap3ELVENOErrorCode

@@ -118,7 +118,7 @@ Public Class Asap3MainForm
     Private Sub Asap3MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
 
-        Register_WM_NORBENIA_x()
+        Register_WM_ECTDN_x()
         WindowMessaging = New ClsWindowMessaging
 
 
@@ -353,7 +353,7 @@ Public Class Asap3MainForm
             End If
 
             UpdateServerIpLabel()
-            UpdateCommunicationLabel()
+            UpdateCommunicationStatusText()
 
             If IsVerbose Then
                 ' Each of these one-shot flags is cleared before it is acted on, so a failure is
@@ -444,7 +444,7 @@ Public Class Asap3MainForm
 
         If CalibrationLoader.IsBusy = True Then Exit Sub
 
-        CalibrationLoader.SelectDeviceAndStart(Me, "", "")
+        CalibrationLoader.StartServer(Me, "", "")
 
     End Sub
 

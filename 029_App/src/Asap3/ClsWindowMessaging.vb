@@ -97,8 +97,8 @@ Public Class ClsWindowMessaging
                 WorkspaceStore.SaveWorkspace()
                 ' The handle is 0 when no window with that name exists. The saved notification is
                 ' then skipped.
-                Dim m1 As IntPtr = ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_MAINMENU_MSG_MANAGER")
-                If m1.ToInt32 <> 0 Then Call MessageModule.SuperSendMessage(m1, LorneNex.WM_ECTDN_WORKSPACE_SAVED, 0, 0)
+                Dim m1 As IntPtr = LandaVik.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_MAINMENU_MSG_MANAGER")
+                If m1.ToInt32 <> 0 Then Call LandaVik.MessageModule.SuperSendMessage(m1, LorneNex.WM_ECTDN_WORKSPACE_SAVED, 0, 0)
 
             Case Else
         End Select

@@ -446,7 +446,7 @@ Module Asap3MainModule
                                 ByVal itemKey As String, _
                                                 Optional ByVal replacements() As String = Nothing) As String
         Return ReplaceNewLineEscapeWithEnvironmentNewLine( _
-            GetMenuItem(MenuDataSet, _
+            GallaNor.EvneZa.GetMenuItem(MenuDataSet, _
                         formName, _
                         LanguageCode, _
                         itemKey, _
@@ -459,7 +459,7 @@ Module Asap3MainModule
                             ByVal itemKey As String, _
                                                 Optional ByVal replacements() As String = Nothing) As String
         Return ReplaceNewLineEscapeWithEnvironmentNewLine( _
-            GetMenuItem(CommonMenuDataSet, _
+            GallaNor.EvneZa.GetMenuItem(CommonMenuDataSet, _
                         formName, _
                         LanguageCode, _
                         itemKey, _
@@ -708,7 +708,7 @@ Module Asap3MainModule
         ' same "L<n>" unless LanguageCode is changed elsewhere.
         languageKey = "L" & Trim(Str(DefaultLanguageId))
 
-        Return GetMenuItem(MenuDataSet, _
+        Return GallaNor.EvneZa.GetMenuItem(MenuDataSet, _
                             formName, _
                             languageKey, _
                             itemKey, _
@@ -753,7 +753,7 @@ Module Asap3MainModule
 
             My.Forms.Asap3MainForm.Enabled = True
             'SVL4179
-            CalibrationLoader.LastFrameTickCount = My.Computer.Clock.TickCount
+            CalibrationLoader.LastPollTick = My.Computer.Clock.TickCount
 
         End If
 

@@ -1,6 +1,6 @@
-Namespace Startup
+Namespace My
 
-    Partial Friend Class StartupApplication
+    Partial Friend Class MyApplication
         Inherits Global.Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _

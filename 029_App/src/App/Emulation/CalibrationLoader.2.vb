@@ -16,7 +16,7 @@ Partial Module CalibrationLoader
     Private Structure ChannelEntry
         Dim State As ChannelState
         Dim Value As Double
-        Dim LastUpdated As Int64
+        Dim LastUpdated As Date
         Dim IsActive As Boolean
         Dim StatusCode As Integer
         Dim Channel As Asap3ClassLibrary.Asap3Channel
@@ -109,8 +109,8 @@ Partial Module CalibrationLoader
     ''' </summary>
     Private Structure AsapTreeReading
         Dim Mode As ChannelState
-        Dim ValueTable As String()
-        Dim Timestamp As Int64
+        Dim ValueTable As String(,)
+        Dim Timestamp As Date
         Dim IsValid As Boolean
         Dim Index As Integer
         Dim CalibrationItem As Asap3ClassLibrary.Asap3CalibrationItem

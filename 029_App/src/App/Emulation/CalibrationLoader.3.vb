@@ -176,7 +176,7 @@ Namespace App.Emulation
                             If CType(targetRow.Cells("Time").Value, String) <> DialogHelpers.MessageDialog.FormatValue(reading.Timestamp, "yyyy/MM/dd HH:mm:ss.fff") Then targetRow.Cells("Time").Value = DialogHelpers.MessageDialog.FormatValue(reading.Timestamp, "yyyy/MM/dd HH:mm:ss.fff")
 
                             '-  value
-                            If reading.IsActive Then
+                            If reading.IsValid Then
                                 ' Active readings fill child rows from their value table. Inactive
                                 ' ones have their child rows cleared instead of showing a
                                 ' placeholder.
@@ -222,7 +222,7 @@ Namespace App.Emulation
                             If CType(targetRow.Cells("Time").Value, String) <> DialogHelpers.MessageDialog.FormatValue(reading.Timestamp, "yyyy/MM/dd HH:mm:ss.fff") Then targetRow.Cells("Time").Value = DialogHelpers.MessageDialog.FormatValue(reading.Timestamp, "yyyy/MM/dd HH:mm:ss.fff")
 
                             '-  value
-                            If reading.IsActive Then
+                            If reading.IsValid Then
                                 FillGridRows(targetRow, reading.ValueTable)
                             Else
                                 If targetRow.Rows.Count > 0 Then

@@ -25,7 +25,7 @@ Partial Module CalibrationLoader
 
             objectCount = 0
 
-            Calibration(calIndex).e4startAddress.ReadOnlyAddressValue()
+            Dim e4StartAddress As UInt64 = Calibration(calIndex).e4startAddress.ReadOnlyAddressValue()
 
             trovato = False
 

@@ -10,24 +10,6 @@ Namespace App.Emulation
 
 #Region " Tipi dichiarati pubblici "
 
-        Private Structure ChannelEntry
-            Dim Channel As Asap3ClassLibrary.Asap3Channel
-            Dim IsActive As Boolean
-            Dim Value As Single
-            Dim LastUpdated As Date
-            Dim StatusCode As Short
-            Dim State As CalibrationLoader.ChannelState
-        End Structure
-
-        Private Structure AsapTreeReading
-            Dim CalibrationItem As Asap3ClassLibrary.Asap3CalibrationItem
-            Dim IsRead As Boolean
-            Dim ValueTable(,) As String
-            Dim Timestamp As Date
-            Dim Index As Short
-            Dim Mode As CalibrationLoader.ChannelState
-        End Structure
-
         Public Function ReadDescriptorBytes(ByVal buffer As Byte(), ByRef descriptor As OggettoDescrittoreClassFromDatabase, ByRef output As Byte(), ByVal deviceId As String) As Boolean
             Dim success As Boolean
             Dim lowByte As Integer
@@ -482,7 +464,7 @@ Namespace AuthorizationChecks
 #Region " Variabili dichiarate pubbliche "
 
         Public IsFeatureTwoEnabled As Boolean
-        Public IsFeatureOneEnabled As Boolean
+        Public IsAuthorized As Boolean
 
 #End Region
 
@@ -495,7 +477,7 @@ Namespace AuthorizationChecks
         Public Function ReadAuthorizations(ByVal forceRead As Boolean) As Boolean
             Dim byteOffset As Integer
             Dim bitIndex As Byte
-            IsFeatureOneEnabled = False
+            IsAuthorized = False
             IsFeatureTwoEnabled = False
             If Asap3MainModule.IsServerConnected = False Then ReadAuthorizations = True : Exit Function
             Dim authorizations(31) As Byte
@@ -507,9 +489,9 @@ Namespace AuthorizationChecks
                 ' Only byte 1 of the 32 bytes is examined. Bit 0 is feature one and bit 1 is
                 ' feature two.
                 If MathModule.Valore_dei_bit(authorizations(byteOffset + 1), bitIndex, bitIndex, False) = 1 Then
-                    IsFeatureOneEnabled = True
+                    IsAuthorized = True
                 Else
-                    IsFeatureOneEnabled = False
+                    IsAuthorized = False
                 End If
                 bitIndex = 1
                 If MathModule.Valore_dei_bit(authorizations(byteOffset + 1), bitIndex, bitIndex, False) = 1 Then
@@ -520,7 +502,7 @@ Namespace AuthorizationChecks
                 ' Bit 7 is checked last, so it turns both features on whatever bits 0 and 1 say.
                 bitIndex = 7
                 If MathModule.Valore_dei_bit(authorizations(byteOffset + 1), bitIndex, bitIndex, False) = 1 Then
-                    IsFeatureOneEnabled = True
+                    IsAuthorized = True
                     IsFeatureTwoEnabled = True
                 End If
                 ReadAuthorizations = True
