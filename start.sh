@@ -20,7 +20,7 @@ mkdir -p "$install/USER" "$install/DEVICE" "$install/Workspace" "$install/lang" 
 
 # Mono keeps the registry in files (HKLM in /etc/mono/registry, HKCU in ~/.mono/registry). The
 # installer's values: the install folder, its language (1033 English, 1040 Italian), the
-# communication server (here the EcbClientDLL stand-in that plays it) and the installed version.
+# communication server program (here the stand-in the EcbClientDLL stand-in comes with) and the installed version.
 lang=${ECT_INSTALLER_LANGUAGE:-1033}
 csharp -e '
 var s = @"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings";
@@ -30,7 +30,7 @@ if (Microsoft.Win32.Registry.GetValue(s, "Installer Language 1", null) == null) 
 var c = @"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommServer";
 Microsoft.Win32.Registry.SetValue(c, "Class", "ECServer");
 Microsoft.Win32.Registry.SetValue(c, "WinName", "ECServer TCP/IP");
-Microsoft.Win32.Registry.SetValue(c, "FileName", "'"$bin"'/EcbClientDLL.so");
+Microsoft.Win32.Registry.SetValue(c, "FileName", "'"$bin"'/ecucommserver");
 ' || exit 1
 
 # The data folder is a machine-wide setting of the suite (kept by LandaVik.Folders, moved from the

@@ -19,8 +19,11 @@ namespace DevComponents.DotNetBar
         public Color MenuUnusedSide { get; set; }
     }
 
-    public partial class Bar
+    public partial class Bar : System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
+
         public bool CanAutoHide { get; set; }
         public bool CanCustomize { get; set; }
         public bool CanDockBottom { get; set; }
