@@ -911,6 +911,15 @@ Public Module LorneNex
         Database_sorgente = Device
         Settings = Profile
         ConversionFormula = ConversionFormulas
+        ' The database editor's names, by the file it saves: the device list (DLIX, or XML with a
+        ' Devices table), a device (XML with Channels), a workspace; channel tables (SDBX), plant files
+        ' (PRLX) and other XML are kinds the database manager does not tell apart.
+        ECT_DB_COMPLESSO = DeviceList
+        ECT_DB_CHANNEL_XML = Device
+        ECT_UPD_ASAP3_COMBINED = Workspace
+        ECT_DB_CHANNEL = unspecified
+        ECT_DB_PLANT = unspecified
+        DATABASE_UNKNOWN = unspecified
 
     End Enum
 

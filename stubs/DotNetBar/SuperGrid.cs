@@ -36,7 +36,7 @@ namespace DevComponents.DotNetBar.SuperGrid
     public class FilterExprColors { public Color SysFunction { get; set; } }
 
     /// <summary>A style whose font is applied to the grid's view when set.</summary>
-    public class CellVisualStyle
+    public partial class CellVisualStyle
     {
         private Font font;
         internal Func<DataGridViewCellStyle> Target;
@@ -232,7 +232,7 @@ namespace DevComponents.DotNetBar.SuperGrid
     }
 
     /// <summary>The grid control: its PrimaryGrid holds the data, a DataGridView inside shows and edits it.</summary>
-    public class SuperGridControl : Control
+    public partial class SuperGridControl : Control
     {
         internal readonly DataGridView View = new DataGridView
         {
@@ -290,6 +290,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         {
             syncing = true;
             View.Rows.Add(PrimaryGrid.Columns.Select(c => row.Cells[c.Name].Value).ToArray());
+            row.ApplyStyles();
             syncing = false;
         }
 

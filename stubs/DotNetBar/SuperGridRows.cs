@@ -102,7 +102,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         }
 
         public int SelectedRowCount => Rows.Cast<GridRow>().Count(r => r.IsSelected);
-        public List<GridElement> GetSelectedRows() => Rows.Where(r => ((GridRow)r).IsSelected).ToList();
+        public SelectedElementCollection GetSelectedRows() => new SelectedElementCollection(Rows.Where(r => ((GridRow)r).IsSelected).ToList());
         public GridElement FirstVisibleRow => Rows.FirstOrDefault(r => r.Visible);
 
         /// <summary>The row shown at the top of the grid.</summary>

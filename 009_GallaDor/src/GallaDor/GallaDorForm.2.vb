@@ -46,7 +46,7 @@ Partial Public Class GallaDorForm
         diciottino = 18 * FormSizeCoefficientForDPI
         ventolino = 20 * FormSizeCoefficientForDPI
 
-        SetMruList(New GallaNor.MRU(My.Application.Info.ProductName, OpenDatabase, 10))
+        MruList = New GallaNor.MRU(My.Application.Info.ProductName, OpenDatabase, 10)
 
         _savedDisplayOrder = ""
 

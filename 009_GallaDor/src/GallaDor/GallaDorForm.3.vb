@@ -406,7 +406,7 @@ Trovato:
                 ' A password is asked for only when IsEdbPP reports a protected file. If the user
                 ' cancels, InputBox returns "" and the load goes ahead with that empty key.
                 If ELVENODbModule.IsEdbPP(in_DatabaseFileName, Formato) Then
-                    Criptok_Originale = InputBox("Password:", "Input Password", "")
+                    Criptok_Originale = Interaction.InputBox("Password:", "Input Password", "")
                     ' The modified key starts equal to the original one, so a later save keeps the
                     ' same password unless it is changed.
                     Criptok_Modificata = Criptok_Originale
@@ -453,11 +453,11 @@ Trovato:
     End Function
 
     Public Sub AddMRU(ByVal in_DatabaseFileName As String)
-        GetMruList().Add(in_DatabaseFileName)
+        MruList.Add(in_DatabaseFileName)
     End Sub
 
     Public Sub RemoveMRU(ByVal in_DatabaseFileName As String)
-        GetMruList().Remove(in_DatabaseFileName)
+        MruList.Remove(in_DatabaseFileName)
     End Sub
 
     Public Sub ChiudiDatabase()

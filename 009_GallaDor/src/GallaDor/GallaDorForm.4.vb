@@ -56,21 +56,21 @@ Partial Public Class GallaDorForm
                 ' Il salvataggio deve essere fatto con questo metodo perchè solo questo
                 ' si occupa di aggiungere il FW agli eventuali database di firmware e
                 ' anche della gestione della password specifica per DLUX o SDBX
-                Call FileDialogHelper.GeneralWriter.MyWrite_GENERAL_MACRO(EFImdbNET, PullitoDataSet, LorneNex.DatabaseTypeEnum.ECT_DB_COMPLESSO, LocalDatabaseFileName, Errore)
+                Call FileDialogHelper.DeviceXml.MyWrite_GENERAL_MACRO(EFImdbNET, PullitoDataSet, LorneNex.DatabaseTypeEnum.ECT_DB_COMPLESSO, LocalDatabaseFileName, Errore)
 
 
             Case "SDBX"
                 ' Il salvataggio deve essere fatto con questo metodo perchè solo questo
                 ' si occupa di aggiungere il FW agli eventuali database di firmware e
                 ' anche della gestione della password specifica per DLUX o SDBX
-                Call FileDialogHelper.GeneralWriter.MyWrite_GENERAL_MACRO(EFImdbNET, PullitoDataSet, LorneNex.DatabaseTypeEnum.ECT_DB_CHANNEL, LocalDatabaseFileName, Errore)
+                Call FileDialogHelper.DeviceXml.MyWrite_GENERAL_MACRO(EFImdbNET, PullitoDataSet, LorneNex.DatabaseTypeEnum.ECT_DB_CHANNEL, LocalDatabaseFileName, Errore)
 
 
             Case "PRLX"
                 ' Il salvataggio deve essere fatto con questo metodo perchè solo questo
                 ' si occupa di aggiungere il FW agli eventuali database di firmware e
                 ' anche della gestione della password specifica per DLUX o SDBX
-                Call FileDialogHelper.GeneralWriter.MyWrite_GENERAL_MACRO(EFImdbNET, PullitoDataSet, LorneNex.DatabaseTypeEnum.ECT_DB_PLANT, LocalDatabaseFileName, Errore)
+                Call FileDialogHelper.DeviceXml.MyWrite_GENERAL_MACRO(EFImdbNET, PullitoDataSet, LorneNex.DatabaseTypeEnum.ECT_DB_PLANT, LocalDatabaseFileName, Errore)
 
 
             Case "XML"
@@ -98,7 +98,7 @@ Partial Public Class GallaDorForm
                 ' si occupa di aggiungere il FW agli eventuali database di firmware e
                 ' anche della gestione della password specifica per DLUX o SDBX
 
-                Call FileDialogHelper.GeneralWriter.MyWrite_GENERAL_MACRO(EFImdbNET, PullitoDataSet, myTipoDb, LocalDatabaseFileName, Errore)
+                Call FileDialogHelper.DeviceXml.MyWrite_GENERAL_MACRO(EFImdbNET, PullitoDataSet, myTipoDb, LocalDatabaseFileName, Errore)
 
 
             Case "WDB", "CDB"
@@ -352,7 +352,7 @@ Partial Public Class GallaDorForm
         Dim NewField As DataColumn
 
         If IndiceRigaSelezionataNellaGridDelleTabelle >= 0 Then
-            NewName = InputBox("New field name", "?", "Fieldx")
+            NewName = Interaction.InputBox("New field name", "?", "Fieldx")
             NewName = Trim(NewName)
             If NewName <> "" Then
                 ' Controllo se esiste già il nome del campo
@@ -479,7 +479,7 @@ Partial Public Class GallaDorForm
         End If
 
         Do
-            Numero_Di_Records_String = InputBox("Number of records (1-1000) ?", "?", "1")
+            Numero_Di_Records_String = Interaction.InputBox("Number of records (1-1000) ?", "?", "1")
 
             ' An empty answer, which is also what Cancel returns, leaves without adding records.
             If Numero_Di_Records_String = "" Then
@@ -598,7 +598,7 @@ Partial Public Class GallaDorForm
         ' The lookup uses the bound column name, not the header text. The two can differ.
         CurrentName = MyDataGrid.Columns(SelectedColumn).DataPropertyName
 
-        NewName = InputBox("Field's new name (" & CurrentName & ")", "?", CurrentName)
+        NewName = Interaction.InputBox("Field's new name (" & CurrentName & ")", "?", CurrentName)
         ' An empty answer, or Cancel, keeps the current name. A name already used by another
         ' column makes the ColumnName setter throw.
         If NewName = "" Then Exit Sub
@@ -627,7 +627,7 @@ Partial Public Class GallaDorForm
 
         CurrentName = NomeTabellaSelezionata
 
-        NewName = InputBox("Table's new name (" & CurrentName & ")", "?", CurrentName)
+        NewName = Interaction.InputBox("Table's new name (" & CurrentName & ")", "?", CurrentName)
         If NewName = "" Then Exit Sub
 
         MyDataSet.Tables(NomeTabellaSelezionata).TableName = NewName
@@ -746,7 +746,7 @@ Partial Public Class GallaDorForm
         Dim TabellaEsistente As Boolean
         Dim NewRecord As DataRow
 
-        NewName = InputBox("New table name", "?", "Tablex")
+        NewName = Interaction.InputBox("New table name", "?", "Tablex")
         NewName = Trim(NewName)
         If NewName <> "" Then
 

@@ -122,13 +122,13 @@ Partial Public Class GallaDorForm
 
                 ' Only G1 is checked; if G1 already exists, O1, G2 and O2 are taken to exist too.
                 If Not MyFinalDatabase.Tables("Channels").Columns.Contains("G1") Then
-                    Dim DataColumn As DataColumn = AggiungiCampo("G1", ECollMime.gbdD)
+                    Dim DataColumn As DataColumn = AggiungiCampo("G1", LandaVik.dbELVENODbTypeNumber.Double)
                     MyFinalDatabase.Tables("Channels").Columns.Add(DataColumn)
-                    DataColumn = AggiungiCampo("O1", ECollMime.gbdD)
+                    DataColumn = AggiungiCampo("O1", LandaVik.dbELVENODbTypeNumber.Double)
                     MyFinalDatabase.Tables("Channels").Columns.Add(DataColumn)
-                    DataColumn = AggiungiCampo("G2", ECollMime.gbdD)
+                    DataColumn = AggiungiCampo("G2", LandaVik.dbELVENODbTypeNumber.Double)
                     MyFinalDatabase.Tables("Channels").Columns.Add(DataColumn)
-                    DataColumn = AggiungiCampo("O2", ECollMime.gbdD)
+                    DataColumn = AggiungiCampo("O2", LandaVik.dbELVENODbTypeNumber.Double)
                     MyFinalDatabase.Tables("Channels").Columns.Add(DataColumn)
                 End If
 
@@ -292,7 +292,7 @@ Partial Public Class GallaDorForm
         ' CInt rounds to even, giving 22; at 144 DPI it gives 27.
         Dim cScaleFactor As Double = Me.CreateGraphics.DpiX / 96
         Dim MaxDimY As Integer = CInt(18 * cScaleFactor)
-        ChangeFont(Me, fonte, MaxDimY)
+        IxneLor.FormAndControlModule.ChangeFont(Me, fonte, MaxDimY)
     End Sub
 
     Private Sub OnMyDataGridDataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles MyDataGrid.DataError
@@ -352,7 +352,7 @@ Partial Public Class GallaDorForm
     End Sub
 
     Private Sub OnOpenDatabaseClick(sender As Object, e As EventArgs) Handles databasemenu.Click
-        SetMruList(New GallaNor.MRU(My.Application.Info.ProductName, OpenDatabase, 10))
+        MruList = New GallaNor.MRU(My.Application.Info.ProductName, OpenDatabase, 10)
     End Sub
 
     Private Sub OnListaTabelleSelectionChanged(sender As Object, e As GridEventArgs) Handles LIstaTabelle.SelectionChanged

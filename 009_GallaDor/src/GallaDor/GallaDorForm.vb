@@ -53,7 +53,7 @@ Partial Public Class GallaDorForm
     ''' undo/redo entry from one that was never set.
     ''' </summary>
     Private _pendingIndex As Integer
-    Private _pendingFieldIndex As Integer
+    Private _pendingColumn As Integer
     Private _pendingCount As Integer
     Private _pendingOffset As Integer
 

@@ -7,7 +7,7 @@ Imports ValnoLin
 Imports Utilities
 
 Namespace DatabaseComparison
-    Friend Module DatabaseComparer
+    Partial Friend Module DatabaseComparer
 
         Public PendingCount As Integer
         ''' <summary>

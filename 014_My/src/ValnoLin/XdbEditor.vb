@@ -154,7 +154,7 @@ Public Class XdbEditor
 
         Tabelle_diverse_Disponibile = True
 
-        DatabaseComparer.ArrangePanels()
+        DatabaseComparer.ResizeDbControls()
 
         ChangeFont()
 
@@ -198,7 +198,7 @@ Public Class XdbEditor
         End If
 
 
-        DatabaseComparer.ArrangePanels()
+        DatabaseComparer.ResizeDbControls()
 
         DatabaseComparer.UpdatePanelColors()
 
@@ -243,7 +243,7 @@ Public Class XdbEditor
             ListOfExcludedFieldsToolStripMenuItem.Visible = False
         End If
 
-        DatabaseComparer.ArrangePanels()
+        DatabaseComparer.ResizeDbControls()
 
         DatabaseComparer.UpdatePanelColors()
 
@@ -263,7 +263,7 @@ Public Class XdbEditor
 
         ' The flag is set only after Inizializzazioni, so early Resize events are ignored.
         If Tabelle_diverse_Disponibile Then
-            DatabaseComparer.ArrangePanels()
+            DatabaseComparer.ResizeDbControls()
         End If
 
     End Sub
@@ -595,7 +595,7 @@ Public Class XdbEditor
                 DatabaseComparer.CompareTables(DatabaseComparer.GetDbControls()(index).IndiceRigaSelezionataNellaGridDelleTabelle, DatabaseComparer.GetDbControls()(index2).IndiceRigaSelezionataNellaGridDelleTabelle, False)
             Else  'non occorre cercare le differenze se l altra db non c'è
 
-                DatabaseComparer.ELVENOUpdateEFIODtbRowsByLineNumber(lista_index_C0)
+                DatabaseComparer.ShowDataGrids(lista_index_C0)
 
             End If
         End If
@@ -648,14 +648,14 @@ Public Class XdbEditor
 
                 If DatabaseComparer.GetDbControls()(index).LIstaTabelle.PrimaryGrid.SelectedRowCount > 0 And DatabaseComparer.GetDbControls()(index_seconda_mappa_colori).LIstaTabelle.PrimaryGrid.SelectedRowCount > 0 Then
                     Dim indice_selezionato As Integer = DirectCast(DatabaseComparer.GetDbControls()(index).LIstaTabelle.PrimaryGrid.GetSelectedRows(0), DevComponents.DotNetBar.SuperGrid.GridRow).RowIndex
-                    Dim Stringa_riga_attiva_mostrata_in_lista As String = DatabaseComparer.DBC_TableName_original_From_DataGridView(DirectCast(DatabaseComparer.GetDbControls()(index).LIstaTabelle.PrimaryGrid.Rows(indice_selezionato), DevComponents.DotNetBar.SuperGrid.GridRow).Cells("TableName").Value.ToString)
+                    Dim Stringa_riga_attiva_mostrata_in_lista As String = DatabaseComparer.GetTableName(DirectCast(DatabaseComparer.GetDbControls()(index).LIstaTabelle.PrimaryGrid.Rows(indice_selezionato), DevComponents.DotNetBar.SuperGrid.GridRow).Cells("TableName").Value.ToString)
                     Dim Tabella_attiva As System.Data.DataTable
                     Dim indice_selezionato_colori As Integer = DirectCast(DatabaseComparer.GetDbControls()(index_seconda_mappa_colori).LIstaTabelle.PrimaryGrid.GetSelectedRows(0), DevComponents.DotNetBar.SuperGrid.GridRow).RowIndex
-                    Dim Stringa_riga_non_attiva_mostrata_in_lista As String = DatabaseComparer.DBC_TableName_original_From_DataGridView(DirectCast(DatabaseComparer.GetDbControls()(index_seconda_mappa_colori).LIstaTabelle.PrimaryGrid.Rows(indice_selezionato_colori), DevComponents.DotNetBar.SuperGrid.GridRow).Cells("TableName").Value.ToString)
+                    Dim Stringa_riga_non_attiva_mostrata_in_lista As String = DatabaseComparer.GetTableName(DirectCast(DatabaseComparer.GetDbControls()(index_seconda_mappa_colori).LIstaTabelle.PrimaryGrid.Rows(indice_selezionato_colori), DevComponents.DotNetBar.SuperGrid.GridRow).Cells("TableName").Value.ToString)
                     Dim Tabella_non_attiva As System.Data.DataTable
 
-                    Tabella_attiva = DatabaseComparer.GetDbControls()(index).MyDataSet.Tables(DatabaseComparer.DBC_TableName_original_From_DataGridView(Stringa_riga_attiva_mostrata_in_lista))
-                    Tabella_non_attiva = DatabaseComparer.GetDbControls()(index_seconda_mappa_colori).MyDataSet.Tables(DatabaseComparer.DBC_TableName_original_From_DataGridView(Stringa_riga_non_attiva_mostrata_in_lista))
+                    Tabella_attiva = DatabaseComparer.GetDbControls()(index).MyDataSet.Tables(DatabaseComparer.GetTableName(Stringa_riga_attiva_mostrata_in_lista))
+                    Tabella_non_attiva = DatabaseComparer.GetDbControls()(index_seconda_mappa_colori).MyDataSet.Tables(DatabaseComparer.GetTableName(Stringa_riga_non_attiva_mostrata_in_lista))
 
                     If (Tabella_non_attiva IsNot Nothing) Then
 
@@ -772,7 +772,7 @@ Public Class XdbEditor
         DatabaseComparer.GetDbControls()(Index).AggiornaListaTabelle(DatabaseComparer.GetGridFont())
         DatabaseComparer.GetDbControls()(Index).AbilitaMenu()
         DatabaseComparer.GetDbControls()(Index).AbilitaMenuTabella()
-        DatabaseComparer.ArrangePanels()
+        DatabaseComparer.ResizeDbControls()
 
         Dim Index2 As Integer
 
@@ -866,7 +866,7 @@ Public Class XdbEditor
         ' A negative record index means there is no row, so nothing is compared.
         If Rec >= 0 Then
 
-            Dim ts1 As String = DatabaseComparer.DBC_TableName_original_From_DataGridView(DatabaseComparer.GetDbControls()(Index).NomeTabellaSelezionata)
+            Dim ts1 As String = DatabaseComparer.GetTableName(DatabaseComparer.GetDbControls()(Index).NomeTabellaSelezionata)
 
             Dim Index2 As Integer
 
@@ -1176,7 +1176,7 @@ Public Class XdbEditor
                         d0 = DirectCast((DatabaseComparer.GetDbControls()(0).LIstaTabelle.PrimaryGrid.GetSelectedRows(0)), DevComponents.DotNetBar.SuperGrid.GridRow).RowIndex
                     End If
 
-                    Dim TableToClonedName As String = DatabaseComparer.DBC_TableName_original_From_DataGridView(CStr(DirectCast(DatabaseComparer.GetDbControls()(0).LIstaTabelle.PrimaryGrid.Rows(d0), DevComponents.DotNetBar.SuperGrid.GridRow).Cells("TableName").Value))
+                    Dim TableToClonedName As String = DatabaseComparer.GetTableName(CStr(DirectCast(DatabaseComparer.GetDbControls()(0).LIstaTabelle.PrimaryGrid.Rows(d0), DevComponents.DotNetBar.SuperGrid.GridRow).Cells("TableName").Value))
 
                     indici_selezioni(0) = New DataSet
                     indici_selezioni(1) = New DataSet
