@@ -9,7 +9,7 @@ namespace ValnoTix {
     using System.Windows.Forms;
     using System.Windows.Forms.Layout;
     using Interfaces;
-    using Types;
+    using static ValnoTix.Types;
 
     //' Property Control that has vertical Caption on First Column, and Editing Control on Second Column, and has scrollbars.
     public class PropertyControl:UserControl {
@@ -103,29 +103,29 @@ namespace ValnoTix {
             // from Menu.TranslatedString's handling of missing entries.
             this.TranslatedString = new Dictionary<string, string>();
             this.ctxCMenu.Opening += this.ctxCMenu_Opening;
-            this.toolStripMenuItemCUT.Text = Menu.TranslatedString(IN_ENUM: "CUTCellContents", TranslatedString: this.TranslatedString);
+            this.toolStripMenuItemCUT.Text = Menu.TranslatedString("CUTCellContents", this.TranslatedString);
             // The strip menu items start hidden and are shown per row by SetIntrarowContextMenu
             // when the menu opens.
             this.toolStripMenuItemCUT.Visible = false;
             this.toolStripMenuItemCUT.Click += this.mnuCUT_Click;
-            this.toolStripMenuItemCOPY.Text = Menu.TranslatedString(IN_ENUM: "COPYCellContents", TranslatedString: this.TranslatedString);
+            this.toolStripMenuItemCOPY.Text = Menu.TranslatedString("COPYCellContents", this.TranslatedString);
             this.toolStripMenuItemCOPY.Visible = false;
             this.toolStripMenuItemCOPY.Click += this.mnuCOPY_Click;
-            this.toolStripMenuItemPASTE.Text = Menu.TranslatedString(IN_ENUM: "PASTECellContents", TranslatedString: this.TranslatedString);
+            this.toolStripMenuItemPASTE.Text = Menu.TranslatedString("PASTECellContents", this.TranslatedString);
             this.toolStripMenuItemPASTE.Visible = false;
             this.toolStripMenuItemPASTE.Click += this.mnuPASTE_Click;
             this.DataGridView.ContextMenuStrip = this.ctxCMenu;
             //'
             this.cmMenuIntrarow = new ContextMenu();
-            MenuItem cutMenuItem = new MenuItem(Menu.TranslatedString(IN_ENUM: "CUTCellContents", TranslatedString: this.TranslatedString));
+            MenuItem cutMenuItem = new MenuItem(Menu.TranslatedString("CUTCellContents", this.TranslatedString));
             cutMenuItem.Name = "miCUT";
             cutMenuItem.Click += this.mnuCUT_Click;
             this.cmMenuIntrarow.MenuItems.Add(cutMenuItem);
-            MenuItem copyMenuItem = new MenuItem(Menu.TranslatedString(IN_ENUM: "COPYCellContents", TranslatedString: this.TranslatedString));
+            MenuItem copyMenuItem = new MenuItem(Menu.TranslatedString("COPYCellContents", this.TranslatedString));
             copyMenuItem.Name = "miCOPY";
             copyMenuItem.Click += this.mnuCOPY_Click;
             this.cmMenuIntrarow.MenuItems.Add(copyMenuItem);
-            MenuItem pasteMenuItem = new MenuItem(Menu.TranslatedString(IN_ENUM: "PASTECellContents", TranslatedString: this.TranslatedString));
+            MenuItem pasteMenuItem = new MenuItem(Menu.TranslatedString("PASTECellContents", this.TranslatedString));
             pasteMenuItem.Name = "miPASTE";
             pasteMenuItem.Click += this.mnuPASTE_Click;
             this.cmMenuIntrarow.MenuItems.Add(pasteMenuItem);
@@ -2501,29 +2501,29 @@ namespace ValnoTix {
         /// </summary>
         private void SetIntrarowContextMenu(bool includeOtherColumns) {
             if(includeOtherColumns) {
-                this.toolStripMenuItemCUT.Text = Menu.TranslatedString(IN_ENUM: "CUTCellContents", TranslatedString: this.TranslatedString);
+                this.toolStripMenuItemCUT.Text = Menu.TranslatedString("CUTCellContents", this.TranslatedString);
                 this.toolStripMenuItemCUT.Visible = true;
-                this.cmMenuIntrarow.MenuItems[0].Text = Menu.TranslatedString(IN_ENUM: "CUTCellContents", TranslatedString: this.TranslatedString);
+                this.cmMenuIntrarow.MenuItems[0].Text = Menu.TranslatedString("CUTCellContents", this.TranslatedString);
                 this.cmMenuIntrarow.MenuItems[0].Visible = true;
             } else {
-                this.toolStripMenuItemCUT.Text = Menu.TranslatedString(IN_ENUM: "CUTCellContents", TranslatedString: this.TranslatedString);
+                this.toolStripMenuItemCUT.Text = Menu.TranslatedString("CUTCellContents", this.TranslatedString);
                 this.toolStripMenuItemCUT.Visible = false;
-                this.cmMenuIntrarow.MenuItems[0].Text = Menu.TranslatedString(IN_ENUM: "CUTCellContents", TranslatedString: this.TranslatedString);
+                this.cmMenuIntrarow.MenuItems[0].Text = Menu.TranslatedString("CUTCellContents", this.TranslatedString);
                 this.cmMenuIntrarow.MenuItems[0].Visible = false;
             }
-            this.toolStripMenuItemCOPY.Text = Menu.TranslatedString(IN_ENUM: "COPYCellContents", TranslatedString: this.TranslatedString);
+            this.toolStripMenuItemCOPY.Text = Menu.TranslatedString("COPYCellContents", this.TranslatedString);
             this.toolStripMenuItemCOPY.Visible = true;
-            this.cmMenuIntrarow.MenuItems[1].Text = Menu.TranslatedString(IN_ENUM: "COPYCellContents", TranslatedString: this.TranslatedString);
+            this.cmMenuIntrarow.MenuItems[1].Text = Menu.TranslatedString("COPYCellContents", this.TranslatedString);
             this.cmMenuIntrarow.MenuItems[1].Visible = true;
             if(includeOtherColumns) {
-                this.toolStripMenuItemPASTE.Text = Menu.TranslatedString(IN_ENUM: "PASTECellContents", TranslatedString: this.TranslatedString);
+                this.toolStripMenuItemPASTE.Text = Menu.TranslatedString("PASTECellContents", this.TranslatedString);
                 this.toolStripMenuItemPASTE.Visible = true;
-                this.cmMenuIntrarow.MenuItems[2].Text = Menu.TranslatedString(IN_ENUM: "PASTECellContents", TranslatedString: this.TranslatedString);
+                this.cmMenuIntrarow.MenuItems[2].Text = Menu.TranslatedString("PASTECellContents", this.TranslatedString);
                 this.cmMenuIntrarow.MenuItems[2].Visible = true;
             } else {
-                this.toolStripMenuItemPASTE.Text = Menu.TranslatedString(IN_ENUM: "PASTECellContents", TranslatedString: this.TranslatedString);
+                this.toolStripMenuItemPASTE.Text = Menu.TranslatedString("PASTECellContents", this.TranslatedString);
                 this.toolStripMenuItemPASTE.Visible = false;
-                this.cmMenuIntrarow.MenuItems[2].Text = Menu.TranslatedString(IN_ENUM: "PASTECellContents", TranslatedString: this.TranslatedString);
+                this.cmMenuIntrarow.MenuItems[2].Text = Menu.TranslatedString("PASTECellContents", this.TranslatedString);
                 this.cmMenuIntrarow.MenuItems[2].Visible = false;
             }
         }

@@ -277,6 +277,17 @@ namespace ValnoTix
                 set { m_DoSortComboItems = value; }
             }
 
+            // The accessors PropertyControl reads and writes the item through.
+            public Object getValue() { return m_PropertyValue; }
+            public void setValue(Object value) { m_PropertyValue = value; }
+            public String getDescription() { return m_Description; }
+            public Control getCustomControl() { return m_Control; }
+            public void SetCustomControl(Control control) { m_Control = control; }
+            public Object GetDataObject() { return m_PropertyValues; }
+            public void SetDataObject(Object values) { m_PropertyValues = values; }
+            public Int32 Getassignedrowindex() { return m_PropertyControlAssignedIndex; }
+            public void SetassignedControlIndex(Int32 index) { m_PropertyControlAssignedIndex = index; }
+
         }
 
         public class ComboBoxCellTaggedItem
