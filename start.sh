@@ -40,7 +40,7 @@ if (!System.IO.Directory.Exists(System.IO.Path.Combine(LandaVik.Folders.GET_Dire
 ' || exit 1
 
 # The database service: the programs ask for it at ipc://TELLARODbServiceIPCPort/...
-lock=/tmp/ECTDbService.lock
+lock=${TMPDIR:-/tmp}/ECTDbService.lock
 if ! { [ -f $lock ] && kill -0 "$(cat $lock)" 2>/dev/null; }; then
   (cd "$bin" && mono-service -l:$lock ECTDbService.exe)
   sleep 2
