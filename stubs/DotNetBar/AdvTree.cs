@@ -16,7 +16,7 @@ namespace DevComponents.DotNetBar
 namespace DevComponents.DotNetBar.Controls
 {
     /// <summary>A drop-down of tree nodes: a ComboBox.</summary>
-    public class ComboTree : ComboBox { }
+    public partial class ComboTree : ComboBox { }
 }
 
 namespace DevComponents.AdvTree
@@ -34,5 +34,6 @@ namespace DevComponents.AdvTree
         public Node() { Cells = new List<Cell> { new Cell() }; }
         public List<Cell> Cells { get; }
         public DevComponents.DotNetBar.ElementStyle Style { get; set; }
+        public override string ToString() => string.Join(" ", Cells.ConvertAll(c => c.Text));
     }
 }

@@ -50,7 +50,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>An item of a bar: a tool-strip button.</summary>
-    public class BaseItem : ToolStripButton
+    public partial class BaseItem : ToolStripButton
     {
         /// <summary>Far-aligned items stand at the right end of the bar.</summary>
         public eItemAlignment ItemAlignment

@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace DevComponents.DotNetBar
 {
     public enum eCornerType { Square, Rounded, Diagonal }
-    public enum eShortcut { None, F2 }
+    public enum eShortcut { None, F2, F1, Ins, Del, CtrlA, CtrlC, CtrlV, CtrlX, CtrlY, CtrlZ }
 
     public partial class ElementStyle
     {

@@ -26,7 +26,7 @@ namespace Nevron.Chart
         public static NStyleSheet CreatePredefinedStyleSheet(PredefinedStyleSheet kind) { return new NStyleSheet { Kind = kind }; }
     }
 
-    public class NDockPanel
+    public partial class NDockPanel : NPanel
     {
         public PanelDockMode DockMode { get; set; }
         public NMarginsL Margins { get; set; } = new NMarginsL(0, 0, 0, 0);

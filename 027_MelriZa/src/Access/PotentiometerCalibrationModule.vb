@@ -34,8 +34,8 @@ Namespace Access
         ''' and after bytes of the cell and of its hidden copies.
         ''' </summary>
         Public Structure PendingCalibrationWrite
-            Public CalibrationPassage As EvneZa.PassaggioDatiEditazioneCalibrazione
-            Public ModifiedBytes As EvneZa.ModifiedByteInfo()
+            Public CalibrationPassage As GallaNor.EvneZa.PassaggioDatiEditazioneCalibrazione
+            Public ModifiedBytes As GallaNor.EvneZa.ModifiedByteInfo()
         End Structure
 
         Public Structure ParsedLine
@@ -607,7 +607,7 @@ LBL_EXIT:
                 ' Parola_richiesta is True when the device requires a password for this table.
                 ' pout_iniziotabella then receives the address used to derive the absolute table
                 ' address.
-                pot.Parola_richiesta = MdiController.ServerNodes(0).ECTCommObj.CheckEuroCondition(value_array(cat - 1), eCanName, EvneZa.GetMapDcpOrLegacyDefault(cmdlin), pout_iniziotabella)
+                pot.Parola_richiesta = MdiController.ServerNodes(0).ECTCommObj.CheckEuroCondition(value_array(cat - 1), eCanName, GallaNor.EvneZa.GetMapDcpOrLegacyDefault(cmdlin), pout_iniziotabella)
                 If pot.Parola_richiesta Then
                     If Not pout_iniziotabella.IsOK() Then
                         MyAns = CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.OkOnly, 32, New String() {})
@@ -1031,7 +1031,7 @@ LBL_EXIT:
 
                 ' One array collects the before and after bytes of the cell and of every hidden
                 ' copy written below, so a single notification covers them all.
-                Dim naugur() As EvneZa.ModifiedByteInfo = {}
+                Dim naugur() As GallaNor.EvneZa.ModifiedByteInfo = {}
                 WriteCellValue(pot, ctrl, dato1_double, dato2_double, idsg, idtg, naugur, True, valOBJELF_OUTOFLIMITS)
 
                 'scrive anche le celle precedenti nascoste
@@ -1077,7 +1077,7 @@ LBL_EXIT:
                         pot.MySideGrid.Rows(i1).Cells(j1).Value = StringModule.FORMATTA_VALORE(dato2_double, pot.DataRow_Var_Format)
                     End If
 
-                    Dim calibrationPassage As EvneZa.PassaggioDatiEditazioneCalibrazione = ctrl.CalibrazionePassaggio
+                    Dim calibrationPassage As GallaNor.EvneZa.PassaggioDatiEditazioneCalibrazione = ctrl.CalibrazionePassaggio
                     ' The notification reports the whole data row as the changed area: its
                     ' absolute start and DataRow_Size bytes.
                     calibrationPassage.ChangedMemoryAreaStartAddress = CUInt(pot.Iniziotabella + pot.DataRow_OffsetByte)
@@ -1124,7 +1124,7 @@ LBL_EXIT:
         ''' valOBJELF_OUTOFLIMITS is True after a failed write or when a value does not fit the
         ''' width.
         ''' </summary>
-        Public Sub WriteCellValue(ByRef ptr_pot As Controllo_tipo_potenziometro, ByRef ctrl As CtrlWinClass, ByVal Dato1 As Double, ByVal Dato2 As Double, ByVal idsg As Short, ByVal idtg As Short, ByRef naugur() As EvneZa.ModifiedByteInfo, ByVal Scrive_Effettivamente_su_ECU As Boolean, ByRef valOBJELF_OUTOFLIMITS As Boolean)
+        Public Sub WriteCellValue(ByRef ptr_pot As Controllo_tipo_potenziometro, ByRef ctrl As CtrlWinClass, ByVal Dato1 As Double, ByVal Dato2 As Double, ByVal idsg As Short, ByVal idtg As Short, ByRef naugur() As GallaNor.EvneZa.ModifiedByteInfo, ByVal Scrive_Effettivamente_su_ECU As Boolean, ByRef valOBJELF_OUTOFLIMITS As Boolean)
             Dim headerOffset As Integer
             Dim DatoIN As ULong
             Dim MyByteIN As ULong
@@ -1258,7 +1258,7 @@ LBL_EXIT:
         ''' when no read-back ever matched. The new naugur entries are kept either way, and
         ''' valueAfter holds the last read-back that returned the full count.
         ''' </summary>
-        Public Function WriteAndVerifyBytes(ByVal window_index As Integer, ByVal variab_pot As Controllo_tipo_potenziometro, ByVal relative_addr_byte As Long, ByRef before_byte_value_array() As Byte, ByRef set_byte_value_array() As Byte, ByRef naugur() As EvneZa.ModifiedByteInfo, ByVal N_byte As Integer) As Boolean
+        Public Function WriteAndVerifyBytes(ByVal window_index As Integer, ByVal variab_pot As Controllo_tipo_potenziometro, ByVal relative_addr_byte As Long, ByRef before_byte_value_array() As Byte, ByRef set_byte_value_array() As Byte, ByRef naugur() As GallaNor.EvneZa.ModifiedByteInfo, ByVal N_byte As Integer) As Boolean
             Dim act_offset As ULong
             Dim j As Integer
             Dim Ris_var As Boolean = True                               'valore booleano per la restituzione dell'esito dalla function
@@ -1763,7 +1763,7 @@ LBL_EXIT_FIND_VETTORE_DRIVER:
                 Dim bb As ULong = 0
                 ' Gives the engineering range of the data row over its raw range. A scaling with
                 ' negative gain returns limit_low above limit_high, hence the swap.
-                EvneZa.MinMaxIngCalcolato(myctrl.DataRow_Var_ScalingOrFormula.scaling, nBytes, 0, myctrl.DataRow_Signed, myctrl.DataRow_Float, limit_low, limit_high, aa, bb)
+                GallaNor.EvneZa.MinMaxIngCalcolato(myctrl.DataRow_Var_ScalingOrFormula.scaling, nBytes, 0, myctrl.DataRow_Signed, myctrl.DataRow_Float, limit_low, limit_high, aa, bb)
                 If limit_low < limit_high Then
                     minin = limit_low
                     maxin = limit_high
@@ -1981,7 +1981,7 @@ L0:
             pot.DataRow_Size = CInt(row("NByte"))
             pot.DataRow_Signed = CBool(row("Signed"))
             Dim elfVarType As Byte = CByte(row("ELFVarType"))
-            pot.DataRow_Float = EvneZa.IsFloat(elfVarType)
+            pot.DataRow_Float = GallaNor.EvneZa.IsFloat(elfVarType)
             pot.DataRow_Var_Label = CStr(row("Var_Label"))
             pot.DataRow_Var_Format = CStr(row("Var_Format"))
             pot.DataRow_ReferenceChannel.TemporaryReferenceChannelID = CStr(row("Var_ReferenceChannel"))
@@ -2066,7 +2066,7 @@ L0:
             pot.BreakPoint1_Label = CStr(axisRows(0)("BreakPoint1_Label"))
             pot.BreakPoint1_Format = CStr(axisRows(0)("BreakPoint1_Format"))
             pot.BreakPoint1_Signed = CBool(axisRows(0)("Signed"))
-            pot.BreakPoint1_ReferenceChannel.InitAsChannel(CStr(axisRows(0)("BreakPoint1_ReferenceChannel")), ds, deviceKey, elfOriented, CInt(DisplayState.ChannelReadMode), DisplayState.IsTooltipShown, "")
+            pot.BreakPoint1_ReferenceChannel.InitAsChannel(CStr(axisRows(0)("BreakPoint1_ReferenceChannel")), ds, deviceKey, elfOriented, CInt(DisplayState.LanguageIndex), DisplayState.IsTooltipShown, "")
 
             Dim formulaId As String = ""
             Dim formula As String = ""
@@ -2143,7 +2143,7 @@ L0:
                 pot.BreakPoint2_Label = CStr(axisRows(0)(prefix & "Label"))
                 pot.BreakPoint2_Format = CStr(axisRows(0)(prefix & "Format"))
                 pot.BreakPoint2_Signed = CBool(axisRows(0)("Signed"))
-                pot.BreakPoint2_ReferenceChannel.InitAsChannel(CStr(axisRows(0)(prefix & "ReferenceChannel")), ds, deviceKey, elfOriented, CInt(DisplayState.ChannelReadMode), DisplayState.IsTooltipShown, "")
+                pot.BreakPoint2_ReferenceChannel.InitAsChannel(CStr(axisRows(0)(prefix & "ReferenceChannel")), ds, deviceKey, elfOriented, CInt(DisplayState.LanguageIndex), DisplayState.IsTooltipShown, "")
 
                 Dim formulaId As String = ""
                 Dim formula As String = ""
@@ -2195,7 +2195,7 @@ L0:
                 pot.BreakPoint2_Count = 1
                 pot.BreakPoint2_Label = ""
                 pot.BreakPoint2_Format = ""
-                pot.BreakPoint2_ReferenceChannel.InitAsChannel("", Nothing, "", False, CInt(DisplayState.ChannelReadMode), False, "")
+                pot.BreakPoint2_ReferenceChannel.InitAsChannel("", Nothing, "", False, CInt(DisplayState.LanguageIndex), False, "")
                 pot.BreakPoint2_ScalingOrFormula.FormulaID = ""
                 pot.BreakPoint2_ScalingOrFormula.ScalingID = ""
                 pot.BreakPoint2_ScalingOrFormula.LimitType = 0
@@ -2213,7 +2213,7 @@ L0:
                 pot.BreakPoint3_Label = CStr(row("BreakPoint3_Label"))
                 pot.BreakPoint3_Format = CStr(row("BreakPoint3_Format"))
                 pot.BreakPoint3_Signed = CBool(row("Signed"))
-                pot.BreakPoint3_ReferenceChannel.InitAsChannel(CStr(row("BreakPoint3_ReferenceChannel")), ds, deviceKey, elfOriented, CInt(DisplayState.ChannelReadMode), DisplayState.IsTooltipShown, "")
+                pot.BreakPoint3_ReferenceChannel.InitAsChannel(CStr(row("BreakPoint3_ReferenceChannel")), ds, deviceKey, elfOriented, CInt(DisplayState.LanguageIndex), DisplayState.IsTooltipShown, "")
 
                 Dim formulaId As String = ""
                 Dim formula As String = ""
@@ -2262,7 +2262,7 @@ L0:
                 pot.BreakPoint3_Exists = False
                 pot.BreakPoint3_Label = ""
                 pot.BreakPoint3_Format = ""
-                pot.BreakPoint3_ReferenceChannel.InitAsChannel("", Nothing, "", False, CInt(DisplayState.ChannelReadMode), False, "")
+                pot.BreakPoint3_ReferenceChannel.InitAsChannel("", Nothing, "", False, CInt(DisplayState.LanguageIndex), False, "")
                 pot.BreakPoint3_ScalingOrFormula.FormulaID = ""
                 pot.BreakPoint3_ScalingOrFormula.ScalingID = ""
                 pot.BreakPoint3_ScalingOrFormula.LimitType = 0
@@ -2540,7 +2540,7 @@ L0:
             Dim NumBytesFiltro As Integer
 
             NumBytesFiltro = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(ctrl, MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(ctrl.DbMisBasePuro_get()).ElfOriented)
-            GetCustomScaledValue = ctrl.CustomScaling.BintoingDouble_X(var_value, NumBytesFiltro, EvneZa.IsSigned(ctrl.RepresentationAndControlType))
+            GetCustomScaledValue = ctrl.CustomScaling.BintoingDouble_X(var_value, NumBytesFiltro, GallaNor.EvneZa.IsSigned(ctrl.RepresentationAndControlType))
 
         End Function
 
@@ -2956,7 +2956,7 @@ L0:
 
                 If MdiController.DeviceXmlStore.MyRead_DEVICE_MACRO(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, TableRowsClone, ECTDeviceFunctions.CleanMultiDeviceSuffix(ctrl.DbMisCompleto_get()), RowVarLocal, RowBreakPoint1Local, RowBreakPoint2Local, varTypeCurentVar, False, wwww, qqqq, False, True) Then
 
-                    EvneZa.RicavaVariabiliFormule(TableRowsClone, Variabiliutilizzateinformula, Trim(ctrl.StoreDescriptorName))
+                    GallaNor.EvneZa.RicavaVariabiliFormule(TableRowsClone, Variabiliutilizzateinformula, Trim(ctrl.StoreDescriptorName))
 
                     Dim MyDeviceRead_Snapshot_ligthDF As ECTLimitsClass = New ECTLimitsClass(MdiController.ServerNodes(0).ECTCommObj, MdiController.DeviceXmlStore, MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CalibrationEditor, MdiController.MenuDataSet, DisplayState.TitleText)
 
@@ -2964,13 +2964,13 @@ L0:
 
                         ' Every formula converter, axes included, uses NByteSingleValue as its
                         ' width.
-                        If pot.DataRow_Var_ScalingOrFormula.FormulaID <> "" Then EvneZa.GetFormulaScaling(pot.DataRow_Var_ScalingOrFormula.Formula, Variabiliutilizzateinformula, pot.NByteSingleValue, min, max, pot.DataRow_Var_ScalingOrFormula.scaling)
+                        If pot.DataRow_Var_ScalingOrFormula.FormulaID <> "" Then GallaNor.EvneZa.GetFormulaScaling(pot.DataRow_Var_ScalingOrFormula.Formula, Variabiliutilizzateinformula, pot.NByteSingleValue, min, max, pot.DataRow_Var_ScalingOrFormula.scaling)
 
-                        If pot.BreakPoint1_ScalingOrFormula.FormulaID <> "" Then EvneZa.GetFormulaScaling(pot.BreakPoint1_ScalingOrFormula.Formula, Variabiliutilizzateinformula, pot.NByteSingleValue, min, max, pot.BreakPoint1_ScalingOrFormula.scaling)
+                        If pot.BreakPoint1_ScalingOrFormula.FormulaID <> "" Then GallaNor.EvneZa.GetFormulaScaling(pot.BreakPoint1_ScalingOrFormula.Formula, Variabiliutilizzateinformula, pot.NByteSingleValue, min, max, pot.BreakPoint1_ScalingOrFormula.scaling)
 
-                        If pot.BreakPoint2_Exists And pot.BreakPoint2_ScalingOrFormula.FormulaID <> "" Then EvneZa.GetFormulaScaling(pot.BreakPoint2_ScalingOrFormula.Formula, Variabiliutilizzateinformula, pot.NByteSingleValue, min, max, pot.BreakPoint2_ScalingOrFormula.scaling)
+                        If pot.BreakPoint2_Exists And pot.BreakPoint2_ScalingOrFormula.FormulaID <> "" Then GallaNor.EvneZa.GetFormulaScaling(pot.BreakPoint2_ScalingOrFormula.Formula, Variabiliutilizzateinformula, pot.NByteSingleValue, min, max, pot.BreakPoint2_ScalingOrFormula.scaling)
 
-                        If pot.BreakPoint3_Exists And pot.BreakPoint3_ScalingOrFormula.FormulaID <> "" Then EvneZa.GetFormulaScaling(pot.BreakPoint3_ScalingOrFormula.Formula, Variabiliutilizzateinformula, pot.NByteSingleValue, min, max, pot.BreakPoint3_ScalingOrFormula.scaling)
+                        If pot.BreakPoint3_Exists And pot.BreakPoint3_ScalingOrFormula.FormulaID <> "" Then GallaNor.EvneZa.GetFormulaScaling(pot.BreakPoint3_ScalingOrFormula.Formula, Variabiliutilizzateinformula, pot.NByteSingleValue, min, max, pot.BreakPoint3_ScalingOrFormula.scaling)
 
                         pot.FormulaData = True
                     End If

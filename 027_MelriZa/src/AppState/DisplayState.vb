@@ -351,7 +351,7 @@ Namespace AppState
 
         ' Definisce il flag che indica l'utilizzo della vista grafica del sistema
         Public UseGraphicView As Boolean
-        Public PrintMode As PrintModeType
+        Public PrintMode As CommunicationCommand
 
         Public PrintCopies As Integer
 

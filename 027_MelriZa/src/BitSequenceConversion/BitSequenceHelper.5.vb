@@ -14,22 +14,18 @@ Namespace BitSequenceConversion
         ''' <summary>
         ''' This times the static table recheck and is shared by every device.
         ''' </summary>
-        Public PollStopwatch As Stopwatch
         ''' <summary>
         ''' When set, every readable control is queued, bypassing the sampling and retry rules.
         ''' </summary>
-        Public ForceRefresh As Boolean
 
         ''' <summary>
         ''' When set, sweeping and single-measurement variables are queued on every cycle, ignoring
         ''' their timing.
         ''' </summary>
-        Public IsBusyCheckEnabled As Boolean
         ''' <summary>
         ''' This is only ever cleared in this routine, never set True, so the caller must reset it
         ''' before each cycle for it to mean anything.
         ''' </summary>
-        Public AllChannelsWorking As Boolean
 
 
         ''' <summary>
@@ -377,7 +373,7 @@ Namespace BitSequenceConversion
                 If Not DisplayLogging.LogManager.GeneralLog Is Nothing Then
                     If DisplayLogging.LogManager.GeneralLog.triggerModeLogging.Enabled = True Then
                         'Legge sempre perche' e' indispensabile per la gestione dei record
-                        Dim channel As OnTheFlyChannel
+                        Dim channel As TalvaLor.OnTheFlyChannel
                         ' Trigger channels are queued on every cycle regardless of sampling,
                         ' because record handling needs them.
                         For Each channel In DisplayLogging.LogManager.GeneralLog.triggerModeLogging.channelList
@@ -391,7 +387,7 @@ Namespace BitSequenceConversion
                         Next
                     End If
                     If DisplayLogging.LogManager.GeneralLog.triggerModeAlternativeInterval.Enabled = True Then
-                        Dim channel As OnTheFlyChannel
+                        Dim channel As TalvaLor.OnTheFlyChannel
                         For Each channel In DisplayLogging.LogManager.GeneralLog.triggerModeAlternativeInterval.channelList
                             AppendDeviceRange(DeviceEntries, channel.GetDeviceName(), AppState.DisplayState.ColumnInfos, totalbytestoberead, channel.GetFullAddress.ReadOnlyAddressValue, channel.GetNBytes())
                             'if this DevId var is not set (is zero) then init it with the DEVID of the device for that channel
@@ -407,7 +403,7 @@ Namespace BitSequenceConversion
                 If Not DisplayLogging.LogManager.FixedAreaLog Is Nothing Then
                     If DisplayLogging.LogManager.FixedAreaLog.triggerModeLogging.Enabled = True Then
                         'Legge sempre perche' e' indispensabile per la gestione dei record
-                        Dim channel As OnTheFlyChannel
+                        Dim channel As TalvaLor.OnTheFlyChannel
                         For Each channel In DisplayLogging.LogManager.FixedAreaLog.triggerModeLogging.channelList
                             AppendDeviceRange(DeviceEntries, channel.GetDeviceName(), AppState.DisplayState.ColumnInfos, totalbytestoberead, channel.GetFullAddress.ReadOnlyAddressValue, channel.GetNBytes())
                             'if this DevId var is not set (is zero) then init it with the DEVID of the device for that channel
@@ -419,7 +415,7 @@ Namespace BitSequenceConversion
                         Next
                     End If
                     If DisplayLogging.LogManager.FixedAreaLog.triggerModeAlternativeInterval.Enabled = True Then
-                        Dim channel As OnTheFlyChannel
+                        Dim channel As TalvaLor.OnTheFlyChannel
                         For Each channel In DisplayLogging.LogManager.FixedAreaLog.triggerModeAlternativeInterval.channelList
                             AppendDeviceRange(DeviceEntries, channel.GetDeviceName(), AppState.DisplayState.ColumnInfos, totalbytestoberead, channel.GetFullAddress.ReadOnlyAddressValue, channel.GetNBytes())
                             'if this DevId var is not set (is zero) then init it with the DEVID of the device for that channel
@@ -442,7 +438,7 @@ Namespace BitSequenceConversion
                         'Puo' leggere. E' il suo turno. 
                         'scorro tutte le variabili dei device caricati
 
-                        Dim channel As OnTheFlyChannel
+                        Dim channel As TalvaLor.OnTheFlyChannel
                         For Each channel In App.Devices.MdiController.AlarmManager.alarmTrigger.channelList
                             AppendDeviceRange(DeviceEntries, channel.GetDeviceName(), AppState.DisplayState.ColumnInfos, totalbytestoberead, channel.GetFullAddress.ReadOnlyAddressValue, channel.GetNBytes())
                             'if this DevId var is not set (is zero) then init it with the DEVID of the Alarm for that channel

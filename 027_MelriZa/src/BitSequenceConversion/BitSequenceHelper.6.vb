@@ -5,17 +5,7 @@ Imports LandaVik
 Namespace BitSequenceConversion
 Partial Friend Module BitSequenceHelper
 
-    Public ElapsedSeconds As Double
-    Public ConnectionMode As Integer
-    Public IsCheckQueued As Boolean
-    Public PendingVarLocations() As ECTCommunicationModule.ID11BIT_NAMED_DeviceVarLocation
-    Public DeviceShortInfos() As ECTCommunicationModule.ID11BIT_NAMED_DeviceShortInfoExtended
     Public CycleCounterExtended As Integer
-    Public ErrorCount As Integer
-    Public ArchivedVariableLocations() As ECTCommunicationModule.ID11BIT_NAMED_DeviceVarLocation
-    Public ArchivedDeviceInfos() As ECTCommunicationModule.ID11BIT_NAMED_DeviceShortInfoExtended
-    Public ArchiveCount As Integer
-    Public ArchiveIndex As Integer
 
     Public Sub AppendDeviceRange(ByRef entries As Dictionary(Of String, DeviceCacheEntry), ByVal deviceName As String, ByRef columns() As AppState.DisplayState.ColumnInfo, ByRef columnCount As Integer, ByVal baseAddress As ULong, ByVal count As Integer)
         If Not entries.ContainsKey(deviceName) Then entries.Add(deviceName, New DeviceCacheEntry)

@@ -17,8 +17,6 @@ Imports StreamCopy
 
 Namespace BitSequenceConversion
 Partial Module BitSequenceHelper
-    Private _dataChanged As Boolean
-    Private _lastCheckTime As DateTime
     Private _previousCheckTime As DateTime
 
     Public Sub UpdatePotentiometerCalibrations()

@@ -62,16 +62,16 @@ Module WindowMessageNotifier
             Case 2
                 hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
                 ' The current language goes in wParam, and lParam is always 0.
-                If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.CurrentLanguage, 0)
+                If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.LanguageIndex, 0)
             Case 3
                 hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_DISPLAY_MSG_MANAGER")
-                If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.CurrentLanguage, 0)
+                If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.LanguageIndex, 0)
             Case 4
                 hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_DEVICELIST_MSG_MANAGER")
-                If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.CurrentLanguage, 0)
+                If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.LanguageIndex, 0)
             Case 6
                 hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_PROGRAMMER_MSG_MANAGER")
-                If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.CurrentLanguage, 0)
+                If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.LanguageIndex, 0)
         End Select
     End Sub
 

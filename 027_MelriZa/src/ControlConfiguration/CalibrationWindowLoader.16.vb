@@ -42,7 +42,7 @@ Partial Module CalibrationWindowLoader
 
         ' The device table must be reloaded before the passes below resolve device names and
         ' reload each window's database against it.
-        MdiController.DeviceTable = MdiController.Database.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
+        MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
 
         MdiController.MdiForm.Enabled = False
 
@@ -65,14 +65,14 @@ Partial Module CalibrationWindowLoader
                     Dim DevFULLFULLPathNameWithELf As String
                     DevFULLFULLPathNameWithELf = ""
                     Dim Description As String = ""
-                    MdiController.Database.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(UCase(DisplayState.FormStates(d).Redraw_control_from_variable_DbDeviceDiverso.FullPathDatabaseName), DevBaseFULLPathNameNoELf, DevFULLFULLPathNameWithELf, Description)
+                    MdiController.DeviceXmlStore.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(UCase(DisplayState.FormStates(d).Redraw_control_from_variable_DbDeviceDiverso.FullPathDatabaseName), DevBaseFULLPathNameNoELf, DevFULLFULLPathNameWithELf, Description)
 
 
                     ' The window's device dataset is reset, pointed at the resolved full name, and
                     ' refilled by MyRead_DEVICE_MACRO. The later passes read the Channels and
                     ' CalibrationScalings tables from this dataset.
                     DisplayState.FormStates(d).Redraw_control_from_variable_DbDeviceDiverso_Azzeramento()
-                    DisplayState.FormStates(d).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, DevFULLFULLPathNameWithELf, MdiController.Database)
+                    DisplayState.FormStates(d).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, DevFULLFULLPathNameWithELf, MdiController.DeviceXmlStore)
 
                     Dim MacroFound As Boolean
                     Dim VarFound As Boolean = False
@@ -81,7 +81,7 @@ Partial Module CalibrationWindowLoader
                     Dim PASSWORDREQUESTED As Boolean = False
                     Dim MacroIsCreated As Boolean = False
 
-                    MdiController.Database.MyRead_DEVICE_MACRO(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, DisplayState.FormStates(d).Redraw_control_from_variable_DbDeviceDiverso.Dataset, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(DevFULLFULLPathNameWithELf), MacroFound, VarFound, HasPassword, VarDescription, False, PASSWORDREQUESTED, MacroIsCreated, False, True)
+                    MdiController.DeviceXmlStore.MyRead_DEVICE_MACRO(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, DisplayState.FormStates(d).Redraw_control_from_variable_DbDeviceDiverso.Dataset, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(DevFULLFULLPathNameWithELf), MacroFound, VarFound, HasPassword, VarDescription, False, PASSWORDREQUESTED, MacroIsCreated, False, True)
 
                 End If
 
@@ -111,7 +111,7 @@ Partial Module CalibrationWindowLoader
                         Dim DevFULLFULLPathNameWithELf As String
                         DevFULLFULLPathNameWithELf = ""
                         Dim Description As String = ""
-                        MdiController.Database.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(MyCondiviso.DbMisCompleto_get().ToUpper, DevBaseFULLPathNameNoELf, DevFULLFULLPathNameWithELf, Description)
+                        MdiController.DeviceXmlStore.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(MyCondiviso.DbMisCompleto_get().ToUpper, DevBaseFULLPathNameNoELf, DevFULLFULLPathNameWithELf, Description)
 
                         MyCondiviso.DbMis_set(DevBaseFULLPathNameNoELf, DevFULLFULLPathNameWithELf, Description)
 
@@ -375,11 +375,11 @@ Partial Module CalibrationWindowLoader
                                                                 MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(dbmisBUffer).StaticTableStartAddress.Initialize()
                                                             End If
 
-                                                            If DisplayState.FormStates(MyCondiviso.windowindex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, MyCondiviso.DbMisCompleto_get(), MdiController.Database) Then
+                                                            If DisplayState.FormStates(MyCondiviso.windowindex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, MyCondiviso.DbMisCompleto_get(), MdiController.DeviceXmlStore) Then
                                                                 MdiController.ServerNodes(0).ECTCommObj.DevIDVAR.Item(dbmisBUffer).SourceName = ""
                                                                 Dim MultiDeviceConnectionErrorFlag As Boolean = False
 
-                                                                TalvaLor.DeviceProperties.Get_MainDevice_Properties_ByDeviceName(MdiController.RemoteAgent, MdiController.Database, MdiController.ServerNodes(0).ECTCommObj, AppUtilities.RecentItems, DisplayState.IsTooltipShown, MultiDeviceConnectionErrorFlag, True, True, DisplayState.FormStates(MyCondiviso.windowindex).Redraw_control_from_variable_DbDeviceDiverso.Dataset, DisplayState.FormStates(MyCondiviso.windowindex).Redraw_control_from_variable_DbDeviceDiverso.databaseIsEncrypted, MyCondiviso.DbMisCompleto_get(), dbmisBUffer)
+                                                                TalvaLor.DeviceProperties.Get_MainDevice_Properties_ByDeviceName(MdiController.RemoteAgent, MdiController.DeviceXmlStore, MdiController.ServerNodes(0).ECTCommObj, AppUtilities.RecentItems, DisplayState.IsTooltipShown, MultiDeviceConnectionErrorFlag, True, True, DisplayState.FormStates(MyCondiviso.windowindex).Redraw_control_from_variable_DbDeviceDiverso.Dataset, DisplayState.FormStates(MyCondiviso.windowindex).Redraw_control_from_variable_DbDeviceDiverso.databaseIsEncrypted, MyCondiviso.DbMisCompleto_get(), dbmisBUffer)
 
                                                                 ElfOrientedFlag = MdiController.ServerNodes(0).ECTCommObj.DevIDVAR.Item(MyCondiviso.DbMisBasePuro_get()).ElfOriented 'questo comando deve stare qui sennò fa dei rallentamenti che rompono il binding 28-01-22
                                                                 localDataTable = DisplayState.FormStates(MyCondiviso.windowindex).Redraw_control_from_variable_DbDeviceDiverso.Dataset.Tables("Channels") 'questo slow speed perchè è riferito ad oggetto

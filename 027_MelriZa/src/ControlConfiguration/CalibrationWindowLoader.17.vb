@@ -215,8 +215,8 @@ fine:
 
                                         ' Only entries 0 and 1 of DtbTitle and DtbDescription are
                                         ' loaded above.
-                                        autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomTitle, c.DtbTitle(DisplayState.ControlLanguage))
-                                        autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomDescription, c.DtbDescription(DisplayState.ControlLanguage))
+                                        autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomTitle, c.DtbTitle(DisplayState.LanguageIndex))
+                                        autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomDescription, c.DtbDescription(DisplayState.LanguageIndex))
                                         autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetByteIfChanged(c.UMisEn, 1)
 
                                         'metto dentro ai controlli di grafica anche il valore default se disponibile

@@ -90,7 +90,7 @@ Partial Module CalibrationWindowLoader
                 SuperDebugPrint(ex.Message)
               End Try
 
-              Dim deviceName As String = MdiController.Database.Xmlforce(UCase(ResolveDevicePath(table.ELVENODtbTableRecordSet("DBName"))))
+              Dim deviceName As String = MdiController.DeviceXmlStore.Xmlforce(UCase(ResolveDevicePath(table.ELVENODtbTableRecordSet("DBName"))))
 
               Dim TempFactoryBasePath, TempFactoryFullPath, TempFactoryDescPath As String
 
@@ -98,7 +98,7 @@ Partial Module CalibrationWindowLoader
               ' Labels skip the device lookup, so their DbMis is set from empty strings.
               ' File.Exists on the result is then False, and they never enter usedDevices.
               If .tipo <> 1 Then
-                MdiController.Database.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(deviceName, TempFactoryBasePath, TempFactoryFullPath, TempFactoryDescPath)
+                MdiController.DeviceXmlStore.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(deviceName, TempFactoryBasePath, TempFactoryFullPath, TempFactoryDescPath)
               End If
 
               .DbMis_set(TempFactoryBasePath, TempFactoryFullPath, TempFactoryDescPath)
@@ -157,7 +157,7 @@ Partial Module CalibrationWindowLoader
                         DisplayState.Settings.iDCan = canAddress
 
                         'sistemiamo la sigla da caricare sul controllo 
-                        devicePath = MdiController.Database.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(DisplayState.Settings.DefFullNameS)
+                        devicePath = MdiController.DeviceXmlStore.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(DisplayState.Settings.DefFullNameS)
 
                         ' Only a chosen file that exists marks the window as modified and is added
                         ' to loadedDevices for the rest of this load.
@@ -173,10 +173,10 @@ Partial Module CalibrationWindowLoader
                           loadedDevices.Add(newDevice)
 
                           'recupero del valore attuale del device caricato
-                          If DisplayState.FormStates(windowIndex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, devicePath, MdiController.Database) Then
+                          If DisplayState.FormStates(windowIndex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, devicePath, MdiController.DeviceXmlStore) Then
                             Dim SendDefault_as_Is_from_Device_Properties As Boolean = False
                             TalvaLor.DeviceProperties.Get_MainDevice_Properties_ByDeviceName(MdiController.RemoteAgent,
-                                                                                                            MdiController.Database,
+                                                                                                            MdiController.DeviceXmlStore,
                                                                                                             MdiController.ServerNodes(0).ECTCommObj,
                                                                                                             StreamCopy.AppUtilities.RecentItems, DisplayState.IsTooltipShown, SendDefault_as_Is_from_Device_Properties,
                                                                                                             True,
@@ -208,14 +208,14 @@ Partial Module CalibrationWindowLoader
                     ZZTempFactoryBasePath = "" : ZZTempFactoryFullPath = "" : ZZTempFactoryDescPath = ""
                     ' The control is re-pointed at the resolved file. From here on,
                     ' DbMisCompleto_get returns the replacement path.
-                    MdiController.Database.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(UCase(devicePath), ZZTempFactoryBasePath, ZZTempFactoryFullPath, ZZTempFactoryDescPath)
+                    MdiController.DeviceXmlStore.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(UCase(devicePath), ZZTempFactoryBasePath, ZZTempFactoryFullPath, ZZTempFactoryDescPath)
 
                     .DbMis_set(ZZTempFactoryBasePath, ZZTempFactoryFullPath, ZZTempFactoryDescPath)
 
-                    If DisplayState.FormStates(windowIndex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, .DbMisCompleto_get(), MdiController.Database) Then
+                    If DisplayState.FormStates(windowIndex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, .DbMisCompleto_get(), MdiController.DeviceXmlStore) Then
                       Dim SendDefault_as_Is_from_Device_Properties As Boolean = False
                       TalvaLor.DeviceProperties.Get_MainDevice_Properties_ByDeviceName(MdiController.RemoteAgent,
-                                                                                                      MdiController.Database,
+                                                                                                      MdiController.DeviceXmlStore,
                                                                                                       MdiController.ServerNodes(0).ECTCommObj,
                                                                                                       StreamCopy.AppUtilities.RecentItems, DisplayState.IsTooltipShown, SendDefault_as_Is_from_Device_Properties,
                                                                                                       True,
@@ -229,11 +229,11 @@ Partial Module CalibrationWindowLoader
                     'database è già caricato
                     If UCase(.DbMisCompleto_get()) <> lastDevicePath Then
                       'File esistente, provo a cercarlo tra quelli caricati
-                      If DisplayState.FormStates(windowIndex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, .DbMisCompleto_get(), MdiController.Database) Then
+                      If DisplayState.FormStates(windowIndex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, .DbMisCompleto_get(), MdiController.DeviceXmlStore) Then
                         Dim SendDefault_as_Is_from_Device_Properties As Boolean = False
                         deviceBaseName = .DbMisBasePuro_get()
                         TalvaLor.DeviceProperties.Get_MainDevice_Properties_ByDeviceName(MdiController.RemoteAgent,
-                                                                                                        MdiController.Database,
+                                                                                                        MdiController.DeviceXmlStore,
                                                                                                         MdiController.ServerNodes(0).ECTCommObj,
                                                                                                         StreamCopy.AppUtilities.RecentItems, DisplayState.IsTooltipShown, SendDefault_as_Is_from_Device_Properties,
                                                                                                         True,

@@ -70,7 +70,7 @@ Friend Module DeviceVersionUpdater
                     End If
                 Else
                     ' This is reached only when ReadStaticTable reported an address or read error.
-                    App.Devices.MdiController.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ControlConfiguration.CalibrationWindowLoader.Label, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.MessageMode, GallaNor.EvneZa.VoceDiDatabaseMenu(App.Devices.MdiController.MenuDataSet, "CommunicationErrorMessages", "DETAILED_ERROR_Learn", AppState.DisplayState.TitleText, Nothing), False)
+                    App.Devices.MdiController.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ControlConfiguration.CalibrationWindowLoader.Label, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.LanguageIndex, GallaNor.EvneZa.VoceDiDatabaseMenu(App.Devices.MdiController.MenuDataSet, "CommunicationErrorMessages", "DETAILED_ERROR_Learn", AppState.DisplayState.TitleText, Nothing), False)
                 End If
             End If
         End If

@@ -607,7 +607,7 @@ errPORTA_NON_VALIDA2:
 
                     ' No match, or more than one, clears the reference channel to the invalid
                     ' index.
-                    transp.DataRow_ReferenceChannel.InitAsChannel("", Nothing, "", False, CInt(DisplayState.InvalidChannelIndex), False, "")
+                    transp.DataRow_ReferenceChannel.InitAsChannel("", Nothing, "", False, CInt(DisplayState.LanguageIndex), False, "")
                 End If
             End If
         End If

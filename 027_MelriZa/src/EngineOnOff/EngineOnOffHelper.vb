@@ -221,7 +221,7 @@ Module EngineOnOffHelper
                     EngDataset.Dispose()
                 Else
                     REM Cannot read in a coherent way eng status
-                    MdiController.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(CommandPath, MdiController.MenuDataSet, DisplayState.inTHE_ECU_PRESENTATION_ONLYsx, VoceDiDatabaseMenu(MdiController.MenuDataSet, "CommunicationErrorMessages", "DETAILED_ERROR_EngineOnOff", DisplayState.TitleText, Nothing), False)
+                    MdiController.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(CommandPath, MdiController.MenuDataSet, DisplayState.LanguageIndex, VoceDiDatabaseMenu(MdiController.MenuDataSet, "CommunicationErrorMessages", "DETAILED_ERROR_EngineOnOff", DisplayState.TitleText, Nothing), False)
                 End If
             End If
         End If

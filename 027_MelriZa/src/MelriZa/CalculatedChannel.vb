@@ -38,7 +38,7 @@ Public Class CalculatedChannel
     ''' <summary>
     ''' Position in this list is the number used in the {n} tokens of CleanFormula.
     ''' </summary>
-    Public channelList As List(Of OnTheFlyChannel)
+    Public channelList As List(Of TalvaLor.OnTheFlyChannel)
     Private ReadChannelAs As List(Of String)
     Private xEnabled As Boolean 'Channel properties
 

@@ -61,17 +61,17 @@ Public Class ClsWindowMessaging
             Case LorneNex.WM_ECTDN_CLEAR_CALIBRATION_PASSWORD
                 ' The raw parameters are kept, and bNew marks them as pending for the consumer.
                 ' Message is cleared so that no text from an earlier request is left.
-                gTELLARODN_CLEAR_CALIBRATION_PASSWORD_LIST.wParam = m.WParam.ToInt32
-                gTELLARODN_CLEAR_CALIBRATION_PASSWORD_LIST.lParam = m.LParam.ToInt32
-                gTELLARODN_CLEAR_CALIBRATION_PASSWORD_LIST.bNew = True
-                gTELLARODN_CLEAR_CALIBRATION_PASSWORD_LIST.Message = ""
+                SendPointsRequest.Category = m.WParam.ToInt32
+                SendPointsRequest.DeviceIndex = m.LParam.ToInt32
+                SendPointsRequest.Pending = True
+                SendPointsRequest.Message = ""
 
             Case LorneNex.WM_ECTDN_NEW_CALIBRATION_PASSWORD
-                gTELLARODN_NEW_CALIBRATION_PASSWORD_LIST.wParam = m.WParam.ToInt32
-                gTELLARODN_NEW_CALIBRATION_PASSWORD_LIST.lParam = m.LParam.ToInt32
+                SendTargetsRequest.Category = m.WParam.ToInt32
+                SendTargetsRequest.DeviceIndex = m.LParam.ToInt32
 
-                gTELLARODN_NEW_CALIBRATION_PASSWORD_LIST.bNew = True
-                gTELLARODN_NEW_CALIBRATION_PASSWORD_LIST.Message = ""
+                SendTargetsRequest.Pending = True
+                SendTargetsRequest.Message = ""
 
             Case LorneNex.WM_ECTDN_SUSPENDCOMMUNICATION
                 ' Messages whose wParam equals gMainDeviceSuspendListenerhwnd() are ignored.
@@ -109,7 +109,7 @@ Public Class ClsWindowMessaging
 
             Case LorneNex.WM_ECTDN_WINDOWSTATE
                 IsSnapToGrid = True
-                gThewindowsState = CShort(m.WParam.ToInt32)
+                RequestedWindowState = CShort(m.WParam.ToInt32)
 
             Case WM_COPYDATA
                 ' Only the identifiers 1001 and 1301 are handled. Any other WM_COPYDATA message is
@@ -150,13 +150,13 @@ Public Class ClsWindowMessaging
 
 
             Case LorneNex.WM_ECTDN_RESET_DEVICE_LIST
-                gResetDeviceList = True
+                DeviceListChanged = True
 
             Case LorneNex.WM_ECTDN_RESET_MAIN_DEVICE
                 IsRightToLeft = True
 
             Case LorneNex.WM_ECTDN_RELOAD_DEVICE
-                gReloadDevice = True
+                DeviceRefreshRequested = True
 
             Case LorneNex.WM_ECTDN_CLOSE
                 MdiForm.CloseMenuButton.Enabled = True
@@ -174,18 +174,18 @@ Public Class ClsWindowMessaging
 
             Case LorneNex.WM_ECTDN_ALIGN_LEFT
                 IsDragging = True
-                gTheAlignLeft = m.WParam.ToInt32
+                TargetLeft = m.WParam.ToInt32
 
             Case LorneNex.WM_ECTDN_ALIGN_HEIGHT
                 IsHovered = True
-                gTheAlignHeight = m.WParam.ToInt32
+                TargetHeight = m.WParam.ToInt32
 
             Case LorneNex.WM_ECTDN_ALIGN_WIDTH
-                gChangedAlignWidth = True
+                IsWidthAlignRequested = True
                 KeyRepeatDelay = m.WParam.ToInt32
 
             Case LorneNex.WM_ECTDN_TARGET_SCREEN_SCALE
-                gScaleValue = m.WParam.ToInt32
+                DpiPercent = m.WParam.ToInt32
 
             Case LorneNex.WM_ECTDN_CALIBRATIONCOMMONGRAPHICPARAMETERCHANGED
                 IsFullScreen = True
@@ -194,10 +194,10 @@ Public Class ClsWindowMessaging
                 IsLayoutDirty = True
 
             Case LorneNex.WM_ECTDN_CALIBRATIONCOMMONDYNAMICEDITPOINTCHANGED
-                gTELLARODN_CalibrationCommonDynamicEditPointChanged = True
+                EditorSettingsChanged = True
 
             Case LorneNex.WM_ECTDN_CALIBRATIONCOMMONCONFIRMATIONSCHANGED
-                gTELLARODN_CalibrationCommonConfirmationsOptionsChanged = True
+                CalibrationControlsChanged = True
 
             Case LorneNex.WM_ECTDN_SAVE_WORKSPACE
                 SaveWorkspaceForExternalApps()

@@ -492,7 +492,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                                                   MdiController.DeviceXmlStore,
                                                   Me, Me.Descriptor,
                                                   MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText,
-                                                  DisplayState.Mode,
+                                                  DisplayState.LanguageIndex,
                                                   Me.ArrayContent,
                                                   ArrayData,
                                                   CalibraArrayData,

@@ -69,7 +69,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                             Modifiche, _
                             MdiController.ServerNodes(0).ECTCommObj, MdiController.DeviceXmlStore, Me, _
                             Descriptor, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, _
-                            DisplayState.LINGUA_CORRENTE, _
+                            DisplayState.LanguageIndex, _
                             ArrayContent, appoggio, _
                             modificato, MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayState.FormStates(finestra).Base.Devicename).LSBMSB, _
                              FirstOffset, EndIndex, _
@@ -181,7 +181,7 @@ ByRef Valore_BP2RC() As Double _
             MaxEdit = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("Var_MaxEdit")
             ' The column name carries the language index; for LINGUA_CORRENTE = 2 it reads
             ' "VarNameL2".
-            VarName = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("VarNameL" & CStr(DisplayState.LINGUA_CORRENTE).Trim)
+            VarName = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("VarNameL" & CStr(DisplayState.LanguageIndex).Trim)
             Formato = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("Var_Format")
             Unit = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("Var_Unit")
 
@@ -350,8 +350,8 @@ ByRef Valore_BP2RC() As Double _
 
 
             'Variable Descriptor
-            .DescrizioneOggetto(DisplayState.LINGUA_CORRENTE + 1) = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("DescL" & CStr(DisplayState.LINGUA_CORRENTE).Trim)
-            .DisplayIdentifierOggetto(DisplayState.LINGUA_CORRENTE + 1) = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("VarNameL" & CStr(DisplayState.LINGUA_CORRENTE).Trim)
+            .DescrizioneOggetto(DisplayState.LanguageIndex + 1) = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("DescL" & CStr(DisplayState.LanguageIndex).Trim)
+            .DisplayIdentifierOggetto(DisplayState.LanguageIndex + 1) = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("VarNameL" & CStr(DisplayState.LanguageIndex).Trim)
 
             If CStr(DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("Var_ReferenceChannel")) <> "" Then
                 .Var_ReferenceChannelStatTabOFactoryName = DisplayState.FormStates(Me.ArrayIndex).CalibrationArrayElementValuesDataRow("Var_ReferenceChannel")

@@ -71,7 +71,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         ValidateAbsIncDI()
 
     End Sub
-    Public Sub ValidateAbsIncDI() Implements IDisplayControl.ValidateAbsIncDI
+    Public Sub ValidateAbsIncDI()
         ' A negative ArrayIndex means no table is bound. Until loading completes, entered steps
         ' are left as typed.
         If ArrayIndex < 0 Then Exit Sub
@@ -110,7 +110,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         ValidateAbsShiftincDI()
 
     End Sub
-    Public Sub ValidateAbsShiftincDI() Implements IDisplayControl.ValidateAbsShiftincDI
+    Public Sub ValidateAbsShiftincDI()
         If ArrayIndex < 0 Then Exit Sub
         If DisplayState.FormStates(ArrayIndex).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE = False Then Exit Sub
         Dim index_arr As Integer = ArrayIndex
@@ -163,7 +163,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         ValidatePercDI()
 
     End Sub
-    Public Sub ValidatePercDI() Implements IDisplayControl.ValidatePercDI
+    Public Sub ValidatePercDI()
         If ArrayIndex < 0 Then Exit Sub
         If DisplayState.FormStates(ArrayIndex).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE = False Then Exit Sub
         Dim v_iniz As Double = PercDI.Value
@@ -189,7 +189,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         ValidatePercShiftDI()
 
     End Sub
-    Public Sub ValidatePercShiftDI() Implements IDisplayControl.ValidatePercShiftDI
+    Public Sub ValidatePercShiftDI()
         If ArrayIndex < 0 Then Exit Sub
 
         If DisplayState.FormStates(ArrayIndex).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE = False Then Exit Sub
@@ -203,7 +203,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
     End Sub
 
-    Public Sub CaricaParametriDiModificaInEditParameters() Implements IDisplayControl.CaricaParametriDiModificaInEditParameters
+    Public Sub CaricaParametriDiModificaInEditParameters()
         With Descriptor
 
             ' Both boxes are set here because the cross-update handlers do nothing until the
@@ -243,7 +243,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
     End Sub
 
-    Public Sub CaricaSettaggioDiDefaultDiGridExpandableSplitter() Implements IDisplayControl.CaricaSettaggioDiDefaultDiGridExpandableSplitter
+    Public Sub CaricaSettaggioDiDefaultDiGridExpandableSplitter()
         Dim editoptionsvisible As Integer = 0
 
         Try
@@ -344,7 +344,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
     End Sub
 
 
-    Public Sub VerificaScalatureArray(ownerform As System.Windows.Forms.Form, contro As VallaLin.CtrlWinClass, ByRef scalav As GallaNor.ScaleConverter, ByRef scalabp1 As GallaNor.ScaleConverter, ByRef scalabp2 As GallaNor.ScaleConverter, ByRef min_edit As Double, ByRef max_edit As Double, ByRef minmax_edit_defined As Boolean) Implements IDisplayControl.VerificaScalatureArray
+    Public Sub VerificaScalatureArray(ownerform As System.Windows.Forms.Form, contro As VallaLin.CtrlWinClass, ByRef scalav As GallaNor.ScaleConverter, ByRef scalabp1 As GallaNor.ScaleConverter, ByRef scalabp2 As GallaNor.ScaleConverter, ByRef min_edit As Double, ByRef max_edit As Double, ByRef minmax_edit_defined As Boolean)
 
 
         ' A LimitType above 0 means the scaling depends on limits read from the device. If reading
@@ -571,7 +571,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
     ''' The edit marker is a blue cross built with width argument 1. It starts hidden, and the edit
     ''' code shows it and positions it through Index_Of_3d_Edit_watermark.
     ''' </summary>
-    Public Function InizializzaWatermarkEditPerChart3d() As NWatermark Implements IDisplayControl.InizializzaWatermarkEditPerChart3d
+    Public Function InizializzaWatermarkEditPerChart3d() As NWatermark
         Dim Watermark_interno As New Nevron.Chart.NWatermark
         Watermark_interno.Visible = False
         With Watermark_interno
@@ -592,7 +592,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
     ''' The working point marker is a red cross built with width argument 3, which tells it apart
     ''' from the edit marker. It starts hidden.
     ''' </summary>
-    Public Function InizializzaWatermarkWorkingPointPerChart3d() As NWatermark Implements IDisplayControl.InizializzaWatermarkWorkingPointPerChart3d
+    Public Function InizializzaWatermarkWorkingPointPerChart3d() As NWatermark
         Dim Watermark_interno As New Nevron.Chart.NWatermark
         Watermark_interno.Visible = False
         With Watermark_interno

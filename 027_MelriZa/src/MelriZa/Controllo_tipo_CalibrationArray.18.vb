@@ -34,11 +34,6 @@ Partial Class Controllo_tipo_CalibrationArray
         Public z As Integer
     End Structure
 
-    Public Structure ToolbarItemAuxInfo
-        Public Visible As Boolean
-        Public Enabled As Boolean
-    End Structure
-
     Public Structure TypeDati3d
         Public matrix3d(,) As Point3d
 
@@ -100,7 +95,7 @@ Partial Class Controllo_tipo_CalibrationArray
         Return p
     End Function
 
-    Public Sub On3dChartPreviewkeyDown(ByVal sender As System.Object, e As System.Windows.Forms.PreviewKeyDownEventArgs) Implements IDisplayControl.On3dChartPreviewkeyDown
+    Public Sub On3dChartPreviewkeyDown(ByVal sender As System.Object, e As System.Windows.Forms.PreviewKeyDownEventArgs)
         ProcessChartPreviewkeyDownEvent(sender, e)
     End Sub
 
@@ -132,7 +127,7 @@ Partial Class Controllo_tipo_CalibrationArray
 
     End Sub
 
-    Public Sub On3dChartMouseWheel(sender As Object, e As MouseEventArgs) Implements IDisplayControl.On3dChartMouseWheel
+    Public Sub On3dChartMouseWheel(sender As Object, e As MouseEventArgs)
         ProcessMouseWheelEvent(sender, e)
         ' The cast assumes the wheel event delivers HandledMouseEventArgs, as Windows Forms does.
         ' Setting Handled keeps the wheel from also scrolling a parent.
@@ -149,7 +144,7 @@ Partial Class Controllo_tipo_CalibrationArray
 
     End Sub
 
-    Public Sub On3dChartMouseDown(sender As Object, e As MouseEventArgs) Implements IDisplayControl.On3dChartMouseDown
+    Public Sub On3dChartMouseDown(sender As Object, e As MouseEventArgs)
         ProcessMouseDownEventIn3dChart(sender, e)
     End Sub
 
@@ -433,7 +428,7 @@ Partial Class Controllo_tipo_CalibrationArray
         End If
     End Sub
 
-    Public Property SizeRatio As Single
+    Public Property SizeRatio As Single Implements IDisplayControl.SizeRatio
         Get
             Return _sizeRatio
         End Get
@@ -447,7 +442,7 @@ Partial Class Controllo_tipo_CalibrationArray
     ''' pixel value differs. For example, value 33.3 with ratio 1.5 stores 49.95 and sets Left to
     ''' 50. The getter divides by _sizeRatio, so a ratio of 0 yields Infinity or NaN.
     ''' </summary>
-    Public Property ControlLeft As Single
+    Public Property ControlLeft As Single Implements IDisplayControl.ControlLeft
         Get
             Return ControlConfiguration.CalibrationWindowLoader.SelectSecond(_lastMinimum, Me.Left) / _sizeRatio
         End Get
@@ -459,7 +454,7 @@ Partial Class Controllo_tipo_CalibrationArray
         End Set
     End Property
 
-    Public Property ControlTop As Single
+    Public Property ControlTop As Single Implements IDisplayControl.ControlTop
         Get
             Return ControlConfiguration.CalibrationWindowLoader.SelectSecond(_lastMaximum, Me.Top) / _sizeRatio
         End Get
@@ -471,7 +466,7 @@ Partial Class Controllo_tipo_CalibrationArray
         End Set
     End Property
 
-    Public Property ControlWidth As Single
+    Public Property ControlWidth As Single Implements IDisplayControl.ControlWidth
         Get
             Return ControlConfiguration.CalibrationWindowLoader.SelectSecond(_lastStep, Me.Width) / _sizeRatio
         End Get
@@ -483,7 +478,7 @@ Partial Class Controllo_tipo_CalibrationArray
         End Set
     End Property
 
-    Public Property ControlHeight As Single
+    Public Property ControlHeight As Single Implements IDisplayControl.ControlHeight
         Get
             Return ControlConfiguration.CalibrationWindowLoader.SelectSecond(_lastOffset, Me.Height) / _sizeRatio
         End Get

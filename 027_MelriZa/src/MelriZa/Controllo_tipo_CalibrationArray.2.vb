@@ -101,7 +101,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         ' first server node's connection.
         If Not AppState.DisplayState.FormStates(ArrayIndex).VirtualBP Then
             AppState.DisplayState.FormStates(ArrayIndex).ReferenceChannelGraph = New BRISATIXBaseClassLibrary.OnTheFlyChannel(App.Devices.MdiController.ServerNodes(0).BRISATIXCommObj)
-            AppState.DisplayState.FormStates(ArrayIndex).ReferenceChannelGraph.InitAsChannel("", Nothing, "", False, AppState.DisplayState.ReferenceChannelType, False, "")
+            AppState.DisplayState.FormStates(ArrayIndex).ReferenceChannelGraph.InitAsChannel("", Nothing, "", False, AppState.DisplayState.LanguageIndex, False, "")
         End If
 
         ' BUTTON10 ends up as the only highlighted one of BUTTON10 to BUTTON14.

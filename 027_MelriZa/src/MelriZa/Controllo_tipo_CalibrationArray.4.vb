@@ -13,7 +13,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
     'Specifing the controllo.
 
 
-    Sub RefreshGraphs() Implements IDisplayControl.RefreshGraphs
+    Sub RefreshGraphs()
         If Is2dVisible() Then
         ElseIf GetVisualizzazione3d() Then
         End If
@@ -119,11 +119,11 @@ Partial Public Class Controllo_tipo_CalibrationArray
     End Function
 
     'Visibilita' del vettore.
-    Public Sub SetToolStripArrayVisibility(visibile As Boolean) Implements IDisplayControl.SetToolStripArrayVisibility
+    Public Sub SetToolStripArrayVisibility(visibile As Boolean)
         ToolStripVettore.Visible = visibile
 
     End Sub
-    Public Sub SetToolOnLineVisibility(visibile As Boolean) Implements IDisplayControl.SetToolOnLineVisibility
+    Public Sub SetToolOnLineVisibility(visibile As Boolean)
         ToolStripOnLine.Visible = visibile
     End Sub
 

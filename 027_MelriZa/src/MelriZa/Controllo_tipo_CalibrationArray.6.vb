@@ -203,7 +203,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                     ' written stays flagged unless the editor clears it.
                     Propagated = DataModified
                     App.Devices.MdiController.CalibrationEditor.InizializzaDati(0, AppState.DisplayState.FormStates(ArrayIndex).Base, m_key_c, App.Devices.MdiController.ServerNodes(0).ECTCommObj,
-                                        App.Devices.MdiController.DeviceXmlStore, Me, Descriptor, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, AppState.DisplayState.RowButtonKey,
+                                        App.Devices.MdiController.DeviceXmlStore, Me, Descriptor, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, AppState.DisplayState.LanguageIndex,
                                         ArrayContent, byte_array, Propagated, App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(AppState.DisplayState.FormStates(ArrayIndex).Base.Devicename).LSBMSB, FirstOffset, EndIndex,
                                         ColumnLimit(), RowLimit(), Descriptor.Bp2Count, Descriptor.Bp1Count,
                        IsReadOnly, AppState.DisplayState.SelectedCount, AppState.DisplayState.FormStates(ArrayIndex).CalibrazionePassaggio)
@@ -248,7 +248,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                     m_key_c = New EvneZa.ModifiedByteInfo() {}
                     Propagated = DataModified
                     App.Devices.MdiController.CalibrationEditor.InizializzaDati(0, AppState.DisplayState.FormStates(ArrayIndex).Base, m_key_c, App.Devices.MdiController.ServerNodes(0).ECTCommObj,
-                                        App.Devices.MdiController.DeviceXmlStore, Me, Descriptor, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, AppState.DisplayState.RowButtonKey,
+                                        App.Devices.MdiController.DeviceXmlStore, Me, Descriptor, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, AppState.DisplayState.LanguageIndex,
                                         ArrayContent, byte_array, Propagated, App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(AppState.DisplayState.FormStates(ArrayIndex).Base.Devicename).LSBMSB, FirstOffset, EndIndex,
                                         ColumnLimit(), RowLimit(), Descriptor.Bp2Count, Descriptor.Bp1Count,
                        IsReadOnly, AppState.DisplayState.SelectedCount, AppState.DisplayState.FormStates(ArrayIndex).CalibrazionePassaggio)
@@ -283,7 +283,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                     m_key_c = New EvneZa.ModifiedByteInfo() {}
                     Propagated = DataModified
                     App.Devices.MdiController.CalibrationEditor.InizializzaDati(0, AppState.DisplayState.FormStates(ArrayIndex).Base, m_key_c, App.Devices.MdiController.ServerNodes(0).ECTCommObj,
-                                        App.Devices.MdiController.DeviceXmlStore, Me, Descriptor, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, AppState.DisplayState.RowButtonKey,
+                                        App.Devices.MdiController.DeviceXmlStore, Me, Descriptor, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, AppState.DisplayState.LanguageIndex,
                                         ArrayContent, byte_array, Propagated, App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(AppState.DisplayState.FormStates(ArrayIndex).Base.Devicename).LSBMSB, FirstOffset, EndIndex,
                                         ColumnLimit(), RowLimit(), Descriptor.Bp2Count, Descriptor.Bp1Count,
                        IsReadOnly, AppState.DisplayState.SelectedCount, AppState.DisplayState.FormStates(ArrayIndex).CalibrazionePassaggio)

@@ -155,13 +155,13 @@ Partial Public Class Controllo_tipo_CircularGauge
     Dim myCtrlWin As VallaLin.CtrlWinClass = Nothing
 #Region "Interface methods for generic control...."
 
-    Public ReadOnly Property CtrlWinKey() As String Implements IDisplayControl.CtrlWinKey
+    Public ReadOnly Property CtrlWinKey() As String Implements ControlTypes.IGaugeControl.CtrlWinKey
         Get
             Return MyCtrlWinKey
         End Get
     End Property
 
-    Property Divider() As Integer Implements IDisplayControl.Divider
+    Property Divider() As Integer Implements ControlTypes.IGaugeControl.Divider
         Set(ByVal value As Integer)
             myDivider = value
             ' The "*N" label is shown only when the divider is not 1.
@@ -224,7 +224,7 @@ Partial Public Class Controllo_tipo_CircularGauge
 #Region "GESTIONE PROPRIETA' per anteprime di GRAFICA"
     Dim myControlLeft As Single = -1, myControlTop As Single = -1
 
-    Property MyGauge_Left() As Single Implements IDisplayControl.MyGauge_Left
+    Property MyGauge_Left() As Single Implements ControlTypes.IGaugeControl.MyGauge_Left
         Set(ByVal value As Single)
             myControlLeft = value * mySizeRatio
             MyCircularGauge.Left = CInt(value * mySizeRatio)
@@ -233,7 +233,7 @@ Partial Public Class Controllo_tipo_CircularGauge
             Return ControlConfiguration.CalibrationWindowLoader.SelectSecond(myControlLeft, MyCircularGauge.Left) / mySizeRatio
         End Get
     End Property
-    Property MyGauge_Top() As Single Implements IDisplayControl.MyGauge_Top
+    Property MyGauge_Top() As Single Implements ControlTypes.IGaugeControl.MyGauge_Top
         Set(ByVal value As Single)
             myControlTop = value * mySizeRatio
             MyCircularGauge.Top = CInt(value * mySizeRatio)
@@ -245,7 +245,7 @@ Partial Public Class Controllo_tipo_CircularGauge
     End Property
 
 
-    Property MyGauge_Size() As System.Drawing.Size Implements IDisplayControl.MyGauge_Size
+    Property MyGauge_Size() As System.Drawing.Size Implements ControlTypes.IGaugeControl.MyGauge_Size
         Set(ByVal value As System.Drawing.Size)
             MyCircularGauge.Size = New Size(CInt(value.Width * mySizeRatio), CInt(value.Height * mySizeRatio))
         End Set
@@ -255,7 +255,7 @@ Partial Public Class Controllo_tipo_CircularGauge
         End Get
     End Property
 
-    Public Property MyGauge_ValueText() As String Implements IDisplayControl.MyGauge_ValueText
+    Public Property MyGauge_ValueText() As String Implements ControlTypes.IGaugeControl.MyGauge_ValueText
         Set(ByVal value As String)
             CType(MyCircularGauge.GaugeItems("MyValue"), GaugeText).Text = value
         End Set
@@ -264,7 +264,7 @@ Partial Public Class Controllo_tipo_CircularGauge
         End Get
     End Property
 
-    Public Property AllowUserChange() As Boolean Implements IDisplayControl.AllowUserChange
+    Public Property AllowUserChange() As Boolean Implements ControlTypes.IGaugeControl.AllowUserChange
         Set(ByVal value As Boolean)
             ' Turning user change off also hides the set-point needle.
             MyCircularGauge.GetPointer("MyChangePointer").AllowUserChange = value
@@ -284,7 +284,7 @@ Partial Public Class Controllo_tipo_CircularGauge
     ''' the end. The ranges are divided by the divider argument, while the needles use the Divider
     ''' property, so the two must match for the zones to line up with the needle.
     ''' </summary>
-    Public Sub Let_Gauge_MinMaxValuesRangesUnitTicks(ByVal in_contro As VallaLin.CtrlWinClass, ByVal minvalue As Double, ByVal maxvalue As Double, ByVal divider As Integer, ByVal DampeningSweepTime As Double, ByVal minor As Double, ByVal major As Double)
+    Public Sub Let_Gauge_MinMaxValuesRangesUnitTicks(ByVal in_contro As VallaLin.CtrlWinClass, ByVal minvalue As Double, ByVal maxvalue As Double, ByVal divider As Integer, ByVal DampeningSweepTime As Double, ByVal minor As Double, ByVal major As Double) Implements ControlTypes.IGaugeControl.Let_Gauge_MinMaxValuesRangesUnitTicks
         MyTimer.Stop()
         myCtrlWin = in_contro
 
@@ -560,7 +560,7 @@ Partial Public Class Controllo_tipo_CircularGauge
     ''' <summary>
     ''' Always Horizontal, and the setter ignores its value.
     ''' </summary>
-    Public Property GaugeOrientation() As System.Windows.Forms.Orientation Implements MelriZa.IDisplayControl.GaugeOrientation
+    Public Property GaugeOrientation() As System.Windows.Forms.Orientation Implements ControlTypes.IGaugeControl.GaugeOrientation
         Get
             Return Orientation.Horizontal
         End Get

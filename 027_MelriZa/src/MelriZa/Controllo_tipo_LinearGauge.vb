@@ -182,7 +182,7 @@ Public Class Controllo_tipo_LinearGauge
     End Property
 
     'posizione della GAuge
-    Public Property MyGauge_Left As Single Implements IDisplayControl.MyGauge_Left
+    Public Property MyGauge_Left As Single Implements ControlTypes.IGaugeControl.MyGauge_Left
         Get
             Return ControlConfiguration.CalibrationWindowLoader.SelectSecond(MyGauge_startLeft, MyLinearGauge.Left) / icona_sizeratio
         End Get
@@ -194,7 +194,7 @@ Public Class Controllo_tipo_LinearGauge
             reposition_labels()
         End Set
     End Property
-    Public Property MyGauge_Top As Single Implements IDisplayControl.MyGauge_Top
+    Public Property MyGauge_Top As Single Implements ControlTypes.IGaugeControl.MyGauge_Top
         Get
             Return ControlConfiguration.CalibrationWindowLoader.SelectSecond(MyGauge_startTop, MyLinearGauge.Top) / icona_sizeratio
         End Get
@@ -204,7 +204,7 @@ Public Class Controllo_tipo_LinearGauge
             reposition_labels()
         End Set
     End Property
-    Public Property MyGauge_Size As Size Implements IDisplayControl.MyGauge_Size
+    Public Property MyGauge_Size As Size Implements ControlTypes.IGaugeControl.MyGauge_Size
         Get
             ' The size is converted back to unscaled units and rounded to whole numbers.
             Dim size As New Size(CInt(MyLinearGauge.Size.Width / icona_sizeratio), CInt(MyLinearGauge.Size.Height / icona_sizeratio))
@@ -538,7 +538,7 @@ Public Class Controllo_tipo_LinearGauge
 
     End Sub
 
-    Public Property GaugeOrientation As System.Windows.Forms.Orientation
+    Public Property GaugeOrientation As System.Windows.Forms.Orientation Implements ControlTypes.IGaugeControl.GaugeOrientation
         Get
             Return MyLinearGauge.LinearScales(0).Orientation
         End Get
@@ -561,7 +561,7 @@ Public Class Controllo_tipo_LinearGauge
             reposition_valutext()
         End Set
     End Property
-    Public Property SizeRatio As Single
+    Public Property SizeRatio As Single Implements IDisplayControl.SizeRatio
         Get
             Return icona_sizeratio
         End Get

@@ -50,7 +50,7 @@ Public Class Controllo_tipo_led
 
     Private LB_CtrlWinKey As String
 
-    Public ReadOnly Property CtrlWinKey() As String Implements IDisplayControl.CtrlWinKey
+    Public ReadOnly Property CtrlWinKey() As String
         Get
             Return LB_CtrlWinKey
         End Get

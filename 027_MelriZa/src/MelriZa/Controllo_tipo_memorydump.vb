@@ -126,7 +126,7 @@ Public Class Controllo_tipo_memorydump
         End Set
     End Property
 
-    Public ReadOnly Property CtrlWinKey() As String Implements MelriZa.IDisplayControl.CtrlWinKey
+    Public ReadOnly Property CtrlWinKey() As String
         Get
             Return m_CtrlWinKey
         End Get
@@ -152,7 +152,7 @@ Public Class Controllo_tipo_memorydump
         End Set
     End Property
 
-    Public Sub MyTitleFont(ByVal FontParam As Drawing.Font) Implements MelriZa.IDisplayControl.MyTitleFont
+    Public Sub MyTitleFont(ByVal FontParam As Drawing.Font)
         ' The font is scaled before the comparison, so an already matching font is not replaced.
         FontHelpers.FontScaling.ScaleFontInPlace(FontParam, m_SizeRatio)
         If Not FontHelpers.FontScaling.FontsMatch(Me.MyMemoryDumpTitle.Font, FontParam) Then Me.MyMemoryDumpTitle.Font = GallaNor.FontModule.FontCopy(FontParam)
@@ -175,7 +175,7 @@ Public Class Controllo_tipo_memorydump
         End Set
     End Property
 
-    Public Property MyFont() As System.Drawing.Font Implements MelriZa.IDisplayControl.MyFont
+    Public Property MyFont() As System.Drawing.Font
         Get
             Dim f As System.Drawing.Font = New System.Drawing.Font(Me.Font.FontFamily, CSng(Me.Font.Size / SizeRatio), Me.Font.Style)
             Return f

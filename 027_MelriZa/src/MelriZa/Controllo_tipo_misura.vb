@@ -48,7 +48,7 @@ Public Class Controllo_tipo_misura
 
     End Sub
 
-    Public Property SizeRatio() As Single
+    Public Property SizeRatio() As Single Implements IDisplayControl.SizeRatio
 
     Private Sub MyTitle_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyTitle.Enter
         Dim PosChar As Integer
@@ -117,7 +117,7 @@ Public Class Controllo_tipo_misura
     Dim m_ControlWidth As Single = -1
     Dim m_ControlHeight As Single = -1
 
-    Public Property ControlLeft() As Single
+    Public Property ControlLeft() As Single Implements IDisplayControl.ControlLeft
         Get
             ' Dividing by SizeRatio returns design units. A SizeRatio of 0 makes this Single
             ' division return Infinity or NaN rather than throw.
@@ -132,7 +132,7 @@ Public Class Controllo_tipo_misura
         End Set
     End Property
 
-    Public Property ControlTop() As Single
+    Public Property ControlTop() As Single Implements IDisplayControl.ControlTop
         Get
             ControlTop = ControlConfiguration.CalibrationWindowLoader.SelectSecond(m_ControlTop, Me.Top) / SizeRatio
         End Get
@@ -142,7 +142,7 @@ Public Class Controllo_tipo_misura
         End Set
     End Property
 
-    Public Property ControlWidth() As Single
+    Public Property ControlWidth() As Single Implements IDisplayControl.ControlWidth
         Get
             ControlWidth = ControlConfiguration.CalibrationWindowLoader.SelectSecond(m_ControlWidth, Me.Width) / SizeRatio
         End Get
@@ -152,7 +152,7 @@ Public Class Controllo_tipo_misura
         End Set
     End Property
 
-    Public Property ControlHeight() As Single
+    Public Property ControlHeight() As Single Implements IDisplayControl.ControlHeight
         Get
             ControlHeight = ControlConfiguration.CalibrationWindowLoader.SelectSecond(m_ControlHeight, Me.Height) / SizeRatio
         End Get

@@ -642,7 +642,7 @@ Partial Public Class Controllo_tipo_potenziometro
     ''' SizeRatio is the k factor to keep the control size proportional 
     ''' at runtime change.
     ''' </summary>
-    Public Property SizeRatio As Single
+    Public Property SizeRatio As Single Implements MelriZa.IDisplayControl.SizeRatio
 
     ''' <summary>
     ''' Position and size attributes

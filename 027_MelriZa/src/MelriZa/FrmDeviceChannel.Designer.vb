@@ -29,12 +29,12 @@ Partial Class FrmDeviceChannel
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmDeviceChannel))
         Me.ButtonPanel = New System.Windows.Forms.Panel()
         Me.ListaTabelleOLD = New System.Windows.Forms.ComboBox()
-        Me.ListaDevice_Scartati = New ValsaLix.DBDataGridView()
+        Me.ListaDevice_Scartati = New MelriZa.DBDataGridView()
         Me.SelectB = New System.Windows.Forms.Button()
         Me.CancelB = New System.Windows.Forms.Button()
         Me.SplitDeviceChannel = New System.Windows.Forms.SplitContainer()
         Me.SplitDeviceDescrittore = New System.Windows.Forms.SplitContainer()
-        Me.ListaDevice = New ValsaLix.DBDataGridView()
+        Me.ListaDevice = New MelriZa.DBDataGridView()
         Me.SplitDescrittoreTabella = New System.Windows.Forms.SplitContainer()
         Me.ListaDescrittori = New System.Windows.Forms.ComboBox()
         Me.LayoutTabella = New System.Windows.Forms.TableLayoutPanel()
@@ -47,7 +47,7 @@ Partial Class FrmDeviceChannel
         Me.Splitter_Gruppi_canali = New System.Windows.Forms.SplitContainer()
         Me.Tree_gruppi = New System.Windows.Forms.TreeView()
         Me.Tree_ImageList = New System.Windows.Forms.ImageList(Me.components)
-        Me.ListaCanali = New ValsaLix.DBDataGridView()
+        Me.ListaCanali = New MelriZa.DBDataGridView()
         Me.ReloadTimer = New System.Windows.Forms.Timer(Me.components)
         Me.MainLayout = New System.Windows.Forms.TableLayoutPanel()
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
@@ -430,12 +430,12 @@ Partial Class FrmDeviceChannel
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents ListaDevice As ValsaLix.DBDataGridView
+    Friend WithEvents ListaDevice As MelriZa.DBDataGridView
     Friend WithEvents ButtonPanel As System.Windows.Forms.Panel
     Friend WithEvents SelectB As System.Windows.Forms.Button
     Friend WithEvents CancelB As System.Windows.Forms.Button
     Friend WithEvents SplitDeviceChannel As System.Windows.Forms.SplitContainer
-    Friend WithEvents ListaCanali As ValsaLix.DBDataGridView
+    Friend WithEvents ListaCanali As MelriZa.DBDataGridView
     Friend WithEvents LayOutZonaCanali As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents PanelFind As System.Windows.Forms.Panel
     Friend WithEvents SearchButton As System.Windows.Forms.Button
@@ -448,7 +448,7 @@ Partial Class FrmDeviceChannel
     Friend WithEvents ListaTabelleOLD As System.Windows.Forms.ComboBox
     Friend WithEvents Labeltabella As System.Windows.Forms.Label
     Friend WithEvents MainLayout As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents ListaDevice_Scartati As ValsaLix.DBDataGridView
+    Friend WithEvents ListaDevice_Scartati As MelriZa.DBDataGridView
     Friend WithEvents Splitter_Gruppi_canali As System.Windows.Forms.SplitContainer
     Friend WithEvents Tree_gruppi As System.Windows.Forms.TreeView
     Friend WithEvents Tree_ImageList As System.Windows.Forms.ImageList

@@ -130,12 +130,12 @@ Partial Public Class FrmProperties
         GeneralGrid.Rows(2).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.AlignToDB
         GeneralGrid.Rows(2).Visible = True
 
-        GeneralGrid.Rows(9).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.DtbDescription(DisplayState.ColumnNumber)
+        GeneralGrid.Rows(9).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.DtbDescription(DisplayState.LanguageIndex)
         GeneralGrid.Rows(9).Visible = True
 
         GeneralGrid.Rows(10).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.CustomDescription
         GeneralGrid.Rows(10).Visible = True
-        GeneralGrid.Rows(7).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.DtbTitle(DisplayState.ColumnNumber)
+        GeneralGrid.Rows(7).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.DtbTitle(DisplayState.LanguageIndex)
         GeneralGrid.Rows(7).Visible = True
 
         GeneralGrid.Rows(8).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.CustomTitle

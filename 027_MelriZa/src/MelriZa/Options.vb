@@ -426,7 +426,7 @@ Public Class Options
     ''' stays False and the grid shows its own text.
     ''' </summary>
     Private Sub Bool_ConvertSettingValueToString(ByVal sender As Object, ByVal e As ConvertValueEventArgs)
-        If DisplayState.LinguaSelezionata = 0 Then
+        If DisplayState.LanguageIndex = 0 Then
             If Convert.ToBoolean(e.TypedValue) Then
                 e.StringValue = "Vero"
                 e.IsConverted = True

@@ -44,7 +44,7 @@ Namespace App.Calibration
                 For IndexOfBtn As Integer = 1 To ChannelSlots.Length - 1
                     Dim SuperText As String = ""
                     Dim InfoTxt As String = ""
-                    Dim Qbtn As DisplayState.ChannelSlot = ChannelSlots(IndexOfBtn)
+                    Dim Qbtn As DisplayState.ChannelSlotInfo = ChannelSlots(IndexOfBtn)
 
                     Dim NewBackColor As Color = CType(ContentPanel.Controls("info"), StatusStrip).Items(Qbtn.Key).BackColor
                     Dim NewForeColor As Color = CType(ContentPanel.Controls("info"), StatusStrip).Items(Qbtn.Key).ForeColor

@@ -213,7 +213,7 @@ Partial Friend Class DisplayWindow
         Dim FullFormName As String = ""
         Dim DescriptionOfSpecificDevice As String = ""
         '************************
-        MdiController.MonitoringAndProgramming.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM(DisplayState.FormStates(WindowIndex).Base.DeviceCompleFileName_full, deviceFileName, FullFormName, DescriptionOfSpecificDevice)
+        MdiController.DeviceXmlStore.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM(DisplayState.FormStates(WindowIndex).Base.DeviceCompleFileName_full, deviceFileName, FullFormName, DescriptionOfSpecificDevice)
 
         ActualCtrl.DbMis_set(deviceFileName, FullFormName, DescriptionOfSpecificDevice)
         '******************************************************************

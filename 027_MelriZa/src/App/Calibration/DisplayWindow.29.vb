@@ -153,17 +153,6 @@ Friend Partial Class DisplayWindow
     End Function
 
 
-    Public Property Visible As Boolean
-        Get
-            ' Returns the stored flag, not the strip's actual visibility.
-            Return _isLoaded
-        End Get
-        Set(ByVal Value As Boolean)
-            _isLoaded = Value
-            ' ContentPanel must be set before this setter runs.
-            ContentPanel.GetCalibrationSessionStrip().Visible = Value
-        End Set
-    End Property
 #End Region
 
 End Class

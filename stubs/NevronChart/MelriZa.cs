@@ -1,0 +1,110 @@
+// Stand-in for Nevron Chart for .NET: the pieces the displays program (027 MelriZa) adds to the chart model —
+// panels with paint callbacks, watermarks (images placed over a chart), grid surface and area series, value axis
+// markers, the 3D model-to-view transformation and the chart control's state and tools. They keep their data;
+// NChartControl draws them simply.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using Nevron.GraphicsCore;
+
+namespace Nevron.Chart
+{
+    public class NPanelPaintEventArgs : EventArgs { }
+
+    /// <summary>Called by the control around the painting of a panel.</summary>
+    public class NPaintCallback
+    {
+        public virtual void OnBeforePaint(NPanel panel, NPanelPaintEventArgs e) { }
+        public virtual void OnAfterPaint(NPanel panel, NPanelPaintEventArgs e) { }
+    }
+
+    /// <summary>The base of every panel of a chart control.</summary>
+    public class NPanel
+    {
+        public NPaintCallback PaintCallback { get; set; }
+    }
+
+    public class NStandardFrameStyle { public NLength InnerBorderWidth { get; set; } = new NLength(0); public bool Visible { get; set; } = true; }
+
+    /// <summary>An image placed at a location over the chart control.</summary>
+    public class NWatermark : NDockPanel
+    {
+        public NFillStyle FillStyle { get; set; }
+        public NPointL Location { get; set; } = new NPointL(new NLength(0), new NLength(0));
+        public NStandardFrameStyle StandardFrameStyle { get; } = new NStandardFrameStyle();
+    }
+
+    /// <summary>A series of values on a grid of cells (a map seen in 3D).</summary>
+    public class NGridSurfaceSeries : NSeries
+    {
+        public NGridSurfaceData Data { get; } = new NGridSurfaceData();
+    }
+
+    public class NGridSurfaceData
+    {
+        private double[,] values = new double[0, 0];
+        public int GridSizeX => values.GetLength(0);
+        public int GridSizeZ => values.GetLength(1);
+        public void SetGridSize(int sizeX, int sizeZ) { values = new double[sizeX, sizeZ]; }
+        public void SetValue(int x, int z, double value) { values[x, z] = value; }
+        public double GetValue(int x, int z) { return values[x, z]; }
+    }
+
+    public class NAreaSeries : NLineSeries { }
+
+    public class NAxisMarker : NAxisConstLine { }
+    public class NValueAxisMarker : NAxisMarker { }
+
+    public enum PredefinedProjection { Orthogonal, Perspective, OrthogonalElevated }
+    public enum PredefinedLightModel { None, ShinyTopLeft }
+
+    public class NProjection
+    {
+        public float Rotation { get; set; }
+        public float Elevation { get; set; }
+        public void SetPredefinedProjection(PredefinedProjection p) { Kind = p; }
+        public PredefinedProjection Kind { get; private set; }
+    }
+
+    /// <summary>Maps a point of the chart's model to the control's client area.</summary>
+    public class NModel3DToViewTransformation
+    {
+        private readonly NChart chart;
+        public NModel3DToViewTransformation(object context, NProjection projection) { }
+        public NModel3DToViewTransformation(object context, NProjection projection, NChart chart) { this.chart = chart; }
+        public bool Transform(NVector3DF model, ref NPointF view) { view.X = model.X; view.Y = model.Y; return true; }
+    }
+}
+
+namespace Nevron.GraphicsCore
+{
+    public class NFillStyle { }
+
+    public class NImageFillStyle : NFillStyle
+    {
+        public Image Image { get; }
+        public NImageFillStyle(Image image) { Image = image; }
+    }
+
+    public struct NPointL
+    {
+        public NLength X, Y;
+        public NPointL(NLength x, NLength y) { X = x; Y = y; }
+    }
+
+    public enum ShapeRenderingMode { None, HighSpeed, AntiAlias }
+}
+
+namespace Nevron.Chart.WinForm
+{
+    /// <summary>The saved state of a chart control (its panels); none is kept here.</summary>
+    [Serializable]
+    public class NState { }
+}
+
+namespace Nevron.Chart.Windows
+{
+    public class NTool { }
+    public class NPanelSelectorTool : NTool { }
+    public class NTrackballTool : NTool { }
+}
