@@ -262,7 +262,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A ribbon: a tool strip of its tab items above the panel of the checked tab.</summary>
-    public class RibbonControl : ContainerControl
+    public partial class RibbonControl : ContainerControl
     {
         private readonly ToolStrip strip = new ToolStrip { Dock = DockStyle.Top, GripStyle = ToolStripGripStyle.Hidden };
         public RibbonControl() { Controls.Add(strip); Items = new RibbonItems(this); }
@@ -483,4 +483,70 @@ namespace DevComponents.DotNetBar.SuperGrid
         internal void RaiseCellValidated(GridCellValidatedEventArgs e) => CellValidated?.Invoke(this, e);
     }
     public class GridColorPickerEditControl : Button { }
+}
+
+namespace DevComponents.DotNetBar
+{
+    public partial class ElementStyle
+    {
+        public Color BackColor { get; set; }
+        public int BackColorGradientAngle { get; set; }
+        public eColorSchemePart BackColorSchemePart { get; set; }
+        public eColorSchemePart BackColor2SchemePart { get; set; }
+        public eColorSchemePart BorderColorSchemePart { get; set; }
+        public eColorSchemePart TextColorSchemePart { get; set; }
+        public eStyleBorderType BorderTop { get; set; }
+        public eStyleBorderType BorderBottom { get; set; }
+        public eStyleBorderType BorderLeft { get; set; }
+        public eStyleBorderType BorderRight { get; set; }
+        public int BorderTopWidth { get; set; }
+        public int BorderBottomWidth { get; set; }
+        public int BorderLeftWidth { get; set; }
+        public int BorderRightWidth { get; set; }
+        public int CornerDiameter { get; set; }
+        public eStyleTextAlignment TextAlignment { get; set; }
+        public eStyleTextAlignment TextLineAlignment { get; set; }
+    }
+
+    public partial class DockContainerItem
+    {
+        public Icon Icon { get; set; }
+        public void Refresh() { Invalidate(); }
+    }
+
+    public partial class RibbonControl
+    {
+        public void RecalcLayout() { PerformLayout(); }
+    }
+
+    public partial class SuperTabCollection
+    {
+        public void Clear() { foreach (BaseItem t in this) Remove(t); }
+    }
+}
+
+namespace DevComponents.DotNetBar.SuperGrid
+{
+    public partial class CellVisualStyle
+    {
+        public Style.Tbool AllowWrap { get; set; }
+        public Style.Tbool AllowMultiLine { get; set; }
+    }
+
+    public partial class GridCell
+    {
+        private CellVisualStyles cellStyles;
+        public bool ReadOnly { get; set; }
+        public CellVisualStyles CellStyles => cellStyles ?? (cellStyles = new CellVisualStyles(() => null));
+    }
+}
+
+namespace DevComponents.Instrumentation
+{
+    public partial class GaugeControl
+    {
+        /// <summary>The value of the named pointer (0 when there is none).</summary>
+        public double GetPointerValue(string name) => GetPointer(name)?.Value ?? 0;
+        public void SetPointerValue(string name, double value) { GaugePointer p = GetPointer(name); if (p != null) p.Value = value; }
+    }
 }

@@ -36,7 +36,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A tab of a document bar holding one control.</summary>
-    public class DockContainerItem : BaseItem
+    public partial class DockContainerItem : BaseItem
     {
         private Control control;
         public DockContainerItem() { CheckOnClick = false; }
@@ -299,7 +299,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>The tabs of a SuperTabStrip, found by index or by name.</summary>
-    public class SuperTabCollection : IEnumerable<BaseItem>
+    public partial class SuperTabCollection : IEnumerable<BaseItem>
     {
         private readonly SuperTabStrip strip;
         internal SuperTabCollection(SuperTabStrip strip) { this.strip = strip; }

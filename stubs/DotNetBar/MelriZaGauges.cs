@@ -254,7 +254,7 @@ namespace DevComponents.Instrumentation
     }
 
     /// <summary>The gauge: scales, pointers and texts drawn plainly.</summary>
-    public class GaugeControl : Control, ISupportInitialize
+    public partial class GaugeControl : Control, ISupportInitialize
     {
         private GaugePointer dragging;
 

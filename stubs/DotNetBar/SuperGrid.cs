@@ -8,7 +8,7 @@ using System.Windows.Forms;
 
 namespace DevComponents.DotNetBar.SuperGrid
 {
-    public enum ColumnAutoSizeMode { NotSet, None, ColumnHeader, Fill, AllCells, AllCellsExceptHeader }
+    public enum ColumnAutoSizeMode { NotSet, None, ColumnHeader, Fill, AllCells, AllCellsExceptHeader, DisplayedCells }
     public enum ColumnSortMode { None, Single, Multiple }
     /// <summary>The dialogs' default 0 reads as ascending (rows from bit 0 up, read back bottom up).</summary>
     public enum SortDirection { Ascending, Descending, None }

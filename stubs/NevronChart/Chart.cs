@@ -45,7 +45,7 @@ namespace Nevron.Chart
 
     public class NImageMapDockPanel : NDockPanel { }
 
-    public class NLabel : NDockPanel
+    public partial class NLabel : NDockPanel
     {
         public string Text { get; set; } = "";
     }
@@ -79,7 +79,7 @@ namespace Nevron.Chart
 
     public class NDataLabelStyle { public bool Visible { get; set; } = true; }
 
-    public class NSeries
+    public partial class NSeries
     {
         public List<double> Values { get; } = new List<double>();
         public NDataLabelStyle DataLabelStyle { get; } = new NDataLabelStyle();
@@ -95,7 +95,7 @@ namespace Nevron.Chart
         }
     }
 
-    public class NXYScatterSeries : NSeries
+    public partial class NXYScatterSeries : NSeries
     {
         public List<double> XValues { get; } = new List<double>();
         public bool UseXValues { get; set; }
@@ -118,13 +118,13 @@ namespace Nevron.Chart
         }
     }
 
-    public class NLineSeries : NXYScatterSeries
+    public partial class NLineSeries : NXYScatterSeries
     {
         public MultiLineMode MultiLineMode { get; set; }
         public LineSegmentShape LineSegmentShape { get; set; }
     }
 
-    public class NRangeAxisView
+    public partial class NRangeAxisView
     {
         public NRange1DD Range { get; }
         public bool FixedBegin { get; }
@@ -198,7 +198,7 @@ namespace Nevron.Chart
         public NAxisConstLine Add() { var line = new NAxisConstLine(); Add(line); return line; }
     }
 
-    public class NAxis
+    public partial class NAxis
     {
         internal NChart Chart;
         public int AxisId { get; internal set; }
@@ -286,7 +286,7 @@ namespace Nevron.Chart
         }
     }
 
-    public class NChart : NImageMapDockPanel
+    public partial class NChart : NImageMapDockPanel
     {
         public BoundsMode BoundsMode { get; set; }
         public bool Enable3D { get; set; }
@@ -331,7 +331,7 @@ namespace Nevron.Chart
 
     public class NCartesianChart : NChart { }
 
-    public class NHitTestResult
+    public partial class NHitTestResult
     {
         public ChartElement ChartElement { get; internal set; }
         public int DataPointIndex { get; internal set; } = -1;

@@ -10,7 +10,7 @@ namespace Nevron.Chart.WinForm
 {
     public class NView { public object Context { get; } = new object(); }
 
-    public class NChartControl : Control
+    public partial class NChartControl : Control
     {
         public List<NDockPanel> Panels { get; } = new List<NDockPanel>();
         public Keys[] InputKeys { get; set; } = new Keys[0];

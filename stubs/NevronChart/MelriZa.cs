@@ -27,7 +27,7 @@ namespace Nevron.Chart
     public class NStandardFrameStyle { public NLength InnerBorderWidth { get; set; } = new NLength(0); public bool Visible { get; set; } = true; }
 
     /// <summary>An image placed at a location over the chart control.</summary>
-    public class NWatermark : NDockPanel
+    public partial class NWatermark : NDockPanel
     {
         public NFillStyle FillStyle { get; set; }
         public NPointL Location { get; set; } = new NPointL(new NLength(0), new NLength(0));
@@ -35,12 +35,12 @@ namespace Nevron.Chart
     }
 
     /// <summary>A series of values on a grid of cells (a map seen in 3D).</summary>
-    public class NGridSurfaceSeries : NSeries
+    public partial class NGridSurfaceSeries : NSeries
     {
         public NGridSurfaceData Data { get; } = new NGridSurfaceData();
     }
 
-    public class NGridSurfaceData
+    public partial class NGridSurfaceData
     {
         private double[,] values = new double[0, 0];
         public int GridSizeX => values.GetLength(0);
@@ -107,4 +107,114 @@ namespace Nevron.Chart.Windows
     public class NTool { }
     public class NPanelSelectorTool : NTool { }
     public class NTrackballTool : NTool { }
+}
+
+namespace Nevron.Chart
+{
+    public partial class NLabel
+    {
+        public NLabel() { }
+        public NLabel(string text) { Text = text; }
+        public Nevron.GraphicsCore.NTextStyle TextStyle { get; set; } = new Nevron.GraphicsCore.NTextStyle();
+    }
+
+    /// <summary>The header labels of a chart control.</summary>
+    public class NLabelCollection : List<NLabel>
+    {
+        public NLabel AddHeader(string text) { var l = new NLabel(text) { DockMode = PanelDockMode.Top }; Add(l); return l; }
+        public NLabel Item(int index) => this[index];
+    }
+
+    public partial class NSeries
+    {
+        public string Name { get; set; } = "";
+        public Nevron.GraphicsCore.NFillStyle FillStyle { get; set; }
+    }
+
+    public partial class NXYScatterSeries
+    {
+        /// <summary>Puts a data point at an index, growing the series as needed.</summary>
+        public void StoreDataPoint(int index, NDataPoint point)
+        {
+            while (Values.Count <= index) { Values.Add(0); XValues.Add(0); }
+            XValues[index] = point.X; Values[index] = point.Y;
+        }
+    }
+
+    public class NScrollBar { public bool Visible { get; set; } }
+
+    public partial class NAxis
+    {
+        public NScrollBar ScrollBar { get; } = new NScrollBar();
+    }
+
+    public partial class NRangeAxisView
+    {
+        public NRange1DD GetViewRange(NRange1DD dataRange, bool inflate) => Range;
+    }
+
+    public partial class NHitTestResult
+    {
+        public int SurfaceDataPointX { get; internal set; } = -1;
+        public int SurfaceDataPointZ { get; internal set; } = -1;
+    }
+
+    public class NChartWall { public bool Visible { get; set; } = true; }
+
+    public class NLightModel
+    {
+        public PredefinedLightModel Kind { get; private set; }
+        public void SetPredefinedLightModel(PredefinedLightModel model) { Kind = model; }
+    }
+
+    public partial class NChart
+    {
+        private readonly Dictionary<ChartWallType, NChartWall> walls = new Dictionary<ChartWallType, NChartWall>();
+        public NProjection Projection { get; } = new NProjection();
+        public NLightModel LightModel { get; } = new NLightModel();
+        public NChartWall Wall(ChartWallType type) { if (!walls.TryGetValue(type, out NChartWall w)) walls[type] = w = new NChartWall(); return w; }
+    }
+
+    public partial class NGridSurfaceSeries
+    {
+        /// <summary>The X and Z value of each grid column and row.</summary>
+        public NDataSeriesDouble XValues { get; } = new NDataSeriesDouble();
+        public NDataSeriesDouble ZValues { get; } = new NDataSeriesDouble();
+    }
+
+    public class NDataSeriesDouble : List<double>
+    {
+        public double GetDoubleValue(int index) => this[index];
+    }
+
+    public partial class NGridSurfaceData
+    {
+        public double GetDoubleValue(int x, int z) => GetValue(x, z);
+    }
+
+    public partial class NWatermark
+    {
+        public ContentAlignment ContentAlignment { get; set; }
+        /// <summary>A point of the watermark's own view in its parent's coordinates (the same here).</summary>
+        public Nevron.GraphicsCore.NPointF TransformViewPointToParent(Nevron.GraphicsCore.NPointF point) => point;
+        public void BringToFront() { }
+    }
+}
+
+namespace Nevron.Chart.WinForm
+{
+    public class NControlSettings { public Nevron.GraphicsCore.ShapeRenderingMode ShapeRenderingMode { get; set; } }
+
+    public class NController { public List<Nevron.Chart.Windows.NTool> Tools { get; } = new List<Nevron.Chart.Windows.NTool>(); }
+
+    public partial class NChartControl
+    {
+        public Nevron.Chart.NLabelCollection Labels { get; } = new Nevron.Chart.NLabelCollection();
+        public List<Nevron.Chart.NWatermark> Watermarks { get; } = new List<Nevron.Chart.NWatermark>();
+        public List<Nevron.Chart.NLegend> Legends { get; } = new List<Nevron.Chart.NLegend>();
+        public NState State { get; set; }
+        public bool AutoRefresh { get; set; }
+        public NControlSettings Settings { get; } = new NControlSettings();
+        public NController Controller { get; } = new NController();
+    }
 }

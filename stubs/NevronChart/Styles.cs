@@ -62,7 +62,7 @@ namespace Nevron.GraphicsCore
         public NArgbColor(byte alpha, Color color) { Color = Color.FromArgb(alpha, color); }
     }
 
-    public class NColorFillStyle
+    public class NColorFillStyle : NFillStyle
     {
         public Color Color { get; }
         public NColorFillStyle(Color color) { Color = color; }

@@ -2373,7 +2373,7 @@ L0:
                 ' loaded windows.
                 If DisplayState.FormStates(ctrl.windowindex).Loaded Then
 
-                    hMt90rerO9e4DGddxWvK.PermissionService.LoadPermissions(False)
+                    hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(False)
                     MdiController.UpdateServerIpLabel()
 
                     ClearHighlightedCell(ctrl, pot, pot.MySideGrid, ctrl.windowindex)

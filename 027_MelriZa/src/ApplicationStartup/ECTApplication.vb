@@ -3,8 +3,9 @@ Imports AppState
 Imports CalibrationNotifications
 Imports StreamCopy
 
-Namespace ApplicationStartup
-Friend Class ECTApplication
+' The program's application object (My.Application): the application framework runs it.
+Namespace My
+Partial Friend Class MyApplication
     Inherits Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase
 
     <DebuggerStepThrough()>

@@ -84,7 +84,7 @@ Namespace BitSequenceConversion
                                 End If
 
                                 Select Case winsCtrlClass.tipo
-                                    Case ControlTipotype.CT_INDICATORE_PAD_X_2, ControlTipotype.CT_INDICATORE_PAD_X
+                                    Case CtrlTypeEnum.CT_INDICATORE_PAD_X_2, CtrlTypeEnum.CT_INDICATORE_PAD_X
 
                                         Dim CalibrationArrayFound As Boolean
                                         Dim tmpCalibrationArray As Controllo_tipo_CalibrationArray = AppState.DisplayState.DisplayForms(winsCtrlClass.windowindex).GetCalibrationArrayControl(winsCtrlClass.MyKeyInCollection, CalibrationArrayFound)
@@ -245,7 +245,7 @@ Namespace BitSequenceConversion
                                             If Address.IsOK Then
 
                                                 Select Case CtrlWinClass_var.tipo
-                                                    Case ControlTipotype.CT_INDICATORE_PAD_X_2, ControlTipotype.CT_INDICATORE_PAD_X
+                                                    Case CtrlTypeEnum.CT_INDICATORE_PAD_X_2, CtrlTypeEnum.CT_INDICATORE_PAD_X
                                                         'se l'indicazione di comunicazione in FAIL e' active non rilegge il campo
 
                                                         If AppState.DisplayState.FormStates(xChannelIndex).ComunicazioneInFail Then
@@ -264,12 +264,12 @@ Namespace BitSequenceConversion
                                                             End If
 
                                                         End If
-                                                    Case ControlTipotype.CT_EXPORT
+                                                    Case CtrlTypeEnum.CT_EXPORT
                                                         ' Export controls are queued only when the form is
                                                         ' frozen or export is permitted. Otherwise nothing
                                                         ' is read for them and the form's fail flag is still
                                                         ' cleared below.
-                                                        If AppState.DisplayState.FormStates(xChannelIndex).Frozen Or hMt90rerO9e4DGddxWvK.Permissions.CanExportData Then
+                                                        If AppState.DisplayState.FormStates(xChannelIndex).Frozen Or hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanExportData Then
                                                             If Address.IsOK And Not CtrlWinClass_var.VarAddressAndSize.VarSource.Illeggibile Then
                                                                 AppendDeviceRange(DeviceEntries, temporarypuro, AppState.DisplayState.ColumnInfos, totalbytestoberead, Address.ReadOnlyAddressValue, CtrlWinClass_var.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown))
                                                             End If
@@ -280,11 +280,11 @@ Namespace BitSequenceConversion
                                                         ' with send permission. Mail controls are skipped
                                                         ' only when the form is not frozen and sending is
                                                         ' not permitted.
-                                                        If AppState.DisplayState.FormStates(xChannelIndex).Frozen Or Not (CtrlWinClass_var.tipo = ControlTipotype.CT_MAIL) Or CtrlWinClass_var.tipo = ControlTipotype.CT_MAIL And hMt90rerO9e4DGddxWvK.Permissions.CanSendMail Then
+                                                        If AppState.DisplayState.FormStates(xChannelIndex).Frozen Or Not (CtrlWinClass_var.tipo = CtrlTypeEnum.CT_MAIL) Or CtrlWinClass_var.tipo = CtrlTypeEnum.CT_MAIL And hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanSendMail Then
 
                                                             If Address.IsOK And Not CtrlWinClass_var.VarAddressAndSize.VarSource.Illeggibile Then
 
-                                                                If CtrlWinClass_var.tipo = ControlTipotype.CT_BUS_INPUT Then
+                                                                If CtrlWinClass_var.tipo = CtrlTypeEnum.CT_BUS_INPUT Then
                                                                     Dim bus As String = ControlConfiguration.CalibrationWindowLoader.GetWindowTitle(CtrlWinClass_var)
                                                                     Dim itsalive As Boolean = False
                                                                     ' The bus parameters are loaded before the range is
@@ -296,7 +296,7 @@ Namespace BitSequenceConversion
                                                                 ' A bus input is queued only when the form's base
                                                                 ' reports Parola_Ok. Every other type is queued
                                                                 ' whenever its address is readable.
-                                                                If (CtrlWinClass_var.tipo = ControlTipotype.CT_BUS_INPUT And AppState.DisplayState.FormStates(xChannelIndex).Base.Parola_Ok) Or Not (CtrlWinClass_var.tipo = ControlTipotype.CT_BUS_INPUT) Then
+                                                                If (CtrlWinClass_var.tipo = CtrlTypeEnum.CT_BUS_INPUT And AppState.DisplayState.FormStates(xChannelIndex).Base.Parola_Ok) Or Not (CtrlWinClass_var.tipo = CtrlTypeEnum.CT_BUS_INPUT) Then
                                                                     'l'indirizzo mi permette di identificare il device 
                                                                     AppendDeviceRange(DeviceEntries, temporarypuro, AppState.DisplayState.ColumnInfos, totalbytestoberead, Address.ReadOnlyAddressValue, CtrlWinClass_var.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown))
                                                                 End If
@@ -304,7 +304,7 @@ Namespace BitSequenceConversion
                                                                 'lo score non e' un errore ma e' solo la mancanza della risposta alla domanda.
                                                                 'pertanto la variabile che aveva gia' uno score > 1 non deve essere invalidata.
 
-                                                                If CtrlWinClass_var.tipo = ControlTipotype.CT_POTENZIOMETRO Then
+                                                                If CtrlWinClass_var.tipo = CtrlTypeEnum.CT_POTENZIOMETRO Then
                                                                     Dim PotentiometerFound As Boolean
                                                                     Dim CWP As Controllo_tipo_potenziometro = AppState.DisplayState.DisplayForms(CtrlWinClass_var.windowindex).GetPotentiometerControl(CtrlWinClass_var.MyKeyInCollection, PotentiometerFound)
                                                                     If PotentiometerFound Then

@@ -133,7 +133,7 @@ Partial Module BitSequenceHelper
 
         ' Re-entry guard: a call made while a check is running skips all work and returns False.
         If _isCheckingDevices = False Then
-            hMt90rerO9e4DGddxWvK.PermissionHost.LoadPermissions(False)                'CONTROLLO LA COMUNICAZIONE CON IL SERVER
+            hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(False)                'CONTROLLO LA COMUNICAZIONE CON IL SERVER
 
             _isCheckingDevices = True
 
@@ -335,7 +335,7 @@ Partial Module BitSequenceHelper
                         CalibrationWindowLoader.ShowSplashLogo(True)
                     Else
 
-                        hMt90rerO9e4DGddxWvK.PermissionHost.LoadPermissions(False)
+                        hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(False)
 
                         'CONTOLLO SE SI TROVANO FISICAMENTE LE MODBUS
                         If MdiController.ServerNodes(0).ECTCommObj.log_is_enabled Then

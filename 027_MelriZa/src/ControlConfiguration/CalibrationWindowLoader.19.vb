@@ -345,7 +345,7 @@ Partial Module CalibrationWindowLoader
                     Dim previousDialogState As Boolean = App.Devices.MdiController.IsModalDialogOpen
                     App.Devices.MdiController.IsModalDialogOpen = True
                     AppState.DisplayState.PendingCount = IndexOfQuickChartInCollection
-                    Global.Application.AppServices.Forms.FrmDeviceChannel.ShowDialog(Global.Application.AppServices.Forms.frmMDI)
+                    My.Forms.FrmDeviceChannel.ShowDialog(My.Forms.frmMDI)
                     App.Devices.MdiController.IsModalDialogOpen = previousDialogState
 
                     ' An empty AddedDeviceName after the dialog counts as a cancel.

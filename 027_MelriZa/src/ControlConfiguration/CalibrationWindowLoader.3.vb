@@ -449,7 +449,7 @@ Closure:
                             Dim nomeVariabile As String = ""
                             ' The variable is identified by its factory name for ElfOriented
                             ' devices, and otherwise by its static table index as text.
-                            If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(FnzCtrlWin.DbMisBasePuro_get).ElfOriented Then
+                            If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(FnzCtrlWin.DbMisBasePuro_get).ElfOriented Then
                                 nomeVariabile = FnzCtrlWin.VarAddressAndSize.VarSource.FactoryName
                             Else
                                 nomeVariabile = Trim(CStr(FnzCtrlWin.VarAddressAndSize.VarSource.StaticTableIndex))

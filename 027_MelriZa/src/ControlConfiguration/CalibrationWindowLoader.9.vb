@@ -297,7 +297,7 @@ Namespace ControlConfiguration
                     ' button.
                     Select Case MemorystickPercent
                         Case 1UL
-                            Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(Global.Application.AppServices.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " On"
+                            Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " On"
                             ' Text and image change together, and only when the text differs, so a
                             ' repeated call with the same state does not rewrite the button. The
                             ' three default labels share one image, so only their text tells them
@@ -313,7 +313,7 @@ Namespace ControlConfiguration
                             End If
 
                         Case 2UL
-                            Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(Global.Application.AppServices.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " Off"
+                            Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " Off"
                             If MdiController.MdiForm.CheckLearn.Text <> btnTxtFromMenu Then
                                 MdiController.MdiForm.CheckLearn.Text = btnTxtFromMenu
                                 MdiController.MdiForm.CheckLearn.Image = My.Resources.Learn_off
@@ -330,7 +330,7 @@ Namespace ControlConfiguration
                             ' whatever SampleRequest_ms holds.
                             If Not LearnSts Then
                                 If SampleRequest_ms = 1 Then
-                                    Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(Global.Application.AppServices.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " def.(On)"
+                                    Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " def.(On)"
                                     If MdiController.MdiForm.CheckLearn.Text <> btnTxtFromMenu Then
                                         MdiController.MdiForm.CheckLearn.Text = btnTxtFromMenu
                                         MdiController.MdiForm.CheckLearn.Image = My.Resources.Learn_default
@@ -341,7 +341,7 @@ Namespace ControlConfiguration
                                         EverythingOK = True
                                     End If
                                 Else
-                                    Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(Global.Application.AppServices.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " def.(Off)"
+                                    Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " def.(Off)"
                                     If MdiController.MdiForm.CheckLearn.Text <> btnTxtFromMenu Then
                                         MdiController.MdiForm.CheckLearn.Text = btnTxtFromMenu
                                         MdiController.MdiForm.CheckLearn.Image = My.Resources.Learn_default
@@ -354,7 +354,7 @@ Namespace ControlConfiguration
                                 End If
 
                             Else
-                                Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(Global.Application.AppServices.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " def.(???)"
+                                Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "BUTTON_LEARN", Nothing) + " def.(???)"
                                 If MdiController.MdiForm.CheckLearn.Text <> btnTxtFromMenu Then
                                     MdiController.MdiForm.CheckLearn.Text = btnTxtFromMenu
                                     MdiController.MdiForm.CheckLearn.Image = My.Resources.Learn_default
@@ -419,7 +419,7 @@ Namespace ControlConfiguration
                     Select Case AcquisitionDB_EngineStart_KEY_Value
                         ' Key 0 shows the On label and image, key 1 the Off ones.
                         Case 0UL
-                            Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(Global.Application.AppServices.Forms.frmMDI.Name, "BUTTON_ENGINE", Nothing) + " On"
+                            Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "BUTTON_ENGINE", Nothing) + " On"
                             If MdiController.MdiForm.Engine.Text <> btnTxtFromMenu Then
                                 MdiController.MdiForm.Engine.Text = btnTxtFromMenu
                                 MdiController.MdiForm.Engine.Image = My.Resources.Engine_On
@@ -431,7 +431,7 @@ Namespace ControlConfiguration
                             End If
 
                         Case 1UL
-                            Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(Global.Application.AppServices.Forms.frmMDI.Name, "BUTTON_ENGINE", Nothing) + " Off"
+                            Dim btnTxtFromMenu As String = MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "BUTTON_ENGINE", Nothing) + " Off"
                             If MdiController.MdiForm.Engine.Text <> btnTxtFromMenu Then
                                 MdiController.MdiForm.Engine.Text = btnTxtFromMenu
                                 MdiController.MdiForm.Engine.Image = My.Resources.Engine_Off

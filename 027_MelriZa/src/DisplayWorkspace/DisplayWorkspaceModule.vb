@@ -1133,10 +1133,10 @@ Module DisplayWorkspaceModule
 
                 ' Tabs are cleared only when the file holds at least one page. Otherwise the
                 ' existing pages stay, and windows are opened into them by index.
-                ZenmeRix.MainModule.PagesTabControl.Visible = False
+                ZenmeRix.MainModule.PageTabStrip.Visible = False
                 If mydataset.Tables.Contains("DisplayPages") Then
                     If mydataset.Tables("DisplayPages").Rows.Count > 0 Then
-                        ZenmeRix.MainModule.PagesTabControl.Tabs.Clear()
+                        ZenmeRix.MainModule.PageTabStrip.Tabs.Clear()
                         With mydataset.Tables("DisplayPages")
                             Dim i As Integer
                             For i = 0 To .Rows.Count - 1
@@ -1152,7 +1152,7 @@ Module DisplayWorkspaceModule
                                 newTab.Visible = True
                                 Dim pageTabItem As SuperTabItem = newTab
                                 AddHandler pageTabItem.DoubleClick, AddressOf ZenmeRix.MainModule.OnTabDoubleClick
-                                ZenmeRix.MainModule.PagesTabControl.Tabs.Add(pageTabItem)
+                                ZenmeRix.MainModule.PageTabStrip.Tabs.Add(pageTabItem)
                                 ' The page container is registered under the tab name before
                                 ' FindTabByPageKey looks it up by that name.
                                 App.Devices.MdiController.AddPageContainer(pageTabItem.Name)
@@ -1162,7 +1162,7 @@ Module DisplayWorkspaceModule
                                 If CType(myrow.Item("Current"), Boolean) Then
                                     selectedPage = pageTabItem.Name
 
-                                    ZenmeRix.MainModule.PagesTabControl.SelectedTab = pageTabItem
+                                    ZenmeRix.MainModule.PageTabStrip.SelectedTab = pageTabItem
                                 End If
 
                                 Dim ucc As MelriZa.UserControlTabContainer
@@ -1190,9 +1190,9 @@ Module DisplayWorkspaceModule
                 ZenmeRix.MainModule.RefreshPageLayout()
 
                 ' Close buttons are shown only when more than one tab is visible.
-                ZenmeRix.MainModule.PagesTabControl.CloseButtonOnTabsVisible = ZenmeRix.MainModule.CountVisibleTabs() > 1
-                ZenmeRix.MainModule.PagesTabControl.RecalcLayout()
-                ZenmeRix.MainModule.PagesTabControl.Refresh()
+                ZenmeRix.MainModule.PageTabStrip.CloseButtonOnTabsVisible = ZenmeRix.MainModule.CountVisibleTabs() > 1
+                ZenmeRix.MainModule.PageTabStrip.RecalcLayout()
+                ZenmeRix.MainModule.PageTabStrip.Refresh()
 
 
 
@@ -1238,13 +1238,13 @@ Module DisplayWorkspaceModule
                                             Dim uccname As MelriZa.UserControlTabContainer
                                             ' The fallback bar is the first document bar of the
                                             ' window's own page, looked up by page index.
-                                            uccname = ControlConfiguration.CalibrationWindowLoader.FindTabByPageKey(ZenmeRix.MainModule.PagesTabControl.Tabs(pageIndex).Name)
+                                            uccname = ControlConfiguration.CalibrationWindowLoader.FindTabByPageKey(ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name)
 
                                             barIndex = uccname.GetFirstDocumentBar.Name
                                         End Try
                                     Else
                                         Dim uccname As MelriZa.UserControlTabContainer
-                                        uccname = ControlConfiguration.CalibrationWindowLoader.FindTabByPageKey(ZenmeRix.MainModule.PagesTabControl.Tabs(pageIndex).Name)
+                                        uccname = ControlConfiguration.CalibrationWindowLoader.FindTabByPageKey(ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name)
 
                                         barIndex = uccname.GetFirstDocumentBar.Name
                                     End If
@@ -1283,7 +1283,7 @@ Module DisplayWorkspaceModule
                     If mydataset.Tables("DisplayFloatingContents").Rows.Count > 0 Then
                         ' The hidden, invisible tab is created only when floating windows exist
                         ' and it is not already present, so these windows have a page container.
-                        If Not ZenmeRix.MainModule.PagesTabControl.Tabs.Contains(ZenmeRix.MainModule.GetHiddenTabName()) Then
+                        If Not ZenmeRix.MainModule.PageTabStrip.Tabs.Contains(ZenmeRix.MainModule.GetHiddenTabName()) Then
                             Dim page As New SuperTabItem()
                             page.Name = ZenmeRix.MainModule.GetHiddenTabName()
                             page.Text = ZenmeRix.MainModule.GetHiddenTabName()
@@ -1292,7 +1292,7 @@ Module DisplayWorkspaceModule
                             page.PredefinedColor = CType(1, eTabItemColor)
                             page.Visible = False
                             AddHandler page.DoubleClick, AddressOf ZenmeRix.MainModule.OnTabDoubleClick
-                            ZenmeRix.MainModule.PagesTabControl.Tabs.Add(page)
+                            ZenmeRix.MainModule.PageTabStrip.Tabs.Add(page)
                             App.Devices.MdiController.AddPageContainer(page.Name)
 
                         End If
@@ -1355,14 +1355,14 @@ Module DisplayWorkspaceModule
                                             barIndex = "Bar" & (CType(row.Item("BarIndex"), Integer) + 1).ToString
                                         Catch ex As Exception
                                             Dim uccname As MelriZa.UserControlTabContainer
-                                            uccname = ControlConfiguration.CalibrationWindowLoader.FindTabByPageKey(ZenmeRix.MainModule.PagesTabControl.Tabs(pageIndex).Name)
+                                            uccname = ControlConfiguration.CalibrationWindowLoader.FindTabByPageKey(ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name)
 
                                             barIndex = uccname.GetFirstDocumentBar.Name
                                         End Try
 
                                     Else
                                         Dim uccname As MelriZa.UserControlTabContainer
-                                        uccname = ControlConfiguration.CalibrationWindowLoader.FindTabByPageKey(ZenmeRix.MainModule.PagesTabControl.Tabs(pageIndex).Name)
+                                        uccname = ControlConfiguration.CalibrationWindowLoader.FindTabByPageKey(ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name)
 
                                         barIndex = uccname.GetFirstDocumentBar.Name
                                     End If
@@ -1401,7 +1401,7 @@ Module DisplayWorkspaceModule
                 Try
                     ' Selection is applied after all windows are open; a failure to find the page
                     ' is only logged.
-                    ZenmeRix.MainModule.PagesTabControl.SelectedTab = ZenmeRix.MainModule.PagesTabControl.Tabs(ControlConfiguration.CalibrationWindowLoader.FindTabIndexByName(selectedPage))
+                    ZenmeRix.MainModule.PageTabStrip.SelectedTab = ZenmeRix.MainModule.PageTabStrip.Tabs(ControlConfiguration.CalibrationWindowLoader.FindTabIndexByName(selectedPage))
 
                 Catch ex As Exception
                     GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)
@@ -1520,7 +1520,7 @@ Module DisplayWorkspaceModule
 
             BitSequenceConversion.BitSequenceHelper.BlockServerChecks = True
             BitSequenceConversion.BitSequenceHelper.ConnectionMode = 0
-            Dim rv As Integer = ControlConfiguration.CalibrationWindowLoader.OpenDatabaseWindow(filedb, inthisMdi, containerType, ZenmeRix.MainModule.PagesTabControl.Tabs(pageIndex).Name, barIndex, True)
+            Dim rv As Integer = ControlConfiguration.CalibrationWindowLoader.OpenDatabaseWindow(filedb, inthisMdi, containerType, ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name, barIndex, True)
             BitSequenceConversion.BitSequenceHelper.BlockServerChecks = False
             If rv >= 0 Then
 
@@ -1529,7 +1529,7 @@ Module DisplayWorkspaceModule
                 AppState.DisplayState.DisplayForms(rv).ChildTop(top)
                 AppState.DisplayState.DisplayForms(rv).ChildWidth(right - left)
                 AppState.DisplayState.DisplayForms(rv).ChildHeight(bottom - top)
-                AppState.DisplayState.DisplayForms(rv).Subtitle = ZenmeRix.MainModule.PagesTabControl.Tabs(pageIndex).Name
+                AppState.DisplayState.DisplayForms(rv).Subtitle = ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name
                 AppState.DisplayState.DisplayForms(rv).SetDataModified(AppState.DisplayState.FormStates(rv).StatoDatiModificati)
 
             End If
@@ -1592,7 +1592,7 @@ Module DisplayWorkspaceModule
     Private Sub OpenCalibrationDisplayWindow(ByVal left As Integer, ByVal top As Integer, ByVal right As Integer, ByVal bottom As Integer, ByVal ws As Short, ByVal pageIndex As Integer, ByVal barIndex As String, ByVal displaypath As String, ByVal displayrelativepath As String, ByVal displayname As String)
         ' A calibration window on the hidden tab is opened with inthisMDI False; any other page
         ' gives True.
-        Dim inthisMDI As Boolean = ZenmeRix.MainModule.PagesTabControl.Tabs(pageIndex).Name <> ZenmeRix.MainModule.GetHiddenTabName()
+        Dim inthisMDI As Boolean = ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name <> ZenmeRix.MainModule.GetHiddenTabName()
         Dim filedb As String = displaypath & displayrelativepath & "\" & displayname & ".CWD\" & displayname & ".CDB"
         filedb = GetLastVersionDb(filedb, App.Devices.MdiController.ManageDisplayInXml)
         If File.Exists(filedb) Then
@@ -1600,7 +1600,7 @@ Module DisplayWorkspaceModule
 
             BitSequenceConversion.BitSequenceHelper.BlockServerChecks = True
             BitSequenceConversion.BitSequenceHelper.ConnectionMode = 0
-            Dim rv As Integer = ControlConfiguration.CalibrationWindowLoader.OpenCalibrationWindow(filedb, inthisMDI, containerType, ZenmeRix.MainModule.PagesTabControl.Tabs(pageIndex).Name, barIndex, True)
+            Dim rv As Integer = ControlConfiguration.CalibrationWindowLoader.OpenCalibrationWindow(filedb, inthisMDI, containerType, ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name, barIndex, True)
             BitSequenceConversion.BitSequenceHelper.BlockServerChecks = False
             If rv >= 0 Then
 
@@ -1609,7 +1609,7 @@ Module DisplayWorkspaceModule
                 AppState.DisplayState.DisplayForms(rv).ChildTop(top)
                 AppState.DisplayState.DisplayForms(rv).ChildWidth(right - left)
                 AppState.DisplayState.DisplayForms(rv).ChildHeight(bottom - top)
-                AppState.DisplayState.DisplayForms(rv).Subtitle = ZenmeRix.MainModule.PagesTabControl.Tabs(pageIndex).Name
+                AppState.DisplayState.DisplayForms(rv).Subtitle = ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name
                 AppState.DisplayState.DisplayForms(rv).SetDataModified(AppState.DisplayState.FormStates(rv).StatoDatiModificati)
 
             End If

@@ -28,3 +28,75 @@ Public Enum LogModeEnum
     STRIPCHARTSNAPSHOT = 4
 End Enum
 End Namespace
+
+Namespace MelriZa
+''' <summary>
+''' The kind of a display control (CtrlWinClass.tipo), under every name the files use: labels,
+''' measure boxes, LEDs and bars, gauges, knobs, memory address and dump, command buttons and the
+''' calibration controls (a calibration that is missing from the device reads 20 more, 123-125).
+''' </summary>
+Public Enum CtrlTypeEnum As Short
+    OPERATING_LABEL = 1
+    CTRL_DEVICE = 1
+    _TEXT = 1
+    MEASURE_SWITCH = 2
+    _NUMERIC = 2
+    FIXED_TEXT = 3
+    VARIABLE_SWITCH = 4
+    CTRL_LED = 4
+    _LED = 4
+    LEVEL_VARIABLE = 5
+    _GAUGE = 5
+    _POT = 6
+    CT_POTENZIOMETRO = 6
+    RECTANGLE = 7
+    ELLIPSE = 8
+    COMPLEX_VARIABLE_BUTTON = 9
+    CTRL_PUSHBUTTON = 9
+    FRAME = 10
+    _MEMRD = 11
+    VXD_TABLE = 12
+    _DUMPMEM = 13
+    CTRL_CHECKBUTTON = 14
+    CTRL_ZERO_COMPARATOR = 15
+    CTRL_ROUTINE_ACTIVATOR = 16
+    CTRL_IMAGE_MIRRORING = 17
+    CT_EXPORT = 20
+    CT_MAIL = 21
+    CT_BUS_INPUT = 22
+    CALIBRATION_VARIABLE = 103
+    CALIBRATION_LABEL = 103
+    _CALIBVALUE = 103
+    CALIBRATION_SCALAR = 104
+    _CALIBCURVE = 104
+    CTRL_COMPARATOR = 104
+    CT_INDICATORE_PAD_X = 104
+    CALIBRATION_ARRAY = 105
+    _CALIBMAP = 105
+    CTRL_HISTERESIS_COMPARATOR = 105
+    CT_INDICATORE_PAD_X_2 = 105
+End Enum
+
+''' <summary>How a control's value is shown (CtrlWinClass.RepresentationAndControlType).</summary>
+Public Enum ECTBlockClass
+    DATA_INTEGER = 0
+    DATA_ANALOG = 1
+    DATA_HEX = 2
+    ENUM_HEX = 3
+    STRING_BIN = 4
+    STRING_ASCII = 5
+End Enum
+
+''' <summary>A command button: a number it writes with no feedback, or a string it writes and reads back.</summary>
+Public Enum DeviceType
+    Gauge = 0
+    numerico_ComandatoNoFeedBack = 1
+    stringa_ComandataAeFeedBack = 2
+End Enum
+
+''' <summary>A display window fixed in the fixed area or floating.</summary>
+Public Enum WINDOW_MODE
+    FLOATING_WINDOW_MODE = 0
+    FIXED_WINDOW_MODE = 1
+End Enum
+End Namespace

@@ -320,7 +320,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
             ' Values are sent to the control unit only when the editor, loaded with this control's
             ' data, reports a difference from the defaults.
             If Not App.Devices.MdiController.CalibrationEditor.Vettore_immutato() Then
-                SCRIVI_IN_CENTRALINA_PARTI_ARRAY_MODIFICATE(Global.Application.AppServices.Forms.frmMDI)
+                SCRIVI_IN_CENTRALINA_PARTI_ARRAY_MODIFICATE(My.Forms.frmMDI)
                 scritto = True
             End If
             ' The editor's results replace the array content, the byte table and the modified

@@ -381,7 +381,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
 
             ' All scalings stay as they are unless the online limit read succeeds.
-            If infolimiti.Leggi_limiti_on_line(MdiController.MdiForm.Text, WindowMessageNotifier.DisplayMessageManagerName(), MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, contro.DbMisCompleto, DisplayState.FormStates(ArrayIndex).Base.CalibrationDescriptorName.Trim, DisplayState.FormStates(ArrayIndex).Base.CalibrationCategory, CalibrationLimits) Then
+            If infolimiti.Leggi_limiti_on_line(MdiController.MdiForm.Text, WindowMessageNotifier.DisplayMessageManagerName(), MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, contro.DbMisCompleto_get(), DisplayState.FormStates(ArrayIndex).Base.CalibrationDescriptorName.Trim, DisplayState.FormStates(ArrayIndex).Base.CalibrationCategory, CalibrationLimits) Then
 
                 If scalav_LT > 0 Then
                     Dim scaleconv As New DtbScalingOrFormula

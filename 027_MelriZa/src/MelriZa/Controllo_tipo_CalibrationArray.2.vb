@@ -100,7 +100,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         ' A virtual BP keeps its existing reference channel. Otherwise a new one is built on the
         ' first server node's connection.
         If Not AppState.DisplayState.FormStates(ArrayIndex).VirtualBP Then
-            AppState.DisplayState.FormStates(ArrayIndex).ReferenceChannelGraph = New BRISATIXBaseClassLibrary.OnTheFlyChannel(App.Devices.MdiController.ServerNodes(0).BRISATIXCommObj)
+            AppState.DisplayState.FormStates(ArrayIndex).ReferenceChannelGraph = New BRISATIXBaseClassLibrary.OnTheFlyChannel(App.Devices.MdiController.ServerNodes(0).ECTCommObj)
             AppState.DisplayState.FormStates(ArrayIndex).ReferenceChannelGraph.InitAsChannel("", Nothing, "", False, AppState.DisplayState.LanguageIndex, False, "")
         End If
 

@@ -207,8 +207,8 @@ jump1:
                     Dim PotMaxScaledScaledDouble As Double
                     ' Structural limits always come from the first server node's comm object,
                     ' converted with the current window.
-                    PotMinScaledScaledDouble = App.Devices.MdiController.ServerNodes(0).BRISATIXCommObj.Bintoing_X(App.Devices.MdiController.ServerNodes(0).BRISATIXCommObj.ForcePositive(.PotMinStrutturale_ING_scaled, DisplayControl.DisplayWindowManager.CurrentWindow), DisplayControl.DisplayWindowManager.CurrentWindow)
-                    PotMaxScaledScaledDouble = App.Devices.MdiController.ServerNodes(0).BRISATIXCommObj.Bintoing_X(App.Devices.MdiController.ServerNodes(0).BRISATIXCommObj.ForcePositive(.PotMaxStrutturale_ING_scaled, DisplayControl.DisplayWindowManager.CurrentWindow), DisplayControl.DisplayWindowManager.CurrentWindow)
+                    PotMinScaledScaledDouble = App.Devices.MdiController.ServerNodes(0).ECTCommObj.Bintoing_X(App.Devices.MdiController.ServerNodes(0).ECTCommObj.ForcePositive(.PotMinStrutturale_ING_scaled, DisplayControl.DisplayWindowManager.CurrentWindow), DisplayControl.DisplayWindowManager.CurrentWindow)
+                    PotMaxScaledScaledDouble = App.Devices.MdiController.ServerNodes(0).ECTCommObj.Bintoing_X(App.Devices.MdiController.ServerNodes(0).ECTCommObj.ForcePositive(.PotMaxStrutturale_ING_scaled, DisplayControl.DisplayWindowManager.CurrentWindow), DisplayControl.DisplayWindowManager.CurrentWindow)
                     Dim Name1 As Double
                     Dim Name2 As Double
                     Dim Name3 As Double
@@ -303,7 +303,7 @@ jump1:
             If (CalibrationGrid IsNot Nothing) Then
                 ' bck is the byte count for the knob variable. The conversion below uses it
                 ' together with the signedness of the restored representation.
-                Dim bck As Integer = App.Devices.MdiController.ServerNodes(0).BRISATIXCommObj.NumeroByteFiltratoPerVarPotenziometro(DisplayControl.DisplayWindowManager.CurrentWindow, App.Devices.MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(.DbMisBasePuro_get()).ElfOriented)
+                Dim bck As Integer = App.Devices.MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(DisplayControl.DisplayWindowManager.CurrentWindow, App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(.DbMisBasePuro_get()).ElfOriented)
                 ' Must be set before the next line, which reads it back to fill row 7.
                 .CustomDatoDefaultInBinario_positivo = .DtbDatoDefaultInBinario_positivo
                 CalibrationGrid.Rows(7).Cells(_valueColumnIndex).Value = NUM_to_STRINGA_decimali_significativi(.CustomScaling.BintoingDouble_X(.CustomDatoDefaultInBinario_positivo, bck, GallaNor.EvneZa.IsSigned(.RepresentationAndControlType)), 10, ".")

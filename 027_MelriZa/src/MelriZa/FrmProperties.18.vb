@@ -30,7 +30,7 @@ Partial Public Class FrmProperties
         DisplayState.Settings.FilterText = ""
         DisplayState.Settings.FilterIndex = 0
         DisplayState.Settings.IsSelectionRequest = True
-        AppUtilities.SaveDeviceInformation(UCase(Path.GetFileNameWithoutExtension(DisplayWindowManager.CurrentWindow.DbMisBase)))
+        AppUtilities.SaveDeviceInformation(UCase(Path.GetFileNameWithoutExtension(DisplayWindowManager.CurrentWindow.DbMisBase_get())))
         ' Replaced by a one-element array; only index 0 is used here.
         DisplayState.PageRecords = New DisplayState.PageRecord(0) {}
         DisplayState.PageRecords(0).Reset()
@@ -87,7 +87,7 @@ Partial Public Class FrmProperties
                         DisplayState.Settings.ChannelSelectionEnabled = True
                         DisplayState.Settings.CalibrationSelectionEnabled = False
                         DisplayState.Settings.SelectionCategory = "Channels"
-                        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro).ElfOriented Then
+                        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro_get()).ElfOriented Then
                             Dim titleValue As String = CStr(GeneralGrid.Rows(3).Cells(_valueColumnIndex).Value)
                             ' On ELF-oriented devices the title row is a symbol name. Titles
                             ' starting with "*" (a group index) or "0x" are not used as the
@@ -144,10 +144,10 @@ Partial Public Class FrmProperties
                 Dim readFlag4 As Boolean = False
                 ' The base name and title and value colours are taken from the device data only
                 ' when it was read successfully.
-                If MdiController.DeviceXmlStore.MyRead_DEVICE_MACRO(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, ds, ECTDeviceFunctions.CleanMultiDeviceSuffix(DisplayWindowManager.CurrentWindow.DbMisCompleto), macroFlag, readFlag1, readFlag2, readText, False, elfOriented, readFlag4, False, True) Then
+                If MdiController.DeviceXmlStore.MyRead_DEVICE_MACRO(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, ds, ECTDeviceFunctions.CleanMultiDeviceSuffix(DisplayWindowManager.CurrentWindow.DbMisCompleto_get()), macroFlag, readFlag1, readFlag2, readText, False, elfOriented, readFlag4, False, True) Then
                     Dim found As Boolean = False
-                    DeviceProperties.Get_MainDevice_Properties_ByDeviceName(MdiController.RemoteAgent, MdiController.DeviceXmlStore, MdiController.ServerNodes(0).ECTCommObj, AppUtilities.RecentItems, DisplayState.IsTooltipShown, found, True, True, ds, elfOriented, DisplayWindowManager.CurrentWindow.DbMisCompleto, basePureName)
-                    DisplayWindowManager.CurrentWindow.DbMisBasePuro = basePureName
+                    DeviceProperties.Get_MainDevice_Properties_ByDeviceName(MdiController.RemoteAgent, MdiController.DeviceXmlStore, MdiController.ServerNodes(0).ECTCommObj, AppUtilities.RecentItems, DisplayState.IsTooltipShown, found, True, True, ds, elfOriented, DisplayWindowManager.CurrentWindow.DbMisCompleto_get(), basePureName)
+                    DisplayWindowManager.CurrentWindow.DbMisBasePuro_set(basePureName)
                     CalibrationWindowLoader.ApplyTitleColors(ds, DisplayWindowManager.CurrentWindow)
                     CalibrationWindowLoader.ApplyValueColors(ds, DisplayWindowManager.CurrentWindow)
                 End If
@@ -208,7 +208,7 @@ Partial Public Class FrmProperties
                     Case Else
                         If rowIndex = 3 Then
                             Dim title As String
-                            If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro).ElfOriented Then
+                            If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro_get()).ElfOriented Then
                                 ' Str puts a leading space before positive numbers, which Trim
                                 ' removes, so Group 12 becomes "*12". This is the same form that
                                 ' is read back above.
@@ -221,14 +221,14 @@ Partial Public Class FrmProperties
                             DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName = DisplayState.PageRecords(0).Caption
                             ' CustomSize comes from the chosen record's column only on
                             ' ELF-oriented devices.
-                            If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro).ElfOriented Then DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown) = DisplayState.PageRecords(0).Column
+                            If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro_get()).ElfOriented Then DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown) = DisplayState.PageRecords(0).Column
                             DisplayState.DisplayForms(windowIndex).ApplySettingsToSelection(DisplayWindowManager.CurrentWindow)
                             Aggiorna_interfaccia_properties_da_controdamodificare(windowIndex, False)
                         End If
                 End Select
             End If
             ' Row 0 always shows the device file name without extension.
-            GeneralGrid.Rows(0).Cells(_valueColumnIndex).Value = Path.GetFileNameWithoutExtension(DisplayWindowManager.CurrentWindow.DbMisBase)
+            GeneralGrid.Rows(0).Cells(_valueColumnIndex).Value = Path.GetFileNameWithoutExtension(DisplayWindowManager.CurrentWindow.DbMisBase_get())
             If DisplayState.Settings.ChannelSelectionEnabled Then
                 If rowIndex = 3 Then
                     GeneralGrid.Rows(3).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.CustomTitle
@@ -237,7 +237,7 @@ Partial Public Class FrmProperties
                     Dim indexSuffix As String = ""
                     ' Only non-ELF devices show the index, e.g. FactoryName "RPM" with index 12
                     ' displays "RPM [12]". The Tag keeps the bare name.
-                    If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro).ElfOriented Then indexSuffix = " [" & Trim(Str(DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.StaticTableIndex)) & "]"
+                    If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro_get()).ElfOriented Then indexSuffix = " [" & Trim(Str(DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.StaticTableIndex)) & "]"
                     GeneralGrid.Rows(1).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName & indexSuffix
                     GeneralGrid.Rows(1).Cells(_valueColumnIndex).Tag = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName
                 End If

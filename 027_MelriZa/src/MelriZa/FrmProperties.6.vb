@@ -19,7 +19,7 @@ Partial Public Class FrmProperties
 
         ' An empty Dtb cell leaves the data source as it is.
         If Not CStr(GeneralGrid.Rows(0).Cells(_valueColumnIndex).Value) = "" Then                       'La scrittura nella cella senza tag deve avvenire nelle routine
-            Dim value1$ = CurrentWindow.DbMisCompleto
+            Dim value1$ = CurrentWindow.DbMisCompleto_get()
             Dim value2$ = DeviceXmlStore.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(CStr(GeneralGrid.Rows(0).Cells(_valueColumnIndex).Value))
             ' The comparison ignores letter case, so paths differing only in case are not a
             ' change.

@@ -92,7 +92,7 @@ Partial Public Class FrmProperties
                     If CalibrationGrid IsNot Nothing Then
                         ' The byte count depends on the ELF orientation of the variable on the
                         ' first server node.
-                        Dim byteFiltered As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(DisplayWindowManager.CurrentWindow, MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro).ElfOriented)
+                        Dim byteFiltered As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(DisplayWindowManager.CurrentWindow, MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro_get()).ElfOriented)
                         DisplayWindowManager.CurrentWindow.CustomDatoDefaultInBinario_positivo = DisplayWindowManager.CurrentWindow.DtbDatoDefaultInBinario_positivo
                         ' This conversion uses CustomScaling and RepresentationAndControlType, so
                         ' both must be assigned above before it runs.
@@ -165,7 +165,7 @@ Partial Public Class FrmProperties
         ' down.
         CalibrationGrid.Rows(2).Cells(_valueColumnIndex).Value = NUM_to_STRINGA_decimali_significativi(Locale.DtbLimMinimum_ING_scaled, 10, ".")
         CalibrationGrid.Rows(4).Cells(_valueColumnIndex).Value = NUM_to_STRINGA_decimali_significativi(Locale.DtbLimMaximum_ING_scaled, 10, ".")
-        Dim byteFiltered As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(Locale, MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Locale.DbMisBasePuro).ElfOriented)
+        Dim byteFiltered As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(Locale, MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Locale.DbMisBasePuro_get()).ElfOriented)
         Locale.PotMinStrutturale_ING_scaled = 0
         If IsSigned(Locale.RepresentationAndControlType) Then
             ' Structural range from the byte count, e.g. 2 bytes gives 0..65535 unsigned or
@@ -240,7 +240,7 @@ Partial Public Class FrmProperties
         '***************
         '*Si calcola un oggetto temporaneo per controllare se il puntatore è cambiato
         Dim CtrlLocale_temp As CtrlWinClass = CType(DisplayWindowManager.CurrentWindow.Clone, CtrlWinClass)
-        CtrlLocale_temp.VarAddressAndSize.CalcolaIndirizzoASize(MdiController.ServerNodes(0).ECTCommObj, CtrlLocale_temp.DbMisBasePuro, DisplayState.IsTooltipShown, s, 0)
+        CtrlLocale_temp.VarAddressAndSize.CalcolaIndirizzoASize(MdiController.ServerNodes(0).ECTCommObj, CtrlLocale_temp.DbMisBasePuro_get(), DisplayState.IsTooltipShown, s, 0)
         ' Only a changed address replaces the size typed in row 4 with the designed size, and only
         ' for non-dynamic variables.
         If Not CtrlLocale_temp.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).ReadOnlyAddressValue = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).ReadOnlyAddressValue Then
@@ -268,7 +268,7 @@ Partial Public Class FrmProperties
             _modified = True
         End If
         ' Not binds tighter than Or, so this reads (not ELF-oriented) Or binary data area.
-        If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro).ElfOriented Or CtrlLocale_temp.VarAddressAndSize.VarSource.Type = AddressType.AreaDatiBinari Then 'tags legato al vostro sviluppo
+        If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro_get()).ElfOriented Or CtrlLocale_temp.VarAddressAndSize.VarSource.Type = AddressType.AreaDatiBinari Then 'tags legato al vostro sviluppo
             'mette un titolo generico che verra comunque corretto
             DisplayWindowManager.CurrentWindow.CustomTitle = "0x" & Hex(CtrlLocale_temp.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).ReadOnlyAddressValue)
             If CtrlLocale_temp.VarAddressAndSize.VarSource.Type = AddressType.AreaDatiBinari Then DisplayWindowManager.CurrentWindow.CustomTitle = DisplayWindowManager.CurrentWindow.CustomTitle & "(*" & Trim(Str(CtrlLocale_temp.VarAddressAndSize.VarSource.StaticTableIndex)) & ")"

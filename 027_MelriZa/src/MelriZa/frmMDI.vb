@@ -32,11 +32,11 @@ Partial Public Class frmMDI
         ' Must come after InitializeComponent, because the controls handed to MainModule do not
         ' exist before it runs.
         With MainModule
-            .UiLogPagesTabTabStrip = Me.PagesTabStrip
+            .PageTabStrip = Me.PagesTabStrip
             .RefreshTimer = Me.EndTimer
             .ContentPanel = Me.FixedScreensContainer
             .SideSplitter = Me.FixedScreensExpandableSplitter
-            .UiLogFixedAreaStatusStrip = Me.LogFixedAreaStatusStrip
+            .SideStatusStrip = Me.LogFixedAreaStatusStrip
             .UpperStatusStrip = Me.LogStatusStrip
             .LowerStatusStrip = Me.MainStatusStrip
         End With

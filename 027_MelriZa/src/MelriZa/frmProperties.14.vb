@@ -19,7 +19,7 @@ Partial Public Class FrmProperties
     Public Sub Proprieta_CTRL_TIPO_POT()
 
         ' Riga 0 - Indice database principale
-        Me.GeneralGrid.Rows(0).Cells(_valueColumnIndex).Value = System.IO.Path.GetFileNameWithoutExtension(DisplayWindowManager.CurrentWindow.DbMisBase)
+        Me.GeneralGrid.Rows(0).Cells(_valueColumnIndex).Value = System.IO.Path.GetFileNameWithoutExtension(DisplayWindowManager.CurrentWindow.DbMisBase_get())
 
         Me.GeneralGrid.Rows(0).Visible = True
 
@@ -31,7 +31,7 @@ Partial Public Class FrmProperties
         ' Only variables that are not ElfOriented get the static table index appended. FactoryName
         ' "X" with index 3 shows "X [3]", and Trim drops the leading space Str adds to a positive
         ' number.
-        If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro).ElfOriented Then
+        If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro_get()).ElfOriented Then
             indicestr = " [" & Trim(Str(DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.StaticTableIndex)) & "]"
         End If
         Me.GeneralGrid.Rows(1).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName & indicestr

@@ -9,12 +9,12 @@ Module ToolStripHighlighter
     Public TransparentColor As Drawing.Color = System.Drawing.Color.Transparent
     Public MoccasinColor As Drawing.Color = System.Drawing.Color.Moccasin
 
-    Public Sub ApplyHighlight(ByRef b As System.Windows.Forms.ToolStripItem)
+    <System.Runtime.CompilerServices.Extension()> Public Sub ApplyHighlight(ByRef b As System.Windows.Forms.ToolStripItem)
         If TypeOf b Is ToolStripButton Then
             b.BackColor = MoccasinColor
         End If
     End Sub
-    Public Sub RemoveHighlight(ByRef b As System.Windows.Forms.ToolStripItem)
+    <System.Runtime.CompilerServices.Extension()> Public Sub RemoveHighlight(ByRef b As System.Windows.Forms.ToolStripItem)
         If TypeOf b Is ToolStripButton Then
             b.BackColor = TransparentColor
         End If
@@ -24,7 +24,7 @@ Module ToolStripHighlighter
     ''' This is not the opposite of IsHighlighted. A non-button is true here and false there, and a
     ''' button with any other colour is false in both.
     ''' </summary>
-    Public Function IsNotHighlighted(ByRef b As System.Windows.Forms.ToolStripItem) As Boolean
+    <System.Runtime.CompilerServices.Extension()> Public Function IsNotHighlighted(ByRef b As System.Windows.Forms.ToolStripItem) As Boolean
 
         If TypeOf b Is ToolStripButton Then
             If b.BackColor = TransparentColor Then
@@ -38,7 +38,7 @@ Module ToolStripHighlighter
 
     End Function
 
-    Public Function IsHighlighted(ByRef b As System.Windows.Forms.ToolStripItem) As Boolean
+    <System.Runtime.CompilerServices.Extension()> Public Function IsHighlighted(ByRef b As System.Windows.Forms.ToolStripItem) As Boolean
 
         If TypeOf b Is ToolStripButton Then
             If b.BackColor = MoccasinColor Then

@@ -456,7 +456,7 @@ Module MainModule
                         ' or DisconnectPause in ToggleCommunicationState, and decides whether
                         ' DisposeResources closes communication.
                         DisplayState.IsTooltipShown = True
-                        hMt90rerO9e4DGddxWvK.PermissionManager.LoadPermissions(False)
+                        hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(False)
                         MdiController.ElapsedTicks = Environment.TickCount
                         CalibrationWindowLoader.RefreshDevices()
                     End If
@@ -488,7 +488,7 @@ Module MainModule
                     CalibrationWindowLoader.UpdateConnectionState()
                     If MdiController.ServerNodes(0).Connected Then
                         DisplayState.IsTooltipShown = True
-                        hMt90rerO9e4DGddxWvK.PermissionManager.LoadPermissions(False)
+                        hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(False)
                         MdiController.ElapsedTicks = Environment.TickCount
                         CalibrationWindowLoader.RefreshDevices()
                     End If
@@ -544,7 +544,7 @@ Module MainModule
                     CalibrationWindowLoader.UpdateConnectionState()
                     If MdiController.ServerNodes(0).Connected Then
                         DisplayState.IsTooltipShown = True
-                        hMt90rerO9e4DGddxWvK.PermissionManager.LoadPermissions(False)
+                        hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(False)
                         MdiController.ElapsedTicks = Environment.TickCount
                     End If
                 End If

@@ -55,7 +55,7 @@ Namespace App.Calibration
                         ' never makes such an item visible again.
                         If Qbtn.Value <> "" Then
                             Dim Extended As String = ""
-                            If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).App_Extended_CAN_Id_Flag Then
+                            If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).App_Extended_CAN_Id_Flag Then
                                 Extended = " (29BIT)"
                             End If
 
@@ -69,10 +69,10 @@ Namespace App.Calibration
                                 Dim ADDEXTRAobj As String = ""
                                 ' CAN shows only its line name. Any other line adds the bit rate.
                                 ' UDP adds the data bit rate as well.
-                                If Not MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.CAN) Then
-                                    ADDEXTRAobj = "," & LastInfo2 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRate_Application) & LastInfo2
-                                    If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.UDP) Then
-                                        ADDEXTRAobj &= "," & LastInfo2 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DataBitRate_Application) & LastInfo2
+                                If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.CAN) Then
+                                    ADDEXTRAobj = "," & LastInfo2 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRate_Application) & LastInfo2
+                                    If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.UDP) Then
+                                        ADDEXTRAobj &= "," & LastInfo2 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DataBitRate_Application) & LastInfo2
                                     End If
                                 End If
                                 ' The request and answer IDs are passed through Hex and given a
@@ -80,7 +80,7 @@ Namespace App.Calibration
                                 ' The extra bit rates come after the line name, and each is
                                 ' wrapped in "!" when its state is bad. A failing 500 shows as
                                 ' ",!500!".
-                                SuperText = "ID " & tmpStringaCAN & " " & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DB_AskBaseCANId_Application)) & "," & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DB_AnswerBaseCANId_Application)) & Extended & "," & LastInfo1 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application) & LastInfo1 & ADDEXTRAobj 'stato ID (<-    ->), ID CAN [29bit], n° diagnostica,system AP
+                                SuperText = "ID " & tmpStringaCAN & " " & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DB_AskBaseCANId_Application)) & "," & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DB_AnswerBaseCANId_Application)) & Extended & "," & LastInfo1 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application) & LastInfo1 & ADDEXTRAobj 'stato ID (<-    ->), ID CAN [29bit], n° diagnostica,system AP
                                 InfoTxt = LastSuperInfo2
                             Else
 
@@ -88,11 +88,11 @@ Namespace App.Calibration
                                 ' reports the device ID as unknown. Any other positive value shows
                                 ' only "FW error: ". The short tag "?FW" or "?" appears only in
                                 ' the disconnected texts.
-                                If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).SourceError > 0 Then
+                                If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).SourceError > 0 Then
                                     LastSuperInfo2 = "FW error: "
-                                    Select Case MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).SourceError
+                                    Select Case MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).SourceError
                                         Case 1
-                                            LastSuperInfo2 &= vbCrLf & "DEV FW ID:" & MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).SourceIDValue & vbCrLf & "ECU FW ID:" & MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).SourceErrorText
+                                            LastSuperInfo2 &= vbCrLf & "DEV FW ID:" & MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).SourceIDValue & vbCrLf & "ECU FW ID:" & MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).SourceErrorText
                                         Case 2
                                             LastSuperInfo2 &= vbCrLf & "DEV FW ID ?"
                                     End Select
@@ -107,8 +107,8 @@ Namespace App.Calibration
                                     ' When the static table address is not OK, the entry is forced
                                     ' to yellow on red even if line and bit rate are fine. The
                                     ' header changes from "<->" to "ID  " followed by the tag.
-                                    If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).StaticTableStartAddress.IsOK Then
-                                        If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Then
+                                    If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).StaticTableStartAddress.IsOK Then
+                                        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Then
                                             LastInfo1 = "!"
                                         Else
                                             LastInfo1 = ""
@@ -116,20 +116,20 @@ Namespace App.Calibration
                                             ' while their state is good, so they keep the last
                                             ' good value. When several slots are good, the last
                                             ' slot processed wins.
-                                            CalibrationLoader.SharedMessage = MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application
+                                            CalibrationLoader.SharedMessage = MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application
                                         End If
 
 
-                                        If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
+                                        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
                                             LastInfo2 = "!"
                                         Else
                                             LastInfo2 = ""
-                                            CalibrationLoader.SharedCounter = MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRate_Application
+                                            CalibrationLoader.SharedCounter = MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRate_Application
                                         End If
                                         ' Yellow on red if either the line or the bit rate is bad;
                                         ' otherwise WhiteSmoke on black.
-                                        If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Or
-                                                MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
+                                        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Or
+                                                MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
                                             NewBackColor = Color.Yellow
                                             NewForeColor = Color.Red
                                         Else
@@ -144,13 +144,13 @@ Namespace App.Calibration
                                         End If
 
                                         Dim ADDEXTRAobj As String = ""
-                                        If Not MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.CAN) Then
-                                            ADDEXTRAobj = "," & LastInfo2 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRate_Application) & LastInfo2
-                                            If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.UDP) Then
-                                                ADDEXTRAobj &= "," & LastInfo2 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DataBitRate_Application) & LastInfo2
+                                        If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.CAN) Then
+                                            ADDEXTRAobj = "," & LastInfo2 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRate_Application) & LastInfo2
+                                            If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.UDP) Then
+                                                ADDEXTRAobj &= "," & LastInfo2 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DataBitRate_Application) & LastInfo2
                                             End If
                                         End If
-                                        SuperText = "ID " & tmpStringaCAN & " " & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DB_AskBaseCANId_Application)) & "," & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DB_AnswerBaseCANId_Application)) & Extended & "," & LastInfo1 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application) & LastInfo1 & ADDEXTRAobj
+                                        SuperText = "ID " & tmpStringaCAN & " " & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DB_AskBaseCANId_Application)) & "," & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DB_AnswerBaseCANId_Application)) & Extended & "," & LastInfo1 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application) & LastInfo1 & ADDEXTRAobj
                                         InfoTxt = LastSuperInfo2
                                     Else
                                         ' Cleared whenever the static table or the tooltip state
@@ -161,47 +161,47 @@ Namespace App.Calibration
                                         NewBackColor = Color.Yellow
                                         NewForeColor = Color.Red
 
-                                        If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Then
+                                        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Then
                                             LastInfo1 = "!"
                                         Else
                                             LastInfo1 = ""
-                                            CalibrationLoader.SharedMessage = MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application
+                                            CalibrationLoader.SharedMessage = MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application
                                         End If
-                                        If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
+                                        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
                                             LastInfo2 = "!"
                                         Else
                                             LastInfo2 = ""
-                                            CalibrationLoader.SharedCounter = MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRate_Application
+                                            CalibrationLoader.SharedCounter = MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRate_Application
                                         End If
 
                                         Dim ADDEXTRAobj As String = ""
-                                        If Not MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.CAN) Then
-                                            ADDEXTRAobj = "," & LastInfo2 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRate_Application) & LastInfo2
-                                            If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.UDP) Then
-                                                ADDEXTRAobj &= "," & LastInfo2 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DataBitRate_Application) & LastInfo2
+                                        If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.CAN) Then
+                                            ADDEXTRAobj = "," & LastInfo2 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRate_Application) & LastInfo2
+                                            If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.UDP) Then
+                                                ADDEXTRAobj &= "," & LastInfo2 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DataBitRate_Application) & LastInfo2
                                             End If
                                         End If
-                                        SuperText = "ID  " & LastSuperInfo1 & "  " & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DB_AskBaseCANId_Application)) & "," & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DB_AnswerBaseCANId_Application)) & Extended & "," & LastInfo1 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application) & LastInfo1 & ADDEXTRAobj
+                                        SuperText = "ID  " & LastSuperInfo1 & "  " & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DB_AskBaseCANId_Application)) & "," & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DB_AnswerBaseCANId_Application)) & Extended & "," & LastInfo1 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application) & LastInfo1 & ADDEXTRAobj
                                         InfoTxt = LastSuperInfo2
 
                                     End If
                                 Else
                                     DisplayState.FormStates(WindowIndex).Base.DeviceParametersOk = False  'se vedo un disconnect altro che salvataggio questo perde significato
 
-                                    If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Then
+                                    If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Then
                                         LastInfo1 = "!"
                                     Else
                                         LastInfo1 = ""
-                                        CalibrationLoader.SharedMessage = MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application
+                                        CalibrationLoader.SharedMessage = MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application
                                     End If
-                                    If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
+                                    If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
                                         LastInfo2 = "!"
                                     Else
                                         LastInfo2 = ""
-                                        CalibrationLoader.SharedCounter = MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRate_Application
+                                        CalibrationLoader.SharedCounter = MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRate_Application
                                     End If
-                                    If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Or
-                                        MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
+                                    If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineState_Application = False Or
+                                        MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRateState_Application = False Then
                                         NewBackColor = Color.Yellow
                                         NewForeColor = Color.Red
                                     Else
@@ -209,13 +209,13 @@ Namespace App.Calibration
                                         NewForeColor = Color.Black
                                     End If
                                     Dim ADDEXTRAobj As String = ""
-                                    If Not MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.CAN) Then
-                                        ADDEXTRAobj = "," & LastInfo2 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).BitRate_Application) & LastInfo2
-                                        If MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.UDP) Then
-                                            ADDEXTRAobj &= "," & LastInfo2 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DataBitRate_Application) & LastInfo2
+                                    If Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.CAN) Then
+                                        ADDEXTRAobj = "," & LastInfo2 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).BitRate_Application) & LastInfo2
+                                        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.UDP) Then
+                                            ADDEXTRAobj &= "," & LastInfo2 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DataBitRate_Application) & LastInfo2
                                         End If
                                     End If
-                                    SuperText = "ID  " & LastSuperInfo1 & "  " & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DB_AskBaseCANId_Application)) & "," & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).DB_AnswerBaseCANId_Application)) & Extended & "," & LastInfo1 & Trim(MdiController.ServerNodes(0).BRISATIXCommObj.DevIDVAR(Qbtn.Value).LineString_Application) & LastInfo1 & ADDEXTRAobj
+                                    SuperText = "ID  " & LastSuperInfo1 & "  " & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DB_AskBaseCANId_Application)) & "," & MdiController.DeviceXmlStore.F_CANK_Id("0x" & Hex(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).DB_AnswerBaseCANId_Application)) & Extended & "," & LastInfo1 & Trim(MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Qbtn.Value).LineString_Application) & LastInfo1 & ADDEXTRAobj
                                     InfoTxt = LastSuperInfo2
 
                                 End If

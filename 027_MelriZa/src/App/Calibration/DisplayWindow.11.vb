@@ -51,9 +51,9 @@ Namespace App.Calibration
                         ' Every other type is always authorized.
                         Select Case CTRL_WIN.tipo
                             Case 11
-                                CTRL_WIN.Autorizzato = hMt90rerO9e4DGddxWvK.AccessRights.CanSendMail
+                                CTRL_WIN.Autorizzato = hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanSendMail
                             Case 13
-                                CTRL_WIN.Autorizzato = hMt90rerO9e4DGddxWvK.AccessRights.CanExportData
+                                CTRL_WIN.Autorizzato = hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanExportData
                             Case Else
                                 CTRL_WIN.Autorizzato = True
                         End Select
@@ -64,7 +64,7 @@ Namespace App.Calibration
                         ' A blank measure name leaves IS_ELF_VAR False and avoids the DevIDVAR
                         ' lookup.
                         If Trim(CTRL_WIN.DbMisCompleto_get()) <> "" Then
-                            IS_ELF_VAR = App.Devices.MdiController.ServerNodes(0).PelveDex.DevIDVAR(CTRL_WIN.DbMisBasePuro_get()).ElfOriented
+                            IS_ELF_VAR = App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CTRL_WIN.DbMisBasePuro_get()).ElfOriented
                         End If
 
                         Dim dato_ing_prov As Double
@@ -72,7 +72,7 @@ Namespace App.Calibration
 
                             Case 6
 
-                                Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).PelveDex.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
+                                Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
                                 ' This is computed for every potentiometer but only read on the
                                 ' non-slider-7 driving path, where it becomes the raw input to
                                 ' GetScaledValue.
@@ -96,7 +96,7 @@ Namespace App.Calibration
                                                     End If
                                                     If CTRL_WIN_Altro.tipo = 6 Then
                                                         If CTRL_WIN_Altro.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue() = CTRL_WIN.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue() Then
-                                                            If App.Devices.MdiController.ServerNodes(0).PelveDex.DevIDVAR(CTRL_WIN_Altro.DbMisBasePuro_get()).AskBaseCANId_Application_IDEFI = App.Devices.MdiController.ServerNodes(0).PelveDex.DevIDVAR(CTRL_WIN.DbMisBasePuro_get()).AskBaseCANId_Application_IDEFI Then 'UGUALE ID DBA
+                                                            If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CTRL_WIN_Altro.DbMisBasePuro_get()).AskBaseCANId_Application_IDEFI = App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CTRL_WIN.DbMisBasePuro_get()).AskBaseCANId_Application_IDEFI Then 'UGUALE ID DBA
                                                                 If CTRL_WIN_Altro.windowindex = ControlConfiguration.CalibrationWindowLoader.CurrentWindowIndex And AppState.DisplayState.FormStates(CTRL_WIN_Altro.windowindex).Oggetto_focusato = CTRL_WIN_Altro.ID Then
                                                                     test_power_output_vero_per_pot = False
                                                                     CustomPotSpedDefaultSeDisabAR = 0
@@ -183,7 +183,7 @@ fine_scrittura_potenziometro_f4:
                                     risp = FormatValueWithFallback(CTRL_WIN)
 
                                 Case 6
-                                    Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).PelveDex.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
+                                    Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
 
                                     Dim limite_minimo_da_usare_potenziometro As Double
                                     Dim limite_massimo_da_usare_potenziometro As Double
@@ -318,7 +318,7 @@ fine_scrittura_potenziometro_f4:
                                 Case 6
                                     If test_power_output_vero_per_pot Or CustomPotSpedDefaultSeDisabAR = 1 Then
                                         Dim val_potenziometro_convertito_da_unsigned_a_signed_per_pot As Double = val_da_visualizzare_per_pot
-                                        Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).PelveDex.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
+                                        Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
                                         If CTRL_WIN.DtbELFVarType <> 3 Then
                                             If EvneZa.IsSigned(CTRL_WIN.RepresentationAndControlType) Then
                                                 ' Unsigned raw to signed: with 2 bytes, any value of
@@ -351,7 +351,7 @@ fine_scrittura_potenziometro_f4:
                                             ' The value is not rewritten when the device already
                                             ' holds the same raw value.
                                             If CTRL_WIN.Valore_ULONG_DaDevice <> dato_ing_scalato_bin Then
-                                                App.Devices.MdiController.ServerNodes(0).PelveDex.WriteCAN_numero_versioni(CTRL_WIN.DbMisBasePuro_get(), CTRL_WIN.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue(), dato_ing_scalato_bin, CTRL_WIN.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown), App.Devices.MdiController.ServerNodes(0).PelveDex.DevIDVAR(CTRL_WIN.DbMisBasePuro_get()).LSBMSB)
+                                                App.Devices.MdiController.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(CTRL_WIN.DbMisBasePuro_get(), CTRL_WIN.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue(), dato_ing_scalato_bin, CTRL_WIN.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown), App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CTRL_WIN.DbMisBasePuro_get()).LSBMSB)
 
                                                 ' The write is confirmed by polling the device until
                                                 ' the value read back equals the value sent. A
@@ -363,7 +363,7 @@ fine_scrittura_potenziometro_f4:
                                                 Dim DATIDDD() As Byte = {}
                                                 Dim start_time As Long = My.Computer.Clock.TickCount
                                                 Do
-                                                    App.Devices.MdiController.ServerNodes(0).PelveDex.SCO_ReadDataCAN(True, CTRL_WIN.DbMisBasePuro_get(), CTRL_WIN.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue(), CTRL_WIN.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown), num_byte_read, vardata, DATIDDD)
+                                                    App.Devices.MdiController.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(True, CTRL_WIN.DbMisBasePuro_get(), CTRL_WIN.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue(), CTRL_WIN.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown), num_byte_read, vardata, DATIDDD)
                                                     If My.Computer.Clock.TickCount - start_time > 500 Then Exit Do
                                                 Loop Until vardata = dato_ing_scalato_bin
                                                 ' The device never confirmed the write within the
@@ -386,7 +386,7 @@ fine_scrittura_potenziometro_f4:
                                         End If
                                     Else
                                         Dim val_potenziometro_convertito_da_unsigned_a_signed_per_pot As Double = val_da_visualizzare_per_pot
-                                        Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).PelveDex.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
+                                        Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
                                         If EvneZa.IsSigned(CTRL_WIN.RepresentationAndControlType) Then
                                             If val_potenziometro_convertito_da_unsigned_a_signed_per_pot >= 256 ^ NBytesVarPot / 2 Then
                                                 val_potenziometro_convertito_da_unsigned_a_signed_per_pot -= 256 ^ NBytesVarPot
@@ -414,7 +414,7 @@ fine_scrittura_potenziometro_f4:
                                     SetMeasureText(TEXT_CONTROL_WIN_MIS3, PassThrough(risp))
                                     ' Without the right, the command is shown disabled whatever
                                     ' the device value is, although its text is still updated.
-                                    If hMt90rerO9e4DGddxWvK.AccessRights.CanSendMail Then
+                                    If hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanSendMail Then
                                         CTRL_WIN.LastAssignedSwitchStatus = EvaluateControlState(CTRL_WIN, risp, comunicazione_in_errore)
                                     Else
                                         UpdateCommandImage(CTRL_WIN, BitOperation.Disabled)

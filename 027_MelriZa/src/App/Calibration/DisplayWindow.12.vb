@@ -37,13 +37,13 @@ Partial Friend Class DisplayWindow
                 'ESCLUDE LE VARIABILI DI TIPO LEGGI/SOSTITUISCI
                 '-----------------------------------------------------------------------------------------
                 If CWCdevice.tipo = 1 Then Continue For
-                If CWCdevice.DbMisBasePuro <> "" Then
-                    If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR.Item(CWCdevice.DbMisBasePuro).StaticTableStartAddress.IsOK Then
+                If CWCdevice.DbMisBasePuro_get() <> "" Then
+                    If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR.Item(CWCdevice.DbMisBasePuro_get()).StaticTableStartAddress.IsOK Then
                         ' VB gives And priority over Or and evaluates both sides of each operator.
                         ' This reads as (not forced and not ELF-oriented) or (address not OK and
                         ' source readable), and every DevIDVAR lookup and AddressIsOk call runs
                         ' whatever the earlier operands return.
-                        If Not forzacheck And Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR.Item(CWCdevice.DbMisBasePuro).ElfOriented Or Not CWCdevice.VarAddressAndSize.AddressIsOk(DisplayState.IsTooltipShown) And Not CWCdevice.VarAddressAndSize.VarSource.Illeggibile Then
+                        If Not forzacheck And Not MdiController.ServerNodes(0).ECTCommObj.DevIDVAR.Item(CWCdevice.DbMisBasePuro_get()).ElfOriented Or Not CWCdevice.VarAddressAndSize.AddressIsOk(DisplayState.IsTooltipShown) And Not CWCdevice.VarAddressAndSize.VarSource.Illeggibile Then
                             ' These two steps run before the channel filter below. Controls of
                             ' other channels are therefore also switched to continuous reading and
                             ' marked as failed, even though they are left out of the counts.
@@ -91,7 +91,7 @@ Partial Friend Class DisplayWindow
                     ' An empty value selects the whole window. A non-empty value is matched
                     ' case-sensitively against DbMisBasePuro, and controls that cannot be updated
                     ' are checked too.
-                    If commid = "" Or commid = CommWinClass.DbMisBasePuro Then
+                    If commid = "" Or commid = CommWinClass.DbMisBasePuro_get() Then
                         If CommWinClass.tipo <> 1 Then
                             If Not CommWinClass.VarAddressAndSize.AddressIsOk(DisplayState.IsTooltipShown) And Not CommWinClass.VarAddressAndSize.VarSource.Illeggibile Then
                                 'UNA O PIU' VARIABILI NON GESTITE SECONDO LA MAPPA ELF
@@ -156,7 +156,7 @@ Partial Friend Class DisplayWindow
         ' The scan starts at 0, so slot 0 is included; the first match wins and the comparison is
         ' case-sensitive.
         For idx As Integer = 0 To UBound(ChannelSlots)
-            If ChannelSlots(idx).Value = device.DbMisBasePuro Then Return idx
+            If ChannelSlots(idx).Value = device.DbMisBasePuro_get() Then Return idx
         Next
         Return -1
     End Function

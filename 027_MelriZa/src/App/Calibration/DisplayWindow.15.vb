@@ -45,9 +45,9 @@ Namespace App.Calibration
                 ' device overrides everything found before it. For example, a selected non-device
                 ' control followed by a selected device leaves the flag False. Zero comparators
                 ' and routine activators count only when selected.
-                If ctrl.CtrlAggiornabile And ((ctrl.Selected) Or (ctrl.tipo = eCtrlType.CTRL_COMPARATOR) Or (ctrl.tipo = eCtrlType.CTRL_HISTERESIS_COMPARATOR)) Then
+                If ctrl.CtrlAggiornabile And ((ctrl.Selected) Or (ctrl.tipo = MelriZa.CtrlTypeEnum.CTRL_COMPARATOR) Or (ctrl.tipo = MelriZa.CtrlTypeEnum.CTRL_HISTERESIS_COMPARATOR)) Then
                     MostraSampling = True
-                    If ctrl.tipo = eCtrlType.CTRL_DEVICE Then
+                    If ctrl.tipo = MelriZa.CtrlTypeEnum.CTRL_DEVICE Then
                         MostraSampling = False
                         Exit For
                     End If
@@ -59,7 +59,7 @@ Namespace App.Calibration
             For Each ctrl In DisplayState.ControlCache(WindowIndex).Values
                 ' Unlike the scan above, selection plays no part here. Any updatable non-device
                 ' control anywhere in the window sets the flag, and a device never clears it.
-                If ctrl.CtrlAggiornabile And Not (ctrl.tipo = eCtrlType.CTRL_DEVICE) Then
+                If ctrl.CtrlAggiornabile And Not (ctrl.tipo = MelriZa.CtrlTypeEnum.CTRL_DEVICE) Then
                     MostraCampioneVariabili = True
                 End If
             Next
@@ -294,7 +294,7 @@ Namespace App.Calibration
                     ' it.
                     If (HasSelection()) Then
                         If Not (DisplayWindowManager.CurrentWindow Is Nothing) Then
-                            If (DisplayWindowManager.CurrentWindow.tipo <> eCtrlType.CTRL_DEVICE) And (DisplayWindowManager.CurrentWindow.DbMisCompleto_get <> "") Then
+                            If (DisplayWindowManager.CurrentWindow.tipo <> MelriZa.CtrlTypeEnum.CTRL_DEVICE) And (DisplayWindowManager.CurrentWindow.DbMisCompleto_get <> "") Then
                                 ' Always looks up the first server node, keyed by
                                 ' DbMisBasePuro_get rather than by the full DbMisCompleto.
                                 If (MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DisplayWindowManager.CurrentWindow.DbMisBasePuro_get).ElfOriented = True) Then
@@ -314,7 +314,7 @@ Namespace App.Calibration
                                         ' the whole CustomTitle if it starts with 0x or 0X, kept
                                         ' in its original case. Any other title yields an empty
                                         ' name, which hides the entry.
-                                        Case eCtrlType.CTRL_LED, eCtrlType.CTRL_IMAGE_MIRRORING
+                                        Case MelriZa.CtrlTypeEnum.CTRL_LED, MelriZa.CtrlTypeEnum.CTRL_IMAGE_MIRRORING
 
                                             UnicoFactoryName = CalibrationWindowLoader.ExtractParenthesizedText(DisplayWindowManager.CurrentWindow.CustomTitle)
                                             If UnicoFactoryName = "" Then
@@ -338,7 +338,7 @@ Namespace App.Calibration
                                                 'ControlloComando esterno
                                                 Select Case ctrl.tipo
 
-                                                    Case eCtrlType.CTRL_DEVICE
+                                                    Case MelriZa.CtrlTypeEnum.CTRL_DEVICE
                                                         FALSOALLARMEFACTORYNAME = False
                                                         Exit For
 
@@ -347,7 +347,7 @@ Namespace App.Calibration
                                                     ' It can therefore match a control of another type
                                                     ' only if its title yields the same text as that
                                                     ' control's factory name.
-                                                    Case eCtrlType.CTRL_LED, eCtrlType.CTRL_IMAGE_MIRRORING
+                                                    Case MelriZa.CtrlTypeEnum.CTRL_LED, MelriZa.CtrlTypeEnum.CTRL_IMAGE_MIRRORING
 
                                                         Dim ctrlcustomtitle As String
 
@@ -575,7 +575,7 @@ Namespace App.Calibration
                         For Each ctrl In DisplayState.ControlCache(WindowIndex).Values
                             Select Case ctrl.tipo
 
-                                Case eCtrlType.CTRL_CHECKBUTTON, eCtrlType.CTRL_PUSHBUTTON
+                                Case MelriZa.CtrlTypeEnum.CTRL_CHECKBUTTON, MelriZa.CtrlTypeEnum.CTRL_PUSHBUTTON
 
                                     ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SEPARATOR_UNDO_REDO").Visible = True 'separatore
                                     ContentPanel.ContextMS.Items("WINEDITOR_POPUP_ENABLE").Visible = True
@@ -607,7 +607,7 @@ Namespace App.Calibration
                                 ' selection or the edit right. They hide the add, select and
                                 ' resize entries and switch the log entry label to the instant-log
                                 ' text.
-                                Case eCtrlType.CTRL_COMPARATOR, eCtrlType.CTRL_ROUTINE_ACTIVATOR
+                                Case MelriZa.CtrlTypeEnum.CTRL_COMPARATOR, MelriZa.CtrlTypeEnum.CTRL_ROUTINE_ACTIVATOR
 
 
                                     ContentPanel.ContextMS.Items("WINEDITOR_POPUP_DELETE").Visible = True
@@ -631,7 +631,7 @@ Namespace App.Calibration
 
 
                                     Exit For
-                                Case eCtrlType.CTRL_HISTERESIS_COMPARATOR, eCtrlType.CTRL_ZERO_COMPARATOR
+                                Case MelriZa.CtrlTypeEnum.CTRL_HISTERESIS_COMPARATOR, MelriZa.CtrlTypeEnum.CTRL_ZERO_COMPARATOR
 
                                     ContentPanel.ContextMS.Items("WINEDITOR_POPUP_DELETE").Visible = True
                                     ContentPanel.ContextMS.Items("WINEDITOR_POPUP_DELETE").Enabled = True

@@ -99,29 +99,29 @@ Namespace App.Calibration
         Public Sub ExecuteMenuCommand(command As String)
             Select Case command
                 Case "WINEDITOR_POPUP_TEXT"
-                    BuildChannelControls(eTipoOggetto._TEXT)
+                    BuildChannelControls(CtrlTypeEnum._TEXT)
                 Case "WINEDITOR_POPUP_MEASURE"
-                    BuildChannelControls(eTipoOggetto._NUMERIC)
+                    BuildChannelControls(CtrlTypeEnum._NUMERIC)
                 Case "WINEDITOR_POPUP_LED"
-                    BuildChannelControls(eTipoOggetto._LED)
+                    BuildChannelControls(CtrlTypeEnum._LED)
 
                 Case "WINEDITOR_POPUP_GAUGE"
-                    BuildChannelControls(eTipoOggetto._GAUGE)
+                    BuildChannelControls(CtrlTypeEnum._GAUGE)
                 Case "WINEDITOR_POPUP_POT"
-                    BuildChannelControls(eTipoOggetto._POT)
+                    BuildChannelControls(CtrlTypeEnum._POT)
                 Case "WINEDITOR_POPUP_MEMORYADDRESS"
-                    BuildChannelControls(eTipoOggetto._MEMRD)
+                    BuildChannelControls(CtrlTypeEnum._MEMRD)
 
                 Case "WINEDITOR_POPUP_MEMORYDUMP"
-                    BuildChannelControls(eTipoOggetto._DUMPMEM)
+                    BuildChannelControls(CtrlTypeEnum._DUMPMEM)
 
                 Case "WINEDITOR_POPUP_CALIBRATIONVALUE"
-                    BuildChannelControls(eTipoOggetto._CALIBVALUE)
+                    BuildChannelControls(CtrlTypeEnum._CALIBVALUE)
                 Case "WINEDITOR_POPUP_CALIBRATIONCURVE"
-                    BuildChannelControls(eTipoOggetto._CALIBCURVE)
+                    BuildChannelControls(CtrlTypeEnum._CALIBCURVE)
 
                 Case "WINEDITOR_POPUP_CALIBRATIONMAP"
-                    BuildChannelControls(eTipoOggetto._CALIBMAP)
+                    BuildChannelControls(CtrlTypeEnum._CALIBMAP)
 
                 Case "WINEDITOR_POPUP_PROPERTIES"
                     ' ToggleEditMode flips the state, so it is called only when editing is off; an
@@ -146,7 +146,7 @@ Namespace App.Calibration
                         ' For memory-read and memory-dump windows the name comes from the
                         ' parenthesized part of the title. Failing that, a title starting with
                         ' "0x" or "0X" is used whole, so "0x1000" gives "0x1000".
-                        Case eTipoOggetto._DUMPMEM, eTipoOggetto._MEMRD
+                        Case CtrlTypeEnum._DUMPMEM, CtrlTypeEnum._MEMRD
 
                             factoryName = CalibrationWindowLoader.ExtractParenthesizedText(DisplayWindowManager.CurrentWindow.CustomTitle)
                             If factoryName = "" Then
@@ -166,7 +166,7 @@ Namespace App.Calibration
 
                         'comparazione sul nome completo della variabile più altro
                         Select Case control.tipo
-                            Case eTipoOggetto._DUMPMEM, eTipoOggetto._MEMRD
+                            Case CtrlTypeEnum._DUMPMEM, CtrlTypeEnum._MEMRD
                                 ' The same title rule is applied to each control, so memory
                                 ' controls are compared on a like-for-like basis.
                                 Dim controlFactoryName As String = CalibrationWindowLoader.ExtractParenthesizedText(control.CustomTitle)
@@ -254,13 +254,13 @@ Namespace App.Calibration
                     ' another is open does not reset the outer one's state.
                     Dim previousDialogState As Boolean = MdiController.IsDialogOpen
                     MdiController.IsDialogOpen = True
-                    Application.AppServices.Forms.ReportFilesForm().ShowDialog(Application.AppServices.Forms.frmMDI)
+                    My.Forms.ReportFilesForm().ShowDialog(My.Forms.frmMDI)
                     MdiController.IsDialogOpen = previousDialogState
                 Case "WINEDITOR_POPUP_CONTAINER_PROPERTIES"
                     Dim previousDialogState As Boolean = MdiController.IsDialogOpen
                     MdiController.IsDialogOpen = True
                     Dim propertiesForm As New frmWprop With {.windowindex = WindowIndex}
-                    propertiesForm.ShowDialog(Application.AppServices.Forms.frmMDI)
+                    propertiesForm.ShowDialog(My.Forms.frmMDI)
                     MdiController.IsDialogOpen = previousDialogState
 
                     ' ************************************************************
@@ -278,7 +278,7 @@ Namespace App.Calibration
                         CalibrationWindowLoader.RenumberControlOrder(Me.WindowIndex)
                         Dim previousDialogState As Boolean = MdiController.IsDialogOpen
                         MdiController.IsDialogOpen = True
-                        Application.AppServices.Forms.SortOrderForm().ShowDialog(Application.AppServices.Forms.frmMDI)
+                        My.Forms.SortOrderForm().ShowDialog(My.Forms.frmMDI)
                         MdiController.IsDialogOpen = previousDialogState
                         ' After the dialog closes, everything that depends on control order is
                         ' refreshed: the controls and selection when GetChildKind is non-zero, the

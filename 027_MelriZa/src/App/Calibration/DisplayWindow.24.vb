@@ -34,7 +34,7 @@ Partial Friend Class DisplayWindow
         ' The guards apply only when switching edit mode on; switching it off is always allowed.
         If Not DisplayState.FormStates(WindowIndex).Modifica_Abilitata Then
             MdiController.UpdateServerIpLabel()
-            If Not hMt90rerO9e4DGddxWvK.PermissionHost.IsEditingAllowed Then Exit Sub
+            If Not hMt90rerO9e4DGddxWvK.ManageAuthorizations.SD_ManagerLog Then Exit Sub
             If DisplayState.FormStates(WindowIndex).Frozen Then Exit Sub
             If HasEnabledValueWriter() Then Exit Sub
         End If

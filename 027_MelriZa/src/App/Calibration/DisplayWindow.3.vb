@@ -385,7 +385,7 @@ Partial Class DisplayWindow
         If Not (DisplayState.FormStates(Me.WindowIndex).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE) Then Exit Sub
         If CalibrationWindowLoader.IsActive Then Exit Sub
         If CalibrationWindowLoader.IsBusy Then Exit Sub
-        If Not (hMt90rerO9e4DGddxWvK.PermissionHost.CanSendMail) Then Exit Sub
+        If Not (hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanSendMail) Then Exit Sub
         If Not (DisplayState.IsTooltipShown) Then Exit Sub
         ' A control whose last read failed never sends a command.
         If Not (Ctrl.RisultatoUltimaLettura) Then Exit Sub 'se non è riuscita a fare la lettura di init in precedenza
@@ -532,10 +532,10 @@ Partial Class DisplayWindow
     Public Function CanEditInline(ByVal Ctrl As CtrlWinClass) As Boolean
         If Not (DisplayState.FormStates(Me.WindowIndex).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE) Then Return False
         If DisplayState.FormStates(WindowIndex).Frozen Then Return False
-        If Not (hMt90rerO9e4DGddxWvK.PermissionHost.CanWriteValues) Then Return False
+        If Not (hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanWriteData) Then Return False
         If CalibrationWindowLoader.IsActive Then Return False
         If CalibrationWindowLoader.IsBusy Then Return False
-        If Not (hMt90rerO9e4DGddxWvK.PermissionHost.CanSendMail) Then Return False
+        If Not (hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanSendMail) Then Return False
         If Not (DisplayState.IsTooltipShown) Then Return False
         If Not (Ctrl.RisultatoUltimaLettura) Then Return False  'se non è riuscita a fare la lettura di init in precedenza
         ' Controls with an enabled command are changed through ExecuteCommand instead, so they are
@@ -561,7 +561,7 @@ Partial Class DisplayWindow
     Public Sub EditMeasureValue(ByVal Ctrl As CtrlWinClass)
         If Not (DisplayState.FormStates(Me.WindowIndex).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE) Then Exit Sub
         If DisplayState.FormStates(WindowIndex).Frozen Then Exit Sub
-        If Not (hMt90rerO9e4DGddxWvK.PermissionHost.CanWriteValues) Then Exit Sub
+        If Not (hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanWriteData) Then Exit Sub
         If CalibrationWindowLoader.IsActive Then Exit Sub
         If CalibrationWindowLoader.IsBusy Then Exit Sub
 
