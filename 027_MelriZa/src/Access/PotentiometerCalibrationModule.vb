@@ -653,7 +653,7 @@ LBL_EXIT:
 
                             ' When the unit was already calibrated, the change is announced
                             ' through CalibrationPasswordHasChanged.
-                            If BoardIsCalibrated Then ProcessAndWindowModule.CalibrationPasswordHasChanged(LorneNex.SoftwareCategory.CalibrationType_Map, CInt(cat), WindowMessageNotifier.DisplayMessageManagerName())
+                            If BoardIsCalibrated Then GallaNor.ProcessAndWindowModule.CalibrationPasswordHasChanged(LorneNex.SoftwareCategory.CalibrationType_Map, CInt(cat), WindowMessageNotifier.DisplayMessageManagerName())
 
                             ctrl.PotentiometerStoreMap_ECUOnLine_CalibrationPasswordIsOk = True
 

@@ -391,7 +391,7 @@ Partial Friend Module BitSequenceHelper
         If Not App.Devices.MdiController.MdiForm.GetSyncWorker().IsBusy Then
             PendingVarLocations = varLocations
             DeviceShortInfos = deviceInfos
-            CycleCounterExtended = varCount
+            PendingCount = varCount
             ErrorCount = deviceCount
             IsCheckQueued = True
             App.Devices.MdiController.MdiForm.GetSyncWorker().RunWorkerAsync()

@@ -98,7 +98,7 @@ Module CalibrationLoader
             Return False
         End If
 
-        calibrationInfo.Parola_richiesta = MdiController.ServerNodes(0).ECTCommObj.CheckEuroCondition(tableRows(tableNumber - 1), deviceKey, EvneZa.GetMapDcpOrLegacyDefault(calibrationInfo.ContenutoCampoMapDcp), calibrationInfo.mapDcpOrLegacyDefaultAddress)
+        calibrationInfo.Parola_richiesta = MdiController.ServerNodes(0).ECTCommObj.CheckEuroCondition(tableRows(tableNumber - 1), deviceKey, GallaNor.EvneZa.GetMapDcpOrLegacyDefault(calibrationInfo.ContenutoCampoMapDcp), calibrationInfo.mapDcpOrLegacyDefaultAddress)
         If calibrationInfo.Parola_richiesta Then
             Dim addressOffset As Long
             If Not calibrationInfo.mapDcpOrLegacyDefaultAddress.IsOK() Then
@@ -132,7 +132,7 @@ Module CalibrationLoader
                 End If
                 ' Other windows are notified only after the map has opened.
                 If passwordUpdated Then
-                    ProcessAndWindowModule.CalibrationPasswordHasChanged(calibrationInfo.CalibrationCategory, tableNumber, WindowMessageNotifier.DisplayMessageManagerName())
+                    GallaNor.ProcessAndWindowModule.CalibrationPasswordHasChanged(calibrationInfo.CalibrationCategory, tableNumber, WindowMessageNotifier.DisplayMessageManagerName())
                 End If
                 calibrationInfo.DeviceParametersOk = True
             Else

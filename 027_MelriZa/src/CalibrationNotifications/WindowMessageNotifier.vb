@@ -32,9 +32,9 @@ Module WindowMessageNotifier
         Dim hWnd As IntPtr
         ' Any error from the lookup or the send is ignored, so the caller always continues.
         On Error Resume Next
-        hWnd = GetWindowHandleFromWindowName(vbNullString, "TELLARODN_MAINMENU_MSG_MANAGER")
+        hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(vbNullString, "TELLARODN_MAINMENU_MSG_MANAGER")
         If hWnd <> 0 Then
-            SuperSendMessage(hWnd, LorneNex.WM_ECTDN_NOTIFY, 3, value)
+            GallaNor.MessageModule.SuperSendMessage(hWnd, LorneNex.WM_ECTDN_NOTIFY, 3, value)
         End If
     End Sub
 
@@ -44,8 +44,8 @@ Module WindowMessageNotifier
     Public Sub NotifyMainMenuWindowState(ByVal value As Integer)
         Try
             Dim hWnd As IntPtr
-            hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_MAINMENU_MSG_MANAGER")
-            If hWnd <> 0 Then SuperSendMessage(hWnd, LorneNex.WM_ECTDN_NOTIFY_WINDOWSTATE, 3, value)
+            hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_MAINMENU_MSG_MANAGER")
+            If hWnd <> 0 Then GallaNor.MessageModule.SuperSendMessage(hWnd, LorneNex.WM_ECTDN_NOTIFY_WINDOWSTATE, 3, value)
         Catch ex As Exception
         End Try
     End Sub
@@ -60,17 +60,17 @@ Module WindowMessageNotifier
         ' Values of childClass other than 2, 3, 4 and 6 send nothing.
         Select Case childClass
             Case 2
-                hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
+                hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
                 ' The current language goes in wParam, and lParam is always 0.
                 If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.LanguageIndex, 0)
             Case 3
-                hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_DISPLAY_MSG_MANAGER")
+                hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_DISPLAY_MSG_MANAGER")
                 If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.LanguageIndex, 0)
             Case 4
-                hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_DEVICELIST_MSG_MANAGER")
+                hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_DEVICELIST_MSG_MANAGER")
                 If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.LanguageIndex, 0)
             Case 6
-                hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_PROGRAMMER_MSG_MANAGER")
+                hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_PROGRAMMER_MSG_MANAGER")
                 If hWnd <> 0 Then PostMessageA(hWnd, LorneNex.WM_ECTDN_LANGUAGE, DisplayState.LanguageIndex, 0)
         End Select
     End Sub
@@ -310,11 +310,11 @@ Module WindowMessageNotifier
         Dim hWnd As IntPtr 'handle della window
         Dim position, index As Integer
 
-        hWnd = GetWindowHandleFromWindowName(vbNullString, "TELLARODN_MAINMENU_MSG_MANAGER")
+        hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(vbNullString, "TELLARODN_MAINMENU_MSG_MANAGER")
         If hWnd <> 0 Then
             structBytes = data.ToByteArray()
 
-            Dim copyData As COPYDATASTRUCT
+            Dim copyData As GallaNor.MessageModule.COPYDATASTRUCT
             '-------------------------------------------------------------------
 
 
@@ -374,7 +374,7 @@ Module WindowMessageNotifier
 
             ' Message 74 is WM_COPYDATA, so the receiver gets cbData bytes at lpData. The wParam
             ' is childClass plus 3.
-            SuperSendMessageCopy(hWnd, 74, childClass + 3, copyData)
+            GallaNor.MessageModule.SuperSendMessageCopy(hWnd, 74, childClass + 3, copyData)
 
         End If
 
@@ -444,8 +444,8 @@ Module WindowMessageNotifier
         Dim value As Integer
         Try
             Dim hWnd As IntPtr
-            hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
-            If hWnd <> 0 Then SuperSendMessage(hWnd, LorneNex.WM_ECTDN_CALIBRATIONCOMMONGRAPHICPARAMETERCHANGED, 3, value)
+            hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
+            If hWnd <> 0 Then GallaNor.MessageModule.SuperSendMessage(hWnd, LorneNex.WM_ECTDN_CALIBRATIONCOMMONGRAPHICPARAMETERCHANGED, 3, value)
         Catch ex As Exception
             ' A failure is only printed, and the caller continues.
             SuperDebugPrint(ex.Message)
@@ -456,8 +456,8 @@ Module WindowMessageNotifier
         Dim value As Integer
         Try
             Dim hWnd As IntPtr
-            hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
-            If hWnd <> 0 Then SuperSendMessage(hWnd, LorneNex.WM_ECTDN_CALIBRATIONCOMMONBPVISIBILITYCHANGED, 3, value)
+            hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
+            If hWnd <> 0 Then GallaNor.MessageModule.SuperSendMessage(hWnd, LorneNex.WM_ECTDN_CALIBRATIONCOMMONBPVISIBILITYCHANGED, 3, value)
         Catch ex As Exception
             SuperDebugPrint(ex.Message)
         End Try
@@ -467,8 +467,8 @@ Module WindowMessageNotifier
         Dim value As Integer
         Try
             Dim hWnd As IntPtr
-            hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
-            If hWnd <> 0 Then SuperSendMessage(hWnd, LorneNex.WM_ECTDN_CALIBRATIONCOMMONDYNAMICEDITPOINTCHANGED, 3, value)
+            hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
+            If hWnd <> 0 Then GallaNor.MessageModule.SuperSendMessage(hWnd, LorneNex.WM_ECTDN_CALIBRATIONCOMMONDYNAMICEDITPOINTCHANGED, 3, value)
         Catch ex As Exception
             SuperDebugPrint(ex.Message)
         End Try
@@ -478,8 +478,8 @@ Module WindowMessageNotifier
         Dim value As Integer
         Try
             Dim hWnd As IntPtr
-            hWnd = GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
-            If hWnd <> 0 Then SuperSendMessage(hWnd, LorneNex.WM_ECTDN_CALIBRATIONCOMMONCONFIRMATIONSCHANGED, 3, value)
+            hWnd = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
+            If hWnd <> 0 Then GallaNor.MessageModule.SuperSendMessage(hWnd, LorneNex.WM_ECTDN_CALIBRATIONCOMMONCONFIRMATIONSCHANGED, 3, value)
         Catch ex As Exception
             SuperDebugPrint(ex.Message)
         End Try

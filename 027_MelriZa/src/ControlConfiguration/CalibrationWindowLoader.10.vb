@@ -63,7 +63,7 @@ Partial Module CalibrationWindowLoader
 
             Do
                 Dim args() As String = {}
-                newName = Trim(UCase(Dialogs.CommonHelpers.ShowDataSetInputBox(App.Devices.MdiController.ActiveChildForm, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, 0, args, dbName, "", cancelled, False)))
+                newName = Trim(UCase(Dialogs.CommonHelpers.ShowInputBox(App.Devices.MdiController.ActiveChildForm, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, 0, args, dbName, "", cancelled, False)))
                 If newName = "" Or cancelled Then Exit Sub
                 If Not CalibrationOptions.ActiveTabTracker.CheckNomeFile(newName) Then
                     Dim args1() As String = {}
@@ -108,7 +108,7 @@ Partial Module CalibrationWindowLoader
             End If
             Dim args() As String = {}
             Do
-                chosenName = Trim(UCase(Dialogs.CommonHelpers.ShowDataSetInputBox(App.Devices.MdiController.ActiveChildForm, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, 15, args, dbName, "", cancelled, False)))
+                chosenName = Trim(UCase(Dialogs.CommonHelpers.ShowInputBox(App.Devices.MdiController.ActiveChildForm, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, 15, args, dbName, "", cancelled, False)))
                 chosenName = Trim(chosenName)
                 If chosenName = "" Or cancelled Then Exit Sub
             Loop Until CalibrationOptions.ActiveTabTracker.CheckNomeFile(chosenName)

@@ -393,7 +393,7 @@ Partial Module CalibrationWindowLoader
         AppState.DisplayState.FormStates(IndexOfQuickChartInCollection).Base.CalibrationCategory = CalibrationCategory
 
         ' download calibration
-        AppState.DisplayState.FormStates(IndexOfQuickChartInCollection).ScaticaCalibrazione()
+        AppState.DisplayState.FormStates(IndexOfQuickChartInCollection).LoadCalibrationExtension()
         ' The list type matches the source table: 103 for values, 104 for curves, 105 for maps.
         AppState.DisplayState.FormStates(IndexOfQuickChartInCollection).CalibrationListType = MyCalibrationListType
 

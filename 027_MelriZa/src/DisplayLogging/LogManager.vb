@@ -871,7 +871,7 @@ Module LogManager
         Dim ctrlOrder As Integer, windowIndex As Integer, display As Integer, varTitle As String, row As Integer, ctrl As CtrlWinClass, intestazione As String, valueText As String
         Dim appPath As String, appFileName As String, auxText As String
         Dim found As Boolean
-        Dim appProcessType As ProcessAndWindowModule.BinaryType
+        Dim appProcessType As GallaNor.ProcessAndWindowModule.BinaryType
 
         appPath = ""
         appPath = Folders.GET_Directory_Data_ECT("") & "\USER\" & AppUtilities.LastStatusText & ".USR"
@@ -924,7 +924,7 @@ Module LogManager
         Dim appPath1 = ""
 
         'se excel è già caricato verifico che sia x32 o x64
-        ProcessAndWindowModule.GetapplicationPathandTypeByProcessName("EXCEL", appPath1, appProcessType)
+        GallaNor.ProcessAndWindowModule.GetapplicationPathandTypeByProcessName("EXCEL", appPath1, appProcessType)
 
         Try
             ' A template that cannot be opened shows message 401 and ends the export.
@@ -1547,10 +1547,10 @@ Module LogManager
 
         ' Starts the tool only when no window with this title exists and the executable is in the
         ' Bin folder. Otherwise nothing happens and no error is raised.
-        If ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "ECT Charting Tool").ToInt32 = 0 Then
+        If GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "ECT Charting Tool").ToInt32 = 0 Then
 
             If IO.File.Exists(Folders.GET_Directory_Installation_ECT("Bin") & "\ECTChartingTool.exe") Then
-                ProcessAndWindowModule.ExecProcess(Folders.GET_Directory_Installation_ECT("Bin") & "\ECTChartingTool.exe", arguments, False)
+                GallaNor.ProcessAndWindowModule.ExecProcess(Folders.GET_Directory_Installation_ECT("Bin") & "\ECTChartingTool.exe", arguments, False)
             End If
 
         End If

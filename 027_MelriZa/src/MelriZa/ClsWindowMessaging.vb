@@ -116,10 +116,10 @@ Public Class ClsWindowMessaging
                 ' passed on without effect.
                 Select Case m.WParam.ToInt32()
                     Case 1001
-                        Dim data1 As New COPYDATASTRUCT
+                        Dim data1 As New GallaNor.MessageModule.COPYDATASTRUCT
                         ' The data behind lParam is only valid while this message is being
                         ' processed, so it is copied into a managed array before returning.
-                        data1 = CType(Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, data1.GetType), COPYDATASTRUCT)
+                        data1 = CType(Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, data1.GetType), GallaNor.MessageModule.COPYDATASTRUCT)
                         If data1.cbData > 0 Then
                             ' The upper bound is cbData - 1, so the array holds exactly cbData
                             ' bytes: a cbData of 16 gives indices 0 to 15.
@@ -134,8 +134,8 @@ Public Class ClsWindowMessaging
                         IsCalibrating = True
 
                     Case 1301
-                        Dim data1 As New COPYDATASTRUCT
-                        data1 = CType(Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, data1.GetType), COPYDATASTRUCT)
+                        Dim data1 As New GallaNor.MessageModule.COPYDATASTRUCT
+                        data1 = CType(Runtime.InteropServices.Marshal.PtrToStructure(m.LParam, data1.GetType), GallaNor.MessageModule.COPYDATASTRUCT)
                         If data1.cbData > 0 Then
                             Dim byteArr(data1.cbData - 1) As Byte
                             'copy to managed byte array
@@ -203,8 +203,8 @@ Public Class ClsWindowMessaging
                 SaveWorkspaceForExternalApps()
                 ' The workspace is saved before the notice is sent, so the receiver sees saved
                 ' data. A handle of 0 means no window has that name, and no notice is sent.
-                Dim hwnd As IntPtr = ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_MAINMENU_MSG_MANAGER")
-                If hwnd.ToInt32 <> 0 Then SuperSendMessage(hwnd, LorneNex.WM_ECTDN_WORKSPACE_SAVED, 0, 0)
+                Dim hwnd As IntPtr = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_MAINMENU_MSG_MANAGER")
+                If hwnd.ToInt32 <> 0 Then GallaNor.MessageModule.SuperSendMessage(hwnd, LorneNex.WM_ECTDN_WORKSPACE_SAVED, 0, 0)
 
         End Select
 

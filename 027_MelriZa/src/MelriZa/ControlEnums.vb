@@ -75,6 +75,25 @@ Public Enum CtrlTypeEnum As Short
     _CALIBMAP = 105
     CTRL_HISTERESIS_COMPARATOR = 105
     CT_INDICATORE_PAD_X_2 = 105
+    indicatore = 1
+    lettura = 2
+    indicatore_tielle = 3
+    led = 4
+    potenziometro = 6
+    multilinelettura = 11
+    PlotTrace = 12
+    MemoryDump = 13
+    grafico = 103
+    CTRL_TIPO_TESTO = 1
+    CTRL_TIPO_MIS = 2
+    CTRL_TIPO_LED = 4
+    CTRL_TIPO_GAUGE = 5
+    CTRL_TIPO_POT = 6
+    CTRL_TIPO_MEM = 11
+    CTRL_TIPO_MEMDUMP = 13
+    CTRL_TIPO_CALIBRAZIONE = 103
+    CTRL_TIPO_CALIBRAZIONE_CURVA = 104
+    CTRL_TIPO_CALIBRAZIONE_MAPPA = 105
 End Enum
 
 ''' <summary>How a control's value is shown (CtrlWinClass.RepresentationAndControlType).</summary>

@@ -216,12 +216,12 @@ Partial Class Controllo_tipo_CalibrationArray
 
             Case Keys.F6
                 If Me.MenuStrip2d.Items(("BUTTON16")).Visible Then
-                    Me.HandleMenuCommand("BUTTON16")
+                    Me.HandleMenuButtonCommand("BUTTON16")
                 End If
 
             Case Keys.F7
                 If Me.MenuStrip2d.Items(("BUTTON17")).Visible Then
-                    Me.HandleMenuCommand("BUTTON17")
+                    Me.HandleMenuButtonCommand("BUTTON17")
                 End If
 
             Case Keys.F8
@@ -243,11 +243,11 @@ Partial Class Controllo_tipo_CalibrationArray
             Case Is = Keys.OemBackslash
                 If Shift = 0 Then
                     If Me.Is2dVisible() Then
-                        Me.HandleMenuCommand("BUTTON18")
+                        Me.HandleMenuButtonCommand("BUTTON18")
                     End If
                 Else
                     If Me.Is2dVisible() Then
-                        Me.HandleMenuCommand("BUTTON19")
+                        Me.HandleMenuButtonCommand("BUTTON19")
                     End If
                 End If
 

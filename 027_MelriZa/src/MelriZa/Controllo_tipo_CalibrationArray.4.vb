@@ -239,7 +239,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                         ' Da visualizzare il min e max della colonna complessiva
                         'Nome della variabile y. 
 
-                        EvneZa.MinMaxIngCalcolato(calibrationarrayelementscalingobject, Dialogs.CommonHelpers.GetTypeByteLength(calibrationarrayelementvaluesbpdatarow), 0, CBool(calibrationarrayelementvaluesbpdatarow("Signed")), CByte(calibrationarrayelementvaluesbpdatarow("ELFVarType")) = 3, min1, max1, 0, 0)
+                        GallaNor.EvneZa.MinMaxIngCalcolato(calibrationarrayelementscalingobject, Dialogs.CommonHelpers.GetTypeByteLength(calibrationarrayelementvaluesbpdatarow), 0, CBool(calibrationarrayelementvaluesbpdatarow("Signed")), CByte(calibrationarrayelementvaluesbpdatarow("ELFVarType")) = 3, min1, max1, 0, 0)
                         valore_letto = min1
                     Else
                         ' Other columns take their lower bound from the previous column.
@@ -263,7 +263,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                     If index_row = ColumnLimit() Then
                         ' Visualizza min e max della colonna complessiva
                         'Nome della variabile y. 
-                        EvneZa.MinMaxIngCalcolato(calibrationarrayelementscalingobject, Dialogs.CommonHelpers.GetTypeByteLength(calibrationarrayelementvaluesbpdatarow), 0, CBool(calibrationarrayelementvaluesbpdatarow("Signed")), CByte(calibrationarrayelementvaluesbpdatarow("ELFVarType")) = 3, min2, max2, 0, 0)
+                        GallaNor.EvneZa.MinMaxIngCalcolato(calibrationarrayelementscalingobject, Dialogs.CommonHelpers.GetTypeByteLength(calibrationarrayelementvaluesbpdatarow), 0, CBool(calibrationarrayelementvaluesbpdatarow("Signed")), CByte(calibrationarrayelementvaluesbpdatarow("ELFVarType")) = 3, min2, max2, 0, 0)
                         valore_letto = min2
                     Else
                         GetCellBounds(index_row - 1, index_col, v1, v2, t1, t2)

@@ -148,12 +148,12 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
         Dim vbGridObj As GallaNor.ScaleConverter, num_stringa As String
         Dim num_stringa_decimal_part As String, str1 As String
-        Dim CellRange As List(Of EvneZa.GridBPsIndexes), CurrentCellValue As Double, CurrentCellMinValue As Double, new_current_value As Double, new_current_min_value As Double
+        Dim CellRange As List(Of GallaNor.EvneZa.GridBPsIndexes), CurrentCellValue As Double, CurrentCellMinValue As Double, new_current_value As Double, new_current_min_value As Double
         Dim new_CurrentVMIndex As String, new_CurrentVMIndex_decimal_part As String, new_CurrentVMGIndex As String, new_VMArray As Double()
         Dim new_CurrentVMIndex2 As String, new_CurrentVMIndex2_decimal_part As String, new_CurrentVMGIndex2 As String, new_VMArray2() As Double
 
         Dim ctrlwin_local As VallaLin.CtrlWinClass
-        Dim m_key_c As EvneZa.ModifiedByteInfo()
+        Dim m_key_c As GallaNor.EvneZa.ModifiedByteInfo()
         Dim Propagated As Boolean
 
 
@@ -183,7 +183,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                 ' These ByRef working values start empty for every command.
                 ' Grid_Key_Filter_Edit_Data_ready and Grid_key_filter fill them in, so nothing
                 ' carries over from a previous edit.
-                num_stringa = "" : num_stringa_decimal_part = "" : str1 = "" : CellRange = New List(Of EvneZa.GridBPsIndexes) : CurrentCellValue = 0 : CurrentCellMinValue = 0 : new_current_value = 0 : new_current_min_value = 0
+                num_stringa = "" : num_stringa_decimal_part = "" : str1 = "" : CellRange = New List(Of GallaNor.EvneZa.GridBPsIndexes) : CurrentCellValue = 0 : CurrentCellMinValue = 0 : new_current_value = 0 : new_current_min_value = 0
                 new_CurrentVMIndex = "" : new_CurrentVMIndex_decimal_part = "" : new_CurrentVMGIndex = "" : new_VMArray = New Double() {}
                 new_CurrentVMIndex2 = "" : new_CurrentVMIndex2_decimal_part = "" : new_CurrentVMGIndex2 = "" : new_VMArray2 = New Double() {}
                 ' This runs before the readiness check, so it also runs when the edit is then
@@ -198,7 +198,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                     ' It is the buffer the editor changes and the source for RiCreaTabellaValori.
                     CreaTabella0Based(byte_array, AppState.DisplayState.FormStates(ArrayIndex).Base.num_bytes_tabella)
 
-                    m_key_c = New EvneZa.ModifiedByteInfo() {}
+                    m_key_c = New GallaNor.EvneZa.ModifiedByteInfo() {}
                     ' Propagated starts from DataModified, so a change already made and not yet
                     ' written stays flagged unless the editor clears it.
                     Propagated = DataModified
@@ -235,7 +235,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
             Case "BUTTON02"
                 vbGridObj = New GallaNor.ScaleConverter
-                num_stringa = "" : num_stringa_decimal_part = "" : str1 = "" : CellRange = New List(Of EvneZa.GridBPsIndexes) : CurrentCellValue = 0 : CurrentCellMinValue = 0 : new_current_value = 0 : new_current_min_value = 0
+                num_stringa = "" : num_stringa_decimal_part = "" : str1 = "" : CellRange = New List(Of GallaNor.EvneZa.GridBPsIndexes) : CurrentCellValue = 0 : CurrentCellMinValue = 0 : new_current_value = 0 : new_current_min_value = 0
                 new_CurrentVMIndex = "" : new_CurrentVMIndex_decimal_part = "" : new_CurrentVMGIndex = "" : new_VMArray = New Double() {}
                 new_CurrentVMIndex2 = "" : new_CurrentVMIndex2_decimal_part = "" : new_CurrentVMGIndex2 = "" : new_VMArray2 = New Double() {}
                 PrimaDiModificaSu_Grid_New()
@@ -245,7 +245,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                     byte_array = New Byte() {}
                     CreaTabella0Based(byte_array, AppState.DisplayState.FormStates(ArrayIndex).Base.num_bytes_tabella)
 
-                    m_key_c = New EvneZa.ModifiedByteInfo() {}
+                    m_key_c = New GallaNor.EvneZa.ModifiedByteInfo() {}
                     Propagated = DataModified
                     App.Devices.MdiController.CalibrationEditor.InizializzaDati(0, AppState.DisplayState.FormStates(ArrayIndex).Base, m_key_c, App.Devices.MdiController.ServerNodes(0).ECTCommObj,
                                         App.Devices.MdiController.DeviceXmlStore, Me, Descriptor, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, AppState.DisplayState.LanguageIndex,
@@ -271,7 +271,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
             Case "BUTTON03", "BUTTON303"
                 vbGridObj = New GallaNor.ScaleConverter
-                num_stringa = "" : num_stringa_decimal_part = "" : str1 = "" : CellRange = New List(Of EvneZa.GridBPsIndexes) : CurrentCellValue = 0 : CurrentCellMinValue = 0 : new_current_value = 0 : new_current_min_value = 0
+                num_stringa = "" : num_stringa_decimal_part = "" : str1 = "" : CellRange = New List(Of GallaNor.EvneZa.GridBPsIndexes) : CurrentCellValue = 0 : CurrentCellMinValue = 0 : new_current_value = 0 : new_current_min_value = 0
                 new_CurrentVMIndex = "" : new_CurrentVMIndex_decimal_part = "" : new_CurrentVMGIndex = "" : new_VMArray = New Double() {}
                 new_CurrentVMIndex2 = "" : new_CurrentVMIndex2_decimal_part = "" : new_CurrentVMGIndex2 = "" : new_VMArray2 = New Double() {}
                 PrimaDiModificaSu_Grid_New()
@@ -280,7 +280,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                     byte_array = New Byte() {}
                     CreaTabella0Based(byte_array, AppState.DisplayState.FormStates(ArrayIndex).Base.num_bytes_tabella)
 
-                    m_key_c = New EvneZa.ModifiedByteInfo() {}
+                    m_key_c = New GallaNor.EvneZa.ModifiedByteInfo() {}
                     Propagated = DataModified
                     App.Devices.MdiController.CalibrationEditor.InizializzaDati(0, AppState.DisplayState.FormStates(ArrayIndex).Base, m_key_c, App.Devices.MdiController.ServerNodes(0).ECTCommObj,
                                         App.Devices.MdiController.DeviceXmlStore, Me, Descriptor, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, AppState.DisplayState.LanguageIndex,

@@ -23,7 +23,7 @@ Partial Public Class FrmProperties
     Public Sub VerificaIndirizzoMemAddressinFaseDiModifca(ByVal finestra As Integer)
         If AppState.DisplayState.DisplayForms(finestra).SelectedControlsCount() > 1 Then Exit Sub
         Select Case DisplayControl.DisplayWindowManager.CurrentWindow.tipo
-            Case enmCTRL_TIPO.CTRL_TIPO_MEM, enmCTRL_TIPO.CTRL_TIPO_MEMDUMP
+            Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
 
                 Dim Address As String = CStr(GeneralGrid.Rows(3).Cells(_valueColumnIndex).Value)
                 Dim OldDimension As Integer
@@ -133,32 +133,32 @@ Partial Public Class FrmProperties
             Dim ForzaCalibrazione As Boolean = False
             Dim ForzaGauge As Boolean = False
             Select Case DisplayControl.DisplayWindowManager.CurrentWindow.tipo
-                Case enmCTRL_TIPO.CTRL_TIPO_TESTO
+                Case CtrlTypeEnum.CTRL_TIPO_TESTO
                     ConfiguraContenitoriPropertyPage(True, False, True, False, False, False, False, False, False)
 
-                Case enmCTRL_TIPO.CTRL_TIPO_MIS
+                Case CtrlTypeEnum.CTRL_TIPO_MIS
                     ConfiguraContenitoriPropertyPage(True, True, Not TralasciaGrafica, False, False, False, Not TralasciaGrafica, True, True)
 
-                Case enmCTRL_TIPO.CTRL_TIPO_MEM
+                Case CtrlTypeEnum.CTRL_TIPO_MEM
                     ConfiguraContenitoriPropertyPage(True, True, Not TralasciaGrafica, False, False, False, Not TralasciaGrafica, False, True)
 
-                Case enmCTRL_TIPO.CTRL_TIPO_MEMDUMP
+                Case CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                     ConfiguraContenitoriPropertyPage(True, False, True, False, False, False, False, False, False)
 
-                Case enmCTRL_TIPO.CTRL_TIPO_LED
+                Case CtrlTypeEnum.CTRL_TIPO_LED
                     If AppState.DisplayState.DisplayForms(finestra).NumericDisplayFormat() = 0 Then
                         ConfiguraContenitoriPropertyPage(True, True, False, True, False, False, False, True, False)
                     Else
                         ConfiguraContenitoriPropertyPage(True, True, True, True, False, False, False, True, False)
                     End If
 
-                Case enmCTRL_TIPO.CTRL_TIPO_POT
+                Case CtrlTypeEnum.CTRL_TIPO_POT
                     ConfiguraContenitoriPropertyPage(True, True, True, False, False, True, False, True, False)
 
-                Case enmCTRL_TIPO.CTRL_TIPO_GAUGE
+                Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                     ConfiguraContenitoriPropertyPage(True, True, False, False, True, False, False, True, False)
 
-                Case enmCTRL_TIPO.CTRL_TIPO_CALIBRAZIONE, enmCTRL_TIPO.CTRL_TIPO_CALIBRAZIONE_CURVA, enmCTRL_TIPO.CTRL_TIPO_CALIBRAZIONE_MAPPA
+                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                     ConfiguraContenitoriPropertyPage(True, False, False, False, False, False, False, False, False)
             End Select
 
@@ -180,30 +180,30 @@ Partial Public Class FrmProperties
             End If
 
             Select Case DisplayControl.DisplayWindowManager.CurrentWindow.tipo
-                Case enmCTRL_TIPO.CTRL_TIPO_TESTO
+                Case CtrlTypeEnum.CTRL_TIPO_TESTO
                     Proprieta_CTRL_TIPO_TESTO(True)
                     ForzaTestoColori = True
 
-                Case enmCTRL_TIPO.CTRL_TIPO_MEM
+                Case CtrlTypeEnum.CTRL_TIPO_MEM
                     Proprieta_CTRL_TIPO_MEM(True)
 
-                Case enmCTRL_TIPO.CTRL_TIPO_MIS
+                Case CtrlTypeEnum.CTRL_TIPO_MIS
                     Proprieta_CTRL_TIPO_MIS()
 
-                Case enmCTRL_TIPO.CTRL_TIPO_LED
+                Case CtrlTypeEnum.CTRL_TIPO_LED
                     Proprieta_CTRL_TIPO_LED()
 
-                Case enmCTRL_TIPO.CTRL_TIPO_GAUGE
+                Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                     Proprieta_CTRL_TIPO_GAUGE()
                     ForzaGauge = True
 
-                Case enmCTRL_TIPO.CTRL_TIPO_POT
+                Case CtrlTypeEnum.CTRL_TIPO_POT
                     Proprieta_CTRL_TIPO_POT()
 
-                Case enmCTRL_TIPO.CTRL_TIPO_MEMDUMP
+                Case CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                     Proprieta_CTRL_TIPO_MEMDUMP(True)
 
-                Case enmCTRL_TIPO.CTRL_TIPO_CALIBRAZIONE, enmCTRL_TIPO.CTRL_TIPO_CALIBRAZIONE_CURVA, enmCTRL_TIPO.CTRL_TIPO_CALIBRAZIONE_MAPPA
+                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                     Proprieta_CTRL_TIPO_CALIBRAZIONE()
 
             End Select
@@ -268,11 +268,11 @@ Partial Public Class FrmProperties
                             End If
                         End If
                         Select Case c.tipo
-                            Case enmCTRL_TIPO.CTRL_TIPO_TESTO
+                            Case CtrlTypeEnum.CTRL_TIPO_TESTO
                                 ForzaTestoColori = True
-                            Case enmCTRL_TIPO.CTRL_TIPO_GAUGE
+                            Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                                 ForzaGauge = True
-                            Case enmCTRL_TIPO.CTRL_TIPO_CALIBRAZIONE, enmCTRL_TIPO.CTRL_TIPO_CALIBRAZIONE_CURVA, enmCTRL_TIPO.CTRL_TIPO_CALIBRAZIONE_MAPPA
+                            Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                 ForzaCalibrazione = True
                         End Select
                         If tipo = -1 Then
@@ -307,7 +307,7 @@ Partial Public Class FrmProperties
                     ConfiguraContenitoriPropertyPage(True, False, ff, False, False, False, False, False, False)
                     Proprieta_CTRL_TIPO_CALIBRAZIONE()
                 Else
-                    If tipo = enmCTRL_TIPO.CTRL_TIPO_LED Then
+                    If tipo = CtrlTypeEnum.CTRL_TIPO_LED Then
                         If AppState.DisplayState.DisplayForms(finestra).NumericDisplayFormat() = ControlConfiguration.CalibrationWindowLoader.WindowResult.VISUALIZZA_DATA Then
                             ff = False
                         End If

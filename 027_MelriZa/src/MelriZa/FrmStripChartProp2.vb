@@ -102,7 +102,7 @@ Public Class FrmStripChartProp2
         For ind = 0 To DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Count - 1
             ch = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(ind).N_Progressivo
 
-            ctrl = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, ViewOnly)
+            ctrl = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, ViewOnly)
             Dim idxLoc As Int32
 
 
@@ -188,7 +188,7 @@ Public Class FrmStripChartProp2
 
         For ind = 0 To DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Count - 1
             ch = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(ind).N_Progressivo
-            ctrl = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, ViewOnly)
+            ctrl = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, ViewOnly)
 
             vRow = ElementSuperGrid.PrimaryGrid.NewRow()
             vRow.Cells("IndiceBase0ChartListCS").Value = Trim(Str(ind))
@@ -303,7 +303,7 @@ Public Class FrmStripChartProp2
 
         Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
         Dim flDBDISOCCUPATO As Boolean = False
-        Dim ctrl As CtrlWinClass = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, flDBDISOCCUPATO)
+        Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
         If Not indVar < 0 Then
             ColoreCMD.Color = GetNETColorFromInt(ctrl.GraphColor)
@@ -339,7 +339,7 @@ Public Class FrmStripChartProp2
         Dim [iDB] As Integer = CalibrationWindowLoader.GetActiveWindowIndex()
         Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
         Dim flDBDISOCCUPATO As Boolean = False
-        Dim ctrl As CtrlWinClass = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, flDBDISOCCUPATO)
+        Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
         If Not indVar < 0 Then
             If ctrl.GraphColor <> GetIntColorFromNET(colorFromGrid) Then
@@ -420,7 +420,7 @@ Public Class FrmStripChartProp2
         For Each row As DataGridViewRow In ElementiGrid.SelectedRows
             Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(row.Index).N_Progressivo
             Dim flDBDISOCCUPATO As Boolean
-            Dim ctrl As CtrlWinClass = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, flDBDISOCCUPATO)
+            Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
             lstChannelToRemove.Add(ctrl.MyKeyInCollection)
         Next
@@ -466,7 +466,7 @@ Public Class FrmStripChartProp2
 
                 Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(IndiceBase0ChartList).N_Progressivo
                 Dim flDBDISOCCUPATO As Boolean = False
-                Dim ctrl As CtrlWinClass = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, flDBDISOCCUPATO)
+                Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
                 ' Exactly one control ends up selected, the one of the clicked row.
                 For Each ctrlx As CtrlWinClass In DisplayState.ControlCache(iDB).Values
@@ -513,7 +513,7 @@ Public Class FrmStripChartProp2
         Dim indVar As Integer = CInt(ElementiGrid.Rows(e.RowIndex).Cells("IndiceBase0ChartList").Value)
         Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
         Dim flDBDISOCCUPATO As Boolean = False
-        Dim ctrl As CtrlWinClass = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, flDBDISOCCUPATO)
+        Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
         Dim Clicked_column As Integer = e.ColumnIndex
         Dim EsequiAction As Boolean
@@ -556,7 +556,7 @@ Public Class FrmStripChartProp2
         Dim indVar As Integer = CInt(ElementiGrid.Rows(e.RowIndex).Cells("IndiceBase0ChartList").Value)
         Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
         Dim flDBDISOCCUPATO As Boolean = False
-        Dim ctrl As CtrlWinClass = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, flDBDISOCCUPATO)
+        Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
         Dim Clicked_column As Integer = e.ColumnIndex
         Dim EsequiAction As Boolean
@@ -636,7 +636,7 @@ Public Class FrmStripChartProp2
         Dim indVar As Integer = CInt(grdRow.Cells("IndiceBase0ChartListCS").Value)
         Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
         Dim flDBDISOCCUPATO As Boolean = False
-        Dim Ctrl As CtrlWinClass = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, flDBDISOCCUPATO)
+        Dim Ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
         Dim EsequiAction As Boolean
         EsequiAction = e.GridCell.ColumnIndex = GridWinCha.PrimaryGrid.Columns("ColourCS").ColumnIndex
@@ -792,7 +792,7 @@ Public Class FrmStripChartProp2
 
             Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(IndiceBase0ChartList).N_Progressivo
             Dim flDBDISOCCUPATO As Boolean = False
-            Dim ctrl As CtrlWinClass = CalibrationWindowLoader.ctrl_get(CType(iDB, Short), ch, flDBDISOCCUPATO)
+            Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
             ' Only this row's control is left selected.
             For Each ctrlx As CtrlWinClass In DisplayState.ControlCache(iDB).Values

@@ -1091,7 +1091,7 @@ Public Class LogClass
                         indcan = LogChannelIndexes(indgru, 2)
                         If indcan = canint32 Then
                             Dim VariabileConDatoProcessato As CtrlWinClass
-                            VariabileConDatoProcessato = CalibrationWindowLoader.GetVariabileConDatoProcessato(CShort(indcan), ctrlnum, result)
+                            VariabileConDatoProcessato = CalibrationWindowLoader.GetCtrlByOrder(CShort(indcan), ctrlnum, result)
                             ' index advances once per recorded channel, so values are stored by
                             ' position. Type 3, any type not listed, and type 4 with format T add
                             ' no column.
@@ -1283,7 +1283,7 @@ Public Class LogClass
                         Dim ctrlnum As Int32 = LogChannelIndexes(indgru, 2)
                         If ctrlnum = canint32 Then
                             Dim result As Boolean = False
-                            Dim VariabileConDatoProcessato As CtrlWinClass = CalibrationWindowLoader.GetVariabileConDatoProcessato(CShort(ctrlnum), GruppoLogDellaVariabile, result)
+                            Dim VariabileConDatoProcessato As CtrlWinClass = CalibrationWindowLoader.GetCtrlByOrder(CShort(ctrlnum), GruppoLogDellaVariabile, result)
                             If VariabileConDatoProcessato.RisultatoUltimaLettura Then Return True
                         End If
                     Next
@@ -1456,7 +1456,7 @@ Public Class LogClass
                         GruppoLogDellaVariabile = CShort(LogChannelIndexes(indcan, 1))
                         ctrlnum = CShort(LogChannelIndexes(indcan, 2))
                         If ctrlnum = canint32 Then
-                            Dim VariabileConDatoProcessato As CtrlWinClass = CalibrationWindowLoader.GetVariabileConDatoProcessato(ctrlnum, GruppoLogDellaVariabile, result)
+                            Dim VariabileConDatoProcessato As CtrlWinClass = CalibrationWindowLoader.GetCtrlByOrder(ctrlnum, GruppoLogDellaVariabile, result)
                             Dim dbBase As String = System.IO.Path.GetFileNameWithoutExtension(VariabileConDatoProcessato.DbMisBase_get())
                             Dim val As Boolean = LogManager.ShouldLogChannel(VariabileConDatoProcessato, False, False)
                             If val Then
@@ -1518,7 +1518,7 @@ Public Class LogClass
                         Dim ctrlnum As Integer = LogChannelIndexes(indcan, 2)
                         If ctrlnum = canint32 Then
                             Dim result As Boolean = False
-                            Dim VariabileConDatoProcessato As CtrlWinClass = CalibrationWindowLoader.GetVariabileConDatoProcessato(CShort(ctrlnum), GruppoLogDellaVariabile, result)
+                            Dim VariabileConDatoProcessato As CtrlWinClass = CalibrationWindowLoader.GetCtrlByOrder(CShort(ctrlnum), GruppoLogDellaVariabile, result)
                             If VariabileConDatoProcessato.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown) = 0 Then
                                 'quasi certamente un tema!
                                 ScalaValida = False
@@ -1730,7 +1730,7 @@ Public Class LogClass
                         Dim GruppoLogDellaVariabile As Integer = LogChannelIndexes(indcan, 1)
                         Dim CtrlNum As Integer = LogChannelIndexes(indcan, 2)
                         If CtrlNum = canint32 Then
-                            Dim VariabileConDatoProcessato As CtrlWinClass = CalibrationWindowLoader.GetVariabileConDatoProcessato(CShort(CtrlNum), GruppoLogDellaVariabile, result)
+                            Dim VariabileConDatoProcessato As CtrlWinClass = CalibrationWindowLoader.GetCtrlByOrder(CShort(CtrlNum), GruppoLogDellaVariabile, result)
                             Dim VariablePhysicalMinimumValue As Double = VariabileConDatoProcessato.DtbLimMinimum_ING_scaled
                             Dim VariablePhysicalMaximumValue As Double = VariabileConDatoProcessato.DtbLimMaximum_ING_scaled
                             Select Case MYLOGMODE

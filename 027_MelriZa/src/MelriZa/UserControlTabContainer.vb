@@ -207,7 +207,7 @@ Public Class UserControlTabContainer
     ''' </summary>
     Private Sub DotNetBarManager1_DockTabClosing(sender As Object, e As DockTabClosingEventArgs) Handles DotNetBarManager1.DockTabClosing
         Dim indice As Integer = CType(e.DockContainerItem.Control, ScreenContent).GetwindowIndex()
-        ControlConfiguration.CalibrationWindowLoader.kNbylmakXE4(sender, e)
+        ControlConfiguration.CalibrationWindowLoader.OnDockTabClosing(sender, e)
         Dim mybar As Bar = GetBarFromWindowIndex(indice)
         If Not (mybar Is Nothing) Then
             If mybar.Items.Count = 1 Then

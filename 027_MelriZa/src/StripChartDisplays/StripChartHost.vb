@@ -125,7 +125,7 @@ Module StripChartHost
 
             For t = 0 To Chart_MyKey.Count - 1
                 tt = CInt(Val(Mid(Chart_MyKey(t), 5, 4)))
-                Dim canaleLog As VallaLin.CtrlWinClass = ControlConfiguration.CalibrationWindowLoader.GetWinClassByChannelId(CShort(Me.WindowID), tt, found)
+                Dim canaleLog As VallaLin.CtrlWinClass = ControlConfiguration.CalibrationWindowLoader.FindControlByChannel(CShort(Me.WindowID), tt, found)
 
                 ChannelEntries.Add(New ChannelEntry With {.ChannelNumber = tt})
 
@@ -144,7 +144,7 @@ Module StripChartHost
             Dim found As Boolean
             For t As Integer = 0 To Chart_MyKey.Count - 1
                 Dim tt As Integer = CInt(Val(Mid(Chart_MyKey(t), 5, 4)))
-                Dim canaleLog As VallaLin.CtrlWinClass = ControlConfiguration.CalibrationWindowLoader.GetWinClassByChannelId(CShort(Me.WindowID), tt, found)
+                Dim canaleLog As VallaLin.CtrlWinClass = ControlConfiguration.CalibrationWindowLoader.FindControlByChannel(CShort(Me.WindowID), tt, found)
                 ' A GraphColor of 0 means no color. QBColor(0) and RGB black are also 0, so a
                 ' channel set to black counts as colorless. The palette below is applied only when
                 ' every channel is colorless; if any one channel has a color, the others stay at
@@ -158,7 +158,7 @@ Module StripChartHost
             If HAveColor = False Then
                 For t As Integer = 0 To Chart_MyKey.Count - 1
                     Dim tt As Integer = CInt(Val(Mid(Chart_MyKey(t), 5, 4)))
-                    Dim canaleLog As VallaLin.CtrlWinClass = ControlConfiguration.CalibrationWindowLoader.GetWinClassByChannelId(CShort(Me.WindowID), tt, foundColorless)
+                    Dim canaleLog As VallaLin.CtrlWinClass = ControlConfiguration.CalibrationWindowLoader.FindControlByChannel(CShort(Me.WindowID), tt, foundColorless)
                     Dim puntatore As Integer = GallaNor.MathModule.NumeroDaAaB(8, 14, 7 + t)
                     ' QBColor accepts only 0 to 15. Replacing 8 with 0 gives black instead of gray
                     ' for that position.

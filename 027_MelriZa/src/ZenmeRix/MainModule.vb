@@ -1202,7 +1202,7 @@ EndRefresh:
         ' Asks again until the name is valid and not already a tab. An empty answer or cancel ends
         ' without adding a tab.
         Do
-            pageName = CommonHelpers.ShowInputDialog(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, 6, bsnej, "", "", cndh, False)
+            pageName = CommonHelpers.ShowInputBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, 6, bsnej, "", "", cndh, False)
             If pageName = "" Or cndh Then Exit Sub
             If IsValidPageName(pageName) And Not pageName = "" And Not PageTabStrip.Tabs.Contains(pageName) Then
                 Dim i1 As SuperTabItem
@@ -1276,7 +1276,7 @@ EndRefresh:
         Dim tabContainer As UserControlTabContainer = CalibrationWindowLoader.FindTabByPageKey(tabItem.Name)
         Dim bsnej() As String = {}
         Dim cndh As Boolean
-        Dim newName As String = CommonHelpers.ShowInputDialog(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, 7, bsnej, tabItem.Name, "", cndh, False)
+        Dim newName As String = CommonHelpers.ShowInputBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, 7, bsnej, tabItem.Name, "", cndh, False)
         If IsValidPageName(newName) And Not cndh And Not newName = "" Then
             tabItem.Text = newName
             tabItem.Name = newName

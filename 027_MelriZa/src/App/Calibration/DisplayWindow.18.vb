@@ -55,7 +55,7 @@ Namespace App.Calibration
                 Me.UpdateStatusItems() 'gestisce lista sigle per INSPECTION
                 ControlConfiguration.CalibrationWindowLoader.UpdateActiveLearnDatabase()
                 ControlConfiguration.CalibrationWindowLoader.UpdateLearnCheckBox()
-                ControlConfiguration.CalibrationWindowLoader.UpdateLearnControls()
+                ControlConfiguration.CalibrationWindowLoader.UpdateLearnCheckBox()
                 ControlConfiguration.CalibrationWindowLoader.UpdateEngineButton()
                 '----------------------------------------
                 Me.SetDataModified(True)
@@ -368,7 +368,7 @@ Namespace App.Calibration
             '------------
             ControlConfiguration.CalibrationWindowLoader.UpdateActiveLearnDatabase()
             ControlConfiguration.CalibrationWindowLoader.UpdateLearnCheckBox()
-            ControlConfiguration.CalibrationWindowLoader.UpdateLearnControls()
+            ControlConfiguration.CalibrationWindowLoader.UpdateLearnCheckBox()
             ControlConfiguration.CalibrationWindowLoader.UpdateEngineButton()
             '-----------------------------------------------------------------
             If Me.GetChildKind() <> 0 Then

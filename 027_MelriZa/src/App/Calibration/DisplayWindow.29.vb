@@ -23,7 +23,7 @@ Friend Partial Class DisplayWindow
     Private Structure Bounds
         Dim Left As Integer 'xPosition
         Dim Top As Integer 'yPosition
-        Dim Width As Integer 'width
+        Dim Right As Integer 'width
         Dim Bottom As Integer 'height
     End Structure
     Private Structure LayoutBox

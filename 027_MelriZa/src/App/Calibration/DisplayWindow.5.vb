@@ -190,17 +190,17 @@ Partial Friend Class DisplayWindow
         Dim d As Boolean
         Dim localColor As Drawing.Color = GetNETColorFromInt(color)
         Select Case c.tipo
-            Case TalvaLor.GraphicDisplayType.potenziometro
+            Case MelriZa.CtrlTypeEnum.potenziometro
                 Dim k As Controllo_tipo_potenziometro = GetPotentiometerControl(c.MyKeyInCollection, d)
                 k._potValueBox.ForeColor = localColor
             ' Readings and graphs colour the value, while indicators colour only their title.
-            Case TalvaLor.GraphicDisplayType.lettura, TalvaLor.GraphicDisplayType.multilinelettura, TalvaLor.GraphicDisplayType.grafico
+            Case MelriZa.CtrlTypeEnum.lettura, MelriZa.CtrlTypeEnum.multilinelettura, MelriZa.CtrlTypeEnum.grafico
                 Dim k As Controllo_tipo_misura = GetMeasureControl(c.MyKeyInCollection, d)
                 k.MyValue.ForeColor = localColor
-            Case TalvaLor.GraphicDisplayType.indicatore, TalvaLor.GraphicDisplayType.indicatore_tielle
+            Case MelriZa.CtrlTypeEnum.indicatore, MelriZa.CtrlTypeEnum.indicatore_tielle
                 Dim k As Controllo_tipo_misura = GetMeasureControl(c.MyKeyInCollection, d)
                 k.MyTitle.ForeColor = localColor
-            Case TalvaLor.GraphicDisplayType.MemoryDump
+            Case MelriZa.CtrlTypeEnum.MemoryDump
                 Dim k As Controllo_tipo_memorydump = GetMemoryDumpControl(c.MyKeyInCollection, d)
                 k.MyDump.DefaultCellStyle.ForeColor = localColor
         End Select
@@ -211,17 +211,17 @@ Partial Friend Class DisplayWindow
         Dim d As Boolean
         Dim localColor As Drawing.Color = GetNETColorFromInt(color)
         Select Case c.tipo
-            Case TalvaLor.GraphicDisplayType.potenziometro
+            Case MelriZa.CtrlTypeEnum.potenziometro
                 Dim k As Controllo_tipo_potenziometro = GetPotentiometerControl(c.MyKeyInCollection, d)
                 k._potValueBox.BackColor = localColor
 
-            Case TalvaLor.GraphicDisplayType.lettura, TalvaLor.GraphicDisplayType.multilinelettura, TalvaLor.GraphicDisplayType.grafico
+            Case MelriZa.CtrlTypeEnum.lettura, MelriZa.CtrlTypeEnum.multilinelettura, MelriZa.CtrlTypeEnum.grafico
                 Dim k As Controllo_tipo_misura = GetMeasureControl(c.MyKeyInCollection, d)
                 k.MyValue.BackColor = localColor
-            Case TalvaLor.GraphicDisplayType.indicatore, TalvaLor.GraphicDisplayType.indicatore_tielle
+            Case MelriZa.CtrlTypeEnum.indicatore, MelriZa.CtrlTypeEnum.indicatore_tielle
                 Dim k As Controllo_tipo_misura = GetMeasureControl(c.MyKeyInCollection, d)
                 k.MyTitle.BackColor = localColor
-            Case TalvaLor.GraphicDisplayType.MemoryDump
+            Case MelriZa.CtrlTypeEnum.MemoryDump
                 Dim k As Controllo_tipo_memorydump = GetMemoryDumpControl(c.MyKeyInCollection, d)
                 k.MyDump.DefaultCellStyle.BackColor = localColor
         End Select
@@ -232,41 +232,41 @@ Partial Friend Class DisplayWindow
         Dim d As Boolean
         Dim localColor As Drawing.Color = GetNETColorFromInt(color)
         Select Case c.tipo
-            Case TalvaLor.GraphicDisplayType.potenziometro
+            Case MelriZa.CtrlTypeEnum.potenziometro
                 Dim k As Controllo_tipo_potenziometro = GetPotentiometerControl(c.MyKeyInCollection, d)
                 k.MyPotTitle.ForeColor = localColor
-            Case TalvaLor.GraphicDisplayType.lettura, TalvaLor.GraphicDisplayType.multilinelettura, TalvaLor.GraphicDisplayType.grafico
+            Case MelriZa.CtrlTypeEnum.lettura, MelriZa.CtrlTypeEnum.multilinelettura, MelriZa.CtrlTypeEnum.grafico
                 Dim k As Controllo_tipo_misura = GetMeasureControl(c.MyKeyInCollection, d)
                 k.MyTitle.ForeColor = localColor
                 k.MyAuxiliaryText.ForeColor = localColor
-            Case TalvaLor.GraphicDisplayType.led
+            Case MelriZa.CtrlTypeEnum.led
                 Dim k As Controllo_tipo_led = GetLedControl(c.MyKeyInCollection, d)
                 k.MyTitle.ForeColor = localColor
-            Case TalvaLor.GraphicDisplayType.MemoryDump
+            Case MelriZa.CtrlTypeEnum.MemoryDump
                 Dim k As Controllo_tipo_memorydump = GetMemoryDumpControl(c.MyKeyInCollection, d)
                 k.MyMemoryDumpTitle.ForeColor = localColor
             ' PlotTrace is accepted but changes nothing.
-            Case TalvaLor.GraphicDisplayType.PlotTrace
+            Case MelriZa.CtrlTypeEnum.PlotTrace
         End Select
     End Sub
     Public Sub SetTitleBackColor(ByVal c As VallaLin.CtrlWinClass, ByVal color As Int32)
         Dim d As Boolean
         Dim localColor As Drawing.Color = GetNETColorFromInt(color)
         Select Case c.tipo
-            Case TalvaLor.GraphicDisplayType.potenziometro
+            Case MelriZa.CtrlTypeEnum.potenziometro
                 Dim k As Controllo_tipo_potenziometro = GetPotentiometerControl(c.MyKeyInCollection, d)
                 k.MyPotTitle.BackColor = localColor
-            Case TalvaLor.GraphicDisplayType.lettura, TalvaLor.GraphicDisplayType.multilinelettura, TalvaLor.GraphicDisplayType.grafico
+            Case MelriZa.CtrlTypeEnum.lettura, MelriZa.CtrlTypeEnum.multilinelettura, MelriZa.CtrlTypeEnum.grafico
                 Dim k As Controllo_tipo_misura = GetMeasureControl(c.MyKeyInCollection, d)
                 k.MyTitle.BackColor = localColor
                 k.MyAuxiliaryText.BackColor = localColor
-            Case TalvaLor.GraphicDisplayType.led
+            Case MelriZa.CtrlTypeEnum.led
                 Dim k As Controllo_tipo_led = GetLedControl(c.MyKeyInCollection, d)
                 k.MyTitle.BackColor = localColor
-            Case TalvaLor.GraphicDisplayType.MemoryDump
+            Case MelriZa.CtrlTypeEnum.MemoryDump
                 Dim k As Controllo_tipo_memorydump = GetMemoryDumpControl(c.MyKeyInCollection, d)
                 k.MyMemoryDumpTitle.BackColor = localColor
-            Case TalvaLor.GraphicDisplayType.PlotTrace
+            Case MelriZa.CtrlTypeEnum.PlotTrace
         End Select
     End Sub
     Public Sub MeasureTextSize(ByVal b As Drawing.Font, ByVal s As String, ByRef w As Single, ByRef h As Single)
@@ -278,7 +278,7 @@ Partial Friend Class DisplayWindow
     Public Function GetPotentiometerWidth(ByVal c As VallaLin.CtrlWinClass) As Single
         Dim d As Boolean
         Select Case c.tipo
-            Case TalvaLor.GraphicDisplayType.potenziometro
+            Case MelriZa.CtrlTypeEnum.potenziometro
                 Dim k As Controllo_tipo_potenziometro = GetPotentiometerControl(c.MyKeyInCollection, d)
                 ' Every column after the first is counted at the width of the last one, at most
                 ' MaxSideColumns columns are counted, and 17 is added on top. Example: headers 40,
@@ -312,13 +312,13 @@ Partial Friend Class DisplayWindow
 
         Dim suffisso As String
         Select Case A.tipo
-            Case TalvaLor.GraphicDisplayType.potenziometro
+            Case MelriZa.CtrlTypeEnum.potenziometro
                 ' Str puts a leading space before non-negative numbers, hence the Trim. Only
                 ' slider IDs below 7 get the " - P" suffix. ID 3 with a LessThan condition and
                 ' text "Speed" gives "~Speed - P3".
                 If A.PotSliderID < 7 Then suffisso = " - P" & Trim(Str(A.PotSliderID)) Else suffisso = ""
                 Return flagPrecede & Trim(testonormale) & suffisso
-            Case TalvaLor.GraphicDisplayType.lettura, TalvaLor.GraphicDisplayType.multilinelettura
+            Case MelriZa.CtrlTypeEnum.lettura, MelriZa.CtrlTypeEnum.multilinelettura
                 ' The shortcut suffix needs both an enabled command and an index above 0.
                 If A.CommandEnabled And A.CommandShortCutIndex > 0 Then
                     suffisso = " - '" & DisplayControl.DisplayWindowManager.GetShortcutKeyString(A.CommandShortCutIndex) & "'"
@@ -328,7 +328,7 @@ Partial Friend Class DisplayWindow
                 ' Readings with no flag still get one leading space.
                 If flagPrecede = "" Then flagPrecede = " "
                 Return flagPrecede & Trim(testonormale) & suffisso
-            Case TalvaLor.GraphicDisplayType.grafico
+            Case MelriZa.CtrlTypeEnum.grafico
                 Return flagPrecede & Trim(testonormale)
         End Select
         ' Types not listed get an empty label.
