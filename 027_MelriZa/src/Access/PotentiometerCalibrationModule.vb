@@ -3163,12 +3163,12 @@ close_disp_limit_AnyMsg:
                             Dim messageArgs As String() = New String() {ctrl.StoreDescriptorName.Trim(), ctrl.CustomTitle.Trim() & " (" & ctrl.CustomDescription.Trim() & ")", CStr(typeRows(0)("ID")).Trim()}
                             Dim answer As MsgBoxResult = CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.OkOnly, 37, messageArgs)
                             ctrl.StoreDescriptorName = CStr(typeRows(0)("ID"))
-                            DisplayState.DisplayForms(window_index).SetDataModified(True)
+                            DisplayState.DisplayForms(window_index).DataModified = True
                         Else
                             Dim messageArgs As String() = New String() {ctrl.StoreDescriptorName.Trim(), ctrl.CustomTitle.Trim() & " (" & ctrl.CustomDescription.Trim() & ")"}
                             Dim answer As MsgBoxResult = CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.OkOnly, 38, messageArgs)
                             ctrl.StoreDescriptorName = ""
-                            DisplayState.DisplayForms(window_index).SetDataModified(True)
+                            DisplayState.DisplayForms(window_index).DataModified = True
                         End If
                     End If
                 End If

@@ -73,9 +73,9 @@ Namespace BitSequenceConversion
                     ' the matching log is active for a form with LogEnable, or on ForceRefresh.
                     ' FormStates.Loaded is not checked here, unlike in the two calibration passes
                     ' below.
-                    If DisplayState.DisplayForms(windowindex).c_caption = "" _
-                        Or DisplayState.DisplayForms(windowindex).c_caption = CalibrationOptions.ActiveTabTracker.GetActiveTabName() _
-                        Or DisplayState.DisplayForms(windowindex).c_caption = ZenmeRix.MainModule.GetHiddenTabName() _
+                    If DisplayState.DisplayForms(windowindex).Subtitle = "" _
+                        Or DisplayState.DisplayForms(windowindex).Subtitle = CalibrationOptions.ActiveTabTracker.GetActiveTabName() _
+                        Or DisplayState.DisplayForms(windowindex).Subtitle = ZenmeRix.MainModule.GetHiddenTabName() _
                         Or (MdiController.AlarmManager.AlarmCheckIsRunning Or MdiController.AlarmManager.AlarmIsBeingConfigured) _
                         Or LogManager.GeneralLogActive And DisplayState.FormStates(windowindex).LogEnable And Not DisplayState.DisplayForms(windowindex).IsFixedArea _
                         Or LogManager.FixedAreaLogActive And DisplayState.FormStates(windowindex).LogEnable And DisplayState.DisplayForms(windowindex).IsFixedArea _
@@ -338,7 +338,7 @@ Namespace BitSequenceConversion
                                                                             ' potenziometro is only used when Reading_value
                                                                             ' comes back True. Otherwise the reference channels
                                                                             ' are left as they were.
-                                                                            potenziometro = DisplayState.DisplayForms(c.windowindex).GetPotentiometer(key3, Reading_value)
+                                                                            potenziometro = DisplayState.DisplayForms(c.windowindex).GetPotentiometerControl(key3, Reading_value)
                                                                             If Reading_value Then
 
                                                                                 ' One AddressS instance is created and passed to
@@ -645,7 +645,7 @@ Namespace BitSequenceConversion
                                 Dim key As Integer
 
                                 key = c.MyKeyInCollection
-                                potenziometro = DisplayState.DisplayForms(c.windowindex).GetPotentiometer(key, Reading_value_lastfail)
+                                potenziometro = DisplayState.DisplayForms(c.windowindex).GetPotentiometerControl(key, Reading_value_lastfail)
                                 If Reading_value_lastfail Then
 
                                     ' And does not short-circuit, so
@@ -684,7 +684,7 @@ Namespace BitSequenceConversion
                                 Dim key As Integer
                                 key = c.MyKeyInCollection
 
-                                potenziometro = DisplayState.DisplayForms(c.windowindex).GetPotentiometer(key, Reading_value_lastok)
+                                potenziometro = DisplayState.DisplayForms(c.windowindex).GetPotentiometerControl(key, Reading_value_lastok)
                                 If Reading_value_lastok Then
                                     ' The linked table is reloaded when the channel has a
                                     ' calibration password, the table is not loaded yet and the
@@ -808,9 +808,9 @@ Namespace BitSequenceConversion
             ' are indexed in parallel.
             For windowindex = 0 To UBound(DisplayState.FormStates)
                 If DisplayState.FormStates(windowindex).Loaded Then
-                    If DisplayState.DisplayForms(windowindex).c_caption = "" _
-                         Or DisplayState.DisplayForms(windowindex).c_caption = CalibrationOptions.ActiveTabTracker.GetActiveTabName() _
-                         Or DisplayState.DisplayForms(windowindex).c_caption = ZenmeRix.MainModule.GetHiddenTabName() Then
+                    If DisplayState.DisplayForms(windowindex).Subtitle = "" _
+                         Or DisplayState.DisplayForms(windowindex).Subtitle = CalibrationOptions.ActiveTabTracker.GetActiveTabName() _
+                         Or DisplayState.DisplayForms(windowindex).Subtitle = ZenmeRix.MainModule.GetHiddenTabName() Then
 
                         ' One AddressS per form is shared by the VAR, BP1 and BP2 reads.
                         Dim readheader_collegata1 As New GallaNor.AddressS
@@ -824,7 +824,7 @@ Namespace BitSequenceConversion
                                     Case 104, 105
                                         Dim CalibrazioneArray As MelriZa.Controllo_tipo_CalibrationArray
                                         Dim calibration_read_ok As Boolean
-                                        CalibrazioneArray = DisplayState.DisplayForms(c.windowindex).GetCalibrationArray(c.MyKeyInCollection, calibration_read_ok)
+                                        CalibrazioneArray = DisplayState.DisplayForms(c.windowindex).GetCalibrationArrayControl(c.MyKeyInCollection, calibration_read_ok)
                                         ' Without animation, the form's reference channels are not
                                         ' read and keep their last values.
                                         If CalibrazioneArray.animation_is_available Then
@@ -895,9 +895,9 @@ Namespace BitSequenceConversion
             ' fixed-area forms, and ForceRefresh is not part of the filter.
             For windowindex = 0 To UBound(DisplayState.FormStates)
                 If DisplayState.FormStates(windowindex).Loaded Then
-                    If DisplayState.DisplayForms(windowindex).c_caption = "" _
-                                Or DisplayState.DisplayForms(windowindex).c_caption = CalibrationOptions.ActiveTabTracker.GetActiveTabName() _
-                                Or DisplayState.DisplayForms(windowindex).c_caption = ZenmeRix.MainModule.GetHiddenTabName() _
+                    If DisplayState.DisplayForms(windowindex).Subtitle = "" _
+                                Or DisplayState.DisplayForms(windowindex).Subtitle = CalibrationOptions.ActiveTabTracker.GetActiveTabName() _
+                                Or DisplayState.DisplayForms(windowindex).Subtitle = ZenmeRix.MainModule.GetHiddenTabName() _
                                 Or (MdiController.AlarmManager.AlarmCheckIsRunning Or MdiController.AlarmManager.AlarmIsBeingConfigured) _
                                 Or LogManager.GeneralLogActive And DisplayState.FormStates(windowindex).LogEnable _
                                 Or LogManager.FixedAreaLogActive And DisplayState.FormStates(windowindex).LogEnable Then
@@ -912,7 +912,7 @@ Namespace BitSequenceConversion
                                         Dim CalibrazioneArray As MelriZa.Controllo_tipo_CalibrationArray
                                         Dim calibration_read_ok As Boolean
 
-                                        CalibrazioneArray = DisplayState.DisplayForms(c.windowindex).GetCalibrationArray(c.MyKeyInCollection, calibration_read_ok)
+                                        CalibrazioneArray = DisplayState.DisplayForms(c.windowindex).GetCalibrationArrayControl(c.MyKeyInCollection, calibration_read_ok)
 
                                         ' Calibration formulas are loaded whenever FormuleCaricate
                                         ' is False, and the outcome is stored in

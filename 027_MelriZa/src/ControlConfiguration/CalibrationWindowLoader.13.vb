@@ -121,10 +121,10 @@ Partial Module CalibrationWindowLoader
 
         ' The geometry is handed over as strings. The Int32 columns convert them back when the row
         ' is assigned.
-        myRow("Top") = CStr(AppState.DisplayState.DisplayForms(datarig).WindowTop())
-        myRow("Left") = CStr(AppState.DisplayState.DisplayForms(datarig).WindowLeft())
-        myRow("Width") = CStr(AppState.DisplayState.DisplayForms(datarig).WindowWidth())
-        myRow("Height") = CStr(AppState.DisplayState.DisplayForms(datarig).WindowHeight())
+        myRow("Top") = CStr(AppState.DisplayState.DisplayForms(datarig).ChildTop)
+        myRow("Left") = CStr(AppState.DisplayState.DisplayForms(datarig).ChildLeft)
+        myRow("Width") = CStr(AppState.DisplayState.DisplayForms(datarig).ChildWidth)
+        myRow("Height") = CStr(AppState.DisplayState.DisplayForms(datarig).ChildHeight)
         myRow("Loggable") = AppState.DisplayState.FormStates(datarig).LogEnable
 
         myRow("ZoomRatio") = AppState.DisplayState.FormStates(datarig).BackGroungControls_Ratio

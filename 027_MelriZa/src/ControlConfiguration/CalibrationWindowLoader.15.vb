@@ -160,7 +160,7 @@ Namespace ControlConfiguration
             Dim Count As Integer = 0
             For i = 0 To UBound(DisplayState.FormStates)
                 If DisplayState.FormStates(i).Loaded Then
-                    If DisplayState.DisplayForms(i).TabName = ActiveTabTracker.GetActiveTabName() Then
+                    If DisplayState.DisplayForms(i).Subtitle = ActiveTabTracker.GetActiveTabName() Then
                         Count += 1
                     End If
                 End If
@@ -232,8 +232,8 @@ Namespace ControlConfiguration
                                         DisplayState.DisplayForms(CurrentWindowIndex).ShowDisplay()
                                         ' The tab strip switches only when the display names a tab
                                         ' that is not already active.
-                                        If (ActiveTabTracker.GetActiveTabName() <> DisplayState.DisplayForms(CurrentWindowIndex).TabName) And DisplayState.DisplayForms(CurrentWindowIndex).TabName <> "" Then
-                                            MdiController.MdiForm.PagesTabStrip.SelectedTab = MdiController.MdiForm.PagesTabStrip.GetItem(DisplayState.DisplayForms(CurrentWindowIndex).TabName)
+                                        If (ActiveTabTracker.GetActiveTabName() <> DisplayState.DisplayForms(CurrentWindowIndex).Subtitle) And DisplayState.DisplayForms(CurrentWindowIndex).Subtitle <> "" Then
+                                            MdiController.MdiForm.PagesTabStrip.SelectedTab = MdiController.MdiForm.PagesTabStrip.GetItem(DisplayState.DisplayForms(CurrentWindowIndex).Subtitle)
                                         End If
                                         trovato = True
                                     Else

@@ -902,7 +902,7 @@ Namespace ControlConfiguration
             If Not DisplayState.FormStates(winIdx).Frozen And DisplayState.DisplayForms(winIdx).ComputeFitRatio(True, False, normalizationf) Then
             End If
 
-            DisplayState.DisplayForms(winIdx).SetDataModified(DisplayState.FormStates(winIdx).StatoDatiModificati)
+            DisplayState.DisplayForms(winIdx).DataModified = DisplayState.FormStates(winIdx).StatoDatiModificati
 
             ' Set only on a complete load. Every failure path leaves it False.
             DisplayState.FormStates(winIdx).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE = True

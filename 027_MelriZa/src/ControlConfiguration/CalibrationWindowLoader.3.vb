@@ -374,7 +374,7 @@ Partial Module CalibrationWindowLoader
             MdiController.MdiForm.pazienza.Visible = False
 
             DisplayState.DisplayForms(selectedWin).ApplySelectionChanges(False, True)
-            DisplayState.DisplayForms(selectedWin).SetDataModified(DisplayState.FormStates(selectedWin).StatoDatiModificati)
+            DisplayState.DisplayForms(selectedWin).DataModified = DisplayState.FormStates(selectedWin).StatoDatiModificati
 
             DisplayState.FormStates(selectedWin).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE = True
 

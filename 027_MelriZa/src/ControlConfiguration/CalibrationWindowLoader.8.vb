@@ -197,10 +197,10 @@ Partial Module CalibrationWindowLoader
             DisplayState.DisplayForms(indexDisp) = New DisplayWindow(DisplayState.ScreenContents(indexDisp), DisplayState.ScreenContents(indexDisp), indexDisp)
 
 
-            DisplayState.DisplayForms(indexDisp).ChildLeft(xpos)
-            DisplayState.DisplayForms(indexDisp).ChildTop(ypos)
-            DisplayState.DisplayForms(indexDisp).ChildWidth(wid)
-            DisplayState.DisplayForms(indexDisp).ChildHeight(high)
+            DisplayState.DisplayForms(indexDisp).ChildLeft = xpos
+            DisplayState.DisplayForms(indexDisp).ChildTop = ypos
+            DisplayState.DisplayForms(indexDisp).ChildWidth = wid
+            DisplayState.DisplayForms(indexDisp).ChildHeight = high
 
             DisplayState.DisplayForms(indexDisp).WindowIcon = ico
             DisplayState.DisplayForms(indexDisp).Subtitle = contbar

@@ -470,15 +470,15 @@ Module LogManager
             If DisplayState.FormStates(s1).Loaded Then
                 Dim p1 As Image = Nothing, p2 As Image = Nothing, p3 As Image = Nothing
                 DisplayState.DisplayForms(s1).GetLogStatusImages(p1, p2, p3)
-                DirectCast(DisplayState.DisplayForms(s1).EditorForm.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.LogStatusIconIndex).Image = p1
+                DirectCast(DisplayState.DisplayForms(s1).ContentPanel.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.LogStatusIconIndex).Image = p1
                 ' Fixed-area displays clear the two other slots.
                 If DisplayState.DisplayForms(s1).IsFixedArea Then
-                    DirectCast(DisplayState.DisplayForms(s1).EditorForm.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.FrameDelay).Image = Nothing
-                    DirectCast(DisplayState.DisplayForms(s1).EditorForm.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.MinWidth).Image = Nothing
+                    DirectCast(DisplayState.DisplayForms(s1).ContentPanel.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.FrameDelay).Image = Nothing
+                    DirectCast(DisplayState.DisplayForms(s1).ContentPanel.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.MinWidth).Image = Nothing
                 Else
                     ' Without auto-log icons, this slot keeps its previous image.
-                    If AutoLogIconsEnabled Then DirectCast(DisplayState.DisplayForms(s1).EditorForm.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.FrameDelay).Image = p2
-                    DirectCast(DisplayState.DisplayForms(s1).EditorForm.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.MinWidth).Image = p3
+                    If AutoLogIconsEnabled Then DirectCast(DisplayState.DisplayForms(s1).ContentPanel.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.FrameDelay).Image = p2
+                    DirectCast(DisplayState.DisplayForms(s1).ContentPanel.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.MinWidth).Image = p3
                 End If
             End If
         Next
@@ -812,7 +812,7 @@ Module LogManager
                                 End Select
 
                             Case CtrlTypeEnum.CALIBRATION_SCALAR, CtrlTypeEnum.CALIBRATION_ARRAY
-                                calArray = DisplayState.DisplayForms(ctrl.windowindex).GetCalibrationArray(ctrl.MyKeyInCollection, found)
+                                calArray = DisplayState.DisplayForms(ctrl.windowindex).GetCalibrationArrayControl(ctrl.MyKeyInCollection, found)
                                 Dim securityArray() As String = Array.Empty(Of String)()
                                 ' Element 0 stays unused, and only rows from 1 are printed.
                                 ReDim securityArray(0)
@@ -1515,7 +1515,7 @@ Module LogManager
 
         ' Numbered from the current count, so the fourth item reads "4) ". Because items are
         ' inserted at position 0, the newest item carries the highest number.
-        Dim galleryItem As New DevComponents.DotNetBar.ButtonItem With {.Text = CStr(DisplayState.DisplayForms(displayIndex).EditorForm.SnapshotsGalleryContainer.SubItems.Count + 1).Trim & ") "}
+        Dim galleryItem As New DevComponents.DotNetBar.ButtonItem With {.Text = CStr(DisplayState.DisplayForms(displayIndex).ContentPanel.SnapshotsGalleryContainer.SubItems.Count + 1).Trim & ") "}
         Try
             ' If the file time cannot be read, the label keeps only its number.
             galleryItem.Text &= Format(FileDateTime(snapshotFile), "yyyy-MM-dd HH-mm-ss")
@@ -1525,21 +1525,21 @@ Module LogManager
         ' The click handler takes the snapshot path from Tag.
         galleryItem.Tag = snapshotFile
         AddHandler galleryItem.Click, AddressOf DisplayState.DisplayForms(displayIndex).SnapshotItem_Click
-        DisplayState.DisplayForms(displayIndex).EditorForm.SnapshotsGalleryContainer.SubItems.Add(galleryItem, 0)
-        DisplayState.DisplayForms(displayIndex).EditorForm.RollToolBar_R.Height = 150
-        DisplayState.DisplayForms(displayIndex).EditorForm.RollToolBar_R.RecalcLayout()
-        DisplayState.DisplayForms(displayIndex).EditorForm.RollToolBar_R.Refresh()
-        DisplayState.DisplayForms(displayIndex).EditorForm.ROLLTOOLBAR_R_GALLERYTAB.Visible = True
+        DisplayState.DisplayForms(displayIndex).ContentPanel.SnapshotsGalleryContainer.SubItems.Add(galleryItem, 0)
+        DisplayState.DisplayForms(displayIndex).ContentPanel.RollToolBar_R.Height = 150
+        DisplayState.DisplayForms(displayIndex).ContentPanel.RollToolBar_R.RecalcLayout()
+        DisplayState.DisplayForms(displayIndex).ContentPanel.RollToolBar_R.Refresh()
+        DisplayState.DisplayForms(displayIndex).ContentPanel.ROLLTOOLBAR_R_GALLERYTAB.Visible = True
         ' RaiseClick opens the gallery tab so that the new item is visible.
-        DisplayState.DisplayForms(displayIndex).EditorForm.ROLLTOOLBAR_R_GALLERYTAB.RaiseClick()
-        DisplayState.DisplayForms(displayIndex).EditorForm.ROLLTOOLBAR_R_GALLERYTAB.RecalcSize()
-        DisplayState.DisplayForms(displayIndex).EditorForm.ROLLTOOLBAR_R_GALLERYTAB.Refresh()
-        DisplayState.DisplayForms(displayIndex).EditorForm.GalleryRibbonBar.Width = DisplayState.DisplayForms(displayIndex).EditorForm.ROLLTOOLBAR_R_GALLERYTAB.Size.Width - 20
-        DisplayState.DisplayForms(displayIndex).EditorForm.GalleryRibbonBar.RecalcLayout()
-        DisplayState.DisplayForms(displayIndex).EditorForm.GalleryRibbonBar.Refresh()
-        DisplayState.DisplayForms(displayIndex).EditorForm.SnapshotsGalleryContainer.RecalcSize()
-        DisplayState.DisplayForms(displayIndex).EditorForm.SnapshotsGalleryContainer.Refresh()
-        DisplayState.DisplayForms(displayIndex).GetStripChart().RefreshLayout()
+        DisplayState.DisplayForms(displayIndex).ContentPanel.ROLLTOOLBAR_R_GALLERYTAB.RaiseClick()
+        DisplayState.DisplayForms(displayIndex).ContentPanel.ROLLTOOLBAR_R_GALLERYTAB.RecalcSize()
+        DisplayState.DisplayForms(displayIndex).ContentPanel.ROLLTOOLBAR_R_GALLERYTAB.Refresh()
+        DisplayState.DisplayForms(displayIndex).ContentPanel.GalleryRibbonBar.Width = DisplayState.DisplayForms(displayIndex).ContentPanel.ROLLTOOLBAR_R_GALLERYTAB.Size.Width - 20
+        DisplayState.DisplayForms(displayIndex).ContentPanel.GalleryRibbonBar.RecalcLayout()
+        DisplayState.DisplayForms(displayIndex).ContentPanel.GalleryRibbonBar.Refresh()
+        DisplayState.DisplayForms(displayIndex).ContentPanel.SnapshotsGalleryContainer.RecalcSize()
+        DisplayState.DisplayForms(displayIndex).ContentPanel.SnapshotsGalleryContainer.Refresh()
+        DisplayState.DisplayForms(displayIndex).RealTimeStripChartObject.LayoutChart()
 
     End Sub
 

@@ -812,17 +812,17 @@ Module DisplayWorkspaceModule
                                     ' the saved state and bounds are dropped.
                                     If rv >= 0 Then
                                         AppState.DisplayState.DisplayForms(rv).SetWindowState(GallaNor.ProcessAndWindowModule.NumeroInWindowState(row.Item("WindowState")))
-                                        AppState.DisplayState.DisplayForms(rv).ChildLeft(row.Item("Left"))
-                                        AppState.DisplayState.DisplayForms(rv).ChildTop(row.Item("Top"))
+                                        AppState.DisplayState.DisplayForms(rv).ChildLeft = row.Item("Left")
+                                        AppState.DisplayState.DisplayForms(rv).ChildTop = row.Item("Top")
                                         ' Width and height come from the saved edges: Left 100 and
                                         ' Right 740 give a width of 640.
-                                        AppState.DisplayState.DisplayForms(rv).ChildWidth(CInt(row.Item("Right")) - CInt(row.Item("Left")))
-                                        AppState.DisplayState.DisplayForms(rv).ChildHeight(CInt(row.Item("Bottom")) - CInt(row.Item("Top")))
+                                        AppState.DisplayState.DisplayForms(rv).ChildWidth = CInt(row.Item("Right")) - CInt(row.Item("Left"))
+                                        AppState.DisplayState.DisplayForms(rv).ChildHeight = CInt(row.Item("Bottom")) - CInt(row.Item("Top"))
                                         ' Fixed-area windows get an empty subtitle and are marked
                                         ' unmodified. Imported windows instead take the name of
                                         ' their page and their stored modified state.
                                         AppState.DisplayState.DisplayForms(rv).Subtitle = ""
-                                        AppState.DisplayState.DisplayForms(rv).SetDataModified(False)
+                                        AppState.DisplayState.DisplayForms(rv).DataModified = False
                                     End If
                                 Else
 
@@ -884,12 +884,12 @@ Module DisplayWorkspaceModule
                                     If rv >= 0 Then
 
                                         AppState.DisplayState.DisplayForms(rv).SetWindowState(GallaNor.ProcessAndWindowModule.NumeroInWindowState(row.Item("WindowState")))
-                                        AppState.DisplayState.DisplayForms(rv).ChildLeft(row.Item("Left"))
-                                        AppState.DisplayState.DisplayForms(rv).ChildTop(row.Item("Top"))
-                                        AppState.DisplayState.DisplayForms(rv).ChildWidth(CInt(row.Item("Right")) - CInt(row.Item("Left")))
-                                        AppState.DisplayState.DisplayForms(rv).ChildHeight(CInt(row.Item("Bottom")) - CInt(row.Item("Top")))
+                                        AppState.DisplayState.DisplayForms(rv).ChildLeft = row.Item("Left")
+                                        AppState.DisplayState.DisplayForms(rv).ChildTop = row.Item("Top")
+                                        AppState.DisplayState.DisplayForms(rv).ChildWidth = CInt(row.Item("Right")) - CInt(row.Item("Left"))
+                                        AppState.DisplayState.DisplayForms(rv).ChildHeight = CInt(row.Item("Bottom")) - CInt(row.Item("Top"))
                                         AppState.DisplayState.DisplayForms(rv).Subtitle = ""
-                                        AppState.DisplayState.DisplayForms(rv).SetDataModified(False)
+                                        AppState.DisplayState.DisplayForms(rv).DataModified = False
                                     End If
                                 Else
 
@@ -1525,12 +1525,12 @@ Module DisplayWorkspaceModule
             If rv >= 0 Then
 
                 AppState.DisplayState.DisplayForms(rv).SetWindowState(GallaNor.ProcessAndWindowModule.NumeroInWindowState(ws))
-                AppState.DisplayState.DisplayForms(rv).ChildLeft(left)
-                AppState.DisplayState.DisplayForms(rv).ChildTop(top)
-                AppState.DisplayState.DisplayForms(rv).ChildWidth(right - left)
-                AppState.DisplayState.DisplayForms(rv).ChildHeight(bottom - top)
+                AppState.DisplayState.DisplayForms(rv).ChildLeft = left
+                AppState.DisplayState.DisplayForms(rv).ChildTop = top
+                AppState.DisplayState.DisplayForms(rv).ChildWidth = right - left
+                AppState.DisplayState.DisplayForms(rv).ChildHeight = bottom - top
                 AppState.DisplayState.DisplayForms(rv).Subtitle = ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name
-                AppState.DisplayState.DisplayForms(rv).SetDataModified(AppState.DisplayState.FormStates(rv).StatoDatiModificati)
+                AppState.DisplayState.DisplayForms(rv).DataModified = AppState.DisplayState.FormStates(rv).StatoDatiModificati
 
             End If
         Else
@@ -1565,12 +1565,12 @@ Module DisplayWorkspaceModule
             If rv >= 0 Then
 
                 AppState.DisplayState.DisplayForms(rv).SetWindowState(GallaNor.ProcessAndWindowModule.NumeroInWindowState(ws))
-                AppState.DisplayState.DisplayForms(rv).ChildLeft(left)
-                AppState.DisplayState.DisplayForms(rv).ChildTop(top)
-                AppState.DisplayState.DisplayForms(rv).ChildWidth(right - left)
-                AppState.DisplayState.DisplayForms(rv).ChildHeight(bottom - top)
+                AppState.DisplayState.DisplayForms(rv).ChildLeft = left
+                AppState.DisplayState.DisplayForms(rv).ChildTop = top
+                AppState.DisplayState.DisplayForms(rv).ChildWidth = right - left
+                AppState.DisplayState.DisplayForms(rv).ChildHeight = bottom - top
                 AppState.DisplayState.DisplayForms(rv).Subtitle = ZenmeRix.MainModule.GetHiddenTabName()
-                AppState.DisplayState.DisplayForms(rv).SetDataModified(AppState.DisplayState.FormStates(rv).StatoDatiModificati)
+                AppState.DisplayState.DisplayForms(rv).DataModified = AppState.DisplayState.FormStates(rv).StatoDatiModificati
 
             End If
         Else
@@ -1605,12 +1605,12 @@ Module DisplayWorkspaceModule
             If rv >= 0 Then
 
                 AppState.DisplayState.DisplayForms(rv).SetWindowState(GallaNor.ProcessAndWindowModule.NumeroInWindowState(ws))
-                AppState.DisplayState.DisplayForms(rv).ChildLeft(left)
-                AppState.DisplayState.DisplayForms(rv).ChildTop(top)
-                AppState.DisplayState.DisplayForms(rv).ChildWidth(right - left)
-                AppState.DisplayState.DisplayForms(rv).ChildHeight(bottom - top)
+                AppState.DisplayState.DisplayForms(rv).ChildLeft = left
+                AppState.DisplayState.DisplayForms(rv).ChildTop = top
+                AppState.DisplayState.DisplayForms(rv).ChildWidth = right - left
+                AppState.DisplayState.DisplayForms(rv).ChildHeight = bottom - top
                 AppState.DisplayState.DisplayForms(rv).Subtitle = ZenmeRix.MainModule.PageTabStrip.Tabs(pageIndex).Name
-                AppState.DisplayState.DisplayForms(rv).SetDataModified(AppState.DisplayState.FormStates(rv).StatoDatiModificati)
+                AppState.DisplayState.DisplayForms(rv).DataModified = AppState.DisplayState.FormStates(rv).StatoDatiModificati
 
             End If
         Else

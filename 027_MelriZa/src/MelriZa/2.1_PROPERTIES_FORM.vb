@@ -247,7 +247,7 @@ Partial Public Class FrmProperties
         mycc = ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex()
         ' The lookup uses the active calibration window's index, while the reload below uses the
         ' control's own window index.
-        mcontrol = AppState.DisplayState.DisplayForms(mycc).GetControlByKey(controLocale.MyKeyInCollection, RetCode)
+        mcontrol = AppState.DisplayState.DisplayForms(mycc).GetPlainControl(controLocale.MyKeyInCollection, RetCode)
 
         AppState.DisplayState.DisplayForms(controLocale.windowindex).ReloadControls()
         mcontrol.TabellaCollegatacaricataCorrettamente = False

@@ -21,7 +21,7 @@ Partial Public Class FrmProperties
     ' VerificaIndirizzoMemAddressinFaseDiModifca()
     ''----------------------------------------------------
     Public Sub VerificaIndirizzoMemAddressinFaseDiModifca(ByVal finestra As Integer)
-        If AppState.DisplayState.DisplayForms(finestra).SelectedControlsCount() > 1 Then Exit Sub
+        If AppState.DisplayState.DisplayForms(finestra).CountSelected() > 1 Then Exit Sub
         Select Case DisplayControl.DisplayWindowManager.CurrentWindow.tipo
             Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
 
@@ -128,7 +128,7 @@ Partial Public Class FrmProperties
     Public Sub Aggiorna_interfaccia_properties_da_controdamodificare(ByVal finestra As Integer, Optional ByVal TralasciaGrafica As Boolean = False)
         Dim esistente As Boolean
 
-        If AppState.DisplayState.DisplayForms(finestra).SelectedControlsCount() = 1 Then
+        If AppState.DisplayState.DisplayForms(finestra).CountSelected() = 1 Then
             Dim ForzaTestoColori As Boolean = False
             Dim ForzaCalibrazione As Boolean = False
             Dim ForzaGauge As Boolean = False
@@ -208,7 +208,7 @@ Partial Public Class FrmProperties
 
             End Select
         Else
-            If AppState.DisplayState.DisplayForms(finestra).SelectedControlsCount() > 1 Then
+            If AppState.DisplayState.DisplayForms(finestra).CountSelected() > 1 Then
                 Dim ForzaTestoColori As Boolean = False
                 Dim ForzaCalibrazione As Boolean = False
                 Dim ForzaGauge As Boolean = False

@@ -38,7 +38,7 @@ Partial Public Class FrmProperties
         Dim previousModalState As Boolean
         ' With several controls selected there is no common binding to prefill, so the caption and
         ' group are cleared and both pickers disabled.
-        If DisplayState.DisplayForms(windowIndex).SelectedControlCount() > 1 Then
+        If DisplayState.DisplayForms(windowIndex).CountSelected() > 1 Then
             DisplayState.PageRecords(0).Caption = ""
             DisplayState.PageRecords(0).Group = -1
             DisplayState.Settings.ChannelSelectionEnabled = False
@@ -195,7 +195,7 @@ Partial Public Class FrmProperties
             End If
             ' The binding is written back to the control only when exactly one is selected. With
             ' several selected, only the device form set above is applied.
-            If DisplayState.DisplayForms(windowIndex).SelectedControlCount() = 1 Then
+            If DisplayState.DisplayForms(windowIndex).CountSelected() = 1 Then
                 Select Case DisplayWindowManager.CurrentWindow.tipo
                     Case 2, 4 To 6, 103 To 105
                         DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName = DisplayState.PageRecords(0).Caption

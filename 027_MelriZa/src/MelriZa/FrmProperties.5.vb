@@ -442,7 +442,7 @@ Partial Public Class FrmProperties
                     ' This pairs with PushUndoState above. It is taken after PlaceControl, so the
                     ' redo state includes the placement results.
                     AppState.DisplayState.DisplayForms(finestra).PushRedoState(infocontrol) 'aggiorna commandsize no funzioni sotto
-                    AppState.DisplayState.DisplayForms(finestra).SetDataModified(True)
+                    AppState.DisplayState.DisplayForms(finestra).DataModified = True
                     ' This is set for every selected control visited, even when none of its
                     ' properties differed from the panel.
                     OneOrMoreControlsUpdated = True

@@ -99,8 +99,8 @@ Public Class FrmStripChartProp2
         ' turns it back with CInt and uses it to index LstGrandezzeStripChart. Rows must stay in
         ' list order and the grids must be rebuilt whenever the list changes, or edits reach the
         ' wrong control.
-        For ind = 0 To DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Count - 1
-            ch = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(ind).N_Progressivo
+        For ind = 0 To DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Count - 1
+            ch = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(ind).ChannelNumber
 
             ctrl = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, ViewOnly)
             Dim idxLoc As Int32
@@ -109,7 +109,7 @@ Public Class FrmStripChartProp2
             ' Str puts a leading space before a non-negative number, e.g. Str(3) = " 3"; Trim
             ' leaves "3".
             idxLoc = ElementiGrid.Rows.Add(Trim(Str(ind)), _
-                                           DisplayState.DisplayForms(iDB).StructDati.GetName_from_Channel(ctrl), _
+                                           DisplayState.DisplayForms(iDB).RealTimeStripChartObject.GetChannelTitle(ctrl), _
                                            ctrl.CustomDescription, _
                                            System.IO.Path.GetFileNameWithoutExtension(ctrl.DbMisCompleto_get),
                                            ctrl.AlignToDB,
@@ -186,13 +186,13 @@ Public Class FrmStripChartProp2
         Dim ViewOnly As Boolean
         Dim vRow As gridPro.GridRow
 
-        For ind = 0 To DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Count - 1
-            ch = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(ind).N_Progressivo
+        For ind = 0 To DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Count - 1
+            ch = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(ind).ChannelNumber
             ctrl = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, ViewOnly)
 
             vRow = ElementSuperGrid.PrimaryGrid.NewRow()
             vRow.Cells("IndiceBase0ChartListCS").Value = Trim(Str(ind))
-            vRow.Cells("NameCS").Value = DisplayState.DisplayForms(iDB).StructDati.GetName_from_Channel(ctrl)
+            vRow.Cells("NameCS").Value = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.GetChannelTitle(ctrl)
             vRow.Cells("DescCS").Value = ctrl.CustomDescription
             vRow.Cells("DeviceCS").Value = System.IO.Path.GetFileNameWithoutExtension(ctrl.DbMisCompleto_get)
             vRow.Cells("AlignCS").Value = ctrl.AlignToDB
@@ -274,7 +274,7 @@ Public Class FrmStripChartProp2
                 ' With no active window the form is enabled again without reloading its rows.
                 If [iDB] >= 0 Then
                     CalibrationWindowLoader.RenumberControlOrder(iDB)
-                    DisplayState.DisplayForms(iDB).StructDati.ReloadDisplayDati()
+                    DisplayState.DisplayForms(iDB).RealTimeStripChartObject.LoadChannels()
                     LoadRows()
                 End If
                 Me.Enabled = True
@@ -301,7 +301,7 @@ Public Class FrmStripChartProp2
 
         Dim [iDB] As Integer = CalibrationWindowLoader.GetActiveWindowIndex()
 
-        Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
+        Dim ch As Integer = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(indVar).ChannelNumber
         Dim flDBDISOCCUPATO As Boolean = False
         Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
@@ -337,7 +337,7 @@ Public Class FrmStripChartProp2
     Private Sub ChangeColor(ByVal indVar As Integer, ByVal colorFromGrid As Color)
         ' Modifica colore valore sfondo controllo
         Dim [iDB] As Integer = CalibrationWindowLoader.GetActiveWindowIndex()
-        Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
+        Dim ch As Integer = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(indVar).ChannelNumber
         Dim flDBDISOCCUPATO As Boolean = False
         Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
@@ -418,7 +418,7 @@ Public Class FrmStripChartProp2
         Dim lstChannelToRemove As New List(Of String)
 
         For Each row As DataGridViewRow In ElementiGrid.SelectedRows
-            Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(row.Index).N_Progressivo
+            Dim ch As Integer = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(row.Index).ChannelNumber
             Dim flDBDISOCCUPATO As Boolean
             Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
@@ -464,7 +464,7 @@ Public Class FrmStripChartProp2
                 Dim IndiceBase0ChartList As Integer = CInt(Me.ElementiGrid.Rows(e.RowIndex).Cells("IndiceBase0ChartList").Value)
                 Dim [iDB] As Integer = CalibrationWindowLoader.GetActiveWindowIndex()
 
-                Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(IndiceBase0ChartList).N_Progressivo
+                Dim ch As Integer = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(IndiceBase0ChartList).ChannelNumber
                 Dim flDBDISOCCUPATO As Boolean = False
                 Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
@@ -511,7 +511,7 @@ Public Class FrmStripChartProp2
         End Try
 
         Dim indVar As Integer = CInt(ElementiGrid.Rows(e.RowIndex).Cells("IndiceBase0ChartList").Value)
-        Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
+        Dim ch As Integer = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(indVar).ChannelNumber
         Dim flDBDISOCCUPATO As Boolean = False
         Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
@@ -554,7 +554,7 @@ Public Class FrmStripChartProp2
         If Not DBDataGridView_caricamento_finito Then Exit Sub
         Dim [iDB] As Integer = CalibrationWindowLoader.GetActiveWindowIndex()
         Dim indVar As Integer = CInt(ElementiGrid.Rows(e.RowIndex).Cells("IndiceBase0ChartList").Value)
-        Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
+        Dim ch As Integer = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(indVar).ChannelNumber
         Dim flDBDISOCCUPATO As Boolean = False
         Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
@@ -634,7 +634,7 @@ Public Class FrmStripChartProp2
         ' in list order and never sorted.
         Dim grdRow As gridPro.GridRow = CType(GridWinCha.PrimaryGrid.Rows(e.GridCell.RowIndex), gridPro.GridRow)
         Dim indVar As Integer = CInt(grdRow.Cells("IndiceBase0ChartListCS").Value)
-        Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(indVar).N_Progressivo
+        Dim ch As Integer = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(indVar).ChannelNumber
         Dim flDBDISOCCUPATO As Boolean = False
         Dim Ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 
@@ -790,7 +790,7 @@ Public Class FrmStripChartProp2
             Dim IndiceBase0ChartList = CInt(Me.EditorCell.GridRow.Cells("IndiceBase0ChartListCS").Value)
             Dim [iDB] As Integer = CalibrationWindowLoader.GetActiveWindowIndex()
 
-            Dim ch As Integer = DisplayState.DisplayForms(iDB).StructDati.LstGrandezzeStripChart.Item(IndiceBase0ChartList).N_Progressivo
+            Dim ch As Integer = DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ChannelEntries.Item(IndiceBase0ChartList).ChannelNumber
             Dim flDBDISOCCUPATO As Boolean = False
             Dim ctrl As CtrlWinClass = CalibrationWindowLoader.FindControlByChannel(CType(iDB, Short), ch, flDBDISOCCUPATO)
 

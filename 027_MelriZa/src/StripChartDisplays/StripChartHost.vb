@@ -657,7 +657,7 @@ Module StripChartHost
                     ShowStripChart(SafetyExit, dragAndDropFromFullEditor)
             End Select
 
-            AppState.DisplayState.DisplayForms(Me.WindowID).SetDataModified(True)
+            AppState.DisplayState.DisplayForms(Me.WindowID).DataModified = True
         End Sub
 
         ''' <summary>
@@ -758,7 +758,7 @@ Module StripChartHost
 
                 AppState.DisplayState.FormStates(Me.WindowID).Redraw_control_from_variable_DbDeviceDiverso_Azzeramento()
 
-                AppState.DisplayState.DisplayForms(Me.WindowID).SetDataModified(True)
+                AppState.DisplayState.DisplayForms(Me.WindowID).DataModified = True
             End If
         End Sub
         Private Sub SetDefaultParametersForChart(ByVal canaleLog As VallaLin.CtrlWinClass)
@@ -848,7 +848,7 @@ Module StripChartHost
 
             If Me.MyStripChartControlContainerObject.ChartLegendDockMode <> Me.MyStripChartControlContainerObject.PanelDockMode_Top() Then
                 Me.MyStripChartControlContainerObject.SetLegendAttributes(AppState.DisplayState.FormStates(Me.WindowID).ChartLegendDockMode)
-                AppState.DisplayState.DisplayForms(Me.WindowID).SetDataModified(True)
+                AppState.DisplayState.DisplayForms(Me.WindowID).DataModified = True
                 Me.MyStripChartControlContainerObject.SetLegendXMargin(AppState.DisplayState.FormStates(Me.WindowID).Sottomodalita_comunicazione = MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART)
 
             End If
@@ -871,7 +871,7 @@ Module StripChartHost
             If Me.MyStripChartControlContainerObject.ChartLegendDockMode <> Me.MyStripChartControlContainerObject.PanelDockMode_Right() Then
 
                 Me.MyStripChartControlContainerObject.SetLegendAttributes(AppState.DisplayState.FormStates(Me.WindowID).ChartLegendDockMode)
-                AppState.DisplayState.DisplayForms(Me.WindowID).SetDataModified(True)
+                AppState.DisplayState.DisplayForms(Me.WindowID).DataModified = True
                 Me.MyStripChartControlContainerObject.SetLegendXMargin(AppState.DisplayState.FormStates(Me.WindowID).Sottomodalita_comunicazione = MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART)
             End If
 
@@ -893,7 +893,7 @@ Module StripChartHost
 
             If Me.MyStripChartControlContainerObject.ChartLegendDockMode <> Me.MyStripChartControlContainerObject.PanelDockMode_Bottom() Then
                 Me.MyStripChartControlContainerObject.SetLegendAttributes(AppState.DisplayState.FormStates(Me.WindowID).ChartLegendDockMode)
-                AppState.DisplayState.DisplayForms(Me.WindowID).SetDataModified(True)
+                AppState.DisplayState.DisplayForms(Me.WindowID).DataModified = True
                 Me.MyStripChartControlContainerObject.SetLegendXMargin(AppState.DisplayState.FormStates(Me.WindowID).Sottomodalita_comunicazione = MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART)
             End If
 
@@ -914,7 +914,7 @@ Module StripChartHost
 
             If Me.MyStripChartControlContainerObject.ChartLegendDockMode <> Me.MyStripChartControlContainerObject.PanelDockMode_Left() Then
                 Me.MyStripChartControlContainerObject.SetLegendAttributes(AppState.DisplayState.FormStates(Me.WindowID).ChartLegendDockMode)
-                AppState.DisplayState.DisplayForms(Me.WindowID).SetDataModified(True)
+                AppState.DisplayState.DisplayForms(Me.WindowID).DataModified = True
                 Me.MyStripChartControlContainerObject.SetLegendXMargin(AppState.DisplayState.FormStates(Me.WindowID).Sottomodalita_comunicazione = MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART)
             End If
 
@@ -1157,7 +1157,7 @@ Module StripChartHost
 
             Me.CloseChart(False, False)
 
-            AppState.DisplayState.DisplayForms(Me.WindowID).SetDataModified(True)
+            AppState.DisplayState.DisplayForms(Me.WindowID).DataModified = True
         End Sub
         Private Sub OnSnapshotClick(ByVal sender As Object, ByVal e As System.EventArgs)
 
@@ -1241,7 +1241,7 @@ Module StripChartHost
             End If
 
             Me.MyStripChartControlContainerObject.TrackAttivo = True
-            AppState.DisplayState.DisplayForms(Me.WindowID).SetDataModified(True)
+            AppState.DisplayState.DisplayForms(Me.WindowID).DataModified = True
             App.Devices.MdiController.IsRemoteSessionOpen = remoteSessionOpen
 
         End Sub
@@ -1320,7 +1320,7 @@ Module StripChartHost
                 ApplySecondInterval()
 
                 EnforceMinimumSize()
-                AppState.DisplayState.DisplayForms(Me.WindowID).SetDataModified(True)
+                AppState.DisplayState.DisplayForms(Me.WindowID).DataModified = True
                 App.Devices.MdiController.IsRemoteSessionOpen = remoteSessionOpen
             Else
                 PopUp_interv.Dispose()

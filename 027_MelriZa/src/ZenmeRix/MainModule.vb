@@ -227,19 +227,19 @@ Module MainModule
         '/*inserito condiviso per tutti i displays al posto di tutti bi_timer per verifica se qualcuno e nel gruppo supervisione e visualizzazione non è attivo*/
         For j1% = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(j1).Loaded Then
-                If DisplayState.DisplayForms(j1).EditorForm.Controls.Count > 0 Then
-                    Dim infoStrip As System.Windows.Forms.StatusStrip = CType(DisplayState.DisplayForms(j1).EditorForm.Controls.Item("info"), System.Windows.Forms.StatusStrip)
+                If DisplayState.DisplayForms(j1).ContentPanel.Controls.Count > 0 Then
+                    Dim infoStrip As System.Windows.Forms.StatusStrip = CType(DisplayState.DisplayForms(j1).ContentPanel.Controls.Item("info"), System.Windows.Forms.StatusStrip)
                     ' The status icons are changed and repainted only when the state differs, not
                     ' on every pass.
                     If infoStrip.Items.Item("stackedcontrolsimage").Visible <> DisplayState.FormStates(j1).SomeControlsAreStacked Then
                         infoStrip.Items.Item("stackedcontrolsimage").Visible = DisplayState.FormStates(j1).SomeControlsAreStacked
                         infoStrip.Refresh()
-                        DisplayState.DisplayForms(j1).EditorForm.Refresh()
+                        DisplayState.DisplayForms(j1).ContentPanel.Refresh()
                     End If
                     If infoStrip.Items.Item("outsidecontrolsimage").Visible <> DisplayState.FormStates(j1).SomeControlsAreOutside Then
                         infoStrip.Items.Item("outsidecontrolsimage").Visible = DisplayState.FormStates(j1).SomeControlsAreOutside
                         infoStrip.Refresh()
-                        DisplayState.DisplayForms(j1).EditorForm.Refresh()
+                        DisplayState.DisplayForms(j1).ContentPanel.Refresh()
                     End If
                 End If
             End If
@@ -263,7 +263,7 @@ Module MainModule
                                                         Dim potFound As Boolean
                                                         ' The potentiometer's side grid is hidden only when
                                                         ' the control was found.
-                                                        Dim pot As Controllo_tipo_potenziometro = DisplayState.DisplayForms(win.windowindex).GetPotentiometer(win.MyKeyInCollection, potFound)
+                                                        Dim pot As Controllo_tipo_potenziometro = DisplayState.DisplayForms(win.windowindex).GetPotentiometerControl(win.MyKeyInCollection, potFound)
                                                         If potFound Then
                                                             pot.MySideGrid.Visible = False
                                                             pot.SetMainLayoutColumnStyleWidth(1, 0)
@@ -286,7 +286,7 @@ Module MainModule
                                         Select Case win.tipo
                                             Case 104, 105
                                                 Dim arrayFound As Boolean
-                                                Dim calibrationArray As Controllo_tipo_CalibrationArray = DisplayState.DisplayForms(win.windowindex).GetCalibrationArray(win.MyKeyInCollection, arrayFound)
+                                                Dim calibrationArray As Controllo_tipo_CalibrationArray = DisplayState.DisplayForms(win.windowindex).GetCalibrationArrayControl(win.MyKeyInCollection, arrayFound)
                                                 calibrationArray.Stability = LandaVik.LorneNex.ArrayStabilitylevels.Unspecified
                                                 calibrationArray.SetToolStripArrayVisibility(False)
                                                 calibrationArray.SetToolOnLineVisibility(False)
@@ -335,7 +335,7 @@ Module MainModule
                                         Select Case win.tipo
                                             Case 104, 105
                                                 Dim arrayFound As Boolean
-                                                Dim calibrationArray As Controllo_tipo_CalibrationArray = DisplayState.DisplayForms(win.windowindex).GetCalibrationArray(win.MyKeyInCollection, arrayFound)
+                                                Dim calibrationArray As Controllo_tipo_CalibrationArray = DisplayState.DisplayForms(win.windowindex).GetCalibrationArrayControl(win.MyKeyInCollection, arrayFound)
                                                 calibrationArray.Stability = LandaVik.LorneNex.ArrayStabilitylevels.Unspecified
                                                 calibrationArray.SetToolStripArrayVisibility(False)
                                                 calibrationArray.SetToolOnLineVisibility(False)
@@ -678,7 +678,7 @@ EndRefresh:
         Dim activeIndex As Integer = CalibrationWindowLoader.GetActiveWindowIndex()
         If activeIndex > -1 Then
             If DeviceLinkModule.LinkEnabled Then
-                If DisplayState.DisplayForms(activeIndex).EditorForm.ActiveControl Is Nothing Then
+                If DisplayState.DisplayForms(activeIndex).ContentPanel.ActiveControl Is Nothing Then
                     For Each ctw As VallaLin.CtrlWinClass In DisplayState.ControlCache(activeIndex).Values
                         If ctw.Selected Then
                             If ctw.tipo = 6 Then
@@ -692,7 +692,7 @@ EndRefresh:
             If DisplayState.DisplayForms IsNot Nothing Then
                 If DisplayState.DisplayForms.Length > activeIndex Then
                     If DisplayState.DisplayForms(activeIndex).HasValueWriters() Then
-                        If DisplayState.DisplayForms(activeIndex).EditorForm.ActiveControl Is Nothing Then
+                        If DisplayState.DisplayForms(activeIndex).ContentPanel.ActiveControl Is Nothing Then
                             For Each writer As KeyValuePair(Of String, ValueWriterClass) In DisplayState.DisplayForms(activeIndex).ValueWriters
                                 Dim ms1 As String = Convert.ToString(writer.Value.EditFreedomTextBox.Tag)
                                 Dim b_ok As Boolean = False
@@ -737,7 +737,7 @@ EndRefresh:
                     Dim j1 As Short
                     For j1 = 0 To UBound(DisplayState.FormStates)
                         If DisplayState.FormStates(j1).Loaded Then
-                            If DisplayState.DisplayForms(j1).TabPageName = stt.Name Then
+                            If DisplayState.DisplayForms(j1).Subtitle = stt.Name Then
                                 bi = bi + 1
                             End If
                         End If
@@ -1179,8 +1179,8 @@ EndRefresh:
             CalibrationWindowLoader.HideWindow(i%)
         Next
         i2 = ctw.windowindex
-        If Not DisplayState.DisplayForms(i2).TabPageName = "" Then
-            PageTabStrip.SelectedTab = PageTabStrip.Tabs.Item(DisplayState.DisplayForms(i2).TabPageName)
+        If Not DisplayState.DisplayForms(i2).Subtitle = "" Then
+            PageTabStrip.SelectedTab = PageTabStrip.Tabs.Item(DisplayState.DisplayForms(i2).Subtitle)
             PageTabStrip.RecalcLayout()
         End If
         Select Case DisplayState.FormStates(i2).Sottomodalita_comunicazione
@@ -1284,8 +1284,8 @@ EndRefresh:
             tabContainer.PageKey = newName
             For j1% = 0 To UBound(DisplayState.FormStates)
                 If DisplayState.FormStates(j1).Loaded Then
-                    If DisplayState.DisplayForms(j1).TabPageName = oldName Then
-                        DisplayState.DisplayForms(j1).TabPageName = newName
+                    If DisplayState.DisplayForms(j1).Subtitle = oldName Then
+                        DisplayState.DisplayForms(j1).Subtitle = newName
                     End If
                 End If
             Next
@@ -1307,14 +1307,14 @@ EndRefresh:
             For j1% = 0 To UBound(DisplayState.FormStates)
                 If DisplayState.FormStates(j1).Loaded Then
                     ' Windows without a page and windows on the hidden tab are never hidden here.
-                    If Not DisplayState.DisplayForms(j1).TabPageName = "" And Not DisplayState.DisplayForms(j1).TabPageName = ActiveTabTracker.GetSelectedPageKey() And Not DisplayState.DisplayForms(j1).TabPageName = GetHiddenTabName() Then
+                    If Not DisplayState.DisplayForms(j1).Subtitle = "" And Not DisplayState.DisplayForms(j1).Subtitle = ActiveTabTracker.GetSelectedPageKey() And Not DisplayState.DisplayForms(j1).Subtitle = GetHiddenTabName() Then
                         DisplayState.DisplayForms(j1).SetPageVisible(False)
                     End If
                 End If
             Next
             For j1% = 0 To UBound(DisplayState.FormStates)
                 If DisplayState.FormStates(j1).Loaded Then
-                    If DisplayState.DisplayForms(j1).TabPageName = ActiveTabTracker.GetSelectedPageKey() Or DisplayState.DisplayForms(j1).TabPageName = GetHiddenTabName() Then
+                    If DisplayState.DisplayForms(j1).Subtitle = ActiveTabTracker.GetSelectedPageKey() Or DisplayState.DisplayForms(j1).Subtitle = GetHiddenTabName() Then
                         ' With RefreshCounter 1, a window is shown only if the selected page's
                         ' container has a bar for it.
                         If DisplayState.RefreshCounter = 1 Then
@@ -1502,7 +1502,7 @@ EndRefresh:
             Dim rimasti% = 0
             For j1% = 0 To UBound(DisplayState.FormStates)
                 If DisplayState.FormStates(j1).Loaded Then
-                    If DisplayState.DisplayForms(j1).TabPageName = ActiveTabTracker.GetSelectedPageKey() Then
+                    If DisplayState.DisplayForms(j1).Subtitle = ActiveTabTracker.GetSelectedPageKey() Then
                         rimasti% += 1
                     End If
                 End If
@@ -1511,7 +1511,7 @@ EndRefresh:
             For j1% = 0 To UBound(DisplayState.DisplayForms)
                 If DisplayState.FormStates(j1).Loaded Then
                     If Not DisplayState.DisplayForms(j1) Is Nothing Then
-                        If DisplayState.DisplayForms(j1).TabPageName = ActiveTabTracker.GetSelectedPageKey() Then
+                        If DisplayState.DisplayForms(j1).Subtitle = ActiveTabTracker.GetSelectedPageKey() Then
                             DisplayState.DisplayForms(j1).CloseWindow()
                         End If
                     End If
@@ -1547,8 +1547,8 @@ EndRefresh:
         BitSequenceHelper.PauseCommunication()
         For j1% = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(j1).Loaded Then
-                If Not DisplayState.DisplayForms(j1).TabPageName = "" Then
-                    If Not PageTabStrip.Tabs.Contains(DisplayState.DisplayForms(j1).TabPageName) Then
+                If Not DisplayState.DisplayForms(j1).Subtitle = "" Then
+                    If Not PageTabStrip.Tabs.Contains(DisplayState.DisplayForms(j1).Subtitle) Then
                         Dim closingArgs As New System.Windows.Forms.FormClosingEventArgs(CloseReason.None, False)
                         DisplayState.DisplayForms(j1).OnFormClosing(e, closingArgs)
                         If Not closingArgs.Cancel Then

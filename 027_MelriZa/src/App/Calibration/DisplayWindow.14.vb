@@ -365,7 +365,7 @@ Partial Friend Class DisplayWindow
                     Next
                     Call RefreshSelection(3)
                     ' The source window is marked modified because it lost controls.
-                    DisplayState.DisplayForms(CalibrationWindowLoader.PendingWindowIndex).SetDataModified(True)
+                    DisplayState.DisplayForms(CalibrationWindowLoader.PendingWindowIndex).DataModified = True
                     Call CalibrationWindowLoader.ActivateWindow(WindowIndex)
                 End If
             Case 2

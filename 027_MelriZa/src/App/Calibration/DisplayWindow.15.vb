@@ -515,7 +515,7 @@ Namespace App.Calibration
 
                     ' Undo and redo are only ever disabled here. When data is modified, they keep
                     ' whatever state the earlier steps gave them.
-                    If Not GetDataModified() Then
+                    If Not DataModified Then
                         ContentPanel.ContextMS.Items("WINEDITOR_POPUP_UNDO").Enabled = False
                         ContentPanel.ContextMS.Items("WINEDITOR_POPUP_REDO").Enabled = False
                     End If

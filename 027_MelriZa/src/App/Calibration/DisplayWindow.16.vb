@@ -65,7 +65,7 @@ Partial Friend Class DisplayWindow
                 DirectCast(ContentPanel.Controls("info"), StatusStrip).Items("ZOOMRATIO").Visible = Not isOneToOne
                 DirectCast(ContentPanel.Controls("info"), StatusStrip).Items("ZOOMRATIOLABEL").Visible = Not isOneToOne
                 DirectCast(ContentPanel.Controls("info"), StatusStrip).Refresh()
-                SetDataModified(True)
+                DataModified = True
                 ClearSelection()
                 RefreshSelection(3, False)
                 ' The child form stays hidden while controls are rebuilt at the new ratio and is
@@ -103,7 +103,7 @@ Partial Friend Class DisplayWindow
                 ' sizes change with zoom. The loop stops when the new ratio no longer moves in the
                 ' starting direction, or after 10 passes.
                 Do
-                    SetDataModified(True)
+                    DataModified = True
                     previousRatio = ratio
                     RefreshControls(False, False, True)
                     Dim someOutside As Boolean = ComputeFitRatio(True, False, ratio)
@@ -117,7 +117,7 @@ Partial Friend Class DisplayWindow
                     AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio = ratio
                     ApplyZoomRatio()
 
-                    SetDataModified(True)
+                    DataModified = True
                     attempts += 1
                     If attempts > 10 Then Exit Do
                 Loop

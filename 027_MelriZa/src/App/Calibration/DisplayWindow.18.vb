@@ -58,7 +58,7 @@ Namespace App.Calibration
                 ControlConfiguration.CalibrationWindowLoader.UpdateLearnCheckBox()
                 ControlConfiguration.CalibrationWindowLoader.UpdateEngineButton()
                 '----------------------------------------
-                Me.SetDataModified(True)
+                Me.DataModified = True
                 '----------------------------------------
                 If AppState.DisplayState.FormStates(Me.WindowIndex).Sottomodalita_comunicazione = MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_CALIBRAZIONE Then
                     riga = 0

@@ -16,7 +16,7 @@ Namespace App.Calibration
             ' The bounds check runs only when nothing is flagged as modified yet, and either the
             ' call is not calibration-only or the window is in calibration mode. A moved or
             ' resized child window then counts as a change.
-            If Not GetDataModified() And (Not soloCalibrazione Or
+            If Not DataModified And (Not soloCalibrazione Or
                  AppState.DisplayState.FormStates(WindowIndex).Sottomodalita_comunicazione =
                  DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_CALIBRAZIONE) Then
                 Dim estensione As String
@@ -50,7 +50,7 @@ Namespace App.Calibration
                              DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_CALIBRAZIONE Then
                             ControlConfiguration.CalibrationWindowLoader.RelocateDatabase(WindowIndex, False, False)
                         Else
-                            SetDataModified(True)
+                            DataModified = True
                         End If
                     End If
                 End If
@@ -58,7 +58,7 @@ Namespace App.Calibration
             End If
 
             ' Frozen windows never prompt, even when modified, and annulla stays False.
-            If GetDataModified() And Not AppState.DisplayState.FormStates(WindowIndex).Frozen Then
+            If DataModified And Not AppState.DisplayState.FormStates(WindowIndex).Frozen Then
                 Dim bottone As MsgBoxResult
 
                 Dim bottoni As MsgBoxStyle
@@ -460,7 +460,7 @@ Namespace App.Calibration
 
                 UpdateStatusItems()
 
-                SetDataModified(True)
+                DataModified = True
 
                 ' Alignment groups are cleared and the selection refreshed only in selection mode.
                 If selezionati Then

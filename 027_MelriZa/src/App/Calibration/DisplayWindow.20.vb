@@ -59,7 +59,7 @@ Partial Friend Class DisplayWindow
             End If
 
         Next
-        SetDataModified(True)
+        DataModified = True
 
         If CloneAsVirtualControl Then
             ClearSelection()
@@ -288,7 +288,7 @@ Partial Friend Class DisplayWindow
             End If
             DeviceLinkModule.ReconnectIfNeeded()
             CalibrationWindowLoader.RefreshLearnState()
-            SetDataModified(True)
+            DataModified = True
             If GetChildKind() Then
                 RefreshControls(False, False, False)
                 RefreshSelection(3, False)
@@ -439,7 +439,7 @@ Partial Friend Class DisplayWindow
         CalibrationWindowLoader.RedrawWindow(WindowIndex)
         DeviceLinkModule.ReconnectIfNeeded()
         UpdateStatusItems()
-        SetDataModified(True)
+        DataModified = True
 
         ' AlignmentGroups is emptied after every alignment, size match and selection-bounds
         ' update.
@@ -497,7 +497,7 @@ Partial Friend Class DisplayWindow
         CalibrationWindowLoader.RedrawWindow(WindowIndex)
         DeviceLinkModule.ReconnectIfNeeded()
         UpdateStatusItems()
-        SetDataModified(True)
+        DataModified = True
 
         AlignmentGroups.Clear()
 
@@ -761,7 +761,7 @@ Partial Friend Class DisplayWindow
         CalibrationWindowLoader.RedrawWindow(WindowIndex)
         DeviceLinkModule.ReconnectIfNeeded()
         UpdateStatusItems()
-        SetDataModified(True)
+        DataModified = True
 
         AlignmentGroups.Clear()
 

@@ -661,7 +661,7 @@ Partial Friend Class DisplayWindow
         DeviceLink.DeviceLinkModule.ReconnectIfNeeded()
         Dim ErrorEsiste3 As Boolean = False
         RefreshStatus(ErrorEsiste3)
-        SetDataModified(True)
+        DataModified = True
         ControlConfiguration.CalibrationWindowLoader.RefreshLearnState()
         ' Controls are refreshed here only when the window has no child kind.
         If GetChildKind() = ControlConfiguration.CalibrationWindowLoader.WindowResult.None Then

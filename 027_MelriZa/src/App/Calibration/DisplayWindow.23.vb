@@ -337,7 +337,7 @@ ERRORE:
         ' The alignment groups are cleared after moving controls.
         AlignmentGroups.Clear()
         RefreshSelection(3, False)
-        SetDataModified(True)
+        DataModified = True
 
     End Sub
 
@@ -541,7 +541,7 @@ ERRORE:
 
                 AlignmentGroups.Clear()
                 Call RefreshSelection(3, False)
-                Call SetDataModified(True)
+                DataModified = True
                 Call ResetTempAlignment_xy1_xy2()
             End If
         End If

@@ -121,7 +121,7 @@ Partial Friend Class DisplayWindow
 
                 ' The descriptor name was changed automatically, so the window is flagged as
                 ' modified.
-                SetDataModified(True)
+                DataModified = True
 
             ElseIf CalibrationTypes_Filtered_From_ID_Selection_Len > 1 Then
                 '*** FILTRAGGIO VARIABILE SELEZIONATA
@@ -147,7 +147,7 @@ Partial Friend Class DisplayWindow
                             End If
                     End Select
 
-                    SetDataModified(True)
+                    DataModified = True
                     '*** END *****************************************
                 End If
             End If

@@ -457,7 +457,7 @@ Namespace App.Calibration
                     _backgroundImage.Dispose()
                 End If
 
-                SetDataModified(False)
+                DataModified = False
 
                 DisplayState.FormStates(Me.WindowIndex).ultimo_dtb_aperto = ""
 

@@ -65,7 +65,7 @@ Partial Friend Class DisplayWindow
             ' blue and magenta. Any other value leaves the image as is but still updates
             ' LedCondition.
             If c.LedCondition = False Or force Then
-                kk = GetLedControl(c.MyKeyInCollection, d)
+                kk = GetLedc(c.MyKeyInCollection, d)
                 Select Case kk.coloreled_interno
                     Case 0
                         kk.MyLed.Image = My.Resources.green_led_H
@@ -84,7 +84,7 @@ Partial Friend Class DisplayWindow
             End If
         Else
             If c.LedCondition = True Or force Then
-                Dim kk1 As Controllo_tipo_led = GetLedControl(c.MyKeyInCollection, d)
+                Dim kk1 As Controllo_tipo_led = GetLedc(c.MyKeyInCollection, d)
                 Select Case kk1.coloreled_interno
                     Case 0
                         kk1.MyLed.Image = My.Resources.green_led_L
@@ -109,7 +109,7 @@ Partial Friend Class DisplayWindow
         Dim d As Boolean
         Dim kk As Controllo_tipo_led
         If c.LedCondition = False Then
-            kk = GetLedControl(c.MyKeyInCollection, d)
+            kk = GetLedc(c.MyKeyInCollection, d)
             Select Case kk.coloreled_interno
                 Case 0
                     kk.MyLed.Image = My.Resources.green_led_H
@@ -132,7 +132,7 @@ Partial Friend Class DisplayWindow
         Dim d As Boolean
         Dim kk As Controllo_tipo_led
         If c.LedCondition = True Then
-            kk = GetLedControl(c.MyKeyInCollection, d)
+            kk = GetLedc(c.MyKeyInCollection, d)
             Select Case kk.coloreled_interno
                 Case 0
                     kk.MyLed.Image = My.Resources.green_led_L
@@ -153,7 +153,7 @@ Partial Friend Class DisplayWindow
 
     Public Sub SetLedColor(ByVal c As VallaLin.CtrlWinClass, ByVal colore As Int16)
         Dim d As Boolean
-        With GetLedControl(c.MyKeyInCollection, d)
+        With GetLedc(c.MyKeyInCollection, d)
             ' The forced off call redraws the LED in the new colour, so after a colour change it
             ' shows off until it is turned on again.
             If Not (.coloreled_interno = colore) Then
@@ -166,7 +166,7 @@ Partial Friend Class DisplayWindow
 
     Public Sub SetLedSize(ByVal c As VallaLin.CtrlWinClass, ByVal s As Integer)
         Dim d As Boolean
-        With GetLedControl(c.MyKeyInCollection, d)
+        With GetLedc(c.MyKeyInCollection, d)
             ' Only the width is compared, and both sides are set so the LED stays square.
             If Not (.ControlWidth = s) Then
                 .ControlWidth = s
@@ -240,7 +240,7 @@ Partial Friend Class DisplayWindow
                 k.MyTitle.ForeColor = localColor
                 k.MyAuxiliaryText.ForeColor = localColor
             Case MelriZa.CtrlTypeEnum.led
-                Dim k As Controllo_tipo_led = GetLedControl(c.MyKeyInCollection, d)
+                Dim k As Controllo_tipo_led = GetLedc(c.MyKeyInCollection, d)
                 k.MyTitle.ForeColor = localColor
             Case MelriZa.CtrlTypeEnum.MemoryDump
                 Dim k As Controllo_tipo_memorydump = GetMemoryDumpControl(c.MyKeyInCollection, d)
@@ -261,7 +261,7 @@ Partial Friend Class DisplayWindow
                 k.MyTitle.BackColor = localColor
                 k.MyAuxiliaryText.BackColor = localColor
             Case MelriZa.CtrlTypeEnum.led
-                Dim k As Controllo_tipo_led = GetLedControl(c.MyKeyInCollection, d)
+                Dim k As Controllo_tipo_led = GetLedc(c.MyKeyInCollection, d)
                 k.MyTitle.BackColor = localColor
             Case MelriZa.CtrlTypeEnum.MemoryDump
                 Dim k As Controllo_tipo_memorydump = GetMemoryDumpControl(c.MyKeyInCollection, d)

@@ -624,7 +624,7 @@ Namespace App.Calibration
             ' marked as modified.
             If myCtl.ControlFont.Size <= 0 Or myCtl.ControlFont.Name = "" Then
                 myCtl.ControlFont = New Font(DisplayState.DisplayFont.Name, DisplayState.DisplayFont.Size, DisplayState.DisplayFont.Style)
-                SetDataModified(True)
+                DataModified = True
             End If
 
             Call ApplyControlStyle(myCtl)

@@ -180,7 +180,7 @@ Partial Friend Class DisplayWindow
         SetLedSize(oFieldData, oFieldData.LedOrGaugeOrCustomControlSize)
 
         Dim convalidationRequired As Boolean = False
-        Dim oControl As Controllo_tipo_led = GetLedControl(oFieldData.MyKeyInCollection, convalidationRequired)
+        Dim oControl As Controllo_tipo_led = GetLedc(oFieldData.MyKeyInCollection, convalidationRequired)
 
         If Not GetChildKind() = CalibrationWindowLoader.WindowResult.RealTimeCharts Then
             oControl.SizeRatio = DisplayState.FormStates(Me.WindowIndex).BackGroungControls_Ratio

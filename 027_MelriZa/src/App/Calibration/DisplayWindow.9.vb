@@ -305,7 +305,7 @@ Partial Friend Class DisplayWindow
                     myControl2.SetSideGridFont(b.ControlFont)
                 End If
             Case 4
-                myControl4 = Me.GetLedControl(b.MyKeyInCollection, Controllo_trovato)
+                myControl4 = Me.GetLedc(b.MyKeyInCollection, Controllo_trovato)
                 If Controllo_trovato Then
                     If Not (Me.GetChildKind() = ControlConfiguration.CalibrationWindowLoader.WindowResult.Standalone) Then
                         myControl4.SizeRatio = AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio

@@ -290,14 +290,14 @@ Partial Friend Class DisplayWindow
     Public Sub EnableLogging()
         ' The data is marked modified even when logging was already on.
         AppState.DisplayState.FormStates(WindowIndex).LogEnable = True
-        SetDataModified(True)
+        DataModified = True
     End Sub
 
     'spegne il log globale
     Public Sub DisableLogging()
         ' The data is marked modified even when logging was already off.
         AppState.DisplayState.FormStates(WindowIndex).LogEnable = False
-        SetDataModified(True)
+        DataModified = True
     End Sub
 
     'subroutine for copying data from one row of datatable to other with same name of field
@@ -370,7 +370,7 @@ Partial Friend Class DisplayWindow
             If item.CtrlAggiornabile And (item.Selected Or item.tipo = 104 Or item.tipo = 105) And item.tipo <> 1 Then
                 If item.MinimumSamplingIntervalInSeconds <> c Then
                     item.MinimumSamplingIntervalInSeconds = c
-                    SetDataModified(True)
+                    DataModified = True
                 End If
 
                 ' SettaLetturaContinua runs only when the sampling type really changes; an
@@ -379,7 +379,7 @@ Partial Friend Class DisplayWindow
                     item.SamplingType = b
                     item.SettaLetturaContinua()
                     'decido qui di salvare il file dal momento che variando il tipo di variabile si deve andare a rileggere possibilmente tutte le variabili
-                    SetDataModified(True)
+                    DataModified = True
                 End If
             End If
         Next
