@@ -43,6 +43,12 @@ Public Class CtrlWinClass : Implements ICloneable, IDisposable
     Public Enum GaugeTypeEnum
         Circular
         Linear
+        ' The displays' (027) names.
+        CircularGauge = Circular
+        Needle = Circular
+        LinearGauge = Linear
+        GaugeType_Linear = Linear
+        Bar = Linear
     End Enum
     Public Enum GaugeOrientationEnum
         Horizontal

@@ -329,6 +329,14 @@ Public Module LorneNex
         software = SetupCalibration
         ' The ASAP3 server opens the main calibration (table 1).
         Asap3 = MainCalibration
+        ' The displays' (027) names: a map or table calibration, the descriptor (learn) one, none
+        ' (undefined, a display), the exchange formats (custom).
+        CalibrationType_Map = MainCalibration
+        Table = MainCalibration
+        Descriptor = LearnCalibration
+        Undefined = NotACalibration
+        DISPLAY = NotACalibration
+        ExchangeFormats = CustomCalibration
     End Enum
 
 #End Region
@@ -804,6 +812,9 @@ Public Module LorneNex
         AGENT = ETHERNET_LINE_CODE
         CANBUSISOFD = ISO_CAN_FD_LINE_CODE
 
+        ' The displays' (027) names.
+        CAN = CAN_LINE_CODE
+        UDP = ETHERNET_LINE_CODE
     End Enum
 
     ' The RP1210 line is the CAN FD line code.
@@ -954,6 +965,45 @@ Public Module LorneNex
         ' The ASAP3 server's names: the static-table index and the factory name.
         StaticTableIndex = StaticTable
         Factory = FactoryNameInDb
+        ' The displays' (027) names: no address; an absolute (physical, ELF, memory) address; a
+        ' static-table entry; a variable found by its factory name; an address plus offset.
+        AddrNone = UnKnown
+        AbsoluteAddress = Direct
+        RealAddress = Direct
+        PhysicalAddress = Direct
+        MemoryAddress = Direct
+        ECTAddressPhysical = Direct
+        FullAddress = Direct
+        Fixed = Direct
+        ADDT_ADR = Direct
+        AddrSolverAbsElfV = Direct
+        ElfAddress = Direct
+        DatabaseAddress = Direct
+        Modbus = Direct
+        Web = Direct
+        iogeco = Direct
+        Momentary = Direct
+        FirmwareAddressMode = Direct
+        ECTAddressTable = StaticTable
+        StaticDescribedVariable = StaticTable
+        StringDescribedVariable = StaticTable
+        AddrSolverIndexedVar = StaticTable
+        StaticAddressMode = StaticTable
+        FactoryName = FactoryNameInDb
+        AddrFactoryVar = FactoryNameInDb
+        ADDT_FACTORY = FactoryNameInDb
+        ADDT_TAG = FactoryNameInDb
+        FactoryBlock = FactoryNameInDb
+        NominativeFactory = FactoryNameInDb
+        ECTAddressSymbolic = FactoryNameInDb
+        VariableName = FactoryNameInDb
+        VariableMode = FactoryNameInDb
+        RelativeFactoryAddress = FactoryNameInDb
+        DB_File = FactoryNameInDb
+        Iec61131OffsetAddress = CalibrationAddressAndOffset
+        Engineering_cost_Address = CalibrationAddressAndOffset
+        Dynamic_address_engdepend = CalibrationAddressAndOffset
+        VariabileDinamica = CalibrationAddressAndOffset
     End Enum
 
 #End Region
@@ -1189,6 +1239,22 @@ Public Module LorneNex
         PreloadedButNotLoadedAndNotRead = 1
         PreloadedAndLoadedButNotRead = 2
         PreloadedAndLoadedAndRead = 3
+        ' The displays' (027) names for the same stages of a table's data: none yet, the first
+        ' data awaited, data arriving (not yet stable), all data read and stable.
+        NotDefined = NotPreloaded
+        Unspecified = NotPreloaded
+        Not_Available = NotPreloaded
+        Waiting_First_Data = PreloadedButNotLoadedAndNotRead
+        Arrivato_inizio_Tabella = PreloadedButNotLoadedAndNotRead
+        In_Stabilization = PreloadedAndLoadedButNotRead
+        Unstable = PreloadedAndLoadedButNotRead
+        Updating_the_DSP_values = PreloadedAndLoadedButNotRead
+        Stabile = PreloadedAndLoadedAndRead
+        Stabilizzato = PreloadedAndLoadedAndRead
+        Stable = PreloadedAndLoadedAndRead
+        ValidStable = PreloadedAndLoadedAndRead
+        IsOK_and_Not_Updating_the_DSP_values = PreloadedAndLoadedAndRead
+        Has_all_data_is_OK_sent_by_remote = PreloadedAndLoadedAndRead
     End Enum
 
 
@@ -1247,6 +1313,15 @@ Public Module LorneNex
         CON_AD_OGNI_GIRO = MaxSpeed
         PER_PASSO = Custom
 
+        ' The displays' (027) names: every given period; and the
+        ' sampling kinds its controls offer besides (on an event, on change and periodically, on
+        ' every store while active, periodically with a manual trigger).
+        customspeed = Custom
+        Periodic = Custom
+        [Event] = 2
+        OnChangeAndPeriodic = 3
+        OnEveryStoreIfActive = 4
+        Configurable_period_with_impulsive_manual_activator = 5
     End Enum
 
 

@@ -290,7 +290,7 @@ namespace Nevron.Chart
     {
         public BoundsMode BoundsMode { get; set; }
         public bool Enable3D { get; set; }
-        public List<NSeries> Series { get; } = new List<NSeries>();
+        public NSeriesCollection Series { get; } = new NSeriesCollection();
         public NCartesianAxisCollection Axes { get; }
         /// <summary>The plot area: the bounds less padding and margins.</summary>
         public RectangleF PlotBounds { get; internal set; }

@@ -218,3 +218,19 @@ namespace Nevron.Chart.WinForm
         public NController Controller { get; } = new NController();
     }
 }
+
+namespace Nevron.Chart
+{
+    public enum SeriesType { Line, Area, Bar, Point, GridSurface }
+
+    /// <summary>The series of a chart; Add(SeriesType) makes a series of that kind.</summary>
+    public class NSeriesCollection : List<NSeries>
+    {
+        public NSeries Add(SeriesType type)
+        {
+            NSeries s = type == SeriesType.Area ? new NAreaSeries() : type == SeriesType.GridSurface ? (NSeries)new NGridSurfaceSeries() : new NLineSeries();
+            Add(s);
+            return s;
+        }
+    }
+}

@@ -8,10 +8,43 @@ Namespace AppState
         End Structure
 
         Public Structure Padding2
-            Public Left2 As Integer
-            Public Top2 As Integer
+            Public Left As Integer
+            Public Top As Integer
             Public Right As Integer
             Public Bottom As Integer
+            ' The same rectangle seen as the points where the mouse went down and up.
+            Public Property MOUSE_DOWN_X_px As Integer
+                Get
+                    Return Left
+                End Get
+                Set(value As Integer)
+                    Left = value
+                End Set
+            End Property
+            Public Property MOUSE_DOWN_Y_px As Integer
+                Get
+                    Return Top
+                End Get
+                Set(value As Integer)
+                    Top = value
+                End Set
+            End Property
+            Public Property MOUSE_UP_X_px As Integer
+                Get
+                    Return Right
+                End Get
+                Set(value As Integer)
+                    Right = value
+                End Set
+            End Property
+            Public Property MOUSE_UP_Y_px As Integer
+                Get
+                    Return Bottom
+                End Get
+                Set(value As Integer)
+                    Bottom = value
+                End Set
+            End Property
         End Structure
 
         ''' <summary>
@@ -209,7 +242,7 @@ Namespace AppState
         End Structure
 
         ''' <summary>
-        ''' BorderPen and FillBrush must be assigned before Draw is called with IsActive True; while
+        ''' BorderPen and FillBrush must be assigned before Draw is called with IsVisible True; while
         ''' inactive, Draw paints nothing and touches neither.
         ''' </summary>
         Public Class CellDrawInfo ' Indica il cursore di cattura del Trend
@@ -217,7 +250,7 @@ Namespace AppState
             Public Y As Integer
             Public Width As Integer
             Public Height As Integer
-            Public IsActive As Boolean = False ' Indica se il cursore è attivo 
+            Public IsVisible As Boolean = False ' Indica se il cursore è attivo 
             Public BorderPen As Pen
             Public FillBrush As Brush
 
@@ -227,7 +260,7 @@ Namespace AppState
             ''' bottom ones visible.
             ''' </summary>
             Public Sub Draw(ByVal Grf As Graphics)
-                If IsActive Then
+                If IsVisible Then
                     Grf.DrawRectangle(BorderPen, X, Y, Width, Height)
                     Grf.FillRectangle(FillBrush, X, Y, Width, Height)
                 End If

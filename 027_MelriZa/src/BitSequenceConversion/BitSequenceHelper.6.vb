@@ -239,7 +239,7 @@ Partial Friend Module BitSequenceHelper
                     For Each this_guiobj In guiindex_dict.Values
                         If this_guiobj.CtrlAggiornabile Then
                             Select Case this_guiobj.tipo
-                                Case LorneNex.LowClassTypeControlStatus.ARRAY_MATRIX
+                                Case MelriZa.CtrlTypeEnum.ARRAY_MATRIX
                                     Continue For
                             End Select
                             ' This match ignores case, but the flag set above used the name
@@ -298,8 +298,8 @@ Partial Friend Module BitSequenceHelper
         control.LatestReadTime = Environment.TickCount
         If Not success Then
             Select Case control.tipo
-                Case LorneNex.LowClassTypeControlStatus.POTENZIOMETRO
-                    If control.tipo = LorneNex.LowClassTypeControlStatus.POTENZIOMETRO Then
+                Case MelriZa.CtrlTypeEnum.POTENZIOMETRO
+                    If control.tipo = MelriZa.CtrlTypeEnum.POTENZIOMETRO Then
                         Dim potControl As MelriZa.Controllo_tipo_potenziometro = AppState.DisplayState.DisplayForms(control.windowindex).GetPotentiometerControl(control.MyKeyInCollection, foundPot)
                         If control.ComePotenziometroHaTabellaLaterale() Then
                             ' A potentiometer with a side table marks the table as not loaded, so
@@ -307,7 +307,7 @@ Partial Friend Module BitSequenceHelper
                             If potControl.TabellaCollegatacaricataCorrettamente Then potControl.TabellaCollegatacaricataCorrettamente = False
                         End If
                     End If
-                Case LorneNex.LowClassTypeControlStatus.ARRAY_CALIBRAZIONE, LorneNex.LowClassTypeControlStatus.ARRAY_CALIBRAZIONE_2D
+                Case MelriZa.CtrlTypeEnum.ARRAY_CALIBRAZIONE, MelriZa.CtrlTypeEnum.ARRAY_CALIBRAZIONE_2D
                     Dim arrayControl As MelriZa.Controllo_tipo_CalibrationArray = AppState.DisplayState.DisplayForms(control.windowindex).GetCalibrationArrayControl(control.MyKeyInCollection, foundArray)
                     ' A calibration array that was Stable is downgraded. Any other level is left
                     ' unchanged.
@@ -429,7 +429,7 @@ Partial Friend Module BitSequenceHelper
             If AppState.DisplayState.FormStates(i).Loaded Then
                 For Each this_guiobj As CtrlWinClass In AppState.DisplayState.ControlCache(i).Values
                     If this_guiobj.CtrlAggiornabile Then
-                        If this_guiobj.tipo = LorneNex.LowClassTypeControlStatus.POTENZIOMETRO Then
+                        If this_guiobj.tipo = MelriZa.CtrlTypeEnum.POTENZIOMETRO Then
                             ' Only slider IDs 0 to 6 are refreshed here.
                             If this_guiobj.PotSliderID < 7 Then
                                 Dim k As Integer = App.Devices.MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(this_guiobj, App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(this_guiobj.DbMisBasePuro_get).ElfOriented)

@@ -244,13 +244,13 @@ Partial Module CalibrationWindowLoader
 
                                     Dim Copertur() As String = {Contenuto}
                                     Select Case DisplayState.FormStates(d).CalibrationListType
-                                        Case LorneNex.TipiListaConfigurazione.ConfigurAzione_LISTA_CALIBRAZIONE
+                                        Case MelriZa.CtrlTypeEnum.ConfigurAzione_LISTA_CALIBRAZIONE
 
 
-                                        Case LorneNex.TipiListaConfigurazione.ConfigurAzione_LISTA_LINEARIZZAZIONE
+                                        Case MelriZa.CtrlTypeEnum.ConfigurAzione_LISTA_LINEARIZZAZIONE
 
 
-                                        Case LorneNex.TipiListaConfigurazione.ConfigurAzione_LISTA_TARATURA
+                                        Case MelriZa.CtrlTypeEnum.ConfigurAzione_LISTA_TARATURA
 
 
                                         ' The message box is shown only for list types other than
@@ -284,13 +284,13 @@ Partial Module CalibrationWindowLoader
 
                                     Dim Copertur() As String = {Contenuto}
                                     Select Case DisplayState.FormStates(d).CalibrationListType
-                                        Case LorneNex.TipiListaConfigurazione.ConfigurAzione_LISTA_CALIBRAZIONE
+                                        Case MelriZa.CtrlTypeEnum.ConfigurAzione_LISTA_CALIBRAZIONE
 
 
-                                        Case LorneNex.TipiListaConfigurazione.ConfigurAzione_LISTA_LINEARIZZAZIONE
+                                        Case MelriZa.CtrlTypeEnum.ConfigurAzione_LISTA_LINEARIZZAZIONE
 
 
-                                        Case LorneNex.TipiListaConfigurazione.ConfigurAzione_LISTA_TARATURA
+                                        Case MelriZa.CtrlTypeEnum.ConfigurAzione_LISTA_TARATURA
 
 
                                     End Select

@@ -78,7 +78,7 @@ Namespace ControlConfiguration
             MdiController.IsRemoteSessionOpen = False
 
             GallaNor.TimeModule.msPause(10)
-            BitSequenceHelper.StopCurrentJob()
+            BitSequenceHelper.WaitForPendingCheck()
 
             ' IsLocked marks a load in progress until uscita clears it.
             DisplayState.IsLocked = True  'indica caricamento in corso

@@ -244,8 +244,8 @@ Partial Module CalibrationWindowLoader
             Dim pen_lenght_period As Boolean = True
             Dim Show_Value As Boolean = False
 
-            Dim GaugeType As GaugeTypeEnum = Nothing
-            Dim GaugeOrientation As GaugeOrientationEnum = Nothing
+            Dim GaugeType As VallaLin.CtrlWinClass.GaugeTypeEnum = Nothing
+            Dim GaugeOrientation As VallaLin.CtrlWinClass.GaugeOrientationEnum = Nothing
             Dim Show_Simulated_Gauge As Boolean = True
             Dim Show_Labl_Vertical_Gauge As Boolean = True
             Dim Show_Labl_Horizontal_Gauge As Boolean = True

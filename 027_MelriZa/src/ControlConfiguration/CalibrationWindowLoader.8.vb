@@ -259,7 +259,7 @@ Partial Module CalibrationWindowLoader
 
             ' CloseFirstDockTab always closes Items(0) of the bar it is given, which is not
             ' necessarily this window's tab.
-            DisplayState.DisplayForms(indexDisp).add_StateChanged(AddressOf CalibrationWindowLoader.CloseFirstDockTab)
+            AddHandler DisplayState.DisplayForms(indexDisp).StateChanged, AddressOf CalibrationWindowLoader.CloseFirstDockTab
         End If
         Return True
 

@@ -27,7 +27,7 @@ Friend Module DeviceVersionUpdater
         ModoPrimaModalita = App.Devices.MdiController.IsRemoteSessionOpen
         App.Devices.MdiController.IsRemoteSessionOpen = False
 
-        BitSequenceConversion.BitSequenceHelper.Reset()
+        BitSequenceConversion.BitSequenceHelper.WaitForPendingCheck()
 
         Valore_di_ritorno = ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex
 

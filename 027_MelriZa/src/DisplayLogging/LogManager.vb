@@ -320,7 +320,7 @@ Module LogManager
             ' Afterwards the session is restored to its previous state, not forced open.
             Dim sessionOpen As Boolean = MdiController.IsRemoteSessionOpen
             MdiController.IsRemoteSessionOpen = False
-            BitSequenceHelper.WaitForCommunicationIdle()
+            BitSequenceHelper.WaitForPendingCheck()
             CloseGeneralLogForms()
 
             GeneralLog.Gestione_Log_End(0, UBound(DisplayState.FormStates), False, "", "")
@@ -378,7 +378,7 @@ Module LogManager
 
             Dim sessionOpen As Boolean = MdiController.IsRemoteSessionOpen
             MdiController.IsRemoteSessionOpen = False
-            BitSequenceHelper.WaitForCommunicationIdle()
+            BitSequenceHelper.WaitForPendingCheck()
             CloseFixedAreaLogForms()
 
             FixedAreaLog.Gestione_Log_End(0, UBound(DisplayState.FormStates), False, "", "")
@@ -418,7 +418,7 @@ Module LogManager
         If ManualLogActive = True Then
             Dim sessionOpen As Boolean = MdiController.IsRemoteSessionOpen
             MdiController.IsRemoteSessionOpen = False
-            BitSequenceHelper.WaitForCommunicationIdle()
+            BitSequenceHelper.WaitForPendingCheck()
             CloseManualLogForms()
             ManualLog.Gestione_Log_End(0, UBound(DisplayState.FormStates), False, "", "")
             ManualLog.Dispose()
@@ -501,7 +501,7 @@ Module LogManager
                 ' Communication is paused and drained first. One forced refresh pass then runs so
                 ' that the snapshot holds current values.
                 MdiController.IsRemoteSessionOpen = False
-                BitSequenceHelper.WaitForCommunicationIdle()
+                BitSequenceHelper.WaitForPendingCheck()
                 BitSequenceHelper.ForceRefresh = True
                 BitSequenceHelper.RunCommunicationTasks(DisplayState.IsTooltipShown)
                 BitSequenceHelper.ForceRefresh = False
@@ -528,7 +528,7 @@ Module LogManager
         If cnt > 0 Then
             If MdiController.IsRemoteSessionOpen = True Then
                 MdiController.IsRemoteSessionOpen = False
-                BitSequenceHelper.WaitForCommunicationIdle()
+                BitSequenceHelper.WaitForPendingCheck()
                 BitSequenceHelper.ForceRefresh = True
                 BitSequenceHelper.RunCommunicationTasks(DisplayState.IsTooltipShown)
                 BitSequenceHelper.ForceRefresh = False
@@ -636,7 +636,7 @@ Module LogManager
                                     ' This runs before BuildLogEntryIndex below, so any order set
                                     ' here is already in place when the index is built.
                                     CalibrationWindowLoader.RenumberControlOrder(CShort(displayIndex))
-                                    PrintLine(fileNum, MdiController.GetLocalizedText("frmInfoECU", "DISPLAY", Nothing) & " " & DisplayState.DisplayForms(displayIndex).GetDisplayTitle())
+                                    PrintLine(fileNum, MdiController.GetLocalizedText("frmInfoECU", "DISPLAY", Nothing) & " " & DisplayState.DisplayForms(displayIndex).Title)
 
                                 End If
                             End If
@@ -644,7 +644,7 @@ Module LogManager
                     End If
 
                 Case DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_CALIBRAZIONE
-                    PrintLine(fileNum, MdiController.GetLocalizedText("frmInfoECU", "CALIBRATION_DISPLAY", Nothing) & " " & DisplayState.DisplayForms(displayIndex).GetDisplayTitle())
+                    PrintLine(fileNum, MdiController.GetLocalizedText("frmInfoECU", "CALIBRATION_DISPLAY", Nothing) & " " & DisplayState.DisplayForms(displayIndex).Title)
             End Select
         Next
 
@@ -1273,7 +1273,7 @@ Module LogManager
         Dim trovatoDoppione As Boolean, iexclude As Integer, itemSel1 As CtrlWinClass, itemName2 As String,
             itemSel2 As CtrlWinClass
 
-        If BitSequenceHelper.RemoveDuplicateLogVariables Then
+        If BitSequenceHelper.bRemoveDuplicateChannelsFromRecording Then
 
             Do
 

@@ -127,7 +127,7 @@ Module EngineOnOffHelper
         Dim ParMode As Boolean = MdiController.IsRemoteSessionOpen
         REM normally I used the parameter
         MdiController.IsRemoteSessionOpen = False
-        BitSequenceHelper.RefreshMySharedMemory()
+        BitSequenceHelper.WaitForPendingCheck()
 
         Dim SendComm As New CtrlWinClass
         REM detect if common window control is on, in normal operation means that there is comunication

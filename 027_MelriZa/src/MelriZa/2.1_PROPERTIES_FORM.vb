@@ -51,7 +51,7 @@ Partial Public Class FrmProperties
                 ' If the active index is past the end of ScreenContents, NewTitle1 stays empty and
                 ' the caption is cleared.
                 If AppState.DisplayState.ScreenContents.Length > ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex() Then
-                    NewTitle1 = AppState.DisplayState.DisplayForms(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex()).GetWindowTitle() & ":  " & NewTitle
+                    NewTitle1 = AppState.DisplayState.DisplayForms(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex()).Title & ":  " & NewTitle
                 End If
             Else
                 Exit Sub

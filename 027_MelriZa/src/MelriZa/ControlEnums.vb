@@ -94,6 +94,15 @@ Public Enum CtrlTypeEnum As Short
     CTRL_TIPO_CALIBRAZIONE = 103
     CTRL_TIPO_CALIBRAZIONE_CURVA = 104
     CTRL_TIPO_CALIBRAZIONE_MAPPA = 105
+    ARRAY_CALIBRAZIONE = 104
+    ARRAY_CALIBRAZIONE_2D = 105
+    ARRAY_MATRIX = 105
+    ConfigurAzione_LISTA_CALIBRAZIONE = 103
+    ConfigurAzione_LISTA_LINEARIZZAZIONE = 104
+    ConfigurAzione_LISTA_TARATURA = 105
+    TIPO_MANOPOLA_CAMBIO = 6
+    TIPO_SLIDER_SINGOLO = 103
+    TIPO_SLIDER_DOPPIO = 104
 End Enum
 
 ''' <summary>How a control's value is shown (CtrlWinClass.RepresentationAndControlType).</summary>
@@ -104,6 +113,12 @@ Public Enum ECTBlockClass
     ENUM_HEX = 3
     STRING_BIN = 4
     STRING_ASCII = 5
+    RAPPRESENTAZIONE_SDECIMALE = DATA_INTEGER
+    RAPPRESENTAZIONE_AUTOMATICA = DATA_ANALOG
+    RAPPRESENTAZIONE_ESADECIMALE = DATA_HEX
+    RAPPRESENTAZIONE_ESADECIMALE_DISC = ENUM_HEX
+    RAPPRESENTAZIONE_BINARIA = STRING_BIN
+    RAPPRESENTAZIONE_STRINGA = STRING_ASCII
 End Enum
 
 ''' <summary>A command button: a number it writes with no feedback, or a string it writes and reads back.</summary>

@@ -269,7 +269,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                 nuovoMaxAss = CDbl(.Item("Var_MaxEdit"))
             End If
 
-            Call MinMaxIngCalcolato(ScaleBpC1, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), 0, CBool(Dr("Signed")), CByte(Dr("ELFVarType")) = 3, minCalc, maxCalc, binMin, binMax)
+            Call MinMaxIngCalcolato(ScaleBpC1, Dialogs.CommonHelpers.GetTypeByteLength(Dr), 0, CBool(Dr("Signed")), CByte(Dr("ELFVarType")) = 3, minCalc, maxCalc, binMin, binMax)
             ' The scaling can map the raw minimum above the raw maximum, so the two results are
             ' put in order before use.
             If minCalc < maxCalc Then
@@ -370,12 +370,12 @@ Partial Public Class Controllo_tipo_CalibrationArray
                             ' One-byte types read the default raw value into a Byte, and longer
                             ' types into a ULong. The value is then scaled with the byte length
                             ' and the sign of the variable.
-                            If CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
+                            If Dialogs.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
                                 k2 = ArrayContent.Vettore_default(0, 1, j)
-                                k = ScaleBpC1.BintoingDouble_X(k2, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                k = ScaleBpC1.BintoingDouble_X(k2, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                             Else
                                 k3 = ArrayContent.Vettore_default(0, 1, j)
-                                k = ScaleBpC1.BintoingDouble_X(k3, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                k = ScaleBpC1.BintoingDouble_X(k3, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                             End If
 
                             Dim DP As NDataPoint = New NDataPoint(i, k)
@@ -387,12 +387,12 @@ Partial Public Class Controllo_tipo_CalibrationArray
                         For j = r2 To GetColumnCount()
                             i = ParseCellNumber(GetHeaderText(0, j))
 
-                            If CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
+                            If Dialogs.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
                                 k2 = ArrayContent.Vettore_default(0, 1, j)
-                                k = ScaleBpC1.BintoingDouble_X(k2, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                k = ScaleBpC1.BintoingDouble_X(k2, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                             Else
                                 k3 = ArrayContent.Vettore_default(0, 1, j)
-                                k = ScaleBpC1.BintoingDouble_X(k3, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                k = ScaleBpC1.BintoingDouble_X(k3, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                             End If
 
                             Dim DP As NDataPoint = New NDataPoint(i, k)
@@ -481,12 +481,12 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
                                 i = ParseCellNumber(GetHeaderText(0, j))
 
-                                If CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
+                                If Dialogs.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
                                     k2 = ArrayContent.Vettore_default(0, s, j)
-                                    k = ScaleBpC1.BintoingDouble_X(k2, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                    k = ScaleBpC1.BintoingDouble_X(k2, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                                 Else
                                     k3 = ArrayContent.Vettore_default(0, s, j)
-                                    k = ScaleBpC1.BintoingDouble_X(k3, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                    k = ScaleBpC1.BintoingDouble_X(k3, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                                 End If
 
 
@@ -500,12 +500,12 @@ Partial Public Class Controllo_tipo_CalibrationArray
                             For j = r2 To GetColumnCount()
                                 i = ParseCellNumber(GetHeaderText(0, j))
 
-                                If CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
+                                If Dialogs.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
                                     k2 = ArrayContent.Vettore_default(0, s, j)
-                                    k = ScaleBpC1.BintoingDouble_X(k2, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                    k = ScaleBpC1.BintoingDouble_X(k2, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                                 Else
                                     k3 = ArrayContent.Vettore_default(0, s, j)
-                                    k = ScaleBpC1.BintoingDouble_X(k3, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                    k = ScaleBpC1.BintoingDouble_X(k3, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                                 End If
 
 
@@ -641,12 +641,12 @@ Partial Public Class Controllo_tipo_CalibrationArray
                             chartSeriesObject.UseXValues = True
                             For j = r4 To GetRowCount()
                                 i = ParseCellNumber(GetHeaderText(j, 0))
-                                If CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
+                                If Dialogs.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
                                     k2 = ArrayContent.Vettore_default(0, j, s)
-                                    k = ScaleBpC1.BintoingDouble_X(k2, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                    k = ScaleBpC1.BintoingDouble_X(k2, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                                 Else
                                     k3 = ArrayContent.Vettore_default(0, j, s)
-                                    k = ScaleBpC1.BintoingDouble_X(k3, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                    k = ScaleBpC1.BintoingDouble_X(k3, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                                 End If
                                 Dim DP As NDataPoint = New NDataPoint(i, k)
                                 chartSeriesObject.AddDataPoint(DP)
@@ -656,12 +656,12 @@ Partial Public Class Controllo_tipo_CalibrationArray
                             chartSeriesObject = ChartTemp.Series(1)
                             For j = r4 To GetRowCount()
                                 i = ParseCellNumber(GetHeaderText(j, 0))
-                                If CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
+                                If Dialogs.CommonHelpers.GetTypeByteLength(Dr) = 1 Then
                                     k2 = ArrayContent.Vettore_default(0, j, s)
-                                    k = ScaleBpC1.BintoingDouble_X(k2, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                    k = ScaleBpC1.BintoingDouble_X(k2, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                                 Else
                                     k3 = ArrayContent.Vettore_default(0, j, s)
-                                    k = ScaleBpC1.BintoingDouble_X(k3, CalibrationDataUtils.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
+                                    k = ScaleBpC1.BintoingDouble_X(k3, Dialogs.CommonHelpers.GetTypeByteLength(Dr), CBool(Dr("Signed")))
                                 End If
                                 Dim DP As NDataPoint = New NDataPoint(i, k)
                                 chartSeriesObject.StoreDataPoint(j - r4, DP)

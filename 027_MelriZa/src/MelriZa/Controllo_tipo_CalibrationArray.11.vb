@@ -135,7 +135,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         _isInitialized = False
         Dim temp_Vals_Changed_Flag = App.Devices.MdiController.IsRemoteSessionOpen
         App.Devices.MdiController.IsRemoteSessionOpen = False
-        BitSequenceConversion.BitSequenceHelper.nothing_selected()
+        BitSequenceConversion.BitSequenceHelper.WaitForPendingCheck()
         _isInitialized = CALIBRATIONARRAY_CARICA_TABELLA(My.Forms.frmMDI)
         App.Devices.MdiController.IsRemoteSessionOpen = temp_Vals_Changed_Flag
         Return _isInitialized

@@ -213,7 +213,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         ' end. The caller's value is kept even if it was already False.
         Dim ScrittureStatiche_OLD As Boolean = App.Devices.MdiController.IsRemoteSessionOpen
         App.Devices.MdiController.IsRemoteSessionOpen = False
-        BitSequenceConversion.BitSequenceHelper.Ferma_comunicazione_e_rilascio_risorse()
+        BitSequenceConversion.BitSequenceHelper.WaitForPendingCheck()
         ' This is a fixed 250 ms pause after communication is stopped and before the write is
         ' prepared.
         System.Threading.Thread.Sleep(250)

@@ -213,7 +213,7 @@ Partial Class Controllo_tipo_CalibrationArray
                     App.Devices.MdiController.IsRemoteSessionOpen = False
                     ' Applied after the flag is cleared, so the reads below run with the changed
                     ' reporting mode.
-                    BitSequenceConversion.BitSequenceHelper.ApplyErrorReportingMode()
+                    BitSequenceConversion.BitSequenceHelper.WaitForPendingCheck()
 
                     If BitSequenceConversion.BitSequenceHelper.ValidatePasswordAndOpenMapping(ArrayIndex, AppState.DisplayState.FormStates(ArrayIndex).Base.Devicename,
                                                                               AppState.DisplayState.FormStates(ArrayIndex).Base.CalibrationCategory, AppState.DisplayState.FormStates(ArrayIndex).Base.CalibrationDescriptorName,

@@ -84,7 +84,7 @@ Public Class Controllo_tipo_memorydump
 
     Public Property ControlLeft() As Single Implements MelriZa.IDisplayControl.ControlLeft
         Get
-            Return (AppState2.ScaleRules.ResolveScaledValue(lastleft, Me.Left) / SizeRatio)
+            Return (ControlConfiguration.CalibrationWindowLoader.SelectSecond(lastleft, Me.Left) / SizeRatio)
         End Get
         Set(ByVal Value As Single)
             ' Keeps the unrounded scaled value and rounds only the pixel value that is applied.
@@ -98,7 +98,7 @@ Public Class Controllo_tipo_memorydump
 
     Public Property ControlTop() As Single Implements MelriZa.IDisplayControl.ControlTop
         Get
-            Return (AppState2.ScaleRules.ResolveScaledValue(lasttop, Me.Top) / SizeRatio)
+            Return (ControlConfiguration.CalibrationWindowLoader.SelectSecond(lasttop, Me.Top) / SizeRatio)
         End Get
         Set(ByVal Value As Single)
             lasttop = Value * SizeRatio
@@ -108,7 +108,7 @@ Public Class Controllo_tipo_memorydump
 
     Public Property ControlWidth() As Single Implements MelriZa.IDisplayControl.ControlWidth
         Get
-            Return (AppState2.ScaleRules.ResolveScaledValue(lastwidth, Me.Width) / SizeRatio)
+            Return (ControlConfiguration.CalibrationWindowLoader.SelectSecond(lastwidth, Me.Width) / SizeRatio)
         End Get
         Set(ByVal Value As Single)
             lastwidth = Value * SizeRatio
@@ -118,7 +118,7 @@ Public Class Controllo_tipo_memorydump
 
     Public Property ControlHeight() As Single Implements MelriZa.IDisplayControl.ControlHeight
         Get
-            Return (AppState2.ScaleRules.ResolveScaledValue(lastheight, Me.Height) / SizeRatio)
+            Return (ControlConfiguration.CalibrationWindowLoader.SelectSecond(lastheight, Me.Height) / SizeRatio)
         End Get
         Set(ByVal Value As Single)
             lastheight = Value * SizeRatio
@@ -134,7 +134,7 @@ Public Class Controllo_tipo_memorydump
 
     Public Property MyMemoryDumpTitleHeight() As Single
         Get
-            Return AppState2.ScaleRules.ResolveScaledValue(last_MyMemorydumpTitleheight, Me.MyMemoryDumpTitle.Height) / SizeRatio
+            Return ControlConfiguration.CalibrationWindowLoader.SelectSecond(last_MyMemorydumpTitleheight, Me.MyMemoryDumpTitle.Height) / SizeRatio
         End Get
         Set(ByVal Value As Single)
             last_MyMemorydumpTitleheight = Value * SizeRatio
@@ -144,7 +144,7 @@ Public Class Controllo_tipo_memorydump
 
     Public Property MyLayoutRowStyles0Height() As Single
         Get
-            Return AppState2.ScaleRules.ResolveScaledValue(last_MyLayoutRowStyles0height, Me.MyLayout.RowStyles(0).Height) / SizeRatio
+            Return ControlConfiguration.CalibrationWindowLoader.SelectSecond(last_MyLayoutRowStyles0height, Me.MyLayout.RowStyles(0).Height) / SizeRatio
         End Get
         Set(ByVal Value As Single)
             last_MyLayoutRowStyles0height = Value * SizeRatio
@@ -154,8 +154,8 @@ Public Class Controllo_tipo_memorydump
 
     Public Sub MyTitleFont(ByVal FontParam As Drawing.Font)
         ' The font is scaled before the comparison, so an already matching font is not replaced.
-        FontHelpers.FontScaling.ScaleFontInPlace(FontParam, m_SizeRatio)
-        If Not FontHelpers.FontScaling.FontsMatch(Me.MyMemoryDumpTitle.Font, FontParam) Then Me.MyMemoryDumpTitle.Font = GallaNor.FontModule.FontCopy(FontParam)
+        Dialogs.CommonHelpers.ScaleFont(FontParam, m_SizeRatio)
+        If Not Dialogs.CommonHelpers.FontsEqual(Me.MyMemoryDumpTitle.Font, FontParam) Then Me.MyMemoryDumpTitle.Font = GallaNor.FontModule.FontCopy(FontParam)
     End Sub
 
     Public Property MyGridFont() As System.Drawing.Font
@@ -166,8 +166,8 @@ Public Class Controllo_tipo_memorydump
             Return f
         End Get
         Set(ByVal Value As System.Drawing.Font)
-            FontHelpers.FontScaling.ScaleFontInPlace(Value, m_SizeRatio)
-            If Not FontHelpers.FontScaling.FontsMatch(MyDump.Font, Value) Then
+            Dialogs.CommonHelpers.ScaleFont(Value, m_SizeRatio)
+            If Not Dialogs.CommonHelpers.FontsEqual(MyDump.Font, Value) Then
                 MyDump.Font = GallaNor.FontModule.FontCopy(Value)
                 ' RowTemplate only shapes rows added later. At ratio 1.5 they get 33 px.
                 MyDump.RowTemplate.Height = CInt(22 * SizeRatio)
@@ -181,8 +181,8 @@ Public Class Controllo_tipo_memorydump
             Return f
         End Get
         Set(ByVal Value As System.Drawing.Font)
-            FontHelpers.FontScaling.ScaleFontInPlace(Value, m_SizeRatio)
-            If Not FontHelpers.FontScaling.FontsMatch(Me.Font, Value) Then Me.Font = GallaNor.FontModule.FontCopy(Value)
+            Dialogs.CommonHelpers.ScaleFont(Value, m_SizeRatio)
+            If Not Dialogs.CommonHelpers.FontsEqual(Me.Font, Value) Then Me.Font = GallaNor.FontModule.FontCopy(Value)
         End Set
     End Property
 

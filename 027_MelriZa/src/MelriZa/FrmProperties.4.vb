@@ -566,14 +566,14 @@ Partial Public Class FrmProperties
             End Try
             ' Item 0 maps to Bar and item 1 maps to Needle, so the combo must keep that order.
             If [Type] = (CType(_gaugeGrid.Rows(0).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(0)).ToString Then
-              tipo = GaugeTypeEnum.Bar
+              tipo = VallaLin.CtrlWinClass.GaugeTypeEnum.Bar
             ElseIf [Type] = (CType(_gaugeGrid.Rows(0).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(1)).ToString Then
-              tipo = GaugeTypeEnum.Needle
+              tipo = VallaLin.CtrlWinClass.GaugeTypeEnum.Needle
             End If
 
 
             ' The row 1 setting is shown only for the Needle gauge type.
-            _gaugeGrid.Rows(1).Visible = (tipo = GaugeTypeEnum.Needle)
+            _gaugeGrid.Rows(1).Visible = (tipo = VallaLin.CtrlWinClass.GaugeTypeEnum.Needle)
 
             If DisplayWindowManager.CurrentWindow.GaugeType <> tipo Then
               DisplayWindowManager.CurrentWindow.GaugeType = tipo
@@ -595,9 +595,9 @@ Partial Public Class FrmProperties
             End Try
             ' Item 0 maps to horizontal and item 1 maps to vertical.
             If Ori = (CType(_gaugeGrid.Rows(1).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(0)).ToString Then
-              Oinit = GaugeOrientationEnum.Horizontal
+              Oinit = VallaLin.CtrlWinClass.GaugeOrientationEnum.Horizontal
             ElseIf Ori = (CType(_gaugeGrid.Rows(1).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(1)).ToString Then
-              Oinit = GaugeOrientationEnum.Vertical
+              Oinit = VallaLin.CtrlWinClass.GaugeOrientationEnum.Vertical
             End If
             If DisplayWindowManager.CurrentWindow.GaugeOrientation <> Oinit Then
               DisplayWindowManager.CurrentWindow.GaugeOrientation = Oinit

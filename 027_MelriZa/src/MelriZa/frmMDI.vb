@@ -166,7 +166,7 @@ Partial Public Class frmMDI
         If i > -1 Then
             ' Only windows of type MdiListItem receive keys here. Other tab types rely on normal
             ' key routing.
-            Select Case DisplayState.DisplayForms(i).TabType()
+            Select Case DisplayState.DisplayForms(i).GetChildKind()
                 Case CalibrationWindowLoader.WindowResult.MdiListItem
                     If My.Computer.Keyboard.CtrlKeyDown Then
                         key = key Or Keys.Control

@@ -808,7 +808,7 @@ Module StripChartHost
             ' restored only after ShowStripChart.
             Dim remoteSessionOpen As Boolean = App.Devices.MdiController.IsRemoteSessionOpen
             App.Devices.MdiController.IsRemoteSessionOpen = False
-            BitSequenceConversion.BitSequenceHelper.ClearFuzzyState()
+            BitSequenceConversion.BitSequenceHelper.WaitForPendingCheck()
             AppState.DisplayState.FormStates(Me.WindowID).Modifica_Abilitata = True
 
             ' IsDialogOpen is True only while the modal dialog runs; it then goes back to its
@@ -1222,7 +1222,7 @@ Module StripChartHost
 
             Dim remoteSessionOpen As Boolean = App.Devices.MdiController.IsRemoteSessionOpen
             App.Devices.MdiController.IsRemoteSessionOpen = False
-            BitSequenceConversion.BitSequenceHelper.ClearFuzzyState()
+            BitSequenceConversion.BitSequenceHelper.WaitForPendingCheck()
 
             ' This switches to multiple only from single track with more than one channel shown.
             ' In every other case, including a single channel, the result is single track.
@@ -1309,7 +1309,7 @@ Module StripChartHost
 
                 Dim remoteSessionOpen As Boolean = App.Devices.MdiController.IsRemoteSessionOpen
                 App.Devices.MdiController.IsRemoteSessionOpen = False
-                BitSequenceConversion.BitSequenceHelper.ClearFuzzyState()
+                BitSequenceConversion.BitSequenceHelper.WaitForPendingCheck()
 
                 ' The selection is read before Dispose below.
                 StripChartUpdater.StripChartRefresher.ChartRefreshInterval = CShort(Val(PopUp_interv.ListContainer_SelectedString(0)))

@@ -444,7 +444,7 @@ Module MainModule
                 DisplayState.PrintMode = DisplayState.CommunicationCommand.Null
                 PollingActive = False
                 MdiController.IsRemoteSessionOpen = False
-                BitSequenceHelper.PauseCommunication()
+                BitSequenceHelper.WaitForPendingCheck()
                 If Not MdiController.ServerNodes(0).Connected Then
                     BitSequenceHelper.ConnectToServer(MdiController.ServerNodes(0))
                     CalibrationWindowLoader.ShowSplashLogo(True)
@@ -473,7 +473,7 @@ Module MainModule
                 MdiController.MdiForm.Enabled = False
                 PollingActive = False
                 MdiController.IsRemoteSessionOpen = False
-                BitSequenceHelper.PauseCommunication()
+                BitSequenceHelper.WaitForPendingCheck()
                 If Not MdiController.ServerNodes(0).Connected Then
                     ' Up to 30 attempts one second apart, on the UI thread. Thread.Sleep pumps no
                     ' messages, so an unreachable server freezes the window for about 30 seconds
@@ -501,7 +501,7 @@ Module MainModule
             Case DisplayState.CommunicationCommand.DisconnectPause
                 DisplayState.PrintMode = DisplayState.CommunicationCommand.Null
                 MdiController.IsRemoteSessionOpen = False
-                BitSequenceHelper.PauseCommunication()
+                BitSequenceHelper.WaitForPendingCheck()
                 If MdiController.ServerNodes(0).Connected Then
                     BitSequenceHelper.CloseCommunication()
                     ' ForceRefresh is true only for this one RunCommunicationTasks call.
@@ -526,7 +526,7 @@ Module MainModule
                 DisplayState.PrintMode = DisplayState.CommunicationCommand.Null
                 'inizio Conect
                 MdiController.IsRemoteSessionOpen = False
-                BitSequenceHelper.PauseCommunication()
+                BitSequenceHelper.WaitForPendingCheck()
                 If MdiController.ServerNodes(0).Connected Then
                     BitSequenceHelper.CloseCommunication()
                     BitSequenceHelper.ForceRefresh = True
@@ -575,7 +575,7 @@ Module MainModule
             If DisplayState.IsOverlay Then
                 DisplayState.IsOverlay = False
                 MdiController.IsRemoteSessionOpen = False
-                BitSequenceHelper.PauseCommunication()
+                BitSequenceHelper.WaitForPendingCheck()
                 WindowMessageNotifier.ApplyCalibrationData(DisplayState.CalibrationData)
                 CalibrationWindowLoader.UpdateConnectionState()
                 MdiController.IsRemoteSessionOpen = True
@@ -594,7 +594,7 @@ Module MainModule
                     ' IsRemoteSessionOpen is false only while communication is paused for the
                     ' device refresh.
                     MdiController.IsRemoteSessionOpen = False
-                    BitSequenceHelper.PauseCommunication()
+                    BitSequenceHelper.WaitForPendingCheck()
                     CalibrationWindowLoader.RefreshDevices()
                     MdiController.IsRemoteSessionOpen = True
                 End If
@@ -609,7 +609,7 @@ Module MainModule
                         LogManager.RequestLogUpdate(True)
                     End If
                     MdiController.IsRemoteSessionOpen = False
-                    BitSequenceHelper.PauseCommunication()
+                    BitSequenceHelper.WaitForPendingCheck()
                     CalibrationWindowLoader.RefreshDevices()
                     MdiController.IsRemoteSessionOpen = True
                 End If
@@ -624,7 +624,7 @@ Module MainModule
                         LogManager.RequestLogUpdate(True)
                     End If
                     MdiController.IsRemoteSessionOpen = False
-                    BitSequenceHelper.PauseCommunication()
+                    BitSequenceHelper.WaitForPendingCheck()
                     CalibrationWindowLoader.RefreshDevices()
                     MdiController.IsRemoteSessionOpen = True
                 End If
@@ -633,7 +633,7 @@ Module MainModule
             ' and the tasks below never run.
             If DisplayState.IsTopMost Then
                 MdiController.IsRemoteSessionOpen = False
-                BitSequenceHelper.PauseCommunication()
+                BitSequenceHelper.WaitForPendingCheck()
                 MdiController.IsRemoteSessionOpen = True
             ElseIf MdiController.IsRemoteSessionOpen Then
                 ' Runs on every full pass while the session is open, passing the connected flag
@@ -886,10 +886,10 @@ EndRefresh:
         For j1 As Short = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(j1).Loaded Then
                 Dim mmk As Boolean = False
-                If Not DisplayState.DisplayForms(j1).GetWindowResult() = CalibrationWindowLoader.WindowResult.None Then
+                If Not DisplayState.DisplayForms(j1).GetChildKind() = CalibrationWindowLoader.WindowResult.None Then
                     mmk = Not DisplayState.DisplayForms(j1).IsDocked() Or Not DisplayState.FormStates(j1).RealChild
                 End If
-                If DisplayState.DisplayForms(j1).GetWindowResult() = CalibrationWindowLoader.WindowResult.None Or mmk Then
+                If DisplayState.DisplayForms(j1).GetChildKind() = CalibrationWindowLoader.WindowResult.None Or mmk Then
                     Dim fcea As New System.Windows.Forms.FormClosingEventArgs(CloseReason.ApplicationExitCall, False)
                     DisplayState.DisplayForms(j1).OnFormClosing(sender, fcea)
                     If fcea.Cancel Then
@@ -904,7 +904,7 @@ EndRefresh:
         ' Communication and logs are stopped only when no window refused to close.
         If cancel = True Then Exit Sub
         BitSequenceHelper.PollStopwatch.Stop()
-        BitSequenceHelper.PauseCommunication()
+        BitSequenceHelper.WaitForPendingCheck()
         LogManager.StopAllLogs()
         If GetFreezeRayStatus() Then
             Try
@@ -1301,7 +1301,7 @@ EndRefresh:
         Dim wasPolling As Boolean = PollingActive : PollingActive = False
         Dim timerWasEnabled As Boolean = RefreshTimer.Enabled : RefreshTimer.Enabled = False
         GallaNor.TimeModule.msPause(10)
-        BitSequenceHelper.PauseCommunication()
+        BitSequenceHelper.WaitForPendingCheck()
         If Not DisplayWorkspaceModule.IsRestoringWorkspace Then
             RefreshPageLayout()
             For j1% = 0 To UBound(DisplayState.FormStates)
@@ -1544,7 +1544,7 @@ EndRefresh:
         Dim wasPolling As Boolean = PollingActive : PollingActive = False
         Dim timerWasEnabled As Boolean = RefreshTimer.Enabled : RefreshTimer.Enabled = False
         GallaNor.TimeModule.msPause(10)
-        BitSequenceHelper.PauseCommunication()
+        BitSequenceHelper.WaitForPendingCheck()
         For j1% = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(j1).Loaded Then
                 If Not DisplayState.DisplayForms(j1).Subtitle = "" Then

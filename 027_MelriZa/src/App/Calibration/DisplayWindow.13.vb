@@ -289,7 +289,7 @@ Namespace App.Calibration
                 controlType = item.tipo
                 Select Case controlType
 
-                    Case VallaLin.TIPO_CONTROLLO_WINFORM.TIPO_SLIDER_SINGOLO, VallaLin.TIPO_CONTROLLO_WINFORM.TIPO_SLIDER_DOPPIO
+                    Case MelriZa.CtrlTypeEnum.TIPO_SLIDER_SINGOLO, MelriZa.CtrlTypeEnum.TIPO_SLIDER_DOPPIO
 
                         Dim availableHeight As Integer = GetAvailableHeight()
                         If b.Height <> availableHeight Then b.Height = availableHeight
@@ -346,7 +346,7 @@ Namespace App.Calibration
                         controlType = item.tipo
                         Select Case controlType
 
-                            Case VallaLin.TIPO_CONTROLLO_WINFORM.TIPO_SLIDER_SINGOLO, VallaLin.TIPO_CONTROLLO_WINFORM.TIPO_SLIDER_DOPPIO
+                            Case MelriZa.CtrlTypeEnum.TIPO_SLIDER_SINGOLO, MelriZa.CtrlTypeEnum.TIPO_SLIDER_DOPPIO
 
                                 sliderCtrl = New Control
                                 Call TryGetControl(item.MyKeyInCollection, found, sliderCtrl)
@@ -575,7 +575,7 @@ Namespace App.Calibration
                         If a.OrdineScritturaPerLogStoreEChart = order Then
 
                             Select Case a.tipo
-                                Case VallaLin.TIPO_CONTROLLO_WINFORM.TIPO_MANOPOLA_CAMBIO
+                                Case MelriZa.CtrlTypeEnum.TIPO_MANOPOLA_CAMBIO
                                     Call AppState.DisplayState.DisplayForms(WindowIndex).HandleControlClick(a, True)
                                     Exit Sub
                             End Select

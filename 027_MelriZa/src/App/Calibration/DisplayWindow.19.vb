@@ -183,7 +183,7 @@ Namespace App.Calibration
                 AddHandler editBox.KeyUp, AddressOf OnEditorKeyDown
                 AddHandler editBox.TextChanged, AddressOf OnEditorLeave
 
-                AddHandler editBox.MouseWheel, AddressOf OnEditorMouseWheel
+                AddHandler editBox.MouseWheel, AddressOf OnMouseWheel
 
                 AddHandler editBox.MouseDown, AddressOf OnEditorMouseDown
 

@@ -17,7 +17,7 @@ Namespace App.Calibration
 
 				' Hex and SDECIMALE share this branch and both display "0x" followed by the
 				' interpreted hex digits.
-				Case VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_ESADECIMALE, VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_SDECIMALE
+				Case MelriZa.ECTBlockClass.RAPPRESENTAZIONE_ESADECIMALE, MelriZa.ECTBlockClass.RAPPRESENTAZIONE_SDECIMALE
 					'Esadecimale
 					st = "0x" & bClassObj.DatoHex_Interpretato
 
@@ -32,7 +32,7 @@ Namespace App.Calibration
 						bClassObj.Dato_ING_Scaled = 0
 					End Try
 
-				Case VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_BINARIA
+				Case MelriZa.ECTBlockClass.RAPPRESENTAZIONE_BINARIA
 					st = BIN_FROM_HEX(bClassObj.DatoHex_Interpretato)
 					'Questo dato dovra' poi essere scritto in una variabile di tipo DOUBLE
 					Try
@@ -43,7 +43,7 @@ Namespace App.Calibration
 						bClassObj.Dato_ING_Scaled = 0
 					End Try
 
-				Case VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_STRINGA
+				Case MelriZa.ECTBlockClass.RAPPRESENTAZIONE_STRINGA
 					' The string length follows CustomSize for the current tooltip state, not the
 					' stored variable size.
 					st = STRING_FROM_HEX(bClassObj.DatoHex_Interpretato, bClassObj.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown))
@@ -134,15 +134,15 @@ Namespace App.Calibration
 			' their mode is automatic or hex. Any other mode is kept.
 			If bClassObj.Rappresentabile = False Then
 				' STRUTTURA COMPLESSA
-				If rappresentazione_lavoro = VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_AUTOMATICA OrElse rappresentazione_lavoro = VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_ESADECIMALE_DISC OrElse rappresentazione_lavoro = VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_ESADECIMALE Then
-					rappresentazione_lavoro = VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_STRINGA
+				If rappresentazione_lavoro = MelriZa.ECTBlockClass.RAPPRESENTAZIONE_AUTOMATICA OrElse rappresentazione_lavoro = MelriZa.ECTBlockClass.RAPPRESENTAZIONE_ESADECIMALE_DISC OrElse rappresentazione_lavoro = MelriZa.ECTBlockClass.RAPPRESENTAZIONE_ESADECIMALE Then
+					rappresentazione_lavoro = MelriZa.ECTBlockClass.RAPPRESENTAZIONE_STRINGA
 				End If
 			End If
 			' From here on this matches FormatValue, so any change to the scaling or formatting
 			' must be made in both places.
 			Select Case rappresentazione_lavoro
 
-				Case VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_ESADECIMALE, VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_SDECIMALE
+				Case MelriZa.ECTBlockClass.RAPPRESENTAZIONE_ESADECIMALE, MelriZa.ECTBlockClass.RAPPRESENTAZIONE_SDECIMALE
 					'Esadecimale
 					st = "0x" & bClassObj.DatoHex_Interpretato
 
@@ -155,7 +155,7 @@ Namespace App.Calibration
 						bClassObj.Dato_ING_Scaled = 0
 					End Try
 
-				Case VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_BINARIA
+				Case MelriZa.ECTBlockClass.RAPPRESENTAZIONE_BINARIA
 					st = BIN_FROM_HEX(bClassObj.DatoHex_Interpretato)
 					'Questo dato dovra' poi essere scritto in una variabile di tipo DOUBLE
 					Try
@@ -166,7 +166,7 @@ Namespace App.Calibration
 						bClassObj.Dato_ING_Scaled = 0
 					End Try
 
-				Case VallaLin.COSTANTI_RAPPRESENTAZIONE.RAPPRESENTAZIONE_STRINGA
+				Case MelriZa.ECTBlockClass.RAPPRESENTAZIONE_STRINGA
 					st = STRING_FROM_HEX(bClassObj.DatoHex_Interpretato, bClassObj.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown))
 				Case Else
 

@@ -58,7 +58,7 @@ Partial Friend Class DisplayWindow
         ' this point must reach that restore.
         Dim oldSpontaneousModbusMessageModesValue As Boolean = MdiController.IsRemoteSessionOpen
         MdiController.IsRemoteSessionOpen = False
-        BitSequenceHelper.CancelPendingCommand()
+        BitSequenceHelper.WaitForPendingCheck()
 
         Dim ReadOnlyFlag As Boolean
         Dim selectedAddress As ULong
@@ -189,7 +189,7 @@ Partial Friend Class DisplayWindow
         Dim oldSpontaneousModbusMessageModesValue As Boolean = MdiController.IsRemoteSessionOpen
         MdiController.IsRemoteSessionOpen = False
         ' The pending command is cancelled even when the read-only check then aborts.
-        BitSequenceHelper.CancelPendingCommand()
+        BitSequenceHelper.WaitForPendingCheck()
         If DisplayState.FormStates(CWC.windowindex).Sottomodalita_comunicazione = DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_CALIBRAZIONE Then
             If DisplayState.FormStates(CWC.windowindex).Base.ReadOnlyFlag Then
                 ' This jump comes before SCO_EnWren, so no write enable is left switched on.

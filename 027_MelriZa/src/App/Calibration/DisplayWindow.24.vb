@@ -64,7 +64,7 @@ Partial Friend Class DisplayWindow
             MdiController.MdiForm.Enabled = False
             MainModule.PollingActive = False
             MdiController.IsRemoteSessionOpen = False
-            BitSequenceHelper.ShowScanDevices()
+            BitSequenceHelper.WaitForPendingCheck()
 
             Dim lBuffer(0) As String
             lBuffer(0) = MyLabel.ToolTipText

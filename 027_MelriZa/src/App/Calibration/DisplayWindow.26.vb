@@ -416,7 +416,7 @@ Namespace App.Calibration
 
             Call msPause(10)
 
-            BitSequenceHelper.ResetSequence()
+            BitSequenceHelper.WaitForPendingCheck()
 
             CalibrationWindowLoader.IsVisible = LogManager.CountLogDisplays(0) > 0
             CalibrationWindowLoader.IsLocked = LogManager.CountLogDisplays(1) > 0

@@ -228,7 +228,7 @@ Namespace App.Calibration
                     RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).Click, AddressOf OnItemActivated
                     RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).FormClosing, AddressOf OnFormClosing
                     RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).Activated, AddressOf OnDisplayItemClick
-                    RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).Deactivate, AddressOf OnFormDeactivate
+                    RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).Deactivate, AddressOf HandleDeactivate
                 Else
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).KeyUp, AddressOf HandleKeyUp
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).KeyDown, AddressOf HandleKeyDown
@@ -237,7 +237,7 @@ Namespace App.Calibration
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).Click, AddressOf OnItemActivated
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).FormClosing, AddressOf OnFormClosing
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).Activated, AddressOf OnDisplayItemClick
-                    RemoveHandler DirectCast(ChildForm, ChildForm_METRO).Deactivate, AddressOf OnFormDeactivate
+                    RemoveHandler DirectCast(ChildForm, ChildForm_METRO).Deactivate, AddressOf HandleDeactivate
                 End If
             Else
                 RemoveHandler ContentPanel.DoubleClick, AddressOf OnAutoRefreshTick

@@ -171,7 +171,7 @@ Partial Class DisplayWindow
                         .AllowUserChange = ctrlKey.Gauge_AllowUserChange
                         .GaugeOrientation = ctrlKey.GaugeOrientation
 
-                        AddHandler .MouseDown, AddressOf OnGaugeBodyMouseDown
+                        AddHandler .MouseDown, AddressOf OnGaugeControlMouseDown
                         AddHandler .MyGauge_MouseDown_Event, AddressOf OnGaugeControlMouseDown
                         AddHandler .DoubleClick, AddressOf HandleCommandClick
                         AddHandler .MyGauge_DoubleClick_Event, AddressOf OnGaugeDoubleClick
@@ -190,7 +190,7 @@ Partial Class DisplayWindow
                         .ControlTop = CInt(ctrlKey.ControlUnzoomedYPosition / MdiController.DefaultColumnCount)
                         .AllowUserChange = ctrlKey.Gauge_AllowUserChange
 
-                        AddHandler .MouseDown, AddressOf OnGaugeBodyMouseDown
+                        AddHandler .MouseDown, AddressOf OnGaugeControlMouseDown
                         AddHandler .MyGauge_MouseDown_Event, AddressOf OnGaugeControlMouseDown
                         AddHandler .DoubleClick, AddressOf HandleCommandClick
                         AddHandler .MyGauge_DoubleClick_Event, AddressOf OnGaugeDoubleClick

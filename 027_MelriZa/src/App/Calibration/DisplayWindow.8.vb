@@ -252,7 +252,7 @@ Partial Friend Class DisplayWindow
         Dim convalidationRequired As Boolean = False
         Dim oControl As System.Windows.Forms.Control = GetPlainControl(oFieldData.MyKeyInCollection, convalidationRequired)
 
-        If TypeOf (oControl) Is Controllo_tipo_CircularGauge And oFieldData.GaugeType = GaugeTypeEnum.LinearGauge Then 'solo gauge circolare -linear
+        If TypeOf (oControl) Is Controllo_tipo_CircularGauge And oFieldData.GaugeType = VallaLin.CtrlWinClass.GaugeTypeEnum.LinearGauge Then 'solo gauge circolare -linear
 
             'recuperiamo index del gauge circolare da dismettere
             Dim indice As Integer = ContentPanel.Controls.IndexOf(oControl)
@@ -292,11 +292,11 @@ Partial Friend Class DisplayWindow
             End If
 
             'Aggiungiamo evenhandler al mouse down del controllo
-            AddHandler MyGauge.MouseDown, AddressOf MyGauge_MouseDown
+            AddHandler MyGauge.MouseDown, AddressOf OnGaugeMouseDown
             'aggiungiamo l'evento tramite cui gestire il pushbuttons
             AddHandler MyGauge.MyGauge_MouseDown_Event, AddressOf OnGaugeControlMouseDown
             AddHandler MyGauge.DoubleClick, AddressOf HandleCommandClick
-            AddHandler MyGauge.MyGauge_DoubleClick_Event, AddressOf MyCircularGauge_DoubleClick_Event
+            AddHandler MyGauge.MyGauge_DoubleClick_Event, AddressOf OnGaugeDoubleClick
             AddHandler MyGauge.MyGauge_PointerChanged_Event, AddressOf OnPointerChanged
             MyGauge.Visible = True 'si rende visibile
 
@@ -312,7 +312,7 @@ Partial Friend Class DisplayWindow
             ' below apply to it and not to the removed one.
             oControl = MyGauge
 
-        ElseIf TypeOf (oControl) Is Controllo_tipo_LinearGauge And oFieldData.GaugeType = GaugeTypeEnum.CircularGauge Then 'solo gauge lineare - circular
+        ElseIf TypeOf (oControl) Is Controllo_tipo_LinearGauge And oFieldData.GaugeType = VallaLin.CtrlWinClass.GaugeTypeEnum.CircularGauge Then 'solo gauge lineare - circular
 
             'recuperiamo index del gauge lineare da dismettere
             Dim indice As Integer = ContentPanel.Controls.IndexOf(oControl)
@@ -344,12 +344,12 @@ Partial Friend Class DisplayWindow
             End If
 
             'Aggiungiamo evenhandler al mouse down del controllo
-            AddHandler miCircularGauge.MouseDown, AddressOf MyGauge_MouseDown
+            AddHandler miCircularGauge.MouseDown, AddressOf OnGaugeMouseDown
             'aggiungiamo l'evento tramite cui gestire il pushbuttons
             AddHandler miCircularGauge.MyGauge_MouseDown_Event, AddressOf OnGaugeControlMouseDown
 
             AddHandler miCircularGauge.DoubleClick, AddressOf HandleCommandClick
-            AddHandler miCircularGauge.MyGauge_DoubleClick_Event, AddressOf MyCircularGauge_DoubleClick_Event
+            AddHandler miCircularGauge.MyGauge_DoubleClick_Event, AddressOf OnGaugeDoubleClick
             AddHandler miCircularGauge.MyGauge_PointerChanged_Event, AddressOf OnPointerChanged
             miCircularGauge.Visible = True 'si rende visibile
 
@@ -379,7 +379,7 @@ Partial Friend Class DisplayWindow
             SetControlSize(oFieldData, oFieldData.LedOrGaugeOrCustomControlSize)
 
             DirectCast(oControl, ControlTypes.IGaugeControl).AllowUserChange = oFieldData.Gauge_AllowUserChange
-            If oFieldData.GaugeType = GaugeTypeEnum.LinearGauge Then
+            If oFieldData.GaugeType = VallaLin.CtrlWinClass.GaugeTypeEnum.LinearGauge Then
                 If DirectCast(oControl, ControlTypes.IGaugeControl).GaugeOrientation <> oFieldData.GaugeOrientation Then DirectCast(oControl, ControlTypes.IGaugeControl).GaugeOrientation = oFieldData.GaugeOrientation
             End If
 
@@ -394,8 +394,8 @@ Partial Friend Class DisplayWindow
             Dim imposedWidth As Single = 0
             Dim imposedHeight As Single = 0
 
-            If oFieldData.GaugeType = GaugeTypeEnum.LinearGauge Then
-                If oFieldData.GaugeOrientation = GaugeOrientationEnum.Horizontal Then
+            If oFieldData.GaugeType = VallaLin.CtrlWinClass.GaugeTypeEnum.LinearGauge Then
+                If oFieldData.GaugeOrientation = VallaLin.CtrlWinClass.GaugeOrientationEnum.Horizontal Then
                     ' In real-time charts a horizontal linear gauge gets one third of the size as
                     ' imposedWidth. A size of 90 gives 30, and CInt rounds halves to even.
                     imposedWidth = CInt(desideredControlHeight / 3)
@@ -421,8 +421,8 @@ Partial Friend Class DisplayWindow
             DirectCast(oControl, ControlTypes.IGaugeControl).MyGauge_Left = ControlCompleteWidth - oFieldData.LedOrGaugeOrCustomControlSize
         Else
             'Rideminsiono il campo sulla base della lunghezza della label da visualizzare
-            If oFieldData.GaugeType = GaugeTypeEnum.LinearGauge Then
-                If oFieldData.GaugeOrientation = GaugeOrientationEnum.Horizontal Then
+            If oFieldData.GaugeType = VallaLin.CtrlWinClass.GaugeTypeEnum.LinearGauge Then
+                If oFieldData.GaugeOrientation = VallaLin.CtrlWinClass.GaugeOrientationEnum.Horizontal Then
                     DirectCast(oControl, IDisplayControl).ControlWidth = oFieldData.LedOrGaugeOrCustomControlSize
                     ' Outside real-time charts a horizontal linear gauge is full size wide and one
                     ' third as tall. A size of 100 gives 100 by 33.
@@ -443,7 +443,7 @@ Partial Friend Class DisplayWindow
 
         ' For a linear gauge the orientation is set again after resizing, whichever branch ran
         ' above.
-        If oFieldData.GaugeType = GaugeTypeEnum.LinearGauge Then
+        If oFieldData.GaugeType = VallaLin.CtrlWinClass.GaugeTypeEnum.LinearGauge Then
             DirectCast(oControl, ControlTypes.IGaugeControl).GaugeOrientation = oFieldData.GaugeOrientation
         End If
 

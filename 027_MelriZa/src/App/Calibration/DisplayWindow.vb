@@ -96,24 +96,24 @@ Partial Friend Class DisplayWindow
 
         'i seguenti due listeners intercettano in modo certo attivazione e disattivazione della form stabilendo se intercettare PAGE UP/DOWN
         AddHandler DirectCast(ChildForm, ChildForm_METRO).Activated, AddressOf OnDisplayItemClick
-        AddHandler DirectCast(ChildForm, ChildForm_METRO).Deactivate, AddressOf OnDeactivate
+        AddHandler DirectCast(ChildForm, ChildForm_METRO).Deactivate, AddressOf HandleDeactivate
 
         AddHandler DirectCast(ChildForm, ChildForm_METRO).KeyUp, AddressOf HandleKeyUp
-        AddHandler DirectCast(ChildForm, ChildForm_METRO).KeyDown, AddressOf Form_KeyDownZoomForm
+        AddHandler DirectCast(ChildForm, ChildForm_METRO).KeyDown, AddressOf HandleKeyDown
 
         AddHandler ContentPanel.DoubleClick, AddressOf OnAutoRefreshTick
         AddHandler ContentPanel.Paint, AddressOf OnPaintStripChart
         AddHandler ContentPanel.MouseDown, AddressOf OnMouseDown
         AddHandler ContentPanel.MouseUp, AddressOf OnMouseUp
         AddHandler ContentPanel.MouseMove, AddressOf HandleMouseDown
-        AddHandler ContentPanel.MouseWheel, AddressOf Pic_ScreenContent_MouseWheel
+        AddHandler ContentPanel.MouseWheel, AddressOf OnMouseWheel
 
         ' Key handlers are attached to the form, to the Pre events and to the normal key events,
         ' so they can be reached from several sources.
-        AddHandler ContentPanel.KeyDownPre, AddressOf Form_KeyDownZoomForm
+        AddHandler ContentPanel.KeyDownPre, AddressOf HandleKeyDown
         AddHandler ContentPanel.KeyUpPre, AddressOf HandleKeyUp
 
-        AddHandler ContentPanel.KeyDown, AddressOf Form_KeyDownZoomForm
+        AddHandler ContentPanel.KeyDown, AddressOf HandleKeyDown
         AddHandler ContentPanel.KeyUp, AddressOf HandleKeyUp
 
         AddHandler ContentPanel.MouseHover, AddressOf HandleShown
@@ -151,10 +151,10 @@ Partial Friend Class DisplayWindow
 
         'i seguenti due listeners intercettano in modo certo attivazione e disattivazione della form stabilendo se intercettare PAGE UP/DOWN
         AddHandler DirectCast(ChildForm, ChildForm_NATIVE).Activated, AddressOf OnDisplayItemClick
-        AddHandler DirectCast(ChildForm, ChildForm_NATIVE).Deactivate, AddressOf OnDeactivate
+        AddHandler DirectCast(ChildForm, ChildForm_NATIVE).Deactivate, AddressOf HandleDeactivate
 
         AddHandler DirectCast(ChildForm, ChildForm_NATIVE).KeyUp, AddressOf HandleKeyUp
-        AddHandler DirectCast(ChildForm, ChildForm_NATIVE).KeyDown, AddressOf Form_KeyDownZoomForm
+        AddHandler DirectCast(ChildForm, ChildForm_NATIVE).KeyDown, AddressOf HandleKeyDown
 
 
         AddHandler ContentPanel.DoubleClick, AddressOf OnAutoRefreshTick
@@ -162,12 +162,12 @@ Partial Friend Class DisplayWindow
         AddHandler ContentPanel.MouseDown, AddressOf OnMouseDown
         AddHandler ContentPanel.MouseUp, AddressOf OnMouseUp
         AddHandler ContentPanel.MouseMove, AddressOf HandleMouseDown
-        AddHandler ContentPanel.MouseWheel, AddressOf Pic_ScreenContent_MouseWheel
+        AddHandler ContentPanel.MouseWheel, AddressOf OnMouseWheel
 
-        AddHandler ContentPanel.KeyDownPre, AddressOf Form_KeyDownZoomForm
+        AddHandler ContentPanel.KeyDownPre, AddressOf HandleKeyDown
         AddHandler ContentPanel.KeyUpPre, AddressOf HandleKeyUp
 
-        AddHandler ContentPanel.KeyDown, AddressOf Form_KeyDownZoomForm
+        AddHandler ContentPanel.KeyDown, AddressOf HandleKeyDown
         AddHandler ContentPanel.KeyUp, AddressOf HandleKeyUp
 
         AddHandler ContentPanel.MouseHover, AddressOf HandleShown
@@ -205,12 +205,12 @@ Partial Friend Class DisplayWindow
         AddHandler ContentPanel.MouseDown, AddressOf OnMouseDown
         AddHandler ContentPanel.MouseUp, AddressOf OnMouseUp
         AddHandler ContentPanel.MouseMove, AddressOf HandleMouseDown
-        AddHandler ContentPanel.MouseWheel, AddressOf Pic_ScreenContent_MouseWheel
+        AddHandler ContentPanel.MouseWheel, AddressOf OnMouseWheel
 
-        AddHandler ContentPanel.KeyDownPre, AddressOf Form_KeyDownZoomForm
+        AddHandler ContentPanel.KeyDownPre, AddressOf HandleKeyDown
         AddHandler ContentPanel.KeyUpPre, AddressOf HandleKeyUp
 
-        AddHandler ContentPanel.KeyDown, AddressOf Form_KeyDownZoomForm
+        AddHandler ContentPanel.KeyDown, AddressOf HandleKeyDown
         AddHandler ContentPanel.KeyUp, AddressOf HandleKeyUp
 
         AddHandler ContentPanel.MouseHover, AddressOf HandleShown
