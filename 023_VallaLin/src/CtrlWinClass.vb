@@ -50,6 +50,12 @@ Public Class CtrlWinClass : Implements ICloneable, IDisposable
         GaugeType_Linear = Linear
         Bar = Linear
     End Enum
+    ''' <summary>How often a control is read: never, as fast as possible, every given period.</summary>
+    Public Enum SamplingTypeEnum As Integer
+        DISABLED = -1
+        MAXSPEED = 0
+        TIMED = 1
+    End Enum
     Public Enum GaugeOrientationEnum
         Horizontal
         Vertical

@@ -65,6 +65,8 @@ Public Class MyVarAddressAndSize
         End Property
 
         ''' <summary>True when the source names no variable, so there is nothing to read.</summary>
+        ''' <summary>For a calibration variable, its byte offset in the calibration table.</summary>
+        Public CalibrationOffset As Long
         Public Function Illeggibile() As Boolean
             Return Type = AddressType.UnKnown
         End Function
@@ -104,6 +106,18 @@ Public Class MyVarAddressAndSize
         End If
     End Sub
 
+    ''' <summary>The address found for on-line (True) or off-line use is valid.</summary>
+    Public Function AddressIsOk(ByVal online As Boolean) As Boolean
+        Return VarSource.FullAddressProperty(online).IsOK
+    End Function
+    ''' <summary>
+    ''' The displays' (027) name of RicalcolaIndirizzoASize (the representation and the extra
+    ''' argument they pass change nothing in the search); True when an address was found.
+    ''' </summary>
+    Public Function CalcolaIndirizzoASize(ByVal comm As SyneBex, ByVal DeviceName As String, ByVal online As Boolean, ByVal representation As Integer, ByVal extra As Integer) As Boolean
+        RicalcolaIndirizzoASize(comm, DeviceName, online)
+        Return AddressIsOk(online)
+    End Function
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim copy As MyVarAddressAndSize = DirectCast(MemberwiseClone(), MyVarAddressAndSize)
         copy.VarSource = DirectCast(VarSource.Clone, VariableSource)

@@ -100,7 +100,7 @@ Partial Module DisplayState
 
     ' Colours
     Public CellBackColor As Color = Color.White
-    Public TitleForeColor As Color = Color.Black
+    Public TitleForeColor As Integer = 0
     Public DefaultMeasureForeColor As Integer
 End Module
 End Namespace

@@ -144,7 +144,7 @@ Module WindowMessageNotifier
                                                         If New String(DisplayState.FormStates(formIndex).CalibrazionePassaggio.ECTObjectGUID).Trim() <> objectGuid Then
                                                             Dim startAddress As UInteger
 
-                                                            elementRow = DisplayState.FormStates(formIndex).CalibrationArrayElementValuesDataRow()
+                                                            elementRow = DisplayState.FormStates(formIndex).CalibrationArrayElementValuesDataRow
                                                             Dim tableStart As ULong
                                                             Dim offsetText As String
                                                             tableStart = DisplayState.FormStates(formIndex).Base.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue()
@@ -200,7 +200,7 @@ Module WindowMessageNotifier
                                                         ' and 105.
                                                         If New String(ctrl.CalibrazionePassaggio.ECTObjectGUID).Trim() <> objectGuid Then
 
-                                                            elementRow = DisplayState.FormStates(formIndex).CalibrationArrayElementValuesDataRow()
+                                                            elementRow = DisplayState.FormStates(formIndex).CalibrationArrayElementValuesDataRow
                                                             Dim addressStart As ULong
                                                             Dim startAddress As ULong
                                                             Dim endAddress As ULong

@@ -475,7 +475,7 @@ fine:
         ' Short.MaxValue windows. FormStates and DisplayForms share the same index.
         For i = 0 To CType(UBound(DisplayState.FormStates), Short)
             If DisplayState.FormStates(i).Loaded Then
-                DisplayState.DisplayForms(i).RefreshControls(False)
+                DisplayState.DisplayForms(i).RefreshControls(False, False)
             End If
         Next
     End Sub

@@ -96,7 +96,7 @@ Partial Module CalibrationWindowLoader
             Next
             If TableEcfDataDev = "" Then
                 S = "[" + CtrlWin.DbMisCompleto_get + "]"
-                If MsgBoxResult.Yes = Dialogs.CommonHelpers.ShowDataSetMessageBox(App.Devices.MdiController.ActiveChildForm, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.YesNo, 18, S) Then
+                If MsgBoxResult.Yes = Dialogs.CommonHelpers.ShowDataSetMessageBox(App.Devices.MdiController.ActiveChildForm, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.YesNo, 18, {S}) Then
                     ' These settings are the inputs to FrmDeviceChannel.
                     ' SpecificDeviceDataBasePath is read back after the dialog closes.
                     DisplayState.Settings.FullDataBasePath = ""
@@ -323,7 +323,7 @@ Partial Module CalibrationWindowLoader
         If BaseVarECFOnDbMisTemp.ELVENODtbTableFieldExists("StripChartDisplayMode") Then
             StripChartDisplayMode = BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartDisplayMode")
         Else
-            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartDisplayMode", TypeINT2)
+            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartDisplayMode", LandaVik.dbELVENODbTypeNumber.Int16)
             BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartDisplayMode") = 1
             StripChartDisplayMode = 1
         End If
@@ -331,21 +331,21 @@ Partial Module CalibrationWindowLoader
             ' Tracks is stored as an integer, and only the value 1 reads as True.
             StripChartTracks = BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartTracks") = 1
         Else
-            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartTracks", TypeINT2)
+            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartTracks", LandaVik.dbELVENODbTypeNumber.Int16)
             BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartTracks") = 1
             StripChartTracks = True
         End If
         If BaseVarECFOnDbMisTemp.ELVENODtbTableFieldExists("StripChartInterval") Then
             StripChartInterval = BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartInterval")
         Else
-            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartInterval", TypeINT2)
+            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartInterval", LandaVik.dbELVENODbTypeNumber.Int16)
             BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartInterval") = 8
             StripChartInterval = 8
         End If
         If BaseVarECFOnDbMisTemp.ELVENODtbTableFieldExists("StripChartLegendDockMode") Then
             DockSiteStatus = BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartLegendDockMode")
         Else
-            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartLegendDockMode", TypeINT2)
+            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartLegendDockMode", LandaVik.dbELVENODbTypeNumber.Int16)
             BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartLegendDockMode") = 5
             DockSiteStatus = 5
         End If

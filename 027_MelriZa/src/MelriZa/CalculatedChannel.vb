@@ -60,7 +60,7 @@ Public Class CalculatedChannel
         currentResult = Nothing
         ReadChannelAs = New List(Of String)
 
-        channelList = New List(Of OnTheFlyChannel)()
+        channelList = New List(Of TalvaLor.OnTheFlyChannel)()
         xEnabled = False
     End Sub
 
@@ -78,7 +78,7 @@ Public Class CalculatedChannel
         currentResult = Nothing
         ReadChannelAs = New List(Of String)
 
-        channelList = New List(Of OnTheFlyChannel)()
+        channelList = New List(Of TalvaLor.OnTheFlyChannel)()
         xEnabled = GetChannelList(ForceStaticTableRead, AlterParameter)
 
     End Sub
@@ -180,7 +180,7 @@ Public Class CalculatedChannel
                         End If
                     End If
 
-                    Dim channel As New OnTheFlyChannel(BRISATIXCommObj)
+                    Dim channel As New TalvaLor.OnTheFlyChannel(BRISATIXCommObj)
                     If channel.InitAsChannel(FieldName, Ds1, Device_key, ELF_Oriented, currentLanguage, ON_line_mode, "") Then
                         Dim myLength As Integer = channel.GetNBytes
                         ' A channel reporting no byte length stops parsing with False.

@@ -103,6 +103,10 @@ Public Enum CtrlTypeEnum As Short
     TIPO_MANOPOLA_CAMBIO = 6
     TIPO_SLIDER_SINGOLO = 103
     TIPO_SLIDER_DOPPIO = 104
+    CalibrationArray = 104
+    PwmCalibrationArray = 105
+    RadioButton = 9
+    RadioButtonAC = 14
 End Enum
 
 ''' <summary>How a control's value is shown (CtrlWinClass.RepresentationAndControlType).</summary>
@@ -132,5 +136,116 @@ End Enum
 Public Enum WINDOW_MODE
     FLOATING_WINDOW_MODE = 0
     FIXED_WINDOW_MODE = 1
+End Enum
+End Namespace
+
+Namespace MelriZa
+''' <summary>Kinds of display structure a control shows.</summary>
+Public Enum DISPLAY_STRUCT_ID
+    Scalar_NUM = 0
+    Bool = 1
+    led = 2
+    litestringa = 3
+    campo_dump_eeprom = 4
+    Histo1D = 5
+    STRIP_CHART = 6
+End Enum
+
+''' <summary>The sliders of the external knob box.</summary>
+Public Enum POT_SLIDER_ID
+    Pot_Sldr_Volume = 0
+    Pot_Sldr_Gain1 = 1
+    Pot_Sldr_Zoom = 2
+    Pot_Sldr_Focus = 3
+    Pot_Sldr_Iris = 4
+    Pot_Sldr_Preset = 5
+    Pot_Sldr_Voice = 6
+End Enum
+
+Public Enum POT_SLIDER_ORIENTATION_ID
+    Pot_Sldr_horizontal = 0
+    Pot_Sldr_vertical_down_to_up = 1
+End Enum
+
+''' <summary>The colours a LED can light in.</summary>
+Public Enum LED_COLOR_IDX
+    LED_COLOR_RED = 0
+    LED_COLOR_GREEN = 1
+    LED_COLOR_YELLOW = 2
+    LED_COLOR_BLUE = 3
+    LED_COLOR_AZURE = 4
+    LED_COLOR_VIOLET = 5
+End Enum
+
+''' <summary>Date formats of a value shown as a date.</summary>
+Public Enum CNV_APPO_IDX
+    CNV_APPO_IDX_formatto_data_nella_forma_gg_mm_aaa = 0
+    CNV_APPO_IDX_formatto_data_nella_forma_mm_gg_aaa = 1
+    CNV_APPO_IDX_formatto_data_nella_forma_gg_mm_aaaa = 2
+    CNV_APPO_IDX_formatto_data_nella_forma_mm_gg_aaaa = 3
+End Enum
+
+''' <summary>The colour set of a 3D chart's delta view.</summary>
+Public Enum TipoColoriSmart3DeltaY
+    ColoreNero = 0
+    ColoreBianco = 1
+    ColoreRosso = 2
+    ColoreVerde = 3
+    ColoreVerdeLimeDark = 4
+    ColoreVerdeLimeLight = 5
+End Enum
+
+''' <summary>The kind of editor a detail row of the properties dialog shows.</summary>
+Public Enum enTypeOfControlForDetailsDialogBox
+    DetailsCheckBox = 0
+    DetailsReadOnlyRichiestaStato_CheckBox = 1
+    DetailsReadOnlyTextBox = 2
+    DetailsComboBitIndexControl = 3
+End Enum
+
+''' <summary>What one bit of a bit-flag control drives.</summary>
+Public Enum enTypeOfControlForDetailsDialogBit
+    OutOnOff = 0
+    OutPWM = 1
+    comp = 2
+    evPotKnob = 3
+End Enum
+
+''' <summary>The main menu's connection request (WM_ECTDN_COMMSTATUS) as the poll loop's command.</summary>
+Public Enum COMMSTATUS
+    Connected = AppState.DisplayState.CommunicationCommand.Query
+    DisConnected = AppState.DisplayState.CommunicationCommand.DisconnectPause
+    Standby = AppState.DisplayState.CommunicationCommand.StandBy
+End Enum
+
+''' <summary>The channels a strip chart window adds: its own chart or every other kind.</summary>
+Public Enum TypeChannel
+    StripChart = 0
+    TheRest = 1
+End Enum
+
+''' <summary>Why the charts of a window are started again.</summary>
+Public Enum enumTypeRequestInStartstop
+    Start = 0
+    SamplingChanged = 1
+End Enum
+End Namespace
+
+Namespace MelriZa
+''' <summary>A calibration's category as its file extension follows it (TalvaLor's categories).</summary>
+Public Enum CALIBRATION_CATEGORY_TYPES
+    ECTLab = LandaVik.LorneNex.SoftwareCategory.systemArea
+    ECTPro = LandaVik.LorneNex.SoftwareCategory.parameters
+    ECTProAdvanced_Standard = LandaVik.LorneNex.SoftwareCategory.software
+    ECTProAdvanced = LandaVik.LorneNex.SoftwareCategory.CustomCalibration
+End Enum
+End Namespace
+
+Namespace BitSequenceConversion
+''' <summary>A control's sampling (LorneNex.SamplingTypes) as the poll loop names it.</summary>
+Public Enum SAMPLINGTYPE
+    SWEEPINGTYPE = LandaVik.LorneNex.SamplingTypes.MaxSpeed
+    CONTINUOUSMEASUREMENT = LandaVik.LorneNex.SamplingTypes.Custom
+    SINGLEMEASUREMENT = LandaVik.LorneNex.SamplingTypes.Disabled
 End Enum
 End Namespace

@@ -280,7 +280,7 @@ Public Class LoggerSessionClass
 
 
     Public Function GeneraMDF2(targetfile As String, mysessioneo As LoggerSessionClass, myparteo As LoggerPartClass) As Boolean
-        Dim sampleslist As New List(Of ChannelInfo)
+        Dim sampleslist As New List(Of Acquisizione)
         sampleslist.Clear()
 
         Dim totalseconds As Double = (LogManager.TicksToMilliseconds(myparteo.Parte_DataFine.Ticks) - LogManager.TicksToMilliseconds(myparteo.Parte_DataInizio.Ticks)) / 1000

@@ -392,7 +392,7 @@ Namespace App.Calibration
         Public Sub SetSwitchStatus()
             For Each qq As CtrlWinClass In DisplayState.ControlCache(WindowIndex).Values
                 Select Case qq.tipo
-                    Case TipoCtr.RadioButton, TipoCtr.RadioButtonAC
+                    Case MelriZa.CtrlTypeEnum.RadioButton, MelriZa.CtrlTypeEnum.RadioButtonAC
                         UpdateCommandImage(qq, BitOperation.BitsButtonAndRadioCheckedAndSignalCantModify)
                         qq.LastAssignedSwitchStatus = BitOperation.BitsButtonAndRadioCheckedAndSignalCantModify
                 End Select

@@ -51,7 +51,7 @@ Partial Friend Class DisplayWindow
         _isBusy = True
         ' The control's hex value from before the write. GetChangedBufferInfo receives it together
         ' with the new code.
-        Dim BeforeChecksum As String = "0x" & CWC.DatoHex_Originale()
+        Dim BeforeChecksum As String = "0x" & CWC.DatoHex_Originale
 
         ModbusCoherenceCode = ""
         ' The remote-session flag is saved here and restored only at the end. Every path after
@@ -230,7 +230,7 @@ Partial Friend Class DisplayWindow
             Dim modbusWriteCommand As Boolean = False
             ' Representation types 512 and 768 always write with the flag False. Every other type
             ' uses the variable's LSBMSB setting.
-            Select Case CWC.RepresentationAndControlType()
+            Select Case CWC.RepresentationAndControlType
                 Case 512, 768
 
                     modbusWriteCommand = False

@@ -68,7 +68,7 @@ Partial Friend Class DisplayWindow
 
         ' The auxiliary text is shown only when UMisEn() is nonzero and the text is not blank. Or
         ' evaluates both sides either way.
-        If ctrlWin.UMisEn() = 0 Or Trim(ctrlWin.CustomAuxiliaryText) = "" Then
+        If ctrlWin.UMisEn = 0 Or Trim(ctrlWin.CustomAuxiliaryText) = "" Then
 			bool_auxiliary_text = False
 		Else
 			PhChartOnSinottico.MyAuxiliaryTextText(ctrlWin.CustomAuxiliaryText)

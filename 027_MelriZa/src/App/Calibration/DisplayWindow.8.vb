@@ -492,7 +492,7 @@ Partial Friend Class DisplayWindow
         ' leaves this method with no effect.
         Select Case oFieldData.tipo 'in base al tipo di campo lo visualizziamo
 
-            Case CtrlEnums.TipoCntrl.CalibrationArray, CtrlEnums.TipoCntrl.PwmCalibrationArray
+            Case MelriZa.CtrlTypeEnum.CalibrationArray, MelriZa.CtrlTypeEnum.PwmCalibrationArray
 
                 Dim convalidationRequired As Boolean = False
                 Dim oControl As Controllo_tipo_CalibrationArray = GetCalibrationArrayControl(oFieldData.MyKeyInCollection, convalidationRequired)

@@ -145,7 +145,7 @@ Partial Friend Class DisplayWindow
                         If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented Then
                             ' The designed size comes from NByte only on ELF devices. Table
                             ' addresses keep their size.
-                            b.VarAddressAndSize.VarSource.set_VariableDesignedSize(AppState.DisplayState.IsTooltipShown, b.DtbNByte)
+                            b.VarAddressAndSize.VarSource.VariableDesignedSize(AppState.DisplayState.IsTooltipShown) = b.DtbNByte
                         End If
 
                         b.DtbDatoDefaultInBinario_positivo = m_indice_riga_trovata(0)("Default")
@@ -163,7 +163,7 @@ Partial Friend Class DisplayWindow
                             Case 6
                                 ' titolo,range e textauxiliary non verificato per il write... comunque non cambia il layout
                                 If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented Then
-                                    b.VarAddressAndSize.VarSource.set_CustomSize(AppState.DisplayState.IsTooltipShown, b.DtbNByte)
+                                    b.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown) = b.DtbNByte
                                 End If
                                 ' Only signedness of the type is compared, not the exact type.
                                 ' Units are compared trimmed and upper-cased, so " mv" equals
@@ -173,7 +173,7 @@ Partial Friend Class DisplayWindow
 
                             Case Else
                                 If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented Then
-                                    b.VarAddressAndSize.VarSource.set_CustomSize(AppState.DisplayState.IsTooltipShown, b.DtbNByte)
+                                    b.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown) = b.DtbNByte
                                 End If
 
                                 ' Same test as for potentiometers, without the two default-value
@@ -231,7 +231,7 @@ Partial Friend Class DisplayWindow
                         If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented Then
                             ' Only this branch forces the address to symbolic on ELF devices.
                             b.VarAddressAndSize.VarSource.Type = LandaVik.LorneNex.AddressType.ECTAddressSymbolic
-                            b.VarAddressAndSize.VarSource.set_VariableDesignedSize(AppState.DisplayState.IsTooltipShown, b.DtbNByte)
+                            b.VarAddressAndSize.VarSource.VariableDesignedSize(AppState.DisplayState.IsTooltipShown) = b.DtbNByte
                         End If
 
                         b.DtbDatoDefaultInBinario_positivo = m_indice_riga_trovata(0)("Default")
@@ -242,7 +242,7 @@ Partial Friend Class DisplayWindow
                             Case 11, 13
                             Case Else
                                 If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented Then
-                                    b.VarAddressAndSize.VarSource.set_CustomSize(AppState.DisplayState.IsTooltipShown, b.DtbNByte)
+                                    b.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown) = b.DtbNByte
                                 End If
                         End Select
                         b.CondizioneRispettoADatabase = 2
