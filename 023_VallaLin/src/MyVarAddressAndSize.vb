@@ -26,6 +26,16 @@ Public Class MyVarAddressAndSize
             Initialize()
         End Sub
 
+        ''' <summary>Two sources are the same when they name the same variable the same way (the
+        ''' found addresses and sizes follow from that).</summary>
+        Public Shared Operator =(ByVal a As VariableSource, ByVal b As VariableSource) As Boolean
+            If a Is Nothing OrElse b Is Nothing Then Return a Is b
+            Return a.Type = b.Type AndAlso a.StaticTableIndex = b.StaticTableIndex AndAlso a.FactoryName = b.FactoryName
+        End Operator
+        Public Shared Operator <>(ByVal a As VariableSource, ByVal b As VariableSource) As Boolean
+            Return Not (a = b)
+        End Operator
+
         Public Sub Initialize()
             Type = AddressType.UnKnown
             StaticTableIndex = -1
@@ -112,9 +122,10 @@ Public Class MyVarAddressAndSize
     End Function
     ''' <summary>
     ''' The displays' (027) name of RicalcolaIndirizzoASize (the representation and the extra
-    ''' argument they pass change nothing in the search); True when an address was found.
+    ''' argument they pass change nothing in the search); True when an address was found. The one
+    ''' eight-argument call passes an empty name suffix and no offset, the defaults here.
     ''' </summary>
-    Public Function CalcolaIndirizzoASize(ByVal comm As SyneBex, ByVal DeviceName As String, ByVal online As Boolean, ByVal representation As Integer, ByVal extra As Integer) As Boolean
+    Public Function CalcolaIndirizzoASize(ByVal comm As SyneBex, ByVal DeviceName As String, ByVal online As Boolean, ByVal representation As Integer, ByVal extra As Integer, Optional ByVal suffix As String = "", Optional ByVal offset As ULong = 0UL, Optional ByVal bitOffset As Integer = 0) As Boolean
         RicalcolaIndirizzoASize(comm, DeviceName, online)
         Return AddressIsOk(online)
     End Function

@@ -12,13 +12,13 @@ namespace DevComponents.DotNetBar
     public enum eToastGlowColor { None, Blue, Red, Green, Orange, Custom }
     public enum eToastPosition { TopLeft, TopCenter, TopRight, MiddleLeft, MiddleCenter, MiddleRight, BottomLeft, BottomCenter, BottomRight }
 
-    public class ColorEx { public eColorSchemePart ColorSchemePart { get; set; } }
+    public class ColorEx { public eColorSchemePart ColorSchemePart { get; set; } public Color Color { get; set; } public static implicit operator ColorEx(Color c) => new ColorEx { Color = c }; }
 
     public partial class ElementStyle
     {
         public StringAlignment Alignment { get; set; }
         public ColorEx BackColor1 { get; } = new ColorEx();
-        public ColorEx BackColor2 { get; } = new ColorEx();
+        public ColorEx BackColor2 { get; set; } = new ColorEx();
         public ColorEx BorderColor { get; } = new ColorEx();
         public ColorEx ForeColor { get; } = new ColorEx();
         public eBorderType Border { get; set; }

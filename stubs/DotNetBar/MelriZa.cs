@@ -189,6 +189,8 @@ namespace DevComponents.DotNetBar
         public int SubItemsExpandWidth { get; set; }
         public string Tooltip { get { return ToolTipText; } set { ToolTipText = value; } }
         public void RecalcSize() { }
+        public void Refresh() { Invalidate(); }
+        public void RaiseClick() { PerformClick(); }
     }
 
     /// <summary>Groups items; it lays out nothing of its own.</summary>
@@ -388,11 +390,14 @@ namespace DevComponents.DotNetBar.Controls
         public ElementStyle BackgroundStyle { get; } = new ElementStyle();
         public eCheckBoxPosition CheckBoxPosition { get; set; }
         public eDotNetBarStyle Style { get; set; }
+        public object CheckValue { get; set; }
     }
 
     /// <summary>A group panel: a GroupBox.</summary>
     public class GroupPanel : GroupBox
     {
+        public bool AutoScroll { get; set; }
+        public Color DisabledBackColor { get; set; }
         public Color CanvasColor { get; set; }
         public eDotNetBarStyle ColorSchemeStyle { get; set; }
         public bool DrawTitleBox { get; set; }

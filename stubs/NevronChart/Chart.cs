@@ -12,7 +12,7 @@ namespace Nevron.Chart
     public enum AxisOrientation { Horizontal, Vertical }
     public enum AxisDockZone { FrontLeft, FrontRight, FrontBottom, FrontTop }
     public enum ChartWallType { Back, Left, Floor }
-    public enum ChartElement { None, Plot, DataPoint }
+    public enum ChartElement { None, Plot, DataPoint, SurfaceDataPoint }
     public enum LegendMode { Disabled, Automatic, Manual }
     public enum LegendExpandMode { RowsOnly, ColsOnly, RowsFixed, ColsFixed, HorzWrap }
     public enum LegendMarkShape { None, Rectangle, Line }
@@ -124,7 +124,7 @@ namespace Nevron.Chart
         public LineSegmentShape LineSegmentShape { get; set; }
     }
 
-    public partial class NRangeAxisView
+    public partial class NRangeAxisView : NAxisView
     {
         public NRange1DD Range { get; }
         public bool FixedBegin { get; }
@@ -204,7 +204,7 @@ namespace Nevron.Chart
         public int AxisId { get; internal set; }
         public AxisOrientation Orientation { get; internal set; }
         public bool Visible { get; set; } = true;
-        public NRangeAxisView View { get; set; }
+        public NAxisView View { get; set; }
         public NScaleConfigurator ScaleConfigurator { get; set; } = new NLinearScaleConfigurator();
         public NDockAxisAnchor Anchor { get; set; }
         public NAxisConstLineCollection ConstLines { get; } = new NAxisConstLineCollection();
@@ -222,8 +222,8 @@ namespace Nevron.Chart
                     foreach (double v in values) { min = Math.Min(min, v); max = Math.Max(max, v); }
                 }
                 if (min > max) { min = 0; max = 1; }
-                if (View != null && View.FixedBegin) min = View.Range.Begin;
-                if (View != null && View.FixedEnd) max = View.Range.End;
+                if (View is NRangeAxisView rv && rv.FixedBegin) min = rv.Range.Begin;
+                if (View is NRangeAxisView rv2 && rv2.FixedEnd) max = rv2.Range.End;
                 return new NRange1DD(min, max);
             }
         }

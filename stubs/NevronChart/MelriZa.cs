@@ -148,9 +148,12 @@ namespace Nevron.Chart
         public NScrollBar ScrollBar { get; } = new NScrollBar();
     }
 
+    /// <summary>The view (shown range) of an axis.</summary>
+    public abstract class NAxisView { public abstract NRange1DD GetViewRange(NRange1DD dataRange, bool inflate); }
+
     public partial class NRangeAxisView
     {
-        public NRange1DD GetViewRange(NRange1DD dataRange, bool inflate) => Range;
+        public override NRange1DD GetViewRange(NRange1DD dataRange, bool inflate) => Range;
     }
 
     public partial class NHitTestResult

@@ -26,7 +26,7 @@ namespace Nevron.GraphicsCore
     public enum NRelativeUnit { ParentPercentage }
     public enum NGraphicsUnit { Pixel, Point }
     public enum LinePattern { Solid, Dash, Dot }
-    public enum BoundsMode { None, Fit, Stretch }
+    public enum BoundsMode { None, Fit, Stretch, Auto }
 
     public class NLength
     {
@@ -83,12 +83,16 @@ namespace Nevron.GraphicsCore
         public string Name { get; }
         public float EmSize { get; }
         public NFontStyle(string name, float emSize) { Name = name; EmSize = emSize; }
+        public FontStyle Style { get; }
+        public NFontStyle(string name, float emSize, FontStyle style) : this(name, emSize) { Style = style; }
     }
 
     public class NTextStyle
     {
         public NFontStyle FontStyle { get; set; } = new NFontStyle(SystemFonts.DefaultFont.Name, SystemFonts.DefaultFont.Size);
         public Color Color { get; set; } = Color.Black;
+        /// <summary>A colour fill sets the text colour.</summary>
+        public NFillStyle FillStyle { get => new NColorFillStyle(Color); set { if (value is NColorFillStyle c) Color = c.Color; } }
         public NTextStyle() { }
         public NTextStyle(Font font) { FontStyle = new NFontStyle(font.Name, font.Size); }
         public NTextStyle(Font font, Color color) : this(font) { Color = color; }

@@ -653,7 +653,7 @@ LBL_EXIT:
 
                             ' When the unit was already calibrated, the change is announced
                             ' through CalibrationPasswordHasChanged.
-                            If BoardIsCalibrated Then GallaNor.ProcessAndWindowModule.CalibrationPasswordHasChanged(LorneNex.SoftwareCategory.CalibrationType_Map, CInt(cat), WindowMessageNotifier.DisplayMessageManagerName())
+                            If BoardIsCalibrated Then LandaVik.ProcessAndWindowModule.CalibrationPasswordHasChanged(LorneNex.SoftwareCategory.CalibrationType_Map, CInt(cat), WindowMessageNotifier.DisplayMessageManagerName())
 
                             ctrl.PotentiometerStoreMap_ECUOnLine_CalibrationPasswordIsOk = True
 
@@ -2428,7 +2428,7 @@ L0:
 
                     If DeviceLinkModule.LinkEnabled Then
                         If ctrl.PotSliderID = 7 Then
-                            DisplayState.DisplayForms(ctrl.windowindex).SetPointerValue(ctrl, DisplayState.DisplayForms(ctrl.windowindex).GetPointerValue(ctrl))
+                            DisplayState.DisplayForms(ctrl.windowindex).SetPotentiometerValue(ctrl, DisplayState.DisplayForms(ctrl.windowindex).GetPointerValue(ctrl))
                         End If
                     End If
 

@@ -53,6 +53,8 @@ Partial Module DisplayState
 
     ''' <summary>Language number of the texts (0 Italian, 1 English, ...); TitleText holds its code ("L" and the number).</summary>
     Public LanguageIndex As Integer
+    ''' <summary>Last mouse-wheel delta over a measure control.</summary>
+    Public o_Stored_mouse_delta As Integer
     Public LinguaDefault As Integer
 
     ' Start switches

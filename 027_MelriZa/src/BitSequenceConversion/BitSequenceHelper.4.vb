@@ -31,7 +31,7 @@ Partial Module BitSequenceHelper
                 CtrlBits = "b"
                 CtrlValue = ""
                 offs = 0
-                Dim sizeinbyte As Integer = Ctrl.VarAddressAndSize.VarSource.CustomSize
+                Dim sizeinbyte As Integer = Ctrl.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown)
                 If sizeinbyte > 0 Then
                     For i = 0 To bitposition.Length - 1
                         ' Each bit is added on the left, so the first listed position ends up
@@ -88,7 +88,7 @@ Partial Module BitSequenceHelper
                     CtrlBits = "b"
                     CtrlValue = ""
                     offs = 0
-                    Dim sizeinbyte As Integer = Ctrl.VarAddressAndSize.VarSource.CustomSize
+                    Dim sizeinbyte As Integer = Ctrl.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown)
                     If sizeinbyte > 0 Then
                         For i = 0 To bitposition.Length - 1
                             If offs = 4 Then

@@ -245,7 +245,7 @@ Partial Friend Module BitSequenceHelper
                             ' This match ignores case, but the flag set above used the name
                             ' exactly as the control returns it.
                             If (this_guiobj.DbMisBasePuro_get.ToUpper = keydev.ToUpper) Then
-                                If Not this_guiobj.SamplingType = LorneNex.SamplingMode.none Then
+                                If Not this_guiobj.SamplingType = LorneNex.SamplingTypes.Disabled Then
                                     dict_dev_is_ok(keydev) = False
                                     ' This leaves only the inner loop. The outer loop keeps
                                     ' scanning the remaining windows.

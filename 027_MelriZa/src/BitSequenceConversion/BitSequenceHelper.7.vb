@@ -32,7 +32,7 @@ Partial Module BitSequenceHelper
                     If keyDevice.CtrlAggiornabile Then
                         Select Case keyDevice.tipo
                             Case 6
-                                With DisplayState.DisplayForms(keyDevice.windowindex).aHTe7Pc7fs3(keyDevice.MyKeyInCollection, keyFound)
+                                With DisplayState.DisplayForms(keyDevice.windowindex).GetPotentiometerControl(keyDevice.MyKeyInCollection, keyFound)
 
                                     ' The GUID is a character array. Only a non-blank one marks a
                                     ' pending transfer.
@@ -80,7 +80,7 @@ Partial Module BitSequenceHelper
                     If keyDevice.CtrlAggiornabile Then
                         Select Case keyDevice.tipo
                             Case 6
-                                With DisplayState.DisplayForms(keyDevice.windowindex).aHTe7Pc7fs3(keyDevice.MyKeyInCollection, keyFound)
+                                With DisplayState.DisplayForms(keyDevice.windowindex).GetPotentiometerControl(keyDevice.MyKeyInCollection, keyFound)
                                     If keyDevice.ComePotenziometroHaTabellaLaterale() Then
                                         ' Cleared before the refresh call, so the refresh runs
                                         ' with the side table marked not loaded.
@@ -115,7 +115,7 @@ Partial Module BitSequenceHelper
                             Case 104, 105
                                 ' Types 104 and 105 are calibration array controls. Both flags are
                                 ' set so the next run treats the layout as new.
-                                With DisplayState.DisplayForms(keyDevice.windowindex).UAGe712WmMI(keyDevice.MyKeyInCollection, keyFound)
+                                With DisplayState.DisplayForms(keyDevice.windowindex).GetCalibrationArrayControl(keyDevice.MyKeyInCollection, keyFound)
 
                                     .Stability = 0
                                     .SetToolStripArrayVisibility(False)

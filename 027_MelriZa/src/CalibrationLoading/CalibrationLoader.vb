@@ -132,7 +132,7 @@ Module CalibrationLoader
                 End If
                 ' Other windows are notified only after the map has opened.
                 If passwordUpdated Then
-                    GallaNor.ProcessAndWindowModule.CalibrationPasswordHasChanged(calibrationInfo.CalibrationCategory, tableNumber, WindowMessageNotifier.DisplayMessageManagerName())
+                    LandaVik.ProcessAndWindowModule.CalibrationPasswordHasChanged(calibrationInfo.CalibrationCategory, tableNumber, WindowMessageNotifier.DisplayMessageManagerName())
                 End If
                 calibrationInfo.DeviceParametersOk = True
             Else

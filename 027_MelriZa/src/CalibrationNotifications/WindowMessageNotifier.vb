@@ -28,6 +28,11 @@ Module WindowMessageNotifier
         Return "TELLARODN_DISPLAY_MSG_MANAGER"
     End Function
 
+    ''' <summary>1 keeps the main window above the others (ZOrder request 2), 0 undoes it on exit.</summary>
+    Public Sub SetTopMostState(ByVal state As Integer)
+        If App.Devices.MdiController.MdiForm IsNot Nothing Then App.Devices.MdiController.MdiForm.TopMost = (state = 1)
+    End Sub
+
     Public Sub NotifyMainMenu(ByVal value As Integer)
         Dim hWnd As IntPtr
         ' Any error from the lookup or the send is ignored, so the caller always continues.

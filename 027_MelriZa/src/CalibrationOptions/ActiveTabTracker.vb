@@ -177,7 +177,7 @@ Module ActiveTabTracker
     Public Sub NotifyCloseDocument(ByVal closing As Boolean)
     End Sub
 
-    Public Sub RefreshActiveTab()
+    Public Sub RefreshActiveTab(Optional ByVal full As Boolean = False)
     End Sub
 
     Public Sub RefreshTabs()

@@ -37,7 +37,7 @@ Partial Module CalibrationWindowLoader
         Dim snapshot As Bitmap = Nothing
 
         'aggiunta 23/02/06 x evitare richiesta ad ogni variazione permessi
-        snapshotTaken = AppState.DisplayState.DisplayForms(displayIndex).TryGetSnapshot(snapshot)
+        snapshotTaken = AppState.DisplayState.DisplayForms(displayIndex).TryCaptureBitmap(snapshot)
 
         ' Set to True only when saveAs keeps the current name, so the display reopens the file it
         ' already uses.

@@ -76,15 +76,15 @@ Partial Module CalibrationWindowLoader
 
             ' When the bounds are not valid, the four position fields are left as they were in the
             ' file.
-            If (DisplayState.DisplayForms(formIndex).HasValidBounds()) Then
+            If (DisplayState.DisplayForms(formIndex).HasChildForm()) Then
 
                 ' Top and Height are multiplied by DefaultColumnCount, while Left and Width are
                 ' multiplied by DefaultPageRows. For example, a top of 10 with a factor of 15 is
                 ' stored as 150.
-                db.ELVENODtbTableRecordSet("Top") = DisplayState.DisplayForms(formIndex).GetTop() * MdiController.DefaultColumnCount
-                db.ELVENODtbTableRecordSet("Left") = DisplayState.DisplayForms(formIndex).GetLeft() * MdiController.DefaultPageRows
-                db.ELVENODtbTableRecordSet("Width") = DisplayState.DisplayForms(formIndex).GetWidth() * MdiController.DefaultPageRows
-                db.ELVENODtbTableRecordSet("Height") = DisplayState.DisplayForms(formIndex).GetHeight() * MdiController.DefaultColumnCount
+                db.ELVENODtbTableRecordSet("Top") = DisplayState.DisplayForms(formIndex).ChildTop * MdiController.DefaultColumnCount
+                db.ELVENODtbTableRecordSet("Left") = DisplayState.DisplayForms(formIndex).ChildLeft * MdiController.DefaultPageRows
+                db.ELVENODtbTableRecordSet("Width") = DisplayState.DisplayForms(formIndex).ChildWidth * MdiController.DefaultPageRows
+                db.ELVENODtbTableRecordSet("Height") = DisplayState.DisplayForms(formIndex).ChildHeight * MdiController.DefaultColumnCount
 
             End If
 

@@ -911,7 +911,7 @@ Namespace ControlConfiguration
             ' returns -1 even though a slot was already allocated.
             winIndex = winIdx
 
-            DisplayWorkspaceModule.RefreshWorkspaceLayout()
+            DisplayWorkspaceModule.RedrawWorkspace()
             RefreshCalibrationPassage(winIdx)
             DisplayState.DisplayForms(winIdx).RefreshStatus(False)
 

@@ -8,6 +8,12 @@ Partial Module CalibrationWindowLoader
     Public DeviceName As String = ""
 
     ''' <summary>
+    ''' Position of the log clock icon in a display's "info" status strip (set when the strip is
+    ''' built; the two icons after it are FrameDelay and MinWidth).
+    ''' </summary>
+    Public ClockItemIndex As Integer
+
+    ''' <summary>
     ''' A window's control by its write order (the order its value is written in the log, the
     ''' store and the charts; a new control takes its ID). On a miss found is False and Nothing is
     ''' returned.

@@ -382,7 +382,7 @@ Partial Module CalibrationWindowLoader
             ' -1.
             WinIndex = selectedWin
 
-            DisplayWorkspaceModule.SaveWorkspaceState()
+            DisplayWorkspaceModule.SaveWorkspace()
 
         End If
 

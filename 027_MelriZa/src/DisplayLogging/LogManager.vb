@@ -469,8 +469,8 @@ Module LogManager
         For s1 = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(s1).Loaded Then
                 Dim p1 As Image = Nothing, p2 As Image = Nothing, p3 As Image = Nothing
-                DisplayState.DisplayForms(s1).GetLogStatusImages(p1, p2, p3)
-                DirectCast(DisplayState.DisplayForms(s1).ContentPanel.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.LogStatusIconIndex).Image = p1
+                DisplayState.DisplayForms(s1).GetClockImages(p1, p2, p3)
+                DirectCast(DisplayState.DisplayForms(s1).ContentPanel.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.ClockItemIndex).Image = p1
                 ' Fixed-area displays clear the two other slots.
                 If DisplayState.DisplayForms(s1).IsFixedArea Then
                     DirectCast(DisplayState.DisplayForms(s1).ContentPanel.Controls("info"), StatusStrip).Items(CalibrationWindowLoader.FrameDelay).Image = Nothing
@@ -806,7 +806,7 @@ Module LogManager
                                         valueText = ""
                                         intestazione = ctrl.CustomTitle
                                         auxText = ctrl.CustomAuxiliaryText
-                                        valueText = DisplayState.DisplayForms(display).GetControlValueText(ctrl)
+                                        valueText = DisplayState.DisplayForms(display).GetValueText(ctrl)
                                         outrow = FormatLogLine(intestazione, valueText, auxText)
                                         PrintLine(fileNum, outrow)
                                 End Select
@@ -1106,7 +1106,7 @@ Module LogManager
                                         ' the replacements applied to other headings.
                                         intestazione = ctrl.CustomTitle
                                         auxText = ctrl.CustomAuxiliaryText
-                                        valueText = DisplayState.DisplayForms(display).GetControlValueText(ctrl)
+                                        valueText = DisplayState.DisplayForms(display).GetValueText(ctrl)
                                         If Not myWorkBook Is Nothing Then
 
 

@@ -40,13 +40,13 @@ Partial Public Class FrmProperties
         GeneralGrid.Rows(2).Cells(_valueColumnIndex).Value = CurrentWindow.AlignToDB
         GeneralGrid.Rows(2).Visible = True
 
-        GeneralGrid.Rows(9).Cells(_valueColumnIndex).Value() = CurrentWindow.DtbDescription(ActiveLanguage)
+        GeneralGrid.Rows(9).Cells(_valueColumnIndex).Value() = CurrentWindow.DtbDescription(AppState.DisplayState.LanguageIndex)
         GeneralGrid.Rows(9).Visible = True
 
         GeneralGrid.Rows(10).Cells(_valueColumnIndex).Value() = CurrentWindow.CustomDescription
         GeneralGrid.Rows(10).Visible = True
 
-        GeneralGrid.Rows(7).Cells(_valueColumnIndex).Value() = CurrentWindow.DtbTitle(ActiveLanguage)
+        GeneralGrid.Rows(7).Cells(_valueColumnIndex).Value() = CurrentWindow.DtbTitle(AppState.DisplayState.LanguageIndex)
         GeneralGrid.Rows(7).Visible = True
 
         GeneralGrid.Rows(8).Cells(_valueColumnIndex).Value() = CurrentWindow.CustomTitle
@@ -227,11 +227,11 @@ Partial Public Class FrmProperties
         GeneralGrid.Rows(1).Visible = True
         GeneralGrid.Rows(2).Cells(_valueColumnIndex).Value = CurrentWindow.AlignToDB
         GeneralGrid.Rows(2).Visible = True
-        GeneralGrid.Rows(9).Cells(_valueColumnIndex).Value() = CurrentWindow.DtbDescription(ActiveLanguage)
+        GeneralGrid.Rows(9).Cells(_valueColumnIndex).Value() = CurrentWindow.DtbDescription(AppState.DisplayState.LanguageIndex)
         GeneralGrid.Rows(9).Visible = True
         GeneralGrid.Rows(10).Cells(_valueColumnIndex).Value() = CurrentWindow.CustomDescription
         GeneralGrid.Rows(10).Visible = True
-        GeneralGrid.Rows(7).Cells(_valueColumnIndex).Value() = CurrentWindow.DtbTitle(ActiveLanguage)
+        GeneralGrid.Rows(7).Cells(_valueColumnIndex).Value() = CurrentWindow.DtbTitle(AppState.DisplayState.LanguageIndex)
         GeneralGrid.Rows(7).Visible = True
 
         GeneralGrid.Rows(8).Cells(_valueColumnIndex).Value() = CurrentWindow.CustomTitle

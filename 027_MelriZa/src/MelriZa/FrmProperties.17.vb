@@ -50,7 +50,7 @@ Partial Public Class FrmProperties
         Dim Imtype As Byte
 
         'Leggo che immagine è stata selezionata
-        If Not DisplayWindowManager.PropertyUndefined(3) Then
+        If Not DisplayWindowManager.ZoneFlags(3) Then
             Dim tipogrid As String = CommandGrid.Rows(3).Cells(_valueColumnIndex).Value
             ' Text matching neither item leaves Imtype at 0, so it is stored as the first image
             ' type.
@@ -85,7 +85,7 @@ Partial Public Class FrmProperties
         If CommandGrid Is Nothing Then Exit Sub
         If CommandGrid.Rows(5) Is Nothing Then Exit Sub
 
-        If DisplayWindowManager.PropertyUndefined(5) Then Exit Sub
+        If DisplayWindowManager.ZoneFlags(5) Then Exit Sub
 
         Dim newValue As Integer
         Try
@@ -138,7 +138,7 @@ Partial Public Class FrmProperties
         If CommandGrid Is Nothing Then Exit Sub
         If CommandGrid.Rows(6) Is Nothing Then Exit Sub
 
-        If DisplayWindowManager.PropertyUndefined(6) Then Exit Sub
+        If DisplayWindowManager.ZoneFlags(6) Then Exit Sub
 
         Dim newValue As Integer
         Try
@@ -190,7 +190,7 @@ Partial Public Class FrmProperties
 
         If Not EnabledRow(CommandGrid, 4) Then Exit Sub
 
-        If Not DisplayWindowManager.PropertyUndefined(4) Then
+        If Not DisplayWindowManager.ZoneFlags(4) Then
             Dim ShortCut As Byte
             Dim tipogrid As String = CommandGrid.Rows(4).Cells(_valueColumnIndex).Value
             ' The shortcut index is the position of the selected text among the combo items, 0 to
@@ -367,7 +367,7 @@ Partial Public Class FrmProperties
                                 ' below uses the same save and restore.
                                 Dim old1 As Boolean = MdiController.Runningonmainthread
                                 MdiController.Runningonmainthread = True
-                                If GetMyFontDialog().ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                                If GetMyFontDialog().ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
 
                                     DisplayWindowManager.ColumnFlags(1) = False
 
@@ -391,7 +391,7 @@ Partial Public Class FrmProperties
                                     Dim old1 As Boolean = MdiController.Runningonmainthread
                                     MdiController.Runningonmainthread = True
 
-                                    If GetMyColorDialog().ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                                    If GetMyColorDialog().ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
 
                                         DisplayWindowManager.ColumnFlags(3) = False
 
@@ -410,7 +410,7 @@ Partial Public Class FrmProperties
                                     GetMyColorDialog().SolidColorOnly = True
                                     Dim old1 As Boolean = MdiController.Runningonmainthread
                                     MdiController.Runningonmainthread = True
-                                    If GetMyColorDialog().ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                                    If GetMyColorDialog().ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
 
                                         DisplayWindowManager.ColumnFlags(5) = False
 
@@ -430,7 +430,7 @@ Partial Public Class FrmProperties
                                     Dim old1 As Boolean = MdiController.Runningonmainthread
                                     MdiController.Runningonmainthread = True
 
-                                    If GetMyColorDialog().ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                                    If GetMyColorDialog().ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
 
                                         DisplayWindowManager.ColumnFlags(7) = False
 
@@ -450,7 +450,7 @@ Partial Public Class FrmProperties
                                     Dim old1 As Boolean = MdiController.Runningonmainthread
                                     MdiController.Runningonmainthread = True
 
-                                    If GetMyColorDialog().ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                                    If GetMyColorDialog().ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
 
                                         DisplayWindowManager.ColumnFlags(9) = False
 
@@ -503,7 +503,7 @@ Partial Public Class FrmProperties
                                                                                                      , ECTDeviceFunctions.CleanMultiDeviceSuffix(DisplayWindowManager.CurrentWindow.DbMisCompleto_get()), isROMOperation, ContenutodelDB, SitratteraDiColonnadelDBCurrent, ColonnaDBorigineAbilitata, False, MultiSelectAbilitated, Datatype_Restriction, False, True) Then
 
                                         Dim RispostaFrmSceltaDescrittore As DialogResult = FrmSceltaDescrittore.ShowDialog(Me)
-                                        If RispostaFrmSceltaDescrittore = Windows.Forms.DialogResult.OK Then
+                                        If RispostaFrmSceltaDescrittore = System.Windows.Forms.DialogResult.OK Then
 
                                             CalibrationGrid.Rows(12).Cells(_valueColumnIndex).Value = FrmSceltaDescrittore.DescriptorName
                                             Aggiorna_ControdaModificare_Da_Interfaccia_Properties(CalibrationWindowLoader.GetActiveWindowIndex())
@@ -541,7 +541,7 @@ Partial Public Class FrmProperties
 
                                 Dim RispostaFrmSceltaDescrittore As DialogResult = FrmSceltaColore.ShowDialog
 
-                                If RispostaFrmSceltaDescrittore = Windows.Forms.DialogResult.OK Then
+                                If RispostaFrmSceltaDescrittore = System.Windows.Forms.DialogResult.OK Then
                                     'Ho cambiato l'hue
                                     'Aggiorno Command Grid
                                     DisplayWindowManager.CurrentWindow.CommandHue = FrmSceltaColore.Hue

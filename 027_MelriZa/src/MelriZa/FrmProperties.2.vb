@@ -976,11 +976,11 @@ Partial Public Class FrmProperties
             Dim n = CByte(0)
             Dim itemFound = False
             Dim dummy As String = ""
-            dummy = GetMenuItem(MdiController.LanguageDataSet, "frmProp", DisplayState.TitleText, "LISTCORRTDTB" & Format(n, "#0"), "", Nothing, itemFound)
+            dummy = CommonModuleAC.GetMenuItem(MdiController.LanguageDataSet, "frmProp", DisplayState.TitleText, "LISTCORRTDTB" & Format(n, "#0"), "", Nothing, itemFound)
             Do While itemFound
                 cella8.Items.Add(dummy)
                 n += CByte(1)
-                dummy = GetMenuItem(MdiController.LanguageDataSet, "frmProp", DisplayState.TitleText, "LISTCORRTDTB" & Format(n, "#0"), "", Nothing, itemFound)
+                dummy = CommonModuleAC.GetMenuItem(MdiController.LanguageDataSet, "frmProp", DisplayState.TitleText, "LISTCORRTDTB" & Format(n, "#0"), "", Nothing, itemFound)
             Loop
             ' The default is the second entry, so the language data must contain at least
             ' LISTCORRTDTB0 and LISTCORRTDTB1. With fewer, Items(1) throws.

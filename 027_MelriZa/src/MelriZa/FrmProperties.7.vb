@@ -294,7 +294,7 @@ Partial Public Class FrmProperties
         If EnabledRow(CommandGrid, 0) Then
 
 
-            If Not DisplayWindowManager.CommandFlags(0) Then
+            If Not DisplayWindowManager.ZoneFlags(0) Then
 
                 Dim CommandEnabled As Boolean = CBool(CommandGrid.Rows(0).Cells(_valueColumnIndex).Value)
 

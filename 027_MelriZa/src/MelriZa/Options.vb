@@ -681,7 +681,7 @@ Public Class Options
                     ' after the new flag has been stored and saved, so they read the updated
                     ' value.
                     Call MdiController.VerifyCalibrationBp()
-                    Call WindowMessageNotifier.NotifyShowAllBreakPointsChanged()
+                    Call WindowMessageNotifier.NotifyBreakPointVisibilityChanged()
                 End If
 
             Case "EditPointAutomaticallyFollowsTheWorkingPoint"

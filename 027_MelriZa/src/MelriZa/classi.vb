@@ -69,7 +69,7 @@ Namespace MelriZa
                         Case "CommandGrid"
                             Select Case Riga
                                 Case 3, 4
-                                    DisplayControl.DisplayWindowManager.CommandFlags(Riga) = False
+                                    DisplayControl.DisplayWindowManager.ZoneFlags(Riga) = False
                                     Aggiorna_ControdaModificare_Da_Interfaccia_Properties(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex())
                             End Select
                         Case "PotGrid"

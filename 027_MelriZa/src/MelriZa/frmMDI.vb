@@ -31,21 +31,21 @@ Partial Public Class frmMDI
 
         ' Must come after InitializeComponent, because the controls handed to MainModule do not
         ' exist before it runs.
-        With MainModule
-            .PageTabStrip = Me.PagesTabStrip
-            .RefreshTimer = Me.EndTimer
-            .ContentPanel = Me.FixedScreensContainer
-            .SideSplitter = Me.FixedScreensExpandableSplitter
-            .SideStatusStrip = Me.LogFixedAreaStatusStrip
-            .UpperStatusStrip = Me.LogStatusStrip
-            .LowerStatusStrip = Me.MainStatusStrip
-        End With
+        ' With MainModule (a module cannot be a With target)
+            MainModule.PageTabStrip = Me.PagesTabStrip
+            MainModule.RefreshTimer = Me.EndTimer
+            MainModule.ContentPanel = Me.FixedScreensContainer
+            MainModule.SideSplitter = Me.FixedScreensExpandableSplitter
+            MainModule.SideStatusStrip = Me.LogFixedAreaStatusStrip
+            MainModule.UpperStatusStrip = Me.LogStatusStrip
+            MainModule.LowerStatusStrip = Me.MainStatusStrip
+        ' End With
 
         ' The form registers itself with MdiController before Load, which reads
         ' MdiController.MdiForm.
-        With MdiController
-            .ActiveChildForm = Me
-        End With
+        ' With MdiController (a module cannot be a With target)
+            MdiController.ActiveChildForm = Me
+        ' End With
 
     End Sub
 
@@ -177,7 +177,7 @@ Partial Public Class frmMDI
                     ' ManageKeys gets a fresh KeyEventArgs. Any Handled flag it sets is not read
                     ' back.
                     Dim k As New KeyEventArgs(key)
-                    DisplayState.DisplayForms(i).ManageKeys(Me, k)
+                    DisplayState.DisplayForms(i).HandleKeyDown(Me, k)
             End Select
         End If
 

@@ -46,7 +46,7 @@ Partial Public Class FrmProperties
         Me.GeneralGrid.Rows(2).Visible = True
 
         ' Riga 9 - Descrizione e scalatura DB
-        Me.GeneralGrid.Rows(9).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.DtbDescription(DisplayState.indice_lingua_FP)
+        Me.GeneralGrid.Rows(9).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.DtbDescription(DisplayState.LanguageIndex)
         Me.GeneralGrid.Rows(9).Visible = True
 
         ' Riga 10 - Descrizione e scalatura e formato custom
@@ -55,7 +55,7 @@ Partial Public Class FrmProperties
 
 
         ' Riga 7 - Titolo e scalatura default
-        Me.GeneralGrid.Rows(7).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.DtbTitle(DisplayState.indice_lingua_FP)
+        Me.GeneralGrid.Rows(7).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.DtbTitle(DisplayState.LanguageIndex)
         Me.GeneralGrid.Rows(7).Visible = True
 
         ' Riga 8 - Titolo e scalatura  custom

@@ -209,8 +209,8 @@ Module MainModule
             WindowMessageNotifier.SyncCalibrationData(DisplayState.CalibrationData)
             CalibrationWindowLoader.UpdateConnectionState()
         End If
-        If DeviceLinkModule.RetryPending Then
-            DeviceLinkModule.RetrySend()
+        If DeviceLinkModule.ConfigPending Then
+            DeviceLinkModule.RetryConfigSend()
         End If
         If BitSequenceHelper.CommunicationReady Then
             DeviceLinkModule.RetryTcpSend()
@@ -576,7 +576,7 @@ Module MainModule
                 DisplayState.IsOverlay = False
                 MdiController.IsRemoteSessionOpen = False
                 BitSequenceHelper.WaitForPendingCheck()
-                WindowMessageNotifier.ApplyCalibrationData(DisplayState.CalibrationData)
+                WindowMessageNotifier.RefreshControlsForCalibrationChange(DisplayState.CalibrationData)
                 CalibrationWindowLoader.UpdateConnectionState()
                 MdiController.IsRemoteSessionOpen = True
             End If
@@ -682,7 +682,7 @@ EndRefresh:
                     For Each ctw As VallaLin.CtrlWinClass In DisplayState.ControlCache(activeIndex).Values
                         If ctw.Selected Then
                             If ctw.tipo = 6 Then
-                                DisplayState.DisplayForms(activeIndex).FocusControl(ctw)
+                                DisplayState.DisplayForms(activeIndex).FocusPotentiometer(ctw)
                                 Exit For
                             End If
                         End If
@@ -697,7 +697,7 @@ EndRefresh:
                                 Dim ms1 As String = Convert.ToString(writer.Value.EditFreedomTextBox.Tag)
                                 Dim b_ok As Boolean = False
                                 Dim ctw2 As VallaLin.CtrlWinClass = CalibrationWindowLoader.FindCtrlByKey(ms1, b_ok)
-                                DisplayState.DisplayForms(activeIndex).FocusControl(ctw2)
+                                DisplayState.DisplayForms(activeIndex).FocusPotentiometer(ctw2)
                             Next
                         End If
                     End If
@@ -933,7 +933,7 @@ EndRefresh:
 
         MdiController.LanguageDataSet.Dispose()
         MdiController.MenuDataSet.Dispose()
-        DisplayWorkspaceModule.CloseWorkspace()
+        DisplayWorkspaceModule.SaveWorkspace()
 
         ' Undoes the topmost state applied when ZOrder went from 2 to 3.
         If DisplayState.ZOrder = 3 Then

@@ -494,8 +494,8 @@ Namespace App.Calibration
             ' ContentPanel must hold a StatusStrip named "info". The string indexer returns
             ' Nothing for a missing name, and the access to Items then throws
             ' NullReferenceException.
-            CType(ContentPanel.Controls("info"), StatusStrip).Items(ControlConfiguration.CalibrationWindowLoader.LogIconIndex).Image = logImage
-            CType(ContentPanel.Controls("info"), StatusStrip).Items(ControlConfiguration.CalibrationWindowLoader.LogIconIndex).Visible = AppState.DisplayState.FormStates(WindowIndex).LogEnable
+            CType(ContentPanel.Controls("info"), StatusStrip).Items(ControlConfiguration.CalibrationWindowLoader.ClockItemIndex).Image = logImage
+            CType(ContentPanel.Controls("info"), StatusStrip).Items(ControlConfiguration.CalibrationWindowLoader.ClockItemIndex).Visible = AppState.DisplayState.FormStates(WindowIndex).LogEnable
 
 
             If DisplayLogging.LogManager.AutoLogIconsEnabled Then
@@ -612,7 +612,7 @@ Namespace App.Calibration
             If ControlConfiguration.CalibrationWindowLoader.IsBusy Then
                 Select Case ControlConfiguration.CalibrationWindowLoader.Level
                     Case 3
-                        BeginControlMove(ctrl)
+                        BeginAlignLeft(ctrl)
                     Case 4
                         BeginControlResize(ctrl)
                     Case 5

@@ -226,7 +226,7 @@ Namespace App.Calibration
                 Case "WINEDITOR_POPUP_ALIGNY"
                     SetDestinationModeFour()
                 Case "WINEDITOR_POPUP_REDIM"
-                    MatchSelectedSizes()
+                    SetDestinationModeFive()
                 Case "WINEDITOR_POPUP_SIZERESET"  'reset del resize eseguito sugli oggetti di visualizzazione 
                     ResetSelectedLayout()
 

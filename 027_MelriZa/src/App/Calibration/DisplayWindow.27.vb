@@ -674,7 +674,7 @@ Partial Friend Class DisplayWindow
 
         End If
 
-        DisplayWorkspace.DisplayWorkspaceModule.RefreshWorkspace()
+        DisplayWorkspace.DisplayWorkspaceModule.RedrawWorkspace()
 
 
     End Sub
@@ -683,7 +683,7 @@ Partial Friend Class DisplayWindow
 
         ' Without a panel, returns False and leaves b as it was passed in.
         If Me.ContentPanel IsNot Nothing Then
-            Return Me.CaptureControlBitmap(Me.ContentPanel, b)
+            Return Me.TryCaptureImage(Me.ContentPanel, b)
         Else
             Return False
         End If

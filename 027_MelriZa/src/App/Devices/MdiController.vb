@@ -255,11 +255,16 @@ Module MdiController
         Next
     End Sub
 
-    ''' <summary>The device list of the device database.</summary>
-    Public ReadOnly Property DeviceTable As DataTable
+    ''' <summary>The device list of the device database; until the loader sets it, the store's own table.</summary>
+    Private _deviceTable As DataTable
+    Public Property DeviceTable As DataTable
         Get
-            Return DeviceXmlStore.deviceListDataSet.Tables(0)
+            If _deviceTable Is Nothing Then Return DeviceXmlStore.deviceListDataSet.Tables(0)
+            Return _deviceTable
         End Get
+        Set(ByVal value As DataTable)
+            _deviceTable = value
+        End Set
     End Property
 
     ''' <summary>
