@@ -176,7 +176,7 @@ Partial Module CalibrationWindowLoader
         AppState.DisplayState.DisplayForms(displayIndex).ReloadLayout()
 
         'aggiunta 23/02/06 x evitare richiesta ad ogni variazione permessi
-        AppState.DisplayState.DisplayForms(displayIndex).SetModified(False)
+        AppState.DisplayState.DisplayForms(displayIndex).DataModified = False
         'fine agg.
         If reopenDatabase Then
             'aggiunta corso inibizione cancellazione archivio

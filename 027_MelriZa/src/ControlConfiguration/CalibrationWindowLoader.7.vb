@@ -316,7 +316,7 @@ Partial Module CalibrationWindowLoader
         If BaseVarECFOnDbMisTemp.ELVENODtbTableFieldExists("StripChartVisible") Then
             StripChartVisible = BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartVisible")
         Else
-            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartVisible", TypeINT1)
+            BaseVarECFOnDbMisTemp.ELVENODtbTableAddField("StripChartVisible", LandaVik.dbELVENODbTypeNumber.Byte)
             BaseVarECFOnDbMisTemp.ELVENODtbTableRecordSet("StripChartVisible") = DisplayState.FormStates(display_id).Sottomodalita_comunicazione
             StripChartVisible = DisplayState.FormStates(display_id).Sottomodalita_comunicazione
         End If

@@ -12,5 +12,7 @@ Public Interface IGaugeControl
     Property AllowUserChange As Boolean
     Property GaugeOrientation As Orientation
     Sub Let_Gauge_MinMaxValuesRangesUnitTicks(ByVal in_contro As VallaLin.CtrlWinClass, ByVal minvalue As Double, ByVal maxvalue As Double, ByVal divider As Integer, ByVal DampeningSweepTime As Double, ByVal minor As Double, ByVal major As Double)
+    Sub Processkey(ByVal keyvalue As Integer)
+    Sub Let_Gauge_Pointer_Value(ByVal value As Double)
 End Interface
 End Namespace

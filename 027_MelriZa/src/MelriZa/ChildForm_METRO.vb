@@ -42,7 +42,7 @@ Public Class ChildForm_METRO
     ''' window is open.
     ''' </summary>
     Private Sub ChildForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        AppState.DisplayState.DisplayForms(myWindowIndex).UserInput(sender, e)
+        AppState.DisplayState.DisplayForms(myWindowIndex).HandleKeyDown(sender, e)
     End Sub
 
     Private Sub ChildForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -35,7 +35,7 @@ Public Class ChildForm_NATIVE
     ''' They then go to the display form at this window's index.
     ''' </summary>
     Private Sub ChildForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
-        AppState.DisplayState.DisplayForms(myWindowIndex).UserInput(sender, e)
+        AppState.DisplayState.DisplayForms(myWindowIndex).HandleKeyDown(sender, e)
     End Sub
 
 End Class

@@ -407,7 +407,7 @@ Partial Public Class Controllo_tipo_CircularGauge
 
     End Sub
 
-    Public Sub Let_Gauge_Pointer_Value(ByVal actualvalue As Double)
+    Public Sub Let_Gauge_Pointer_Value(ByVal actualvalue As Double) Implements ControlTypes.IGaugeControl.Let_Gauge_Pointer_Value
         If myCtrlWin Is Nothing Then Exit Sub
         ' Readings are dropped for 150 ms after a set-point is reported.
         If MyTimerWatch.ElapsedMilliseconds < 150 Then Exit Sub
@@ -630,7 +630,7 @@ Partial Public Class Controllo_tipo_CircularGauge
     ''' <summary>
     ''' Keys act only while user change is allowed. Shift selects the coarse step.
     ''' </summary>
-    Public Sub Processkey(ByVal keyvalue As Integer)
+    Public Sub Processkey(ByVal keyvalue As Integer) Implements ControlTypes.IGaugeControl.Processkey
         If Me.MyCircularGauge.GetPointer("MyChangePointer").AllowUserChange Then
             Select Case keyvalue
                 Case 107, 187 'Keys.Add, Keys.Oemplus

@@ -447,7 +447,7 @@ Public Class Controllo_tipo_LinearGauge
         End If
     End Sub
 
-    Public Sub Let_Gauge_Pointer_Value(actualIngValue As Double)
+    Public Sub Let_Gauge_Pointer_Value(actualIngValue As Double) Implements ControlTypes.IGaugeControl.Let_Gauge_Pointer_Value
         If Val_ctrlwin Is Nothing Then
             Exit Sub
 
@@ -660,7 +660,7 @@ Public Class Controllo_tipo_LinearGauge
     ''' main-keyboard plus and minus keys. Holding Shift gives the coarse step. Keys are ignored
     ''' while user change is off.
     ''' </summary>
-    Public Sub Processkey(keyvalue As Integer)
+    Public Sub Processkey(keyvalue As Integer) Implements ControlTypes.IGaugeControl.Processkey
         If MyLinearGauge.GetPointer("MyChangePointer").AllowUserChange = True Then
             Select Case keyvalue
                 Case 107, 187

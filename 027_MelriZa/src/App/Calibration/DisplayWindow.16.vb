@@ -58,7 +58,7 @@ Partial Friend Class DisplayWindow
             ' nothing.
             If Not GallaNor.MathModule.UguaglianzaTollerante(AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio, 1.0, 0.00000001) Then
                 AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio = 1
-                ApplyZoomRatio()
+                UpdateBackground()
                 DirectCast(ContentPanel.Controls("info"), StatusStrip).Items("ZOOMRATIO").Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio, 4, ".")
                 Dim isOneToOne As Boolean = GallaNor.MathModule.UguaglianzaTollerante(AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio, 1.0, 0.00000001)
                 ' Right after the reset the ratio is 1, so both zoom labels end up hidden.
@@ -95,7 +95,7 @@ Partial Friend Class DisplayWindow
                 RefreshSelection(3, False)
                 DirectCast(ChildForm, Control).Visible = False
                 AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio = ratio
-                ApplyZoomRatio()
+                UpdateBackground()
                 Dim attempts As Integer = 1
                 Dim previousRatio As Single
 
@@ -115,7 +115,7 @@ Partial Friend Class DisplayWindow
                         If ratio <= previousRatio Then Exit Do
                     End If
                     AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio = ratio
-                    ApplyZoomRatio()
+                    UpdateBackground()
 
                     DataModified = True
                     attempts += 1

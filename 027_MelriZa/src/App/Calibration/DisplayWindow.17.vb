@@ -205,7 +205,7 @@ Namespace App.Calibration
                     ResetZoom()
 
                 Case "WINEDITOR_POPUP_DELETE"
-                    DeleteSelectedControls()
+                    RemoveSelectedControls()
 
                 Case "WINEDITOR_POPUP_COPY"
                     ' ******************************************************************************************

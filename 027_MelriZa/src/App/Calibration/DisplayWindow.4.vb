@@ -273,7 +273,7 @@ Partial Friend Class DisplayWindow
 
     Public Sub HandlePotentiometerMouse(ByVal b As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
-        If CanProcessMouse() = False Then Exit Sub
+        If IsEditorReady() = False Then Exit Sub
 
         Dim ppMyKey As String = CType(b, Controllo_tipo_potenziometro).CtrlWinKey
         Dim ppMyCtrlWinClass As VallaLin.CtrlWinClass
@@ -307,7 +307,7 @@ Partial Friend Class DisplayWindow
 
     Public Sub HandleLedMouse(ByVal b As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
-        If CanProcessMouse() = False Then Exit Sub
+        If IsEditorReady() = False Then Exit Sub
 
         Dim ppMyKey As String = CType(b, Controllo_tipo_led).CtrlWinKey
         Dim ppMyCtrlWinClass As VallaLin.CtrlWinClass
@@ -338,7 +338,7 @@ Partial Friend Class DisplayWindow
 
     Public Sub HandleGaugeMouse(ByVal b As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
-        If CanProcessMouse() = False Then Exit Sub
+        If IsEditorReady() = False Then Exit Sub
 
         Dim ppMyKey As String = CType(b, ControlTypes.IGaugeControl).CtrlWinKey
         Dim ppMyCtrlWinClass As VallaLin.CtrlWinClass
