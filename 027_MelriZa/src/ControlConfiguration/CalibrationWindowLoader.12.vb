@@ -14,7 +14,7 @@ Partial Module CalibrationWindowLoader
         newDs.Tables.Add(aTable)
         newDs.Tables(aTableName).Columns.Add("GaugeSize", Type.GetType("System.Int32"))
         ' Every column set below must exist by now, or the row's Item assignment throws.
-        AddGaugeSettingsColumns(newDs, aTableName)
+        AddGaugePainterDbFields(newDs, aTableName)
 
         Dim newRow As DataRow = newDs.Tables(aTableName).NewRow()
         newRow.Item("GaugeSize") = deviceControlProp.LedOrGaugeOrCustomControlSize

@@ -453,7 +453,7 @@ fine:
         If ActiveContainer IsNot Nothing Then
             ' The colour is assigned only when it differs from the current one.
             If ActiveContainer.BackColor <> Drawing.Color.FromArgb(141, 171, 229) Then ActiveContainer.BackColor = Drawing.Color.FromArgb(141, 171, 229)
-            If GetOpenDialogCount() > 0 Then
+            If CountWindowsInActiveTab() > 0 Then
                 If ActiveContainer.BackgroundImage IsNot Nothing Then ActiveContainer.BackgroundImage = Nothing
             ElseIf DisplayState.RefreshCounter = 1 Then
                 If ActiveContainer.BackgroundImage IsNot Nothing Then ActiveContainer.BackgroundImage = Nothing

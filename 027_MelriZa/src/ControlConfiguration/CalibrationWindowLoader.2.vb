@@ -517,7 +517,7 @@ Namespace ControlConfiguration
             Else
                 ' CheckXmlDatabaseFlags supplies the frozen and logging flags for XML files. False
                 ' abandons the load.
-                If CheckXmlDatabaseFlags(dbNameSetAndVerified, frozen, logEnableXml) Then
+                If GetConfigSummaryInfoFromFile02(dbNameSetAndVerified, frozen, logEnableXml) Then
                     DisplayState.FormStates(winIdx).Frozen = frozen
                     DisplayState.FormStates(winIdx).LogEnable = logEnableXml
                 Else
@@ -752,7 +752,7 @@ Namespace ControlConfiguration
             ' Each coordinate is divided by the same factor it was multiplied by, so the pairs
             ' must stay matched: row and height use DefaultColumnCount, column and width use
             ' DefaultPageRows.
-            If CreateDisplayWindow(winIdx, CInt(colonna1 / MdiController.DefaultPageRows), CInt(riga1 / MdiController.DefaultColumnCount), CInt(Larghezza1 / MdiController.DefaultPageRows), CInt(Altezza1 / MdiController.DefaultColumnCount), dummyIcon, fatherName, separatorName, percorso, False, embedded) Then
+            If CrNewForm(winIdx, CInt(colonna1 / MdiController.DefaultPageRows), CInt(riga1 / MdiController.DefaultColumnCount), CInt(Larghezza1 / MdiController.DefaultPageRows), CInt(Altezza1 / MdiController.DefaultColumnCount), dummyIcon, fatherName, separatorName, percorso, False, embedded) Then
                 DisplayState.DisplayForms(winIdx).ShowWindow()
             End If
 
@@ -786,8 +786,8 @@ Namespace ControlConfiguration
                 End If
             End If
 
-            PrepareWindowLayout(winIdx)
-            RegisterWindowChannels(winIdx)
+            EnableControlsCommunication(winIdx)
+            RefreshCommunicationSlots(winIdx)
 
             If DisplayState.IsTooltipShown Then BitSequenceHelper.CheckAllDevicesStatus()
 

@@ -119,7 +119,7 @@ Partial Module CalibrationWindowLoader
         ' When the startup flags cannot be read, the slot is marked not loaded. An empty
         ' EFITBaseNET is created so that the .WDB branch at Closure still has an object to
         ' dispose.
-        If Not ReadWindowStartupFlags(dbFilePath, window_isFrozen, LogEnable) Then
+        If Not GetConfigSummaryInfoFromFile02(dbFilePath, window_isFrozen, LogEnable) Then
 
             DisplayState.FormStates(selectedWin).StatoDatiModificati = False
             DisplayState.FormStates(selectedWin).Loaded = False
@@ -288,15 +288,15 @@ Partial Module CalibrationWindowLoader
             ' Pixel bounds are converted to grid cells with CInt, which rounds halves to even. For
             ' example, top 130 with 20 page rows gives 6.5, which becomes 6, while 150 gives 7.5,
             ' which becomes 8.
-            If OrganizzaPuntini(selectedWin, CInt(client_top / MdiController.DefaultPageRows), CInt(client_left / MdiController.DefaultColumnCount), _
+            If CrNewForm(selectedWin, CInt(client_top / MdiController.DefaultPageRows), CInt(client_left / MdiController.DefaultColumnCount), _
                                 CInt(client_height / MdiController.DefaultPageRows), CInt(client_width / MdiController.DefaultColumnCount), icona, ForzaSize, _
                                 ForzaLocation, winFilePath, False, ChildWin) Then
                 DisplayState.DisplayForms(selectedWin).ShowDisplay()
             End If
 
             ' lancio i cicli di acquisizione e refresh dei valori
-            AcquisizioneDevice(selectedWin)
-            StartControlRefresh(selectedWin)
+            EnableControlsCommunication(selectedWin)
+            RefreshCommunicationSlots(selectedWin)
 
             If DisplayState.IsTooltipShown Then BitSequenceHelper.CheckAllDevicesStatus()
             DeviceLinkModule.ProcessPotentiometers(selectedWin)

@@ -151,7 +151,7 @@ Partial Module CalibrationWindowLoader
 
         ' GetFileFlags supplies the encrypted flag and the key flag, stored as Frozen and
         ' LogEnable. If it fails, nothing is opened.
-        If GetFileFlags(reading_string, getCrypted, myKey) = True Then
+        If GetConfigSummaryInfoFromFile02(reading_string, getCrypted, myKey) = True Then
             DisplayState.FormStates(DisplayFormIniSectionIndex).Frozen = getCrypted
             DisplayState.FormStates(DisplayFormIniSectionIndex).LogEnable = myKey
         Else

@@ -261,6 +261,8 @@ Partial Module CalibrationWindowLoader
             ' necessarily this window's tab.
             AddHandler DisplayState.DisplayForms(indexDisp).StateChanged, AddressOf CalibrationWindowLoader.CloseFirstDockTab
         End If
+        ' The new window builds its helpers and the controls already in ControlCache.
+        DisplayState.DisplayForms(indexDisp).InitializeWindow()
         Return True
 
     End Function

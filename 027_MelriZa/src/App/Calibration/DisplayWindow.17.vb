@@ -247,7 +247,7 @@ Namespace App.Calibration
                     RealTimeStripChartObject.SendSelectionToChart(True, DisplayState.FormStates(WindowIndex).Multiple_Track)
 
                 Case "WINEDITOR_POPUP_LOGENABLE"
-                    ToggleLogTracking()
+                    UpdateLogIcons()
                 Case "WINEDITOR_POPUP_INFO"
                     CalibrationWindowLoader.BuildReportFileList(WindowIndex)
                     ' The previous flag is restored rather than cleared, so a dialog opened while

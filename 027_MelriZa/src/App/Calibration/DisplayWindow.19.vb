@@ -277,7 +277,7 @@ Namespace App.Calibration
                 AddHandler mySliderX.SD_MySlider_ValueChanged, AddressOf OnSliderFreedomChanged
                 AddHandler mySliderX.GotFocus, AddressOf OnSliderGotFocus
                 AddHandler mySliderX.SD_MySlider_GotFocus, AddressOf OnSliderInnerGotFocus
-                AddHandler mySliderX.LostFocus, AddressOf OnSliderLostFocus
+                AddHandler mySliderX.LostFocus, AddressOf OnSliderLeave
 
                 ' If min and max cannot be set, the slider stays hidden for this call even when
                 ' the control is eligible.

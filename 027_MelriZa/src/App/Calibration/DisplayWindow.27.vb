@@ -645,14 +645,14 @@ Partial Friend Class DisplayWindow
 
 
                     If (CType(Me.ChildForm, ChildForm_NATIVE).Visible = True) Then
-                        ResizeContent(True)
+                        HandleResize(True)
                     End If
 
                 Else
 
 
                     If (CType(Me.ChildForm, ChildForm_METRO).Visible = True) Then
-                        ResizeContent(True)
+                        HandleResize(True)
                     End If
 
 
@@ -663,7 +663,7 @@ Partial Friend Class DisplayWindow
 
                 If Me.OtherContent IsNot Nothing Then
                     If (Me.OtherContent.Visible) Then
-                        Me.ResizeContent(True)
+                        Me.HandleResize(True)
 
                     End If
 
