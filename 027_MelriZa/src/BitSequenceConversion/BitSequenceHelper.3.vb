@@ -95,7 +95,7 @@ Namespace BitSequenceConversion
                             ' The flag for the channel's command index on its form decides whether
                             ' the channel is polled. When it is off, the Else at the end of this
                             ' block handles the channel.
-                            If DisplayState.DisplayForms(windowindex).askpuroindex_indevcmdlist(c.CommIdListIndex) Then
+                            If DisplayState.DisplayForms(windowindex).IsSlotEnabled(c.CommIdListIndex) Then
 
                                 ' Calibration-array types 104 and 105 pass without a size because
                                 ' they are not read here; the calibration passes after the main

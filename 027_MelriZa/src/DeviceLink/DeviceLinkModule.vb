@@ -287,7 +287,7 @@ errPORTA_NON_VALIDA2:
             MdiController.ServerNodes(0).ECTCommObj.SCO_Get_Indirizzo_Reale_Da_Controllo_Di_Comunicazione_2(DisplayState.IsTooltipShown, ctrl)
         End If
 
-        Dim potVirtUnScaled As Double = DisplayState.DisplayForms(ctrl.windowindex).GetScrollAddressValue(ctrl) - DisplayState.DisplayForms(ctrl.windowindex).GetOffsetValue(ctrl)
+        Dim potVirtUnScaled As Double = DisplayState.DisplayForms(ctrl.windowindex).GetPointerValue(ctrl) - DisplayState.DisplayForms(ctrl.windowindex).GetMinLimit(ctrl)
 
 
         Dim letturaInOriginemFUunzione As UInt64
@@ -486,8 +486,8 @@ errPORTA_NON_VALIDA2:
 
         ComputeScalingLimits(wd, ctrl, incrementoCorrente, incrementoMM)
 
-        DisplayState.DisplayForms(wd).SetSmallChange(ctrl, incrementoCorrente)
-        DisplayState.DisplayForms(wd).SetLargeChange(ctrl, incrementoMM)
+        DisplayState.DisplayForms(wd).SetSnapInterval(ctrl, incrementoCorrente)
+        DisplayState.DisplayForms(wd).SetMinorTickInterval(ctrl, incrementoMM)
 
     End Sub
 
@@ -515,7 +515,7 @@ errPORTA_NON_VALIDA2:
 
         incrementoCorrente_ING_scaled = MaxOrigineCustomCurrentRal - MinOrigineCustomCurrentRal
 
-        DisplayState.DisplayForms(wd).SetSliderLimits(ctrl, MinOrigineCustomCurrentRal, MaxOrigineCustomCurrentRal)
+        DisplayState.DisplayForms(wd).SetCursorRange(ctrl, MinOrigineCustomCurrentRal, MaxOrigineCustomCurrentRal)
 
 
         ' Large change is 1/16 of the range, at least 1. For example, 0 to 255 gives CInt(15.94) =

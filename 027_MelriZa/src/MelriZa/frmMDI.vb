@@ -58,6 +58,8 @@ Partial Public Class frmMDI
         DisplayState.ScaleFactor = TorriRix.ScreenInfo.GetScreenBasedMultiplier(Me)
 
         MainModule.RegisterWindowMessages()
+        ' The start-up timer waits for the first Shown (IsLoggingEnabled) and then starts polling.
+        MainModule.StartStartupTimer()
 
         ' IsMdiContainer adds an MdiClient to Controls. The first one found becomes the container
         ' for display windows.
