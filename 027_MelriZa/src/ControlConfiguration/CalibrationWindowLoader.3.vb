@@ -346,10 +346,10 @@ Partial Module CalibrationWindowLoader
                 DisplayState.DisplayForms(selectedWin).RealTimeStripChartObject.ArrangeTracks()
                 ' Multiple tracks are used only when the file did not ask for a single track and
                 ' the chart actually has more than one track.
-                DisplayState.FormStates(selectedWin).Multiple_Track = Not singleTrack And DisplayState.DisplayForms(selectedWin).RealTimeStripChartObject.GetTrackCount() > 1
+                DisplayState.FormStates(selectedWin).Multiple_Track = Not singleTrack And DisplayState.DisplayForms(selectedWin).RealTimeStripChartObject.CountTrackableChannels() > 1
                 DisplayState.DisplayForms(selectedWin).RealTimeStripChartObject.SetTrackLayout(False, DisplayState.FormStates(selectedWin).Multiple_Track)
                 DisplayState.FormStates(selectedWin).StatoDatiModificati = False
-                DisplayState.DisplayForms(selectedWin).RealTimeStripChartObject.RefreshChart()
+                DisplayState.DisplayForms(selectedWin).RealTimeStripChartObject.LayoutChart()
             End If
 
             If LogManager.GeneralLogActive Then

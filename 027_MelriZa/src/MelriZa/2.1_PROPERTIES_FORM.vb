@@ -455,11 +455,11 @@ Partial Public Class FrmProperties
         SetFormTitleBasedOnSelectedControlSituation()
     End Sub
     Sub AbilitaTimer()
-        GetPropTimer().Enabled = True
+        PropTimer.Enabled = True
     End Sub
 
     Sub DisabilitaTimer()
-        GetPropTimer().Enabled = False
+        PropTimer.Enabled = False
     End Sub
 
 End Class

@@ -200,7 +200,7 @@ Public Class ClsWindowMessaging
                 CalibrationControlsChanged = True
 
             Case LorneNex.WM_ECTDN_SAVE_WORKSPACE
-                SaveWorkspaceForExternalApps()
+                DisplayWorkspace.DisplayWorkspaceModule.ExportWorkspace()
                 ' The workspace is saved before the notice is sent, so the receiver sees saved
                 ' data. A handle of 0 means no window has that name, and no notice is sent.
                 Dim hwnd As IntPtr = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, "TELLARODN_MAINMENU_MSG_MANAGER")

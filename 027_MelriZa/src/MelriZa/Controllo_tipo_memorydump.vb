@@ -62,15 +62,15 @@ Public Class Controllo_tipo_memorydump
     ''' the three has focus.
     ''' </summary>
     Private Sub MyDump_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyDump.MouseWheel
-        ControlWindows.State2.g_monitorEditorWheelDelta = e.Delta
+        AppState.DisplayState.o_Stored_mouse_delta = e.Delta
     End Sub
 
     Private Sub MyMemoryDumpTitle_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyMemoryDumpTitle.MouseWheel
-        ControlWindows.State2.g_monitorEditorWheelDelta = e.Delta
+        AppState.DisplayState.o_Stored_mouse_delta = e.Delta
     End Sub
 
     Private Sub Controllo_tipo_memorydump_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseWheel
-        ControlWindows.State2.g_monitorEditorWheelDelta = e.Delta
+        AppState.DisplayState.o_Stored_mouse_delta = e.Delta
     End Sub
 
     Public Property SizeRatio() As Single Implements MelriZa.IDisplayControl.SizeRatio

@@ -243,7 +243,7 @@ Partial Public Class FrmProperties
                 End If
             End If
             DisplayState.DisplayForms(windowIndex).RefreshSelection(True)
-            DisplayState.DisplayForms(windowIndex).UpdateControls(1, False)
+            DisplayState.DisplayForms(windowIndex).RefreshSelection(1, False)
             ' The active window index is read again here rather than reusing windowIndex.
             Aggiorna_ControdaModificare_Da_Interfaccia_Properties(CalibrationWindowLoader.GetActiveWindowIndex())
         End If

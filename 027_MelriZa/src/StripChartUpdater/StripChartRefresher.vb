@@ -16,8 +16,8 @@ Friend Module StripChartRefresher
             If AppState.DisplayState.FormStates(Indice).Loaded Then
                 If AppState.DisplayState.FormStates(Indice).QuantitaOggettiFinestra > 0 Then
                     If AppState.DisplayState.FormStates(Indice).Sottomodalita_comunicazione = MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART Then
-                        AppState.DisplayState.DisplayForms(Indice).GetStripChart().RefreshData()
-                        AppState.DisplayState.DisplayForms(Indice).GetStripChart().SetElapsedTime(TempoTrascorso_s)
+                        AppState.DisplayState.DisplayForms(Indice).GetStripChart().UpdateChartValues()
+                        AppState.DisplayState.DisplayForms(Indice).GetStripChart().SetLastX(TempoTrascorso_s)
                     End If
                 End If
             End If

@@ -492,8 +492,8 @@ Namespace App.Calibration
 			' failure is logged and the reset continues.
 			If RealTimeStripChartObject IsNot Nothing Then
 				Try
-					RealTimeStripChartObject.StopUpdates()
-					RealTimeStripChartObject.ClearBuffers()
+					RealTimeStripChartObject.StopTimer2()
+					RealTimeStripChartObject.ResetChartVariables()
 					RealTimeStripChartObject = Nothing
 				Catch ex As Exception
 					GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)

@@ -509,7 +509,7 @@ Namespace App.Calibration
             ' Redrawing happens only in strip-chart mode; paints in other modes are ignored here.
             Select Case DisplayState.FormStates(Me.WindowIndex).Sottomodalita_comunicazione
                 Case DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART
-                    RealTimeStripChartObject.Redraw()
+                    RealTimeStripChartObject.LayoutChart()
 
             End Select
 
