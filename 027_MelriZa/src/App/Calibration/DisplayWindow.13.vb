@@ -464,7 +464,7 @@ Namespace App.Calibration
             tempForm.DrawToBitmap(bmp, New Rectangle(0, 0, tempForm.Width, tempForm.Height))
 
             ' The whole bitmap is scaled by the ratio, rather than tiling a scaled dot.
-            bmp = Dialogs.CommonHelpers.ScaleBitmap(bmp, AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio)
+            bmp = Global.Dialogs.CommonHelpers.ScaleBitmap(bmp, AppState.DisplayState.FormStates(WindowIndex).BackGroungControls_Ratio)
 
             ContentPanel.BackgroundImage() = bmp
             ' None draws the bitmap once from the top-left corner, with no tiling or stretching.

@@ -88,7 +88,7 @@ Namespace App.Calibration
                 End If
 
                 bottone =
-                    Dialogs.CommonHelpers.ShowDataSetMessageBox(App.Devices.MdiController.ActiveChildForm,
+                    Global.Dialogs.CommonHelpers.ShowDataSetMessageBox(App.Devices.MdiController.ActiveChildForm,
                                                                 App.Devices.MdiController.LanguageDataSet,
                                                                 App.Devices.MdiController.MenuDataSet,
                                                                 AppState.DisplayState.TitleText, bottoni, 9, valoreiniziale)

@@ -368,7 +368,7 @@ Namespace App.Calibration
         Public Sub PickColor()
             Dim color As Color
             ' With no colour to start from, the dialog is not shown.
-            If Not TryGetSelectionColor(color) Then
+            If Not GetSelectionColor(color) Then
                 Exit Sub
             End If
             Dim picker As Cp = New Cp(MdiController.LanguageDataSet, DisplayState.TitleText, 200) With {

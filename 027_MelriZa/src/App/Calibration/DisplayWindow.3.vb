@@ -156,7 +156,7 @@ Partial Class DisplayWindow
                             DeviceLink.DeviceLinkModule.LinkEnabled = False
                             DeviceLink.DeviceLinkModule.ReconnectIfNeeded()
                             ZenmeRix.MainModule.SetPotentiometerLocked()
-                            Dialogs.CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.Exclamation, 97, Nothing)
+                            Global.Dialogs.CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.Exclamation, 97, Nothing)
                         End If
                     End If
 
