@@ -288,7 +288,7 @@ Namespace App.Calibration
                         ' The session text is device, category, extension and 1-based map index,
                         ' each trimmed and joined with commas.
                         xadded = New String(cal.FullDeviceNameWithMultiIDAndElf).Trim() & "," &
-                                        GallaNor.BRISATIXCalibrationMethods.CalibrationCategoryName(cal.CalibrationCategory) & "," &
+                                        GallaNor.ECTCalibrationMethods.CalibrationCategoryName(cal.CalibrationCategory) & "," &
                                         New String(cal.CalibrationExtensionWithoutStartingDot).Trim() & "," &
                                         CStr(cal.AbsoluteNotFilteredMemoryMapCalibration1BasedIndex).Trim()
                     Else
@@ -305,7 +305,7 @@ Namespace App.Calibration
                     If DisplayState.ControlCache(WindowIndex).Values.Count > 0 And
                     (cal.StartTick > 0 Or CommonModuleAC.CheckDev) Then
                         Dim xadded As String = New String(cal.FullDeviceNameWithMultiIDAndElf).Trim() & "," &
-                                                                GallaNor.BRISATIXCalibrationMethods.CalibrationCategoryName(cal.CalibrationCategory) & "," &
+                                                                GallaNor.ECTCalibrationMethods.CalibrationCategoryName(cal.CalibrationCategory) & "," &
                                                                 New String(cal.CalibrationExtensionWithoutStartingDot).Trim() & "," &
                                                                 CStr(cal.AbsoluteNotFilteredMemoryMapCalibration1BasedIndex).Trim()
 

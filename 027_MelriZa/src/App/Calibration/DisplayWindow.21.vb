@@ -657,7 +657,7 @@ Partial Friend Class DisplayWindow
         ' Shared tail: layout, window controls, connection, status and learn state are refreshed,
         ' and the window is marked modified. The early Returns above skip all of this.
         RefreshLayout(False)
-        ControlConfiguration.CalibrationWindowLoader.RefreshWindowControls(WindowIndex)
+        DeviceLink.DeviceLinkModule.RefreshWindowControls(WindowIndex)
         DeviceLink.DeviceLinkModule.ReconnectIfNeeded()
         Dim ErrorEsiste3 As Boolean = False
         RefreshStatus(ErrorEsiste3)
