@@ -245,7 +245,7 @@ Partial Friend Class DisplayWindow
 
                                         ' The pointer value is read through the source control and
                                         ' its window's form, not the new copy.
-                                        AddCounterControl(NewControlloWinClass,
+                                        SetPotentiometerValue(NewControlloWinClass,
                                                           DisplayState.DisplayForms(miocontrollo.windowindex).GetPointerValue(miocontrollo))
 
                                     End If

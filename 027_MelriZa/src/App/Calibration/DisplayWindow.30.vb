@@ -159,5 +159,10 @@ Partial Friend Class DisplayWindow
     Public Function IsEditorReady() As Boolean
         Return AppState.DisplayState.FormStates(WindowIndex).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE
     End Function
+
+    ''' <summary>The calibration session strip of the window's panel is shown.</summary>
+    Public Function IsSessionStripVisible() As Boolean
+        Return ContentPanel IsNot Nothing AndAlso ContentPanel.GetCalibrationSessionStrip() IsNot Nothing AndAlso ContentPanel.GetCalibrationSessionStrip().Visible
+    End Function
 End Class
 End Namespace
