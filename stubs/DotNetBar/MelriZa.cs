@@ -172,6 +172,7 @@ namespace DevComponents.DotNetBar
         public ExpandedChangeEventArgs(eEventSource source, bool newExpandedState) { EventSource = source; NewExpandedState = newExpandedState; }
         public eEventSource EventSource { get; }
         public bool NewExpandedState { get; }
+        public bool NewExpandedValue => NewExpandedState;
     }
 
     public delegate void ExpandedChangeEventHandler(object sender, ExpandedChangeEventArgs e);

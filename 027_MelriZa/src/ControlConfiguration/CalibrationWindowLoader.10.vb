@@ -86,7 +86,7 @@ Partial Module CalibrationWindowLoader
                         dbName = newName
                         nomeStartMdb = dbName
                         newDbPath = dbFolder & "\" & dbName & dbExtension
-                        Application.AppServices.Computer.FileSystem.CopyFile(dbFullPath, newDbPath, True)
+                        My.Computer.FileSystem.CopyFile(dbFullPath, newDbPath, True)
                         dbFullPath = newDbPath
                         Exit Do
                     End If
@@ -137,7 +137,7 @@ Partial Module CalibrationWindowLoader
                 End If
 
                 'folder e database diversi. si copia tutto
-                Application.AppServices.Computer.FileSystem.CopyFile(dbFullPath, newDbPath, True)
+                My.Computer.FileSystem.CopyFile(dbFullPath, newDbPath, True)
 
                 dbFolder = newFolder
                 dbName = nomeStartMdb

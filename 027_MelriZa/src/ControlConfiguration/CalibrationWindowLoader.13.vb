@@ -867,7 +867,7 @@ Partial Module CalibrationWindowLoader
         ' This runs after the optional encryption, so the image step always gets the file in its
         ' final form. When no image is passed, the file holds only the DataSet.
         If displayform_image Is Nothing = False Then
-            SalvaImmaginiBitMap(displayform_image, WDBXfilename)
+            SaveDisplayImageToWdbx(displayform_image, WDBXfilename)
         End If
 
     End Sub

@@ -152,7 +152,7 @@ Namespace ControlConfiguration
             ' legacy table API, and anything else is parsed as XML.
             If Path.GetExtension(dbNameSetAndVerified).ToUpper() = ".CDB" Then
 
-                If Not myDb.ELVENODbOpen(dbNameSetAndVerified, dbOk, psw, False, False) Then
+                If Not LorneDor.ELVENODbModule.ELVENODbOpen(myDb, dbNameSetAndVerified, dbOk, psw, False, False) Then
                     DisplayState.FormStates(winIdx).StatoDatiModificati = False
                     DisplayState.FormStates(winIdx).Loaded = False
                     GoTo uscita

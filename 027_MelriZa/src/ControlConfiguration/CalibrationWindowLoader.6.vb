@@ -150,7 +150,7 @@ Partial Module CalibrationWindowLoader
                         Dim previousWritePermission As Boolean = MdiController.WritePermission
                         MdiController.WritePermission = True
                         DisplayState.PendingCount = windowIndex
-                        AppServices.Forms.FrmDeviceChannel.ShowDialog(AppServices.Forms.frmMDI)
+                        My.Forms.FrmDeviceChannel.ShowDialog(My.Forms.frmMDI)
                         MdiController.WritePermission = previousWritePermission
 
                         DisplayState.Settings.FormBaseBasePath = ""
