@@ -40,7 +40,7 @@ Partial Public Class FrmProperties
 
         NewTitle = ""
         If DisplayControl.DisplayWindowManager.CurrentWindow IsNot Nothing Then
-            If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).GetExpertMode() = 1 Then NewTitle = DisplayControl.DisplayWindowManager.CurrentWindow.CustomTitle
+            If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).CountSelected() = 1 Then NewTitle = DisplayControl.DisplayWindowManager.CurrentWindow.CustomTitle
         Else
             Exit Sub
         End If

@@ -183,7 +183,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                             If IsColumnVisible(Counter) And Not GetGridColumnIsDisplayed(Counter) Then
                                 ' A visible column scrolled out of view goes through
                                 ' ridimensionacolonna before it is selected.
-                                ridimensionacolonna(Counter)
+                                ScrollToColumn(Counter)
                             End If
                             SelectCell(1, Counter)
                             Exit For
@@ -198,7 +198,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                             SetGridTopRow(start_row)
                         End If
                         If IsColumnVisible(Counter) And Not GetGridColumnIsDisplayed(Counter) Then
-                            ridimensionacolonna(Counter)
+                            ScrollToColumn(Counter)
                         End If
                         SelectCell(start_row, Counter)
                         Exit For
@@ -211,7 +211,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                             SetGridTopRow(Counter)
                         End If
                         If IsColumnVisible(start_col) And Not GetGridColumnIsDisplayed(start_col) Then
-                            ridimensionacolonna(start_col)
+                            ScrollToColumn(start_col)
                         End If
                         SelectCell(Counter, start_col)
                         Exit For

@@ -952,12 +952,12 @@ Partial Public Class Controllo_tipo_CalibrationArray
         Do
           ' *****
           trialAttempt = trialAttempt + 1
-          SetGridFirstDisplayedColumn(GetFirstDisplayedColumnNumber() + 1)
+          ScrollToColumn(GetFirstDisplayedColumnNumber() + 1)
         Loop Until (GetGridColumnIsDisplayed(columnIndex) = True) Or (trialAttempt >= 50)
       Else
         ' A column to the left of the first displayed one becomes the first displayed column
         ' directly.
-        SetGridFirstDisplayedColumn(columnIndex)
+        ScrollToColumn(columnIndex)
       End If
     End If
   End Sub

@@ -42,7 +42,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                         If CurX > 1 Then
                             SelectCell(CurY, CurX - 1)
                             If GetGridColumnIsDisplayed(CurX) = False Then
-                                SetGridLeftColumn(-1)
+                                ScrollToColumn(-1)
                             End If
                         End If
                     Else
@@ -61,7 +61,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                         If CurX < GetColumnCount() Then
                             SelectCell(CurY, CurX + 1)
                             If GetGridColumnIsDisplayed(CurX) = False Then
-                                SetGridLeftColumn(-1)
+                                ScrollToColumn(-1)
                             End If
                         End If
                     Else
@@ -86,7 +86,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                         If CurX > 1 Then
                             SelectCell(CurY, CurX - 1)
                             If GetGridColumnIsDisplayed(CurX) = False Then
-                                SetGridLeftColumn(-1)
+                                ScrollToColumn(-1)
                             End If
                         End If
                     End If
@@ -104,7 +104,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                         If CurX < GetColumnCount() Then
                             SelectCell(CurY, CurX + 1)
                             If GetGridColumnIsDisplayed(CurX) = False Then
-                                SetGridLeftColumn(-1)
+                                ScrollToColumn(-1)
                             End If
                         End If
                     End If

@@ -539,7 +539,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
             Case 2
                 Call ComputeWordDeviationPercent(ve_red, Convertitore_unita, Index, Valuerd)
             Case Else
-                Call ComputeByteScaledValue(ve_red, Convertitore_unita, CByte(Index), Valuerd)
+                Call ComputeByteDeviationPercent(ve_red, Convertitore_unita, CByte(Index), Valuerd)
         End Select
 
     End Sub

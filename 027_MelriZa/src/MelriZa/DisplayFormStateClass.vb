@@ -441,7 +441,7 @@ Public Class DisplayFormStateClass
                             Base.CalibrationExtensionWithoutStartingDot = DRV(0).Item("CustomDescriptorCalibrationExtension").ToString.Trim.Trim(CChar("."))
                         End If
 
-                    ElseIf Base.CalibrationExtension Is Nothing Then
+                    ElseIf Base.CalibrationExtensionWithoutStartingDot Is Nothing Then
 
                         Base.CalibrationExtensionWithoutStartingDot = ""
 

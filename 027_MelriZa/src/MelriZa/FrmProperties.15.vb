@@ -22,7 +22,7 @@ Partial Public Class FrmProperties
     ''' </summary>
     Public Sub Validazione(ByVal finestra As Integer, ByRef cancel As Boolean)
 
-        If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).ActiveDialogCount() > 1 Then Exit Sub
+        If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).CountSelected() > 1 Then Exit Sub
 
         ' While a call is running, any nested call returns at once. Every exit after this point
         ' must pass through ESCI, or the flag stays True and all later calls are skipped.

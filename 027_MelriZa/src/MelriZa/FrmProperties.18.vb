@@ -131,7 +131,7 @@ Partial Public Class FrmProperties
             Dim fullFormPath As String = ""
             Dim description As String = ""
             MdiController.DeviceXmlStore.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM(DisplayState.Settings.SelectedFormDeviceName, baseFormPath, fullFormPath, description)
-            DisplayWindowManager.CurrentWindow.DbMis(baseFormPath, fullFormPath) = description
+            DisplayWindowManager.CurrentWindow.DbMis_set(baseFormPath, fullFormPath, description)
             ' Colours, base name and text widths are reloaded only when the device itself changed.
             ' A caption-only change keeps them.
             If UCase(DisplayState.Settings.SelectedDeviceName) <> UCase(previousDeviceName) Then

@@ -107,7 +107,7 @@ Partial Public Class FrmProperties
         End If
         ' The control count comes from the current display window, while validation and apply use
         ' the active calibration window index.
-        If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).GetControlCount() > 0 Then
+        If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).CountSelected() > 0 Then
             ' SyncroOK is local, so the validation result is discarded here.
             Validazione(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex(), SyncroOK)
             Aggiorna_ControdaModificare_Da_Interfaccia_Properties(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex())
@@ -124,7 +124,7 @@ Partial Public Class FrmProperties
             Exit Sub
         End If
         Dim SyncroOK As Boolean
-        If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).GetControlCount() > 0 Then
+        If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).CountSelected() > 0 Then
             Validazione(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex(), SyncroOK)
             Aggiorna_ControdaModificare_Da_Interfaccia_Properties(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex())
         End If
@@ -143,7 +143,7 @@ Partial Public Class FrmProperties
             Exit Sub
         End If
 
-        If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).GetControlCount() > 0 Then
+        If AppState.DisplayState.DisplayForms(DisplayControl.DisplayWindowManager.CurrentWindow.windowindex).CountSelected() > 0 Then
             ' e.Cancel goes in where the other handlers pass a throwaway SyncroOK.
             Validazione(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex(), e.Cancel)
             Aggiorna_ControdaModificare_Da_Interfaccia_Properties(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex())

@@ -154,7 +154,7 @@ Partial Public Class FrmProperties
                                             Dim dx As String
                                             If Pos_B_address + 1 < Len(Contenuto_campo_memadr) Then dx = Strings.Right(Contenuto_campo_memadr, Len(Contenuto_campo_memadr) - (Pos_B_address + 1)) Else dx = ""
                                             Contenuto_campo_memadr = sx + dx
-                                            Mid(Contenuto_campo_memadr, InStr(UCase(Contenuto_campo_memadr), "0X", 1)) = ""
+                                            Mid(Contenuto_campo_memadr, InStr(UCase(Contenuto_campo_memadr), "0X", CompareMethod.Text)) = ""
                                         Else
                                             If InStr(UCase(Contenuto_campo_memadr), "0X") = 1 Then
                                                 u = UCase(Strings.Right(Contenuto_campo_memadr, Len(Contenuto_campo_memadr) - 2))
@@ -192,7 +192,7 @@ Partial Public Class FrmProperties
         If Title = True Then
             GeneralGrid.Rows(8).Cells(_valueColumnIndex).Value = DisplayControl.DisplayWindowManager.CurrentWindow.CustomTitle
             ' The title row is shown only when the active window's title mode is 1.
-            GeneralGrid.Rows(8).Visible = AppState.DisplayState.DisplayForms(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex()).TitleMode() = 1
+            GeneralGrid.Rows(8).Visible = AppState.DisplayState.DisplayForms(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex()).CountSelected() = 1
             ' The grid is resized after the title is set so that its full text fits.
             GeneralGrid.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
             GeneralGrid.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)

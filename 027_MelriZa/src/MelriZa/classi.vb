@@ -137,7 +137,7 @@ Namespace MelriZa
         Public Sub RegolaVisibilityCampiCustomInBaseAPropertyAlignToDB()
             ' The two GeneralGrid rows can only be shown for control kind 1; for any other kind
             ' they stay hidden, whatever AlignToDB is.
-            If AppState.DisplayState.DisplayForms(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex()).GetControlKind() = 1 Then
+            If AppState.DisplayState.DisplayForms(ControlConfiguration.CalibrationWindowLoader.GetActiveWindowIndex()).CountSelected() = 1 Then
                 GeneralGrid.Rows(10).Visible = Not DisplayControl.DisplayWindowManager.CurrentWindow.AlignToDB
                 ' Row 8 is also hidden when CustomFormat is "T".
                 GeneralGrid.Rows(8).Visible = Not DisplayControl.DisplayWindowManager.CurrentWindow.AlignToDB And DisplayControl.DisplayWindowManager.CurrentWindow.CustomFormat <> "T"

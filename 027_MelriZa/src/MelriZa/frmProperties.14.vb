@@ -281,7 +281,7 @@ Partial Public Class FrmProperties
 
         ' se siamo in modalità elemento la colonna prorpieta viene occultata
 
-        If DisplayState.DisplayForms(DisplayWindowManager.CurrentWindow.windowindex).GetDisplayMode() > 1 Then Exit Sub
+        If DisplayState.DisplayForms(DisplayWindowManager.CurrentWindow.windowindex).CountSelected() > 1 Then Exit Sub
 
         Try
 
@@ -335,7 +335,7 @@ Partial Public Class FrmProperties
     Public Sub ComboDifference(ByVal Grid As DBDataGridView, ByVal rowc As Short, ByVal rowd As Short)
 
         ' se siamo in modalità elemento la colonna prorpieta viene occultata
-        If DisplayState.DisplayForms(DisplayWindowManager.CurrentWindow.windowindex).GetDisplayMode() > 1 Then Exit Sub
+        If DisplayState.DisplayForms(DisplayWindowManager.CurrentWindow.windowindex).CountSelected() > 1 Then Exit Sub
 
         ' There is no Try here, so a custom cell whose Value is Nothing raises to the caller.
         If Grid.Rows(rowc).Cells(_valueColumnIndex).Value.Equals(Grid.Rows(rowd).Cells(_valueColumnIndex).Value) Then
@@ -348,7 +348,7 @@ Partial Public Class FrmProperties
     Public Sub ColorDifference(ByVal Grid As DBDataGridView, ByVal rowc As Short, ByVal rowd As Short)
 
         ' se siamo in modalità elemento la colonna prorpieta viene occultata
-        If DisplayState.DisplayForms(DisplayWindowManager.CurrentWindow.windowindex).GetDisplayMode() > 1 Then Exit Sub
+        If DisplayState.DisplayForms(DisplayWindowManager.CurrentWindow.windowindex).CountSelected() > 1 Then Exit Sub
 
         ' Colour rows carry their value in Style.BackColor, not in Value. Color.Equals also
         ' compares the known-colour name, so Color.White and Color.FromArgb(255, 255, 255) count

@@ -146,12 +146,6 @@ Partial Friend Class DisplayWindow
         Return RealTimeStripChartObject
     End Function
 
-    ''' <summary>How many controls the window holds.</summary>
-    Public Function GetControlCount() As Integer
-        If Not AppState.DisplayState.ControlCache.ContainsKey(WindowIndex) Then Return 0
-        Return AppState.DisplayState.ControlCache(WindowIndex).Count
-    End Function
-
     ''' <summary>
     ''' Mouse and editing events are handled only once the window has been loaded completely (the
     ''' same test the other handlers make on FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE).
