@@ -60,7 +60,7 @@ Partial Public Class FrmProperties
 
                                 'non serve full=true in quanto e' da controllo, e non possiamo ancora specificare il percorso completo, e' automaticamente
                                 '  desunto dalla EMK composta assieme ad installazione e form in corso
-                                MdiController.DeviceXmlStore.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM(DisplayControl.DisplayWindowManager.CurrentWindow.DbMisCompleto_get(), Installazione_loc_Orig, forma_loc_Orig, Descrizione_loc_Orig)
+                                App.Devices.MdiController.DeviceXmlStore.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM(DisplayControl.DisplayWindowManager.CurrentWindow.DbMisCompleto_get(), Installazione_loc_Orig, forma_loc_Orig, Descrizione_loc_Orig)
 
                                 'giu' fatto PRIMA:  DbMis_set è "Bello" in quanto la stringa della configurazione Nota e' del tipo   "Installazione\Device\Form"
                                 '                   potrebbe essere invece  "Installazione"  e basta  (senza ulteriori elementi)
