@@ -712,9 +712,9 @@ EndRefresh:
                 If DeviceLinkModule.LinkEnabled Then
                     If activeIndex > -1 Then
                         If Math.Sign(DisplayState.ScrollDelta) = 1 Then
-                            DisplayState.DisplayForms(activeIndex).SendKeyCode(107)
+                            DisplayState.DisplayForms(activeIndex).ProcessKeyForSelection(107)
                         ElseIf Math.Sign(DisplayState.ScrollDelta) = -1 Then
-                            DisplayState.DisplayForms(activeIndex).SendKeyCode(109)
+                            DisplayState.DisplayForms(activeIndex).ProcessKeyForSelection(109)
                         End If
                     End If
                 End If
@@ -1326,10 +1326,10 @@ EndRefresh:
                                     bar1.RecalcLayout()
                                     bar1.Refresh()
                                     DisplayState.DisplayForms(j1%).SetPageVisible(True)
-                                    DisplayState.DisplayForms(j1%).ActivateBar(True)
+                                    DisplayState.DisplayForms(j1%).SetSelected(True)
                                 Else
                                     DisplayState.DisplayForms(j1%).SetPageVisible(True)
-                                    DisplayState.DisplayForms(j1%).ActivateBar(True)
+                                    DisplayState.DisplayForms(j1%).SetSelected(True)
                                 End If
                             End If
                         Else
