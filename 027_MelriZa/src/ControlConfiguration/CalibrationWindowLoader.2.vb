@@ -894,7 +894,7 @@ Namespace ControlConfiguration
             ' The window is flagged modified only when its device was rebound during this load.
             DisplayState.FormStates(winIdx).StatoDatiModificati = dataModified
 
-            DisplayState.DisplayForms(winIdx).ApplyGeometry(Replicated, colonna1, riga1, Larghezza1, Altezza1, True)
+            DisplayState.DisplayForms(winIdx).ResizeWindow(Replicated, colonna1, riga1, Larghezza1, Altezza1, True)
 
             MdiController.MdiForm.pazienza.Visible = False
 

@@ -369,7 +369,7 @@ Partial Module CalibrationWindowLoader
                     DisplayState.DisplayForms(selectedWin).RefreshControls(False, False, False)
             End Select
 
-            DisplayState.DisplayForms(selectedWin).ApplyStartupBounds(isKeyboardRequestedByInputKey, client_top, client_left, client_height, client_width, True)
+            DisplayState.DisplayForms(selectedWin).ResizeWindow(isKeyboardRequestedByInputKey, client_top, client_left, client_height, client_width, True)
 
             MdiController.MdiForm.pazienza.Visible = False
 
