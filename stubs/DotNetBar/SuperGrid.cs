@@ -259,6 +259,7 @@ namespace DevComponents.DotNetBar.SuperGrid
             {
                 if (syncing) return;
                 PrimaryGrid.TakeSelection(View.SelectedCells.Cast<DataGridViewCell>().Select(c => CellAt(c.RowIndex, c.ColumnIndex)));
+                if (View.SelectionMode == DataGridViewSelectionMode.FullRowSelect) PrimaryGrid.TakeRowSelection();
                 SelectionChanged?.Invoke(this, new GridEventArgs(PrimaryGrid));
             };
             View.ColumnHeaderMouseClick += (s, e) => SortBy(PrimaryGrid.Columns[e.ColumnIndex]);
@@ -304,7 +305,15 @@ namespace DevComponents.DotNetBar.SuperGrid
             if (!Equals(old, cell.Value)) CellValueChanged?.Invoke(this, new GridCellValueChangedEventArgs(PrimaryGrid, cell, old, cell.Value));
         }
 
-        internal void ShowActive(GridCell cell) { if (cell.RowIndex >= 0) View.CurrentCell = View.Rows[cell.RowIndex].Cells[cell.ColumnIndex]; }
+        /// <summary>Moving the current cell within a selected row changes no selection (the view clears and selects the row again).</summary>
+        internal void ShowActive(GridCell cell)
+        {
+            if (cell.RowIndex < 0) return;
+            bool was = syncing;
+            syncing = was || View.Rows[cell.RowIndex].Selected;
+            View.CurrentCell = View.Rows[cell.RowIndex].Cells[cell.ColumnIndex];
+            syncing = was;
+        }
         internal void ShowSelected(GridCell cell) { if (cell.RowIndex >= 0) View.Rows[cell.RowIndex].Cells[cell.ColumnIndex].Selected = true; }
 
         /// <summary>A header click turns the column's sort None/Descending to Ascending, Ascending to Descending.</summary>

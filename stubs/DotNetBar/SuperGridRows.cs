@@ -48,7 +48,7 @@ namespace DevComponents.DotNetBar.SuperGrid
     public partial class GridRow
     {
         private bool visible = true;
-        private bool selected;
+        internal bool selected;
 
         public GridCell this[int columnIndex] => Cells[columnIndex];
 
@@ -99,6 +99,12 @@ namespace DevComponents.DotNetBar.SuperGrid
         public void SetSelectedCells(int startRow, int startColumn, int rowCount, int columnCount, bool selected)
         {
             foreach (GridRow row in Rows.Cast<GridRow>().Skip(startRow).Take(rowCount)) row.IsSelected = selected;
+        }
+
+        /// <summary>Rows selected in the view (by a click or the keys) are the selected rows.</summary>
+        internal void TakeRowSelection()
+        {
+            for (int r = 0; r < Rows.Count && r < Grid.View.Rows.Count; r++) ((GridRow)Rows[r]).selected = Grid.View.Rows[r].Selected;
         }
 
         public int SelectedRowCount => Rows.Cast<GridRow>().Count(r => r.IsSelected);

@@ -103,4 +103,17 @@ Public Class CompareTests
         End Try
         Assert.Equal({True, True, False}, Listed(0)("Channels"))
     End Sub
+
+    <Fact>
+    Public Sub ClickingAnotherTableInTheListShowsThatTable()
+        Dim side = DatabaseComparer.GetDbControls()(0)
+        For Each name In {"Units", "Channels"}
+            Dim row = side.LIstaTabelle.PrimaryGrid.Rows.Cast(Of GridRow)().First(Function(r) CStr(r.Cells("TableName").Value) = name)
+            ' A click on a row of the list makes its first cell the view's current cell (the whole row is selected).
+            Dim view = CType(side.LIstaTabelle.Controls(0), DataGridView)
+            view.CurrentCell = view.Rows(row.RowIndex).Cells(0)
+            Assert.True(side.MyDataGrid.Columns.Contains(If(name = "Units", "Unit", "Gain")))
+            Assert.False(side.MyDataGrid.Columns.Contains(If(name = "Units", "Gain", "Unit")))
+        Next
+    End Sub
 End Class

@@ -1,4 +1,7 @@
+using System;
+using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using bravelia.ASAP2;
 using bravelia.ASAP2.Values;
 using Xunit;
@@ -32,5 +35,29 @@ public class DataFileTests
         var hex = bravelia.ASAP2.Values.DataFile.open(hexFile, segments);
         Assert.Equal(70.0, (double)((ICharValue)CharacteristicValue.getValue<SingleValue>(hex, idle)).Value);
         Assert.Equal(new[] { 10.0, 20.0, 30.0 }, (double[])((ICharValue)CharacteristicValue.getValue<CurveValue>(hex, curve)).Value);
+    }
+
+    [Fact]
+    public void Messages_Carry_The_Values_Their_Callers_Pass()
+    {
+        var parser = new A2LParser();
+        var messages = new List<string>();
+        parser.ParserMessage += (s, e) => messages.Add(e.Message);
+        Assert.True(parser.parse(DataFile("engine.a2l")));
+        Assert.DoesNotContain(messages, m => m.Contains("&1") || m.Contains("%1") || m.Contains("%2"));
+        Assert.Contains(messages, m => m.StartsWith("Parsing completed in ") && m.Contains(" lines, "));
+
+        var segments = parser.Project.getNode<A2LMODULE>(true).createInitialMemorySegments(false);
+        string listed = segments.ToString();
+        Assert.StartsWith(segments.Count + " memory-segments", listed);
+        Assert.Contains("0x" + segments[0].Address.ToString("X") + ", " + segments[0].Size + " bytes", listed);
+
+        // A record whose checksum does not add up names its line.
+        var lines = File.ReadAllLines(DataFile("engine.s19"));
+        lines[2] = lines[2].Substring(0, lines[2].Length - 2) + "00";
+        var spoiled = Path.ChangeExtension(Path.GetTempFileName(), ".s19");
+        File.WriteAllLines(spoiled, lines);
+        var e2 = Assert.ThrowsAny<Exception>(() => bravelia.ASAP2.Values.DataFile.open(spoiled, segments));
+        Assert.StartsWith("Line 3:", e2.Message);
     }
 }

@@ -100,6 +100,38 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub DeviceOfADataFolderWithLowerCaseLettersIsSelectedAndRead()
+        ' A device as the device list names it (upper case), in this test's data folder (lower-case letters).
+        Dim device As New DataSet("ENGINE")
+        device.Tables.Add("TabCan").Columns.Add("Descrizione")
+        device.Tables("TabCan").Rows.Add("Engine ECU")
+        With device.Tables.Add("CAN_Id")
+            For Each c In {"ToEcu_App_CAN_Id", "App_CAN_Id", "ToEcu_Kernel_CAN_Id", "Kernel_CAN_Id"}
+                .Columns.Add(c)
+            Next
+            .Rows.Add("0x7e0", "0x7e8", "0x7a0", "0x7a8")
+        End With
+        ' No channel of it is named for ASAP3.
+        device.Tables.Add("Channels").Columns.Add("ASAPName")
+        Dim changed As Boolean
+        ECTDbClassLibrary.ZenbeDor.VerificaMemoryMap(device, changed)
+        Dim deviceFile = Path.Combine(data, "DEVICE", "ENGINE.DEV", "ENGINE.XML")
+        Directory.CreateDirectory(Path.GetDirectoryName(deviceFile))
+        Dim locked, encrypted, protectedDb As Boolean
+        Assert.True(Asap3MainModule.RemoteDeviceManager.Remotable_Write_DATABASE_MACRO(deviceFile, LandaVik.LorneNex.DatabaseTypeEnum.Device, device, "ENGINE", False, False, False, "", locked, encrypted, protectedDb))
+
+        ' The port table the main form's start lays out.
+        GetType(Asap3MainModule).GetField("portEntries", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, New Asap3MainModule.PortEntry(0) {})
+        App.Emulation.CalibrationLoader.SelectDevice("ENGINE", "Engine ECU")
+        Assert.True(File.Exists(App.Emulation.CalibrationLoader.CurrentDevice.FullPathDeviceFileName))
+        Using owner As New Form
+            App.Emulation.CalibrationLoader.LoadSelectedDevice(owner, False)
+        End Using
+        ' The device's definition was read: its entry in the communication object is made from it.
+        Assert.True(Asap3MainModule.ServerNodes(0).ECTCommObj.DevIDVAR.ContainsKey("ENGINE"))
+    End Sub
+
+    <Fact>
     Public Sub SaveWorkspaceRequestWritesTheServersPartForTheMainMenu()
         Dim export = Path.Combine(LandaVik.Folders.GetWorkspaceDirectory(""), "~Export_Asap3")
         Dim handler As New Asap3.ClsWindowMessaging

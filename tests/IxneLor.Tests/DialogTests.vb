@@ -30,6 +30,28 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub PickListShowsTheNamedColumnsUnderTheirCaptionsAndNumbersAsNumbers()
+        ' Filled as the ASAP3 server fills its device list: text columns, the device index as text.
+        Dim list As New DataTable
+        For Each c In {"ID", "Name", "Description"}
+            list.Columns.Add(c)
+        Next
+        list.Rows.Add("0", "ENGINE", "2.50")
+        Dim f As New FrmListaStringhePlain With {.My_List = list, .My_ColumnNamesToShowInTheVariableList = {{"Name", "Device"}, {"Description", "Version"}}, .My_Rowfilter = ""}
+        f.CaricaValori()
+        Dim shown As String() = Nothing, cell As Object = Nothing
+        WhenShown(Function(c) TypeOf c Is DataGridView, Sub(c)
+                                                            Dim grid = CType(c, DataGridView)
+                                                            shown = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(col) col.Visible).Select(Function(col) col.HeaderText).ToArray()
+                                                            cell = grid.Rows(0).Cells("Description").FormattedValue
+                                                            grid.FindForm().Close()
+                                                        End Sub)
+        f.ShowDialog()
+        Assert.Equal({"Device", "Version"}, shown)
+        Assert.Equal("2.5", cell)
+    End Sub
+
+    <Fact>
     Public Sub IntegerInputReturnsTheTypedValueOrTheDefaultOnCancel()
         Dim cancel As Boolean
         WhenShown(Function(c) TypeOf c Is DevComponents.Editors.IntegerInput,

@@ -221,7 +221,7 @@ Partial Public Class JalvaNo
 
         Me.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM(deviceIDInAnyForm, deviceBaseFullForm_WithoutELFName, deviceFullForm_WithELFName, deviceDescription)
 
-        Return deviceBaseFullForm_WithoutELFName.ToUpper
+        Return DevicePathInUpperCase(deviceBaseFullForm_WithoutELFName)
 
     End Function
     Public Function GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(ByVal deviceIDInAnyForm As String) As String
@@ -230,7 +230,7 @@ Partial Public Class JalvaNo
         Dim deviceDescription As String = ""
         Me.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM(deviceIDInAnyForm, deviceBaseFullForm_WithoutELFName, deviceFullForm_WithELFName, deviceDescription)
 
-        Return deviceFullForm_WithELFName.ToUpper()
+        Return DevicePathInUpperCase(deviceFullForm_WithELFName)
 
     End Function
     Public Function GetDevice_MAINDEVICEONLY_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(ByVal deviceIDInAnyForm As String) As String
@@ -239,8 +239,18 @@ Partial Public Class JalvaNo
         Dim deviceDescription As String = ""
         Me.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(deviceIDInAnyForm, deviceBaseFullForm_WithoutELFName, deviceFullForm_WithELFName, deviceDescription)
 
-        Return deviceFullForm_WithELFName.ToUpper
+        Return DevicePathInUpperCase(deviceFullForm_WithELFName)
 
+    End Function
+    ''' <summary>
+    ''' The device part of a path (folder, file, ELF and multi-device names) in upper case, as the
+    ''' device list names it; the data folder keeps its case (file names are case-sensitive on some
+    ''' systems).
+    ''' </summary>
+    Private Function DevicePathInUpperCase(ByVal deviceFullPath As String) As String
+        Dim dataFolder As String = LandaVik.Folders.GET_Directory_Data_ECT("")
+        If dataFolder <> "" AndAlso deviceFullPath.StartsWith(dataFolder, StringComparison.OrdinalIgnoreCase) Then Return dataFolder & deviceFullPath.Substring(dataFolder.Length).ToUpper
+        Return deviceFullPath.ToUpper
     End Function
     Public Function GetDevice_FullPath_InBaseForm_WithoutELF_FromDeviceIndex(ByVal deviceIndex As Integer) As String
 

@@ -180,8 +180,8 @@ Partial Public Class JalvaNo
             FullDeviceFilePathWITHOUTELFName = GetDevice_FullPath_InBaseForm_WithoutELF_FromDeviceIndex(indicedevice)
             If GetDevice_MultiDevice(indicedevice) Then
                 If multideviceid = "" Then multideviceid = GetDevice_ToEcu_App_CANK_Applied_Id(indicedevice)
-                FullDeviceFilePathWITHELFName = InsertMultiDeviceId(FullDeviceFilePathWITHELFName, multideviceid).ToUpper()
-                FullDeviceFilePathWITHOUTELFName = InsertMultiDeviceId(FullDeviceFilePathWITHOUTELFName, multideviceid).ToUpper()
+                FullDeviceFilePathWITHELFName = DevicePathInUpperCase(InsertMultiDeviceId(FullDeviceFilePathWITHELFName, multideviceid))
+                FullDeviceFilePathWITHOUTELFName = DevicePathInUpperCase(InsertMultiDeviceId(FullDeviceFilePathWITHOUTELFName, multideviceid))
             End If
         ElseIf indiceMainDevice >= 0 Then
             description = GetDevice_Description(indiceMainDevice)
@@ -189,8 +189,8 @@ Partial Public Class JalvaNo
             FullDeviceFilePathWITHOUTELFName = GetDevice_FullPath_InBaseForm_WithoutELF_FromDeviceIndex(indiceMainDevice)
             If GetDevice_MultiDevice(indiceMainDevice) Then
                 If multideviceid = "" Then multideviceid = GetDevice_ToEcu_App_CANK_Applied_Id(indiceMainDevice)
-                FullDeviceFilePathWITHELFName = InsertMultiDeviceId(FullDeviceFilePathWITHELFName, multideviceid).ToUpper()
-                FullDeviceFilePathWITHOUTELFName = InsertMultiDeviceId(FullDeviceFilePathWITHOUTELFName, multideviceid).ToUpper()
+                FullDeviceFilePathWITHELFName = DevicePathInUpperCase(InsertMultiDeviceId(FullDeviceFilePathWITHELFName, multideviceid))
+                FullDeviceFilePathWITHOUTELFName = DevicePathInUpperCase(InsertMultiDeviceId(FullDeviceFilePathWITHOUTELFName, multideviceid))
             End If
         Else
             description = ""
@@ -219,8 +219,8 @@ Partial Public Class JalvaNo
             MAINDeviceFullFilePathWITHOUTELFName = GetDevice_FullPath_InBaseForm_WithoutELF_FromDeviceIndex(indiceMainDevice)
             If GetDevice_MultiDevice(indiceMainDevice) Then
                 If multideviceid = "" Then multideviceid = GetDevice_ToEcu_App_CANK_Applied_Id(indiceMainDevice)
-                MAINDeviceFullFilePathWITHELFName = InsertMultiDeviceId(MAINDeviceFullFilePathWITHELFName, multideviceid).ToUpper()
-                MAINDeviceFullFilePathWITHOUTELFName = InsertMultiDeviceId(MAINDeviceFullFilePathWITHOUTELFName, multideviceid).ToUpper()
+                MAINDeviceFullFilePathWITHELFName = DevicePathInUpperCase(InsertMultiDeviceId(MAINDeviceFullFilePathWITHELFName, multideviceid))
+                MAINDeviceFullFilePathWITHOUTELFName = DevicePathInUpperCase(InsertMultiDeviceId(MAINDeviceFullFilePathWITHOUTELFName, multideviceid))
             End If
         Else
             description = ""

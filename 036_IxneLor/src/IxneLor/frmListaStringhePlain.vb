@@ -88,6 +88,9 @@ Public Class FrmListaStringhePlain
         Me.My_BindingSource.DataSource = theDataView
         ' The same filter on the binding source: Mono's BindingSource puts its own filter on the view.
         Me.My_BindingSource.Filter = Me.My_Rowfilter
+        ' Mono's grid makes its columns anew when its window is created: the window is made first,
+        ' so the column settings below stay.
+        Dim gridWindow As IntPtr = Me.valori_discreti.Handle
         Me.valori_discreti.DataSource = Me.My_BindingSource
         If Me.My_ColumnNamesToShowInTheVariableList.Length = 0 Then
             ReDim My_ColumnNamesToShowInTheVariableList(0, 0)
@@ -344,7 +347,7 @@ Public Class FrmListaStringhePlain
         If IsNumeric(e.Value) Then
             ' Numbers show up to five decimals with no trailing zeros. For example 3.1400 shows as
             ' "3.14" and 2.0 as "2".
-            e.Value = Format(e.Value, "0.#####")
+            e.Value = Format(CDbl(e.Value), "0.#####")
         End If
     End Sub
 
