@@ -189,12 +189,15 @@ Public Module Dialogs
         ' An invisible, borderless form the size of the virtual screen becomes the parent of the
         ' message box. It is owned by the caller and made topmost, so the box opens above other
         ' windows.
+        ' (Opacity is not shown without a compositing window manager, as under Mono's X11 driver: the
+        ' empty region leaves the form unseen there too.)
         Dialog_Owner = New System.Windows.Forms.Form With {
             .Owner = owner,
             .StartPosition = FormStartPosition.CenterParent,
             .ShowIcon = False,
             .FormBorderStyle = FormBorderStyle.None,
-            .Opacity = 0
+            .Opacity = 0,
+            .Region = New Region(Rectangle.Empty)
                                     }
         Dim VScreen As Rectangle = System.Windows.Forms.SystemInformation.VirtualScreen
         Dialog_Owner.Size = New Size(VScreen.Width, VScreen.Height)

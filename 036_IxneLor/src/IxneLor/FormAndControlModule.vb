@@ -973,6 +973,9 @@ Public Module FormAndControlModule
 
                 ' Minimizzo l'occhieggiamento del form fantasma
                 .Opacity = 0R
+                ' Opacity is not shown without a compositing window manager (Mono's X11 driver): an
+                ' empty region leaves the form unseen there too.
+                .Region = New Region(Rectangle.Empty)
 
                 Dim vr As Rectangle
 
