@@ -6,6 +6,8 @@ Public Module ECT32AgentLibrary
 
     Private Const AgentProcessName As String = "ECT32Agent"
     Private Const AgentStartTimeoutms As Integer = 30000
+    ''' <summary>The agent this program started: under Mono a lookup by process name finds no managed program.</summary>
+    Private startedAgent As Process
 
     ''' <summary>
     ''' Starts the agent when it does not run yet, then connects to it: starter and agent are set. True
@@ -21,7 +23,7 @@ Public Module ECT32AgentLibrary
             Dim agentExe As String = IO.Path.Combine(LandaVik.Folders.GET_Directory_Installation_ECT("Bin"), AgentProcessName & ".exe")
             If Not IO.File.Exists(agentExe) Then Return False
             Dim startInfo As New ProcessStartInfo(agentExe) With {.WorkingDirectory = IO.Path.GetDirectoryName(agentExe), .WindowStyle = ProcessWindowStyle.Hidden}
-            Process.Start(startInfo)
+            startedAgent = Process.Start(startInfo)
         End If
 
         ' The agent opens its server a moment after its start: ask again until it answers.
@@ -33,9 +35,11 @@ Public Module ECT32AgentLibrary
         Return agent IsNot Nothing
     End Function
 
-    ''' <summary>Ends every running agent process.</summary>
+    ''' <summary>Ends every running agent process and the one this program started.</summary>
     Public Sub KillECT32AgentProcess()
-        For Each agentProcess As Process In Process.GetProcessesByName(AgentProcessName)
+        Dim agents As New List(Of Process)(Process.GetProcessesByName(AgentProcessName))
+        If startedAgent IsNot Nothing AndAlso Not agents.Exists(Function(p) p.Id = startedAgent.Id) Then agents.Add(startedAgent)
+        For Each agentProcess As Process In agents
             Try
                 agentProcess.Kill()
             Catch ex As Exception

@@ -24,7 +24,7 @@ Public Class CompressionForm
 
     Public Sub New(ByVal ownerForm As Form)
         Owner = ownerForm
-        StartPosition = FormStartPosition.CenterParent
+        StartPosition = FormStartPosition.CenterScreen
         Size = New Drawing.Size(600, 400)
         Dim buttons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
         buttons.Controls.AddRange({CancelButtonX, SaveButton, AddFilesButton})

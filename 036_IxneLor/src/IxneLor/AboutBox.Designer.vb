@@ -220,7 +220,7 @@ Partial Class AboutBox
         Me.Padding = New System.Windows.Forms.Padding(14, 14, 14, 14)
         Me.ShowIcon = False
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "AboutBox2"
         Me.glayout.ResumeLayout(False)
         Me.glayout.PerformLayout()

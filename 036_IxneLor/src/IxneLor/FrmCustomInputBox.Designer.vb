@@ -260,7 +260,7 @@ Partial Class FrmCustomInputBox
 		'FrmCustomInputBox
 		'
 		Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
-		Me.AutoSize = True
+		Me.AutoSize = False
 		Me.BackColor = System.Drawing.Color.White
 		Me.ClientSize = New System.Drawing.Size(674, 390)
 		Me.ControlBox = False

@@ -828,13 +828,13 @@ Partial Class Settings
         MainTableLayout.Margin = New Padding(0)
         MainTableLayout.Name = "MainTableLayout"
         MainTableLayout.RowCount = 8
-        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.Absolute, 86.0F))
-        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.Absolute, 86.0F))
-        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.Absolute, 135.0F))
-        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.Absolute, 82.0F))
-        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.Absolute, 98.0F))
-        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.Absolute, 82.0F))
-        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.Absolute, 86.0F))
+        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.AutoSize, 86.0F))
+        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.AutoSize, 86.0F))
+        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.AutoSize, 135.0F))
+        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.AutoSize, 82.0F))
+        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.AutoSize, 98.0F))
+        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.AutoSize, 82.0F))
+        MainTableLayout.RowStyles.Add(New RowStyle(SizeType.AutoSize, 86.0F))
         MainTableLayout.RowStyles.Add(New RowStyle())
         MainTableLayout.Size = New Size(1180, 585)
         MainTableLayout.TabIndex = 1

@@ -255,6 +255,10 @@ Namespace EcuMainMenuApp
 
             MainMenuForm.Show()
 
+            ' The device list the tool states, the profile functions and the workspace reload read; the
+            ' window-message handlers load it again when a tool changes it.
+            DevicesXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(DeviceManagementService, Agent32Service, AlterDeviceMode, ToolWindowManagement.ToolWindowController.GetMainMenuWindowName(), False, True, IsMinimizeAllowed)
+
             ' Tools start enabled here; SyncProcessWindowStates later disables any that are
             ' already running.
             Call EctToolLauncher.ToolLauncher.SetToolEnabled("MelriZa", True)
@@ -1285,6 +1289,7 @@ Namespace EcuMainMenuApp
         ''' </summary>
         Public Sub ExitWithMessage(ByVal msg As String)
             GallaNor.MessageModule.SendDebugMessage(1, msg)
+            GallaNor.ECT32AgentLibrary.KillECT32AgentProcess()
 
             'End the program immediately with no memory release. Required cause Close non funziona....
             'issue mix between vb.net app and dotnetbar
