@@ -284,6 +284,8 @@ Public  Module ProcessAndWindowModule
         Dim Success As Boolean
         Dim folder As String
         eventhandlerexecuted = False
+        ' Mono takes a program's folder (where its libraries are looked for) from the path as written.
+        FileName = FileName.Replace("\"c, System.IO.Path.DirectorySeparatorChar)
 
         folder = System.IO.Path.GetDirectoryName(FileName)
 
