@@ -28,4 +28,18 @@ Public Class ProfileTests
         Assert.True(File.Exists(workspace))
     End Sub
 
+    <Fact>
+    Public Sub ReassignDialogExplainsItsRowColours()
+        Using manager As New ProfileManager.ProfileManagerForm
+            manager.CreateProfile("LEGEND")
+        End Using
+        MainMenuStartup.LanguageCode = "L1"
+        MainMenuStartup.LastErrorMessage = "LEGEND"
+        Using dialog As New DeviceMapping.AssignDeviceForm
+            dialog.Show()
+            Assert.Equal("The device file exists", dialog.fe_Label.Text)
+            Assert.Equal("The device file does not exist", dialog.fdne_Label.Text)
+        End Using
+    End Sub
+
 End Class

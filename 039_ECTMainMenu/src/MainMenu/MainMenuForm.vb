@@ -758,6 +758,10 @@ Friend Class MainMenuForm
             MainMenuStartup.IsProgrammerBusy = False
         End If
 
+        If MainMenuStartup.IsCalibrationLocked And (My.Computer.Clock.TickCount - MainMenuStartup.ThresholdValue > 10000) Then
+            MainMenuStartup.IsCalibrationLocked = False
+        End If
+
         MainMenuStartup.SyncProcessWindowStates()
 
     End Sub
