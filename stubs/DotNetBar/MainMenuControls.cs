@@ -6,13 +6,13 @@ using System.Windows.Forms;
 
 namespace DevComponents.DotNetBar
 {
-    public enum eDotNetBarStyle { Office2003, Metro, StyleManagerControlled }
+    public enum eDotNetBarStyle { Office2003, Metro, StyleManagerControlled, OfficeXP, Windows7, OfficeMobile2014 }
     public enum eColorSchemePart { None, PanelBackground, PanelBackground2, PanelBorder, PanelText }
     public enum eBorderType { None, SingleLine }
     public enum eToastGlowColor { None, Blue, Red, Green, Orange, Custom }
     public enum eToastPosition { TopLeft, TopCenter, TopRight, MiddleLeft, MiddleCenter, MiddleRight, BottomLeft, BottomCenter, BottomRight }
 
-    public class ColorEx { public eColorSchemePart ColorSchemePart { get; set; } }
+    public class ColorEx { public eColorSchemePart ColorSchemePart { get; set; } public Color Color { get; set; } }
 
     public partial class ElementStyle
     {

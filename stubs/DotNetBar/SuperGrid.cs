@@ -125,7 +125,7 @@ namespace DevComponents.DotNetBar.SuperGrid
 
         public object Value
         {
-            get => value;
+            get => GridRow?.GridPanel?.Grid?.BoundValue(this) ?? value;
             set
             {
                 object old = this.value;
@@ -157,7 +157,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public int Count => row.GridPanel.Columns.Count;
     }
 
-    public class GridContainer : GridElement
+    public partial class GridContainer : GridElement
     {
         public GridItemsCollection Rows { get; }
         public GridContainer() { Rows = new GridItemsCollection(this); }

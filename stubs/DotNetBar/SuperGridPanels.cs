@@ -33,7 +33,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         }
     }
 
-    public class GridHeaderSettings { public bool Visible { get; set; } = true; }
+    public partial class GridHeaderSettings { public bool Visible { get; set; } = true; }
 
     public partial class GridPanel
     {

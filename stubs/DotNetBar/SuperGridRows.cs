@@ -17,7 +17,7 @@ namespace DevComponents.DotNetBar.SuperGrid.Style
 
 namespace DevComponents.DotNetBar.SuperGrid
 {
-    public enum CellMergeMode { None, Contiguous, On }
+    public enum CellMergeMode { None, Contiguous, On, VisibleRows, All }
 
     /// <summary>An editor that shows the cell's image.</summary>
     public class GridImageEditControl : PictureBox { }

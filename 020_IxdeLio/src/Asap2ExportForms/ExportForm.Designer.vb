@@ -83,7 +83,7 @@ Partial Class ExportForm
 
     Public Event CloseRequested As CloseCallback
     Public ResultFlag As Boolean
-    Private _memorySegments As IxdeLio.Asap2MemorySegmentManager
+    Private _memorySegments As ECTDbClassLibrary.Asap2MemorySegmentManager
     Private StartTickCount As Long
     Private IsLoaded As Boolean
     Private SymbolFormatPrimary As IxdeLio.CheckNameFormat

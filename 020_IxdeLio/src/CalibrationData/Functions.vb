@@ -381,6 +381,15 @@ Module ActiveDevice
 	''' <summary>
 	''' Shared by every helper in CalibrationRowHelper.
 	''' </summary>
-	Public CurrentDevice As BRISATIXDbClassLibrary.BRISATIXDevice
+	Public CurrentDevice As BRISATIXDbClassLibrary.ECTDevice
+
+	''' <summary>
+	''' The same device, as the editor's forms read it.
+	''' </summary>
+	Public ReadOnly Property DeviceDatabase As BRISATIXDbClassLibrary.ECTDevice
+		Get
+			Return CurrentDevice
+		End Get
+	End Property
 End Module
 End Namespace

@@ -21,40 +21,22 @@ Partial Class ScalingsControl
     Friend WithEvents SCALINGTYPE_1 As System.Windows.Forms.RadioButton
     Friend WithEvents _scalingType2Radio As System.Windows.Forms.RadioButton
     Friend WithEvents _scalingFormulaGroup As System.Windows.Forms.GroupBox
-    Friend WithEvents _scalingParametersLayout As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents _panel34 As System.Windows.Forms.Panel
     Friend WithEvents _scalingG2Label As System.Windows.Forms.Label
-    Friend WithEvents _label17 As System.Windows.Forms.Label
-    Friend WithEvents _panel32 As System.Windows.Forms.Panel
     Friend WithEvents _scalingO2Label As System.Windows.Forms.Label
-    Friend WithEvents _label19 As System.Windows.Forms.Label
-    Friend WithEvents _panel30 As System.Windows.Forms.Panel
     Friend WithEvents _scalingG1Label As System.Windows.Forms.Label
-    Friend WithEvents _label13 As System.Windows.Forms.Label
-    Friend WithEvents _panel28 As System.Windows.Forms.Panel
     Friend WithEvents _scalingO1Label As System.Windows.Forms.Label
-    Friend WithEvents _label14 As System.Windows.Forms.Label
     Friend WithEvents _scalingLimitsGroup As System.Windows.Forms.GroupBox
     Friend WithEvents ScalingLimitsLayout As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents _panel47 As System.Windows.Forms.Panel
-    Friend WithEvents _limitTypeLabel As System.Windows.Forms.Label
-    Friend WithEvents _panel48 As System.Windows.Forms.Panel
-    Friend WithEvents _limitModeLabel As System.Windows.Forms.Label
-    Friend WithEvents _panel49 As System.Windows.Forms.Panel
     Friend WithEvents _espLabel As System.Windows.Forms.Label
     Friend WithEvents Panel50 As System.Windows.Forms.Panel
     Friend WithEvents _esbpRangeLabel As System.Windows.Forms.Label
-    Friend WithEvents _panel51 As System.Windows.Forms.Panel
     Friend WithEvents _limitTypeCombo As System.Windows.Forms.ComboBox
     Friend WithEvents _limitCodeTextBox As System.Windows.Forms.TextBox
     Friend WithEvents Panel52 As System.Windows.Forms.Panel
     Friend WithEvents _limitModeCombo As System.Windows.Forms.ComboBox
     Friend WithEvents _limitModeTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _panel53 As System.Windows.Forms.Panel
-    Friend WithEvents _panel54 As System.Windows.Forms.Panel
     Friend WithEvents _limitBpRangeTextBox As System.Windows.Forms.TextBox
     Friend WithEvents _bpRangeCombo As System.Windows.Forms.ComboBox
-    Friend WithEvents _scalingsNavigator As System.Windows.Forms.BindingNavigator
     Friend WithEvents _countItem As System.Windows.Forms.ToolStripLabel
     Friend WithEvents _moveFirstButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents _movePreviousButton As System.Windows.Forms.ToolStripButton
@@ -66,19 +48,11 @@ Partial Class ScalingsControl
     Friend WithEvents _separator5 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents _addButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents _deleteButton As System.Windows.Forms.ToolStripButton
-    Friend WithEvents _scalingIdGroup As System.Windows.Forms.GroupBox
-    Friend WithEvents _scalingIdNameLayout As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents _panel4 As System.Windows.Forms.Panel
     Friend WithEvents SCALING_ID As System.Windows.Forms.Label
-    Friend WithEvents _panel1 As System.Windows.Forms.Panel
-    Friend WithEvents _label8 As System.Windows.Forms.Label
-    Friend WithEvents _panel55 As System.Windows.Forms.Panel
     Friend WithEvents _typeLabel As System.Windows.Forms.Label
-    Friend WithEvents _panel56 As System.Windows.Forms.Panel
     Friend WithEvents _scalingTypeLabel As System.Windows.Forms.Label
     Friend WithEvents _referenceGroup As System.Windows.Forms.GroupBox
     Friend WithEvents _limitBpCountTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _scalingScenariosLayout As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents _separator1 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents _searchLabel As System.Windows.Forms.ToolStripLabel
     Friend WithEvents _searchTextBox As System.Windows.Forms.ToolStripTextBox
@@ -86,7 +60,6 @@ Partial Class ScalingsControl
     Friend WithEvents _formulaPanel As System.Windows.Forms.Panel
     Friend WithEvents _limitsPanel As System.Windows.Forms.Panel
     Friend WithEvents _modePanel As System.Windows.Forms.Panel
-    Friend WithEvents _panel3 As System.Windows.Forms.Panel
     Friend WithEvents _formulaPreviewLayout As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents _buttonPanel As System.Windows.Forms.Panel
     Friend WithEvents _relatedObjectsGrid As System.Windows.Forms.DataGridView
