@@ -14,6 +14,9 @@ Public Class CheckSum
         ELVENOStandard = 1
         Checksum16_M1_Piaggio = 2
         Checksum16_CCITT_1021 = 3         'CRC-16 CCITT-1021
+        ' The device editor's names: the first type in the list, a plain byte sum.
+        Prima = ELVENOStandard
+        ByteSum = ELVENOStandard
     End Enum
 
     Public Structure CheckSumType

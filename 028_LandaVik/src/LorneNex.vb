@@ -329,6 +329,32 @@ Public Module LorneNex
         software = SetupCalibration
         ' The ASAP3 server opens the main calibration (table 1).
         Asap3 = MainCalibration
+        ' The device editor's names. Descriptor categories: DES/LDS/CDS (and Constant/Curve/Cuboid,
+        ' the selector categories withselectY/XY/YX) are main, learn and setup, NoSelector the custom
+        ' category, the sensor and axis parameters carry no calibration. Memory areas: the firmware
+        ' (ApplicationCode, Flash), the calibration areas (EngineRom main, Neutral learn,
+        ' RomCalibration setup), ParameterByPercentage the custom area, BinaryFile the learn area
+        ' without online editing.
+        DES = MainCalibration
+        LDS = LearnCalibration
+        CDS = SetupCalibration
+        Constant = MainCalibration
+        Curve = LearnCalibration
+        Cuboid = SetupCalibration
+        InfoPresent_CalibrationParameters_withselectY = MainCalibration
+        InfoPresent_CalibrationParameters_withselectXY = LearnCalibration
+        InfoPresent_CalibrationParameters_withselectYX = SetupCalibration
+        InfoPresent_CalibrationParameters_NoSelector = CustomCalibration
+        InfoMissing_SensorCalibrationParameters = NotACalibration
+        InfoMissing_AxisCalibrationParameters = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
+        Firmware_UserApplication = MainCalibration
+        ApplicationCode = NotACalibration
+        Flash = NotACalibration
+        EngineRom = MainCalibration
+        Neutral = LearnCalibration
+        RomCalibration = SetupCalibration
+        ParameterByPercentage = CustomCalibration
+        BinaryFile = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
     End Enum
 
 #End Region
@@ -804,6 +830,39 @@ Public Module LorneNex
         AGENT = ETHERNET_LINE_CODE
         CANBUSISOFD = ISO_CAN_FD_LINE_CODE
 
+        ' The device editor's (020) names: its line lists (CAN with 11-bit ids, K-line, LIN, remote
+        ' CAN; the kernel toggle's NO and FLEXRAY lines), the CAN-based protocols (CCP, ISO-TP,
+        ' J1939, CANopen), the serial ones (K-line tools, PWM/J1850, OBD over K, raw serial, the
+        ' USB interfaces, the bootloader) and the Ethernet ones.
+        CAN = CAN_LINE_CODE
+        CAN_STDID_11bit = CAN_LINE_CODE
+        CanDirect = CAN_LINE_CODE
+        CanInternalLine = CAN_LINE_CODE
+        CCP_over_CAN_11b = CAN_LINE_CODE
+        ISOTP11b29bAddress = CAN_LINE_CODE
+        ISOTP11b29xAddress = CAN_LINE_CODE
+        J1939_29 = CAN_LINE_CODE
+        LineCANOPEN = CAN_LINE_CODE
+        REMOTE_CAN_CAN = CAN_LINE_CODE
+        USB_CAN = CAN_LINE_CODE
+        OBD_ISO0_CH11 = CAN_LINE_CODE
+        OBD_ISO8_CH29 = CAN_LINE_CODE
+        NO = CAN_LINE_CODE
+        FLEXRAY = CAN_LINE_CODE
+        K_LINE = K_LINE_CODE
+        LIN = K_LINE_CODE
+        LineT_KLINE = K_LINE_CODE
+        LineT_KTAG_K2478 = K_LINE_CODE
+        LineT_SCARABEO_J2480 = K_LINE_CODE
+        LineT_SCARABEO_J2480C = K_LINE_CODE
+        PWM_BMW = K_LINE_CODE
+        J1850PWM = K_LINE_CODE
+        RawSerial = K_LINE_CODE
+        USB_ST90 = K_LINE_CODE
+        USB_DIVA = K_LINE_CODE
+        BOOTLOADER = K_LINE_CODE
+        EthernetSocket = ETHERNET_LINE_CODE
+        RawEthernet = ETHERNET_LINE_CODE
     End Enum
 
     ' The RP1210 line is the CAN FD line code.
@@ -817,12 +876,28 @@ Public Module LorneNex
         K19200 = 19200
         K38400 = 38400
         K57600 = 57600
+        ' The device editor's names of the K-line bit rates.
+        SPEED_9600 = K9600
+        SPEED_19200 = K19200
+        SPEED_38400 = K38400
+        SPEED_57600 = K57600
+        BR_KLINE_9600 = K9600
+        BR_KLINE_19200 = K19200
+        BR_KLINE_38400 = K38400
+        BR_KLINE_57600 = K57600
     End Enum
 
     Public Enum MonotonicityEnum As Integer
         NotMonotone = 0
         MonotoneIncreasing = 1
         MonotoneStrictlyIncreasing = 2
+        ' The device editor's names: an undefined monotony (0, stored as Unknown), increasing and
+        ' decreasing breakpoints.
+        _UNDEF = NotMonotone
+        INCREASE = MonotoneIncreasing
+        monotonicityIncreasing = MonotoneIncreasing
+        monoticityDecreasing = 3
+        Unknown = 4
     End Enum
 
     Public NotInheritable Class CommunicationLineTypeHelper
@@ -921,6 +996,9 @@ Public Module LorneNex
         ECT_DB_PLANT = unspecified
         DATABASE_UNKNOWN = unspecified
 
+        ' The device editor's names: its settings file and a data set written to a temporary file.
+        DeviceDbf = Device_settings
+        DatabaseInMemory = unspecified
     End Enum
 
     ''' <summary>
@@ -1285,6 +1363,13 @@ Public Module LorneNex
         TEXT = 1024
         PUNTATORE_HEX_WITH_BYTE_ORDER = 1280
         FLOAT_ESPERIMENTO_4_12_132_4_12_133 = 1536
+        ' The device editor's (A2L import) names of the same representations.
+        UNSIGNED_ = UNSIGNED_INT_TO_DECIMAL
+        SIGNED_ = SIGNED_INT_TO_DECIMAL
+        HEX_ = HEX_WITHOUT_BYTE_ORDER
+        BINARY_ = BINARY
+        ASCII_ = TEXT
+        FLOAT_ = FLOAT_ESPERIMENTO_4_12_132_4_12_133
     End Enum
 
 
@@ -1408,6 +1493,20 @@ Public Module LorneNex
         CalibrationValueText = STRINGA
         NecDomain = STUB_BYTES
         CalibrationValueAndStateHexByte = STUB_BITS
+        ' The device editor's names: the types new objects start with (a descriptor's first value is
+        ' its 32-byte name and date record, later values 1-byte numbers, curves word curves, maps
+        ' and cuboids word maps, shared axes word axes) and the A2L import's kinds.
+        UINT8 = NUMERO_1_2_4_BYTE
+        FLOAT = NOME_E_DATA
+        INT16 = CURVA_WORD
+        UINT16 = MAPPA_WORD
+        FLOAT_16 = ASSE_CONDIVISO_WORD
+        NumericValueType = NUMERO_1_2_4_BYTE
+        AsciiStreamType = STRINGA
+        AsciiStringType = STRINGA
+        ChecksumType = NUMERO_CHECKSUM
+        SharedAxisByteType = ASSE_CONDIVISO_BYTE
+        SharedAxisWordType = ASSE_CONDIVISO_WORD
     End Enum
 
 #End Region

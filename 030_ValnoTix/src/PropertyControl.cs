@@ -491,9 +491,9 @@ namespace ValnoTix {
         }
 
         public void ChangeItem(int itemEnumIndex,
-                                object? ctrl,
-                                object? value,
-                                object? values,
+                                object? ctrl=null,
+                                object? value=null,
+                                object? values=null,
                                 object? enabled=null,
                                 object? logicallyvisible=null,
                                 object? forecolor=null,

@@ -132,8 +132,8 @@ namespace ValnoTix
             //
             // Creatore
             //
-            public propertyItem(String name, String description, PROPERTYCONTROL_ITEMTYPE pcit, Control customControl, Object value,
-                Object values, bool enabled, bool visible, Color foregroundColor, Color backgroundColor, int customHeight = -1, double minimum = double.NaN, double maximum = double.NaN, string tooltip = "", bool isInError = false, bool doSortComboItems = false)
+            public propertyItem(String name, String description, PROPERTYCONTROL_ITEMTYPE pcit, Control customControl, Object value = null,
+                Object values = null, bool enabled = true, bool visible = true, Color foregroundColor = default, Color backgroundColor = default, int customHeight = -1, double minimum = double.NaN, double maximum = double.NaN, string tooltip = "", bool isInError = false, bool doSortComboItems = false)
             {
                 // customHeight defaults to -1 when no custom height is given.
                 m_PropertyKey = name;
@@ -335,7 +335,15 @@ namespace ValnoTix
             THREESTATECHECKBOX,
             COMBOBOX_WITH_STRING_ITEMS,
             COMMAND = 8,
-            CUSTOM
+            CUSTOM,
+            // The device editor's (020) names of the same row kinds.
+            edittext_read_only = LABEL, StaticString = LABEL, SECTION_TITLE = LABEL,
+            edit = TEXT, StringValue = TEXT, STANDARD_TEXT = TEXT, TEXT_BOX = TEXT, TextBox = TEXT, HexadecimalValue = TEXT, SHOW_LABEL = TEXT,
+            TEXT_LARGE = MULTILINETEXT, DescriptionTextBox = MULTILINETEXT, OPEN_DIALOGX_NOTES = MULTILINETEXT, NumericTextBox = MULTILINETEXT,
+            CheckBox = TRUEFALSECHECKBOX, CheckEdit = TRUEFALSECHECKBOX, CheckedComboBoxValue = TRUEFALSECHECKBOX, EditableFlag = TRUEFALSECHECKBOX, STANDARD_LOGIC = TRUEFALSECHECKBOX, comboBoxBoleano = TRUEFALSECHECKBOX,
+            ComboBox = COMBOBOX_WITH_STRING_ITEMS, comboBoxString = COMBOBOX_WITH_STRING_ITEMS, ValueInList = COMBOBOX_WITH_STRING_ITEMS, OPTION_COMBO_TEXT = COMBOBOX_WITH_STRING_ITEMS, EditableStaticStringList = COMBOBOX_WITH_STRING_ITEMS,
+            Button = CUSTOM, ButtonEdit = CUSTOM, ComplexControl = CUSTOM, editselectrow = CUSTOM, SCALING_OR_FORMULA = CUSTOM, DYNAMIC = CUSTOM,
+            SetButton = COMMAND
         };
     }
 }

@@ -2,7 +2,7 @@ Imports LandaVik.LorneNex
 Imports LandaVik.StringModule
 Imports GallaNor.CommonModuleAC
 Imports GallaNor.EvneZa
-Imports IxdeLio.Generico.SharedVars
+Imports IxdeLio.Generico
 Imports ECTDbClassLibrary.CymeTix
 Imports ECTDbClassLibrary.ASAPExportModule
 
@@ -32,7 +32,7 @@ Partial Friend Class DeviceEditorForm
         Dim ECUCodedDbl As Double, ECUCodedStr As String
         Dim LL_Val As Integer
 
-        LineType = JalvaNoObj.GetLine_Kernel(CurrentDevice.DeviceDataSet)
+        LineType = SharedVars.JalvaNoObj.GetLine_Kernel(CurrentDevice.DeviceDataSet)
 
         If LineType = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.ISOTP11b29bAddress) OrElse _
            LineType = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.ISOTP11b29xAddress) OrElse _
@@ -74,7 +74,7 @@ Partial Friend Class DeviceEditorForm
                         If ValidSpecificECUCoded Then
 
                             'GESTIONE ESPLICITA 
-                            Select Case JalvaNoObj.GetLine_Kernel(CurrentDevice.DeviceDataSet)
+                            Select Case SharedVars.JalvaNoObj.GetLine_Kernel(CurrentDevice.DeviceDataSet)
                                 Case CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.ISOTP11b29bAddress), _
                                      CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.ISOTP11b29xAddress)
                                     'Strutturalmente in sè conforme allo standard SAE J1939
@@ -169,7 +169,7 @@ Partial Friend Class DeviceEditorForm
         Dim MyValueInt As Integer
         Dim ECUCodedDbl As Double, ECUCodedStr As String
 
-        Dim LineType As String = JalvaNoObj.GetLine_Kernel(CurrentDevice.DeviceDataSet)
+        Dim LineType As String = SharedVars.JalvaNoObj.GetLine_Kernel(CurrentDevice.DeviceDataSet)
 
         If LineType = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.ISOTP11b29bAddress) OrElse _
            LineType = CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.ISOTP11b29xAddress) OrElse _
@@ -208,7 +208,7 @@ Partial Friend Class DeviceEditorForm
                     If ValidSpecificECUGlobalCoded Then
 
                         'GESTIONE ESPLICITA 
-                        Select Case JalvaNoObj.GetLine_Kernel(CurrentDevice.DeviceDataSet)
+                        Select Case SharedVars.JalvaNoObj.GetLine_Kernel(CurrentDevice.DeviceDataSet)
                             Case CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.ISOTP11b29bAddress), _
                                  CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.ISOTP11b29xAddress)
                                 'Strutturalmente in sè conforme allo standard SAE J1939
@@ -370,7 +370,7 @@ Partial Friend Class DeviceEditorForm
     Private Sub OnCheckSubGroupUniqueness(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ASAP2ToolStripMenuItem.Click
 
         Dim SubGroupsWithDuplicateName As New List(Of IncompatibleDuplicateSubGroupIDClass)
-        If CheckIfSubGroupsNamesAreUnique(extern_UltimoIndicelingua, CurrentDevice, SubGroupsWithDuplicateName) = False Then
+        If CheckIfSubGroupsNamesAreUnique(SharedVars.extern_UltimoIndicelingua, CurrentDevice, SubGroupsWithDuplicateName) = False Then
             ' The single element is reused for all three passes and cleared before each one.
             Dim messages(0 To 0) As String
             messages(0) = ""
@@ -380,7 +380,7 @@ Partial Friend Class DeviceEditorForm
                 End If
             Next
             If Not messages(0) = "" Then
-                Filtered_Gestione_MsgBox(CurrentForm, extern_DialogIsActive, ApplicationMenu, CommonMenu, Extern_LinguaSel, MsgBoxStyle.OkOnly, 86, messages)
+                Filtered_Gestione_MsgBox(SharedVars.CurrentForm, SharedVars.extern_DialogIsActive, SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, MsgBoxStyle.OkOnly, 86, messages)
             End If
 
             messages(0) = ""
@@ -390,7 +390,7 @@ Partial Friend Class DeviceEditorForm
                 End If
             Next
             If Not messages(0) = "" Then
-                Filtered_Gestione_MsgBox(CurrentForm, extern_DialogIsActive, ApplicationMenu, CommonMenu, Extern_LinguaSel, MsgBoxStyle.OkOnly, 87, messages)
+                Filtered_Gestione_MsgBox(SharedVars.CurrentForm, SharedVars.extern_DialogIsActive, SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, MsgBoxStyle.OkOnly, 87, messages)
             End If
 
             messages(0) = ""
@@ -400,7 +400,7 @@ Partial Friend Class DeviceEditorForm
                 End If
             Next
             If Not messages(0) = "" Then
-                Filtered_Gestione_MsgBox(CurrentForm, extern_DialogIsActive, ApplicationMenu, CommonMenu, Extern_LinguaSel, MsgBoxStyle.OkOnly, 88, messages)
+                Filtered_Gestione_MsgBox(SharedVars.CurrentForm, SharedVars.extern_DialogIsActive, SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, MsgBoxStyle.OkOnly, 88, messages)
             End If
 
             ' The export stays blocked after a failed check, even when no pass produced a message.
@@ -414,7 +414,7 @@ Partial Friend Class DeviceEditorForm
         Dim sf As New ExportForm(DialogKind.Output_ASAPXml)
         ' A new ExportForm is built each time, so the handler is attached once per instance.
         AddHandler sf.SaveFEOKForm, AddressOf RestoreFormAfterDialog
-        sf.ShowDialog(CurrentForm)
+        sf.ShowDialog(SharedVars.CurrentForm)
         Return
 
     End Sub
@@ -425,7 +425,7 @@ Partial Friend Class DeviceEditorForm
         Me.Visible = False
         Dim sf As New ExportForm(DialogKind.Output_html)
         AddHandler sf.SaveFEOKForm, AddressOf RestoreFormAfterDialog
-        sf.ShowDialog(CurrentForm)
+        sf.ShowDialog(SharedVars.CurrentForm)
         Return
 
     End Sub
@@ -454,10 +454,10 @@ Partial Friend Class DeviceEditorForm
         Dim dT As Date
         ' Acts only when the checkbox differs from the flag, so setting the checkbox to the value
         ' the flag already holds starts no validation.
-        If Not AutomaticValidationIsEnabledDuringCurrentSessionFlag = AutomaticValidationIsEnabledDuringCurrentSession.Checked Then
-            AutomaticValidationIsEnabledDuringCurrentSessionFlag = AutomaticValidationIsEnabledDuringCurrentSession.Checked
+        If Not SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag = AutomaticValidationIsEnabledDuringCurrentSession.Checked Then
+            SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag = AutomaticValidationIsEnabledDuringCurrentSession.Checked
             ' Only switching on starts a validation; switching off just updates the flag.
-            If AutomaticValidationIsEnabledDuringCurrentSessionFlag Then
+            If SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag Then
                 Dim path As String = CurrentDevice.GetCompletoELFESTNameAndData(dT)
                 Dim useful As Boolean = False
                 ElfValidationWorkflow.RunWithControlsDisabled(path, False, "", useful)

@@ -1,6 +1,6 @@
 Imports LandaVik
 Imports LandaVik.LorneNex
-Imports IxdeLio.Generico.SharedVars
+Imports IxdeLio.Generico
 
 Namespace CanIdEditor
 Partial Friend Class DeviceEditorForm
@@ -185,7 +185,7 @@ Partial Friend Class DeviceEditorForm
         ' afterwards.
         CurIndex = DeviceContext.ActiveDevice.CurrentDevice.IndiceDevice
 
-        With JalvaNoObj
+        With SharedVars.JalvaNoObj
             OldA2lIniFileName = .GetDtbLasta2lIniFileName(CurIndex)
             OldOut2TxtFileName = .GetDtbLasta2lOutputFileName(CurIndex)
         End With
@@ -193,14 +193,14 @@ Partial Friend Class DeviceEditorForm
         ' If selection is refused or fails, the stored names are not touched.
         If SelectAndValidateElf(Initializing) Then
 
-            With JalvaNoObj
-                .SetDtbLasta2lIniFileName(MyRemotableDatabaseManagementInterfaceObj, CurIndex, OldA2lIniFileName)
-                .SetDtbLasta2lOutputFileName(MyRemotableDatabaseManagementInterfaceObj, CurIndex, OldOut2TxtFileName)
+            With SharedVars.JalvaNoObj
+                .SetDtbLasta2lIniFileName(SharedVars.MyRemotableDatabaseManagementInterfaceObj, CurIndex, OldA2lIniFileName)
+                .SetDtbLasta2lOutputFileName(SharedVars.MyRemotableDatabaseManagementInterfaceObj, CurIndex, OldOut2TxtFileName)
                 ' These lines write to the index after selection as well. If it changed, both the
                 ' old and the new entry get the previous names. If it did not change, the same
                 ' values are written twice.
-                .SetDtbLasta2lIniFileName(MyRemotableDatabaseManagementInterfaceObj, DeviceContext.ActiveDevice.CurrentDevice.IndiceDevice, OldA2lIniFileName)
-                .SetDtbLasta2lOutputFileName(MyRemotableDatabaseManagementInterfaceObj, DeviceContext.ActiveDevice.CurrentDevice.IndiceDevice, OldOut2TxtFileName)
+                .SetDtbLasta2lIniFileName(SharedVars.MyRemotableDatabaseManagementInterfaceObj, DeviceContext.ActiveDevice.CurrentDevice.IndiceDevice, OldA2lIniFileName)
+                .SetDtbLasta2lOutputFileName(SharedVars.MyRemotableDatabaseManagementInterfaceObj, DeviceContext.ActiveDevice.CurrentDevice.IndiceDevice, OldOut2TxtFileName)
 
             End With
         End If

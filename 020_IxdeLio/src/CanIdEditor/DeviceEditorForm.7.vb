@@ -34,8 +34,8 @@ Partial Friend Class DeviceEditorForm
             Exit Function
         End If
 
-        AutomaticValidationIsEnabledDuringCurrentSessionFlag = True
-        AutomaticValidationIsEnabledDuringCurrentSession.Checked = AutomaticValidationIsEnabledDuringCurrentSessionFlag
+        SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag = True
+        AutomaticValidationIsEnabledDuringCurrentSession.Checked = SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag
 
         Dim oldELFName As [String] = ""
         Dim NewELFName As [String] = ""
@@ -72,10 +72,10 @@ Partial Friend Class DeviceEditorForm
         ' DataTable.Select expression. The ID test leaves out the current device, so it never
         ' counts as its own duplicate.
         Dim filterCondition As [String] = "(DeviceName = '" & Replace(ActiveDevice.CurrentDevice.NomeBaseDeviceCorrente, "'", "''") & "') AND (ELFName = '" & Replace(NewELFName, "'", "''") & "')" & " AND (ChildrenCount = " & "-1" & ") AND (ID <> " & Trim(Str(ActiveDevice.CurrentDevice.IndiceDevice)) & ")"
-        If JalvaNoObj.deviceListDataSet.Tables("Devices").Select(filterCondition).Length > 0 Then
+        If SharedVars.JalvaNoObj.deviceListDataSet.Tables("Devices").Select(filterCondition).Length > 0 Then
 
             Dim MessaggioDiOutput() As String = {""}
-            CymeTix.Filtered_Gestione_MsgBox(CurrentForm, extern_DialogIsActive, ApplicationMenu, CommonMenu, Extern_LinguaSel, MsgBoxStyle.OkOnly, 28, MessaggioDiOutput)
+            CymeTix.Filtered_Gestione_MsgBox(SharedVars.CurrentForm, SharedVars.extern_DialogIsActive, SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, MsgBoxStyle.OkOnly, 28, MessaggioDiOutput)
             Exit Function
         End If
 eldev_skipcheck:
@@ -100,11 +100,11 @@ eldev_skipcheck:
         Dim IntegritaRispettata As Boolean = False
         Dim crc32 As Long
 
-        Dim ritorno As Boolean = elfo.LoadElfForValidation(MyRemotable32AgentInterfaceObj, AutomaticValidationIsEnabledDuringCurrentSessionFlag, FileName, ActiveDevice.CurrentDevice.GetExcludedPrefixesList, ActiveDevice.CurrentDevice.GetUseIncludedAddressRangesList, ActiveDevice.CurrentDevice.GetAddressRangesList(False), ActiveDevice.CurrentDevice.Get_ArrayGroupingFlag(ActiveDevice.CurrentDevice.DeviceDataSet), "", 0, ProjectKey, crc32)
+        Dim ritorno As Boolean = elfo.LoadElfForValidation(SharedVars.MyRemotable32AgentInterfaceObj, SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag, FileName, ActiveDevice.CurrentDevice.GetExcludedPrefixesList, ActiveDevice.CurrentDevice.GetUseIncludedAddressRangesList, ActiveDevice.CurrentDevice.GetAddressRangesList(False), ActiveDevice.CurrentDevice.Get_ArrayGroupingFlag(ActiveDevice.CurrentDevice.DeviceDataSet), "", 0, ProjectKey, crc32)
         ' The function returns True whenever the ELF loaded, even if SelectElfVariable refuses it.
         ' In that case no device data is updated.
         If ritorno Then
-            AssegnaVariabileInDtb(MyRemotable32AgentInterfaceObj, ActiveDevice.CurrentDevice, elfo, FileName, AutomaticValidationIsEnabledDuringCurrentSessionFlag)
+            AssegnaVariabileInDtb(SharedVars.MyRemotable32AgentInterfaceObj, ActiveDevice.CurrentDevice, elfo, FileName, SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag)
             ActiveDevice.CurrentDevice.ELFESTExists = True
             If CalibrationImporter.SelectElfVariable(NewELFName, True) Then
 
@@ -136,31 +136,31 @@ eldev_skipcheck:
                 ' The database description, ELF name and device file are rewritten only when the
                 ' ELF name or its date changed.
                 If oldELFName <> NewELFName Or oldELFDate <> NewELFDate Then
-                    JalvaNoObj.SetDtbDescription(MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.IndiceDevice, ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).SourceIDValue)
-                    JalvaNoObj.SetDtbElfEstName(MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.IndiceDevice, NewELFName)
+                    SharedVars.JalvaNoObj.SetDtbDescription(SharedVars.MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.IndiceDevice, ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).SourceIDValue)
+                    SharedVars.JalvaNoObj.SetDtbElfEstName(SharedVars.MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.IndiceDevice, NewELFName)
                     DescrizioneDiTabCan.Text = ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).SourceIDValue
                     ActiveDevice.CurrentDevice.AggiornaDescrizioneDevice(ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).SourceIDValue)
-                    JalvaNoObj.SetDtbDescription(MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.IndiceDevice, ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).SourceIDValue)
+                    SharedVars.JalvaNoObj.SetDtbDescription(SharedVars.MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.IndiceDevice, ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).SourceIDValue)
 
                     Dim isEncrypted As Boolean = False
                     Dim NewPassword As Boolean = False
-                    JalvaNoObj.GetDevice_IsEncrypted(ActiveDevice.CurrentDevice.IndiceDevice, isEncrypted, NewPassword)
+                    SharedVars.JalvaNoObj.GetDevice_IsEncrypted(ActiveDevice.CurrentDevice.IndiceDevice, isEncrypted, NewPassword)
 
-                    JalvaNoObj.MyWrite_DEVICE_MACRO_DIRECT(MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.DeviceDataSet, JalvaNoObj.GetDevice_FullPath_InFullForm_WihELF_FromDeviceIndex(ActiveDevice.CurrentDevice.IndiceDevice), isEncrypted, False, "", False, "", False, False)
+                    SharedVars.JalvaNoObj.MyWrite_DEVICE_MACRO_DIRECT(SharedVars.MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.DeviceDataSet, SharedVars.JalvaNoObj.GetDevice_FullPath_InFullForm_WihELF_FromDeviceIndex(ActiveDevice.CurrentDevice.IndiceDevice), isEncrypted, False, "", False, "", False, False)
 
                     Dim DeviceDataTableLocal As DataTable
-                    DeviceDataTableLocal = JalvaNoObj.LoadDeviceListDataTableFromFileAndAddMultiDevice(MyRemotableDatabaseManagementInterfaceObj, MyRemotable32AgentInterfaceObj, MyAlterParameter, WindowMessageStateModule.GetWindowCaption(), False, False, True)
+                    DeviceDataTableLocal = SharedVars.JalvaNoObj.LoadDeviceListDataTableFromFileAndAddMultiDevice(SharedVars.MyRemotableDatabaseManagementInterfaceObj, SharedVars.MyRemotable32AgentInterfaceObj, SharedVars.MyAlterParameter, WindowMessageStateModule.GetWindowCaption(), False, False, True)
 
                     ' The device list was just reloaded, so row positions may have moved. The
                     ' device index and full path are found again by name, ELF name and negative
                     ' ChildrenCount. If no row matches, IndiceDevice keeps its old value.
-                    For i As Integer = 0 To JalvaNoObj.deviceListDataSet.Tables("Devices").Rows.Count - 1
-                        If UCase(CStr(JalvaNoObj.deviceListDataSet.Tables("Devices").Rows(i)("DeviceName"))) = ActiveDevice.CurrentDevice.NomeBaseDeviceCorrente Then
-                            If UCase(CStr(JalvaNoObj.deviceListDataSet.Tables("Devices").Rows(i)("ELFName"))) = NewELFName Then
-                                If CInt(JalvaNoObj.deviceListDataSet.Tables("Devices").Rows(i)("ChildrenCount")) < 0 Then
+                    For i As Integer = 0 To SharedVars.JalvaNoObj.deviceListDataSet.Tables("Devices").Rows.Count - 1
+                        If UCase(CStr(SharedVars.JalvaNoObj.deviceListDataSet.Tables("Devices").Rows(i)("DeviceName"))) = ActiveDevice.CurrentDevice.NomeBaseDeviceCorrente Then
+                            If UCase(CStr(SharedVars.JalvaNoObj.deviceListDataSet.Tables("Devices").Rows(i)("ELFName"))) = NewELFName Then
+                                If CInt(SharedVars.JalvaNoObj.deviceListDataSet.Tables("Devices").Rows(i)("ChildrenCount")) < 0 Then
 
                                     ActiveDevice.CurrentDevice.IndiceDevice = i
-                                    ActiveDevice.CurrentDevice.FullPathDeviceNameWithOrWithoutMultiDeviceId = JalvaNoObj.GetDevice_FullPath_InFullForm_WihELF_FromDeviceIndex(i)
+                                    ActiveDevice.CurrentDevice.FullPathDeviceNameWithOrWithoutMultiDeviceId = SharedVars.JalvaNoObj.GetDevice_FullPath_InFullForm_WihELF_FromDeviceIndex(i)
 
                                     Exit For
 
@@ -175,7 +175,7 @@ eldev_skipcheck:
 
                     ' Views and other tools are told to reload only after the device index has
                     ' been refreshed above.
-                    ResetMainDeviceAndNotify(MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.IndiceDevice)
+                    ResetMainDeviceAndNotify(SharedVars.MyRemotableDatabaseManagementInterfaceObj, ActiveDevice.CurrentDevice.IndiceDevice)
 
                     ECTDeviceChangeNotification.ReloadRequest_To_Display()
                     ECTDeviceChangeNotification.ReloadRequest_To_Calibration()
@@ -205,7 +205,7 @@ eldev_skipcheck:
 
     Public Sub ResetMainDeviceAndNotify(e As RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface, m As Int32)
         ' The main-device reset request is sent only when the reset succeeded.
-        If JalvaNoObj.ResetMainDevice(e, m) Then
+        If SharedVars.JalvaNoObj.ResetMainDevice(e, m) Then
             EvneZa.Reset_Main_Device_Request(5)
         End If
 

@@ -69,9 +69,9 @@ Partial Module CalibrationImporter
         Dim _FileNameDataDB As String
         Dim ElencoSettaggi As List(Of Tuple(Of String, Boolean))
 
-        If Microsoft.VisualBasic.Trim(extern_UserName) = "" Then Exit Sub
+        If Microsoft.VisualBasic.Trim(SharedVars.extern_UserName) = "" Then Exit Sub
 
-        _FileNameDataDB = Microsoft.VisualBasic.Trim(UCase(LandaVik.Folders.GET_Directory_Data_ECT("") & "\USER\" & extern_UserName & ".USR\" & extern_UserName & ".PDBX"))
+        _FileNameDataDB = Microsoft.VisualBasic.Trim(UCase(LandaVik.Folders.GET_Directory_Data_ECT("") & "\USER\" & SharedVars.extern_UserName & ".USR\" & SharedVars.extern_UserName & ".PDBX"))
 
         If File.Exists(_FileNameDataDB) = True Then
             ' A zero-length profile file is deleted, so the check below treats it as missing and
@@ -92,7 +92,7 @@ Partial Module CalibrationImporter
                 Dim mTuple As New Tuple(Of String, String)(pArr(i).Title, pArr(i).Unit)
                 lista_settaggi.Add(mTuple)
             Next
-            ElencoSettaggi = JalvaNoObj.Carica_NSettaggi(MyRemotableDatabaseManagementInterfaceObj, MyAlterParameter, extern_UserName, lista_settaggi)
+            ElencoSettaggi = SharedVars.JalvaNoObj.Carica_NSettaggi(SharedVars.MyRemotableDatabaseManagementInterfaceObj, SharedVars.MyAlterParameter, SharedVars.extern_UserName, lista_settaggi)
             ' Results are matched to records by position, so the returned list must hold one entry
             ' per requested pair, in the same order.
             For i = 0 To UBound(pArr)
@@ -113,9 +113,9 @@ Partial Module CalibrationImporter
         Dim _FileNameDataDB As String
         Dim ElencoSettaggi As List(Of Tuple(Of String, Boolean))
 
-        If Microsoft.VisualBasic.Trim(extern_UserName) = "" Then Exit Sub
+        If Microsoft.VisualBasic.Trim(SharedVars.extern_UserName) = "" Then Exit Sub
 
-        _FileNameDataDB = LandaVik.ProfileModule.GetNameProfileDatabase(extern_UserName)
+        _FileNameDataDB = LandaVik.ProfileModule.GetNameProfileDatabase(SharedVars.extern_UserName)
 
         If File.Exists(_FileNameDataDB) = True Then
             ' An empty profile file is removed so that it is replaced by a copy of the template
@@ -148,7 +148,7 @@ Partial Module CalibrationImporter
 
         ' IsEnabled of every record is taken from the stored entry at the same index, replacing
         ' the caller's value.
-        ElencoSettaggi = JalvaNoObj.Carica_NSettaggi(MyRemotableDatabaseManagementInterfaceObj, MyAlterParameter, extern_UserName, lista_settaggi)
+        ElencoSettaggi = SharedVars.JalvaNoObj.Carica_NSettaggi(SharedVars.MyRemotableDatabaseManagementInterfaceObj, SharedVars.MyAlterParameter, SharedVars.extern_UserName, lista_settaggi)
         For i = 0 To UBound(pArr)
             pArr(i).IsEnabled = ElencoSettaggi.Item(i).Item2
         Next
@@ -158,7 +158,7 @@ Partial Module CalibrationImporter
 
                 If ElencoSettaggi.Item(i).Item1 <> pArr(i).Comment Then
                     pArr(i).Comment = ElencoSettaggi.Item(i).Item1
-                    JalvaNoObj.Salva_Settaggi(MyRemotableDatabaseManagementInterfaceObj, MyAlterParameter, extern_UserName, pArr(i).Title, pArr(i).Unit, pArr(i).Comment, pArr(i).IsEnabled, False)
+                    SharedVars.JalvaNoObj.Salva_Settaggi(SharedVars.MyRemotableDatabaseManagementInterfaceObj, SharedVars.MyAlterParameter, SharedVars.extern_UserName, pArr(i).Title, pArr(i).Unit, pArr(i).Comment, pArr(i).IsEnabled, False)
                 End If
 
             Else
@@ -166,7 +166,7 @@ Partial Module CalibrationImporter
                 Dim NonUsato As Boolean
                 ' NonUsato is never assigned, so disabled records are saved with the enabled flag
                 ' False.
-                JalvaNoObj.Salva_Settaggi(MyRemotableDatabaseManagementInterfaceObj, MyAlterParameter, extern_UserName, pArr(i).Title, pArr(i).Unit, pArr(i).Comment, NonUsato, False)
+                SharedVars.JalvaNoObj.Salva_Settaggi(SharedVars.MyRemotableDatabaseManagementInterfaceObj, SharedVars.MyAlterParameter, SharedVars.extern_UserName, pArr(i).Title, pArr(i).Unit, pArr(i).Comment, NonUsato, False)
 
             End If
 

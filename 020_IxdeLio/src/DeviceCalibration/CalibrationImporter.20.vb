@@ -25,11 +25,11 @@ Partial Module CalibrationImporter
         '£«  Imposto il nome del form su cui cercare le risorse
         '£«  "frmListaStringhePlain" § la parte che lo differenzia da quelle editabili
         '£«««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
-        Call Carico_lingua_form(ApplicationMenu, Extern_LinguaSel, FrmListaOggettiDaEreditare, "frmListaStringhePlain", True)
+        Call Carico_lingua_form(IxdeLio.Generico.SharedVars.ApplicationMenu, IxdeLio.Generico.SharedVars.Extern_LinguaSel, FrmListaOggettiDaEreditare, "frmListaStringhePlain", True)
         '£«««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
         '£«  Titolo corretto dal menu
         '£«««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
-        FrmListaOggettiDaEreditare.Text = VoceDiDatabaseMenu(Extern_DesigTool, "frmDeviceEditor", "LISTTITLE_CALIBRATIONOBJECTSOURCE", Nothing)
+        FrmListaOggettiDaEreditare.Text = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "LISTTITLE_CALIBRATIONOBJECTSOURCE", Nothing)
         '£«««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
         '£«  Creo la copia locale del FieldSettings
         '£«««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
@@ -180,11 +180,11 @@ Partial Module CalibrationImporter
         '
         ReDim FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(2, 1)
         FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(0, 0) = "Inheritable"
-        FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(0, 1) = VoceDiDatabaseMenu(Extern_DesigTool, "frmDeviceEditor", "LIST_FIELDLIST_INHERITABLE", Nothing)
+        FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(0, 1) = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "LIST_FIELDLIST_INHERITABLE", Nothing)
         FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(1, 0) = "TranslatedName"
-        FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(1, 1) = VoceDiDatabaseMenu(Extern_DesigTool, "frmDeviceEditor", "LIST_FIELDLIST_FIELDNAME", Nothing)
+        FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(1, 1) = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "LIST_FIELDLIST_FIELDNAME", Nothing)
         FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(2, 0) = "Content"
-        FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(2, 1) = VoceDiDatabaseMenu(Extern_DesigTool, "frmDeviceEditor", "LIST_FIELDLIST_CONTENT", Nothing)
+        FrmListaOggettiDaEreditare.My_FieldColumnNamesToShow(2, 1) = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "LIST_FIELDLIST_CONTENT", Nothing)
 
         Call FrmListaOggettiDaEreditare.CaricaCampi()
         FrmListaOggettiDaEreditare.My_RecordsCount = 0
@@ -247,10 +247,10 @@ Partial Module CalibrationImporter
         FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(0, 1) = LocalizeFieldLabel(tableName, "FactoryName")
         FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(1, 0) = "OffsetByte"
         FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(1, 1) = LocalizeFieldLabel(tableName, "OffsetByte")
-        FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(2, 0) = "VarName" & Extern_LinguaSel
-        FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(2, 1) = LocalizeFieldLabel(tableName, "VarName" & Extern_LinguaSel)
-        FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(3, 0) = "Desc" & Extern_LinguaSel
-        FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(3, 1) = LocalizeFieldLabel(tableName, "Desc" & Extern_LinguaSel)
+        FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(2, 0) = "VarName" & IxdeLio.Generico.SharedVars.Extern_LinguaSel
+        FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(2, 1) = LocalizeFieldLabel(tableName, "VarName" & IxdeLio.Generico.SharedVars.Extern_LinguaSel)
+        FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(3, 0) = "Desc" & IxdeLio.Generico.SharedVars.Extern_LinguaSel
+        FrmListaOggettiDaEreditare.My_ColumnNamesToShowInTheVariableList(3, 1) = LocalizeFieldLabel(tableName, "Desc" & IxdeLio.Generico.SharedVars.Extern_LinguaSel)
 
         '£«««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
         '£«  Imposto la tag sourcetype da usare per caricare i dati ereditari
@@ -284,10 +284,10 @@ Partial Module CalibrationImporter
 
         ' The previous value is restored rather than set to False, so a dialog opened from another
         ' active dialog gives back the outer state.
-        Dim SaveShowStatus As Boolean = Extern_DialogIsActive
-        Extern_DialogIsActive = True
+        Dim SaveShowStatus As Boolean = IxdeLio.Generico.SharedVars.Extern_DialogIsActive
+        IxdeLio.Generico.SharedVars.Extern_DialogIsActive = True
         FrmListaOggettiDaEreditare.ShowDialog(SharedVars.CurrentForm)
-        Extern_DialogIsActive = SaveShowStatus
+        IxdeLio.Generico.SharedVars.Extern_DialogIsActive = SaveShowStatus
 
         ' The chosen source is stored only when non-empty, and the next call for the same table
         ' starts from it as My_SourceName.

@@ -1,6 +1,6 @@
 Imports DeviceContext
 Imports DeviceEditorHost
-Imports ControlRegistry = DeviceEditorControlRegistry.AppContext.ControlRegistry
+Imports ControlRegistry = DeviceEditorControlRegistry.ControlRegistry
 
 Namespace DeviceCalibration
 Partial Friend Module CalibrationImporter

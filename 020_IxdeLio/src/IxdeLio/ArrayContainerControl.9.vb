@@ -34,7 +34,7 @@ Partial Public Class ArrayContainerControl
 
         ' Sorting rewrites the whole table, so the user must confirm first. Answering No leaves
         ' everything unchanged.
-        risposta = Filtered_Gestione_MsgBox(CurrentForm, extern_DialogIsActive, ApplicationMenu, CommonMenu, Extern_LinguaSel, MsgBoxStyle.YesNo, 5, Lista)
+        risposta = Filtered_Gestione_MsgBox(IxdeLio.Generico.SharedVars.CurrentForm, IxdeLio.Generico.SharedVars.extern_DialogIsActive, IxdeLio.Generico.SharedVars.ApplicationMenu, IxdeLio.Generico.SharedVars.CommonMenu, IxdeLio.Generico.SharedVars.Extern_LinguaSel, MsgBoxStyle.YesNo, 5, Lista)
         If risposta = MsgBoxResult.No Then Exit Sub
         ' The descriptor is disabled and ShowDetails is raised before sorting so that the grid
         ' handlers which check ShowDetails do nothing while the table is rebuilt.

@@ -7,7 +7,6 @@ Imports DevComponents.DotNetBar.SuperGrid
 Imports DevComponents.DotNetBar.SuperGrid.Style
 Imports IxdeLio.TableAdapterModule
 Imports System.Data.EnumerableRowCollectionExtensions
-Imports System.Drawing.Imaging
 Imports System.ComponentModel
 Imports IxdeLio.PublicModule
 Imports IxdeLio.Generico
@@ -41,6 +40,26 @@ Public Class BpControl
     ''' </summary>
     Friend _bpKind As Byte
     Private BpSezione As ControlRegistry.BpSection
+
+    ''' <summary>
+    ''' The keys of the panel's property items.
+    ''' </summary>
+    Private Enum propertyNumber
+        varFactoryName = 0
+        varBPCount = 5
+        varIncrementID = 6
+        varMonotonicity = 7
+        varLabel = 15
+        varScalingOrFormula = 20
+        varMin = 21
+        varMinEdit = 22
+        varMaxEdit = 25
+        varMax = 26
+        varFormat = 33
+        varUnit = 34
+        varReferenceChannel = 40
+        varReferenceChannelScaling = 41
+    End Enum
     Friend _prefix As String
 
     Private PrefixCorrect As Boolean
@@ -306,7 +325,7 @@ Public Class BpControl
                                                     ' read-only unless the axis is shared.
                                                     If Clear_Increment_Code(myValue) Then
                                                         If CalibrationImporter.SaveTextValue(GetBindingSource.Row, currentitem.Name, "", True, ctrlvalcolor, Updatevar, False, False) Then
-                                                            BpBar.ChangeItem(itemNumber, Value:="", [ReadOnly]:=Not BPAsseCondiviso)
+                                                            BpBar.ChangeItem(itemNumber, Value:="", Enabled:=BPAsseCondiviso)
                                                             MaxMinEditUpdate = True
                                                             EsaminaStatoDelPrefisso()
                                                         End If
@@ -329,7 +348,7 @@ Public Class BpControl
                                                             CalibrationImporter.SelectIncrement(myValue)
 
                                                             If CStr(GetBindingSource().Row.Item(_prefix & "IncrementID")) <> myValue Then
-                                                                BpBar.ChangeItem(itemNumber, Value:=myValue, [ReadOnly]:=Not BPAsseCondiviso)
+                                                                BpBar.ChangeItem(itemNumber, Value:=myValue, Enabled:=BPAsseCondiviso)
                                                                 ' The value is written straight to the row, not
                                                                 ' through SaveTextValue, so the change flag is set
                                                                 ' by hand on the next lines.
@@ -355,7 +374,7 @@ Public Class BpControl
                                                     If myValue <> referencechannel_value Then
 
                                                         BpBar.ChangeItem(itemNumber, Value:=referencechannel_value)
-                                                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=False)
+                                                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=False)
                                                         MaxMinEditUpdate = True
                                                     End If
                                                 Case "SelectCommand"
@@ -363,7 +382,7 @@ Public Class BpControl
                                                     ChangeReferenceChannel_Code(referencechannel_value)
                                                     If myValue <> referencechannel_value Then
                                                         BpBar.ChangeItem(itemNumber, Value:=referencechannel_value)
-                                                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, [ReadOnly]:=False, Enabled:=(referencechannel_value <> ""))
+                                                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Enabled:=(referencechannel_value <> ""))
                                                         MaxMinEditUpdate = True
 
                                                     End If
@@ -952,8 +971,8 @@ Public Class BpControl
             ' Outside section 0, an axis whose type GetBpSenzaAssi reports gets no reference
             ' channel: both items are cleared and disabled.
             If GetBpSenzaAssi() And GetSection() <> 0 Then
-                BpBar.ChangeItem(propertyNumber.varReferenceChannel, Value:="", [ReadOnly]:=False, Enabled:=False, BackColor:=BpBar.DisabledControlBackColor)
-                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=False, BackColor:=BpBar.DisabledControlBackColor)
+                BpBar.ChangeItem(propertyNumber.varReferenceChannel, Value:="", Enabled:=False, BackColor:=BpBar.DisabledControlBackColor)
+                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=False, BackColor:=BpBar.DisabledControlBackColor)
                 Exit Sub
             End If
 
@@ -1052,13 +1071,13 @@ Public Class BpControl
 
 
                         If Channel_ScalingID_value = scalingorformulaid Then
-                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:=Channel_ScalingID_value, [ReadOnly]:=False, Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
+                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:=Channel_ScalingID_value, Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
                         Else
-                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:=Channel_ScalingID_value, [ReadOnly]:=False, Enabled:=True, BackColor:=Color.Orange)
+                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:=Channel_ScalingID_value, Enabled:=True, BackColor:=Color.Orange)
 
                         End If
                     Else
-                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
+                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
 
 
                     End If
@@ -1075,25 +1094,25 @@ Public Class BpControl
 
 
                             If Channel_ScalingID_value = scalingorformulaid Then
-                                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:=Channel_ScalingID_value, [ReadOnly]:=False, Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
+                                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:=Channel_ScalingID_value, Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
                             Else
                                 ' Unlike the ELF branch, a mismatch here also makes the field
                                 ' read-only.
-                                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:=Channel_ScalingID_value, [ReadOnly]:=True, Enabled:=True, BackColor:=Color.Orange)
+                                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:=Channel_ScalingID_value, Enabled:=True, BackColor:=Color.Orange)
                             End If
 
                         Else
-                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
+                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
 
 
                         End If
                     Else
-                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
+                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=True, BackColor:=BpBar.DisabledControlBackColor)
 
                     End If
                 End If
             Else
-                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=False, BackColor:=BpBar.DisabledControlBackColor)
+                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=False, BackColor:=BpBar.DisabledControlBackColor)
             End If
 
 
@@ -1250,7 +1269,7 @@ Public Class BpControl
                         BpBar.SetItemIsInError(propertyNumber.varReferenceChannel, False)
                     Else
                         BpBar.SetItemIsInError(propertyNumber.varReferenceChannel, True)
-                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=True)
+                        BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=True)
                     End If
                 Else
                     If IsNumeric(ReferenceChannel_value) Then
@@ -1258,27 +1277,27 @@ Public Class BpControl
                         If undoInfo.Length = 0 Then
 
                             BpBar.SetItemIsInError(propertyNumber.varReferenceChannel, True)
-                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=True)
+                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=True)
                         Else
                             BpBar.SetItemIsInError(propertyNumber.varReferenceChannel, False)
                             ' The field is disabled here, but the call at the end of this method
                             ' fills and enables it again for a found channel.
-                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=False)
+                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=False)
                         End If
                     Else
                         If ReferenceChannel_value = "" Then
                             BpBar.SetItemIsInError(propertyNumber.varReferenceChannel, False)
-                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=False)
+                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=False)
                         Else
 
                             BpBar.SetItemIsInError(propertyNumber.varReferenceChannel, True)
-                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=True)
+                            BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=True)
                         End If
                     End If
                 End If
             Else
                 BpBar.SetItemIsInError(propertyNumber.varReferenceChannel, False)
-                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", [ReadOnly]:=False, Enabled:=False)
+                BpBar.ChangeItem(propertyNumber.varReferenceChannelScaling, Value:="", Enabled:=False)
             End If
             EsaminaStatoDelPrefisso()
 

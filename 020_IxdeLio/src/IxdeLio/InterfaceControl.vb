@@ -11,7 +11,7 @@ Public Class InterfaceControl
 
     Private Sub InterfaceControl_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' Loads the language texts for this control.
-        Call Carico_lingua_form(ApplicationMenu, Extern_LinguaSel, Me, "frmDeviceEditor", True)
+        Call Carico_lingua_form(SharedVars.ApplicationMenu, SharedVars.Extern_LinguaSel, Me, "frmDeviceEditor", True)
     End Sub
 
     Public Sub New()
@@ -31,10 +31,10 @@ Public Class InterfaceControl
         dlgColor.Color = nametxt.ForeColor
         ' The previous flag value is restored after the dialog closes rather than cleared, so an
         ' outer dialog keeps its state.
-        Dim OldDialogIsActive As Boolean = Extern_DialogIsActive
-        Extern_DialogIsActive = True
-        dlgColor.ShowDialog(CurrentForm)
-        Extern_DialogIsActive = OldDialogIsActive
+        Dim OldDialogIsActive As Boolean = SharedVars.Extern_DialogIsActive
+        SharedVars.Extern_DialogIsActive = True
+        dlgColor.ShowDialog(SharedVars.CurrentForm)
+        SharedVars.Extern_DialogIsActive = OldDialogIsActive
         ' ShowDialog's result is not checked. On Cancel the dialog still holds the colour
         ' preloaded from the label.
         Intcolor = GetIntColorFromNET(dlgColor.Color)
@@ -57,10 +57,10 @@ Public Class InterfaceControl
         Dim Intcolor As Integer
 
         dlgColor.Color = nametxt.BackColor
-        Dim OldDialogIsActive As Boolean = Extern_DialogIsActive
-        Extern_DialogIsActive = True
-        dlgColor.ShowDialog(CurrentForm)
-        Extern_DialogIsActive = OldDialogIsActive
+        Dim OldDialogIsActive As Boolean = SharedVars.Extern_DialogIsActive
+        SharedVars.Extern_DialogIsActive = True
+        dlgColor.ShowDialog(SharedVars.CurrentForm)
+        SharedVars.Extern_DialogIsActive = OldDialogIsActive
         Intcolor = GetIntColorFromNET(dlgColor.Color)
 
         nametxt.BackColor = GetNETColorFromInt(Intcolor)
@@ -75,10 +75,10 @@ Public Class InterfaceControl
         Dim Intcolor As Integer
 
         dlgColor.Color = valuetxt.ForeColor
-        Dim OldDialogIsActive As Boolean = Extern_DialogIsActive
-        Extern_DialogIsActive = True
-        dlgColor.ShowDialog(CurrentForm)
-        Extern_DialogIsActive = OldDialogIsActive
+        Dim OldDialogIsActive As Boolean = SharedVars.Extern_DialogIsActive
+        SharedVars.Extern_DialogIsActive = True
+        dlgColor.ShowDialog(SharedVars.CurrentForm)
+        SharedVars.Extern_DialogIsActive = OldDialogIsActive
         Intcolor = GetIntColorFromNET(dlgColor.Color)
 
         valuetxt.ForeColor = GetNETColorFromInt(Intcolor)
@@ -94,10 +94,10 @@ Public Class InterfaceControl
         Dim Intcolor As Integer
 
         dlgColor.Color = valuetxt.BackColor
-        Dim OldDialogIsActive As Boolean = Extern_DialogIsActive
-        Extern_DialogIsActive = True
-        dlgColor.ShowDialog(CurrentForm)
-        Extern_DialogIsActive = OldDialogIsActive
+        Dim OldDialogIsActive As Boolean = SharedVars.Extern_DialogIsActive
+        SharedVars.Extern_DialogIsActive = True
+        dlgColor.ShowDialog(SharedVars.CurrentForm)
+        SharedVars.Extern_DialogIsActive = OldDialogIsActive
         Intcolor = GetIntColorFromNET(dlgColor.Color)
 
         valuetxt.BackColor = GetNETColorFromInt(Intcolor)

@@ -68,7 +68,7 @@ Public Class MemoryDownloadControl
                     Value_XA_StartAddress.Text = CStr(.Item("XA_StartAddress"))
                     ' Replaces the decimal-only tooltip set in the constructor once a record has
                     ' been loaded.
-                    toolTip1.SetToolTip(Value_XA_StartAddress, Gestione_ToolTip(ApplicationMenu, CommonMenu, Extern_LinguaSel, "ADDRESS", Nothing) & vbNewLine & vbNewLine & Gestione_ToolTip(ApplicationMenu, CommonMenu, Extern_LinguaSel, "XA_TOOLTIP", Nothing))
+                    toolTip1.SetToolTip(Value_XA_StartAddress, Gestione_ToolTip(SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, "ADDRESS", Nothing) & vbNewLine & vbNewLine & Gestione_ToolTip(SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, "XA_TOOLTIP", Nothing))
 
                     Value_Description.Text = CStr(.Item("Description"))
                     Value_Type.Text = CStr(.Item("Type"))
@@ -102,7 +102,7 @@ Public Class MemoryDownloadControl
 
 
         ' Aggiungere il codice di inizializzazione dopo la chiamata a InitializeComponent
-        Carico_lingua_form(ApplicationMenu, Extern_LinguaSel, Me, "frmDeviceEditor", True)
+        Carico_lingua_form(SharedVars.ApplicationMenu, SharedVars.Extern_LinguaSel, Me, "frmDeviceEditor", True)
 
         ' The 5000 ms AutoPopDelay applies to hover popups only; MouseEnter shows the text itself
         ' for 30000 ms.
@@ -116,7 +116,7 @@ Public Class MemoryDownloadControl
         AddHandler Value_XA_StartAddress.MouseEnter, AddressOf AlarmAddressTextBox_MouseEnter
         AddHandler Value_XA_StartAddress.MouseLeave, AddressOf AlarmAddressTextBox_MouseLeave
 
-        toolTip1.SetToolTip(Value_XA_StartAddress, Gestione_ToolTip(ApplicationMenu, CommonMenu, Extern_LinguaSel, "OLNYDECIMAL", Nothing))
+        toolTip1.SetToolTip(Value_XA_StartAddress, Gestione_ToolTip(SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, "OLNYDECIMAL", Nothing))
 
     End Sub
 

@@ -93,7 +93,7 @@ Partial Public Class VirtualChannelsControl
         'Gruppo Online
         lItems = New Dictionary(Of Integer, propertyItem)
         lItems.Add(52, New propertyItem("", VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "TXT18"), (PROPERTYCONTROL_ITEMTYPE.SECTION_TITLE), Nothing, "", Nothing, False, True, Color.White, Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))))
-        lItems.Add(53, New propertyItem("", "", (PROPERTYCONTROL_ITEMTYPE.BUTTON), Nothing, VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "CMD15"), Nothing, True, True))
+        lItems.Add(53, New propertyItem("", "", (PROPERTYCONTROL_ITEMTYPE.SetButton), Nothing, VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "CMD15"), Nothing, True, True))
         lgrp = lItems
         propertyGroupsTable_VirtualChannels.Add(5, New propertyGroup(VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "LABEL_CH_ONLINEPROPERTYGROUP"), lgrp, True, True))
 
@@ -159,7 +159,7 @@ Partial Public Class VirtualChannelsControl
                                         ' with up to 10 significant decimals and a dot separator.
                                         currentText = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(Val(currentText), 10, ".")
                                 End Select
-                                VirtualChannelsBar.ChangeItem(currCI:=currIP, cellValue:=currentText)
+                                VirtualChannelsBar.ChangeItem(itemEnumIndex:=currIP, value:=currentText)
                             End If
 
                         Case PROPERTYCONTROL_ITEMTYPE.CHECKBOX
@@ -1034,7 +1034,7 @@ ViSposti:
         If row Is Nothing Then Exit Sub
         ' The Format item is refreshed only when the row has a value, and it is shown read-only.
         If Not IsDBNull(row("Format")) Then
-            VirtualChannelsBar.ChangeItem(currCI:=33, cellValue:=CStr(row("Format")), readonlyControl:=True, enabledControl:=True)
+            VirtualChannelsBar.ChangeItem(itemEnumIndex:=33, value:=CStr(row("Format")), enabled:=True)
         End If
     End Sub
     Private Sub RefreshMinMaxItems()
@@ -1044,20 +1044,20 @@ ViSposti:
         If IsDBNull(row("MinGraph")) Then
             row("MinGraph") = 0
         End If
-        VirtualChannelsBar.ChangeItem(currCI:=22, cellValue:=CStr(row("MinGraph")))
+        VirtualChannelsBar.ChangeItem(itemEnumIndex:=22, value:=CStr(row("MinGraph")))
         If IsDBNull(row("MaxGraph")) Then
             row("MaxGraph") = 0
         End If
-        VirtualChannelsBar.ChangeItem(currCI:=25, cellValue:=CStr(row("MaxGraph")))
+        VirtualChannelsBar.ChangeItem(itemEnumIndex:=25, value:=CStr(row("MaxGraph")))
 
         If IsDBNull(row("Min")) Then
             row("Min") = 0
         End If
-        VirtualChannelsBar.ChangeItem(currCI:=21, cellValue:=CStr(row("Min")))
+        VirtualChannelsBar.ChangeItem(itemEnumIndex:=21, value:=CStr(row("Min")))
         If IsDBNull(row("Max")) Then
             row("Max") = 0
         End If
-        VirtualChannelsBar.ChangeItem(currCI:=26, cellValue:=CStr(row("Max")))
+        VirtualChannelsBar.ChangeItem(itemEnumIndex:=26, value:=CStr(row("Max")))
     End Sub
     Private Sub DeleteCurrentVirtualChannel()
         Dim row As DataRow = DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow()
