@@ -182,7 +182,7 @@ Partial Class ExportForm
 
     Private Sub OnCloseRequested(sender As Object, e As EventArgs)
         ' Closing is done only when SUPERVISOR is set, and any error from Close is ignored.
-        If WindowMessageStateModule.SUPERVISOR = True Then
+        If WindowMessaging.WindowMessageStateModule._closeRequested = True Then
             Try
                 Me.Close()
             Catch ex As Exception

@@ -212,18 +212,18 @@ Partial Friend Class DeviceEditorForm
 				End If
 				'
 				If My.Application.OpenForms.Count = 1 Then
-					If WindowMessageStateModule._closeEditor Then
+					If WindowMessaging.WindowMessageStateModule._closeRequested Then
 						Try
 							' The flag is cleared before Close. If Close throws, it is set again
 							' so the next Activated retries.
-							WindowMessageStateModule._closeEditor = False 'viene trattata solo la prima volta (nella creazione della form)
+							WindowMessaging.WindowMessageStateModule._closeRequested = False 'viene trattata solo la prima volta (nella creazione della form)
 							'
 							EditorStartup.MyClassEnd = IxdeLioExitCode.ECTHIDE
 							Me.Close()
 						Catch ex As Exception
 							SuperDebugPrintError(ex.Message)
 							'se l'editor ha dei controlli aperti non è possibile chiuderlo
-							WindowMessageStateModule._closeEditor = True 'lo mette a true in modo che venga ripreso al successivo Activated
+							WindowMessaging.WindowMessageStateModule._closeRequested = True 'lo mette a true in modo che venga ripreso al successivo Activated
 						End Try
 					End If
 				End If

@@ -184,7 +184,7 @@ Partial Friend Class DeviceEditorForm
 		'
 		Call ValidateEcuInfoLength()
 	End Sub
-	Private Sub ToggleNewKernelClick(sender As Object, e As System.EventArgs) Handles KernelCombo.SelectionChangeCommitted
+	Private Sub ToggleNewKernelClick(sender As Object, e As System.EventArgs)
 		'
 		If ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then
 			If ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).NewKernel Then

@@ -478,7 +478,7 @@ Partial Friend Class ChannelLinksForm
         Try
             ' Polled every 500 ms. A raised global alert closes the dialog, and exceptions are
             ' logged so the timer keeps running.
-            If WindowMessageStateModule.GenericAlertFlag Then
+            If WindowMessaging.WindowMessageStateModule._closeRequested Then
                 Me.Close()
             End If
         Catch ex As Exception

@@ -14,7 +14,7 @@ Partial Module CalibrationImporter
     ''' Exits without changes unless a checked device file is open. The active type name and
     ''' category are cleared before any row is read.
     ''' </summary>
-    Public Sub UpdateSelectedCalibrationType()
+    Public Sub SalvataggioDescrittore()
         ''' <summary>
         ''' nella Guid successiva, viene controllata la presenza del file .device ed inizializzato il descrittore del device connesso.
         ''' </summary>
@@ -275,7 +275,7 @@ Partial Module CalibrationImporter
     ''' Save and restore of the grid state must stay paired. With N rows, the position is set to N -
     ''' 1, so 5 rows select index 4.
     ''' </summary>
-    Public Sub ReloadCalibrationValues()
+    Public Sub RefreshCalibrationValues()
         ' Set the Values Control. !!
 
         ' Remove events

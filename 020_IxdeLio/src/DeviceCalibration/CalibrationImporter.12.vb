@@ -77,7 +77,7 @@ Partial Module CalibrationImporter
             DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().RicalcolaSize()
         End If
     End Sub
-    Public Function AskToSaveChanges() As MsgBoxResult
+    Public Function SaveDevicesOnXmlAndOrDataBaseAndSave() As MsgBoxResult
         Dim l As Boolean
         l = False
         Dim cp As Boolean
@@ -300,10 +300,10 @@ Partial Module CalibrationImporter
     ''' <summary>
     ''' BindingSource.Position is -1 when the bound list is empty.
     ''' </summary>
-    Public Function GetChannelsPosition() As Integer
+    Public Function GetCurrentChannelIndex() As Integer
         Return DeviceEditorControlRegistry.ControlRegistry.GetChannels().ChannelsNavigator.BindingSource.Position
     End Function
-    Public Function GetVirtualChannelsPosition() As Integer
+    Public Function GetCurrentPosition() As Integer
         Return DeviceEditorControlRegistry.ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator.BindingSource.Position
     End Function
 

@@ -17,7 +17,7 @@ Partial Module CalibrationImporter
     ''' "FormName.ColumnName" with unit "ColumnSize". Auto-sized columns are skipped, and if every
     ''' column is auto-sized nothing is saved.
     ''' </summary>
-    Public Sub RefreshGridColumnSizes(ByVal pFormName As String, ByVal pOwnerGrid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+    Public Sub StoreColumnWidths(ByVal pFormName As String, ByVal pOwnerGrid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
 
         Dim MySettingsDataArr() As ControlRegistry.ConfigRecord
         ReDim Preserve MySettingsDataArr(-1)
@@ -176,7 +176,7 @@ Partial Module CalibrationImporter
 
 #Region "Channels"
 
-    Public Sub Me_BuildPage_Channels()
+    Public Sub RefreshCalibrations()
 
         ControlRegistry.SetChannels(New ChannelsControl With {.Dock = DockStyle.Fill})
         EditorStartup.CurrentDescriptor.Channels_Sfondo.Controls.Add(ControlRegistry.GetChannels())
@@ -248,7 +248,7 @@ Partial Module CalibrationImporter
 
 #Region "Virtual Channels"
 
-    Public Sub Me_BuildPage_VirtualChannels()
+    Public Sub RefreshSignals()
 
         ' Without a VirtualChannels table the page is not built. RefreshVirtualChannels checks the
         ' same condition, so the registry control is never used in that case.

@@ -161,7 +161,7 @@ Partial Module CalibrationImporter
     End Function
 
 
-    Public Sub ApplyDataRowOnEnterKey(ByVal valueBox As System.Windows.Forms.TextBox, ByVal keyArgs As System.Windows.Forms.KeyEventArgs, ByVal dataRow As System.Data.DataRow)
+    Public Sub BindElementOfTextboxControlToDataRow(ByVal valueBox As System.Windows.Forms.TextBox, ByVal keyArgs As System.Windows.Forms.KeyEventArgs, ByVal dataRow As System.Data.DataRow)
         If valueBox.Enabled And valueBox.ReadOnly = False Then
             If keyArgs.KeyCode = Keys.Enter Then
                 If dataRow IsNot Nothing Then

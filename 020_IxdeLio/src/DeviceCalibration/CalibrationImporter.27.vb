@@ -17,7 +17,7 @@ Partial Module CalibrationImporter
     ''' Returns the lowest and highest byte address used by any calibration element of the named
     ''' descriptor, across all calibration tables.
     ''' </summary>
-    Public Sub GetDescriptorAddressRange(ByVal descriptorName As String, ByRef minAddress As Long, ByRef maxAddress As Long, ByRef found As Boolean)
+    Public Sub GetCalibrationAddressRange(ByVal descriptorName As String, ByRef minAddress As Long, ByRef maxAddress As Long, ByRef found As Boolean)
         ' The extremes are chosen so the first matching row sets both bounds.
         minAddress = System.Int64.MaxValue
         maxAddress = System.Int64.MinValue

@@ -223,7 +223,7 @@ Partial Module CalibrationImporter
     ''' <summary>
     ''' This dispatches to the channel routines. Any other grid type does nothing.
     ''' </summary>
-    Public Sub SelectInvert(ByVal sender As Object, ByVal e As EventArgs)
+    Public Sub OnUncheckTextItemsClick(ByVal sender As Object, ByVal e As EventArgs)
         If TypeOf ActiveGrid Is DataGridView Then
             UncheckDataGridChannelRows()
         ElseIf TypeOf ActiveGrid Is SuperGridControl Then

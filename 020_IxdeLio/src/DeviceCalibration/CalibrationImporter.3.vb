@@ -115,7 +115,7 @@ Partial Module CalibrationImporter
 
     End Sub
 
-    Public Sub UpdateValuesSplitVisibility()
+    Public Sub RefreshNavigatorState()
 
         Try
             With ControlRegistry.GetValues()

@@ -109,7 +109,7 @@ Partial Module CalibrationImporter
     ''' <summary>
     ''' Returns 0 when nothing was handled, 1 after a copy and 2 after a paste.
     ''' </summary>
-    Public Function HandleDataGridViewClipboardKey(grid As DataGridView, keyArgs As KeyEventArgs) As Integer
+    Public Function HandleGridKeyDown(grid As DataGridView, keyArgs As KeyEventArgs) As Integer
         If keyArgs.Control And keyArgs.KeyCode = Keys.C Then
             Clipboard.SetDataObject(grid.GetClipboardContent())
             keyArgs.Handled = True

@@ -167,7 +167,7 @@ Partial Module CalibrationImporter
 
     End Sub
 
-    Public Sub InListView_Write(logger As ImportCounter)
+    Public Sub DisplayErrorsFromImportProcess(logger As ImportCounter)
 
 
         Dim ThisTable As String = "Channels"
@@ -301,6 +301,35 @@ Partial Module CalibrationImporter
         Public Property ErrorCount As Integer = 0
 
         Public Property WarningCount As Integer = 0
+        ''' <summary>
+        ''' Channels an A2L import added.
+        ''' </summary>
+        Public ChannelCount As Integer
+
+        Public Sub SetUpdatedCount(ByVal value As Integer)
+            UpdatedCount = value
+        End Sub
+        Public Sub SetDeletedCount(ByVal value As Integer)
+            DeletedCount = value
+        End Sub
+        Public Sub SetSkippedCount(ByVal value As Integer)
+            SkippedCount = value
+        End Sub
+        Public Sub SetErrorCount(ByVal value As Integer)
+            ErrorCount = value
+        End Sub
+        Public Sub SetWarningCount(ByVal value As Integer)
+            WarningCount = value
+        End Sub
+        Public Function GetNumberOfErrorEvents() As Integer
+            Return ErrorCount
+        End Function
+        Public Sub SetNumberOfErrorEvents(ByVal value As Integer)
+            ErrorCount = value
+        End Sub
+        Public Function NewVariablesCount() As Integer
+            Return InsertedCount
+        End Function
 
         Public Function IsAnyPartialReportRowFilled() As Boolean
             ' True when any single counter is above zero. TotalCount also sums the counters.
@@ -330,6 +359,32 @@ Partial Module CalibrationImporter
         Public Flags As Byte
 
         Public IsSelected As Boolean
+
+        ' The scaling dialog's state: the row it edits (Row) and its mode (Flags), the default
+        ' scaling and decimals it starts from, and whether the user confirmed or changed it.
+        Public DefaultScaleSeelcted As DataRow
+        Public AttivaDecimaliScalatura As Integer
+        Public Confirmed As Boolean
+        Public ScalingEdited As Boolean
+        Public extern_DialogIsActive As Boolean
+
+        Public Property EditedRow As DataRow
+            Get
+                Return Row
+            End Get
+            Set(value As DataRow)
+                Row = value
+            End Set
+        End Property
+
+        Public Property EditMode As Byte
+            Get
+                Return Flags
+            End Get
+            Set(value As Byte)
+                Flags = value
+            End Set
+        End Property
 
     End Structure
 

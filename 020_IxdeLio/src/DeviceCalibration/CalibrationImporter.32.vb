@@ -38,5 +38,185 @@ Partial Module CalibrationImporter
         KernelId = Kernel_CAN_Id
     End Enum
 
+    ''' <summary>
+    ''' The correction types offered for a channel, by name.
+    ''' </summary>
+    Public CorrectionTypes As New List(Of String)
+
+    Public ReadOnly Property CorrectionTypeNames As List(Of String)
+        Get
+            Return CorrectionTypes
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' One-shot requests and positions the panels hand each other across a rebind.
+    ''' </summary>
+    Public CuboidsDataToLoad As Boolean
+    Public LayoutApplied As Boolean
+    Public ScriptMenuRebuildPending As Boolean
+    Public ScrollToBottomPending As Boolean
+    Public NavigatorPositionToSelectAfter As Integer = -1
+    Public PendingPosition As Integer = -1
+    Public SavedRecordPosition As Integer = -1
+
+    Public Sub RefreshSections()
+        RefreshCalibrations()
+    End Sub
+
+    Public Sub RefreshParameters()
+        RefreshSignals()
+    End Sub
+
+    Public Sub SaveSuperGridState(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        PushSuperGridState(grid)
+    End Sub
+
+    Public Sub ClearGridSelection(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        ClearSuperGridSelection(grid)
+    End Sub
+
+    Public Sub PulisciSelezioneMultiCell(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        ClearSuperGridSelection(grid)
+    End Sub
+
+    Public Function TestExtensionAlreadyInUse(ByVal CurrentExtension As String, ByVal Extension As String) As Boolean
+        Return IsExtensionUsed(CurrentExtension, Extension)
+    End Function
+
+    Public Function CalibrationIsPresentAndMemoryMapBinExtensionIsUsed(ByVal CurrentExtension As String, ByVal Extension As String) As Boolean
+        Return HasConflictingExtension(CurrentExtension, Extension)
+    End Function
+
+    Public Function ExpandSizeCalculation(ByVal row As DataRow, ByRef size As Long) As Boolean
+        Return CalibrationSizeDoesNotFit(row, size)
+    End Function
+
+    Public Function StandardDataGridViewKeyDownNoAppCopyPaste(ByVal grid As DataGridView, ByVal keyArgs As KeyEventArgs) As Integer
+        Return HandleGridKeyDown(grid, keyArgs)
+    End Function
+
+    Public Function MorphedTastoPremutoInDataGridView(ByVal grid As DataGridView, ByVal keyArgs As KeyEventArgs) As Integer
+        Return HandleGridKeyDown(grid, keyArgs)
+    End Function
+
+    Public Sub SincronizzaElencoCampiDefaultTabella(ByVal MyDatatable As DataTable, ByVal ObjectName As String)
+        SaveInheritableFieldSettings(MyDatatable, ObjectName)
+    End Sub
+
+    Public Sub ApplyTextBoxKeyToDataRow(ByVal valueBox As TextBox, ByVal keyArgs As KeyEventArgs, ByVal dataRow As DataRow)
+        BindElementOfTextboxControlToDataRow(valueBox, keyArgs, dataRow)
+    End Sub
+
+    Public Sub StoreColumnWidth(ByVal pFormName As String, ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        StoreColumnWidths(pFormName, grid)
+    End Sub
+
+    Public Function GetVisibleRowIndex() As Integer
+        Return GetCurrentChannelIndex()
+    End Function
+
+    Public Sub RefreshDiscrepancyState()
+        SalvataggioDescrittore()
+    End Sub
+
+    Public Sub ImpostoTrend()
+        SalvataggioDescrittore()
+    End Sub
+
+    ''' <summary>
+    ''' Commits the cell being edited in a bound grid to its row.
+    ''' </summary>
+    Public Sub EndGridEdit(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        Dim source As BindingSource = TryCast(grid.PrimaryGrid.DataSource, BindingSource)
+        If source IsNot Nothing Then source.EndEdit()
+    End Sub
+
+    Public Sub DataGridView_EndEdit(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        EndGridEdit(grid)
+    End Sub
+
+    Public Sub DisabilitaEventiRowChanged_DataGridArray(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        EndGridEdit(grid)
+    End Sub
+
+    ''' <summary>
+    ''' Takes the error colour off the selected cells.
+    ''' </summary>
+    Public Sub CleanErrorOnSelectedCellRange(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        For Each cell As DevComponents.DotNetBar.SuperGrid.GridCell In grid.PrimaryGrid.GetSelectedCells()
+            cell.CellStyles.Default.Background.Color1 = Color.Empty
+        Next
+    End Sub
+
+    Public Sub RestoreArrayColorSchema(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        grid.Refresh()
+    End Sub
+
+    Public Sub SetAllFieldsOfDataGridView(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        ApplyColumnLayout(grid, grid.Parent)
+    End Sub
+
+    Public Sub SetTextCursorPosition(ByVal box As ToolStripTextBox)
+        box.SelectionStart = box.Text.Length
+    End Sub
+
+    Public Sub FillSelectedRowLists(ByVal tableName As String, ByVal navigator As BindingNavigator, ByVal prefix As String)
+        RefreshValuesGroups()
+    End Sub
+
+    Public Sub InitializeCalibrationView()
+        LayoutApplied = False
+    End Sub
+
+    ''' <summary>
+    ''' Validates the device against its ELF when automatic validation is on for this session.
+    ''' </summary>
+    Public Sub RunAutomaticValidation()
+        If ActiveDevice.CurrentDevice.ElfOriented AndAlso Generico.SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag Then
+            Dim valid As Boolean
+            ElfSymbolValidation.ElfValidationWorkflow.ValidateActiveElf(False, "", valid)
+        End If
+    End Sub
+
+    Public Sub InitializeValidations()
+        ActiveDevice.CurrentDevice.AzzeraValidazioni()
+        RunAutomaticValidation()
+    End Sub
+
+    Public Sub RefreshGridAfterDelete()
+        UpdateChangeFlagAndRefresh()
+    End Sub
+
+    Public Sub RefreshValuesScript()
+        UpdateChangeFlagAndRefresh()
+    End Sub
+
+    Public Sub RefreshValueList()
+        ShowCalibrationValues()
+    End Sub
+
+    Public Sub AggiornaFlussoGUIDopoAggiuntaVarMem(ByVal counter As ImportCounter)
+        RefreshChangedTables(New List(Of String)(New String() {"CalibrationValues", "CalibrationCurves", "CalibrationSharedAxes", "CalibrationMaps", "CalibrationCuboids"}), counter)
+        UpdateChangeFlagAndRefresh()
+    End Sub
+
+    Public Sub AggiornaInterfacciaGraficaDopoImportGrossoValoriSuTabella()
+        UpdateChangeFlagAndRefresh()
+    End Sub
+
+    Public Sub ApplyContextSensitiveFlag()
+        UpdateDescriptorButtons()
+    End Sub
+
+    ''' <summary>
+    ''' Tells the other tools that the device changed.
+    ''' </summary>
+    Public Sub FrmMain_DeviceTreeView_RefreshTree()
+        ECTDeviceChangeNotification.ReloadRequest_To_Display()
+        ECTDeviceChangeNotification.ReloadRequest_To_Calibration()
+        ECTDeviceChangeNotification.ReloadRequest_To_Memory()
+    End Sub
+
 End Module
 End Namespace

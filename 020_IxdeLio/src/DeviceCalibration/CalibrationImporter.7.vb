@@ -90,7 +90,7 @@ Partial Module CalibrationImporter
         End With
     End Sub
 
-    Public Sub LoadFieldSettings()
+    Public Sub PrepareCalibrationData()
         ' Each call starts from an empty DataSet, so settings held in memory from an earlier load
         ' are discarded.
         ControlRegistry.DeviceSettingsDataSet = New DataSet With {.DataSetName = "DeviceSettings"}
@@ -274,7 +274,7 @@ Partial Module CalibrationImporter
     ''' MyDatatable needs Name and Inheritable columns. Names absent from the settings table are
     ''' ignored, and only the first matching settings row is updated.
     ''' </summary>
-    Public Sub ApplyInheritableSettings(ByVal MyDatatable As DataTable, ByVal ObjectName As String)
+    Public Sub SaveInheritableFieldSettings(ByVal MyDatatable As DataTable, ByVal ObjectName As String)
         Dim MyDBDataTable As DataTable = ControlRegistry.DeviceSettingsDataSet.Tables(ObjectName & "_FieldSettings")
         For Each RowObj As DataRow In MyDatatable.Rows
             Dim MyChColName As String = RowObj("Name")

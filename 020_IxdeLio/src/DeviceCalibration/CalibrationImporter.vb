@@ -234,7 +234,7 @@ Partial Module CalibrationImporter
     ''' symbol's inclusive range. elfSize is written only when they differ and keeps the caller's
     ''' value otherwise.
     ''' </summary>
-    Public Function HasElfSizeMismatch(ByVal row As DataRow, ByRef elfSize As Long) As Boolean
+    Public Function CalibrationSizeDoesNotFit(ByVal row As DataRow, ByRef elfSize As Long) As Boolean
         Dim result As Boolean = False
         If Not CurrentDevice.ElfOriented Then Return result
         Dim startAddress As Long

@@ -100,7 +100,7 @@ Module ElfValidationWorkflow
                         CalibrationImporter.LoadCurves()
                     Case "CalibrationSharedAxes"
                         CalibrationImporter.SetSharedAxesTab(ActiveDevice.CurrentDevice.ElfOriented)
-                        CalibrationImporter.leoaNLn3eQl()
+                        CalibrationImporter.LoadSharedAxes()
                     Case "CalibrationMaps"
                         CalibrationImporter.LoadMaps()
                     Case "CalibrationCuboids"

@@ -27,7 +27,7 @@ Partial Public Class ArrayContainerControl
 
     Public Sub DeleteCalibationArrayItemCode()
         ' Every action on this screen exits without effect while ShowDetails is true.
-        If CalibrationImporter.get_ShowDetails() Then Exit Sub
+        If CalibrationImporter.ShowDetails Then Exit Sub
 
         ' An empty list exits before any confirmation is shown.
         If MyNavigator.BindingSource.List.Count <= 0 Then Exit Sub
@@ -216,7 +216,7 @@ Partial Public Class ArrayContainerControl
 
 
     Private Sub OnSearchKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RICERCATO_Array.KeyDown
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
 
@@ -235,7 +235,7 @@ Partial Public Class ArrayContainerControl
 
     Private Sub OnRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Array_pulsante_eredita.Click
 
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
 
@@ -247,7 +247,7 @@ Partial Public Class ArrayContainerControl
     End Sub
 
     Private Sub OnSecondaryActionClick(sender As Object, e As EventArgs) Handles Array_Navigator_Aggiungi.Click
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
 
@@ -257,7 +257,7 @@ Partial Public Class ArrayContainerControl
 
 
     Private Sub OnGroupSelectionChanged(sender As Object, e As EventArgs) Handles Groups.SelectionChanged
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
         eliminaLinkAGruppo.Enabled = (Groups.SelectedRows.Count > 0)
@@ -265,7 +265,7 @@ Partial Public Class ArrayContainerControl
 
 
     Private Sub OnAvailableGroupsSelectionChanged(sender As Object, e As EventArgs) Handles AvailableGroups.SelectionChanged
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
         AggiungiLinkAGruppo.Enabled = (AvailableGroups.SelectedRows.Count > 0)
@@ -273,7 +273,7 @@ Partial Public Class ArrayContainerControl
 
 
     Private Sub OnVisibleChanged(sender As Object, e As EventArgs)
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
 
@@ -323,7 +323,7 @@ Partial Public Class ArrayContainerControl
     End Sub
 
     Private Sub OnRefreshTableClick(sender As Object, e As EventArgs) Handles Array_Pulsante_CompleteWithDevice.Click
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
 
@@ -332,7 +332,7 @@ Partial Public Class ArrayContainerControl
     End Sub
 
     Public Sub ReloadArrayItem()
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
 

@@ -173,7 +173,7 @@ Public Class FrmBits
     Private Sub MainTimerAsTimersTimer_Elapsed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainTimerAsTimersTimer.Tick
         Try
 
-            If WindowMessageStateModule.Extern_chiudi Then
+            If WindowMessaging.WindowMessageStateModule._closeRequested Then
                 Close()
             End If
 

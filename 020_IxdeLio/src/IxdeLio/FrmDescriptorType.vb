@@ -77,7 +77,7 @@ Public Class FrmDescriptorType
     ''' </summary>
     Private Sub MainTimerAsTimersTimer_Tick(sender As Object, e As EventArgs) Handles MainTimerAsTimersTimer.Tick
         Try
-            If WindowMessageStateModule.ShutdownRequested Then
+            If WindowMessaging.WindowMessageStateModule._closeRequested Then
                 Me.Close()
             End If
         Catch ex As Exception

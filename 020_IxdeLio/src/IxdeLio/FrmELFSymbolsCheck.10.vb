@@ -311,7 +311,7 @@ Partial Public Class FrmELFSymbolsCheck
     Private Sub HandleFormLoad(sender As Object, e As EventArgs)
         Try
             ' Errors from this check are only logged, so the form stays open when it throws.
-            If kqtePRamMJGCrdu300rM.WindowMessageStateModule.KiTamtFADx0 Then Close()
+            If WindowMessaging.WindowMessageStateModule._closeRequested Then Close()
         Catch ex As Exception
             SuperDebugPrintError(ex.Message)
         End Try
@@ -319,7 +319,7 @@ Partial Public Class FrmELFSymbolsCheck
 
     Private Sub HandleFormClosing(sender As Object, e As FormClosingEventArgs)
         GetMainTimer().Stop()
-        DeviceCalibration.CalibrationImporter.nDWadna2tvh("ValidationList", CurrentTableGrid)
+        DeviceCalibration.CalibrationImporter.SaveDataGridColumnWidths("ValidationList", CurrentTableGrid)
     End Sub
 #End Region
 

@@ -643,7 +643,7 @@ Public Class FrmListaOggettiELF
     Private Sub Form_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MainTimer.Tick
 
         ' Checked every 500 ms, which lets the dialog be closed from elsewhere through StopForm.
-        If WindowMessageStateModule.StopForm Then
+        If WindowMessaging.WindowMessageStateModule._closeRequested Then
             Close()
         End If
 

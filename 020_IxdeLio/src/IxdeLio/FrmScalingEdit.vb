@@ -612,7 +612,7 @@ Partial Public Class FrmScalingEdit
     Private Sub RefreshTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
       RefreshTimer.Tick
         ' Checked every 500 ms. Closing here leaves Confirmed as it is.
-        If WindowMessageStateModule.Timer_task_Enabled Then
+        If WindowMessaging.WindowMessageStateModule._closeRequested Then
             Me.Close()
         End If
     End Sub

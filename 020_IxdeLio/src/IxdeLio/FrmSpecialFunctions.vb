@@ -495,7 +495,7 @@ Public Class FrmSpecialFunctions
 
     Private Sub MainTimer_Tick(sender As Object, e As EventArgs) Handles MainTimer.Tick
         ' Polled every 500 ms, and the dialog closes itself once the flag is set elsewhere.
-        If WindowMessageStateModule.ApriImportaTendinaOKMenuClickFlag Then Me.Close()
+        If WindowMessaging.WindowMessageStateModule._closeRequested Then Me.Close()
     End Sub
 
     Private Sub FrmSpecialFunctions_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing

@@ -892,7 +892,7 @@ Public Class IncrementsControl
     ''' Disabled boxes and the ShowDetails and EditorFlag03 modes are ignored.
     ''' </summary>
     Private Sub Increment_PLI_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Increment_PLI.KeyDown, Increment_ALI.KeyDown, Increment_ASI.KeyDown, Increment_PSI.KeyDown
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
         If ControlRegistry.EditorFlag13 = False Then Exit Sub
@@ -923,7 +923,7 @@ Public Class IncrementsControl
     ''' Losing focus commits through the same path as Enter.
     ''' </summary>
     Private Sub Increment_PLI_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Increment_PLI.LostFocus, Increment_ALI.LostFocus, Increment_ASI.LostFocus, Increment_PSI.LostFocus
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
         If ControlRegistry.EditorFlag13 = False Then Exit Sub
@@ -952,7 +952,7 @@ Public Class IncrementsControl
     ''' nor sets the change flag.
     ''' </summary>
     Private Sub Increment_PLI_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Increment_PLI.TextChanged, Increment_ALI.TextChanged, Increment_ASI.TextChanged, Increment_PSI.TextChanged
-        If CalibrationImporter.get_ShowDetails() Then
+        If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
         If ControlRegistry.EditorFlag13 = False Then Exit Sub
@@ -984,7 +984,7 @@ Public Class IncrementsControl
     ''' unchecked gives 1. Radio buttons set from the row therefore never flag a change.
     ''' </summary>
     Public Sub Cambiatipo()
-        If CalibrationImporter.get_ShowDetails() Then Exit Sub
+        If CalibrationImporter.ShowDetails Then Exit Sub
         If ControlRegistry.EditorFlag13 = False Then Exit Sub
         If ControlRegistry.EditorFlag03 Then Exit Sub
         If ControlRegistry.GetIncrements().IncrementsNavigator.BindingSource Is Nothing Then Exit Sub

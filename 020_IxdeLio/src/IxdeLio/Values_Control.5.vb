@@ -360,7 +360,7 @@ Partial Public Class Values_Control
     Private Sub OpenCalibrationValuesHelp(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_Pulsante_CompleteWithDevice.Click
 
         ' While details are shown, the click is ignored.
-        If DeviceCalibration.CalibrationImporter.get_ShowDetails() Then
+        If DeviceCalibration.CalibrationImporter.ShowDetails Then
             Return
         End If
 
@@ -572,7 +572,7 @@ Partial Public Class Values_Control
     ''' </summary>
     Private Sub HandleGridEditEnded(sender As Object, e As GridEditEventArgs) Handles VALUES_ALL.BeginEdit
 
-        If DeviceCalibration.CalibrationImporter.get_ShowDetails() Then
+        If DeviceCalibration.CalibrationImporter.ShowDetails Then
 
             Return
 

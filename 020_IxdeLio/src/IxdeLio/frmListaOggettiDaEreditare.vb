@@ -461,7 +461,7 @@ vai21:
     ''' Checked every 500 ms, so the dialog closes when the application asks for it.
     ''' </summary>
     Private Sub MainTimer_Tick(sender As Object, e As EventArgs) Handles MainTimer.Tick
-        If WindowMessageStateModule.CloseRequested Then
+        If WindowMessaging.WindowMessageStateModule._closeRequested Then
             Me.Close()
         End If
     End Sub
