@@ -6,7 +6,7 @@ Partial Class ExportForm
     Inherits System.Windows.Forms.Form
 
     Private _firstShowPending As Boolean = False
-    Public Event _closeCallback As CloseCallback
+    Public Event SaveFEOKForm As CloseCallback
     Public FlagHtmlOpenOnlyOnDevice As Boolean
     Private myCheckNameUserInterface As CheckNameFormat
     Private ExcludedCalibrationIds As List(Of String) = New List(Of String)
@@ -177,7 +177,7 @@ Partial Class ExportForm
         Me.Visible = False
 
         ' The callback is raised only after the settings are saved and the form is hidden.
-        RaiseEvent _closeCallback()
+        RaiseEvent SaveFEOKForm()
     End Sub
 
     Private Sub OnCloseRequested(sender As Object, e As EventArgs)

@@ -13,7 +13,7 @@ Partial Friend Class DeviceEditorForm
     ''' hides the bit-rate and frame-format controls, and stores the type in
     ''' CommunicationLineSettings row 0. It then revalidates the CAN ids.
     ''' </summary>
-    Public Sub UpdateAppLineSettings()
+    Public Sub UpdateCanFdVisibility()
         ' Without an open, checked database file, the method returns before touching any control.
         If (DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked = False) Then Exit Sub
 

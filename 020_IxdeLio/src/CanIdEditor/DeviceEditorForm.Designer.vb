@@ -8,19 +8,19 @@ Partial Class DeviceEditorForm
     Public DeviceEditorFontDialog As System.Windows.Forms.FontDialog
     Friend WithEvents salvaToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents BackToDeviceList As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ValuesBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents TypesBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents ScalingsBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents IncrementsBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents GroupsBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents LimitsBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents FormulasBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents CurvesBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents MapsBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents CuboidsBindingSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _mainSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _typesSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _thirdSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _incrementsSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _groupsSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _sixthSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _formulasSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _curvesSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _mapsSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _cuboidsSource As System.Windows.Forms.BindingSource
     Friend WithEvents MainLayOut As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents ChannelsBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents MemoryMapNavigatorBindingSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _channelsSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _memoryMapSource As System.Windows.Forms.BindingSource
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents TableLayoutPanel5 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents Label24 As System.Windows.Forms.Label
@@ -36,8 +36,8 @@ Partial Class DeviceEditorForm
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents validaIstantaneo As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExpertMode As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolTipTool As System.Windows.Forms.ToolTip
-    Friend WithEvents MemoryDownloadNavigatorBindingSource As BindingSource
+    Friend WithEvents _helpTips As System.Windows.Forms.ToolTip
+    Friend WithEvents _memoryDownloadSource As BindingSource
     Friend WithEvents SpecialFunctionToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents MainTabs As TabControl
     Friend WithEvents TabPageGeneral As TabPage

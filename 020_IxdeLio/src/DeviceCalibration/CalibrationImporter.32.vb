@@ -108,6 +108,10 @@ Partial Module CalibrationImporter
         BindElementOfTextboxControlToDataRow(valueBox, keyArgs, dataRow)
     End Sub
 
+    Public Sub SaveSuperGridColumnWidths(ByVal pFormName As String, ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        StoreColumnWidths(pFormName, grid)
+    End Sub
+
     Public Sub StoreColumnWidth(ByVal pFormName As String, ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
         StoreColumnWidths(pFormName, grid)
     End Sub

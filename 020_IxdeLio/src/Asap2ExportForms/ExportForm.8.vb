@@ -1,0 +1,20 @@
+Namespace Asap2ExportForms
+Partial Friend Class ExportForm
+
+    Friend Function GetUpdateTimer() As Timer
+        Return UpdateTimer
+    End Function
+
+    Friend Sub SetUpdateTimer(value As Timer)
+        UpdateTimer = value
+    End Sub
+
+    Friend Function GetRefreshTimer() As Timer
+        Return RefreshTimer
+    End Function
+
+    Friend Sub SetRefreshTimer(value As Timer)
+        RefreshTimer = value
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,115 @@
+Namespace CanIdEditor
+Partial Friend Class DeviceEditorForm
+    Inherits System.Windows.Forms.Form
+
+    ' The tabs the editor adds at run time: data logger, oscilloscope (ScriptTab), memory download,
+    ' interface colours and device information; SideTabPage1 to 5 are the same pages in that order.
+    Public DataLoggerTabPage As TabPage
+    Public MemoryDownloadTab As TabPage
+    Public InterfaceTabPage As TabPage
+    Public DeviceInfoTabPage As TabPage
+
+    Private _mainTimer As System.Windows.Forms.Timer
+
+    Public ReadOnly Property SideTabPage1 As TabPage
+        Get
+            Return DataLoggerTabPage
+        End Get
+    End Property
+
+    Public ReadOnly Property SideTabPage2 As TabPage
+        Get
+            Return ScriptTab
+        End Get
+    End Property
+
+    Public ReadOnly Property SideTabPage3 As TabPage
+        Get
+            Return MemoryDownloadTab
+        End Get
+    End Property
+
+    Public ReadOnly Property SideTabPage4 As TabPage
+        Get
+            Return InterfaceTabPage
+        End Get
+    End Property
+
+    Public ReadOnly Property SideTabPage5 As TabPage
+        Get
+            Return DeviceInfoTabPage
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The data-logger tab, whose first control is the data-logger panel.
+    ''' </summary>
+    Public ReadOnly Property DataLoggerPanel As TabPage
+        Get
+            Return DataLoggerTabPage
+        End Get
+    End Property
+
+    Friend Function GetMainTimer() As System.Windows.Forms.Timer
+        Return _mainTimer
+    End Function
+
+    Friend Sub SetMainTimer(value As System.Windows.Forms.Timer)
+        _mainTimer = value
+    End Sub
+
+    Friend Function GetCalibrationBindingSource() As System.Windows.Forms.BindingSource
+        Return CalibrationBindingSource
+    End Function
+
+    Friend Sub SetCalibrationBindingSource(value As System.Windows.Forms.BindingSource)
+        CalibrationBindingSource = value
+    End Sub
+
+    Friend Function GetIdListBindingSource() As System.Windows.Forms.BindingSource
+        Return IdListBindingSource
+    End Function
+
+    Friend Sub SetIdListBindingSource(value As System.Windows.Forms.BindingSource)
+        IdListBindingSource = value
+    End Sub
+
+    ' The binding sources of the editors, as the refreshes dispose them.
+    Friend Function GetValuesEditor() As BindingSource
+        Return GetMainSource()
+    End Function
+    Friend Function GetTypesEditor() As BindingSource
+        Return GetSecondSource()
+    End Function
+    Friend Function GetScalingsEditor() As BindingSource
+        Return GetThirdSource()
+    End Function
+    Friend Function GetIncrementsEditor() As BindingSource
+        Return GetFourthSource()
+    End Function
+    Friend Function GetGroupsEditor() As BindingSource
+        Return GetFifthSource()
+    End Function
+    Friend Function GetLimitsEditor() As BindingSource
+        Return GetSixthSource()
+    End Function
+    Friend Function GetFormulasEditor() As BindingSource
+        Return GetSeventhSource()
+    End Function
+    Friend Function GetCurvesEditor() As BindingSource
+        Return GetEighthSource()
+    End Function
+    Friend Function GetMapsEditor() As BindingSource
+        Return GetNinthSource()
+    End Function
+    Friend Function GetCuboidsEditor() As BindingSource
+        Return GetTenthSource()
+    End Function
+    Friend Function GetMemoryMapEditor() As BindingSource
+        Return GetTwelfthSource()
+    End Function
+    Friend Function GetSharedAxesEditor() As BindingSource
+        Return GetCalibrationBindingSource()
+    End Function
+End Class
+End Namespace
