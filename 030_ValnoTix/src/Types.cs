@@ -38,7 +38,7 @@ namespace ValnoTix
             //
             // Creatore
             //
-            public propertyGroup(string description, Dictionary<int, propertyItem> itemDictionary, bool logicallyvisible, bool enabled = true)
+            public propertyGroup(string description, Dictionary<int, propertyItem> itemDictionary, bool logicallyvisible = true, bool enabled = true)
             {
                 // The dictionary is stored by reference, not copied. Later changes the caller
                 // makes to it show up in this group.

@@ -12,7 +12,7 @@ namespace DevComponents.DotNetBar.SuperGrid
     public enum ColumnSortMode { None, Single, Multiple }
     /// <summary>The dialogs' default 0 reads as ascending (rows from bit 0 up, read back bottom up).</summary>
     public enum SortDirection { Ascending, Descending, None }
-    public enum TabSelection { Cell, CurrentElement }
+    public enum TabSelection { Cell, CurrentElement, Row }
 
     public class GridEventArgs : EventArgs
     {
@@ -144,7 +144,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public GridCell this[string name] => this[row.GridPanel.Columns[name]];
         public GridCell this[int index] => this[row.GridPanel.Columns[index]];
 
-        private GridCell this[GridColumn column]
+        public GridCell this[GridColumn column]
         {
             get
             {

@@ -96,7 +96,26 @@ namespace DevComponents.DotNetBar.SuperGrid
         /// <summary>The field of the data source the column shows.</summary>
         public string DataPropertyName { get; set; }
         public bool ReadOnly { get => !AllowEdit; set => AllowEdit = !value; }
+        public ColumnResizeMode ResizeMode { get => View == null || View.Resizable != DataGridViewTriState.False ? ColumnResizeMode.MoveFollowingElements : ColumnResizeMode.None; set { if (View != null) View.Resizable = value == ColumnResizeMode.None ? DataGridViewTriState.False : DataGridViewTriState.True; } }
         public int DisplayIndex { get => View?.DisplayIndex ?? ColumnIndex; set { if (View != null) View.DisplayIndex = Math.Max(0, Math.Min(value, View.DataGridView.Columns.Count - 1)); } }
+    }
+
+    /// <summary>The text editor a column names by type.</summary>
+    public class GridTextBoxXEditControl : TextBox { }
+
+    public partial class GridCell
+    {
+        private CellVisualStyles cellStyles;
+        private DataGridViewCell View => GridRow?.GridPanel?.Grid != null && RowIndex >= 0 && RowIndex < GridRow.GridPanel.Grid.View.Rows.Count && ColumnIndex >= 0
+            ? GridRow.GridPanel.Grid.View.Rows[RowIndex].Cells[ColumnIndex] : null;
+
+        /// <summary>The cell's own styles, shown on its view cell.</summary>
+        public CellVisualStyles CellStyles => cellStyles ?? (cellStyles = new CellVisualStyles(() => View?.Style));
+        public bool IsSelected { get => View?.Selected ?? false; set { if (View != null) View.Selected = value; } }
+        public bool Merged => false;
+
+        /// <summary>The editor of the cell's column: its EditorType, else a check box for a check-box column, else a text box.</summary>
+        public Type EditorType => GridColumn?.EditorType ?? (GridColumn?.View is DataGridViewCheckBoxColumn ? typeof(GridCheckBoxXEditControl) : typeof(GridTextBoxXEditControl));
     }
 
     public partial class GridRow
@@ -157,6 +176,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public event EventHandler<GridColumnEventArgs> ColumnResized;
 
         public bool ShowCustomFilterHelp { get; set; }
+        public GridCell ActiveCell => PrimaryGrid.ActiveCell;
         public GridRow ActiveRow => PrimaryGrid.ActiveCell?.GridRow ?? PrimaryGrid.ActiveRow;
 
         /// <summary>The value of a bound row's cell, from the data; null for a cell of an unbound row.</summary>

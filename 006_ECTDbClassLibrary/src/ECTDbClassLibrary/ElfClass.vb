@@ -13,6 +13,19 @@ Public Class ElfClass
     Implements IDisposable
 
     ''' <summary>
+    ''' The ELFVarType codes of a symbol (as the ELF analysis sets them: 0 number, 1 unsigned, 2
+    ''' signed, 3 float), with the bit and text kinds of the symbol lists.
+    ''' </summary>
+    Public Enum ELFVarTypeEnum As Byte
+        NumberType = 0
+        ELF_TYPE_CHAR = 1
+        ELF_TYPE_BYTE = 2
+        FloatType = 3
+        BistableType = 4
+        StringType = 5
+    End Enum
+
+    ''' <summary>
     ''' Lookup result of Naviga2. It holds the matched entry with its name in ][ form and its
     ''' address, plus the name, address and element count of the array's last element.
     ''' </summary>

@@ -561,6 +561,16 @@ Namespace ECTDbClassLibrary
             UnableToLoadDevice = 24
             UnableToFindECUCOmmServer = 25
             UnableToWriteThe1253VersioneOfTheDevice = 26
+            ' The device editor's names: Ok, the neither-edit-nor-export start, a protected device,
+            ' a device that does not load or is not a device, the 1252 export that fails, and the
+            ' close asked by the main menu.
+            Ok = OkAndContinue
+            ECTHIDE = 1
+            ImpossibleToLaunchDeviceEditor = UnableToFindActionToPerformOnDevice
+            DeviceDbNotEncrypted = DeviceIsProtected
+            Ukno = UnableToLoadDevice
+            DatabaseIntegrityCheckFailed = TheDatabaseIsNotADevice
+            ImpossibleToEncodeFile = UnableToWriteThe1253VersioneOfTheDevice
         End Enum
     End Module
 End Namespace

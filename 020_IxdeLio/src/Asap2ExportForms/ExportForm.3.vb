@@ -44,7 +44,7 @@ Partial Friend Class ExportForm
                                         keyName, _
                                         settingFlag)
                 If SettingFileName = "" Then
-                    SettingFileName = GET_Directory_Installation_BRISATIX("") & "\TEMPLATES\" & "device.XSLT"
+                    SettingFileName = GET_Directory_Installation_ECT("") & "\TEMPLATES\" & "device.XSLT"
                 End If
 
 				Try
@@ -107,7 +107,7 @@ Partial Friend Class ExportForm
                                                         "STANDARD_OPEN"), _
                                               "", _
                                               _
-                                              Right(".INI", 3), _
+                                              Strings.Right(".INI", 3), _
                                               SettingsFilePath, _
                                               "", _
                                               False)
@@ -198,7 +198,7 @@ Partial Friend Class ExportForm
                                                 "SAVE_A2L_TITLE", _
                                                 "STANDARD_SAVE"), _
                                            SuggestedFileName, _
-                                           Right(".a2l", 3), _
+                                           Strings.Right(".a2l", 3), _
                                            "", _
                                            SettingsFilePath, _
                                            False)

@@ -196,7 +196,7 @@ Partial Friend Class ExportForm
                 ' An empty stored XSLT path falls back to TEMPLATES\device.XSLT under the
                 ' installation directory.
                 If XSLTFileName = "" Then
-                    XSLTFileName = GET_Directory_Installation_BRISATIX("") & "\TEMPLATES\device.XSLT"
+                    XSLTFileName = GET_Directory_Installation_ECT("") & "\TEMPLATES\device.XSLT"
                 End If
 
                 LABEL_SETTINGSFILE_NAME.Text = XSLTFileName

@@ -1,6 +1,10 @@
 Namespace Asap2ExportForms
 Partial Friend Class ExportForm
 
+    Private Sub RaiseSharedVarsChangedEvent(ByVal checker As IxdeLio.CheckNameFormat)
+        SetActiveChecker(checker)
+    End Sub
+
     Friend Function GetUpdateTimer() As Timer
         Return UpdateTimer
     End Function

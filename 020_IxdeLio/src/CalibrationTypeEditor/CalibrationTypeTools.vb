@@ -52,7 +52,7 @@ Module CalibrationTypeTools
         Loop
 
         Dim FormListaStringhe As New IxneLor.FrmListaStringhePlain()
-        FormAndControlModule.Carico_lingua_form(SharedVars.ApplicationMenu, SharedVars.Extern_LinguaSel, FormListaStringhe, "frmListaStringhePlain")
+        FormAndControlModule.Carico_lingua_form(SharedVars.ApplicationMenu, SharedVars.Extern_LinguaSel, FormListaStringhe, "frmListaStringhePlain", True)
         FormListaStringhe.Text = VoceDiDatabaseMenu(SharedVars, "frmDeviceEditor", "LISTTITLE_CATEGORY")
         FormListaStringhe.My_MultiSelectFlag = False
         FormListaStringhe.My_RecordsCount = 0

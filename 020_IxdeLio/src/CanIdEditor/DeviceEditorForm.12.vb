@@ -163,7 +163,7 @@ Partial Friend Class DeviceEditorForm
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 
 
-        If ControlRegistry.GetCuboidsMain().MyNavigator.Enabled = True And GetCuboidSource().List.Count >= GetCuboidSource().Position + 1 Then
+        If ControlRegistry.GetCuboidsMain().MyNavigator.Enabled = True And GetTenthSource().List.Count >= GetTenthSource().Position + 1 Then
 
             ControlRegistry.GetCuboidsMain().LoadDataOfCurrentCalibrationArrayRecord()
 

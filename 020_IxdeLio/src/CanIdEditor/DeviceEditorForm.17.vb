@@ -202,7 +202,7 @@ Partial Friend Class DeviceEditorForm
 								' between Normal and Maximized is left as it is.
 								If (Me.WindowState = FormWindowState.Minimized And GallaNor.ProcessAndWindowModule.NumeroInWindowState(WindowMessageStateModule._windowStateValue) <> FormWindowState.Minimized) _
 								 Or (Me.WindowState <> FormWindowState.Minimized And GallaNor.ProcessAndWindowModule.NumeroInWindowState(WindowMessageStateModule._windowStateValue) = FormWindowState.Minimized) Then
-									Me.WindowState = NumeroInWindowState(WindowMessageStateModule._windowStateValue)
+									Me.WindowState = GallaNor.ProcessAndWindowModule.NumeroInWindowState(WindowMessageStateModule._windowStateValue)
 								End If
 							End If
 						Catch ex As Exception

@@ -35,7 +35,7 @@ Partial Friend Class DeviceEditorForm
     Private Sub HandleFormLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
         Dim fixedErrorsTitle As String
         EditorStartup.CurrentDescriptor = Me
-        StartupModule.Initialize()
+        StartupModule.InitializeApplication()
         Me.Icon = My.Resources.memory
         ' Double buffering with painting in WM_PAINT reduces flicker while the form redraws.
         Me.SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer, True)

@@ -148,7 +148,7 @@ Namespace CanIdEditor
 		Private Sub HandleFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
 
 			' Tick count divided by 1000 logs the start time in seconds.
-			SendDebugMessage(3, "STARTCLOSING" & Str(My.Computer.Clock.TickCount / 1000.0))
+			GallaNor.MessageModule.SendDebugMessage(3, "STARTCLOSING" & Str(My.Computer.Clock.TickCount / 1000.0))
 			Dim cancel As Boolean
 			' A refused confirmation cancels the close and skips the shutdown. Otherwise the
 			' Cancel value set by earlier handlers is kept.

@@ -130,7 +130,7 @@ Partial Friend Class DeviceEditorForm
             Dim getAddressResult_StringID As Long = -1
             ' The address label is updated only when the lookup succeeds; otherwise it keeps its
             ' previous text.
-            If LandaVik.BRISATIXDeviceFunctions.GetOfflineAddressFromContent(ElfStringIDAddressHex, ElfStringIDValue, ElfStringIDAddressValue, getAddressResult_StringID) Then
+            If LandaVik.ECTDeviceFunctions.GetOfflineAddressFromContent(ElfStringIDAddressHex, ElfStringIDValue, ElfStringIDAddressValue, getAddressResult_StringID) Then
                 If ElfStringIDAddressValue >= 0 Then
                     ElfStringIDAddress.Text = "0x" & LandaVik.StringModule.FixedSizeAddressHex(ElfStringIDAddressValue, 4)
                 End If

@@ -436,19 +436,19 @@ Partial Module CalibrationImporter
                     ' NByte width.
                     If ELFVarTypeInteger = 3 Then
                         ValofChanScaledInEngUnits = scaler.IngOrigToScaledIng_X_Single(ValCanElf)
-                        XcString = ValofChanScaledInEngUnits.NUM_to_STRINGA_decimali_significativi
+                        XcString = NUM_to_STRINGA_decimali_significativi(ValofChanScaledInEngUnits)
                     Else
                         ValofChanScaledInEngUnits = scaler.BintoingDouble_X(ForcePositive(ValCanElf, IDSENSOR, False), IDSENSOR, False)
-                        XcString = ValofChanScaledInEngUnits.NUM_to_STRINGA_decimali_significativi
+                        XcString = NUM_to_STRINGA_decimali_significativi(ValofChanScaledInEngUnits)
                     End If
                 Case 256 ' "SIGNED"
                     ValofChanScaledInEngUnits = scaler.BintoingDouble_X(ForcePositive(ValCanElf, IDSENSOR, True), IDSENSOR, True)
-                    XcString = ValofChanScaledInEngUnits.NUM_to_STRINGA_decimali_significativi
+                    XcString = NUM_to_STRINGA_decimali_significativi(ValofChanScaledInEngUnits)
 
                 Case Else ' non ci dovrebbero andare
 
                     ValofChanScaledInEngUnits = ValCanElf
-                    XcString = ValofChanScaledInEngUnits.NUM_to_STRINGA_decimali_significativi
+                    XcString = NUM_to_STRINGA_decimali_significativi(ValofChanScaledInEngUnits)
             End Select
 
         Catch ex As Exception

@@ -298,14 +298,14 @@ Partial Friend Module CalibrationImporter
         InitStep += 1
 
         ' GetChannels() is used without a null check, so this must run after BuildEditorLayout.
-        LoadAvailableGroups(ControlRegistry.GetChannels().CHANNELS_AvailableGroups)
+        FillAvailableGroupsGrid(ControlRegistry.GetChannels().CHANNELS_AvailableGroups)
 
         InitStep += 1
 
         ' VirtualChannels is optional in the data set, so its groups load only when that table
         ' exists.
         If ActiveDevice.CurrentDevice.DeviceDataSet.Tables.Contains("VirtualChannels") Then
-            LoadAvailableGroups(ControlRegistry.GetVirtualChannels().VIRTUALCHANNELS_AvailableGroups)
+            FillAvailableGroupsGrid(ControlRegistry.GetVirtualChannels().VIRTUALCHANNELS_AvailableGroups)
         End If
 
         InitStep += 1

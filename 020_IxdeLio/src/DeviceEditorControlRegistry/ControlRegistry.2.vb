@@ -94,6 +94,76 @@ Partial Module ControlRegistry
         End Get
     End Property
 
+    ' The same states under the names other panels read: editing, the memory map's learn
+    ' settings and error colouring follow expert mode; the field settings are the editor's
+    ' settings; the source names are the inheritance sources; the compiler form is the scalings
+    ' panel.
+    Public ReadOnly Property Abilita_RefreshMappa As Boolean
+        Get
+            Return ExpertModeActive
+        End Get
+    End Property
+
+    Public ReadOnly Property EditingAllowed As Boolean
+        Get
+            Return ExpertModeActive
+        End Get
+    End Property
+
+    Public ReadOnly Property IsEditingAllowed As Boolean
+        Get
+            Return ExpertModeActive
+        End Get
+    End Property
+
+    Public ReadOnly Property EnableTransactionMode As Boolean
+        Get
+            Return ExpertModeActive
+        End Get
+    End Property
+
+    Public ReadOnly Property CompleteFromReducedDb As Boolean
+        Get
+            Return ExpertModeActive
+        End Get
+    End Property
+
+    Public ReadOnly Property ImplementedByMemoryMapFlag As Boolean
+        Get
+            Return ExpertModeActive
+        End Get
+    End Property
+
+    Public ReadOnly Property FieldSettingsDataSet As DataSet
+        Get
+            Return DeviceSettingsDataSet
+        End Get
+    End Property
+
+    Public ReadOnly Property LiveDeviceDataSet As DataSet
+        Get
+            Return DeviceSettingsDataSet
+        End Get
+    End Property
+
+    Public ReadOnly Property VariableSourceList As String()
+        Get
+            Return VarIdentString
+        End Get
+    End Property
+
+    Public ReadOnly Property SourceNames As String()
+        Get
+            Return VarIdentString
+        End Get
+    End Property
+
+    Public ReadOnly Property DevCompilerForm As ScalingsControl
+        Get
+            Return ScalingsControlVar
+        End Get
+    End Property
+
     Public CanBusGroupFlag As Boolean
     Public Activity_Time_Start_Value As Long
 

@@ -211,7 +211,9 @@ Module ElfValidationWorkflow
 
         ' ret is overwritten with the check made after the dialog closes, replacing the database
         ' result.
-        ret = CalibrationValidationUi.EmraLK2jjk5(aNomeELF, myELFDigitalSign, myELFDBid, myElfDB_ID, myELFDateLastVal, aMessage) '#actionclick '#constraints
+        Dim checkAck As Boolean
+        Dim checkDate As Date
+        ECTDeviceValidationModule.Data_CheckIfELFExistsAndValidateAllDb(Generico.SharedVars, ActiveDevice.CurrentDevice, Generico.elfo, aNomeELF, myELFDigitalSign, myELFDBid, myElfDB_ID, myELFDateLastVal, checkAck, checkDate, ret) '#actionclick '#constraints
     End Sub
 
 End Module

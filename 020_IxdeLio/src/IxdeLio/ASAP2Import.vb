@@ -55,7 +55,7 @@ Partial Public Module ASAP2Import
                 If a2lmodpar IsNot Nothing Then
                     If a2lmodpar.SystemConstants.Count > 0 Then
                         Dim aenum = a2lmodpar.SystemConstants.GetEnumerator
-                        Dim a2lfrm As A2LFormula
+                        Dim a2lfrm As bravelia.ASAP2.Formulas.A2LFormula
                         Do While (aenum.MoveNext)
                             a2lfrm = Nothing
                             a2lparser.Project.FormulaDict.TryGetValue(aenum.Current.Key, a2lfrm)
@@ -116,7 +116,7 @@ Partial Public Module ASAP2Import
     ''' </summary>
     Friend Function IsCompuMethodSupported(ByVal curMEth As A2LCOMPU_METHOD, ByRef errors As System.Text.StringBuilder) As Boolean
 
-        If curMEth.ConversionType = CONVERSION_TYPE.IDENTICAL_ Then Return True
+        If curMEth.ConversionType = CONVERSION_TYPE.IDENTICAL Then Return True
 
         If curMEth.ConversionType = CONVERSION_TYPE.RAT_FUNC Then
             Dim params As RationalCoeffs = curMEth.Coeffs
@@ -332,7 +332,7 @@ Partial Public Module ASAP2Import
 
                             Dim layouts As System.Collections.IEnumerable = CType(a2lchr, A2LRECORD_LAYOUT_REF).RefRecordLayout.LayoutEntries
                             Dim Datapeaktype As Boolean = True
-                            For Each layout In layouts
+                            For Each layout As Object In layouts
                                 If TypeOf layout Is A2LRECORD_LAYOUT.FncValuesLayoutDesc Then
                                     Dim FncLayout = CType(layout, A2LRECORD_LAYOUT.FncValuesLayoutDesc)
                                     ' Only the function-value entry (AxisIdx -1) is checked here.
@@ -425,7 +425,7 @@ Partial Public Module ASAP2Import
 
                     Dim layouts As System.Collections.IEnumerable = CType(a2laxp, A2LRECORD_LAYOUT_REF).RefRecordLayout.LayoutEntries
                     Dim axisptstype As Boolean = True
-                    For Each layout In layouts
+                    For Each layout As Object In layouts
                         If TypeOf layout Is A2LRECORD_LAYOUT.AxisPtsLayoutDesc Then
                             Dim AxisLayout = CType(layout, A2LRECORD_LAYOUT.AxisPtsLayoutDesc)
                             If AxisLayout.AxisIdx = 0 Then
@@ -1388,7 +1388,7 @@ Partial Public Module ASAP2Import
         Dim ConversionC As Double = 0
         Dim ConversionD As Double = 1
 
-        If curMEth.ConversionType = CONVERSION_TYPE.IDENTICAL_ Then
+        If curMEth.ConversionType = CONVERSION_TYPE.IDENTICAL Then
 
             If ScalingName <> "" Then
                 If ECTDeviceItemsManagement.CheckIfAScalingWithGivenNameAndParametersExists(ActiveDevice.CurrentDevice, ScalingName, ConversionUnit, ConversionPrecision, ConversionMin, ConversionMax, ConversionFormat, ConversionA, ConversionB, ConversionC, ConversionD) Then

@@ -1,6 +1,39 @@
 Namespace IxdeLio
 Partial Class ArrayContainerControl
 
+    ' The one-shot requests the grid's binding-complete handler takes from the module: the row to
+    ' reselect, the scroll to the last row and the cuboid reload.
+    Private Property repositionRowincell As Integer
+        Get
+            Return DeviceCalibration.CalibrationImporter.NavigatorPositionToSelectAfter
+        End Get
+        Set(value As Integer)
+            DeviceCalibration.CalibrationImporter.NavigatorPositionToSelectAfter = value
+        End Set
+    End Property
+
+    Private Property ReqBottomScroll As Boolean
+        Get
+            Return DeviceCalibration.CalibrationImporter.ScrollToBottomPending
+        End Get
+        Set(value As Boolean)
+            DeviceCalibration.CalibrationImporter.ScrollToBottomPending = value
+        End Set
+    End Property
+
+    Private Property refreshCuboids As Boolean
+        Get
+            Return DeviceCalibration.CalibrationImporter.CuboidsDataToLoad
+        End Get
+        Set(value As Boolean)
+            DeviceCalibration.CalibrationImporter.CuboidsDataToLoad = value
+        End Set
+    End Property
+
+    Private Sub Cuspidi_ChangeSuperGridFilterColumnsWidth(ByVal name As String, ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        DeviceCalibration.CalibrationImporter.StoreColumnWidths(name, grid)
+    End Sub
+
     Friend Sub SetToolTip(value As ToolTip)
         toolTip = value
     End Sub

@@ -378,7 +378,7 @@ Partial Public Class ChannelsControl
 
                     ' Every target column is filled first, so columns absent from the source still
                     ' get a value of the right kind.
-                    For Each TableColumn As Data.DataColumn In ActiveDevice.CurrentDevice.DeviceDataSet.Tables(GroupName).Columns
+                    For Each TableColumn As System.Data.DataColumn In ActiveDevice.CurrentDevice.DeviceDataSet.Tables(GroupName).Columns
                         If TableColumn.DataType.Name.Equals("String") = True Then
                             If TableColumn.DefaultValue IsNot Nothing Then
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = TableColumn.DefaultValue
@@ -402,7 +402,7 @@ Partial Public Class ChannelsControl
 
                     ' Only columns present in both tables are copied, and source-only columns are
                     ' dropped.
-                    For Each TableColumn As Data.DataColumn In SourceDeviceDS.Tables(GroupName).Columns
+                    For Each TableColumn As System.Data.DataColumn In SourceDeviceDS.Tables(GroupName).Columns
                         If ActiveDevice.CurrentDevice.DeviceDataSet.Tables(GroupName).Columns.Contains(TableColumn.ColumnName) = True Then
                             NewDeviceDataRow.Item(TableColumn.ColumnName) = DataRowToImport.Item(TableColumn.ColumnName)
                             If TableColumn.ColumnName.Contains("_ScalingID") = True Then
@@ -558,7 +558,7 @@ Partial Public Class ChannelsControl
                                             Dim NewGroupRow As DataRow
                                             NewGroupRow = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Groups").NewRow
 
-                                            For Each GroupTableColumn As Data.DataColumn In ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Groups").Columns
+                                            For Each GroupTableColumn As System.Data.DataColumn In ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Groups").Columns
                                                 ' Only columns present in both group tables are
                                                 ' copied, and the others keep the target defaults.
                                                 If RowVect(0).Table.Columns.Contains(GroupTableColumn.ColumnName) = True Then

@@ -526,7 +526,7 @@ Public Class GroupsControl
             ' in language order. With three languages and language 1 selected, the order is
             ' VarNameL1, VarNameL0, VarNameL2.
             colonna.DisplayIndex = indice
-            CalibrationImporter.ApplyColumnLayout(GROUP_DATAGRID.Columns(nomecampo & Trim(Str(Generico.SharedVars.extern_Selected_Language))), colonna)
+            CalibrationImporter.CopyColumnSettings(GROUP_DATAGRID.Columns(nomecampo & Trim(Str(Generico.SharedVars.extern_Selected_Language))), colonna)
         End If
         For i = 0 To UBound(Generico.SharedVars.LanguageNames)
             If i <> Generico.SharedVars.extern_Selected_Language Then
@@ -538,7 +538,7 @@ Public Class GroupsControl
                     colonna.Visible = Not Generico.SharedVars.extern_TraslationsAreCollapsed
                     indice += 1
                     colonna.DisplayIndex = indice
-                    CalibrationImporter.ApplyColumnLayout(GROUP_DATAGRID.Columns(nomecampo & Trim(Str(i))), colonna)
+                    CalibrationImporter.CopyColumnSettings(GROUP_DATAGRID.Columns(nomecampo & Trim(Str(i))), colonna)
                 End If
             End If
         Next

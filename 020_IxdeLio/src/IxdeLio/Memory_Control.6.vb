@@ -453,7 +453,7 @@ Partial Public Class Memory_Control
                                                          False)
 
         ' An empty stored directory falls back to the DEVICE folder under the data directory.
-        If LastStoredExternFileValue = "" Then LastStoredExternFileValue = Folders.GET_Directory_Data_BRISATIX("") & "\DEVICE\"
+        If LastStoredExternFileValue = "" Then LastStoredExternFileValue = Folders.GET_Directory_Data_ECT("") & "\DEVICE\"
 
         If ApriFile(Generico.SharedVars.CurrentForm, FN, IxdeLioSharedFunctionsModule.Determina_titolo_filedialog(Generico.SharedVars, "OPEN_EXTAPP_TITLE", "STANDARD_OPEN"), "", "", LastStoredExternFileValue, "File (*.*)|*.*", False) Then
             ' Only the folder of the chosen file is stored, so the next browse starts there.
