@@ -31,7 +31,7 @@ Namespace Asap2ExportForms
 		''' ExportAllVariables setting. Declining the overwrite prompt leaves everything unchanged,
 		''' including the setting.
 		''' </summary>
-		Public Sub ExportCalibrationsToHtml()
+		Public Sub ExportHtml()
 			Dim o As Boolean
 			Const m As Integer = 255
 			Dim e As String = Space(m)

@@ -1,6 +1,10 @@
 Namespace Asap2ExportForms
 Partial Friend Class ExportForm
 
+    Private Sub PrepareChecker(ByVal checker As IxdeLio.CheckNameFormat)
+        checker.SetColumnDisplayIndex()
+    End Sub
+
     Private Sub RaiseSharedVarsChangedEvent(ByVal checker As IxdeLio.CheckNameFormat)
         SetActiveChecker(checker)
     End Sub

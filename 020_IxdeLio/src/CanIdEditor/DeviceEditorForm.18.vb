@@ -74,6 +74,21 @@ Partial Friend Class DeviceEditorForm
         IdListBindingSource = value
     End Sub
 
+    ' The virtual channels' binding source (the ID list) under the names the form reads.
+    Friend Function GetVirtualChannelsSource() As BindingSource
+        Return GetIdListBindingSource()
+    End Function
+    Friend Function BRISATIXVirtualChannelManagerBindingSource() As BindingSource
+        Return GetIdListBindingSource()
+    End Function
+
+    ''' <summary>
+    ''' Closing steps: the window's place is kept for the next start.
+    ''' </summary>
+    Private Sub chiusura_frmDeviceEditor()
+        SaveWindowCoordinates()
+    End Sub
+
     ' The binding sources of the editors, as the refreshes dispose them.
     Friend Function GetValuesEditor() As BindingSource
         Return GetMainSource()

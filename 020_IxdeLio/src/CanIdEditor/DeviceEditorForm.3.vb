@@ -135,7 +135,7 @@ Partial Friend Class DeviceEditorForm
         CalibrationImporter.LoadTranslationsCollapsedState()
 
 
-        AddHandler TranslationDisabled.CheckedChanged, AddressOf TranslationDisabled_CheckedChanged
+        AddHandler TranslationDisabled.CheckedChanged, AddressOf OnTranslationDisabledCheckedChanged
 
 
         RefreshElfState()

@@ -17,7 +17,7 @@ Namespace CanIdEditor
 
 #Region "Private Sub"
 
-		Private Sub imposta_Immagine_ToolTip_Menu_STDMsgbox()
+		Private Sub SetupToolTips()
 
 			Dim ToolTip As String
 

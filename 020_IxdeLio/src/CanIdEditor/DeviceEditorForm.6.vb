@@ -169,7 +169,7 @@ Partial Friend Class DeviceEditorForm
     Private Sub OnNewDeviceVersionClick(sender As Object, e As EventArgs) Handles ButtonLoadElf.Click
         ApplyDatabaseFileNames(True)
         ' The registry flag is set whether or not a new image was accepted.
-        SetBRISATIXClientSettingRegistryValue("IxdeLioNewDeviceVersion", True)
+        SetECTClientSettingRegistryValue("IxdeLioNewDeviceVersion", True)
     End Sub
 
     ''' <summary>

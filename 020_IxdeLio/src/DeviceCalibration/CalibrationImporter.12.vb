@@ -92,9 +92,9 @@ Partial Module CalibrationImporter
         ReDim idiom(0)
         idiom(0) = ""
         Dim ris As MsgBoxResult
-        ris = Filtered_Gestione_MsgBox(IxdeLio.Generico.SharedVars.CurrentForm, IxdeLio.Generico.SharedVars.extern_DialogIsActive, IxdeLio.Generico.SharedVars.ApplicationMenu, IxdeLio.Generico.SharedVars.CommonMenu, IxdeLio.Generico.SharedVars.Extern_LinguaSel, MsgBoxStyle.YesNoCancel, EditorMessages.VuoiSalvareLeModifiche_YesNoCancel, idiom)
+        ris = Filtered_Gestione_MsgBox(IxdeLio.Generico.SharedVars.CurrentForm, IxdeLio.Generico.SharedVars.extern_DialogIsActive, IxdeLio.Generico.SharedVars.ApplicationMenu, IxdeLio.Generico.SharedVars.CommonMenu, IxdeLio.Generico.SharedVars.Extern_LinguaSel, MsgBoxStyle.YesNoCancel, IxdeLio.EditorMessages.VuoiSalvareLeModifiche_YesNoCancel, idiom)
         ' TickCount / 1000 logs the time in seconds, e.g. 123456 ms gives 123.456.
-        SendDebugMessage(MelriRen.DebugMessageInfo, "SAVE? " & ris & " " & Str(My.Computer.Clock.TickCount / 1000))
+        SendDebugMessage(IxdeLio.MelriRen.DebugMessageInfo, "SAVE? " & ris & " " & Str(My.Computer.Clock.TickCount / 1000))
         ' Only Yes saves here. No and Cancel are returned for the caller to act on.
         If (ris = MsgBoxResult.Yes) Then
             SaveDeviceDatabase()
@@ -351,7 +351,7 @@ Partial Module CalibrationImporter
     ''' The tab is shown only if TabDatalogger exists and has rows. Otherwise any earlier
     ''' data-logger page is removed.
     ''' </summary>
-    Public Sub RefreshDataLoggerTab()
+    Public Sub RefreshMemoryTabs()
         If (DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables.Contains("TabDatalogger")) Then
             If (DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("TabDatalogger").Rows.Count > 0) Then
                 Dim s As IxdeLio.DataLoggerControl

@@ -112,7 +112,7 @@ Namespace DeviceCalibration
         ''' The data source is set before the columns are configured. With column auto-generation
         ''' on, the bound columns only exist once DataSource is assigned.
         ''' </summary>
-        Public Sub BindDataGridView(ByVal grid As System.Windows.Forms.DataGridView, ByVal source As System.Windows.Forms.BindingSource, ByVal owner As System.Windows.Forms.Control)
+        Public Sub LoadLimitsGrid(ByVal grid As System.Windows.Forms.DataGridView, ByVal source As System.Windows.Forms.BindingSource, ByVal owner As System.Windows.Forms.Control)
             grid.DataSource = source
             ConfigureColumns(grid, owner)
         End Sub

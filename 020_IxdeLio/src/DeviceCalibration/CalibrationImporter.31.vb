@@ -377,6 +377,15 @@ Partial Module CalibrationImporter
             End Set
         End Property
 
+        Public Property CurrentRow As DataRow
+            Get
+                Return Row
+            End Get
+            Set(value As DataRow)
+                Row = value
+            End Set
+        End Property
+
         Public Property EditMode As Byte
             Get
                 Return Flags

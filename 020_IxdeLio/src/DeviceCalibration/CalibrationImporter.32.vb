@@ -60,6 +60,118 @@ Partial Module CalibrationImporter
     Public PendingPosition As Integer = -1
     Public SavedRecordPosition As Integer = -1
 
+    Public Sub ApplyColumnStyle(ByVal target As DataGridViewColumn, ByVal source As DataGridViewColumn)
+        CopyColumnSettings(target, source)
+    End Sub
+
+    Public Sub ApplyFieldSettings(ByVal MyDatatable As DataTable, ByVal ObjectName As String)
+        SaveInheritableFieldSettings(MyDatatable, ObjectName)
+    End Sub
+
+    Public Sub UnCheckTextItemsForExportationToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+        OnUncheckTextItemsClick(sender, e)
+    End Sub
+
+    Public Sub RecalculateSelectedRow(ByVal tableName As String, ByVal navigator As BindingNavigator, ByVal prefix As String)
+        ValidateSelectedRow(tableName, navigator, prefix)
+    End Sub
+
+    Public Sub GetElfSymbolRange(ByVal descriptorName As String, ByRef minAddress As Long, ByRef maxAddress As Long, ByRef found As Boolean)
+        GetCalibrationAddressRange(descriptorName, minAddress, maxAddress, found)
+    End Sub
+
+    Public Sub CalibrationSharedAxes_build_Content_Codice()
+        LoadSharedAxes()
+    End Sub
+
+    Public Sub LoadVirtualChannels()
+        RefreshVirtualChannels()
+    End Sub
+
+    Public Sub LoadCalibrationLists()
+        InitializeDeviceEditor()
+    End Sub
+
+    Public Sub Settings_Load_Virtual_Channels()
+        EnsureVirtualChannelsFieldSettings()
+    End Sub
+
+    Public Sub RefillChannelsGrid(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        BindChannelsData()
+    End Sub
+
+    Public Sub RefreshActiveDescriptorInfo()
+        SalvataggioDescrittore()
+    End Sub
+
+    Public Sub RefreshAfterImport()
+        UpdateChangeFlagAndRefresh()
+    End Sub
+
+    Public Sub ReleaseSuperGridEditLock(ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        EndGridEdit(grid)
+    End Sub
+
+    Public Sub ResetThirdFlag()
+        ControlRegistry.EditorFlag13 = False
+    End Sub
+
+    Public Sub EnableValuesViewButtons()
+        SetValuesControlsEnabled(True)
+    End Sub
+
+    Public Sub UpdateSaveChangeAccess()
+        SetSaveControlsEnabled(ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag)
+    End Sub
+
+    ''' <summary>
+    ''' Deleting and validating limits is offered only when the descriptor has limits.
+    ''' </summary>
+    Public Sub SetLimitsPresent(ByVal present As Boolean)
+        ControlRegistry.GetLimits().DeleteLimitsButton.Visible = present
+        ControlRegistry.GetLimits().Limits_Pulsante_validazione.Visible = present
+    End Sub
+
+    Public Sub FormatGrid(ByVal grid As DataGridView)
+        ConfigureColumns(grid, grid.Parent)
+    End Sub
+
+    Public Sub FixVerticalScrollBar(ByVal grid As DataGridView)
+        grid.PerformLayout()
+    End Sub
+
+    ''' <summary>
+    ''' Pastes the clipboard's rows (tab-separated cells) into the grid from its current cell on.
+    ''' </summary>
+    Public Sub PasteRows(ByVal e As String, ByVal m As DataGridView, ByVal context As CalibrationContext)
+        If m.CurrentCell Is Nothing OrElse Not Clipboard.ContainsText() Then Exit Sub
+        Dim r As Integer = m.CurrentCell.RowIndex
+        For Each line As String In Clipboard.GetText().Replace(vbCr, "").Split(CChar(vbLf))
+            If line = "" OrElse r >= m.Rows.Count Then Continue For
+            Dim c As Integer = m.CurrentCell.ColumnIndex
+            For Each value As String In line.Split(CChar(vbTab))
+                If c < m.Columns.Count AndAlso Not m.Columns(c).ReadOnly Then m.Rows(r).Cells(c).Value = value
+                c += 1
+            Next
+            r += 1
+        Next
+    End Sub
+
+    Public Sub PasteRows(ByVal e As String, ByVal grid As DevComponents.DotNetBar.SuperGrid.SuperGridControl, ByVal context As CalibrationContext)
+        Dim active As DevComponents.DotNetBar.SuperGrid.GridCell = grid.PrimaryGrid.ActiveCell
+        If active Is Nothing OrElse Not Clipboard.ContainsText() Then Exit Sub
+        Dim r As Integer = active.RowIndex
+        For Each line As String In Clipboard.GetText().Replace(vbCr, "").Split(CChar(vbLf))
+            If line = "" OrElse r >= grid.PrimaryGrid.Rows.Count Then Continue For
+            Dim c As Integer = active.ColumnIndex
+            For Each value As String In line.Split(CChar(vbTab))
+                If c < grid.PrimaryGrid.Columns.Count AndAlso Not grid.PrimaryGrid.Columns(c).ReadOnly Then CType(grid.PrimaryGrid.Rows(r), DevComponents.DotNetBar.SuperGrid.GridRow).Cells(c).Value = value
+                c += 1
+            Next
+            r += 1
+        Next
+    End Sub
+
     Public Sub RefreshSections()
         RefreshCalibrations()
     End Sub

@@ -113,12 +113,12 @@ Partial Module CalibrationImporter
         Dim index As Integer = CShort(0)
         Dim text As String = ""
         Dim res As Boolean = False
-        text = PULISCI_STRINGA(EvneZa.GetMenuItem(Generico.SharedVars.ApplicationMenu, "frmDeviceEditor", Generico.SharedVars.Extern_LinguaSel, "LISTCONV" & CStr(index).Trim(), "", Nothing, res), False, False)
+        text = PULISCI_STRINGA(GallaNor.EvneZa.GetMenuItem(Generico.SharedVars.ApplicationMenu, "frmDeviceEditor", Generico.SharedVars.Extern_LinguaSel, "LISTCONV" & CStr(index).Trim(), "", Nothing, res), False, False)
         While res
             list.Add(New Tuple(Of String, Integer)(text, index))
             index = CShort(index + CShort(1))
             If index = 6 Then Exit While
-            text = PULISCI_STRINGA(EvneZa.GetMenuItem(Generico.SharedVars.ApplicationMenu, "frmDeviceEditor", Generico.SharedVars.Extern_LinguaSel, "LISTCONV" & CStr(index).Trim(), "", Nothing, res), False, False)
+            text = PULISCI_STRINGA(GallaNor.EvneZa.GetMenuItem(Generico.SharedVars.ApplicationMenu, "frmDeviceEditor", Generico.SharedVars.Extern_LinguaSel, "LISTCONV" & CStr(index).Trim(), "", Nothing, res), False, False)
         End While
         Return list
     End Function

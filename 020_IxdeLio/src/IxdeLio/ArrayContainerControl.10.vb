@@ -34,6 +34,23 @@ Partial Class ArrayContainerControl
         DeviceCalibration.CalibrationImporter.StoreColumnWidths(name, grid)
     End Sub
 
+    Private Sub ReImpostaFiltroAttivitaSuTuttiAssi()
+        DeviceCalibration.CalibrationImporter.LoadSharedAxes()
+    End Sub
+
+    Private Sub CheckDecimalDotKeyPressedInGenericTextBox(ByVal box As ToolStripTextBox)
+        DeviceCalibration.CalibrationImporter.SetTextCursorPosition(box)
+    End Sub
+
+    ''' <summary>
+    ''' An axis taken from a shared axis has no scaling or formula of its own.
+    ''' </summary>
+    Private Sub AzzeraParametriBpseSharedAxis(ByVal riga As DataRow, ByVal prefisso As String)
+        For Each field As String In New String() {"ScalingID", "FormulaID"}
+            If riga.Table.Columns.Contains(prefisso & field) AndAlso CStr(riga(prefisso & field)) <> "" Then riga(prefisso & field) = ""
+        Next
+    End Sub
+
     Friend Sub SetToolTip(value As ToolTip)
         toolTip = value
     End Sub

@@ -182,7 +182,7 @@ Partial Public Class ArrayContainerControl
             ' The column is checked on the table named by NomeTabella but read from the
             ' shared-axis row, so NomeTabella must be set and both tables must agree on
             ' BreakPoint1_Count.
-            If DeviceDataSet.Tables(NomeTabella).Columns.Contains("BreakPoint1_Count") Then
+            If DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables(NomeTabella).Columns.Contains("BreakPoint1_Count") Then
                 V_Control.BpBar.ChangeItem(91, Nothing, CStr(V_Control.righessecondiviso(0)("BreakPoint1_Count")), Nothing, Nothing, Nothing, Nothing, Nothing, Double.NaN, Double.NaN, Nothing)
             End If
 
@@ -223,7 +223,7 @@ Partial Public Class ArrayContainerControl
 
         Dim riga As DataRow = DirectCast(Me.MyNavigator.BindingSource.Current, DataRowView).Row
         Dim ElfVarType As Byte = CType(0, Byte)
-        If ElfOriented And riga.Table.Columns.Contains("ELFVarType") Then
+        If DeviceContext.ActiveDevice.CurrentDevice.ElfOriented And riga.Table.Columns.Contains("ELFVarType") Then
             ElfVarType = CByte(riga("ELFVarType"))
         End If
         ' ExchangeFlagValue(True) returns the previous flag and the last line of this method
@@ -269,7 +269,7 @@ Partial Public Class ArrayContainerControl
                     ' DataTable.Select filter. For example, A'B becomes 'A''B'. The match needs
                     ' both FactoryName and CalibrationTypeID, so the same factory name under
                     ' another calibration type is not picked up.
-                    V_Control.righessecondiviso = DeviceDataSet.Tables("CalibrationSharedAxes").Select("FactoryName='" + CStr(riga(prefisso & "FactoryName")).Replace("'", "''") + "' AND CalibrationTypeID='" + CStr(riga("CalibrationTypeID")).Replace("'", "''") + "'")
+                    V_Control.righessecondiviso = DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationSharedAxes").Select("FactoryName='" + CStr(riga(prefisso & "FactoryName")).Replace("'", "''") + "' AND CalibrationTypeID='" + CStr(riga("CalibrationTypeID")).Replace("'", "''") + "'")
                 End If
             Case Else
                 V_Control.BpBar.ChangeItem(96, Nothing, Nothing, Nothing, Nothing, False, Nothing, Nothing, Double.NaN, Double.NaN, Nothing)
@@ -396,14 +396,14 @@ Partial Public Class ArrayContainerControl
         ' The change flag is set before the branch. A checkbox editor only enables the save
         ' controls and the menu, while every other editor, or a cell with no editor type, goes
         ' through UpdateChangeFlagAndRefresh.
-        LogicallyDeclaredChangeFlag = True
+        DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
         Dim Tabella As SuperGridControl = CType(e, DevComponents.DotNetBar.SuperGrid.SuperGridControl)
         Dim RigaGriglia As DevComponents.DotNetBar.SuperGrid.GridRow = CType(Tabella.PrimaryGrid.Rows(m.GridCell.RowIndex), DevComponents.DotNetBar.SuperGrid.GridRow)
         If Not (RigaGriglia.Cells(m.GridCell.ColumnIndex).EditorType Is Nothing) Then
             ' The editor is recognised by its type name string, so renaming the editor type
             ' changes which branch runs.
             If RigaGriglia.Cells(m.GridCell.ColumnIndex).EditorType.Name = "GridCheckBoxXEditControl" Then
-                SetSaveControlsEnabled(LogicallyDeclaredChangeFlag)
+                SetSaveControlsEnabled(DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag)
                 UpdateAsap2MenuEnabled()
             Else
                 UpdateChangeFlagAndRefresh()

@@ -45,11 +45,13 @@ Public Class BpControl
     ''' The keys of the panel's property items.
     ''' </summary>
     Private Enum propertyNumber
-        varFactoryName = 0
-        varBPCount = 5
-        varIncrementID = 6
-        varMonotonicity = 7
-        varLabel = 15
+        varLabel = 90
+        varBPCount = 91
+        varMonotonicity = 92
+        varReferenceChannel = 93
+        varReferenceChannelScaling = 94
+        varIncrementID = 95
+        varFactoryName = 96
         varScalingOrFormula = 20
         varMin = 21
         varMinEdit = 22
@@ -57,8 +59,6 @@ Public Class BpControl
         varMax = 26
         varFormat = 33
         varUnit = 34
-        varReferenceChannel = 40
-        varReferenceChannelScaling = 41
     End Enum
     Friend _prefix As String
 

@@ -29,6 +29,13 @@ Public Module EditorEnums
         VuoiSalvareLeModifiche_YesNoCancel = 1
     End Enum
 
+    ''' <summary>
+    ''' Debug message levels of SendDebugMessage.
+    ''' </summary>
+    Public Enum MelriRen
+        DebugMessageInfo = 3
+    End Enum
+
     Public Enum DEVICEEDITOR_MSGBOX
         AlreadyLinkedFormulaError = 300
         AlreadyUsedMeasurementArea = 301

@@ -545,14 +545,14 @@ Partial Public Class FrmELFSymbolsCheck
                 Else
                     If CurrentTableGrid.Columns.Contains("Signed") Then
                         If CBool(CurrentTableGrid.Rows(_currentErrorIndex).Cells("Signed").Value) Then
-                            DeviceCalibration.CalibrationImporter.VarTypeCode = ELFVarTypeEnum.ELF_TYPE_BYTE
+                            DeviceCalibration.CalibrationImporter.VarTypeCode = ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.ELF_TYPE_BYTE
                         Else
-                            DeviceCalibration.CalibrationImporter.VarTypeCode = ELFVarTypeEnum.ELF_TYPE_CHAR
+                            DeviceCalibration.CalibrationImporter.VarTypeCode = ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.ELF_TYPE_CHAR
 
                         End If
                     Else
 
-                        DeviceCalibration.CalibrationImporter.VarTypeCode = ELFVarTypeEnum.ELF_TYPE_CHAR
+                        DeviceCalibration.CalibrationImporter.VarTypeCode = ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.ELF_TYPE_CHAR
 
                     End If
                 End If
