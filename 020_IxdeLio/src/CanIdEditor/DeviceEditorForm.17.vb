@@ -186,7 +186,7 @@ Partial Friend Class DeviceEditorForm
 		End Try
 	End Sub
 
-	Private Sub OnActivatedCheckPendingActions(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub OnActivatedCheckPendingActions(ByVal e As Object, ByVal m As EventArgs) Handles MyBase.Activated
 		Try
 			If Me.Enabled Then
 				If Me.Visible Then

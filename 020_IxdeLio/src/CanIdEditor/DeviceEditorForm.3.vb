@@ -32,7 +32,7 @@ Partial Friend Class DeviceEditorForm
     ''' ImpossibleToLaunchDeviceEditor. The form setup after the branch is reached only in editing
     ''' mode.
     ''' </summary>
-    Private Sub HandleFormLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub HandleFormLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim fixedErrorsTitle As String
         EditorStartup.CurrentDescriptor = Me
         StartupModule.InitializeApplication()

@@ -145,7 +145,7 @@ Namespace CanIdEditor
 
 		End Sub
 
-		Private Sub HandleFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+		Private Sub HandleFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
 			' Tick count divided by 1000 logs the start time in seconds.
 			GallaNor.MessageModule.SendDebugMessage(3, "STARTCLOSING" & Str(My.Computer.Clock.TickCount / 1000.0))
@@ -162,7 +162,7 @@ Namespace CanIdEditor
 
 		End Sub
 
-		Private Sub HandleFormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+		Private Sub HandleFormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
 
 			Dim Lock As Boolean
 
