@@ -113,6 +113,8 @@ Partial Friend Class DeviceEditorForm
     End Sub
 
     Private Sub OnCalibrationValueNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetValues() Is Nothing Then Exit Sub
 
         ' While ShowDetails is True, navigation never reloads the record. The same guard appears
         ' in every navigation handler below.
@@ -132,6 +134,8 @@ Partial Friend Class DeviceEditorForm
 
 
     Private Sub OnCalibrationArrayNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetCurvesMain() Is Nothing Then Exit Sub
 
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 
@@ -146,6 +150,8 @@ Partial Friend Class DeviceEditorForm
     End Sub
 
     Private Sub OnCalibrationMapNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetMapsMain() Is Nothing Then Exit Sub
 
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 
@@ -159,6 +165,8 @@ Partial Friend Class DeviceEditorForm
 
 
     Private Sub OnCalibrationCuboidNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetCuboidsMain() Is Nothing Then Exit Sub
 
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 

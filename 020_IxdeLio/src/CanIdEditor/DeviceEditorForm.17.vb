@@ -144,15 +144,21 @@ Partial Friend Class DeviceEditorForm
 	End Sub
 
 	Private Sub UpdateArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetMapsMain() Is Nothing Then Exit Sub
 		' The pane is shown only while its source has items.
 		ControlRegistry.GetMapsMain().ArraysMainSplitterContainer.Visible = GetNinthSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateSecondArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetCuboidsMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetCuboidsMain().ArraysMainSplitterContainer.Visible = GetTenthSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateThirdArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetCurvesMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetCurvesMain().ArraysMainSplitterContainer.Visible = GetEighthSource().List.Count > 0
 	End Sub
 
@@ -161,10 +167,14 @@ Partial Friend Class DeviceEditorForm
 	End Sub
 
 	Private Sub UpdateValuesSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetValues() Is Nothing Then Exit Sub
 		ControlRegistry.GetValues().ValuesMainSplitContainer.Visible = GetMainSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetChannels() Is Nothing Then Exit Sub
 		ControlRegistry.GetChannels().ChannelsMainSplitContainer.Visible = GetEleventhSource().List.Count > 0
 	End Sub
 

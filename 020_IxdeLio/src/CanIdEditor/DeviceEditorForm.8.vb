@@ -208,6 +208,8 @@ Partial Friend Class DeviceEditorForm
     End Sub
 
     Private Sub OnChannelsNavigatorMoveNext(sender As Object, e As EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetChannels() Is Nothing Then Exit Sub
         If CalibrationImporter.ShowDetails Then Exit Sub
         ' Count >= Position + 1 keeps Position below Count; with 5 items positions 0 to 4 pass.
         If ControlRegistry.GetChannels().ChannelsNavigator.Enabled And GetEleventhSource().List.Count >= GetEleventhSource().Position + 1 Then
