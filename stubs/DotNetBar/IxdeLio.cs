@@ -61,7 +61,8 @@ namespace DevComponents.DotNetBar
     {
         private readonly TabControl owner;
         internal TabsCollection(TabControl owner) { this.owner = owner; }
-        public TabItem this[string name] => Find(t => t.Name == name);
+        // Looked up by name ignoring case: the editor asks for "Bp2Band" where the designer names "Bp2band".
+        public TabItem this[string name] => Find(t => string.Equals(t.Name, name, StringComparison.OrdinalIgnoreCase));
         public new void Add(TabItem item) { item.Owner = owner; base.Add(item); owner.ShowPages(); }
         public new void Remove(TabItem item) { if (item == null) return; base.Remove(item); item.Owner = null; owner.ShowPages(); }
     }
