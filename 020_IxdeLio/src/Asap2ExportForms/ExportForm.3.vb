@@ -288,7 +288,7 @@ Partial Friend Class ExportForm
 	End Sub
 
 	REM Gestisce la chiusura dialog box
-    Private Sub HandleFormClosed(ByVal e As System.Object, ByVal m As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub HandleFormClosed(ByVal e As System.Object, ByVal m As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         Me.Dispose()
 	End Sub
 	
@@ -297,7 +297,7 @@ Partial Friend Class ExportForm
 
 
     REM permette utilizzo del tasto ESC
-    Private Sub HandleEscapeKey(ByVal e As System.Object, ByVal m As System.Windows.Forms.KeyEventArgs)
+    Private Sub HandleEscapeKey(ByVal e As System.Object, ByVal m As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim KeyCode As Short = CShort(m.KeyCode)
         Select Case KeyCode
             Case 27

@@ -14,7 +14,7 @@ Partial Friend Class ExportForm
     Public HtmlOpenOnly As Boolean
     Private SharedAxesNameFormat As CheckNameFormat
 
-    Private Sub HandleFormLoad(e As Object, m As EventArgs)
+    Private Sub HandleFormLoad(e As Object, m As EventArgs) Handles MyBase.Load
 
 
         'lanciato all' apertura della form

@@ -62,7 +62,7 @@ Partial Class ExportForm
 
 
 #Region "TIMER"
-    Private Sub OnActivatedRunChecks(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnActivatedRunChecks(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateTimer.Tick
         ' Checks run only after more than 1000 ms have passed since StartTickCount, and only once
         ' the form is loaded and visible.
         If (Environment.TickCount - StartTickCount) <= 1000 Then Exit Sub
@@ -180,7 +180,7 @@ Partial Class ExportForm
         RaiseEvent SaveFEOKForm()
     End Sub
 
-    Private Sub OnCloseRequested(sender As Object, e As EventArgs)
+    Private Sub OnCloseRequested(sender As Object, e As EventArgs) Handles RefreshTimer.Tick
         ' Closing is done only when SUPERVISOR is set, and any error from Close is ignored.
         If WindowMessaging.WindowMessageStateModule._closeRequested = True Then
             Try

@@ -180,7 +180,9 @@ Partial Friend Class DeviceEditorForm
     End Sub
 
 
-    Private Sub OnCalibrationSharedAxisNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnCalibrationSharedAxisNavigation(ByVal sender As Object, ByVal e As System.EventArgs) Handles CalibrationBindingSource.PositionChanged
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetSharedAxesMain() Is Nothing Then Exit Sub
 
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 

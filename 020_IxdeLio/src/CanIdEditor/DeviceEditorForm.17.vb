@@ -162,7 +162,9 @@ Partial Friend Class DeviceEditorForm
 		ControlRegistry.GetCurvesMain().ArraysMainSplitterContainer.Visible = GetEighthSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateFourthArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateFourthArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles CalibrationBindingSource.CurrentChanged
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetSharedAxesMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetSharedAxesMain().ArraysMainSplitterContainer.Visible = GetCalibrationBindingSource().List.Count > 0
 	End Sub
 
@@ -178,7 +180,9 @@ Partial Friend Class DeviceEditorForm
 		ControlRegistry.GetChannels().ChannelsMainSplitContainer.Visible = GetEleventhSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateVirtualChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateVirtualChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles IdListBindingSource.CurrentChanged
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetVirtualChannels() Is Nothing Then Exit Sub
 		ControlRegistry.GetVirtualChannels().VirtualChannelsMainSplitContainer.Visible = GetVirtualChannelsSource().List.Count > 0
 	End Sub
 

@@ -216,7 +216,9 @@ Partial Friend Class DeviceEditorForm
             CalibrationImporter.LoadChannelDetails()
         End If
     End Sub
-    Private Sub OnVirtualChannelsNavigatorMoveNext(sender As Object, e As EventArgs)
+    Private Sub OnVirtualChannelsNavigatorMoveNext(sender As Object, e As EventArgs) Handles IdListBindingSource.PositionChanged
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetVirtualChannels() Is Nothing Then Exit Sub
         If CalibrationImporter.ShowDetails Then Exit Sub
         If ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator.Enabled And BRISATIXVirtualChannelManagerBindingSource().List.Count >= BRISATIXVirtualChannelManagerBindingSource().Position + 1 Then
             CalibrationImporter.ShowVirtualChannelDetails()

@@ -143,7 +143,7 @@ Partial Public Class ArrayContainerControl
     End Sub
 
 
-    Private Sub OnViewLoaded(sender As Object, e As EventArgs)
+    Private Sub OnViewLoaded(sender As Object, e As EventArgs) Handles Me.Load
         cerca.ToolTipText = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "TXT35", Nothing)
         Filterlabel.ToolTipText = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "FILTER", Nothing)
         Array_pulsante_eredita.Text = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "BUTTON_COMMON_INHERITS", Nothing)
@@ -272,7 +272,7 @@ Partial Public Class ArrayContainerControl
     End Sub
 
 
-    Private Sub OnVisibleChanged(sender As Object, e As EventArgs)
+    Private Sub OnVisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If

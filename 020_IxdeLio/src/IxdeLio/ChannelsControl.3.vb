@@ -618,7 +618,7 @@ Partial Public Class ChannelsControl
     ''' <summary>
     ''' Acts only when EditorFlag08 is True and the control has just become visible.
     ''' </summary>
-    Private Sub OnChannelsVisibleChanged2(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnChannelsVisibleChanged2(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
         If ControlRegistry.EditorFlag08 = True Then
             If CType(sender, ChannelsControl).Visible = True Then
                 If ControlRegistry.EditorFlag03 = True Then

@@ -308,7 +308,7 @@ Partial Public Class FrmELFSymbolsCheck
         Return Not _columnNames.Contains(ColumnName)
     End Function
 
-    Private Sub HandleFormLoad(sender As Object, e As EventArgs)
+    Private Sub HandleFormLoad(sender As Object, e As EventArgs) Handles MainTimerAsTimersTimer.Tick
         Try
             ' Errors from this check are only logged, so the form stays open when it throws.
             If WindowMessaging.WindowMessageStateModule._closeRequested Then Close()
@@ -317,7 +317,7 @@ Partial Public Class FrmELFSymbolsCheck
         End Try
     End Sub
 
-    Private Sub HandleFormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub HandleFormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         GetMainTimer().Stop()
         DeviceCalibration.CalibrationImporter.SaveDataGridColumnWidths("ValidationList", CurrentTableGrid)
     End Sub

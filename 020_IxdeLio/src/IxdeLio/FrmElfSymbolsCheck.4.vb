@@ -54,7 +54,7 @@ Partial Public Class FrmELFSymbolsCheck
 
 #End Region
 
-    Private Sub HandleFormClosed(sender As Object, e As FormClosedEventArgs)
+    Private Sub HandleFormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
 
         CurrentTableGrid.Enabled = False
 
@@ -86,7 +86,7 @@ Partial Public Class FrmELFSymbolsCheck
     ''' In quegli eventi si permette di chiudere il Form senza dover necessariamente
     ''' premere il tasto "Annulla"
     ''' </summary>
-    Private Sub ELFCheck_Form_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ELFCheck_Form_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
         ' KeyCode carries no modifiers, so Escape closes the form even with Shift or Control held.
         Dim ASCIICode As Short = CShort(e.KeyCode)
@@ -106,7 +106,7 @@ Partial Public Class FrmELFSymbolsCheck
 
 #Region "Fase di caricamento del Programma"
 
-	Private Sub HandleFormLoad2(sender As Object, e As EventArgs)
+	Private Sub HandleFormLoad2(sender As Object, e As EventArgs) Handles MyBase.Load
 
 		' This stays True for the whole load and is cleared only after the tabs, grid and lists
 		' are rebuilt.

@@ -329,7 +329,7 @@ Partial Public Class Memory_Control
 
 #Region "Gestione della welcome page con la gestione della visibilità in funzione della voce di menu clickata"
 
-    Private Sub OnVisibleChangedRefresh(e As Object, m As EventArgs)
+    Private Sub OnVisibleChangedRefresh(e As Object, m As EventArgs) Handles Me.VisibleChanged
 
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
 

@@ -380,7 +380,7 @@ l1:
     End Sub
 
 
-    Private Sub OnControlVisibleChanged(sender As Object, e As EventArgs)
+    Private Sub OnControlVisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If Me.Visible = True Then
             ' The buttons are enabled or disabled from the row count before the data is loaded, so
             ' an empty list clears the value boxes first.

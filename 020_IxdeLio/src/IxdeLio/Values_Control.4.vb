@@ -291,7 +291,7 @@ Partial Public Class Values_Control
     End Sub
 
 #Region "Eventi"
-    Private Sub OnControlLoad(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnControlLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         cerca.ToolTipText = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "TXT35", Nothing)
         Filterlabel.ToolTipText = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "FILTER", Nothing)
 

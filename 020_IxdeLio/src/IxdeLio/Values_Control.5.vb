@@ -269,7 +269,7 @@ Partial Public Class Values_Control
         Return False
 
     End Function
-    Private Sub HandleVisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleVisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
 
         ' Only the change to visible does any work. Hiding the control does nothing.
         If Me.Visible = True Then

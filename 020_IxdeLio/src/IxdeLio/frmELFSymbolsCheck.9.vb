@@ -65,7 +65,7 @@ Partial Public Class FrmELFSymbolsCheck
     End Sub
 
 
-    Private Sub OnFormVisibleChanged(ByVal e As System.Object, ByVal m As System.EventArgs)
+    Private Sub OnFormVisibleChanged(ByVal e As System.Object, ByVal m As System.EventArgs) Handles MyBase.VisibleChanged
 
         If Visible Then
             ' Position, size and window state are restored only when _isLoaded is set, and the
