@@ -161,6 +161,7 @@ namespace DevComponents.DotNetBar.SuperGrid
     public partial class SuperGridControl
     {
         private bool bound, hooked;
+        private System.ComponentModel.IBindingList boundList;
         private GridCell active;
 
         public event EventHandler<GridEditEventArgs> BeginEdit;
@@ -205,6 +206,16 @@ namespace DevComponents.DotNetBar.SuperGrid
             View.Columns.Clear();
             View.AutoGenerateColumns = true;
             View.DataSource = source;
+            if (bound && View.Columns.Count > 0) Rebuild();
+            // Mono's view raises no RowsAdded for items added to a bound list: the grid follows the list itself,
+            // after the view (which subscribed first) has taken the change.
+            if (boundList != null) boundList.ListChanged -= OnBoundListChanged;
+            boundList = source as System.ComponentModel.IBindingList;
+            if (boundList != null) boundList.ListChanged += OnBoundListChanged;
+        }
+
+        private void OnBoundListChanged(object sender, System.ComponentModel.ListChangedEventArgs e)
+        {
             if (bound && View.Columns.Count > 0) Rebuild();
         }
 
