@@ -17,9 +17,6 @@ export MONO_IOMAP=all
 mkdir -p "$install/USER" "$install/DEVICE" "$install/Workspace" "$install/lang" "$install/Doc"
 [ -e "$install/User" ] || ln -s USER "$install/User"
 [ -e "$install/Device" ] || ln -s DEVICE "$install/Device"
-# The device editor (020) names the Templates folder also as TEMPLATES and templates.
-[ -e "$install/TEMPLATES" ] || ln -s Templates "$install/TEMPLATES"
-[ -e "$install/templates" ] || ln -s Templates "$install/templates"
 
 # Mono keeps the registry in files (HKLM in /etc/mono/registry, HKCU in ~/.mono/registry). The
 # installer's values: the install folder, its language (1033 English, 1040 Italian), the
