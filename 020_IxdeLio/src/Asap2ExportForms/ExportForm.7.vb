@@ -6,7 +6,7 @@ Partial Class ExportForm
     Inherits System.Windows.Forms.Form
 
     Private _firstShowPending As Boolean = False
-    Public Event _closeCallback As CloseCallback
+    Public Event SaveFEOKForm As CloseCallback
     Public FlagHtmlOpenOnlyOnDevice As Boolean
     Private myCheckNameUserInterface As CheckNameFormat
     Private ExcludedCalibrationIds As List(Of String) = New List(Of String)
@@ -62,7 +62,7 @@ Partial Class ExportForm
 
 
 #Region "TIMER"
-    Private Sub OnActivatedRunChecks(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnActivatedRunChecks(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateTimer.Tick
         ' Checks run only after more than 1000 ms have passed since StartTickCount, and only once
         ' the form is loaded and visible.
         If (Environment.TickCount - StartTickCount) <= 1000 Then Exit Sub
@@ -177,12 +177,12 @@ Partial Class ExportForm
         Me.Visible = False
 
         ' The callback is raised only after the settings are saved and the form is hidden.
-        RaiseEvent _closeCallback()
+        RaiseEvent SaveFEOKForm()
     End Sub
 
-    Private Sub OnCloseRequested(sender As Object, e As EventArgs)
+    Private Sub OnCloseRequested(sender As Object, e As EventArgs) Handles RefreshTimer.Tick
         ' Closing is done only when SUPERVISOR is set, and any error from Close is ignored.
-        If WindowMessageStateModule.SUPERVISOR = True Then
+        If WindowMessaging.WindowMessageStateModule._closeRequested = True Then
             Try
                 Me.Close()
             Catch ex As Exception

@@ -130,7 +130,7 @@ Partial Friend Class DeviceEditorForm
             Dim getAddressResult_StringID As Long = -1
             ' The address label is updated only when the lookup succeeds; otherwise it keeps its
             ' previous text.
-            If LandaVik.BRISATIXDeviceFunctions.GetOfflineAddressFromContent(ElfStringIDAddressHex, ElfStringIDValue, ElfStringIDAddressValue, getAddressResult_StringID) Then
+            If LandaVik.ECTDeviceFunctions.GetOfflineAddressFromContent(ElfStringIDAddressHex, ElfStringIDValue, ElfStringIDAddressValue, getAddressResult_StringID) Then
                 If ElfStringIDAddressValue >= 0 Then
                     ElfStringIDAddress.Text = "0x" & LandaVik.StringModule.FixedSizeAddressHex(ElfStringIDAddressValue, 4)
                 End If
@@ -208,13 +208,17 @@ Partial Friend Class DeviceEditorForm
     End Sub
 
     Private Sub OnChannelsNavigatorMoveNext(sender As Object, e As EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetChannels() Is Nothing Then Exit Sub
         If CalibrationImporter.ShowDetails Then Exit Sub
         ' Count >= Position + 1 keeps Position below Count; with 5 items positions 0 to 4 pass.
         If ControlRegistry.GetChannels().ChannelsNavigator.Enabled And GetEleventhSource().List.Count >= GetEleventhSource().Position + 1 Then
             CalibrationImporter.LoadChannelDetails()
         End If
     End Sub
-    Private Sub OnVirtualChannelsNavigatorMoveNext(sender As Object, e As EventArgs)
+    Private Sub OnVirtualChannelsNavigatorMoveNext(sender As Object, e As EventArgs) Handles IdListBindingSource.PositionChanged
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetVirtualChannels() Is Nothing Then Exit Sub
         If CalibrationImporter.ShowDetails Then Exit Sub
         If ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator.Enabled And BRISATIXVirtualChannelManagerBindingSource().List.Count >= BRISATIXVirtualChannelManagerBindingSource().Position + 1 Then
             CalibrationImporter.ShowVirtualChannelDetails()
