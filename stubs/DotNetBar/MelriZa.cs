@@ -1,5 +1,5 @@
-// Stand-in for the DotNetBar controls of the displays program (027 MelriZa): Metro and Office 2007 forms, labels,
-// buttons, text and check boxes, numeric inputs, splitters, the radial menu, ribbon, gallery and item containers,
+// Stand-in for the DotNetBar controls of the displays program (027 MelriZa): Metro and Office 2007 forms,
+// buttons, text boxes, group panels, splitters, the radial menu, ribbon, gallery and item containers,
 // the style manager and super tooltips, each on the nearest WinForms type, drawing plainly.
 using System;
 using System.Collections.Generic;
@@ -30,19 +30,6 @@ namespace DevComponents.DotNetBar
     public class Office2007Form : Form
     {
         public bool EnableGlass { get; set; }
-    }
-
-    /// <summary>A label with a background style; TextAlignment places the text left, centre or right.</summary>
-    public class LabelX : Label
-    {
-        public ElementStyle BackgroundStyle { get; } = new ElementStyle();
-        public StringAlignment TextAlignment
-        {
-            get { return TextAlign == ContentAlignment.MiddleCenter ? StringAlignment.Center : TextAlign == ContentAlignment.MiddleRight ? StringAlignment.Far : StringAlignment.Near; }
-            set { TextAlign = value == StringAlignment.Center ? ContentAlignment.MiddleCenter : value == StringAlignment.Far ? ContentAlignment.MiddleRight : ContentAlignment.MiddleLeft; }
-        }
-        public StringAlignment TextLineAlignment { get; set; }
-        public bool WordWrap { get; set; }
     }
 
     /// <summary>A button with an image and a colour table: a plain button.</summary>
@@ -385,15 +372,6 @@ namespace DevComponents.DotNetBar.Controls
         public string WatermarkText { get; set; }
     }
 
-    /// <summary>A check box with a style.</summary>
-    public class CheckBoxX : CheckBox
-    {
-        public ElementStyle BackgroundStyle { get; } = new ElementStyle();
-        public eCheckBoxPosition CheckBoxPosition { get; set; }
-        public eDotNetBarStyle Style { get; set; }
-        public object CheckValue { get; set; }
-    }
-
     /// <summary>A group panel: a GroupBox.</summary>
     public class GroupPanel : GroupBox
     {
@@ -407,13 +385,6 @@ namespace DevComponents.DotNetBar.Controls
         public ElementStyle StyleMouseOver { get; } = new ElementStyle();
     }
 
-    /// <summary>A DataGridView.</summary>
-    public class DataGridViewX : DataGridView
-    {
-        public bool PaintEnhancedSelection { get; set; }
-        public bool SelectAllSignVisible { get; set; }
-    }
-
     public partial class ComboTree
     {
         public ElementStyle BackgroundStyle { get; } = new ElementStyle();
@@ -425,19 +396,6 @@ namespace DevComponents.DotNetBar.Controls
 
 namespace DevComponents.Editors
 {
-    /// <summary>A number input with decimals: a NumericUpDown over the double range.</summary>
-    public class DoubleInput : NumericUpDown
-    {
-        public DoubleInput() { DecimalPlaces = 3; Minimum = decimal.MinValue; Maximum = decimal.MaxValue; }
-        public DevComponents.DotNetBar.ElementStyle BackgroundStyle { get; } = new DevComponents.DotNetBar.ElementStyle();
-        public InputButtonSettings ButtonFreeText { get; } = new InputButtonSettings();
-        public bool ShowUpDown { get; set; } = true;
-        public string DisplayFormat { get; set; }
-        public double MinValue { get => (double)Minimum; set => Minimum = (decimal)value; }
-        public double MaxValue { get => (double)Maximum; set => Maximum = (decimal)value; }
-        public new double Increment { get => (double)base.Increment; set => base.Increment = (decimal)value; }
-        public new double Value { get => (double)base.Value; set => base.Value = Math.Max(Minimum, Math.Min(Maximum, (decimal)value)); }
-    }
 }
 
 namespace DevComponents.DotNetBar.Controls
@@ -541,9 +499,7 @@ namespace DevComponents.DotNetBar.SuperGrid
 
     public partial class GridCell
     {
-        private CellVisualStyles cellStyles;
         public bool ReadOnly { get; set; }
-        public CellVisualStyles CellStyles => cellStyles ?? (cellStyles = new CellVisualStyles(() => null));
     }
 }
 

@@ -91,16 +91,6 @@ namespace DevComponents.DotNetBar
             Manager?.RaiseDockTabClosed(this, e);
         }
 
-        protected override void OnItemAdded(ToolStripItemEventArgs e)
-        {
-            base.OnItemAdded(e);
-            if (e.Item is DockContainerItem item)
-            {
-                item.Click += (s, a) => Select(item);
-                if (selected == null) Select(item);
-            }
-        }
-
         protected override void OnItemRemoved(ToolStripItemEventArgs e)
         {
             base.OnItemRemoved(e);

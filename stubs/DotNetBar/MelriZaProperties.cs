@@ -89,13 +89,6 @@ namespace DevComponents.DotNetBar
         public string ErrorSettingPropertyValueTooltip { get; set; }
     }
 
-    /// <summary>A text box of a bar.</summary>
-    public class TextBoxItem : BaseItem
-    {
-        public string WatermarkText { get; set; }
-        public string ControlText { get => Text; set => Text = value; }
-    }
-
     /// <summary>A property grid that applies its PropertySettings to the selected object's properties.</summary>
     public class AdvPropertyGrid : PropertyGrid, ISupportInitialize
     {

@@ -12,7 +12,7 @@ namespace DevComponents.DotNetBar.SuperGrid
     public enum ColumnSortMode { None, Single, Multiple }
     /// <summary>The dialogs' default 0 reads as ascending (rows from bit 0 up, read back bottom up).</summary>
     public enum SortDirection { Ascending, Descending, None }
-    public enum TabSelection { Cell, CurrentElement }
+    public enum TabSelection { Cell, CurrentElement, Row }
 
     public class GridEventArgs : EventArgs
     {
@@ -125,7 +125,7 @@ namespace DevComponents.DotNetBar.SuperGrid
 
         public object Value
         {
-            get => value;
+            get => GridRow?.GridPanel?.Grid?.BoundValue(this) ?? value;
             set
             {
                 object old = this.value;
@@ -144,7 +144,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public GridCell this[string name] => this[row.GridPanel.Columns[name]];
         public GridCell this[int index] => this[row.GridPanel.Columns[index]];
 
-        private GridCell this[GridColumn column]
+        public GridCell this[GridColumn column]
         {
             get
             {
@@ -157,7 +157,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public int Count => row.GridPanel.Columns.Count;
     }
 
-    public class GridContainer : GridElement
+    public partial class GridContainer : GridElement
     {
         public GridItemsCollection Rows { get; }
         public GridContainer() { Rows = new GridItemsCollection(this); }
@@ -259,6 +259,7 @@ namespace DevComponents.DotNetBar.SuperGrid
             {
                 if (syncing) return;
                 PrimaryGrid.TakeSelection(View.SelectedCells.Cast<DataGridViewCell>().Select(c => CellAt(c.RowIndex, c.ColumnIndex)));
+                if (View.SelectionMode == DataGridViewSelectionMode.FullRowSelect) PrimaryGrid.TakeRowSelection();
                 SelectionChanged?.Invoke(this, new GridEventArgs(PrimaryGrid));
             };
             View.ColumnHeaderMouseClick += (s, e) => SortBy(PrimaryGrid.Columns[e.ColumnIndex]);
@@ -304,7 +305,15 @@ namespace DevComponents.DotNetBar.SuperGrid
             if (!Equals(old, cell.Value)) CellValueChanged?.Invoke(this, new GridCellValueChangedEventArgs(PrimaryGrid, cell, old, cell.Value));
         }
 
-        internal void ShowActive(GridCell cell) { if (cell.RowIndex >= 0) View.CurrentCell = View.Rows[cell.RowIndex].Cells[cell.ColumnIndex]; }
+        /// <summary>Moving the current cell within a selected row changes no selection (the view clears and selects the row again).</summary>
+        internal void ShowActive(GridCell cell)
+        {
+            if (cell.RowIndex < 0) return;
+            bool was = syncing;
+            syncing = was || View.Rows[cell.RowIndex].Selected;
+            View.CurrentCell = View.Rows[cell.RowIndex].Cells[cell.ColumnIndex];
+            syncing = was;
+        }
         internal void ShowSelected(GridCell cell) { if (cell.RowIndex >= 0) View.Rows[cell.RowIndex].Cells[cell.ColumnIndex].Selected = true; }
 
         /// <summary>A header click turns the column's sort None/Descending to Ascending, Ascending to Descending.</summary>

@@ -113,6 +113,8 @@ Partial Friend Class DeviceEditorForm
     End Sub
 
     Private Sub OnCalibrationValueNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetValues() Is Nothing Then Exit Sub
 
         ' While ShowDetails is True, navigation never reloads the record. The same guard appears
         ' in every navigation handler below.
@@ -132,6 +134,8 @@ Partial Friend Class DeviceEditorForm
 
 
     Private Sub OnCalibrationArrayNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetCurvesMain() Is Nothing Then Exit Sub
 
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 
@@ -146,6 +150,8 @@ Partial Friend Class DeviceEditorForm
     End Sub
 
     Private Sub OnCalibrationMapNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetMapsMain() Is Nothing Then Exit Sub
 
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 
@@ -159,11 +165,13 @@ Partial Friend Class DeviceEditorForm
 
 
     Private Sub OnCalibrationCuboidNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetCuboidsMain() Is Nothing Then Exit Sub
 
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 
 
-        If ControlRegistry.GetCuboidsMain().MyNavigator.Enabled = True And GetCuboidSource().List.Count >= GetCuboidSource().Position + 1 Then
+        If ControlRegistry.GetCuboidsMain().MyNavigator.Enabled = True And GetTenthSource().List.Count >= GetTenthSource().Position + 1 Then
 
             ControlRegistry.GetCuboidsMain().LoadDataOfCurrentCalibrationArrayRecord()
 
@@ -172,7 +180,9 @@ Partial Friend Class DeviceEditorForm
     End Sub
 
 
-    Private Sub OnCalibrationSharedAxisNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnCalibrationSharedAxisNavigation(ByVal sender As Object, ByVal e As System.EventArgs) Handles CalibrationBindingSource.PositionChanged
+        ' Mono's binding sources report a position while the form is being built, before the panels exist.
+        If ControlRegistry.GetSharedAxesMain() Is Nothing Then Exit Sub
 
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 

@@ -144,31 +144,45 @@ Partial Friend Class DeviceEditorForm
 	End Sub
 
 	Private Sub UpdateArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetMapsMain() Is Nothing Then Exit Sub
 		' The pane is shown only while its source has items.
 		ControlRegistry.GetMapsMain().ArraysMainSplitterContainer.Visible = GetNinthSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateSecondArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetCuboidsMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetCuboidsMain().ArraysMainSplitterContainer.Visible = GetTenthSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateThirdArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetCurvesMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetCurvesMain().ArraysMainSplitterContainer.Visible = GetEighthSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateFourthArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateFourthArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles CalibrationBindingSource.CurrentChanged
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetSharedAxesMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetSharedAxesMain().ArraysMainSplitterContainer.Visible = GetCalibrationBindingSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateValuesSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetValues() Is Nothing Then Exit Sub
 		ControlRegistry.GetValues().ValuesMainSplitContainer.Visible = GetMainSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetChannels() Is Nothing Then Exit Sub
 		ControlRegistry.GetChannels().ChannelsMainSplitContainer.Visible = GetEleventhSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateVirtualChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateVirtualChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles IdListBindingSource.CurrentChanged
+		' Mono's binding sources report a position while the form is being built, before the panels exist.
+		If ControlRegistry.GetVirtualChannels() Is Nothing Then Exit Sub
 		ControlRegistry.GetVirtualChannels().VirtualChannelsMainSplitContainer.Visible = GetVirtualChannelsSource().List.Count > 0
 	End Sub
 
@@ -186,7 +200,7 @@ Partial Friend Class DeviceEditorForm
 		End Try
 	End Sub
 
-	Private Sub OnActivatedCheckPendingActions(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub OnActivatedCheckPendingActions(ByVal e As Object, ByVal m As EventArgs) Handles MyBase.Activated
 		Try
 			If Me.Enabled Then
 				If Me.Visible Then
@@ -202,7 +216,7 @@ Partial Friend Class DeviceEditorForm
 								' between Normal and Maximized is left as it is.
 								If (Me.WindowState = FormWindowState.Minimized And GallaNor.ProcessAndWindowModule.NumeroInWindowState(WindowMessageStateModule._windowStateValue) <> FormWindowState.Minimized) _
 								 Or (Me.WindowState <> FormWindowState.Minimized And GallaNor.ProcessAndWindowModule.NumeroInWindowState(WindowMessageStateModule._windowStateValue) = FormWindowState.Minimized) Then
-									Me.WindowState = NumeroInWindowState(WindowMessageStateModule._windowStateValue)
+									Me.WindowState = GallaNor.ProcessAndWindowModule.NumeroInWindowState(WindowMessageStateModule._windowStateValue)
 								End If
 							End If
 						Catch ex As Exception
@@ -212,18 +226,18 @@ Partial Friend Class DeviceEditorForm
 				End If
 				'
 				If My.Application.OpenForms.Count = 1 Then
-					If WindowMessageStateModule._closeEditor Then
+					If WindowMessaging.WindowMessageStateModule._closeRequested Then
 						Try
 							' The flag is cleared before Close. If Close throws, it is set again
 							' so the next Activated retries.
-							WindowMessageStateModule._closeEditor = False 'viene trattata solo la prima volta (nella creazione della form)
+							WindowMessaging.WindowMessageStateModule._closeRequested = False 'viene trattata solo la prima volta (nella creazione della form)
 							'
 							EditorStartup.MyClassEnd = IxdeLioExitCode.ECTHIDE
 							Me.Close()
 						Catch ex As Exception
 							SuperDebugPrintError(ex.Message)
 							'se l'editor ha dei controlli aperti non è possibile chiuderlo
-							WindowMessageStateModule._closeEditor = True 'lo mette a true in modo che venga ripreso al successivo Activated
+							WindowMessaging.WindowMessageStateModule._closeRequested = True 'lo mette a true in modo che venga ripreso al successivo Activated
 						End Try
 					End If
 				End If

@@ -32,10 +32,10 @@ Partial Friend Class DeviceEditorForm
     ''' ImpossibleToLaunchDeviceEditor. The form setup after the branch is reached only in editing
     ''' mode.
     ''' </summary>
-    Private Sub HandleFormLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub HandleFormLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim fixedErrorsTitle As String
         EditorStartup.CurrentDescriptor = Me
-        StartupModule.Initialize()
+        StartupModule.InitializeApplication()
         Me.Icon = My.Resources.memory
         ' Double buffering with painting in WM_PAINT reduces flicker while the form redraws.
         Me.SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer, True)
@@ -135,7 +135,7 @@ Partial Friend Class DeviceEditorForm
         CalibrationImporter.LoadTranslationsCollapsedState()
 
 
-        AddHandler TranslationDisabled.CheckedChanged, AddressOf TranslationDisabled_CheckedChanged
+        AddHandler TranslationDisabled.CheckedChanged, AddressOf OnTranslationDisabledCheckedChanged
 
 
         RefreshElfState()

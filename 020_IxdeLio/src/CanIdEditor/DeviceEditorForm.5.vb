@@ -17,7 +17,7 @@ Namespace CanIdEditor
 
 #Region "Private Sub"
 
-		Private Sub imposta_Immagine_ToolTip_Menu_STDMsgbox()
+		Private Sub SetupToolTips()
 
 			Dim ToolTip As String
 
@@ -145,10 +145,10 @@ Namespace CanIdEditor
 
 		End Sub
 
-		Private Sub HandleFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+		Private Sub HandleFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
 			' Tick count divided by 1000 logs the start time in seconds.
-			SendDebugMessage(3, "STARTCLOSING" & Str(My.Computer.Clock.TickCount / 1000.0))
+			GallaNor.MessageModule.SendDebugMessage(3, "STARTCLOSING" & Str(My.Computer.Clock.TickCount / 1000.0))
 			Dim cancel As Boolean
 			' A refused confirmation cancels the close and skips the shutdown. Otherwise the
 			' Cancel value set by earlier handlers is kept.
@@ -162,7 +162,7 @@ Namespace CanIdEditor
 
 		End Sub
 
-		Private Sub HandleFormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+		Private Sub HandleFormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
 
 			Dim Lock As Boolean
 

@@ -308,18 +308,18 @@ Partial Public Class FrmELFSymbolsCheck
         Return Not _columnNames.Contains(ColumnName)
     End Function
 
-    Private Sub HandleFormLoad(sender As Object, e As EventArgs)
+    Private Sub HandleFormLoad(sender As Object, e As EventArgs) Handles MainTimerAsTimersTimer.Tick
         Try
             ' Errors from this check are only logged, so the form stays open when it throws.
-            If kqtePRamMJGCrdu300rM.WindowMessageStateModule.KiTamtFADx0 Then Close()
+            If WindowMessaging.WindowMessageStateModule._closeRequested Then Close()
         Catch ex As Exception
             SuperDebugPrintError(ex.Message)
         End Try
     End Sub
 
-    Private Sub HandleFormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub HandleFormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         GetMainTimer().Stop()
-        DeviceCalibration.CalibrationImporter.nDWadna2tvh("ValidationList", CurrentTableGrid)
+        DeviceCalibration.CalibrationImporter.SaveDataGridColumnWidths("ValidationList", CurrentTableGrid)
     End Sub
 #End Region
 
