@@ -19,6 +19,9 @@ runhome="$PWD/tests/results/home"
 # and their temporary files and IPC sockets (Mono puts an IpcChannel's socket in TMPDIR), apart from other checkouts.
 export TMPDIR="$PWD/tests/results/tmp"
 mkdir -p "$TMPDIR"
+# What a test project started and left running (the agent, a tool program, a service) ends with it: it would
+# keep the run's output open after the last test.
+leftovers() { for e in /proc/[0-9]*/environ; do grep -qaz "^TMPDIR=$TMPDIR\$" "$e" 2>/dev/null && kill -9 "$(basename "$(dirname "$e")")" 2>/dev/null; done; }
 for p in "${projects[@]}"; do
   dll="tests/$p/bin/$p.dll"
   [ -f "$dll" ] || { echo "missing $dll"; failed=$((failed+1)); continue; }
@@ -30,6 +33,7 @@ for p in "${projects[@]}"; do
   else
     HOME="$runhome" mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
   fi
+  leftovers
   if [ -f "$xml" ]; then
     t=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*' | head -1)
     f=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*' | head -1)
