@@ -5,7 +5,12 @@ namespace ElneTix
         /// <summary>
         /// None marks no data file type.
         /// </summary>
-        public enum DataFileTypeEnum { none, ETL, EBL, MDF, CSV, TDMS };
+        public enum DataFileTypeEnum { none, ETL, EBL, MDF, CSV, TDMS, MF4, DAT, TwoD };
+
+        /// <summary>
+        /// Kind of value an input box asks for.
+        /// </summary>
+        public enum TipoDatoEnum : short { Integer_Type, Floating_Type };
 
         public enum SIDE { MAIN, COMPARED, NONE };
 

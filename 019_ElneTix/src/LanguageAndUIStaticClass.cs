@@ -176,13 +176,13 @@ namespace ElneTix
                         trovato = true;
                         // Doubled single quotes kept in the stored text are turned back into
                         // single quotes.
-                        return DatoCondito(rowsDef[0][lingua].StringaNonNull(), arg).Replace("''", "'");
+                        return DatoCondito(LandaVik.StringModule.StringaNonNull(rowsDef[0][lingua]), arg).Replace("''", "'");
                     }
                 }
                 return "";
             }
             trovato = true;
-            return DatoCondito(rows[0][lingua].StringaNonNull(), arg).Replace("''", "'");
+            return DatoCondito(LandaVik.StringModule.StringaNonNull(rows[0][lingua]), arg).Replace("''", "'");
         }
 
         /// <param name="DATO">Parametro letto dal file di lingua</param>
@@ -278,11 +278,11 @@ namespace ElneTix
             Lform.My_Record = null;
             Lform.My_List = new DataTable();
             Lform.My_Rowfilter = "";
-            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("Session", (int)LandaVik.CommonModule.SqlDbType2.Int, null));
-            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("Part", (int)LandaVik.CommonModule.SqlDbType2.Int, null));
-            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("StartTime", (int)LandaVik.CommonModule.SqlDbType2.DateTime, null));
-            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("EndTime", (int)LandaVik.CommonModule.SqlDbType2.DateTime, null));
-            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("ChannelCount", (int)LandaVik.CommonModule.SqlDbType2.Int, null));
+            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("Session", (int)LandaVik.dbELVENODbTypeNumber.Int32, null));
+            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("Part", (int)LandaVik.dbELVENODbTypeNumber.Int32, null));
+            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("StartTime", (int)LandaVik.dbELVENODbTypeNumber.String, null));
+            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("EndTime", (int)LandaVik.dbELVENODbTypeNumber.String, null));
+            Lform.My_List.Columns.Add(CommonModuleAC.AggiungiCampo("ChannelCount", (int)LandaVik.dbELVENODbTypeNumber.Int32, null));
             Lform.Text = VoceDiDatabaseMenu("Interface", "PartSelector_Title", null);
 
             //fill the list with the referring values
@@ -843,7 +843,7 @@ namespace ElneTix
                         string[] tokens2 = tokens[0].Split('/');
                         if (tokens2.Length == 3) //"juin/9/24/2014
                         {
-                            if (!tokens2[0].IsInt())
+                            if (!LandaVik.StringModule.IsInt(tokens2[0]))
                             {
                                 if (tokens2[0].ToLower().StartsWith("avr"))
                                 {

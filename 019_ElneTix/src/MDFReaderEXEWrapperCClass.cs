@@ -63,7 +63,7 @@ namespace ElneTix
             }
             partDescription = mdf34.Comment;
             programBlockTextContent = mdf34.PrBlockContent;
-            partInfo.mdfFileVersion = mdf34.zWMetULyXRP().ToString();
+            partInfo.mdfFileVersion = mdf34.FileVersion.ToString();
             partInfo.datev = mdf34.Hdblock.DateString.Replace(":", "/");
             partInfo.timev = mdf34.Hdblock.TimeString;
             partInfo.author = mdf34.Hdblock.Author;
@@ -373,7 +373,7 @@ namespace ElneTix
 
                         // Values are read across the whole master range, from MasterLimits.Min to
                         // MasterLimits.Max, with display names.
-                        if (readData && false == m.getData(ValueObjectFormat.DisplayNames, dl.Min, dl.Max, l.ToArray(), amounts, d, ref minMax, ref minMaxNonRanged))
+                        if (readData && false == m.getData(ValueObjectFormat.Physical, dl.Min, dl.Max, l.ToArray(), amounts, d, out minMax, out minMaxNonRanged))
                         {
                             foreach (IntPtr ptr in d)
                                 Marshal.FreeHGlobal(ptr);
@@ -392,9 +392,9 @@ namespace ElneTix
                         {
                             switch ((int)(l[j].ChannelType))
                             {
-                                case (int)ChannelType.FixedLength:
-                                case (int)ChannelType.VariableLength:
-                                case (int)ChannelType.MaxLength:
+                                case (int)ChannelType.Data:
+                                case (int)ChannelType.VariableData:
+                                case (int)ChannelType.MaxLenData:
                                 case (int)ChannelType.VirtualData:
                                     if (amounts[j] > 1)
                                     {
@@ -424,9 +424,9 @@ namespace ElneTix
                                     {
                                         switch ((int)(l[i].ChannelType))
                                         {
-                                            case (int)ChannelType.FixedLength:
-                                            case (int)ChannelType.VariableLength:
-                                            case (int)ChannelType.MaxLength:
+                                            case (int)ChannelType.Data:
+                                            case (int)ChannelType.VariableData:
+                                            case (int)ChannelType.MaxLenData:
                                             case (int)ChannelType.VirtualData:
                                                 // Each DataPoint carries both its time (X) and its
                                                 // value (Y), so each channel gets its own time
@@ -663,7 +663,7 @@ namespace ElneTix
 
                         // Trigger events are only gathered for MDF 3. For MDF 4, TriggerTimes is
                         // left unchanged.
-                        if (m.ID.Type == MDFType.MDF3)
+                        if (m.ID.Type == MDFType.V3)
                         { // no support for MDF4.x
                             List<CommonStructures.eventTimes> TE = new List<CommonStructures.eventTimes>();
 

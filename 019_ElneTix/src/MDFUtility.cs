@@ -1,17 +1,11 @@
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
-using EasyPlot;
 using GallaNor;
 using Microsoft.VisualBasic;
 using IxneLor;
 using LandaVik;
 using TorriRix;
-using ECTASAP2;
-using MeasDataHandlers;
-using ECTASAP2If = ECTASAP2.ECTASAP2If;
-using StringLibrary;
-using ECTASAP2Library;
 
 
 namespace ElneTix
@@ -78,7 +72,7 @@ namespace ElneTix
                 if (!silent)
                 {
                     string[] vMessageBoxAdditionalArgs = default;
-                    LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(ELVENOChartParentForm, MsgBoxStyle.OkOnly, argprompt: 51, MessageBoxAdditionalArgs: vMessageBoxAdditionalArgs);
+                    LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(ELVENOChartParentForm, MsgBoxStyle.OkOnly, ID: 51, Arg: vMessageBoxAdditionalArgs);
                 }
                 return Result;
             }
@@ -92,7 +86,7 @@ namespace ElneTix
                     if (!silent)
                     {
                         string[] vMessageBoxAdditionalArgs = default;
-                        LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(ELVENOChartParentForm, MsgBoxStyle.OkOnly, argprompt: 51, MessageBoxAdditionalArgs: vMessageBoxAdditionalArgs);
+                        LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(ELVENOChartParentForm, MsgBoxStyle.OkOnly, ID: 51, Arg: vMessageBoxAdditionalArgs);
                     }
                     return Result;
                 }
@@ -136,7 +130,7 @@ namespace ElneTix
 
                 if (!silent)
                 {
-                    LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(ELVENOChartParentForm, MsgBoxStyle.OkOnly, argprompt: 1, MessageBoxAdditionalArgs: MessageBoxAdditionalArgs);
+                    LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(ELVENOChartParentForm, MsgBoxStyle.OkOnly, ID: 1, Arg: MessageBoxAdditionalArgs);
                 }
                 Result = true;
             }
@@ -144,7 +138,7 @@ namespace ElneTix
             {
                 if (!silent)
                 {
-                    LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(ELVENOChartParentForm, MsgBoxStyle.OkOnly, argprompt: 10, MessageBoxAdditionalArgs: MessageBoxAdditionalArgs);
+                    LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(ELVENOChartParentForm, MsgBoxStyle.OkOnly, ID: 10, Arg: MessageBoxAdditionalArgs);
                 }
             }
 

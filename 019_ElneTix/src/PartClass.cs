@@ -46,12 +46,12 @@ namespace ElneTix
 
         public double[] TriggerTime;
 
-        public CommonStructures.fileInfo MDFInfoParte = null;
+        public CommonStructures.fileInfo MDFInfoParte;
         public bool MDFInfoParteIsFilled = false;
 
         private double m_InitialOffsetInSeconds;
 
-        internal bool SaveToTDM(System.Windows.Forms.Form ownerform, BinaryWriter tdmbwobj)
+        internal bool WriteToEBLFile(System.Windows.Forms.Form ownerform, BinaryWriter tdmbwobj)
         {
             bool output = false;
 
@@ -213,7 +213,7 @@ namespace ElneTix
             return true;
         }
 
-        internal bool LoadFromTDM(System.Windows.Forms.Form ownerform, DataTable tableChannels)
+        internal bool ReadEmptyPartFromChannelTable(System.Windows.Forms.Form ownerform, DataTable tableChannels)
         {
             bool output = true;
 
@@ -328,7 +328,7 @@ namespace ElneTix
             return output;
         }
 
-        internal bool LoadFromTDM(System.Windows.Forms.Form ownerform, BinaryReader tdmbr, int version)
+        internal bool ReadEBLFromFile(System.Windows.Forms.Form ownerform, BinaryReader tdmbr, int version)
         {
             bool output = true;
             // Carico i CoordinatePuntiCanale
@@ -1408,10 +1408,14 @@ namespace ElneTix
             Stopwatch stopwatch = new Stopwatch();
             stopwatch.Restart();
 
+#if TDMS
             TDMSClass tDMS34Local = new TDMSClass();
             bool okay = tDMS34Local.Read(filename, maxSegmentCount, ref Duration, ref CoordinatePuntiCanale, ref CanaleTempi, ref Channels,
                 ref acquisitionStartDate, ref this.m_intestazioneParte, ref mainProperties, ref groupProperties,
                 ref errorCode, ref errorString);
+#else
+            bool okay = false; // the TDMS reader is left out of the build until its object classes are written (README)
+#endif
             stopwatch.Stop();
             if (!okay)
             {
@@ -1787,7 +1791,7 @@ namespace ElneTix
                                             while (timeStepSeconds <= 0.0d)
                                             {
                                                 bool Interrompi = false;
-                                                string InputBoxtemp = LanguageAndUIStaticClass.Filtered_Gestione_InputBox(ownerform, CommonEnums.TipoDatoEnum.Floating_Type, bn1Mess, "1", "0123456789.", ref Interrompi, false);
+                                                string InputBoxtemp = LanguageAndUIStaticClass.Filtered_Gestione_InputBox(ownerform, (short)CommonEnums.TipoDatoEnum.Floating_Type, bn1Mess, "1", "0123456789.", ref Interrompi, false);
                                                 if (Interrompi)
                                                 {
                                                     CloseAndDeleteTempFiles(lstTmpFileNames, lstTmpFileBIN);

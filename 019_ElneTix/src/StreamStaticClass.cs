@@ -11,7 +11,7 @@ namespace ElneTix
         /// pointerBefore receives the position where the returned line starts. The line comes back
         /// trimmed.
         /// </summary>
-        public static string superReadLine(System.IO.StreamReader sr, ref long pointerBefore)
+        public static string superReadLine(this System.IO.StreamReader sr, ref long pointerBefore)
         {
             pointerBefore = StreamReaderExtensions.GetPosition(sr);
 

@@ -16,13 +16,9 @@ using System.Security.Principal;
 using Microsoft.Win32;
 using System.Runtime.Serialization.Formatters.Binary;
 using System.Net.NetworkInformation;
-using OPCProject;
 using System.Xml.XPath;
-using C1.C1Excel;
 using System.IO.Ports;
-using System.Diagnostics.Metrics;
 using System.Windows.Forms.VisualStyles;
-using SkiaSharp;
 using System.Runtime.CompilerServices;
 using ElneTix;
 

@@ -40,6 +40,7 @@ namespace bravelia.MDF.V3
             mFirstCG = br.ReadUInt32();
             mTrigger = br.ReadUInt32();
             mData = br.ReadUInt32();
+            if (mTrigger > 0) TRBlock = new TRBLOCK(br, mTrigger);
             br.ReadUInt16(); // number of channel groups, taken from the chain
             ushort recordIds = br.ReadUInt16();
             RecordIDType = recordIds == 2 ? RecordIDType.BeforeAndAfter8Bit : (RecordIDType)recordIds;
@@ -67,6 +68,11 @@ namespace bravelia.MDF.V3
 
         [Browsable(false)]
         public List<ICGBLOCK> CGBlocks => mCGBlocks;
+
+        /// <summary>
+        /// The group's trigger block, null when it has none.
+        /// </summary>
+        public TRBLOCK TRBlock { get; private set; }
 
         /// <summary>
         /// MDF 3 data groups carry no comment.
