@@ -16,7 +16,7 @@ using DevComponents.DotNetBar;
 using DevComponents.DotNetBar.SuperGrid;
 using DevComponents.DotNetBar.Controls;
 
-using ElneTix.CommonEnums;
+using static ElneTix.CommonEnums;
 using LightningChartLib.WinForms.Charting;
 using LightningChartLib.WinForms.Charting.Annotations;
 using LightningChartLib.WinForms.Charting.Axes;

@@ -239,7 +239,6 @@ Partial Public Class ScalingsControl
     End Sub
 #End Region
 
-#If LIGHTNINGCHART Then
     Private Sub OnAddScalingClick(sender As Object, e As EventArgs) Handles Scalings_Navigator_Aggiungi.Click
         Dim TableName As String
         TableName = "CalibrationScalings"
@@ -333,7 +332,6 @@ l1:
             End If
         End If
     End Sub
-#End If
 
     Private Sub OnLimitCodeChanged(sender As Object, e As EventArgs) Handles SCALING_LIMIT_CODE.TextChanged
         ' This requires a current scaling row, because .Row is read on the cast of Current. Each

@@ -297,7 +297,6 @@ Partial Public Class ScalingsControl
     ''' The dialog works on a detached copy from NewRow, which is never added to the table. The
     ''' bound row changes only if the dialog reports ScalingEdited.
     ''' </summary>
-#If LIGHTNINGCHART Then
     Private Sub Button_Edit_Scaling_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Edit_Scaling.Click
         Dim FormEditScaling As New FrmScalingEdit
 
@@ -353,7 +352,6 @@ Partial Public Class ScalingsControl
         End If
 
     End Sub
-#End If
 
 End Class
 End Namespace
