@@ -2,7 +2,7 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using ElneTix;
 using ValnoTix;
-using ValnoTix.Types;
+using static ValnoTix.Types;
 using System;
 using System.Collections.Generic;
 using System.Drawing;

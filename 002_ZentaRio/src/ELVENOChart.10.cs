@@ -28,7 +28,7 @@ namespace ZentaRio
                 // labels cleared, and the first cursor becomes the last used.
                 CursorsCount = 1;
                 this.secondaryCursor.Visible = false;
-                this.WGmew4rbIdG.Visible = false;
+                this.OverviewCursorB.Visible = false;
                 this.EndLabel.Text = "";
                 this.SecondCursorLabel.Text = "";
 
@@ -56,19 +56,19 @@ namespace ZentaRio
                 // so it never passes the axis maximum, e.g. range 0 to 100 and first cursor at 95
                 // gives 100.
                 double spostamento = (mainChart.ViewXY.XAxes[0].Maximum - mainChart.ViewXY.XAxes[0].Minimum) / 10;
-                if (v1mewsoBOe5.ValueAtXAxis + spostamento > mainChart.ViewXY.XAxes[0].Maximum)
+                if (primaryCursor.ValueAtXAxis + spostamento > mainChart.ViewXY.XAxes[0].Maximum)
                 {
-                    spostamento = mainChart.ViewXY.XAxes[0].Maximum - v1mewsoBOe5.ValueAtXAxis;
+                    spostamento = mainChart.ViewXY.XAxes[0].Maximum - primaryCursor.ValueAtXAxis;
                 }
 
 
                 //Cursore 2
-                secondaryCursor.ValueAtXAxis = v1mewsoBOe5.ValueAtXAxis + spostamento;
+                secondaryCursor.ValueAtXAxis = primaryCursor.ValueAtXAxis + spostamento;
                 secondaryCursor.Visible = true;
 
                 //Cursore 3
-                WGmew4rbIdG.ValueAtXAxis = OverviewCursorA.ValueAtXAxis + spostamento;
-                WGmew4rbIdG.Visible = true;
+                OverviewCursorB.ValueAtXAxis = OverviewCursorA.ValueAtXAxis + spostamento;
+                OverviewCursorB.Visible = true;
 
 
 

@@ -129,7 +129,7 @@ namespace ZentaRio
                                 // start's axis position is subtracted so that the date is an
                                 // offset from DataInizioParte.
                                 TimeSpan AX_dall_Inizio = TimeSpan.FromSeconds(x_);
-                                double DataIni_secRESPECT_Inizio_ds3 = FIrewG9u3lO.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
+                                double DataIni_secRESPECT_Inizio_ds3 = overviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
                                 double delta_ds3 = AX_dall_Inizio.TotalSeconds - DataIni_secRESPECT_Inizio_ds3;
 
                                 DateTime dt = MainPart.DataInizioParte.AddSeconds(delta_ds3);

@@ -922,10 +922,10 @@ namespace ZentaRio
                     SelectLayout(0, true, false, true);
                 }
 
-                // The combo box items and layoutSnapshots are parallel lists and must be removed
+                // The combo box items and snapshots are parallel lists and must be removed
                 // at the same index to stay aligned.
                 this.FileSelectorComboBox.Items.RemoveAt(SelectedIndex);
-                this.layoutSnapshots.RemoveAt(SelectedIndex);
+                this.snapshots.RemoveAt(SelectedIndex);
 
                 SaveLayoutList();
             }
@@ -943,9 +943,9 @@ namespace ZentaRio
         {
             if (index != -1)
             {
-                if (this.layoutSnapshots[index] != null)
+                if (this.snapshots[index] != null)
                 {
-                    DataSnapshot snapshot = (DataSnapshot)this.layoutSnapshots[index];
+                    DataSnapshot snapshot = (DataSnapshot)this.snapshots[index];
                     string tableName = snapshot.TableName;
 
                     if (_Dynamic)

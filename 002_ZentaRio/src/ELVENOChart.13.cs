@@ -27,7 +27,7 @@ namespace ZentaRio
                 string tableName;
                 try
                 {
-                    tableName = ((ChartLayout.DataSnapshot)layoutSnapshots[selectedLayoutIndex]).TableName;
+                    tableName = ((ChartLayout.DataSnapshot)snapshots[selectedLayoutIndex]).TableName;
                 }
                 catch
                 {

@@ -71,9 +71,9 @@ namespace ZentaRio
                     index = GetSeriesIndex(mainChart, GUIDs);
                     if (index >= 0)
                         mainChart.ViewXY.PointLineSeries[index].Clear();
-                    index = GetSeriesIndex(FIrewG9u3lO, GUIDs);
+                    index = GetSeriesIndex(overviewChart, GUIDs);
                     if (index >= 0)
-                        FIrewG9u3lO.ViewXY.PointLineSeries[index].Clear();
+                        overviewChart.ViewXY.PointLineSeries[index].Clear();
                     break;
                 case ((int)LineType.FilledLine):
                 case ((int)LineType.BRISATIXArea):
@@ -82,9 +82,9 @@ namespace ZentaRio
                     index = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (index >= 0)
                         mainChart.ViewXY.AreaSeries[index].Clear();
-                    index = GetCachedAreaSeriesIndex(FIrewG9u3lO, GUIDs);
+                    index = GetCachedAreaSeriesIndex(overviewChart, GUIDs);
                     if (index >= 0)
-                        FIrewG9u3lO.ViewXY.AreaSeries[index].Clear();
+                        overviewChart.ViewXY.AreaSeries[index].Clear();
                     break;
             }
         }
@@ -231,9 +231,9 @@ namespace ZentaRio
                         mainChart.ViewXY.PointLineSeries[index].AddPoints(XValues, YValues, false);
                     // In the point-line branch a curve missing from the second chart simply ends
                     // the method once the main chart has been updated.
-                    index = GetSeriesIndex(FIrewG9u3lO, GUIDs);
+                    index = GetSeriesIndex(overviewChart, GUIDs);
                     if (index < 0) return;
-                    FIrewG9u3lO.ViewXY.PointLineSeries[index].AddPoints(XValues, YValues, false);
+                    overviewChart.ViewXY.PointLineSeries[index].AddPoints(XValues, YValues, false);
                     break;
                 case ((int)LineType.FilledLine):
                 case ((int)LineType.BRISATIXArea):
@@ -249,9 +249,9 @@ namespace ZentaRio
                     index = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (index >= 0)
                         mainChart.ViewXY.AreaSeries[index].AddValues(AreaPoints);
-                    index = GetCachedAreaSeriesIndex(FIrewG9u3lO, GUIDs);
+                    index = GetCachedAreaSeriesIndex(overviewChart, GUIDs);
                     if (index >= 0)
-                        FIrewG9u3lO.ViewXY.AreaSeries[index].AddValues(AreaPoints);
+                        overviewChart.ViewXY.AreaSeries[index].AddValues(AreaPoints);
                     break;
             }
         }
@@ -281,12 +281,12 @@ namespace ZentaRio
                             mainChart.ViewXY.PointLineSeries[index].SetXValue(i, XValues[i] + LongInMMTo2Offset);
                         }
                     }
-                    index = GetSeriesIndex(FIrewG9u3lO, GUIDs);
+                    index = GetSeriesIndex(overviewChart, GUIDs);
                     if (index < 0) return;
-                    double[] XValues2 = GetChartXValuesFromGUID(FIrewG9u3lO, GUIDs);
+                    double[] XValues2 = GetChartXValuesFromGUID(overviewChart, GUIDs);
                     for (int i = 0; i < XValues2.Length; i++)
                     {
-                        FIrewG9u3lO.ViewXY.PointLineSeries[index].SetXValue(i, XValues2[i] + LongInMMTo2Offset);
+                        overviewChart.ViewXY.PointLineSeries[index].SetXValue(i, XValues2[i] + LongInMMTo2Offset);
                     }
                     break;
                 case ((int)LineType.FilledLine):
@@ -308,15 +308,15 @@ namespace ZentaRio
                         mainChart.ViewXY.AreaSeries[index].Clear();
                         mainChart.ViewXY.AreaSeries[index].AddValues(Values);
                     }
-                    index = GetCachedAreaSeriesIndex(FIrewG9u3lO, GUIDs);
+                    index = GetCachedAreaSeriesIndex(overviewChart, GUIDs);
                     if (index < 0) return;
-                    LightningChartLib.WinForms.Charting.AreaSeriesPoint[] Values2 = FIrewG9u3lO.ViewXY.AreaSeries[index].Points;
+                    LightningChartLib.WinForms.Charting.AreaSeriesPoint[] Values2 = overviewChart.ViewXY.AreaSeries[index].Points;
                     for (int i = 0; i < Values2.Length; i++)
                     {
                         Values2[i].X = Values2[i].X + LongInMMTo2Offset;
                     }
-                    FIrewG9u3lO.ViewXY.AreaSeries[index].Clear();
-                    FIrewG9u3lO.ViewXY.AreaSeries[index].AddValues(Values2);
+                    overviewChart.ViewXY.AreaSeries[index].Clear();
+                    overviewChart.ViewXY.AreaSeries[index].AddValues(Values2);
                     break;
             }
         }

@@ -10,8 +10,6 @@ namespace ZentaRio
     using ElneTix;
     using LightningChartLib.WinForms.Charting;
     using LightningChartLib.WinForms.Charting.Axes;
-    using LightningChartLib.WinForms.Charting.Highlighting;
-    using LightningChartLib.WinForms.Charting.OtherOptions;
     using LightningChartLib.WinForms.Charting.SeriesXY;
     using LightningChartLib.WinForms.Charting.Views.ViewXY;
     using LightningChartLib.WinForms.Charting.EventMarkers;
@@ -23,16 +21,12 @@ namespace ZentaRio
     using LandaVik;
     using GallaNor;
     using AlsaVo;
-    using ElneTix.CommonEnums;
-    using ElneTix.CommonStructures;
-    using AlsaVo.SubEnums;
-    using AlsaVo.ChartEditorStructures;
+    using static ElneTix.CommonEnums;
+    using static ElneTix.CommonStructures;
     using System.Linq;
-    using AlsaVo.DatabaseStructures;
-    using AlsaVo.ExchangeStructures;
     using ChartLayout;
 
-    public partial class ELVENOChart : System.Windows.Forms.UserControl
+    public partial class ELVENOChart : UserControl
     {
 
 #region Chart_event_toggles
@@ -61,18 +55,18 @@ namespace ZentaRio
         private void ToggleChartDoubleClick(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.MouseDoubleClick -= new System.Windows.Forms.MouseEventHandler(OnMouseSeek);
+                overviewChart.MouseDoubleClick -= new System.Windows.Forms.MouseEventHandler(OnMouseSeek);
             else if (!z1BepdSY6rQ)
-                FIrewG9u3lO.MouseDoubleClick += new System.Windows.Forms.MouseEventHandler(OnMouseSeek);
+                overviewChart.MouseDoubleClick += new System.Windows.Forms.MouseEventHandler(OnMouseSeek);
             z1BepdSY6rQ = attach;
         }
 
         private void ToggleChartPreviewKeyDown(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.PreviewKeyDown -= new System.Windows.Forms.PreviewKeyDownEventHandler(OnChartPreviewKeyDown);
+                overviewChart.PreviewKeyDown -= new System.Windows.Forms.PreviewKeyDownEventHandler(OnChartPreviewKeyDown);
             else if (!ChartPreviewKeyDownAttached)
-                FIrewG9u3lO.PreviewKeyDown += new System.Windows.Forms.PreviewKeyDownEventHandler(OnChartPreviewKeyDown);
+                overviewChart.PreviewKeyDown += new System.Windows.Forms.PreviewKeyDownEventHandler(OnChartPreviewKeyDown);
             ChartPreviewKeyDownAttached = attach;
         }
 
@@ -83,9 +77,9 @@ namespace ZentaRio
         private void ToggleChartResize(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.Resize -= new System.EventHandler(OnViewChanged);
+                overviewChart.Resize -= new System.EventHandler(OnViewChanged);
             else if (!sIbepunSg7e)
-                FIrewG9u3lO.Resize += new System.EventHandler(OnViewChanged);
+                overviewChart.Resize += new System.EventHandler(OnViewChanged);
             sIbepunSg7e = attach;
         }
 
@@ -96,18 +90,18 @@ namespace ZentaRio
         private void ToggleFirstCursorPositionChanged(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.LineSeriesCursors[0].PositionChanged -= new LineSeriesCursor.PositionChangedEventHandler(OnCursorPositionChanged);
+                overviewChart.ViewXY.LineSeriesCursors[0].PositionChanged -= new LineSeriesCursor.PositionChangedEventHandler(OnCursorPositionChanged);
             else if (!FirstCursorPositionAttached)
-                FIrewG9u3lO.ViewXY.LineSeriesCursors[0].PositionChanged += new LineSeriesCursor.PositionChangedEventHandler(OnCursorPositionChanged);
+                overviewChart.ViewXY.LineSeriesCursors[0].PositionChanged += new LineSeriesCursor.PositionChangedEventHandler(OnCursorPositionChanged);
             FirstCursorPositionAttached = attach;
         }
 
         private void ToggleFirstCursorMouseClick(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.LineSeriesCursors[0].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnFirstCursorClick);
+                overviewChart.ViewXY.LineSeriesCursors[0].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnFirstCursorClick);
             else if (!FirstCursorClickAttached)
-                FIrewG9u3lO.ViewXY.LineSeriesCursors[0].MouseClick += new System.Windows.Forms.MouseEventHandler(OnFirstCursorClick);
+                overviewChart.ViewXY.LineSeriesCursors[0].MouseClick += new System.Windows.Forms.MouseEventHandler(OnFirstCursorClick);
             FirstCursorClickAttached = attach;
         }
 
@@ -117,36 +111,36 @@ namespace ZentaRio
         private void ToggleSecondCursorPositionChanged(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.LineSeriesCursors[1].PositionChanged -= new LineSeriesCursor.PositionChangedEventHandler(OnSecondCursorPositionChanged);
+                overviewChart.ViewXY.LineSeriesCursors[1].PositionChanged -= new LineSeriesCursor.PositionChangedEventHandler(OnSecondCursorPositionChanged);
             else if (!SecondCursorPositionAttached)
-                FIrewG9u3lO.ViewXY.LineSeriesCursors[1].PositionChanged += new LineSeriesCursor.PositionChangedEventHandler(OnSecondCursorPositionChanged);
+                overviewChart.ViewXY.LineSeriesCursors[1].PositionChanged += new LineSeriesCursor.PositionChangedEventHandler(OnSecondCursorPositionChanged);
             SecondCursorPositionAttached = attach;
         }
 
         private void ToggleSecondCursorMouseClick(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.LineSeriesCursors[1].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnSecondCursorClick);
+                overviewChart.ViewXY.LineSeriesCursors[1].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnSecondCursorClick);
             else if (!SecondCursorClickAttached)
-                FIrewG9u3lO.ViewXY.LineSeriesCursors[1].MouseClick += new System.Windows.Forms.MouseEventHandler(OnSecondCursorClick);
+                overviewChart.ViewXY.LineSeriesCursors[1].MouseClick += new System.Windows.Forms.MouseEventHandler(OnSecondCursorClick);
             SecondCursorClickAttached = attach;
         }
 
         private void ToggleFirstBandValuesChanged(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.Bands[0].ValuesChanged -= new Band.ValuesChangedEventHandler(OnBandValuesChanged);
+                overviewChart.ViewXY.Bands[0].ValuesChanged -= new Band.ValuesChangedEventHandler(OnBandValuesChanged);
             else if (!FirstBandValuesAttached)
-                FIrewG9u3lO.ViewXY.Bands[0].ValuesChanged += new Band.ValuesChangedEventHandler(OnBandValuesChanged);
+                overviewChart.ViewXY.Bands[0].ValuesChanged += new Band.ValuesChangedEventHandler(OnBandValuesChanged);
             FirstBandValuesAttached = attach;
         }
 
         private void ToggleFirstBandMouseClick(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.Bands[0].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouse);
+                overviewChart.ViewXY.Bands[0].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouse);
             else if (!FirstBandClickAttached)
-                FIrewG9u3lO.ViewXY.Bands[0].MouseClick += new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouse);
+                overviewChart.ViewXY.Bands[0].MouseClick += new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouse);
             FirstBandClickAttached = attach;
         }
 
@@ -157,9 +151,9 @@ namespace ZentaRio
         private void ToggleSelectedMarkerPositionChanged(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.ChartEventMarkers[FirstMarkerState].PositionChanged -= new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
+                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerState].PositionChanged -= new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
             else if (!SelectedMarkerPositionAttached)
-                FIrewG9u3lO.ViewXY.ChartEventMarkers[FirstMarkerState].PositionChanged += new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
+                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerState].PositionChanged += new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
             SelectedMarkerPositionAttached = attach;
         }
 
@@ -170,9 +164,9 @@ namespace ZentaRio
         private void ToggleSecondMarkerPositionChanged(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.ChartEventMarkers[SecondMarkerIndex].PositionChanged -= new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
+                overviewChart.ViewXY.ChartEventMarkers[SecondMarkerIndex].PositionChanged -= new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
             else if (!hTneptELedO)
-                FIrewG9u3lO.ViewXY.ChartEventMarkers[SecondMarkerIndex].PositionChanged += new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
+                overviewChart.ViewXY.ChartEventMarkers[SecondMarkerIndex].PositionChanged += new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
             hTneptELedO = attach;
         }
 
@@ -183,18 +177,18 @@ namespace ZentaRio
         private void ToggleSelectedMarkerMouseClick(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.ChartEventMarkers[FirstMarkerState].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
+                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerState].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
             else if (!SelectedMarkerClickAttached)
-                FIrewG9u3lO.ViewXY.ChartEventMarkers[FirstMarkerState].MouseClick += new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
+                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerState].MouseClick += new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
             SelectedMarkerClickAttached = attach;
         }
 
         private void ToggleSecondMarkerMouseClick(bool attach)
         {
             if (!attach)
-                FIrewG9u3lO.ViewXY.ChartEventMarkers[SecondMarkerIndex].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
+                overviewChart.ViewXY.ChartEventMarkers[SecondMarkerIndex].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
             else if (!SecondMarkerClickAttached)
-                FIrewG9u3lO.ViewXY.ChartEventMarkers[SecondMarkerIndex].MouseClick += new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
+                overviewChart.ViewXY.ChartEventMarkers[SecondMarkerIndex].MouseClick += new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
             SecondMarkerClickAttached = attach;
         }
 
@@ -204,9 +198,9 @@ namespace ZentaRio
         /// </summary>
         private void SetBandsVisible(bool visible)
         {
-            for (int i = 1; i < FIrewG9u3lO.ViewXY.Bands.Count; i++)
+            for (int i = 1; i < overviewChart.ViewXY.Bands.Count; i++)
             {
-                FIrewG9u3lO.ViewXY.Bands[i].Visible = visible;
+                overviewChart.ViewXY.Bands[i].Visible = visible;
             }
             foreach (Band band in mainChart.ViewXY.Bands)
             {
@@ -234,7 +228,7 @@ namespace ZentaRio
             }
             EndChartUpdate();
             BeginOverviewUpdate();
-            foreach (AxisX axis in FIrewG9u3lO.ViewXY.XAxes)
+            foreach (AxisX axis in overviewChart.ViewXY.XAxes)
             {
                 ApplyXAxisGridColor(axis);
                 SetXAxisGridVisibility(axis);
@@ -300,7 +294,7 @@ namespace ZentaRio
         /// Column visibility is reapplied after the modal dialog closes, because the dialog works
         /// on the same grid.
         /// </summary>
-        private void OpenConfigurationForm(object sender, System.EventArgs e)
+        private void OpenConfigurationForm(object sender, EventArgs e)
         {
             ConfigurationForm configurationForm = new ConfigurationForm(seriesDataGrid, ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj);
             configurationForm.ShowDialog(this);
@@ -311,7 +305,7 @@ namespace ZentaRio
         /// Writes the current layout to a template file, then either updates the matching entry in
         /// the layout list or loads the file as a new entry.
         /// </summary>
-        private void ExportTemplate(object sender, System.EventArgs e)
+        private void ExportTemplate(object sender, EventArgs e)
         {
             DataSet layout = new DataSet();
             BuildLayoutSchema(ref layout);
@@ -345,10 +339,10 @@ namespace ZentaRio
             {
                 // The layout was disposed just above, yet it is still stored as the snapshot's
                 // data copy.
-                DataSnapshot snapshot = (DataSnapshot)GmSeoriol0M[existingIndex];
+                DataSnapshot snapshot = (DataSnapshot)snapshots[existingIndex];
                 snapshot.TableName = fileName;
                 snapshot.DataCopy = layout;
-                GmSeoriol0M[existingIndex] = snapshot;
+                snapshots[existingIndex] = snapshot;
                 SaveLayoutList();
                 return;
             }
@@ -363,7 +357,7 @@ namespace ZentaRio
         /// Imports project or template files directly. A list file of the third extension holds one
         /// layout path per line, and each of those paths is loaded in turn.
         /// </summary>
-        private void ImportTemplate(object sender, System.EventArgs e)
+        private void ImportTemplate(object sender, EventArgs e)
         {
             string[] fileNames = new string[1];
             string[] extensions = new string[] { ProjectExtension.Replace(".", ""), TemplateExtension.Replace(".", ""), BZEew55ecam.Replace(".", "") };
@@ -419,7 +413,7 @@ namespace ZentaRio
         /// Builds the properties report for the main file, and for the compared file when two files
         /// are loaded, then opens it in an external viewer.
         /// </summary>
-        private void ShowFileProperties(object sender, System.EventArgs e)
+        private void ShowFileProperties(object sender, EventArgs e)
         {
             StringBuilder text = new StringBuilder();
             if (LoadedFileCount > 0)
@@ -492,11 +486,11 @@ namespace ZentaRio
             }
         }
 
-        private void OnPlaceholderEventA(object sender, System.EventArgs e)
+        private void OnPlaceholderEventA(object sender, EventArgs e)
         {
         }
 
-        private void OnPlaceholderEventB(object sender, System.EventArgs e)
+        private void OnPlaceholderEventB(object sender, EventArgs e)
         {
         }
 
@@ -509,7 +503,7 @@ namespace ZentaRio
         /// Expands or collapses the channel list, then recomputes the grid and chart split before
         /// telling subscribers, so any handler sees the final layout.
         /// </summary>
-        private void OnChannelToggleClicked(object sender, System.EventArgs e)
+        private void OnChannelToggleClicked(object sender, EventArgs e)
         {
             if (ListaCanaliCompattata)
             {
@@ -524,7 +518,7 @@ namespace ZentaRio
                 ChannelListToggled(this, EventArgs.Empty);
         }
 
-        private void hlistaDettagli_DoubleClick(object sender, System.EventArgs e)
+        private void hlistaDettagli_DoubleClick(object sender, EventArgs e)
         {
             if (ListaDettagliCompattata)
             {

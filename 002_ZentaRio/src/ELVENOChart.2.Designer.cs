@@ -67,13 +67,13 @@ namespace ZentaRio {
 					mainChart.ViewXY.PointLineSeries[num2].PointStyle.Width = (double)(width + 1);
 					mainChart.ViewXY.PointLineSeries[num2].PointStyle.Height = (double)(width + 1);
 				}
-				num2 = GetSeriesIndex(FIrewG9u3lO, guid);
+				num2 = GetSeriesIndex(overviewChart, guid);
 				if (num2 >= 0 &&
-				    FIrewG9u3lO.ViewXY.PointLineSeries[num2].LineStyle.Width != (double)width)
+				    overviewChart.ViewXY.PointLineSeries[num2].LineStyle.Width != (double)width)
 				{
-					FIrewG9u3lO.ViewXY.PointLineSeries[num2].LineStyle.Width = (double)width;
-					FIrewG9u3lO.ViewXY.PointLineSeries[num2].PointStyle.Width = (double)(width + 1);
-					FIrewG9u3lO.ViewXY.PointLineSeries[num2].PointStyle.Height = (double)(width + 1);
+					overviewChart.ViewXY.PointLineSeries[num2].LineStyle.Width = (double)width;
+					overviewChart.ViewXY.PointLineSeries[num2].PointStyle.Width = (double)(width + 1);
+					overviewChart.ViewXY.PointLineSeries[num2].PointStyle.Height = (double)(width + 1);
 					return;
 				}
 				break;
@@ -89,11 +89,11 @@ namespace ZentaRio {
 				{
 					mainChart.ViewXY.AreaSeries[num2].LineStyle.Width = (double)width;
 				}
-				num2 = GetCachedAreaSeriesIndex(FIrewG9u3lO, guid);
+				num2 = GetCachedAreaSeriesIndex(overviewChart, guid);
 				if (num2 >= 0 &&
-				    FIrewG9u3lO.ViewXY.AreaSeries[num2].LineStyle.Width != (double)width)
+				    overviewChart.ViewXY.AreaSeries[num2].LineStyle.Width != (double)width)
 				{
-					FIrewG9u3lO.ViewXY.AreaSeries[num2].LineStyle.Width = (double)width;
+					overviewChart.ViewXY.AreaSeries[num2].LineStyle.Width = (double)width;
 				}
 				break;
 			}
@@ -124,18 +124,18 @@ namespace ZentaRio {
                             mainChart.ViewXY.YAxes[num3].AxisColor = color;
                         }
                     }
-                    num2 = GetSeriesIndex(FIrewG9u3lO, guid);
+                    num2 = GetSeriesIndex(overviewChart, guid);
                     if (num2 >= 0 &&
-                        FIrewG9u3lO.ViewXY.PointLineSeries[num2].LineStyle.Color != color)
+                        overviewChart.ViewXY.PointLineSeries[num2].LineStyle.Color != color)
                     {
-                        FIrewG9u3lO.ViewXY.PointLineSeries[num2].LineStyle.Color = color;
-                        FIrewG9u3lO.ViewXY.PointLineSeries[num2].PointStyle.Color1 = color;
-                        FIrewG9u3lO.ViewXY.PointLineSeries[num2].PointStyle.Color2 = color;
-                        FIrewG9u3lO.ViewXY.PointLineSeries[num2].PointStyle.Color3 = color;
-                        int num3 = GetAssignYAxisIndex(FIrewG9u3lO, guid);
+                        overviewChart.ViewXY.PointLineSeries[num2].LineStyle.Color = color;
+                        overviewChart.ViewXY.PointLineSeries[num2].PointStyle.Color1 = color;
+                        overviewChart.ViewXY.PointLineSeries[num2].PointStyle.Color2 = color;
+                        overviewChart.ViewXY.PointLineSeries[num2].PointStyle.Color3 = color;
+                        int num3 = GetAssignYAxisIndex(overviewChart, guid);
                         if (num3 >= 0)
                         {
-                            FIrewG9u3lO.ViewXY.YAxes[num3].AxisColor = color;
+                            overviewChart.ViewXY.YAxes[num3].AxisColor = color;
                         }
                     }
                     break;
@@ -160,19 +160,19 @@ namespace ZentaRio {
                             mainChart.ViewXY.YAxes[num3].AxisColor = color;
                         }
                     }
-                    num2 = GetCachedAreaSeriesIndex(FIrewG9u3lO, guid);
+                    num2 = GetCachedAreaSeriesIndex(overviewChart, guid);
                     if (num2 >= 0 &&
-                        FIrewG9u3lO.ViewXY.AreaSeries[num2].LineStyle.Color != color)
+                        overviewChart.ViewXY.AreaSeries[num2].LineStyle.Color != color)
                     {
-                        FIrewG9u3lO.ViewXY.AreaSeries[num2].LineStyle.Color = color;
-                        FIrewG9u3lO.ViewXY.AreaSeries[num2].Fill.Color = ChartTools.CalcGradient(
+                        overviewChart.ViewXY.AreaSeries[num2].LineStyle.Color = color;
+                        overviewChart.ViewXY.AreaSeries[num2].Fill.Color = ChartTools.CalcGradient(
                             Color.FromArgb(200, Color.White), Color.FromArgb(200, color), 50.0);
-                        FIrewG9u3lO.ViewXY.AreaSeries[num2].Fill.GradientColor = ChartTools.CalcGradient(
+                        overviewChart.ViewXY.AreaSeries[num2].Fill.GradientColor = ChartTools.CalcGradient(
                             Color.FromArgb(200, Color.Black), Color.FromArgb(200, color), 50.0);
-                        int num3 = GetAssignYAxisIndex(FIrewG9u3lO, guid);
+                        int num3 = GetAssignYAxisIndex(overviewChart, guid);
                         if (num3 >= 0)
                         {
-                            FIrewG9u3lO.ViewXY.YAxes[num3].AxisColor = color;
+                            overviewChart.ViewXY.YAxes[num3].AxisColor = color;
                         }
                     }
                     break;

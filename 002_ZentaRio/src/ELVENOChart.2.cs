@@ -265,17 +265,17 @@ namespace ZentaRio
             // behind.
             this.mainChart.ViewXY.LineSeriesCursors.Clear();
             //UI cursor 1 to get cursor movement in red color
-            this.v1mewsoBOe5 = new LineSeriesCursor(this.mainChart.ViewXY, this.mainChart.ViewXY.XAxes[0]) { Visible = false };
-            this.mainChart.ViewXY.LineSeriesCursors.Add(this.v1mewsoBOe5);
+            this.primaryCursor = new LineSeriesCursor(this.mainChart.ViewXY, this.mainChart.ViewXY.XAxes[0]) { Visible = false };
+            this.mainChart.ViewXY.LineSeriesCursors.Add(this.primaryCursor);
             this.SetCursorPositionHandler(true);
             this.SetCursor0MouseDownHandler(true);
             this.SetCursor0MouseUpHandler(true);
-            this.v1mewsoBOe5.LineStyle.Color = this.GetSeriesColor(0);
-            this.v1mewsoBOe5.TrackPoint.Color1 = this.GetBackgroundColor();
-            this.v1mewsoBOe5.TrackPoint.Color2 = this.GetBackgroundColor();
+            this.primaryCursor.LineStyle.Color = this.GetSeriesColor(0);
+            this.primaryCursor.TrackPoint.Color1 = this.GetBackgroundColor();
+            this.primaryCursor.TrackPoint.Color2 = this.GetBackgroundColor();
             // Snapping to data points follows isLayoutSuspended, and the same rule applies to both
             // cursors.
-            this.v1mewsoBOe5.SnapToPoints = this.isLayoutSuspended;
+            this.primaryCursor.SnapToPoints = this.isLayoutSuspended;
 
             //UI cursor 2 to get cursor movement in red color
             this.secondaryCursor = new LineSeriesCursor(this.mainChart.ViewXY, this.mainChart.ViewXY.XAxes[0]) { Visible = false };

@@ -76,7 +76,7 @@ namespace ZentaRio
 
         public void ClonedSeriesToZoomChartOnCurrentZoomXAxis(string GUIDs, LightningChartLib.WinForms.Charting.Axes.AxisY axisY2, bool Visible)
         {
-            var axisX = FIrewG9u3lO.ViewXY.XAxes[0];
+            var axisX = overviewChart.ViewXY.XAxes[0];
             var lineType = System.Convert.ToInt32(SeriesData.GetLineType(GUIDs));
             switch (lineType)
             {
@@ -85,12 +85,12 @@ namespace ZentaRio
                 case (int)LineType.ConstantLine:
                 case (int)LineType.ConstantSpline:
                     {
-                        RemoveSeriesFromChart(FIrewG9u3lO, GUIDs);
+                        RemoveSeriesFromChart(overviewChart, GUIDs);
                         int index = GetSeriesIndex(mainChart, GUIDs);
                         if (index >= 0)
                         {
                             var v_Source = mainChart.ViewXY.PointLineSeries[index];
-                            var v_NewSerie = new LightningChartLib.WinForms.Charting.SeriesXY.PointLineSeries(FIrewG9u3lO.ViewXY, axisX, axisY2);
+                            var v_NewSerie = new LightningChartLib.WinForms.Charting.SeriesXY.PointLineSeries(overviewChart.ViewXY, axisX, axisY2);
                             v_NewSerie.LineStyle.AntiAliasing = LightningChartLib.WinForms.Charting.LineAntialias.None;
                             v_NewSerie.Tag = v_Source.Tag;
                             v_NewSerie.LineStyle.Width = v_Source.LineStyle.Width;
@@ -136,7 +136,7 @@ namespace ZentaRio
                             }
 
                             v_NewSerie.Visible = Visible;
-                            FIrewG9u3lO.ViewXY.PointLineSeries.Add(v_NewSerie);
+                            overviewChart.ViewXY.PointLineSeries.Add(v_NewSerie);
                         }
                         break;
                     }
@@ -145,14 +145,14 @@ namespace ZentaRio
                 case (int)LineType.Stick:
                 case (int)LineType.Column:
                     {
-                        RemoveSeriesFromChart(FIrewG9u3lO, GUIDs);
+                        RemoveSeriesFromChart(overviewChart, GUIDs);
 
                         int areaIndex = GetCachedAreaSeriesIndex(mainChart, GUIDs);
 
                         if (areaIndex >= 0)
                         {
                             var v_Source = mainChart.ViewXY.AreaSeries[areaIndex];
-                            var v_NewSerie = new LightningChartLib.WinForms.Charting.SeriesXY.AreaSeries(FIrewG9u3lO.ViewXY, axisX, axisY2);
+                            var v_NewSerie = new LightningChartLib.WinForms.Charting.SeriesXY.AreaSeries(overviewChart.ViewXY, axisX, axisY2);
 
                             v_NewSerie.Tag = v_Source.Tag;
                             v_NewSerie.LineStyle.Width = v_Source.LineStyle.Width;
@@ -196,7 +196,7 @@ namespace ZentaRio
                             }
 
                             v_NewSerie.Visible = Visible;
-                            FIrewG9u3lO.ViewXY.AreaSeries.Add(v_NewSerie);
+                            overviewChart.ViewXY.AreaSeries.Add(v_NewSerie);
                         }
                         break;
                     }

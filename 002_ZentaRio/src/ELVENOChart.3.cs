@@ -11,21 +11,21 @@ namespace ZentaRio
                 if (KItewqOnwHs == 0)
                 {
                     System.Drawing.Point mousePosition = System.Windows.Forms.Cursor.Position;
-                    double startX = v1mewsoBOe5.ValueAtXAxis;
+                    double startX = primaryCursor.ValueAtXAxis;
                     double newX;
                     do
                     {
-                        if (!FindNearestSampleX(v1mewsoBOe5.ValueAtXAxis, step, out newX))
+                        if (!FindNearestSampleX(primaryCursor.ValueAtXAxis, step, out newX))
                         {
                             break;
                         }
-                        v1mewsoBOe5.ValueAtXAxis = newX;
+                        primaryCursor.ValueAtXAxis = newX;
                         // If the cursor did not actually move, for example because it already sat
                         // on that sample, the step doubles (1, 2, 4, ...) and the search runs
                         // again. The loop ends once the cursor moves, or once FindNearestSampleX
                         // fails because the step would leave the buffer.
                         step *= 2;
-                    } while (ProjectLibrary.DoubleAreEqual(v1mewsoBOe5.ValueAtXAxis, startX, ElneTix.TimeAndFrequencyStaticClass.GetTolleranzaTempi()));
+                    } while (ProjectLibrary.DoubleAreEqual(primaryCursor.ValueAtXAxis, startX, ElneTix.TimeAndFrequencyStaticClass.GetTolleranzaTempi()));
                     // After a failed first search, newX holds the cursor's current value, so the
                     // pointer is placed on the cursor where it already is.
                     float[] coords = ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)mainChart.ViewXY.XAxes)[0].ValuesToCoords(new double[] { newX }, false);
@@ -222,7 +222,7 @@ namespace ZentaRio
         {
             if (CursorIndex == 0)
             {
-                return v1mewsoBOe5.ValueAtXAxis;
+                return primaryCursor.ValueAtXAxis;
             }
             if (CursorIndex != 1)
             {
@@ -235,7 +235,7 @@ namespace ZentaRio
         // Adjusts both cursors only on the X position dimension to the closest allowed value.
         public void AdjustCursorsPositionOnActuallyUsedX(bool checkBoundaries)
         {
-            AdjustCursorPositionOnActuallyUsedX(0, v1mewsoBOe5.ValueAtXAxis, checkBoundaries);
+            AdjustCursorPositionOnActuallyUsedX(0, primaryCursor.ValueAtXAxis, checkBoundaries);
             AdjustCursorPositionOnActuallyUsedX(1, secondaryCursor.ValueAtXAxis, checkBoundaries);
         }
 
@@ -293,7 +293,7 @@ namespace ZentaRio
                     }
                     else
                     {
-                        currentX = v1mewsoBOe5.ValueAtXAxis;
+                        currentX = primaryCursor.ValueAtXAxis;
                     }
                 }
                 // Over all visible series, the sample X closest to givenX wins. If no series
@@ -357,11 +357,11 @@ namespace ZentaRio
                         // The main chart cursor and its overview cursor always receive the same X,
                         // so the two charts stay in step.
                         secondaryCursor.ValueAtXAxis = bestX;
-                        WGmew4rbIdG.ValueAtXAxis = bestX;
+                        OverviewCursorB.ValueAtXAxis = bestX;
                     }
                     else
                     {
-                        v1mewsoBOe5.ValueAtXAxis = bestX;
+                        primaryCursor.ValueAtXAxis = bestX;
                         OverviewCursorA.ValueAtXAxis = bestX;
                     }
                 }
@@ -375,7 +375,7 @@ namespace ZentaRio
             double givenPosition = 0.0;
             if (KItewqOnwHs == 0)
             {
-                givenPosition = v1mewsoBOe5.ValueAtXAxis;
+                givenPosition = primaryCursor.ValueAtXAxis;
             }
             else if (KItewqOnwHs == 1)
             {
@@ -474,42 +474,42 @@ namespace ZentaRio
         {
             // The overview chart is created hidden and is configured inside an update block before
             // it is used.
-            FIrewG9u3lO = new LightningChartLib.WinForms.Charting.LightningChart
+            overviewChart = new LightningChartLib.WinForms.Charting.LightningChart
             {
                 Visible = false,
                 Font = new System.Drawing.Font(Font.FontFamily, (float)GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier) / fontScale, System.Drawing.FontStyle.Regular)
             };
             BeginOverviewUpdate();
-            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.SeriesXY.SampleDataSeries>)FIrewG9u3lO.ViewXY.SampleDataSeries).Clear();
-            ((System.Windows.Forms.Control)FIrewG9u3lO).Parent = chartSplitContainer.Panel2;
-            ((System.Windows.Forms.Control)FIrewG9u3lO).Dock = System.Windows.Forms.DockStyle.Fill;
-            ((System.Windows.Forms.Control)FIrewG9u3lO).Name = "Overview";
-            ((LightningChartLib.WinForms.Charting.Titles.TitleBase)FIrewG9u3lO.Title).Text = "";
-            ((LightningChartLib.WinForms.Charting.Views.LegendBoxBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LegendBoxXY>)FIrewG9u3lO.ViewXY.LegendBoxes)[0]).Visible = false;
+            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.SeriesXY.SampleDataSeries>)overviewChart.ViewXY.SampleDataSeries).Clear();
+            ((System.Windows.Forms.Control)overviewChart).Parent = chartSplitContainer.Panel2;
+            ((System.Windows.Forms.Control)overviewChart).Dock = System.Windows.Forms.DockStyle.Fill;
+            ((System.Windows.Forms.Control)overviewChart).Name = "Overview";
+            ((LightningChartLib.WinForms.Charting.Titles.TitleBase)overviewChart.Title).Text = "";
+            ((LightningChartLib.WinForms.Charting.Views.LegendBoxBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LegendBoxXY>)overviewChart.ViewXY.LegendBoxes)[0]).Visible = false;
             // Old series data and event markers are kept, because the overview shows the whole
             // recording.
-            FIrewG9u3lO.ViewXY.DropOldEventMarkers = false;
-            FIrewG9u3lO.ViewXY.DropOldSeriesData = false;
-            FIrewG9u3lO.ViewXY.AxisLayout.AutoAdjustMargins = false;
-            System.Windows.Forms.Padding margins = ((LightningChartLib.WinForms.Charting.Views.ViewBase)FIrewG9u3lO.ViewXY).Margins;
+            overviewChart.ViewXY.DropOldEventMarkers = false;
+            overviewChart.ViewXY.DropOldSeriesData = false;
+            overviewChart.ViewXY.AxisLayout.AutoAdjustMargins = false;
+            System.Windows.Forms.Padding margins = ((LightningChartLib.WinForms.Charting.Views.ViewBase)overviewChart.ViewXY).Margins;
             margins.Right = 15;
-            ((LightningChartLib.WinForms.Charting.Views.ViewBase)FIrewG9u3lO.ViewXY).Margins = margins;
-            ((LightningChartLib.WinForms.Charting.Views.ZoomPanOptionsBase)FIrewG9u3lO.ViewXY.ZoomPanOptions).DevicePrimaryButtonAction = LightningChartLib.WinForms.Charting.UserInteractiveDeviceButtonAction.None;
-            ((LightningChartLib.WinForms.Charting.Views.ZoomPanOptionsBase)FIrewG9u3lO.ViewXY.ZoomPanOptions).DeviceSecondaryButtonAction = LightningChartLib.WinForms.Charting.UserInteractiveDeviceButtonAction.None;
-            FIrewG9u3lO.ViewXY.ZoomPanOptions.RightToLeftZoomAction = LightningChartLib.WinForms.Charting.RightToLeftZoomActionXY.ZoomOut;
-            FIrewG9u3lO.ViewXY.ZoomPanOptions.WheelZooming = LightningChartLib.WinForms.Charting.WheelZooming.Off;
-            FIrewG9u3lO.ViewXY.AxisLayout.YAxisAutoPlacement = LightningChartLib.WinForms.Charting.YAxisAutoPlacement.AllLeft;
+            ((LightningChartLib.WinForms.Charting.Views.ViewBase)overviewChart.ViewXY).Margins = margins;
+            ((LightningChartLib.WinForms.Charting.Views.ZoomPanOptionsBase)overviewChart.ViewXY.ZoomPanOptions).DevicePrimaryButtonAction = LightningChartLib.WinForms.Charting.UserInteractiveDeviceButtonAction.None;
+            ((LightningChartLib.WinForms.Charting.Views.ZoomPanOptionsBase)overviewChart.ViewXY.ZoomPanOptions).DeviceSecondaryButtonAction = LightningChartLib.WinForms.Charting.UserInteractiveDeviceButtonAction.None;
+            overviewChart.ViewXY.ZoomPanOptions.RightToLeftZoomAction = LightningChartLib.WinForms.Charting.RightToLeftZoomActionXY.ZoomOut;
+            overviewChart.ViewXY.ZoomPanOptions.WheelZooming = LightningChartLib.WinForms.Charting.WheelZooming.Off;
+            overviewChart.ViewXY.AxisLayout.YAxisAutoPlacement = LightningChartLib.WinForms.Charting.YAxisAutoPlacement.AllLeft;
             ConfigureOverviewXAxis();
-            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisY>)FIrewG9u3lO.ViewXY.YAxes).Clear();
-            orfeTfgIaBP(FIrewG9u3lO, false);
+            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisY>)overviewChart.ViewXY.YAxes).Clear();
+            orfeTfgIaBP(overviewChart, false);
             CreateOverviewBand();
             AddEventMarkers();
             CreateCursors();
             // Anti-aliasing is turned off for the overview.
-            FIrewG9u3lO.RenderOptions.AntiAliasLevel = 0u;
-            FIrewG9u3lO.RenderOptions.LineAAType2D = LightningChartLib.WinForms.Charting.LineAntiAliasingType.Off;
+            overviewChart.RenderOptions.AntiAliasLevel = 0u;
+            overviewChart.RenderOptions.LineAAType2D = LightningChartLib.WinForms.Charting.LineAntiAliasingType.Off;
             helpTooltip.DefaultFont = new System.Drawing.Font("Microsoft Sans Serif", (float)GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier), System.Drawing.FontStyle.Regular);
-            helpTooltip.SetSuperTooltip(FIrewG9u3lO, new DevComponents.DotNetBar.SuperTooltipInfo("", "", ElneTix.LanguageAndUIStaticClass.Tooltip_tr("Navigator3"), null, null, DevComponents.DotNetBar.eTooltipColor.Yellow));
+            helpTooltip.SetSuperTooltip(overviewChart, new DevComponents.DotNetBar.SuperTooltipInfo("", "", ElneTix.LanguageAndUIStaticClass.Tooltip_tr("Navigator3"), null, null, DevComponents.DotNetBar.eTooltipColor.Yellow));
             ConfigureOverviewMargins();
             ToggleChartDoubleClick(true);
             ToggleChartPreviewKeyDown(true);
@@ -519,35 +519,35 @@ namespace ZentaRio
         // Prepares the overview chart X axis.
         private void ConfigureOverviewXAxis()
         {
-            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0].ScrollMode = LightningChartLib.WinForms.Charting.XAxisScrollMode.None;
-            ((LightningChartLib.WinForms.Charting.Titles.TitleBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0].Title).Text = "";
-            ((LightningChartLib.WinForms.Charting.Titles.TitleBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0].Title).Visible = false;
-            ((LightningChartLib.WinForms.Charting.Axes.AxisBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0]).LabelsFont = new System.Drawing.Font(Font.FontFamily, (float)GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier) / fontScale, System.Drawing.FontStyle.Regular);
+            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0].ScrollMode = LightningChartLib.WinForms.Charting.XAxisScrollMode.None;
+            ((LightningChartLib.WinForms.Charting.Titles.TitleBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0].Title).Text = "";
+            ((LightningChartLib.WinForms.Charting.Titles.TitleBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0].Title).Visible = false;
+            ((LightningChartLib.WinForms.Charting.Axes.AxisBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0]).LabelsFont = new System.Drawing.Font(Font.FontFamily, (float)GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier) / fontScale, System.Drawing.FontStyle.Regular);
             // In date mode the method returns early, so AutoFormatLabels is set only for the
             // number axis in oscilloscope mode.
             if (string.Equals(ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("DateAxis", false).settingValue, bool.TrueString))
             {
-                ((LightningChartLib.WinForms.Charting.Axes.AxisBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0]).ValueType = LightningChartLib.WinForms.Charting.AxisValueType.DateTime;
+                ((LightningChartLib.WinForms.Charting.Axes.AxisBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0]).ValueType = LightningChartLib.WinForms.Charting.AxisValueType.DateTime;
                 return;
             }
-            ((LightningChartLib.WinForms.Charting.Axes.AxisBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0]).ValueType = LightningChartLib.WinForms.Charting.AxisValueType.Number;
+            ((LightningChartLib.WinForms.Charting.Axes.AxisBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0]).ValueType = LightningChartLib.WinForms.Charting.AxisValueType.Number;
             if (chartControlMode == ELVENOChart.ChartMode.OSCILLOSCOPEMODE)
             {
-                ((LightningChartLib.WinForms.Charting.Axes.AxisBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0]).AutoFormatLabels = true;
+                ((LightningChartLib.WinForms.Charting.Axes.AxisBase)((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0]).AutoFormatLabels = true;
             }
         }
 
         // Prepares the overview chart cursors.
         private void CreateCursors()
         {
-            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor>)FIrewG9u3lO.ViewXY.LineSeriesCursors).Clear();
-            // The overview cursors start hidden. OverviewCursorA follows v1mewsoBOe5 and
-            // WGmew4rbIdG follows secondaryCursor.
-            this.OverviewCursorA = new LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor(FIrewG9u3lO.ViewXY, ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0])
+            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor>)overviewChart.ViewXY.LineSeriesCursors).Clear();
+            // The overview cursors start hidden. OverviewCursorA follows primaryCursor and
+            // OverviewCursorB follows secondaryCursor.
+            this.OverviewCursorA = new LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor(overviewChart.ViewXY, ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0])
             {
                 Visible = false
             };
-            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor>)FIrewG9u3lO.ViewXY.LineSeriesCursors).Add(this.OverviewCursorA);
+            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor>)overviewChart.ViewXY.LineSeriesCursors).Add(this.OverviewCursorA);
             hwQeAVaicHR(true);
             ToggleFirstCursorMouseClick(true);
             this.OverviewCursorA.LineStyle.Color = GetSeriesColor(0);
@@ -555,15 +555,15 @@ namespace ZentaRio
             ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorA.TrackPoint).Color2 = GetBackgroundColor();
             // Snapping to points follows isLayoutSuspended on both overview cursors.
             this.OverviewCursorA.SnapToPoints = isLayoutSuspended;
-            this.WGmew4rbIdG = new LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor(FIrewG9u3lO.ViewXY, ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0])
+            this.OverviewCursorB = new LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor(overviewChart.ViewXY, ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0])
             {
                 Visible = false
             };
-            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor>)FIrewG9u3lO.ViewXY.LineSeriesCursors).Add(this.WGmew4rbIdG);
-            this.WGmew4rbIdG.LineStyle.Color = GetSeriesColor(1);
-            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.WGmew4rbIdG.TrackPoint).Color1 = GetBackgroundColor();
-            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.WGmew4rbIdG.TrackPoint).Color2 = GetBackgroundColor();
-            this.WGmew4rbIdG.SnapToPoints = isLayoutSuspended;
+            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor>)overviewChart.ViewXY.LineSeriesCursors).Add(this.OverviewCursorB);
+            this.OverviewCursorB.LineStyle.Color = GetSeriesColor(1);
+            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorB.TrackPoint).Color1 = GetBackgroundColor();
+            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorB.TrackPoint).Color2 = GetBackgroundColor();
+            this.OverviewCursorB.SnapToPoints = isLayoutSuspended;
         }
 
         // Adds the highlighted band that marks the visible range on the overview chart.
@@ -573,8 +573,8 @@ namespace ZentaRio
             band.Fill.Color = System.Drawing.Color.FromArgb(130, 0, 255, 0);
             band.Fill.GradientColor = System.Drawing.Color.FromArgb(130, 0, 255, 0);
             ((LightningChartLib.WinForms.Charting.UserInteractiveObjectInt)band).Tag = -10;
-            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.SeriesXY.Band>)FIrewG9u3lO.ViewXY.Bands).Clear();
-            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.SeriesXY.Band>)FIrewG9u3lO.ViewXY.Bands).Add(band);
+            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.SeriesXY.Band>)overviewChart.ViewXY.Bands).Clear();
+            ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.SeriesXY.Band>)overviewChart.ViewXY.Bands).Add(band);
             // The band handlers are hooked only after the band has been added, because they refer
             // to the first band in the list.
             ToggleFirstBandValuesChanged(true);

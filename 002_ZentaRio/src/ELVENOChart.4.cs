@@ -22,9 +22,9 @@ namespace ZentaRio
 
             // Existing markers are cleared so that repeated calls do not stack extra markers; the
             // marker indexes set below assume these two are the only entries.
-            if (FIrewG9u3lO.ViewXY.ChartEventMarkers.Count != 0)
+            if (overviewChart.ViewXY.ChartEventMarkers.Count != 0)
             {
-                FIrewG9u3lO.ViewXY.ChartEventMarkers.Clear();
+                overviewChart.ViewXY.ChartEventMarkers.Clear();
             }
 
             var EventMarker1 = new LightningChartLib.WinForms.Charting.EventMarkers.ChartEventMarker()
@@ -49,7 +49,7 @@ namespace ZentaRio
             EventMarker1.Label.Shadow.Style = TextShadowStyle.DropShadow;
             EventMarker1.Label.HorizontalAlign = AlignmentHorizontal.Right;
 
-            FIrewG9u3lO.ViewXY.ChartEventMarkers.Add(EventMarker1);
+            overviewChart.ViewXY.ChartEventMarkers.Add(EventMarker1);
 
             // FirstMarkerState and SecondMarkerIndex (0 and 1) match the order in which the
             // markers are added to ChartEventMarkers. Changing the add order without changing
@@ -88,7 +88,7 @@ namespace ZentaRio
             EventMarker2.Label.Shadow.Style = TextShadowStyle.DropShadow;
             EventMarker2.Label.HorizontalAlign = AlignmentHorizontal.Right;
 
-            FIrewG9u3lO.ViewXY.ChartEventMarkers.Add(EventMarker2);
+            overviewChart.ViewXY.ChartEventMarkers.Add(EventMarker2);
 
             SecondMarkerIndex = 1;
 
@@ -156,7 +156,7 @@ namespace ZentaRio
             double[] PositionX;
             // The click's X pixel on the overview chart is converted to an X value, and the main
             // chart is then centred there.
-            FIrewG9u3lO.ViewXY.XAxes[0].CoordsToValues(Points, out PositionX, false);
+            overviewChart.ViewXY.XAxes[0].CoordsToValues(Points, out PositionX, false);
 
             CenterViewAt(PositionX[0]);
 
@@ -280,7 +280,7 @@ namespace ZentaRio
             BeginOverviewUpdate();
 
             (mainChart.ViewXY.GraphBackground).GradientFill = GradientFill.Solid;
-            (FIrewG9u3lO.ViewXY.GraphBackground).GradientFill = GradientFill.Solid;
+            (overviewChart.ViewXY.GraphBackground).GradientFill = GradientFill.Solid;
 
             // The setting is compared as the exact string "True", with "True" as the default. Any
             // other value, including a different case, selects the dark theme.
@@ -294,16 +294,16 @@ namespace ZentaRio
                 mainChart.Background.GradientColor = Color.White;
 
 
-                FIrewG9u3lO.Background.GradientFill = GradientFill.Solid;
-                FIrewG9u3lO.Background.Color = Color.White;
-                FIrewG9u3lO.Background.GradientColor = Color.White;
+                overviewChart.Background.GradientFill = GradientFill.Solid;
+                overviewChart.Background.Color = Color.White;
+                overviewChart.Background.GradientColor = Color.White;
 
 
                 mainChart.ViewXY.GraphBackground.Color = Color.White;
                 mainChart.ViewXY.GraphBackground.GradientColor = Color.White;
 
-                FIrewG9u3lO.ViewXY.GraphBackground.Color = Color.White;
-                FIrewG9u3lO.ViewXY.GraphBackground.GradientColor = Color.White;
+                overviewChart.ViewXY.GraphBackground.Color = Color.White;
+                overviewChart.ViewXY.GraphBackground.GradientColor = Color.White;
 
                 XAxis.LabelsColor = Color.Black;
 
@@ -317,32 +317,32 @@ namespace ZentaRio
                 mainChart.Background.GradientColor = Color.Black;
 
 
-                FIrewG9u3lO.Background.GradientFill = GradientFill.Solid;
-                FIrewG9u3lO.Background.Color = Color.Black;
-                FIrewG9u3lO.Background.GradientColor = Color.Black;
+                overviewChart.Background.GradientFill = GradientFill.Solid;
+                overviewChart.Background.Color = Color.Black;
+                overviewChart.Background.GradientColor = Color.Black;
 
 
                 mainChart.ViewXY.GraphBackground.Color = Color.Black;
                 mainChart.ViewXY.GraphBackground.GradientColor = Color.Black;
 
-                FIrewG9u3lO.ViewXY.GraphBackground.Color = Color.Black;
-                FIrewG9u3lO.ViewXY.GraphBackground.GradientColor = Color.Black;
+                overviewChart.ViewXY.GraphBackground.Color = Color.Black;
+                overviewChart.ViewXY.GraphBackground.GradientColor = Color.Black;
 
                 XAxis.LabelsColor = Color.White;
             }
 
-            v1mewsoBOe5.LineStyle.Color = GetSeriesColor(0);
-            v1mewsoBOe5.TrackPoint.Color1 = GetBackgroundColor();
-            v1mewsoBOe5.TrackPoint.Color2 = GetBackgroundColor();
+            primaryCursor.LineStyle.Color = GetSeriesColor(0);
+            primaryCursor.TrackPoint.Color1 = GetBackgroundColor();
+            primaryCursor.TrackPoint.Color2 = GetBackgroundColor();
             secondaryCursor.LineStyle.Color = GetSeriesColor(1);
             secondaryCursor.TrackPoint.Color1 = GetBackgroundColor();
             secondaryCursor.TrackPoint.Color2 = GetBackgroundColor();
             OverviewCursorA.LineStyle.Color = GetSeriesColor(0);
             OverviewCursorA.TrackPoint.Color1 = GetBackgroundColor();
             OverviewCursorA.TrackPoint.Color2 = GetBackgroundColor();
-            WGmew4rbIdG.LineStyle.Color = GetSeriesColor(1);
-            WGmew4rbIdG.TrackPoint.Color1 = GetBackgroundColor();
-            WGmew4rbIdG.TrackPoint.Color2 = GetBackgroundColor();
+            OverviewCursorB.LineStyle.Color = GetSeriesColor(1);
+            OverviewCursorB.TrackPoint.Color1 = GetBackgroundColor();
+            OverviewCursorB.TrackPoint.Color2 = GetBackgroundColor();
 
             // Loops start at 2 because cursor indexes 0 and 1 on each chart are the primary and
             // secondary cursors, which were coloured by series colour above. Any extra cursors get
@@ -352,9 +352,9 @@ namespace ZentaRio
                 mainChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = GetBaseColor();
             }
 
-            for (int i = 2; i < FIrewG9u3lO.ViewXY.LineSeriesCursors.Count; i++)
+            for (int i = 2; i < overviewChart.ViewXY.LineSeriesCursors.Count; i++)
             {
-                FIrewG9u3lO.ViewXY.LineSeriesCursors[i].LineStyle.Color = GetBaseColor();
+                overviewChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = GetBaseColor();
             }
 
 
@@ -365,12 +365,12 @@ namespace ZentaRio
             ApplyXAxisGridColor(mainChart.ViewXY.XAxes[0]);
             SetXAxisGridVisibility(mainChart.ViewXY.XAxes[0]);
 
-            FIrewG9u3lO.ViewXY.XAxes[0].Title.Color = AxisTitleColor();
-            FIrewG9u3lO.ViewXY.XAxes[0].LabelsColor = AxisTitleColor();
-            FIrewG9u3lO.ViewXY.XAxes[0].Units.Color = AxisTitleColor();
+            overviewChart.ViewXY.XAxes[0].Title.Color = AxisTitleColor();
+            overviewChart.ViewXY.XAxes[0].LabelsColor = AxisTitleColor();
+            overviewChart.ViewXY.XAxes[0].Units.Color = AxisTitleColor();
 
-            ApplyXAxisGridColor(FIrewG9u3lO.ViewXY.XAxes[0]);
-            SetXAxisGridVisibility(FIrewG9u3lO.ViewXY.XAxes[0]);
+            ApplyXAxisGridColor(overviewChart.ViewXY.XAxes[0]);
+            SetXAxisGridVisibility(overviewChart.ViewXY.XAxes[0]);
 
             // The loop iterates over a copy of the dictionary keys, so SetLineColor can change
             // series data during iteration.

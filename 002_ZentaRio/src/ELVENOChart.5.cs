@@ -26,7 +26,7 @@ namespace ZentaRio
         {
             // Converts the part's start date into the overview X axis value scale, so the offset
             // is added in axis units and not in seconds since the part began.
-            double dStart = FIrewG9u3lO.ViewXY.XAxes[0].DateTimeToAxisValue(Parte_in.DataInizioParte);
+            double dStart = overviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(Parte_in.DataInizioParte);
             TimeOffset = TimeOffset + dStart;
         }
 
@@ -36,21 +36,21 @@ namespace ZentaRio
             this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
             mainChart.Visible = false;
-            FIrewG9u3lO.Visible = false;
+            overviewChart.Visible = false;
 
             BeginChartUpdate();
             BeginOverviewUpdate();
 
-            v1mewsoBOe5.Visible = false;
+            primaryCursor.Visible = false;
             OverviewCursorA.Visible = false;
             secondaryCursor.Visible = false;
-            WGmew4rbIdG.Visible = false;
+            OverviewCursorB.Visible = false;
 
             mainChart.ViewXY.XAxes[0].ValueType = AxisValueType.DateTime;
-            FIrewG9u3lO.ViewXY.XAxes[0].ValueType = AxisValueType.DateTime;
+            overviewChart.ViewXY.XAxes[0].ValueType = AxisValueType.DateTime;
 
             //' Timestamp is a Date, so first it must be translated in a Seconds Value
-            double shiftChartX = FIrewG9u3lO.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
+            double shiftChartX = overviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
             try
             {
                 // Shifts the data on the right side by the start date of the main part. A failure
@@ -77,16 +77,16 @@ namespace ZentaRio
             ResetFullView(LoadedFileCount == 2);
 
             // Reposition Cursors After Clean
-            v1mewsoBOe5.ValueAtXAxis += shiftChartX;
+            primaryCursor.ValueAtXAxis += shiftChartX;
             secondaryCursor.ValueAtXAxis += shiftChartX;
             // The overview cursors copy the main chart cursors after the shift, so both charts
             // show the same position. For example, a cursor at 12 s with a shift of 1000 ends up
             // at 1012 on both charts.
-            OverviewCursorA.ValueAtXAxis = v1mewsoBOe5.ValueAtXAxis;
-            WGmew4rbIdG.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
+            OverviewCursorA.ValueAtXAxis = primaryCursor.ValueAtXAxis;
+            OverviewCursorB.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
 
             // Finally, refresh the UI
-            v1mewsoBOe5.Visible = true;
+            primaryCursor.Visible = true;
             OverviewCursorA.Visible = true;
 
             // The second pair of cursors is shown again only when two cursors are in use.
@@ -94,7 +94,7 @@ namespace ZentaRio
             if (CursorsCount == 2)
             {
                 secondaryCursor.Visible = true;
-                WGmew4rbIdG.Visible = true;
+                OverviewCursorB.Visible = true;
             }
 
             UpdateCursorDisplay(-1);
@@ -103,7 +103,7 @@ namespace ZentaRio
             mainChart.Visible = true;
             EndOverviewUpdate();
 
-            FIrewG9u3lO.Visible = true;
+            overviewChart.Visible = true;
 
             this.Cursor = System.Windows.Forms.Cursors.Default;
             // Called a second time after the updates end and the charts become visible again. This
@@ -116,16 +116,16 @@ namespace ZentaRio
             this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
             mainChart.Visible = false;
-            FIrewG9u3lO.Visible = false;
+            overviewChart.Visible = false;
 
             BeginChartUpdate();
             BeginOverviewUpdate();
 
             //------------------------------------------------------------------
-            v1mewsoBOe5.Visible = false;
+            primaryCursor.Visible = false;
             OverviewCursorA.Visible = false;
             secondaryCursor.Visible = false;
-            WGmew4rbIdG.Visible = false;
+            OverviewCursorB.Visible = false;
 
             mainChart.ViewXY.XAxes[0].ValueType = AxisValueType.Number;
 
@@ -133,14 +133,14 @@ namespace ZentaRio
             // modes the label format is left as it was.
             if (chartControlMode == ELVENOChart.ChartMode.OSCILLOSCOPEMODE) {mainChart.ViewXY.XAxes[0].AutoFormatLabels = true; }
 
-            FIrewG9u3lO.ViewXY.XAxes[0].ValueType = AxisValueType.Number;
+            overviewChart.ViewXY.XAxes[0].ValueType = AxisValueType.Number;
 
-            if (chartControlMode == ELVENOChart.ChartMode.OSCILLOSCOPEMODE) {FIrewG9u3lO.ViewXY.XAxes[0].AutoFormatLabels = true; }
+            if (chartControlMode == ELVENOChart.ChartMode.OSCILLOSCOPEMODE) {overviewChart.ViewXY.XAxes[0].AutoFormatLabels = true; }
 
             // The shift is negative, the reverse of OffsetTimeFromSecondsToDateForAllParts.
             // Applying one conversion and then the other brings data and cursors back to where
             // they started, provided MainPart has not changed in between.
-            double shiftChartX = -FIrewG9u3lO.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
+            double shiftChartX = -overviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
             
             try
             {
@@ -158,19 +158,19 @@ namespace ZentaRio
             ResetFullView(LoadedFileCount == 2);
 
             // Reposition Cursors After Clean
-            v1mewsoBOe5.ValueAtXAxis += shiftChartX;
+            primaryCursor.ValueAtXAxis += shiftChartX;
             secondaryCursor.ValueAtXAxis += shiftChartX;
-            OverviewCursorA.ValueAtXAxis = v1mewsoBOe5.ValueAtXAxis;
-            WGmew4rbIdG.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
+            OverviewCursorA.ValueAtXAxis = primaryCursor.ValueAtXAxis;
+            OverviewCursorB.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
 
             // Finally, refresh the UI
-            v1mewsoBOe5.Visible = true;
+            primaryCursor.Visible = true;
             OverviewCursorA.Visible = true;
 
             if (CursorsCount == 2)
             {
                 secondaryCursor.Visible = true;
-                WGmew4rbIdG.Visible = true;
+                OverviewCursorB.Visible = true;
             }
 
             UpdateCursorDisplay(-1);
@@ -179,7 +179,7 @@ namespace ZentaRio
             mainChart.Visible = true;
             EndOverviewUpdate();
 
-            FIrewG9u3lO.Visible = true;
+            overviewChart.Visible = true;
 
             this.Cursor = System.Windows.Forms.Cursors.Default;
             ResetFullView(GetSideCount() == 2);
@@ -348,7 +348,7 @@ namespace ZentaRio
                 // The overview axis is created with index 0 and a final argument that differs from
                 // the main chart axis. If it fails, only the main chart objects exist, so only
                 // those are removed.
-                v_axisZoomY = CreateYAxis(FIrewG9u3lO, SensMin, SensMax, ChannelName, ChannelID, DispAAsseXCol, 0, false, false);
+                v_axisZoomY = CreateYAxis(overviewChart, SensMin, SensMax, ChannelName, ChannelID, DispAAsseXCol, 0, false, false);
             }
             catch
             {
@@ -377,8 +377,8 @@ namespace ZentaRio
 
                 // By this point both charts may hold the series and its axis, so both are torn
                 // down.
-                RemoveSeriesFromChart(FIrewG9u3lO, GUID);
-                FIrewG9u3lO.ViewXY.YAxes.Remove(v_axisZoomY);
+                RemoveSeriesFromChart(overviewChart, GUID);
+                overviewChart.ViewXY.YAxes.Remove(v_axisZoomY);
 
                 RemoveSeriesFromChart(mainChart, GUID);
                 mainChart.ViewXY.YAxes.Remove(v_axisChartY);
@@ -457,7 +457,7 @@ namespace ZentaRio
             // When false, both charts stay hidden until SuperPostSeriesChange makes them visible
             // again.
             this.mainChart.Visible = chartsRemainVisible;
-            this.FIrewG9u3lO.Visible = chartsRemainVisible;
+            this.overviewChart.Visible = chartsRemainVisible;
 
             ResetActiveSegment();
             BeginOverviewUpdate();
@@ -482,7 +482,7 @@ namespace ZentaRio
             UpdateCursorDisplay(-1);
             SetRangeChangedHandler(true);
 
-            FIrewG9u3lO.Visible = true; // zoom
+            overviewChart.Visible = true; // zoom
             mainChart.Visible = true; // chart
 
             EndOverviewUpdate();
@@ -552,9 +552,9 @@ namespace ZentaRio
                     }
                     RemoveSeriesFromChart(mainChart, kvp_key);
 
-                    valore = this.GetAssignYAxisIndex(FIrewG9u3lO, kvp_key);
-                    if (valore >= 0) FIrewG9u3lO.ViewXY.YAxes.RemoveAt(valore);
-                    RemoveSeriesFromChart(FIrewG9u3lO, kvp_key);
+                    valore = this.GetAssignYAxisIndex(overviewChart, kvp_key);
+                    if (valore >= 0) overviewChart.ViewXY.YAxes.RemoveAt(valore);
+                    RemoveSeriesFromChart(overviewChart, kvp_key);
 
                     int rowidx = GetDataGridRowIndexFromGUID(kvp_key);
                     if (rowidx > -1)
@@ -583,11 +583,11 @@ namespace ZentaRio
             do
             {
                 restart_cleaning = false;
-                for (int i = 0; i <= FIrewG9u3lO.ViewXY.Bands.Count - 1; i++)
+                for (int i = 0; i <= overviewChart.ViewXY.Bands.Count - 1; i++)
                 {
-                    if ((CommonEnums.SIDE)FIrewG9u3lO.ViewXY.Bands[i].Tag == side)
+                    if ((CommonEnums.SIDE)overviewChart.ViewXY.Bands[i].Tag == side)
                     {
-                        FIrewG9u3lO.ViewXY.Bands.RemoveAt(i);
+                        overviewChart.ViewXY.Bands.RemoveAt(i);
                         restart_cleaning = true;
                         break;
                     }
@@ -612,11 +612,11 @@ namespace ZentaRio
                 }
             }
             // cleaning of Zoom
-            for (int i = FIrewG9u3lO.ViewXY.LineSeriesCursors.Count - 1; i >= 0 + 2; i += (-1))
+            for (int i = overviewChart.ViewXY.LineSeriesCursors.Count - 1; i >= 0 + 2; i += (-1))
             {
-                if ((CommonEnums.SIDE)FIrewG9u3lO.ViewXY.LineSeriesCursors[i].Tag == side)
+                if ((CommonEnums.SIDE)overviewChart.ViewXY.LineSeriesCursors[i].Tag == side)
                 {
-                    FIrewG9u3lO.ViewXY.LineSeriesCursors.RemoveAt(i);
+                    overviewChart.ViewXY.LineSeriesCursors.RemoveAt(i);
                 }
             }
             for (int i = mainChart.ViewXY.Annotations.Count - 1; i >= 0 + 1; i += (-1))
@@ -628,7 +628,7 @@ namespace ZentaRio
             }
             
             mainChart.FullRepaint();
-            FIrewG9u3lO.FullRepaint();
+            overviewChart.FullRepaint();
         }
         #endregion
 
@@ -639,7 +639,7 @@ namespace ZentaRio
         private void OnBandValuesChanged(object sender, ValuesChangedEventArgs e)
         {
             var chart = mainChart;
-            var zoom = FIrewG9u3lO;
+            var zoom = overviewChart;
             double dBegin = e.NewBeginValue;
             double dEnd = e.NewEndValue;
             if (chart != null)
@@ -673,7 +673,7 @@ namespace ZentaRio
             // Rendering is cancelled for this event. The band is moved while the range handler is
             // detached, so the band and the axis do not keep triggering each other.
             e.CancelRendering = true;
-            if (FIrewG9u3lO != null)
+            if (overviewChart != null)
             {
                 this.SetRangeChangedHandler(false);
                 SetBandRange(e.NewMin, e.NewMax);
@@ -687,13 +687,13 @@ namespace ZentaRio
         /// </summary>
         private void SetBandRange(double dAxisMin, double dAxisMax)
         {
-            var zoom = FIrewG9u3lO;
+            var zoom = overviewChart;
             if (zoom != null && zoom.ViewXY.Bands.Count > 0)
             {
                 // The band handler is detached while the band is moved, so OnBandValuesChanged
                 // does not set the main axis again. This code expects at least two event markers
                 // whenever a band exists.
-                FIrewG9u3lO.ViewXY.Bands[0].ValuesChanged -= OnBandValuesChanged;
+                overviewChart.ViewXY.Bands[0].ValuesChanged -= OnBandValuesChanged;
                 zoom.BeginUpdate();
                 zoom.ViewXY.Bands[0].ValueBegin = dAxisMin;
                 zoom.ViewXY.Bands[0].ValueEnd = dAxisMax;
@@ -702,23 +702,23 @@ namespace ZentaRio
                 zoom.ViewXY.ChartEventMarkers[1].XValue = dAxisMax;
                 zoom.ViewXY.ChartEventMarkers[1].Label.Text = dAxisMax.ToString("0");
                 zoom.EndUpdate();
-                FIrewG9u3lO.ViewXY.Bands[0].ValuesChanged += OnBandValuesChanged;
+                overviewChart.ViewXY.Bands[0].ValuesChanged += OnBandValuesChanged;
             }
         }
 
         private void OnEventMarkerPositionChanged(Object sender, PositionChangedChartEventMarkerEventArgs e)
         {
-            var zoom = FIrewG9u3lO;
+            var zoom = overviewChart;
             // only on two-chart mode, otherwise if 0 band may not exist
             if (zoom != null && zoom.ViewXY.Bands.Count > 0)
             {
                 zoom.BeginUpdate();
 
-                if (sender == FIrewG9u3lO.ViewXY.ChartEventMarkers[0])
+                if (sender == overviewChart.ViewXY.ChartEventMarkers[0])
                 {
                     zoom.ViewXY.Bands[0].ValueBegin = ((ChartEventMarker)sender).XValue;
                 }
-                else if (sender == FIrewG9u3lO.ViewXY.ChartEventMarkers[1])
+                else if (sender == overviewChart.ViewXY.ChartEventMarkers[1])
                 {
                     zoom.ViewXY.Bands[0].ValueEnd = ((ChartEventMarker)sender).XValue;
                 }

@@ -487,7 +487,7 @@ namespace ZentaRio
 
             // The second chart gets the same range using the main chart's axis index, which
             // assumes both charts share one axis order.
-            FIrewG9u3lO.ViewXY.YAxes[nIndex].SetRange(SeriesData.GetMinimum(GUIDs), SeriesData.GetMaximum(GUIDs));
+            overviewChart.ViewXY.YAxes[nIndex].SetRange(SeriesData.GetMinimum(GUIDs), SeriesData.GetMaximum(GUIDs));
 
             int nRow = GetDataGridRowIndexFromGUID(GUIDs);
 
@@ -652,7 +652,7 @@ namespace ZentaRio
                     {
                         ResetActiveSegment();
                         SetSeriesVisible(mainChart, GUIDs, SeriesData.GetSeriesVisible(GUIDs));
-                        SetSeriesVisible(FIrewG9u3lO, GUIDs, SeriesData.GetSeriesVisible(GUIDs));
+                        SetSeriesVisible(overviewChart, GUIDs, SeriesData.GetSeriesVisible(GUIDs));
                     }
 
                     int nIndexYAxis = GetAssignYAxisIndex(mainChart, GUIDs);

@@ -85,8 +85,8 @@ namespace ZentaRio
 					InvalidateSeries(mainChart, GUIDx);
                     // The overview chart uses the axis index found in the main chart, so both
                     // charts must keep Y axes in the same order.
-                    FIrewG9u3lO.ViewXY.YAxes[ChartIndex].Minimum = MinimumL;
-					InvalidateSeries(FIrewG9u3lO, GUIDx);
+                    overviewChart.ViewXY.YAxes[ChartIndex].Minimum = MinimumL;
+					InvalidateSeries(overviewChart, GUIDx);
 					UpdateMinMaxCellColors(RowIndex, GUIDx);
 					SeriesDataGrid_SelectionChanged_ForQuickGrid_Code();
 					return;
@@ -103,8 +103,8 @@ namespace ZentaRio
 					int ChartIndex = GetAssignYAxisIndex(mainChart, GUIDx);
 					mainChart.ViewXY.YAxes[ChartIndex].Maximum = MaximumL;
 					InvalidateSeries(mainChart, GUIDx);
-                    FIrewG9u3lO.ViewXY.YAxes[ChartIndex].Maximum = MaximumL;
-					InvalidateSeries(FIrewG9u3lO, GUIDx);
+                    overviewChart.ViewXY.YAxes[ChartIndex].Maximum = MaximumL;
+					InvalidateSeries(overviewChart, GUIDx);
 					UpdateMinMaxCellColors(RowIndex, GUIDx);
 					SeriesDataGrid_SelectionChanged_ForQuickGrid_Code();
 					return;
@@ -660,10 +660,10 @@ namespace ZentaRio
 		{
 			// The same flag is applied to all four cursors so they snap consistently.
 			isLayoutSuspended = value;
-			v1mewsoBOe5.SnapToPoints = isLayoutSuspended;
+			primaryCursor.SnapToPoints = isLayoutSuspended;
 			secondaryCursor.SnapToPoints = isLayoutSuspended;
 			OverviewCursorA.SnapToPoints = isLayoutSuspended;
-			WGmew4rbIdG.SnapToPoints = isLayoutSuspended;
+			OverviewCursorB.SnapToPoints = isLayoutSuspended;
 		}
 
         #endregion
@@ -766,10 +766,10 @@ namespace ZentaRio
 
 		private void ConfigureOverviewMargins()
 		{
-            FIrewG9u3lO.ViewXY.AxisLayout.AutoAdjustMargins = false;
-			Padding FIChartInnerMargin = FIrewG9u3lO.ViewXY.Margins;
+            overviewChart.ViewXY.AxisLayout.AutoAdjustMargins = false;
+			Padding FIChartInnerMargin = overviewChart.ViewXY.Margins;
 			FIChartInnerMargin.Left = 30;
-			FIrewG9u3lO.ViewXY.Margins = FIChartInnerMargin;
+			overviewChart.ViewXY.Margins = FIChartInnerMargin;
 		}
 		#endregion
 	}

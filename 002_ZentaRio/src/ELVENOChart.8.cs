@@ -855,8 +855,8 @@ namespace ZentaRio
                             int yIndex = GetAssignYAxisIndex(mainChart, seriesGUID);
                             mainChart.ViewXY.YAxes[yIndex].Minimum = minValue;
                             InvalidateSeries(mainChart, seriesGUID);
-                            FIrewG9u3lO.ViewXY.YAxes[yIndex].Minimum = minValue;
-                            InvalidateSeries(FIrewG9u3lO, seriesGUID);
+                            overviewChart.ViewXY.YAxes[yIndex].Minimum = minValue;
+                            InvalidateSeries(overviewChart, seriesGUID);
 
                             UpdateMinMaxCellColors(actRowIndex, seriesGUID);
                         }
@@ -872,8 +872,8 @@ namespace ZentaRio
                             int yIndex = GetAssignYAxisIndex(mainChart, seriesGUID);
                             mainChart.ViewXY.YAxes[yIndex].Maximum = maxValue;
                             InvalidateSeries(mainChart, seriesGUID);
-                            FIrewG9u3lO.ViewXY.YAxes[yIndex].Maximum = maxValue;
-                            InvalidateSeries(FIrewG9u3lO, seriesGUID);
+                            overviewChart.ViewXY.YAxes[yIndex].Maximum = maxValue;
+                            InvalidateSeries(overviewChart, seriesGUID);
 
                             UpdateMinMaxCellColors(actRowIndex, seriesGUID);
                         }
@@ -914,7 +914,7 @@ namespace ZentaRio
             // Aggiunta file gruppo
             for (int fileIndex = 1; fileIndex < FileSelectorComboBox.Items.Count; fileIndex++)
             {
-                string groupFilePathName = ((ChartLayout.DataSnapshot)(GmSeoriol0M[fileIndex])).TableName;
+                string groupFilePathName = ((ChartLayout.DataSnapshot)(snapshots[fileIndex])).TableName;
                 if (System.IO.File.Exists(groupFilePathName))
                 {
                     int toCheck = fileIndex;

@@ -47,9 +47,9 @@ namespace ZentaRio
 					fileName += "X";
 
 					// 更新布局对象信息
-					ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)GmSeoriol0M[layoutIndex];
+					ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)snapshots[layoutIndex];
 					snapshot.TableName = fileName;
-					GmSeoriol0M[layoutIndex] = snapshot;
+					snapshots[layoutIndex] = snapshot;
 					
 					// 重新写入布局列表文件
 					SaveLayoutList();
@@ -226,10 +226,10 @@ namespace ZentaRio
 							fileLayout.WriteXml(fileName, XmlWriteMode.WriteSchema);
 
 							// 更新布局对象的对象信息
-							ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)GmSeoriol0M[layoutIndex];
+							ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)snapshots[layoutIndex];
 							snapshot.DataCopy = fileLayout;
 							snapshot.TableName = fileName;
-							GmSeoriol0M[layoutIndex] = snapshot;
+							snapshots[layoutIndex] = snapshot;
 						} 
 						catch
 						{ }
@@ -250,10 +250,10 @@ namespace ZentaRio
 						layoutData.WriteXml(fileName, XmlWriteMode.WriteSchema);
 
 						// 更新布局对象的对象信息
-						ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)GmSeoriol0M[layoutIndex];
+						ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)snapshots[layoutIndex];
 						snapshot.DataCopy = layoutData;
 						snapshot.TableName = fileName;
-						GmSeoriol0M[layoutIndex] = snapshot;
+						snapshots[layoutIndex] = snapshot;
 					} 
 					catch
 					{ }
@@ -399,7 +399,7 @@ namespace ZentaRio
 							layoutIndex = FileSelectorComboBox.Items.Add(Path.GetFileNameWithoutExtension(fileName.ToUpper()));
 
 							// 为选择框中每项指定布局信息
-							GmSeoriol0M.Add(snapshot);
+							snapshots.Add(snapshot);
 						}
 						// 若为修改现有的图表布局
 						else 
@@ -417,7 +417,7 @@ namespace ZentaRio
 								FileSelectorComboBox.Items[0] = ElneTix.LanguageAndUIStaticClass.Tr("DefaultChannelList");
 							}
 							// 图表布局集合中的布局信息更新
-							GmSeoriol0M[layoutIndex] = snapshot;
+							snapshots[layoutIndex] = snapshot;
 						}
 					}
 					else 
@@ -483,9 +483,9 @@ namespace ZentaRio
 			{
 				// The search starts at 1 because slot 0 is the default layout. Paths are compared
 				// without regard to case.
-				for (int i = 1; i < GmSeoriol0M.Count; i++)
+				for (int i = 1; i < snapshots.Count; i++)
 				{
-					if (fileName.ToUpper() == ((ChartLayout.DataSnapshot)GmSeoriol0M[i]).TableName.ToUpper())
+					if (fileName.ToUpper() == ((ChartLayout.DataSnapshot)snapshots[i]).TableName.ToUpper())
 					{
 						// An unconfirmed load of an already listed file shows a message and stops
 						// without reloading it.
@@ -526,7 +526,7 @@ namespace ZentaRio
 				if (isDefaultLayout)
 				{
 					CaptureLayout(layoutIndex, fileName);
-					ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)GmSeoriol0M[layoutIndex];
+					ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)snapshots[layoutIndex];
 					snapshot.DataCopy.Tables["Channel"].Rows.Clear();
 					snapshot.DataCopy.WriteXml(fileName, XmlWriteMode.WriteSchema);
 					
@@ -551,11 +551,11 @@ namespace ZentaRio
 			// 所选布局文件路径
 			string layoutPath = "";
 
-			if (GmSeoriol0M[layoutIndex] != null)
+			if (snapshots[layoutIndex] != null)
 			{
 				try
 				{
-					layoutPath = ((ChartLayout.DataSnapshot)GmSeoriol0M[layoutIndex]).TableName;
+					layoutPath = ((ChartLayout.DataSnapshot)snapshots[layoutIndex]).TableName;
 				}
 				catch
 				{
@@ -578,7 +578,7 @@ namespace ZentaRio
 				string previousPath;
 				try
 				{
-					previousPath = ((ChartLayout.DataSnapshot)GmSeoriol0M[KDeewR4VoA9]).TableName;
+					previousPath = ((ChartLayout.DataSnapshot)snapshots[KDeewR4VoA9]).TableName;
 				}
 				catch
 				{
@@ -599,7 +599,7 @@ namespace ZentaRio
 				try 
 				{
 					// 当前布局的对象标签
-					DataSet Dsx = ((ChartLayout.DataSnapshot)GmSeoriol0M[KDeewR4VoA9]).DataCopy;
+					DataSet Dsx = ((ChartLayout.DataSnapshot)snapshots[KDeewR4VoA9]).DataCopy;
 
 					// 关闭光标事件处理
 					SetCursorPositionHandler(false);
@@ -715,7 +715,7 @@ namespace ZentaRio
 					string layoutPath;
 					try
 					{
-						layoutPath = ((ChartLayout.DataSnapshot)GmSeoriol0M[i]).TableName;
+						layoutPath = ((ChartLayout.DataSnapshot)snapshots[i]).TableName;
 					}
 					catch
 					{
@@ -759,22 +759,22 @@ namespace ZentaRio
 			ChartLayout.DataSnapshot snapshot;
 
 			// 根据当前空间中的信息,修改布局对象信息
-			if (GmSeoriol0M[layoutIndex] == null)
+			if (snapshots[layoutIndex] == null)
 			{
 				snapshot = new ChartLayout.DataSnapshot(layoutData, fileName);
 			}
 			// 之前未保存布局文件,保存布局文件路径并更新布局文件信息
-			else if (((ChartLayout.DataSnapshot)GmSeoriol0M[layoutIndex]).TableName == "")
+			else if (((ChartLayout.DataSnapshot)snapshots[layoutIndex]).TableName == "")
 			{
 				snapshot = new ChartLayout.DataSnapshot(layoutData, fileName);
 			}
 			// 否则仅更新布局文件信息
 			else 
 			{
-				snapshot = (ChartLayout.DataSnapshot)GmSeoriol0M[layoutIndex];
+				snapshot = (ChartLayout.DataSnapshot)snapshots[layoutIndex];
 				snapshot.DataCopy = layoutData;
 			}
-			GmSeoriol0M[layoutIndex] = snapshot;
+			snapshots[layoutIndex] = snapshot;
 		}
 		
 		#region -------------------------公共函数-------------------------
@@ -792,7 +792,7 @@ namespace ZentaRio
 				// The last item is removed first. After that removal the item count equals the
 				// index of the matching snapshot, which keeps both lists aligned.
 				FileSelectorComboBox.Items.RemoveAt(FileSelectorComboBox.Items.Count - 1);
-				GmSeoriol0M.RemoveAt(FileSelectorComboBox.Items.Count);
+				snapshots.RemoveAt(FileSelectorComboBox.Items.Count);
 			}
 			
 			LoadStartupLayouts(hideGridDuringUpdate);
@@ -855,7 +855,7 @@ namespace ZentaRio
 			else 
 			{
 				CaptureLayout(layoutIndex, e1newiBVeqW);
-				((ChartLayout.DataSnapshot)GmSeoriol0M[layoutIndex]).DataCopy.Tables["Channel"].Rows.Clear();
+				((ChartLayout.DataSnapshot)snapshots[layoutIndex]).DataCopy.Tables["Channel"].Rows.Clear();
 			}
 
 			// 选择框选择之前的项目
@@ -885,7 +885,7 @@ namespace ZentaRio
 			// alone.
 			double xMax = DataMaximums[0];
 			((AxisBase)((List<AxisX>)mainChart.ViewXY.XAxes)[0]).SetRange(xMin, xMax);
-			((AxisBase)((List<AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0]).SetRange(xMin, xMax);
+			((AxisBase)((List<AxisX>)overviewChart.ViewXY.XAxes)[0]).SetRange(xMin, xMax);
 			SetBandRange(xMin, xMax);
 			
 			// 初始化缩略图框
@@ -897,7 +897,7 @@ namespace ZentaRio
 			
 			// 刷新图表
 			((System.Windows.Forms.Control)mainChart).Invalidate();
-			((System.Windows.Forms.Control)FIrewG9u3lO).Invalidate();
+			((System.Windows.Forms.Control)overviewChart).Invalidate();
 		}
 		
 		/// <summary>
@@ -906,13 +906,13 @@ namespace ZentaRio
 		public void OffsetBetween2XValue()
 		{
 			// 计算纵标线偏移量
-			double offset = v1mewsoBOe5.ValueAtXAxis - secondaryCursor.ValueAtXAxis;
+			double offset = primaryCursor.ValueAtXAxis - secondaryCursor.ValueAtXAxis;
 
 			// 更新偏移量
 			ApplyOffset(offset);
 			// The offset brings the comparison cursor onto the primary cursor. For example,
 			// primary at 12.0 and secondary at 9.5 gives +2.5, and both cursors then sit at 12.0.
-			secondaryCursor.ValueAtXAxis = v1mewsoBOe5.ValueAtXAxis;
+			secondaryCursor.ValueAtXAxis = primaryCursor.ValueAtXAxis;
 		}
 		
 		/// <summary>
@@ -1020,8 +1020,8 @@ namespace ZentaRio
 				{
 					mainChart.ViewXY.Bands[i].ValueBegin += offset;
 					mainChart.ViewXY.Bands[i].ValueEnd += offset;
-					FIrewG9u3lO.ViewXY.Bands[i].ValueBegin += offset;
-					FIrewG9u3lO.ViewXY.Bands[i].ValueEnd += offset;
+					overviewChart.ViewXY.Bands[i].ValueBegin += offset;
+					overviewChart.ViewXY.Bands[i].ValueEnd += offset;
 				}
 			}
 			
@@ -1031,7 +1031,7 @@ namespace ZentaRio
 				if ((CommonEnums.SIDE) mainChart.ViewXY.LineSeriesCursors[i].Tag == side)
 				{
 					mainChart.ViewXY.LineSeriesCursors[i].ValueAtXAxis += offset;
-					FIrewG9u3lO.ViewXY.LineSeriesCursors[i].ValueAtXAxis += offset;
+					overviewChart.ViewXY.LineSeriesCursors[i].ValueAtXAxis += offset;
 				}
 			}
 			
@@ -1072,7 +1072,7 @@ namespace ZentaRio
 			
 			// 设置主图表和副图表的缩放值
 			((AxisBase)((List<AxisX>)mainChart.ViewXY.XAxes)[0]).SetRange(xMin, xMax);
-			((AxisBase)((List<AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0]).SetRange(xMin, xMax);
+			((AxisBase)((List<AxisX>)overviewChart.ViewXY.XAxes)[0]).SetRange(xMin, xMax);
 			SetBandRange(xMin, xMax);
 			ZoomHandler.Reset(xMin, xMax);
 			
@@ -1153,7 +1153,7 @@ namespace ZentaRio
 		public void PerformProgrammaticZoomChartXRange(double xmin, double xmax)
 		{
 			BeginOverviewUpdate();
-			((AxisBase)((List<AxisX>)FIrewG9u3lO.ViewXY.XAxes)[0]).SetRange(xmin, xmax);
+			((AxisBase)((List<AxisX>)overviewChart.ViewXY.XAxes)[0]).SetRange(xmin, xmax);
 			EndOverviewUpdate();
 		}
 

@@ -148,7 +148,7 @@ namespace ZentaRio
                 }
             }
 
-            var valueA = LineSeriesCursor1AChartA.ValueAtXAxis;
+            var valueA = primaryCursor.ValueAtXAxis;
             double valueB = valueA;
 
             // Secondo Cursore dinamico passato
@@ -187,10 +187,10 @@ namespace ZentaRio
                 if (LightningChartLib.WinForms.Charting.AxisValueType.Time == mainChart.ViewXY.XAxes[0].ValueType)
                 {
                     relative = false;
-                    uno = StringModule.NUM_to_STRINGA_decimali_significativi(LineSeriesCursor1AChartA.ValueAtXAxis, TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");
+                    uno = StringModule.NUM_to_STRINGA_decimali_significativi(primaryCursor.ValueAtXAxis, TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");
                     if (Duration[0] > 0.0)
                     {
-                        string dummy2 = ProjectLibrary.StringTimeFromSeconds(LineSeriesCursor1AChartA.ValueAtXAxis, ref relative);
+                        string dummy2 = ProjectLibrary.StringTimeFromSeconds(primaryCursor.ValueAtXAxis, ref relative);
                         if (relative)
                             uno += " (" + dummy2 + ")";
                     }
@@ -199,7 +199,7 @@ namespace ZentaRio
                 }
                 else
                 {
-                    TimeSpan t = TimeSpan.FromSeconds(LineSeriesCursor1AChartA.ValueAtXAxis);
+                    TimeSpan t = TimeSpan.FromSeconds(primaryCursor.ValueAtXAxis);
                     double CoordDimensionalLength = OverviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
 
                     double deltaTime = t.TotalSeconds - CoordDimensionalLength;
@@ -238,10 +238,10 @@ namespace ZentaRio
                         SecondCursorLabel.Text = dString;
                     }
                     string uno3;
-                    uno3 = StringModule.NUM_to_STRINGA_decimali_significativi((secondaryCursor.ValueAtXAxis - LineSeriesCursor1AChartA.ValueAtXAxis), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");//Cursore 2 - 1
+                    uno3 = StringModule.NUM_to_STRINGA_decimali_significativi((secondaryCursor.ValueAtXAxis - primaryCursor.ValueAtXAxis), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");//Cursore 2 - 1
                     if (Duration[0] > 0.0)
                     {
-                        string dummy2 = ProjectLibrary.StringTimeFromSeconds((secondaryCursor.ValueAtXAxis - LineSeriesCursor1AChartA.ValueAtXAxis), ref relative2);
+                        string dummy2 = ProjectLibrary.StringTimeFromSeconds((secondaryCursor.ValueAtXAxis - primaryCursor.ValueAtXAxis), ref relative2);
                         if (relative2)
                             uno3 += " (" + dummy2 + ")";
                     }
@@ -303,10 +303,10 @@ namespace ZentaRio
 
                     if (type != 1)
                     {
-                        bool solved = TrySolveYValue(GUID, LineSeriesCursor1AChartA.ValueAtXAxis, out xValue);
+                        bool solved = TrySolveYValue(GUID, primaryCursor.ValueAtXAxis, out xValue);
 
 
-                        SolveNearestDataPoint(GUID, LineSeriesCursor1AChartA.ValueAtXAxis, xValue, out yValue, out xValueFloor, out xIndex);
+                        SolveNearestDataPoint(GUID, primaryCursor.ValueAtXAxis, xValue, out yValue, out xValueFloor, out xIndex);
                         SeriesData.SetCurrentValues1XIndex(GUID, xIndex);
 
                         if (solved && (xIndex >= 0))
@@ -628,19 +628,19 @@ namespace ZentaRio
             ToggleSecondCursorPositionChanged(false);
             ToggleSecondCursorMouseClick(false);
 
-            if (((OverviewCursorA != null) && (LineSeriesCursor1AChartA != null)))
+            if (((OverviewCursorA != null) && (primaryCursor != null)))
             {
-                if ((OverviewCursorA.ValueAtXAxis != LineSeriesCursor1AChartA.ValueAtXAxis))
+                if ((OverviewCursorA.ValueAtXAxis != primaryCursor.ValueAtXAxis))
                 {
-                    OverviewCursorA.ValueAtXAxis = LineSeriesCursor1AChartA.ValueAtXAxis;
+                    OverviewCursorA.ValueAtXAxis = primaryCursor.ValueAtXAxis;
                 }
             }
 
-            if (((LineSeriesCursor2BChartA != null) && (secondaryCursor != null)))
+            if (((secondaryCursor != null) && (secondaryCursor != null)))
             {
-                if ((LineSeriesCursor2BChartA.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
+                if ((secondaryCursor.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
                 {
-                    LineSeriesCursor2BChartA.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
+                    secondaryCursor.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
                 }
             }
 
@@ -693,11 +693,11 @@ namespace ZentaRio
                 if ((type == 0 || type == -1))
                 {
                     // Aggiorna Cursore in caso di moviementi del grafico : master A
-                    if (((OverviewCursorA != null) && (LineSeriesCursor1AChartA != null)))
+                    if (((OverviewCursorA != null) && (primaryCursor != null)))
                     {
-                        if ((OverviewCursorA.ValueAtXAxis != LineSeriesCursor1AChartA.ValueAtXAxis))
+                        if ((OverviewCursorA.ValueAtXAxis != primaryCursor.ValueAtXAxis))
                         {
-                            LineSeriesCursor1AChartA.ValueAtXAxis = OverviewCursorA.ValueAtXAxis;
+                            primaryCursor.ValueAtXAxis = OverviewCursorA.ValueAtXAxis;
                         }
                     }
                 }
@@ -705,11 +705,11 @@ namespace ZentaRio
                 // Aggiorna Cursore in caso di moviementi del grafico : master A
                 if ((type == 1 || type == -1))
                 {
-                    if (((LineSeriesCursor2BChartA != null) && (secondaryCursor != null)))
+                    if (((secondaryCursor != null) && (secondaryCursor != null)))
                     {
-                        if ((LineSeriesCursor2BChartA.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
+                        if ((secondaryCursor.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
                         {
-                            secondaryCursor.ValueAtXAxis = LineSeriesCursor2BChartA.ValueAtXAxis;
+                            secondaryCursor.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
                         }
                     }
                 }

@@ -664,7 +664,7 @@ namespace ZentaRio
         /// split orientation from settings, and ends by starting the background worker, so the
         /// control is live once construction returns.
         /// </summary>
-        public ELVENOChart(int currentoProcessPID_in, ChartMode ChartMode_in, Form ParentForm_in, IRemotableChartValueGetSetInterface MyGPServer_AC_in, BRISATIXSharedChartingTooolChannelValueClass BRISATIXSharedDataClassObj_in, ProgressBar myProgressBar_in)
+        public ELVENOChart(int currentoProcessPID_in, ChartMode ChartMode_in, Form ParentForm_in, IRemotableChartValueGetSetInterface MyGPServer_AC_in, ECTSharedChartingTooolChannelValueClass ECTSharedDataClassObj_in, ProgressBar myProgressBar_in)
         {
             // Field defaults are set again here so they hold before InitializeComponent runs
             // designer code that may read them.
@@ -720,7 +720,7 @@ namespace ZentaRio
             OwnerForm = ParentForm_in;
             ProjectLibrary.currentProcessPID = currentoProcessPID_in;
             ProjectLibrary.MyRemotableInterfaceAC = MyGPServer_AC_in;
-            ProjectLibrary.BRISATIXSharedDataClassObj = BRISATIXSharedDataClassObj_in;
+            ProjectLibrary.ECTSharedDataClassObj = ECTSharedDataClassObj_in;
             loadProgressBar = myProgressBar_in;
             // DoubleBuffered is protected on DataGridView, so it is set through reflection to cut
             // flicker when the grid repaints often.
@@ -855,7 +855,7 @@ namespace ZentaRio
         /// </summary>
         private void RunBackgroundUpdate()
         {
-            MyThreadClass myThreadClass = new MyThreadClass(this, ProjectLibrary.MyRemotableInterfaceAC, ProjectLibrary.BRISATIXSharedDataClassObj);
+            MyThreadClass myThreadClass = new MyThreadClass(this, ProjectLibrary.MyRemotableInterfaceAC, ProjectLibrary.ECTSharedDataClassObj);
             myThreadClass.Run();
         }
 
