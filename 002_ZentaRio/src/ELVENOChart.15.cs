@@ -541,7 +541,7 @@ namespace ZentaRio
             // The ExpandedChanged handler is removed before Expanded is restored below, so
             // restoring the saved state does not fire it; it is added back afterwards.
             if (SplitterHandlersAttached)
-                XStemEXwWk4.ExpandedChanged -= new DevComponents.DotNetBar.ExpandChangeEventHandler(y6Yeon7dfhN);
+                commonPropertiesSplitter.ExpandedChanged -= new DevComponents.DotNetBar.ExpandChangeEventHandler(expandableSplitterUpperLower_ExpandedChanged);
             int i;
             // If the stored value does not parse, i is 0 and the branch for orientation 0 runs.
             Int32.TryParse(
@@ -577,8 +577,8 @@ settingValue, out i);
             nPHeTksed5P(ChannelGridAndChartSplitAutoPosition);
             string r = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonPropertiesSplitterIsExpanded", bool.FalseString).settingValue;
             // Any stored value other than the exact TrueString text leaves the splitter collapsed.
-            XStemEXwWk4.Expanded = (r == bool.TrueString);
-            XStemEXwWk4.ExpandedChanged += new DevComponents.DotNetBar.ExpandChangeEventHandler(y6Yeon7dfhN);
+            commonPropertiesSplitter.Expanded = (r == bool.TrueString);
+            commonPropertiesSplitter.ExpandedChanged += new DevComponents.DotNetBar.ExpandChangeEventHandler(expandableSplitterUpperLower_ExpandedChanged);
             SplitterHandlersAttached = true;
         }
 

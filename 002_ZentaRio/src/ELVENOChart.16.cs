@@ -110,19 +110,19 @@ namespace ZentaRio
         {
             // The minimum split position scales with the screen-based font size: 22 units when
             // docked at the bottom and 23 otherwise. A smaller position is raised to that minimum.
-            if (XStemEXwWk4.Expanded)
+            if (commonPropertiesSplitter.Expanded)
             {
-                if (XStemEXwWk4.Dock == DockStyle.Bottom)
+                if (commonPropertiesSplitter.Dock == DockStyle.Bottom)
                 {
-                    if (XStemEXwWk4.SplitPosition < (int)(22 * FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier))) XStemEXwWk4.SplitPosition = (int)(22 * FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
+                    if (commonPropertiesSplitter.SplitPosition < (int)(22 * FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier))) commonPropertiesSplitter.SplitPosition = (int)(22 * FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
                 }
                 else
                 {
-                    if (XStemEXwWk4.SplitPosition < (int)(23 * FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier))) XStemEXwWk4.SplitPosition = (int)(23 * FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
+                    if (commonPropertiesSplitter.SplitPosition < (int)(23 * FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier))) commonPropertiesSplitter.SplitPosition = (int)(23 * FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
                 }
             }
             // The expanded state is saved on every change, including collapse.
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CommonPropertiesSplitterIsExpanded", new LandaVik.AppLevelECTSetting(XStemEXwWk4.Expanded));
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CommonPropertiesSplitterIsExpanded", new LandaVik.AppLevelECTSetting(commonPropertiesSplitter.Expanded));
         }
 
         private HashSet<int> GetSelectedVisibleRowIndices()

@@ -337,7 +337,7 @@ namespace ZentaRio
 
         private TableLayoutPanel mainLayoutPanel;
 
-        internal ToolStrip mainToolStrip;
+        internal ToolStrip layoutToolStrip;
 
         internal ToolStripButton OpenButton;
 
@@ -359,7 +359,7 @@ namespace ZentaRio
 
         internal ToolStripButton ToggleDetailsButton;
 
-        internal ToolStripButton SettingsButton;
+        internal ToolStripButton deviceInfoButton;
 
         internal ToolStripButton HelpButton;
 
@@ -379,7 +379,7 @@ namespace ZentaRio
 
         internal Label EndLabel;
 
-        internal Label FirstCursorLabel;
+        internal Label firstCursorLabel;
 
         internal Button SplitOrientationButton;
 
@@ -387,7 +387,7 @@ namespace ZentaRio
 
         private SuperTooltip helpTooltip;
 
-        private ContextMenuStrip gridContextMenu;
+        private ContextMenuStrip channelContextMenuStrip;
 
         private PanelEx channelGridPanel;
 
@@ -395,7 +395,7 @@ namespace ZentaRio
 
         private ToolStrip detailsToolStrip;
 
-        private ToolStripSeparator detailsSeparator;
+        private ToolStripSeparator layoutSeparator2;
 
         private ToolStripButton detailsButton;
 
@@ -405,23 +405,23 @@ namespace ZentaRio
 
         private ToolStripButton zoomButton;
 
-        private ToolStripSeparator zoomSeparator;
+        private ToolStripSeparator layoutSeparator1;
 
         private ToolStripComboBox FileSelectorComboBox;
 
         private PanelEx detailsPanel;
 
-        private ExpandableSplitter DetailsSplitter;
+        private ExpandableSplitter commonPropertiesSplitter;
 
         private ChannelPropertiesControl2 channelProperties;
 
-        private DataGridViewTextBoxColumn nameColumn;
+        private DataGridViewTextBoxColumn fileColumn;
 
         private DataGridViewCheckBoxColumn visibleColumn;
 
         private DataGridViewTextBoxColumn unitColumn;
 
-        private DataGridViewTextBoxColumn colorColumn;
+        private DataGridViewTextBoxColumn channelNameColumn;
 
         private DataGridViewButtonColumn actionColumn;
 
@@ -445,7 +445,7 @@ namespace ZentaRio
 
         private DataGridViewTextBoxColumn startColumn;
 
-        private DataGridViewTextBoxColumn endColumn;
+        private DataGridViewTextBoxColumn maximumValueColumn;
 
         private DataGridViewTextBoxColumn durationColumn;
 
@@ -453,27 +453,27 @@ namespace ZentaRio
 
         private DataGridViewComboBoxColumn unitComboColumn;
 
-        private DataGridViewComboBoxColumn colorComboColumn;
+        private DataGridViewComboBoxColumn thicknessColumn;
 
         private DataGridViewComboBoxColumn styleComboColumn;
 
         private DataGridViewTextBoxColumn commentColumn;
 
-        private DataGridViewTextBoxColumn groupColumn;
+        private DataGridViewTextBoxColumn formulaColumn;
 
         private DataGridViewTextBoxColumn sourceColumn;
 
-        private DataGridViewTextBoxColumn guidColumn;
+        private DataGridViewTextBoxColumn deviceNameColumn;
 
         private DataGridViewTextBoxColumn stateColumn;
 
         private DataGridViewTextBoxColumn rankColumn;
 
-        private ToolStripButton footerButton;
+        private ToolStripButton searchIconButton;
 
         private ToolStrip footerToolStrip;
 
-        private ToolStripButton footerOptionsButton;
+        private ToolStripButton importTemplateButton;
 
         public event EventHandler ZoomEvent
         {
@@ -713,9 +713,9 @@ namespace ZentaRio
             // Starts empty rather than null so code that reads its Length before the first load
             // sees zero.
             XValuesBuffer = new double[0];
-            ((Control)DetailsSplitter).Enabled = true;
-            DetailsSplitter.Expandable = true;
-            ((Control)DetailsSplitter).Visible = true;
+            ((Control)commonPropertiesSplitter).Enabled = true;
+            commonPropertiesSplitter.Expandable = true;
+            ((Control)commonPropertiesSplitter).Visible = true;
             chartControlMode = ChartMode_in;
             OwnerForm = ParentForm_in;
             ProjectLibrary.currentProcessPID = currentoProcessPID_in;
@@ -769,7 +769,7 @@ namespace ZentaRio
             fontScale = FontModule.FontScale();
             // Label sizes are divided by the system font scale so text does not grow twice on
             // scaled displays; at a scale of 1.25 a 10pt font becomes 8pt.
-            FirstCursorLabel.Font = new Font(FirstCursorLabel.Font.FontFamily, FirstCursorLabel.Font.Size / fontScale);
+            firstCursorLabel.Font = new Font(firstCursorLabel.Font.FontFamily, firstCursorLabel.Font.Size / fontScale);
             SecondCursorLabel.Font = new Font(SecondCursorLabel.Font.FontFamily, SecondCursorLabel.Font.Size / fontScale);
             EndLabel.Font = new Font(EndLabel.Font.FontFamily, EndLabel.Font.Size / fontScale);
             channelGroupBox.Font = new Font(channelGroupBox.Font.FontFamily, channelGroupBox.Font.Size / fontScale);

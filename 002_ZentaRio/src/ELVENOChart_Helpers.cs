@@ -104,7 +104,7 @@ namespace ZentaRio
             SplitOrientationButton.Image = ZentaRio.Properties.Resources.upright_18;
 
             //freeze the toolbar splitter
-            if (SplitterHandlersAttached) PropertiesSplitter.ExpandedChanged -= new DevComponents.DotNetBar.ExpandChangeEventHandler(PropertiesSplitter_ExpandedChanged);
+            if (SplitterHandlersAttached) commonPropertiesSplitter.ExpandedChanged -= new DevComponents.DotNetBar.ExpandChangeEventHandler(expandableSplitterUpperLower_ExpandedChanged);
 
             //Height of the column headers plus total datagrid rows height
             int DataGridViewHeightTemp = seriesDataGrid.ColumnHeadersHeight;
@@ -156,20 +156,20 @@ namespace ZentaRio
             this.ChannelSplitter.SplitPosition = Value1;
             this.ChannelSplitter.Expanded = true;
 
-            this.PropertiesSplitter.Dock = System.Windows.Forms.DockStyle.Right;
+            this.commonPropertiesSplitter.Dock = System.Windows.Forms.DockStyle.Right;
             this.channelProperties.Dock = System.Windows.Forms.DockStyle.Right;
 
             // The collapsed properties bar is 23 units scaled by the screen-based font size.
-            PropertiesSplitter.MinSize = (int)(23 * GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
-            PropertiesSplitter.SplitPosition = (int)(23 * GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
-            this.PropertiesSplitter.Expanded = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonPropertiesSplitterIsExpanded", Convert.ToString(false)).settingValue == Convert.ToString(true);
+            commonPropertiesSplitter.MinSize = (int)(23 * GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
+            commonPropertiesSplitter.SplitPosition = (int)(23 * GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
+            this.commonPropertiesSplitter.Expanded = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonPropertiesSplitterIsExpanded", Convert.ToString(false)).settingValue == Convert.ToString(true);
             // MinSize and SplitPosition are set again after Refresh because changing Expanded and
             // refreshing can change them.
-            PropertiesSplitter.Refresh();
+            commonPropertiesSplitter.Refresh();
 
-            PropertiesSplitter.MinSize = (int)(23 * GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
-            PropertiesSplitter.SplitPosition = (int)(23 * GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
-            PropertiesSplitter.ExpandedChanged += new DevComponents.DotNetBar.ExpandChangeEventHandler(PropertiesSplitter_ExpandedChanged);
+            commonPropertiesSplitter.MinSize = (int)(23 * GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
+            commonPropertiesSplitter.SplitPosition = (int)(23 * GallaNor.FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier));
+            commonPropertiesSplitter.ExpandedChanged += new DevComponents.DotNetBar.ExpandChangeEventHandler(expandableSplitterUpperLower_ExpandedChanged);
 
             SplitterHandlersAttached = true; //the handler is attached, so it is detached on the next layout change.
         }
@@ -180,7 +180,7 @@ namespace ZentaRio
             this.ChannelSplitter.Dock = System.Windows.Forms.DockStyle.Left;
 
             //freeze the toolbar splitter
-            if (SplitterHandlersAttached) PropertiesSplitter.ExpandedChanged -= new DevComponents.DotNetBar.ExpandChangeEventHandler(PropertiesSplitter_ExpandedChanged);
+            if (SplitterHandlersAttached) commonPropertiesSplitter.ExpandedChanged -= new DevComponents.DotNetBar.ExpandChangeEventHandler(expandableSplitterUpperLower_ExpandedChanged);
 
             int Value1;
             if (!ChannelGridAndChartSplitAutoPosition)
@@ -203,7 +203,7 @@ namespace ZentaRio
                 catch { }
             }
 
-            this.PropertiesSplitter.Dock = System.Windows.Forms.DockStyle.Bottom;
+            this.commonPropertiesSplitter.Dock = System.Windows.Forms.DockStyle.Bottom;
             this.channelProperties.Dock = System.Windows.Forms.DockStyle.Bottom;
 
             // used to calculate the bottom bar legend height, so that it covers all the available space extended to its minimum
@@ -213,14 +213,14 @@ namespace ZentaRio
             // is shown when expanded.
             MaxTotalHeight = channelProperties.BarOverallHeight() + 10;
 
-            this.PropertiesSplitter.MinSize = MaxTotalHeight;
-            this.PropertiesSplitter.SplitPosition = MaxTotalHeight;
-            this.PropertiesSplitter.Expanded = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonPropertiesSplitterIsExpanded", Convert.ToString(false)).settingValue == Convert.ToString(true);
-            PropertiesSplitter.Refresh();
+            this.commonPropertiesSplitter.MinSize = MaxTotalHeight;
+            this.commonPropertiesSplitter.SplitPosition = MaxTotalHeight;
+            this.commonPropertiesSplitter.Expanded = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonPropertiesSplitterIsExpanded", Convert.ToString(false)).settingValue == Convert.ToString(true);
+            commonPropertiesSplitter.Refresh();
 
-            PropertiesSplitter.MinSize = MaxTotalHeight;
-            PropertiesSplitter.SplitPosition = MaxTotalHeight;
-            PropertiesSplitter.ExpandedChanged += new DevComponents.DotNetBar.ExpandChangeEventHandler(PropertiesSplitter_ExpandedChanged);
+            commonPropertiesSplitter.MinSize = MaxTotalHeight;
+            commonPropertiesSplitter.SplitPosition = MaxTotalHeight;
+            commonPropertiesSplitter.ExpandedChanged += new DevComponents.DotNetBar.ExpandChangeEventHandler(expandableSplitterUpperLower_ExpandedChanged);
 
             SplitterHandlersAttached = true; //the handler is attached, so it is detached on the next layout change.
 

@@ -128,7 +128,7 @@ namespace DevComponents.DotNetBar
         public eSplitterStyle Style { get; set; }
         public bool ExpandableControlVisible { get; set; }
 
-        public event ExpandedChangeEventHandler ExpandedChanged;
+        public event ExpandChangeEventHandler ExpandedChanged;
 
         public Control ExpandableControl
         {
@@ -162,7 +162,7 @@ namespace DevComponents.DotNetBar
         public bool NewExpandedValue => NewExpandedState;
     }
 
-    public delegate void ExpandedChangeEventHandler(object sender, ExpandedChangeEventArgs e);
+    public delegate void ExpandChangeEventHandler(object sender, ExpandedChangeEventArgs e);
 
     /// <summary>A list of bar items held by an item (its sub-items).</summary>
     public class SubItemsCollection : List<BaseItem>

@@ -1,6 +1,7 @@
 // Stand-in for LightningChart .NET axes (see LightningChart.cs): an axis keeps its range and maps values to the
 // pixel coordinates of its view's graph area.
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using LightningChartLib.WinForms.Charting.Titles;
 using LightningChartLib.WinForms.Charting.Views.ViewXY;
@@ -14,6 +15,21 @@ namespace LightningChartLib.WinForms.Charting.Axes
         public AxisBase Axis { get; }
         public bool CancelRendering { get; set; }
         public RangeChangedEventArgs(AxisBase axis, double newMin, double newMax) { Axis = axis; NewMin = newMin; NewMax = newMax; }
+    }
+
+    public class AxisTickStyle
+    {
+        public bool Visible { get; set; } = true;
+        public Color Color { get; set; } = Color.Gray;
+    }
+
+    /// <summary>A tick of its own text at a value of an axis.</summary>
+    public class CustomAxisTick : IDisposable
+    {
+        public CustomAxisTick(AxisBase owner, double axisValue, string labelText) { AxisValue = axisValue; LabelText = labelText; }
+        public double AxisValue { get; set; }
+        public string LabelText { get; set; }
+        public void Dispose() { }
     }
 
     public class AxisGrid
@@ -35,7 +51,7 @@ namespace LightningChartLib.WinForms.Charting.Axes
         private double minimum;
         private double maximum = 10;
 
-        public event EventHandler<RangeChangedEventArgs> RangeChanged;
+        public event RangeChangedEventHandler RangeChanged;
 
         internal ViewXY View { get; set; }
 
@@ -60,12 +76,24 @@ namespace LightningChartLib.WinForms.Charting.Axes
         public bool AllowScrolling { get; set; } = true;
         public bool MouseInteraction { get; set; } = true;
         public bool KeepDivCountOnRangeChange { get; set; }
-        public int MajorDivTickStyle { get; set; }
         public double MajorDiv { get; set; }
         public int MajorDivCount { get; set; } = 10;
         public bool AutoDivSpacing { get; set; } = true;
         public object Tag { get; set; }
         public DateTime DateOriginYear { get; set; } = new DateTime(1, 1, 1);
+        public bool AllowUserInteraction { get; set; } = true;
+        public bool CustomTicksEnabled { get; set; }
+        public List<CustomAxisTick> CustomTicks { get; } = new List<CustomAxisTick>();
+        public double LabelsAngle { get; set; }
+        public AxisTickStyle MajorDivTickStyle { get; } = new AxisTickStyle();
+        public AxisTickStyle MinorDivTickStyle { get; } = new AxisTickStyle();
+        public bool ZoomingEnabled { get; set; } = true;
+        public bool PanningEnabled { get; set; } = true;
+        public int AutoDivSeparationPercent { get; set; } = 100;
+
+        public delegate void RangeChangedEventHandler(object sender, RangeChangedEventArgs e);
+
+        public void InvalidateCustomTicks() { View?.Invalidate(); }
 
         /// <summary>Sets both ends; raises RangeChanged once. Returns whether the range changed.</summary>
         public bool SetRange(double min, double max)
@@ -104,7 +132,7 @@ namespace LightningChartLib.WinForms.Charting.Axes
             return minimum + (coord - start) / length * (maximum - minimum);
         }
 
-        public bool CoordToValue(int coord, out double value, bool useDIP)
+        public bool CoordToValue(float coord, out double value, bool useDIP)
         {
             value = CoordToValue((float)coord);
             return true;
@@ -138,6 +166,13 @@ namespace LightningChartLib.WinForms.Charting.Axes
         }
 
         /// <summary>Value at each pixel X coordinate.</summary>
+        public float[] ValuesToCoords(double[] values, bool useDIP)
+        {
+            var coords = new float[values.Length];
+            for (int i = 0; i < values.Length; i++) coords[i] = ValueToCoord(values[i]);
+            return coords;
+        }
+
         public bool CoordsToValues(int[] coords, out double[] values, bool useDIP)
         {
             values = new double[coords.Length];

@@ -17,7 +17,7 @@ namespace LightningChartLib.WinForms.Charting
     public enum XAxisAutoPlacement { AllBottom, AllTop, BottomThenTop, TopThenBottom, Off }
     public enum YAxisAutoPlacement { AllLeft, AllRight, LeftThenRight, RightThenLeft, Off }
     public enum YAxesLayout { Layered, Stacked, Segmented }
-    public enum Shape { Rectangle, RoundedRectangle, Circle, Triangle, Cross, Bow, Star, Basic, CrossDiagonal }
+    public enum Shape { Rectangle, RoundedRectangle, Circle, Triangle, Cross, Bow, Star, Basic, CrossDiagonal, RightTriangle, Bitmap }
     public enum LinePattern { Solid, Dash, Dot, DashDot, DashDotDot, SmallDot, Undefined }
     public enum LineAntialias { None, Normal }
     public enum LineAntiAliasingType { Off, QLAA, Normal }
@@ -26,7 +26,12 @@ namespace LightningChartLib.WinForms.Charting
     public enum GradientFill { Solid, Linear, Radial, Cylindrical }
     public enum AlignmentHorizontal { Left, Center, Right }
     public enum AlignmentVertical { Top, Center, Bottom }
-    public enum ChartEventMarkerVerticalPosition { TopToLegend, Auto, BottomToLegend, AtYValue }
+    public enum ChartEventMarkerVerticalPosition { TopToLegend, Auto, BottomToLegend, AtYValue, TopOutsideGraph }
+    public enum TextShadowStyle { Off, DropShadow, HighContrast }
+    public enum YAxisTitleAlignmentVertical { Top, Center, Bottom }
+    public enum AnnotationStyle { Rectangle, RoundedRectangle, Basic, Callout }
+    public enum AnnotationXYSizing { Automatic, ScreenCoordinates, AxisValuesBoundaries }
+    public enum CoordinateSystem { AxisValues, ScreenCoordinates, RelativeCoordinatesToTarget }
     public enum WheelZooming { Off, Horizontal, Vertical, HorizontalAndVertical }
     public enum RightToLeftZoomActionXY { ZoomOut, PopFromZoomStack, Fit }
     public enum UserInteractiveDeviceButtonAction { None, Zoom, Pan, UnzoomFit }
@@ -72,6 +77,7 @@ namespace LightningChartLib.WinForms.Charting
         public double YMin;
         public double YMax;
         public int NearestDataPointIndex = -1;
+        public double NearestX;
     }
 
     /// <summary>Fill of a background: colours only.</summary>
@@ -87,29 +93,51 @@ namespace LightningChartLib.WinForms.Charting
     public class LineStyle
     {
         public Color Color { get; set; } = Color.Black;
-        public float Width { get; set; } = 1;
+        public double Width { get; set; } = 1;
         public LinePattern Pattern { get; set; } = LinePattern.Solid;
         public float PatternScale { get; set; } = 1;
         public LineAntialias AntiAliasing { get; set; } = LineAntialias.Normal;
         public LineStyle() { }
-        public LineStyle(Color color, float width) { Color = color; Width = width; }
+        public LineStyle(Color color, double width) { Color = color; Width = width; }
     }
 
-    public class PointShapeStyleBase
+    public class PointShapeStyleBase<T>
     {
-        public Shape Shape { get; set; } = Shape.Rectangle;
+        public T Shape { get; set; }
         public Color Color1 { get; set; } = Color.Black;
         public Color Color2 { get; set; } = Color.Black;
         public Color Color3 { get; set; } = Color.Black;
         public Color BorderColor { get; set; } = Color.Black;
-        public float BorderWidth { get; set; } = 1;
-        public int Height { get; set; } = 5;
-        public int Width { get; set; } = 5;
-        public float Angle { get; set; }
+        public double BorderWidth { get; set; } = 1;
+        public double Height { get; set; } = 5;
+        public double Width { get; set; } = 5;
+        public double Angle { get; set; }
         public GradientFill GradientFill { get; set; } = GradientFill.Solid;
     }
 
-    public class PointShapeStyle : PointShapeStyleBase { }
+    public class PointShapeStyle : PointShapeStyleBase<Shape> { }
+
+    /// <summary>Colour blend used for series title fills: a share (percent) of the way from one colour to the other.</summary>
+    public static class ChartTools
+    {
+        public static Color CalcGradient(Color from, Color to, double percent)
+        {
+            double t = percent / 100.0;
+            int mix(int a, int b) => (int)Math.Round(a + (b - a) * t);
+            return Color.FromArgb(mix(from.A, to.A), mix(from.R, to.R), mix(from.G, to.G), mix(from.B, to.B));
+        }
+    }
+
+    public class BeforeRenderingEventArgs : EventArgs
+    {
+        public bool CancelRendering { get; set; }
+    }
+
+    public class RenderOptionsCommon
+    {
+        public uint AntiAliasLevel { get; set; }
+        public LineAntiAliasingType LineAAType2D { get; set; } = LineAntiAliasingType.Normal;
+    }
 
     /// <summary>A margin set of the graph area.</summary>
     public class ChartManager : Component2 { }
@@ -133,6 +161,63 @@ namespace LightningChartLib.WinForms.Charting
         public OtherOptions Options { get; } = new OtherOptions();
         public ChartActiveView ActiveView { get; set; } = ChartActiveView.ViewXY;
         public bool IsUpdating => updateLevel > 0;
+        public RenderOptionsCommon RenderOptions { get; } = new RenderOptionsCommon();
+
+        public event EventHandler<BeforeRenderingEventArgs> BeforeRendering;
+
+        internal bool RaiseBeforeRendering()
+        {
+            var e = new BeforeRenderingEventArgs();
+            BeforeRendering?.Invoke(this, e);
+            return !e.CancelRendering;
+        }
+
+        public void FullRepaint() { Invalidate(); Update(); }
+
+        /// <summary>Draws the chart into a bitmap of the given size.</summary>
+        public Bitmap CopyToBitmap(int width, int height)
+        {
+            var bmp = new Bitmap(Math.Max(1, width), Math.Max(1, height));
+            using (Graphics g = Graphics.FromImage(bmp))
+            {
+                g.Clear(Background.Color);
+                ViewXY.Draw(g, new Rectangle(0, 0, bmp.Width, bmp.Height));
+            }
+            return bmp;
+        }
+
+        /// <summary>Saves the chart as an image; the format follows the extension (PNG otherwise).</summary>
+        public bool SaveToFile(string fileName)
+        {
+            using (Bitmap bmp = CopyToBitmap(ClientSize.Width, ClientSize.Height))
+            {
+                string ext = System.IO.Path.GetExtension(fileName).ToLowerInvariant();
+                var fmt = ext == ".jpg" || ext == ".jpeg" ? System.Drawing.Imaging.ImageFormat.Jpeg : ext == ".bmp" ? System.Drawing.Imaging.ImageFormat.Bmp : System.Drawing.Imaging.ImageFormat.Png;
+                bmp.Save(fileName, fmt);
+            }
+            return true;
+        }
+
+        public bool SaveToStream(System.IO.Stream stream, int width, int height)
+        {
+            using (Bitmap bmp = CopyToBitmap(width, height)) bmp.Save(stream, System.Drawing.Imaging.ImageFormat.Png);
+            return true;
+        }
+
+        /// <summary>Print preview of the chart as drawn now.</summary>
+        public void PrintPreview(string header, string footer, bool fitToPage)
+        {
+            using (var doc = new System.Drawing.Printing.PrintDocument())
+            using (var dlg = new PrintPreviewDialog { Document = doc })
+            {
+                doc.PrintPage += (s, e) =>
+                {
+                    using (Bitmap bmp = CopyToBitmap(ClientSize.Width, ClientSize.Height))
+                        e.Graphics.DrawImage(bmp, e.MarginBounds);
+                };
+                dlg.ShowDialog(FindForm());
+            }
+        }
 
         public LightningChart()
         {
@@ -168,6 +253,7 @@ namespace LightningChartLib.WinForms.Charting
 
 namespace LightningChartLib.WinForms.Charting.Titles
 {
+    using System.Windows.Forms;
     public class TitleBase
     {
         public string Text { get; set; } = "";
@@ -178,6 +264,28 @@ namespace LightningChartLib.WinForms.Charting.Titles
 
     public class ChartTitle : TitleBase { }
     public class AxisXTitle : TitleBase { }
-    public class AxisYTitle : TitleBase { }
-    public class SeriesTitle : TitleBase { }
+    public class AxisYTitle : TitleBase
+    {
+        public double Angle { get; set; }
+        public int DistanceToAxis { get; set; }
+        public YAxisTitleAlignmentVertical VerticalAlign { get; set; } = YAxisTitleAlignmentVertical.Center;
+    }
+    /// <summary>A series' title box: its text, fill and mouse events (raised by nothing here: the stand-in draws no titles).</summary>
+    public class SeriesTitle : TitleBase
+    {
+        public Fill Fill { get; } = new Fill();
+        public object Tag { get; set; }
+        public AlignmentHorizontal HorizontalAlign { get; set; }
+        public AlignmentVertical VerticalAlign { get; set; }
+        public Highlight Highlight { get; set; }
+        public bool AllowUserInteraction { get; set; } = true;
+        public PointIntXY Offset { get; set; }
+#pragma warning disable 67
+        public event MouseEventHandler MouseDown;
+        public event MouseEventHandler MouseUp;
+        public event MouseEventHandler MouseOverOn;
+        public event MouseEventHandler MouseOverOff;
+#pragma warning restore 67
+        public void ResetLocation() { Offset = new PointIntXY(0, 0); }
+    }
 }

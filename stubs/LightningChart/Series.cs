@@ -45,6 +45,13 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
         internal AxisY AxisYOf => YAxis ?? (View != null && View.YAxes.Count > 0 ? View.YAxes[0] : null);
         internal AxisX AxisXOf => XAxis ?? (View != null && View.XAxes.Count > 0 ? View.XAxes[0] : null);
 
+#pragma warning disable 67
+        public event System.Windows.Forms.MouseEventHandler MouseOverOn;
+        public event System.Windows.Forms.MouseEventHandler MouseOverOff;
+        public event System.Windows.Forms.MouseEventHandler MouseDown;
+        public event System.Windows.Forms.MouseEventHandler MouseUp;
+#pragma warning restore 67
+
         public void SetHighlight() { Highlighted = true; View?.Invalidate(); }
         public void RemoveHighlight() { Highlighted = false; View?.Invalidate(); }
         public void InvalidateData() { View?.Invalidate(); }
@@ -119,6 +126,7 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
         public AreaSeries(ViewXY view, AxisX axisX, AxisY axisY) : base(view, axisX, axisY) { }
 
         public Fill Fill { get; set; } = new Fill { Color = Color.LightBlue, GradientColor = Color.LightBlue };
+        public PointShapeStyle PointStyle { get; set; } = new PointShapeStyle();
         public AreaSeriesPoint[] Points { get; set; } = new AreaSeriesPoint[0];
         public double BaseValue { get; set; }
 
@@ -148,7 +156,11 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
         private double begin, end;
         internal ViewXY View;
 
-        public event EventHandler<ValuesChangedEventArgs> ValuesChanged;
+        public delegate void ValuesChangedEventHandler(object sender, ValuesChangedEventArgs e);
+        public event ValuesChangedEventHandler ValuesChanged;
+        public Color BorderColor { get; set; } = Color.Gray;
+        public double BorderWidth { get; set; } = 1;
+        public void SetHighlight() { View?.Invalidate(); }
         public event System.Windows.Forms.MouseEventHandler MouseClick;
 
         public Band() { }
@@ -185,6 +197,7 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
         public ConstantLine() { }
         public ConstantLine(ViewXY view, AxisX axisX, AxisY axisY) : base(view, axisX, axisY) { }
         public double Value { get; set; }
+        public bool IncludeInAutoFit { get; set; } = true;
     }
 
     /// <summary>Value solving over X ascending points.</summary>
@@ -205,6 +218,7 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
                 r.YMin = double.MaxValue; r.YMax = double.MinValue;
                 for (int k = a; k <= b; k++) { r.YMin = Math.Min(r.YMin, y[k]); r.YMax = Math.Max(r.YMax, y[k]); }
                 r.NearestDataPointIndex = a;
+                r.NearestX = x[a];
             }
             else
             {
@@ -212,6 +226,7 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
                 double t = (xValue - x[lo]) / (x[hi] - x[lo]);
                 r.YMin = r.YMax = y[lo] + t * (y[hi] - y[lo]);
                 r.NearestDataPointIndex = (xValue - x[lo] <= x[hi] - xValue) ? lo : hi;
+                r.NearestX = x[r.NearestDataPointIndex];
             }
             r.SolveStatus = LineSeriesSolveStatus.OK;
             return r;

@@ -15,6 +15,7 @@ namespace LightningChartLib.WinForms.Charting.Views
 {
     public class ViewBase
     {
+        public Padding Margins { get; set; } = new Padding(60, 20, 20, 30);
         internal LightningChart Chart;
         public Fill GraphBackground { get; } = new Fill();
         internal void Invalidate() { if (Chart != null && !Chart.IsUpdating) Chart.Invalidate(); }
@@ -68,20 +69,31 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
         public PositionChangedEventArgs(LineSeriesCursor cursor, double newValue) { Cursor = cursor; NewValue = newValue; }
     }
 
+    public class GraphSegmentInfo
+    {
+        public float SegmentTop { get; set; }
+        public float SegmentBottom { get; set; }
+        public float SegmentHeight { get; set; }
+    }
+
+    public static class SegmentListExtensions
+    {
+        /// <summary>Empties the segment list.</summary>
+        public static void DisposeAllAndClear(this List<YAxisSegment> segments) { segments.Clear(); }
+
+        /// <summary>Disposes each custom tick and empties the list.</summary>
+        public static void DisposeAllAndClear(this List<CustomAxisTick> ticks) { foreach (var t in ticks) t.Dispose(); ticks.Clear(); }
+    }
+
     public class ZoomedXYEventArgs : EventArgs
     {
         public bool CancelRendering { get; set; }
     }
 
-    public class BeforeRenderingEventArgs : EventArgs
-    {
-        public bool CancelRendering { get; set; }
-    }
 
-    public class CursorTrackPoint
+    public class CursorTrackPoint : PointShapeStyleBase<Shape>
     {
         public Color Color { get; set; } = Color.Red;
-        public Shape Shape { get; set; } = Shape.Circle;
     }
 
     /// <summary>A vertical cursor at an X value of the X axis.</summary>
@@ -90,7 +102,8 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
         private double value;
         internal ViewXY View;
 
-        public event EventHandler<PositionChangedEventArgs> PositionChanged;
+        public delegate void PositionChangedEventHandler(object sender, PositionChangedEventArgs e);
+        public event PositionChangedEventHandler PositionChanged;
         public event MouseEventHandler MouseClick;
         public event MouseEventHandler MouseDown;
         public event MouseEventHandler MouseUp;
@@ -137,7 +150,6 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
         }
 
         public event EventHandler<ZoomedXYEventArgs> Zoomed;
-        public event EventHandler<BeforeRenderingEventArgs> BeforeRendering;
 
         public List<AxisX> XAxes { get; } = new List<AxisX>();
         public List<AxisY> YAxes { get; } = new List<AxisY>();
@@ -153,7 +165,7 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
         public List<LegendBoxXY> LegendBoxes { get; } = new List<LegendBoxXY>();
         public AxisLayout AxisLayout { get; } = new AxisLayout();
         public ZoomPanOptions ZoomPanOptions { get; } = new ZoomPanOptions();
-        public Padding Margins { get; set; } = new Padding(60, 20, 20, 30);
+        public Padding AutoPadding { get; set; } = new Padding(15);
         public bool DropOldSeriesData { get; set; }
         public bool DropOldEventMarkers { get; set; }
 
@@ -161,6 +173,19 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
         public List<AxisY> GetYAxesInSegment(int segmentIndex) => YAxes.Where(a => a.SegmentIndex == segmentIndex).ToList();
 
         public Rectangle GetMarginsRect() => GraphRectangle;
+
+        /// <summary>Each segment's graph area, top to bottom.</summary>
+        public List<GraphSegmentInfo> GetGraphSegmentInfo()
+        {
+            int n = Math.Max(1, AxisLayout.Segments.Count);
+            var list = new List<GraphSegmentInfo>();
+            for (int i = 0; i < n; i++)
+            {
+                Rectangle r = SegmentRectangle(i);
+                list.Add(new GraphSegmentInfo { SegmentTop = r.Top, SegmentBottom = r.Bottom, SegmentHeight = r.Height });
+            }
+            return list;
+        }
         public Rectangle GetMarginsRect(bool useDIP) => GraphRectangle;
 
         internal Rectangle GraphRectangle
@@ -197,9 +222,7 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
 
         internal void Draw(Graphics g, Rectangle client)
         {
-            var e = new BeforeRenderingEventArgs();
-            BeforeRendering?.Invoke(this, e);
-            if (e.CancelRendering) return;
+            if (Chart != null && !Chart.RaiseBeforeRendering()) return;
             Rectangle r = GraphRectangle;
             using (var b = new SolidBrush(GraphBackground.Color)) g.FillRectangle(b, r);
             AxisX x = XAxes.Count > 0 ? XAxes[0] : null;
@@ -220,16 +243,16 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
                 if (s.PointsVisible)
                     using (var pen = new Pen(s.PointStyle.BorderColor))
                         foreach (var p in pts)
-                            g.DrawRectangle(pen, s.AxisXOf.ValueToCoord(p.X) - s.PointStyle.Width / 2f, s.AxisYOf.ValueToCoord(p.Y) - s.PointStyle.Height / 2f, s.PointStyle.Width, s.PointStyle.Height);
+                            g.DrawRectangle(pen, s.AxisXOf.ValueToCoord(p.X) - (float)s.PointStyle.Width / 2f, s.AxisYOf.ValueToCoord(p.Y) - (float)s.PointStyle.Height / 2f, (float)s.PointStyle.Width, (float)s.PointStyle.Height);
             }
             foreach (ConstantLine c in ConstantLines.Where(c => c.Visible && c.AxisYOf != null))
-                using (var pen = new Pen(c.LineStyle.Color, c.LineStyle.Width))
+                using (var pen = new Pen(c.LineStyle.Color, (float)c.LineStyle.Width))
                 {
                     float y = c.AxisYOf.ValueToCoord(c.Value);
                     g.DrawLine(pen, r.Left, y, r.Right, y);
                 }
             foreach (LineSeriesCursor c in LineSeriesCursors.Where(c => c.Visible))
-                using (var pen = new Pen(c.LineStyle.Color, c.LineStyle.Width))
+                using (var pen = new Pen(c.LineStyle.Color, (float)c.LineStyle.Width))
                 {
                     float xc = x.ValueToCoord(c.ValueAtXAxis);
                     g.DrawLine(pen, xc, r.Top, xc, r.Bottom);
@@ -268,7 +291,7 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
             PointF[] pts = values.Select(p => new PointF(x.ValueToCoord(p.X), y.ValueToCoord(p.Y)))
                 .Where(p => !float.IsNaN(p.X) && !float.IsNaN(p.Y) && !float.IsInfinity(p.X) && !float.IsInfinity(p.Y)).ToArray();
             if (pts.Length < 2) return;
-            using (var pen = new Pen(style.Color, Math.Max(1, style.Width)))
+            using (var pen = new Pen(style.Color, (float)Math.Max(1, style.Width)))
             {
                 if (style.Pattern == LinePattern.Dash) pen.DashStyle = DashStyle.Dash;
                 else if (style.Pattern == LinePattern.Dot || style.Pattern == LinePattern.SmallDot) pen.DashStyle = DashStyle.Dot;
@@ -287,8 +310,22 @@ namespace LightningChartLib.WinForms.Charting.Annotations
         public double Y { get; set; }
     }
 
+    public class AnnotationTextStyle
+    {
+        public Color Color { get; set; } = Color.Black;
+        public Font Font { get; set; } = SystemFonts.DefaultFont;
+    }
+
     public class AnnotationXY
     {
+        public AnnotationStyle Style { get; set; }
+        public CoordinateSystem LocationCoordinateSystem { get; set; }
+        public bool AllowTargetMove { get; set; } = true;
+        public bool BorderVisible { get; set; } = true;
+        public Fill Fill { get; } = new Fill();
+        public AnnotationTarget LocationRelativeOffset { get; } = new AnnotationTarget();
+        public AnnotationXYSizing Sizing { get; set; }
+        public AnnotationTextStyle TextStyle { get; } = new AnnotationTextStyle();
         public AnnotationXY() { }
         public AnnotationXY(Views.ViewXY.ViewXY view, AxisX axisX, AxisY axisY) { }
         public string Text { get; set; } = "";
@@ -301,9 +338,15 @@ namespace LightningChartLib.WinForms.Charting.Annotations
 
 namespace LightningChartLib.WinForms.Charting.EventMarkers
 {
+    public class TextShadow
+    {
+        public TextShadowStyle Style { get; set; }
+        public Color ContrastColor { get; set; } = Color.Black;
+    }
+
     public class EventMarkerTitle : Titles.TitleBase
     {
-        public bool Shadow { get; set; }
+        public TextShadow Shadow { get; } = new TextShadow();
         public AlignmentHorizontal HorizontalAlign { get; set; }
     }
 
@@ -315,7 +358,7 @@ namespace LightningChartLib.WinForms.Charting.EventMarkers
         public PositionChangedChartEventMarkerEventArgs(ChartEventMarker marker, double x) { Marker = marker; XValue = x; }
     }
 
-    public class EventMarkerSymbol : PointShapeStyleBase
+    public class EventMarkerSymbol : PointShapeStyleBase<Shape>
     {
         public Bitmap BitmapImage { get; set; }
         public Color BitmapImageTintColor { get; set; }
@@ -326,19 +369,24 @@ namespace LightningChartLib.WinForms.Charting.EventMarkers
     public class ChartEventMarker
     {
         private double x;
-        public event EventHandler<PositionChangedChartEventMarkerEventArgs> PositionChanged;
+        public delegate void PositionChangedEventHandler(object sender, PositionChangedChartEventMarkerEventArgs e);
+        public event PositionChangedEventHandler PositionChanged;
+        private double valuedX;
+
+        /// <summary>Puts the marker back at the X value it was last given in code.</summary>
+        public void ResetLocation() { x = valuedX; Offset = new PointIntXY(0, 0); }
         public event MouseEventHandler MouseClick;
 
         public double XValue
         {
             get => x;
-            set { x = value; PositionChanged?.Invoke(this, new PositionChangedChartEventMarkerEventArgs(this, value)); }
+            set { x = value; valuedX = value; PositionChanged?.Invoke(this, new PositionChangedChartEventMarkerEventArgs(this, value)); }
         }
 
         public EventMarkerTitle Label { get; } = new EventMarkerTitle();
         public EventMarkerSymbol Symbol { get; } = new EventMarkerSymbol();
         public ChartEventMarkerVerticalPosition VerticalPosition { get; set; } = ChartEventMarkerVerticalPosition.Auto;
-        public Point Offset { get; set; }
+        public PointIntXY Offset;
         public Highlight Highlight { get; set; }
         public object Tag { get; set; }
         public bool AllowUserInteraction { get; set; } = true;
