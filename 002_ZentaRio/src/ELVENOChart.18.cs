@@ -70,7 +70,8 @@ namespace ZentaRio
         public enum ChartMode
         {
             FILEMODE,
-            OSCILLOSCOPEMODE
+            OSCILLOSCOPEMODE,
+            V4 = OSCILLOSCOPEMODE
         }
     }
 }

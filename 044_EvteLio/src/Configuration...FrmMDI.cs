@@ -118,7 +118,7 @@ namespace EvteLio
                 IntPtr mainMenuHandle = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(null, "TELLARODN_MAINMENU_MSG_MANAGER");
                 if (mainMenuHandle.ToInt32() != 0)
                 {
-                    MessageModule.SuperSendMessage(mainMenuHandle, LorneNex.WM_ECTDN_NOTIFY, 10, notification);
+                    GallaNor.MessageModule.SuperSendMessage(mainMenuHandle, LorneNex.WM_ECTDN_NOTIFY, 10, notification);
                 }
             }
             catch { }
@@ -547,7 +547,7 @@ namespace EvteLio
                     }
                     catch (Exception ex)
                     {
-                        MessageModule.SendDebugMessage(10, "Error while trying to get window state value : " + ex.Message + " " + m.WParam.ToString());
+                        GallaNor.MessageModule.SendDebugMessage(10, "Error while trying to get window state value : " + ex.Message + " " + m.WParam.ToString());
                     }
                 }
                 //Get window ceiling
@@ -560,7 +560,7 @@ namespace EvteLio
                     }
                     catch (Exception ex)
                     {
-                        MessageModule.SendDebugMessage(10, "Error while trying to get ceiling value : " + ex.Message + " " + m.WParam.ToString());
+                        GallaNor.MessageModule.SendDebugMessage(10, "Error while trying to get ceiling value : " + ex.Message + " " + m.WParam.ToString());
                     }
                 }
                 //Get alignments
@@ -573,7 +573,7 @@ namespace EvteLio
                     }
                     catch (Exception ex)
                     {
-                        MessageModule.SendDebugMessage(10, "Error while trying to get top value : " + ex.Message + " " + m.WParam.ToString());
+                        GallaNor.MessageModule.SendDebugMessage(10, "Error while trying to get top value : " + ex.Message + " " + m.WParam.ToString());
                     }
                 }
                 else if (m.Msg == StaticWindowsMessageClass.WM_ECTDN_ALIGN_LEFT())
@@ -585,7 +585,7 @@ namespace EvteLio
                     }
                     catch (Exception ex)
                     {
-                        MessageModule.SendDebugMessage(10, "Error while trying to get left value : " + ex.Message + " " + m.WParam.ToString());
+                        GallaNor.MessageModule.SendDebugMessage(10, "Error while trying to get left value : " + ex.Message + " " + m.WParam.ToString());
                     }
                 }
                 else if (m.Msg == StaticWindowsMessageClass.WM_ECTDN_ALIGN_HEIGHT())
@@ -597,7 +597,7 @@ namespace EvteLio
                     }
                     catch (Exception ex)
                     {
-                        MessageModule.SendDebugMessage(10, "Error while trying to get height value : " + ex.Message + " " + m.WParam.ToString());
+                        GallaNor.MessageModule.SendDebugMessage(10, "Error while trying to get height value : " + ex.Message + " " + m.WParam.ToString());
                     }
                 }
                 else if (m.Msg == StaticWindowsMessageClass.WM_ECTDN_ALIGN_WIDTH())
@@ -609,7 +609,7 @@ namespace EvteLio
                     }
                     catch (Exception ex)
                     {
-                        MessageModule.SendDebugMessage(10, "Error while trying to get width value : " + ex.Message + " " + m.WParam.ToString());
+                        GallaNor.MessageModule.SendDebugMessage(10, "Error while trying to get width value : " + ex.Message + " " + m.WParam.ToString());
                     }
                 }
                 //Reload device 

@@ -47,15 +47,15 @@ namespace EvteLio
             copyMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OffsetBetween2XValues");            //CALCOLA OFFSET  TRA X1 E X2
             helpMenuButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Options");           //OPZIONI
             networkMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("BackgroundColor");    //COLORE DI SFONDO
-            blackBackgroundMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("BlackBackground");    // SFONDO NERO
-            whiteBackgroundMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("WhiteBackground");    // SFONDO BIANCO
+            BlackBackgroundMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("BlackBackground");    // SFONDO NERO
+            WhiteBackgroundMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("WhiteBackground");    // SFONDO BIANCO
             proxyMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AxesGridManagement");     //GESTIONE DELLA GRIGLIA DEGLI ASSI
             timeoutMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowTheXAxisGrid");   //   MOSTRA LA GRIGLIA ASSE X
             retryMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowTheYAxesGrid");    //  MOSTRA LA GRIGLIA ASSI Y
             resetMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("SetAxisGridColour");   //  IMPOSTA COLORE DELLA GRIGLIA
             optionsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("LayoutCatalogManagement");    //   GESTIONE CATALOGO DEI LAYOUT
             preferencesMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("LayoutCatalog_File");   //   CATTURA LAYOUT CORRENTE (FILE)
-            commonLayoutCaptureMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("LayoutCatalog_Common");    //   CATTURA LAYOUT CORRENTE (COMUNE)
+            CommonLayoutListMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("LayoutCatalog_Common");    //   CATTURA LAYOUT CORRENTE (COMUNE)
             logMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("SegmentCount");    // N° DI SEGMENTI
             instrumentMenuButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Cursors");    //CURSORI
             calibrationMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Events");    //EVENTI
@@ -72,7 +72,7 @@ namespace EvteLio
             helpMenuButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Options");    // OPZIONI
             aboutMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChartToolTip");    // IMPOSTAZIONI TOOL TIP E BALLOON
             updateMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CurrentValuesOnBalloon");     //VISUALIZZA VALORI CORRENTI NEL BALLOON
-            autoSplitPositionMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AutoSplitPosition");    //VISUALIZZA SEPARATORI A POSIZIONE AUTOMATICA
+            AutoSplitPositionMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AutoSplitPosition");    //VISUALIZZA SEPARATORI A POSIZIONE AUTOMATICA
             contextMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("YValuesAreInterpolated");    // VISUALIZZA NOTA PER VALORE INTERPOLATO
             helpTopicsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CurrentValuesOnChartBackground");    // VISUALIZZA VALORI CORRENTI SULLO SFONDO DEL CHART
             licenseMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ApplySavedChannelProperties");    // APPLICA PROPRIETA' DEI CANALI SALVATI NELLO STORICO
@@ -92,8 +92,8 @@ namespace EvteLio
             settingsLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("DEVICE");                  //DEVICE
             fileNameLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("BASEPERIOD");                 //PERIODO BASE
             sampleRateLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("DATABUFFERPERCENTAGE");      //DATABUFFERPERCENTAGE
-            afterTriggerLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("DATAPERCENTAGEAFTERTRIGGER");      //DATAPERCENTAGE
-            triggerTypeLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("TRIGGERTYPE");                 //TRIGGERTYPE
+            DataPercentageAfterTriggerLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("DATAPERCENTAGEAFTERTRIGGER");      //DATAPERCENTAGE
+            TriggerTypeLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("TRIGGERTYPE");                 //TRIGGERTYPE
             zoomLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("TRIGGERCHANNELREFERENCEVALUE");                 //CORRISPONDENZA EVENTO
             startStopButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("STARTSTOP");                 //STARTSTOP
             connectButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("SINGLERUN");                 //RUN SINGOLO
@@ -213,6 +213,21 @@ namespace EvteLio
             }
 
 
+        }
+
+
+        /// <summary>
+        /// Start and single run are offered only with a device, a loaded configuration and 1 to
+        /// MaximumChannelCount enabled channels; the menus follow the chart's state.
+        /// </summary>
+        private void RefreshControlsState()
+        {
+            bool channelsOk = ProjectLibrary.deviceIsSet && ProjectLibrary.oscilloscopeConfigurationIsLoaded
+                && ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0
+                && ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
+            connectButton.Enabled = channelsOk;
+            startStopButton.Enabled = channelsOk;
+            UpdateChartStatus();
         }
 
 

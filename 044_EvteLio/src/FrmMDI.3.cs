@@ -183,7 +183,7 @@ namespace EvteLio
 
 
             bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "AutoSplitPosition", bool.TrueString).settingValue, out showLegend);
-            AutoSplit_item.Checked = showLegend;
+            AutoSplitPositionMenu.Checked = showLegend;
            
                 chart.SetAutoSplitPosition(showLegend);
           
@@ -321,15 +321,15 @@ namespace EvteLio
             runToolButton.Visible = chart.ZoomHandler.GetZoomCount() > 1;
         }
 
-        private void W_WHite_ItemClick(System.Object sender, System.EventArgs e)
+        private void WhiteBackgroundMenu_Click(System.Object sender, System.EventArgs e)
         {
             SetWhiteBackground();
         }
 
         private void SetWhiteBackground()
         {
-            W_WHite_Item.Checked = true;
-            B_blak_Item.Checked = false;
+            WhiteBackgroundMenu.Checked = true;
+            BlackBackgroundMenu.Checked = false;
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting( "WhiteBackground", new LandaVik.AppLevelECTSetting(true.ToString()));
                 chart.SetBackgroundColor();
            
@@ -342,8 +342,8 @@ namespace EvteLio
 
         private void SetDarkBackground()
         {
-            B_blak_Item.Checked = true;
-            W_WHite_Item.Checked = false;
+            BlackBackgroundMenu.Checked = true;
+            WhiteBackgroundMenu.Checked = false;
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting(  "WhiteBackground", new LandaVik.AppLevelECTSetting(false.ToString()));
                 chart.SetBackgroundColor();
            
@@ -357,7 +357,7 @@ namespace EvteLio
         private void EnableCommonLayout()
         {
             preferencesMenuItem.Checked = false;
-            commonlayoutItem.Checked = true;
+            CommonLayoutListMenu.Checked = true;
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting( "CommonLayout", new LandaVik.AppLevelECTSetting(true.ToString()));
         }
 
@@ -620,7 +620,7 @@ namespace EvteLio
             chart.SetCurrentValuesOnChartBackground(isCalibrated);
         }
 
-        private void OnToggleCurrentValuesOnBalloon(object sender, EventArgs e)
+        private void ValuesOnBalloonMenu_Click(object sender, EventArgs e)
         {
             showGrid = !showGrid;
             if (showGrid)

@@ -693,7 +693,7 @@ namespace EvteLio
         {
         }
 
-        private void btnStart_Click(object m, EventArgs o)
+        private void SingleRunButton_Click(object m, EventArgs o)
         {
             // Resetting elapsedTicks and setting autoRestart means only one run is started by the
             // next Idle pass of the toggle.
@@ -760,7 +760,7 @@ namespace EvteLio
             // When the tool is not installed, nothing happens and no message is shown.
             if (File.Exists(Path.Combine(Folders.GET_Directory_Installation_ECT("Bin"), "ECTChartingTool.exe")))
             {
-                ProcessAndWindowModule.ExecProcess(Path.Combine(Folders.GET_Directory_Installation_ECT("Bin"), "ECTChartingTool.exe"), "\"" + choosenFileName + "\"", false);
+                GallaNor.ProcessAndWindowModule.ExecProcess(Path.Combine(Folders.GET_Directory_Installation_ECT("Bin"), "ECTChartingTool.exe"), "\"" + choosenFileName + "\"", false);
             }
         }
     }

@@ -73,5 +73,13 @@ namespace EvteLio
         /// Used with Control.Invoke to run a refresh on the UI thread.
         /// </summary>
         private delegate void RefreshCallback();
+
+        // Stato del ciclo di acquisizione del worker.
+        private enum AcquisitionMode
+        {
+            Idle,
+            Running,
+            GracefulEnding
+        }
     }
 }

@@ -21,7 +21,7 @@ namespace EvteLio
   {
     private double scanProgress;
     private bool isAcquiring;
-    private bool menuModuleChecked;
+    private bool pendingMaximize;
     private readonly float screenScale;
     private readonly FrmMDI.RefreshCallback refreshCallback;
     private ulong elapsedTicks;
@@ -80,13 +80,13 @@ namespace EvteLio
     private DevComponents.Editors.ComboItem sampleRateItemF;
     private DevComponents.DotNetBar.LabelItem sampleRateLabel;
     private DevComponents.DotNetBar.ComboBoxItem dataPercentageItem;
-    private DevComponents.DotNetBar.LabelItem dataPercentageAfterTriggerLabel;
+    private DevComponents.DotNetBar.LabelItem DataPercentageAfterTriggerLabel;
     private DevComponents.DotNetBar.ComboBoxItem dataPercentageAfterTriggerItem;
     private DevComponents.DotNetBar.SuperGrid.SuperGridControl channelGrid;
     private DevComponents.DotNetBar.SuperGrid.GridColumn timeColumn;
     private DevComponents.DotNetBar.SuperGrid.GridColumn valueColumn;
     private DevComponents.DotNetBar.Bar toolBar;
-    private DevComponents.DotNetBar.LabelItem channelCountLabel;
+    private DevComponents.DotNetBar.LabelItem TriggerTypeLabel;
     private DevComponents.DotNetBar.ComboBoxItem channelCountItem;
     private DevComponents.Editors.ComboItem unitItemA;
     private DevComponents.Editors.ComboItem unitItemB;
@@ -106,7 +106,7 @@ namespace EvteLio
     private DevComponents.Editors.ComboItem modeItemB;
     private DevComponents.Editors.ComboItem modeItemC;
     private DevComponents.Editors.ComboItem modeItemD;
-    private DevComponents.Editors.ComboItem modeItemE;
+    private DevComponents.Editors.ComboItem comboItem22;
     private System.Windows.Forms.ToolStrip mainToolStrip;
     private System.Windows.Forms.ToolStripDropDownButton fileMenuButton;
     private System.Windows.Forms.ToolStripMenuItem openMenuItem;
@@ -145,22 +145,22 @@ namespace EvteLio
     private System.Windows.Forms.ToolStripMenuItem helpTopicsMenuItem;
     private System.Windows.Forms.ToolStripMenuItem updateMenuItem;
     private System.Windows.Forms.ToolStripSeparator helpSeparatorB;
-    private System.Windows.Forms.ToolStripMenuItem infoMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem AutoSplitPositionMenu;
     private System.Windows.Forms.ToolStripSeparator helpSeparatorC;
     private System.Windows.Forms.ToolStripMenuItem licenseMenuItem;
     private System.Windows.Forms.ToolStripMenuItem supportMenuItem;
     private System.Windows.Forms.ToolStripSeparator toolsSeparatorA;
     private System.Windows.Forms.ToolStripMenuItem optionsMenuItem;
     private System.Windows.Forms.ToolStripMenuItem preferencesMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem layoutMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem CommonLayoutListMenu;
     private System.Windows.Forms.ToolStripSeparator toolsSeparatorB;
     private System.Windows.Forms.ToolStripMenuItem logMenuItem;
     private System.Windows.Forms.ToolStripComboBox languageComboBox;
     private System.Windows.Forms.ToolStripSeparator languageSeparator;
     private System.Windows.Forms.ToolStripMenuItem networkMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem networkSettingsMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem networkStatusMenuItem;
-    private System.Windows.Forms.ToolStripSeparator networkSeparator;
+    private System.Windows.Forms.ToolStripMenuItem BlackBackgroundMenu;
+    private System.Windows.Forms.ToolStripMenuItem WhiteBackgroundMenu;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator16;
     private System.Windows.Forms.ToolStripMenuItem proxyMenuItem;
     private System.Windows.Forms.ToolStripMenuItem timeoutMenuItem;
     private System.Windows.Forms.ToolStripMenuItem retryMenuItem;
@@ -203,7 +203,7 @@ namespace EvteLio
     private DevComponents.DotNetBar.SuperGrid.GridColumn dateColumn;
     private DevComponents.DotNetBar.SuperGrid.GridColumn thirdColumn;
     private DevComponents.DotNetBar.LabelItem progressLabel;
-    private System.ComponentModel.BackgroundWorker exportWorker;
+    private System.ComponentModel.BackgroundWorker bgW;
     private DevComponents.DotNetBar.ButtonItem connectButton;
     private DevComponents.DotNetBar.CircularProgressItem progressItem;
     private DevComponents.DotNetBar.CircularProgressItem spinnerB;
@@ -260,16 +260,16 @@ namespace EvteLio
       }
       this.screenScale = TorriRix.ScreenInfo.GetScreenBasedMultiplier(this);
       LanguageAndUIStaticClass.MacroCaricaLinguaForm(this, base.Name, false, this.screenScale);
-      // The flag is set to 1 only when the main menu module is running. menuModuleChecked becomes
+      // The flag is set to 1 only when the main menu module is running. pendingMaximize becomes
       // true on both branches.
       if (!ProcessAndWindowModule.MainManuModuleIsNOTRunning())
       {
         ProjectLibrary.extern_pending_notify_flag = 1;
-        this.menuModuleChecked = true;
+        this.pendingMaximize = true;
       }
       else
       {
-        this.menuModuleChecked = true;
+        this.pendingMaximize = true;
       }
       // Runs after the language pass so the menu texts use the loaded dictionary.
       this.ApplyMenuTexts();

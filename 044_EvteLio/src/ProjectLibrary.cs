@@ -207,17 +207,17 @@ public static class ProjectLibrary
 		bool flag;
 		if (ectserver == null)
 		{
-			ectserver = new ECT(logfile: false, dll32: false, hook_send_message: true);
+			ectserver = new ECT(debugfile: false, OnlyExistingXML: false, OscilloscopeEnabled: true);
 			flag = ectserver.ConnectECServer(EctIP(), "");
 		}
 		else
 		{
-			flag = ectserver.IsConnectedToECServer(read_response: true);
+			flag = ectserver.IsConnectedToECServer(forcereadparameter: true);
 			if (!flag)
 			{
 				// The replacement object is built with only the logfile argument, not the dll32
 				// and hook_send_message values used on first creation.
-				ectserver = new ECT(logfile: false);
+				ectserver = new ECT(debugfile: false);
 				flag = ectserver.ConnectECServer(EctIP(), "");
 			}
 		}
@@ -244,7 +244,7 @@ public static class ProjectLibrary
 	public static string EctIP()
 	{
 		string defaultValue = "127.0.0.1";
-		return Convert.ToString(RegistryUtilityModule.GetECTClientSettingRegistryValue(isservice: false, "IP", defaultValue));
+		return Convert.ToString(RegistryUtilityModule.GetECTClientSettingRegistryValue(ValueIsReadOnly: false, "IP", defaultValue));
 	}
 
 	/// <summary>
@@ -275,7 +275,7 @@ public static class ProjectLibrary
 		bool windowspopup_errormessage_disable = false;
 		bool errorOccurredJustStop = false;
 		DataSet outDEVICE_All_Table_IndexSet = null;
-		if (ECTSharedDataClassObj.MyRead_DEVICE_MACRO(MyRemoteDeviceManagementInterfaceObj, MyRemotable32AgentInterfaceObj, MyAlterParameter, ref outDEVICE_All_Table_IndexSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(device_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm), ref analysis, ref download, ref restore, ref xMLRestoreString, supressReadError: true, ref errorOccurredJustStop, ref online, windowspopup_errormessage_disable, true))
+		if (ECTSharedDataClassObj.MyRead_DEVICE_MACRO(MyRemoteDeviceManagementInterfaceObj, MyRemotable32AgentInterfaceObj, MyAlterParameter, ref outDEVICE_All_Table_IndexSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(device_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm), ref analysis, ref download, ref restore, ref xMLRestoreString, recordDeviceNameInWindowsRegistryAsDefaultDeviceName: true, ref errorOccurredJustStop, ref online, windowspopup_errormessage_disable, true))
 		{
 			string device_DeviceKeyWITHMultipleID_FromDeviceIDInAnyForm = ECTSharedDataClassObj.GetDevice_DeviceKeyWITHMultipleID_FromDeviceIDInAnyForm(pureDeviceName);
 			string fileNameWithoutExtension = Path.GetFileNameWithoutExtension(ECTSharedDataClassObj.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(pureDeviceName));

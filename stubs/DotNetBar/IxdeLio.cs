@@ -137,7 +137,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A text box in a bar: the bar shows its text box in its place.</summary>
-    public class TextBoxItem : BaseItem
+    public partial class TextBoxItem : BaseItem
     {
         internal readonly ToolStripTextBox Box = new ToolStripTextBox();
         public TextBoxItem() { Box.KeyDown += (s, e) => KeyDown?.Invoke(this, e); Box.TextChanged += (s, e) => base.Text = Box.Text; }
