@@ -337,7 +337,7 @@ namespace ZentaRio
 
         private TableLayoutPanel mainLayoutPanel;
 
-        internal ToolStrip mainToolStrip;
+        internal ToolStrip layoutToolStrip;
 
         internal ToolStripButton OpenButton;
 
@@ -359,7 +359,7 @@ namespace ZentaRio
 
         internal ToolStripButton ToggleDetailsButton;
 
-        internal ToolStripButton SettingsButton;
+        internal ToolStripButton deviceInfoButton;
 
         internal ToolStripButton HelpButton;
 
@@ -379,7 +379,7 @@ namespace ZentaRio
 
         internal Label EndLabel;
 
-        internal Label FirstCursorLabel;
+        internal Label firstCursorLabel;
 
         internal Button SplitOrientationButton;
 
@@ -387,7 +387,7 @@ namespace ZentaRio
 
         private SuperTooltip helpTooltip;
 
-        private ContextMenuStrip gridContextMenu;
+        private ContextMenuStrip channelContextMenuStrip;
 
         private PanelEx channelGridPanel;
 
@@ -395,7 +395,7 @@ namespace ZentaRio
 
         private ToolStrip detailsToolStrip;
 
-        private ToolStripSeparator detailsSeparator;
+        private ToolStripSeparator layoutSeparator2;
 
         private ToolStripButton detailsButton;
 
@@ -405,23 +405,23 @@ namespace ZentaRio
 
         private ToolStripButton zoomButton;
 
-        private ToolStripSeparator zoomSeparator;
+        private ToolStripSeparator layoutSeparator1;
 
         private ToolStripComboBox FileSelectorComboBox;
 
         private PanelEx detailsPanel;
 
-        private ExpandableSplitter DetailsSplitter;
+        private ExpandableSplitter commonPropertiesSplitter;
 
         private ChannelPropertiesControl2 channelProperties;
 
-        private DataGridViewTextBoxColumn nameColumn;
+        private DataGridViewTextBoxColumn fileColumn;
 
         private DataGridViewCheckBoxColumn visibleColumn;
 
         private DataGridViewTextBoxColumn unitColumn;
 
-        private DataGridViewTextBoxColumn colorColumn;
+        private DataGridViewTextBoxColumn channelNameColumn;
 
         private DataGridViewButtonColumn actionColumn;
 
@@ -445,7 +445,7 @@ namespace ZentaRio
 
         private DataGridViewTextBoxColumn startColumn;
 
-        private DataGridViewTextBoxColumn endColumn;
+        private DataGridViewTextBoxColumn maximumValueColumn;
 
         private DataGridViewTextBoxColumn durationColumn;
 
@@ -453,27 +453,27 @@ namespace ZentaRio
 
         private DataGridViewComboBoxColumn unitComboColumn;
 
-        private DataGridViewComboBoxColumn colorComboColumn;
+        private DataGridViewComboBoxColumn thicknessColumn;
 
         private DataGridViewComboBoxColumn styleComboColumn;
 
         private DataGridViewTextBoxColumn commentColumn;
 
-        private DataGridViewTextBoxColumn groupColumn;
+        private DataGridViewTextBoxColumn formulaColumn;
 
         private DataGridViewTextBoxColumn sourceColumn;
 
-        private DataGridViewTextBoxColumn guidColumn;
+        private DataGridViewTextBoxColumn deviceNameColumn;
 
         private DataGridViewTextBoxColumn stateColumn;
 
         private DataGridViewTextBoxColumn rankColumn;
 
-        private ToolStripButton footerButton;
+        private ToolStripButton searchIconButton;
 
         private ToolStrip footerToolStrip;
 
-        private ToolStripButton footerOptionsButton;
+        private ToolStripButton importTemplateButton;
 
         public event EventHandler ZoomEvent
         {
@@ -664,7 +664,7 @@ namespace ZentaRio
         /// split orientation from settings, and ends by starting the background worker, so the
         /// control is live once construction returns.
         /// </summary>
-        public ELVENOChart(int currentoProcessPID_in, ChartMode ChartMode_in, Form ParentForm_in, IRemotableChartValueGetSetInterface MyGPServer_AC_in, BRISATIXSharedChartingTooolChannelValueClass BRISATIXSharedDataClassObj_in, ProgressBar myProgressBar_in)
+        public ELVENOChart(int currentoProcessPID_in, ChartMode ChartMode_in, Form ParentForm_in, IRemotableChartValueGetSetInterface MyGPServer_AC_in, ECTSharedChartingTooolChannelValueClass ECTSharedDataClassObj_in, ProgressBar myProgressBar_in)
         {
             // Field defaults are set again here so they hold before InitializeComponent runs
             // designer code that may read them.
@@ -713,14 +713,14 @@ namespace ZentaRio
             // Starts empty rather than null so code that reads its Length before the first load
             // sees zero.
             XValuesBuffer = new double[0];
-            ((Control)DetailsSplitter).Enabled = true;
-            DetailsSplitter.Expandable = true;
-            ((Control)DetailsSplitter).Visible = true;
+            ((Control)commonPropertiesSplitter).Enabled = true;
+            commonPropertiesSplitter.Expandable = true;
+            ((Control)commonPropertiesSplitter).Visible = true;
             chartControlMode = ChartMode_in;
             OwnerForm = ParentForm_in;
             ProjectLibrary.currentProcessPID = currentoProcessPID_in;
             ProjectLibrary.MyRemotableInterfaceAC = MyGPServer_AC_in;
-            ProjectLibrary.BRISATIXSharedDataClassObj = BRISATIXSharedDataClassObj_in;
+            ProjectLibrary.ECTSharedDataClassObj = ECTSharedDataClassObj_in;
             loadProgressBar = myProgressBar_in;
             // DoubleBuffered is protected on DataGridView, so it is set through reflection to cut
             // flicker when the grid repaints often.
@@ -769,7 +769,7 @@ namespace ZentaRio
             fontScale = FontModule.FontScale();
             // Label sizes are divided by the system font scale so text does not grow twice on
             // scaled displays; at a scale of 1.25 a 10pt font becomes 8pt.
-            FirstCursorLabel.Font = new Font(FirstCursorLabel.Font.FontFamily, FirstCursorLabel.Font.Size / fontScale);
+            firstCursorLabel.Font = new Font(firstCursorLabel.Font.FontFamily, firstCursorLabel.Font.Size / fontScale);
             SecondCursorLabel.Font = new Font(SecondCursorLabel.Font.FontFamily, SecondCursorLabel.Font.Size / fontScale);
             EndLabel.Font = new Font(EndLabel.Font.FontFamily, EndLabel.Font.Size / fontScale);
             channelGroupBox.Font = new Font(channelGroupBox.Font.FontFamily, channelGroupBox.Font.Size / fontScale);
@@ -855,7 +855,7 @@ namespace ZentaRio
         /// </summary>
         private void RunBackgroundUpdate()
         {
-            MyThreadClass myThreadClass = new MyThreadClass(this, ProjectLibrary.MyRemotableInterfaceAC, ProjectLibrary.BRISATIXSharedDataClassObj);
+            MyThreadClass myThreadClass = new MyThreadClass(this, ProjectLibrary.MyRemotableInterfaceAC, ProjectLibrary.ECTSharedDataClassObj);
             myThreadClass.Run();
         }
 

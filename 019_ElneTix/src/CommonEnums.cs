@@ -5,9 +5,21 @@ namespace ElneTix
         /// <summary>
         /// None marks no data file type.
         /// </summary>
-        public enum DataFileTypeEnum { none, ETL, EBL, MDF, CSV, TDMS };
+        public enum DataFileTypeEnum { none, ETL, EBL, MDF, CSV, TDMS, MF4, DAT, TwoD };
 
-        public enum SIDE { MAIN, COMPARED, NONE };
+        /// <summary>
+        /// Kind of value an input box asks for.
+        /// </summary>
+        public enum TipoDatoEnum : short { Integer_Type, Floating_Type };
+
+        public enum SIDE
+        {
+            MAIN, COMPARED, NONE,
+            // The names the charting parts use for the same three sides.
+            Main = MAIN, Left = MAIN, left = MAIN, LEFT = MAIN, sx = MAIN, SIDELEFT = MAIN, SIDE_SX = MAIN, SIDE_A = MAIN, ASSE_MAIN = MAIN, SX_RIGHT = MAIN,
+            Compared = COMPARED, right = COMPARED, SIDE_DX = COMPARED, SIDE_B = COMPARED, IMPORT_EXPORT = COMPARED,
+            SIDE_MULTIPLE = NONE
+        };
 
     }
 }
