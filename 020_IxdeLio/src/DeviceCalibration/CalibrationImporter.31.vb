@@ -360,12 +360,23 @@ Partial Module CalibrationImporter
 
         Public IsSelected As Boolean
 
-        ' The scaling dialog's state: the row it edits (Row) and its mode (Flags), the default
-        ' scaling and decimals it starts from, and whether the user confirmed or changed it.
-        Public DefaultScaleSeelcted As DataRow
+        ' The scaling dialog's state: the row it edits (Row, also handed over as the default scaling)
+        ' and its mode (Flags), the decimals it starts from, and whether the user confirmed it.
+        Public Property DefaultScaleSeelcted As DataRow
+            Get
+                Return Row
+            End Get
+            Set(value As DataRow)
+                Row = value
+            End Set
+        End Property
         Public AttivaDecimaliScalatura As Integer
         Public Confirmed As Boolean
-        Public ScalingEdited As Boolean
+        Public ReadOnly Property ScalingEdited As Boolean
+            Get
+                Return Confirmed
+            End Get
+        End Property
         Public extern_DialogIsActive As Boolean
 
         Public Property EditedRow As DataRow

@@ -1,0 +1,33 @@
+Imports DeviceCalibration
+Imports LightningChartLib.WinForms.Charting
+
+' The scaling editor (Scalings tab, Edit): FrmScalingEdit works on the scaling handed over through
+' CalibrationImporter.CurrentMode and draws the engineering value of every raw code.
+<Collection("Device editor")>
+Public Class ScalingEditTests
+
+    <Fact>
+    Public Sub EditedGainIsHandedBackAndDrawnOverEveryRawCode()
+        Dim device = EditorSession.OpenEngine()
+        Dim scaling = device.DeviceDataSet.Tables("CalibrationScalings").NewRow
+        scaling("ID") = "S1" : scaling("Type") = 1 : scaling("G1") = 1.0 : scaling("O1") = 0.0 : scaling("G2") = 0.0 : scaling("O2") = 1.0
+        ' as the Edit button hands it over, the device open and checked and the scalings bound
+        device.TheDeviceDatabaseFileIsOpenAndChecked = True
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlag11 = True
+        CalibrationImporter.CurrentMode.DefaultScaleSeelcted = scaling
+        Using form As New IxdeLio.FrmScalingEdit
+            form.Inizializza()
+            DialogDriver.WhenShown(Function(c) c.Name = "_cmd_0",
+                                   Sub(ok)
+                                       CType(AllControls(ok.FindForm()).First(Function(c) c.Name = "SCALING_G1_DI"), NumericUpDown).Value = 2
+                                       CType(ok, Button).PerformClick()
+                                   End Sub)
+            form.ShowDialog()
+            Assert.True(CalibrationImporter.CurrentMode.ScalingEdited)
+            Assert.Equal(2.0, CDbl(CalibrationImporter.CurrentMode.DefaultScaleSeelcted("G1")))
+            Dim points = AllControls(form).OfType(Of LightningChart)().Single().ViewXY.FreeformPointLineSeries(0).Points
+            Assert.Equal(256, points.Length)
+            Assert.Equal(510.0, points(255).Y)
+        End Using
+    End Sub
+End Class
