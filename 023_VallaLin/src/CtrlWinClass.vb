@@ -59,6 +59,8 @@ Public Class CtrlWinClass : Implements ICloneable, IDisposable
     Public Enum GaugeOrientationEnum
         Horizontal
         Vertical
+        ' The displays' (027) name of the horizontal gauge, drawn from left to right along the bottom.
+        GaugeOrientation_Left_to_right_bottom = Horizontal
     End Enum
     Private STRdbMisBasePuro As String  '   str_PID_Ascii_Dispositivo   
     Private STRdbMisBase__NO_Domanda_Finale_NO_Estensione As String  '   str_PID_Ascii_Dispositivo   

@@ -1045,6 +1045,7 @@ Public Module LorneNex
         ' The displays' (027) names: no address; an absolute (physical, ELF, memory) address; a
         ' static-table entry; a variable found by its factory name; an address plus offset.
         AddrNone = UnKnown
+        AreaDatiBinari = StaticTable
         AbsoluteAddress = Direct
         RealAddress = Direct
         PhysicalAddress = Direct

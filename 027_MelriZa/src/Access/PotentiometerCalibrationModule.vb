@@ -649,7 +649,7 @@ LBL_EXIT:
 
                             MdiController.ServerNodes(0).ECTCommObj.ApriMappa(eCanName, keyName, CInt(cat), DisplayState.IsTooltipShown)
 
-                            BitSequenceHelper.StoreMapPassword(window_index, eCanName, LorneNex.SoftwareCategory.CalibrationType_Map, cat, ctrl.StoreDescriptorName)
+                            BitSequenceHelper.Update_SELECTOR_VARIABLE_VALUE_AND_OFFSET_Into_REDRAW_CONTROL(window_index, eCanName, LorneNex.SoftwareCategory.CalibrationType_Map, cat, ctrl.StoreDescriptorName)
 
                             ' When the unit was already calibrated, the change is announced
                             ' through CalibrationPasswordHasChanged.

@@ -921,7 +921,7 @@ Namespace BitSequenceConversion
 
                                             Dim formule_list As New List(Of String)
                                             Dim FillCompleterefCourseprovenance_Izero As Boolean = False
-                                            DisplayState.FormStates(windowindex).CompletamentoDatiCalibrazioneFlag = DisplayState.DisplayForms(c.windowindex).LoadCalibrationFormulas(formule_list, FillCompleterefCourseprovenance_Izero)
+                                            DisplayState.FormStates(windowindex).CompletamentoDatiCalibrazioneFlag = DisplayState.DisplayForms(c.windowindex).LoadCalibrationFormulas(DisplayState.FormStates(c.windowindex).ListaVariabiliFormule, DisplayState.FormStates(c.windowindex).Base.CalibrationDescriptorName)
                                             If DisplayState.FormStates(windowindex).CompletamentoDatiCalibrazioneFlag Then
 
                                             End If

@@ -27,7 +27,7 @@ Partial Module BitSequenceHelper
         ' Only loaded windows are touched. Unloaded slots in DisplayState are skipped.
         For FinestraIndex = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(FinestraIndex).Loaded Then
-                ' DisplayState.DisplayForms(FinestraIndex).LC2eU3amOpu() : obfuscated name of nothing in the files; the lookups below need no preparation
+                DisplayState.DisplayForms(FinestraIndex).UpdateDisplayValues()
                 For Each keyDevice In DisplayState.ControlCache(FinestraIndex).Values
                     If keyDevice.CtrlAggiornabile Then
                         Select Case keyDevice.tipo
@@ -60,7 +60,7 @@ Partial Module BitSequenceHelper
 
         For FinestraIndex = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(FinestraIndex).Loaded Then
-                ' DisplayState.DisplayForms(FinestraIndex).LC2eU3amOpu() : obfuscated name of nothing in the files; the lookups below need no preparation
+                DisplayState.DisplayForms(FinestraIndex).UpdateDisplayValues()
 
             End If
         Next
@@ -74,7 +74,7 @@ Partial Module BitSequenceHelper
 
         For FinestraIndex = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(FinestraIndex).Loaded Then
-                ' DisplayState.DisplayForms(FinestraIndex).LC2eU3amOpu() : obfuscated name of nothing in the files; the lookups below need no preparation
+                DisplayState.DisplayForms(FinestraIndex).UpdateDisplayValues()
 
                 For Each keyDevice In DisplayState.ControlCache(FinestraIndex).Values
                     If keyDevice.CtrlAggiornabile Then
@@ -108,7 +108,7 @@ Partial Module BitSequenceHelper
 
         For FinestraIndex = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(FinestraIndex).Loaded Then
-                ' DisplayState.DisplayForms(FinestraIndex).LC2eU3amOpu() : obfuscated name of nothing in the files; the lookups below need no preparation
+                DisplayState.DisplayForms(FinestraIndex).UpdateDisplayValues()
                 For Each keyDevice In DisplayState.ControlCache(FinestraIndex).Values
                     If keyDevice.CtrlAggiornabile Then
                         Select Case keyDevice.tipo
@@ -370,7 +370,7 @@ Partial Module BitSequenceHelper
                 ' The remote session flag is cleared while the map is reopened and the selector
                 ' data updated, then restored to its previous value.
                 MdiController.IsRemoteSessionOpen = False
-                ' aaPyir3Fh5v() : obfuscated name of nothing in the files (the other password path opens the map directly)
+                WaitForPendingCheck()
                 'se cambio la password della calibrazione devo anche cambiare la mappa
                 IsCalibrationExtensionOKForThispassword = MdiController.ServerNodes(0).ECTCommObj.ApriMappa(dbreadername, ExtensionWithoutStartingDot, iExtensionNumber, DisplayState.IsTooltipShown)
 

@@ -97,7 +97,7 @@ Partial Module BitSequenceHelper
         bLockCommunication = MdiController.IsRemoteSessionOpen
         MdiController.IsRemoteSessionOpen = False
 
-        StopPolling()
+        WaitForPendingCheck()
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' Alarm mode is stopped before the node is closed, whether it is running or only being

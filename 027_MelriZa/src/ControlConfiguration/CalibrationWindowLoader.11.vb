@@ -394,7 +394,7 @@ Partial Module CalibrationWindowLoader
                                     ' leading dot. For example, "C:\X\DEVICE\A.DB" gives devicePos
                                     ' 5, keeps the last 12 characters and stores ".\DEVICE\A.DB".
                                     ' A path without \DEVICE\ is stored as it is.
-                                    dbName = Ddbforce(UCase(Trim(obj.DbMisBase_get())))
+                                    dbName = UCase(Trim(obj.DbMisBase_get()))
                                     devicePos = InStr(dbName, "\DEVICE\")
                                     If (devicePos > 0) Then
                                         dbName = "." & Right(dbName, Len(dbName) - devicePos + 1)
@@ -780,7 +780,7 @@ Partial Module CalibrationWindowLoader
             ' open succeeded.
             If Not (certificateImage Is Nothing) Then
 
-                SaveCertificateImage(certificateImage, fileName)
+                SalvaImmaginiBitMap(certificateImage, fileName)
 
             End If
 

@@ -38,7 +38,7 @@ Partial Module CalibrationWindowLoader
         Dim FILE_LOGDISABLED As Boolean
         ' Wrapping fullfilename in parentheses passes a copy, so this call cannot change the path
         ' used below. It reads the state of fullfilename, while the output goes to the .WDBX file.
-        Call ControllaFileCifrato((fullfilename), FILE_ENCRIPTED, FILE_LOGDISABLED)
+        Call GetConfigSummaryInfoFromFile02((fullfilename), FILE_ENCRIPTED, FILE_LOGDISABLED)
 
         ' The flag is only ever cleared here, never set to True, so the caller's value passes
         ' through unchanged when both states match. The test uses Or, so both comparisons are
@@ -262,7 +262,7 @@ Partial Module CalibrationWindowLoader
                 ' Gauge rows write ControlHeight in the loop, so the column is added here for this
                 ' table.
                 myDataSet.Tables(tablename).Columns.Add("ControlHeight", Type.GetType("System.Int32"))
-                AggiungiGaugeDataToTable(myDataSet, tablename)
+                AddGaugePainterDbFields(myDataSet, tablename)
 
             Case DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_CALIBRAZIONE
 

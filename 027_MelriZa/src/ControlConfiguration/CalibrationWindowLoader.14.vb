@@ -143,9 +143,8 @@ Partial Module CalibrationWindowLoader
         ' ParolaDB has been through ELVENODbOpen and is passed here as the first argument, with dbpsw
         ' as the second.
         oEFITTB.ELVENODtbSetNewParola(ParolaDB, dbpsw)
-        ' The object is disposed before ELVENODbClose is called.
+        ' The object is disposed: the module keeps no file open, so nothing more is closed.
         oEFITTB.Dispose()
-        LorneDor.ELVENODbModule.ELVENODbClose(ConfigDtbFilePath)
     End Sub
 #End Region
 

@@ -257,7 +257,7 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
             Case MelriZa.DisplayFormStateClass.CONTAINER_TYPE.CHANNELITEMS
                 Dim isLocked As Boolean
                 Dim isLogged As Boolean
-                If TryGetContainerFlags(containerName, isLocked, isLogged) Then
+                If GetConfigSummaryInfoFromFile02(containerName, isLocked, isLogged) Then
                     ' forceLog overrides the stored log flag only when the container's flags were
                     ' found. Otherwise the plain icon is used whatever logValue says.
                     If forceLog Then isLogged = logValue
@@ -278,7 +278,7 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
                 Dim isLogged As Boolean
                 ' Link containers take their lock and log flags from the name returned by
                 ' GetLinkedName, but still get the link variant of the icon.
-                If TryGetContainerFlags(CalibrationOptions.ActiveTabTracker.GetLinkedName(containerName), isLocked, isLogged) Then
+                If GetConfigSummaryInfoFromFile02(CalibrationOptions.ActiveTabTracker.GetLinkedName(containerName), isLocked, isLogged) Then
                     If forceLog Then isLogged = logValue
                     If isLocked And isLogged Then
                         result = Icon.FromHandle(My.Resources.Resources.display_lock_log_link.GetHicon())
@@ -297,7 +297,7 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
             Case MelriZa.DisplayFormStateClass.CONTAINER_TYPE.CALIBRATIONITEMS
                 Dim isLocked As Boolean
                 Dim isLogged As Boolean
-                If TryGetContainerFlags(containerName, isLocked, isLogged) Then
+                If GetConfigSummaryInfoFromFile02(containerName, isLocked, isLogged) Then
                     If forceLog Then isLogged = logValue
                     If isLocked And isLogged Then
                         result = Icon.FromHandle(My.Resources.Resources.calibrazione_lock_log.GetHicon())
@@ -314,7 +314,7 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
             Case MelriZa.DisplayFormStateClass.CONTAINER_TYPE.CALIBRATIONITEMS_LINK
                 Dim isLocked As Boolean
                 Dim isLogged As Boolean
-                If TryGetContainerFlags(CalibrationOptions.ActiveTabTracker.GetLinkedName(containerName), isLocked, isLogged) Then
+                If GetConfigSummaryInfoFromFile02(CalibrationOptions.ActiveTabTracker.GetLinkedName(containerName), isLocked, isLogged) Then
                     If forceLog Then isLogged = logValue
                     If isLocked And isLogged Then
                         result = Icon.FromHandle(My.Resources.Resources.calibrazione_lock_log_link.GetHicon())

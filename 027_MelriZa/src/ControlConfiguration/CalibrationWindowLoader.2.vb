@@ -84,7 +84,7 @@ Namespace ControlConfiguration
             DisplayState.IsLocked = True  'indica caricamento in corso
 
             'inizio nuova gestione con classe 
-            frozen = LorneDor.ELVENODbModule.IsFrozenFile(percorso)
+            GetConfigSummaryInfoFromFile02(percorso, frozen, Nothing)
             ' From here on every failure goes to uscita with Loaded = False on this slot.
             winIdx = AllocateDisplayFormSlot()
 
@@ -881,7 +881,7 @@ Namespace ControlConfiguration
 
             ' Edit mode is toggled on only when editing is enabled and the database was not just
             ' saved, or when the window is frozen.
-            If Not hMt90rerO9e4DGddxWvK.SaveStateModule.DbJustSaved Or DisplayState.FormStates(winIdx).Frozen Then
+            If Not hMt90rerO9e4DGddxWvK.ManageAuthorizations.SD_ManagerLog Or DisplayState.FormStates(winIdx).Frozen Then
                 If DisplayState.FormStates(winIdx).Modifica_Abilitata Then
                     DisplayState.DisplayForms(winIdx).ToggleEditMode()
                 End If

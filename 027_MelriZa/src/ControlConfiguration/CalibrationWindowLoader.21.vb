@@ -18,6 +18,7 @@ Partial Module CalibrationWindowLoader
         NoControls
         MODALITA_COMUNICAZIONE_EMBEDDED
         MODALITA_COMUNICAZIONE_DIRECT_MULTI
+        VISUALIZZA_DATA
     End Enum
 End Module
 End Namespace

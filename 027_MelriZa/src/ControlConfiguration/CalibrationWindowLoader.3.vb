@@ -283,7 +283,7 @@ Partial Module CalibrationWindowLoader
                 DisplayState.FormStates(selectedWin).Flag_disegna_puntini = True
             End If
 
-            PrepareWindow(selectedWin)
+            DisplayState.DisplayForms(selectedWin).RebuildLayout()
 
             ' Pixel bounds are converted to grid cells with CInt, which rounds halves to even. For
             ' example, top 130 with 20 page rows gives 6.5, which becomes 6, while 150 gives 7.5,
@@ -331,19 +331,19 @@ Partial Module CalibrationWindowLoader
 
             ' Edit mode is switched off again when CanEdit is false or the window is frozen. It is
             ' toggled only if it was enabled, so the toggle never turns editing on.
-            If Not hMt90rerO9e4DGddxWvK.PermissionState.CanEdit Or DisplayState.FormStates(selectedWin).Frozen Then
+            If Not hMt90rerO9e4DGddxWvK.ManageAuthorizations.SD_ManagerLog Or DisplayState.FormStates(selectedWin).Frozen Then
                 If DisplayState.FormStates(selectedWin).Modifica_Abilitata Then
                     DisplayState.DisplayForms(selectedWin).ToggleEditMode()
                 End If
             End If
 
             UpdateActiveLearnDatabase()
-            UpdateMenuState()
+            UpdateCommandVisibility()
 
             msConfig = ms1
 
             If window_state = 1 Then
-                DisplayState.DisplayForms(selectedWin).RealTimeStripChartObject.ArrangeTracks()
+                DisplayState.DisplayForms(selectedWin).RealTimeStripChartObject.ReinitializeChannels()
                 ' Multiple tracks are used only when the file did not ask for a single track and
                 ' the chart actually has more than one track.
                 DisplayState.FormStates(selectedWin).Multiple_Track = Not singleTrack And DisplayState.DisplayForms(selectedWin).RealTimeStripChartObject.CountTrackableChannels() > 1
@@ -463,7 +463,7 @@ Closure:
                         FnzCtrlWin.CorrectionTypeDaDDBReadOnly = -1
                         DeviceLinkModule.ResolveReferenceChannel(FnzCtrlWin, CtrlPot)
                         PotentiometerCalibrationModule.ReadBreakPoint3Values(FnzCtrlWin)
-                        CtrlPot.Bp_3d_corrente = PotentiometerCalibrationModule.ReadBreakPoint3Current(FnzCtrlWin)
+                        CtrlPot.Bp_3d_corrente = PotentiometerCalibrationModule.FindNearestBreakPoint3Index(FnzCtrlWin)
                     End If
             End Select
 

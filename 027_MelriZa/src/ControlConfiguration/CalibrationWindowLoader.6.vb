@@ -197,7 +197,7 @@ Partial Module CalibrationWindowLoader
                     ' added. The record cursor is left on this row.
                     If Not System.IO.File.Exists(CleanMultiDeviceSuffix(devicePath)) Then
                       For Each existingControl In controls.Values
-                        ReleaseControl(existingControl)
+                        existingControl.Dispose()
                       Next
                       DisplayState.FormStates(windowIndex).StatoDatiModificati = False
                       DisplayState.FormStates(windowIndex).Loaded = False

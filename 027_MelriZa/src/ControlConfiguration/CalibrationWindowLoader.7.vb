@@ -154,7 +154,7 @@ Partial Module CalibrationWindowLoader
                     ' Handlers are removed before the cache entry is cleared and dropped, because
                     ' after the Remove the controls are no longer reachable from here.
                     For Each itm In DisplayState.ControlCache(display_id).Values
-                        RemoveControlHandlers(itm)
+                        itm.Dispose()
                     Next
                     'cancella gli oggetti grafici
                     DisplayState.ControlCache(display_id).Clear()

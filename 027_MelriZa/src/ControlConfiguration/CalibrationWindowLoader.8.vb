@@ -354,7 +354,7 @@ Partial Module CalibrationWindowLoader
 
                 ' Labels and controls with ID 0 never communicate. Every other control is enabled,
                 ' whatever its earlier state.
-                If oCtrl.tipo = VallaLin.CtrlWinClass.TipoOggettoParametro.Etichetta Or oCtrl.ID = 0 Then
+                If oCtrl.tipo = CtrlTypeEnum.OPERATING_LABEL Or oCtrl.ID = 0 Then
                     oCtrl.AbilitatoAllaComunicazione = False
                 Else
                     oCtrl.AbilitatoAllaComunicazione = True

@@ -86,7 +86,7 @@ Module LogManager
 
         For i = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(i).Loaded Then
-                DisplayState.DisplayForms(i).RefreshLogBlink()
+                DisplayState.DisplayForms(i).RefreshBackColor()
             End If
         Next
 
@@ -176,7 +176,7 @@ Module LogManager
                     DisplayState.DisplayForms(k).StripChartLog.Gestione_Log_End(k, k, False, nomefile, "")
                     DisplayState.DisplayForms(k).StripChartLog = Nothing
                     AddSnapshotGalleryItem(k, nomefile)
-                    DisplayState.DisplayForms(k).GetStripChart().ResetLogCommands()
+                    DisplayState.DisplayForms(k).GetStripChart().StartLogging()
 
                 End If
             End If
@@ -1524,7 +1524,7 @@ Module LogManager
         End Try
         ' The click handler takes the snapshot path from Tag.
         galleryItem.Tag = snapshotFile
-        AddHandler galleryItem.Click, AddressOf DisplayState.DisplayForms(displayIndex).SnapshotItem_Click
+        AddHandler galleryItem.Click, AddressOf DisplayState.DisplayForms(displayIndex).OpenTaggedFile
         DisplayState.DisplayForms(displayIndex).ContentPanel.SnapshotsGalleryContainer.SubItems.Add(galleryItem, 0)
         DisplayState.DisplayForms(displayIndex).ContentPanel.RollToolBar_R.Height = 150
         DisplayState.DisplayForms(displayIndex).ContentPanel.RollToolBar_R.RecalcLayout()

@@ -106,7 +106,7 @@ Public Class CalculatedChannel
         Dim AntiDeadLockExitFlag As Boolean = False
         Dim ContextIsOk As Boolean = False
 
-        If JalvaNoObj.MyRead_DEVICE_MACRO(MyRemotableDatabaseManagementInterfaceObj, MyRemotable32AgentInterfaceObj, e, Ds1, LandaVik.BRISATIXDeviceFunctions.CleanMultiDeviceSuffix(basedevicename), WasSuccess, SystemFilesChecksumOK, manageExceptions, ErrorMessage, False, AntiDeadLockExitFlag, ContextIsOk, False, True) Then
+        If JalvaNoObj.MyRead_DEVICE_MACRO(MyRemotableDatabaseManagementInterfaceObj, MyRemotable32AgentInterfaceObj, e, Ds1, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(basedevicename), WasSuccess, SystemFilesChecksumOK, manageExceptions, ErrorMessage, False, AntiDeadLockExitFlag, ContextIsOk, False, True) Then
             ' Kept so the later device-properties call receives the flag from this read.
             FullDb1 = AntiDeadLockExitFlag
             Xml1 = JalvaNoObj.Xmlforce(basedevicename)

@@ -125,6 +125,14 @@ Public Enum ECTBlockClass
     RAPPRESENTAZIONE_STRINGA = STRING_ASCII
 End Enum
 
+''' <summary>Whether a control's unit of measure is shown (CtrlWinClass.UMisEn).</summary>
+Public Module Enumerators
+    Public Enum abilitazione As Byte
+        Disabilitato = 0
+        Enabilitato = 1
+    End Enum
+End Module
+
 ''' <summary>A command button: a number it writes with no feedback, or a string it writes and reads back.</summary>
 Public Enum DeviceType
     Gauge = 0

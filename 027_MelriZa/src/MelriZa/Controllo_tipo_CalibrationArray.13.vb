@@ -79,7 +79,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
     ' ----------------------------------------
     If (DisplayState.FormStates(ArrayIndex).FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE = True) = False Then Exit Sub
     '
-    UpdateDisplayLayout(False)
+    AggiornaPorporzioniGrafico2d()
     '
   End Sub
 
@@ -108,7 +108,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
     ' previous value before the strip is reconfigured.
     MdiController.SuperMonitorMode = True
     '
-    My.Forms.FrmGraphProp.ShowDialog(My.Forms.frmMDI)
+    My.Forms.GraphPropertiesForm.ShowDialog(My.Forms.frmMDI)
     MdiController.SuperMonitorMode = OriginalSuperVisorDebugMode
     Configura_strip(False)
     '

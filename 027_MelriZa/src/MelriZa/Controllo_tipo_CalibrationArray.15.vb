@@ -64,7 +64,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
             Dim modificato As Boolean = DataModified
 
 
-            MdiController.CalibrationEditor.InizializzaDati(Grid_Base_Class.STATO_DI_GRID_NEW.nessuna_azione_in_corso, _
+            MdiController.CalibrationEditor.InizializzaDati(finestra, _
                             DisplayState.FormStates(finestra).Base, _
                             Modifiche, _
                             MdiController.ServerNodes(0).ECTCommObj, MdiController.DeviceXmlStore, Me, _

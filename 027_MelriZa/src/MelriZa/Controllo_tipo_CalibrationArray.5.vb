@@ -470,7 +470,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         End Select
 
 
-        UncheckExcluding(Name)
+        UpdateMenuButtonSelection(Nothing, EventArgs.Empty)
 
         Select Case Name
             Case "BUTTON16",

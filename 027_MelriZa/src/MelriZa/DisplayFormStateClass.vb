@@ -14,6 +14,7 @@ Public Class DisplayFormStateClass
         MODALITA_COMUNICAZIONE_DISPLAY = 0
         MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART = 1
         MODALITA_COMUNICAZIONE_CALIBRAZIONE = 3
+        MODALITA_COMUNICAZIONE_CONFIG_DISPLAY_PIPE = 2
         MODALITA_COMUNICAZIONE_INDEFINITA = 10
         ' The names the other files use for the same modes: a standard display window, a
         ' strip chart, a window without communication.

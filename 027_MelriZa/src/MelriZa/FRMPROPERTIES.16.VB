@@ -146,7 +146,7 @@ Partial Public Class FrmProperties
                     ConfiguraContenitoriPropertyPage(True, False, True, False, False, False, False, False, False)
 
                 Case CtrlTypeEnum.CTRL_TIPO_LED
-                    If AppState.DisplayState.DisplayForms(finestra).NumericDisplayFormat() = 0 Then
+                    If AppState.DisplayState.DisplayForms(finestra).GetChildKind() = 0 Then
                         ConfiguraContenitoriPropertyPage(True, True, False, True, False, False, False, True, False)
                     Else
                         ConfiguraContenitoriPropertyPage(True, True, True, True, False, False, False, True, False)
@@ -308,7 +308,7 @@ Partial Public Class FrmProperties
                     Proprieta_CTRL_TIPO_CALIBRAZIONE()
                 Else
                     If tipo = CtrlTypeEnum.CTRL_TIPO_LED Then
-                        If AppState.DisplayState.DisplayForms(finestra).NumericDisplayFormat() = ControlConfiguration.CalibrationWindowLoader.WindowResult.VISUALIZZA_DATA Then
+                        If AppState.DisplayState.DisplayForms(finestra).GetChildKind() = ControlConfiguration.CalibrationWindowLoader.WindowResult.VISUALIZZA_DATA Then
                             ff = False
                         End If
                     End If

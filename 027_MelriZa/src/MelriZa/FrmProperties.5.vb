@@ -457,8 +457,8 @@ Partial Public Class FrmProperties
         ' The steps from here down run whether or not _modified is True or any control was
         ' changed. A call with nothing to apply still refreshes settings, layout, status and the
         ' device link for the window.
-        ControlConfiguration.CalibrationWindowLoader.RefreshWindowSettings(finestra)
-        ControlConfiguration.CalibrationWindowLoader.RefreshWindowLayout(finestra)
+        ControlConfiguration.CalibrationWindowLoader.RefreshCommunicationSlots(finestra)
+        ControlConfiguration.CalibrationWindowLoader.RedrawWindow(finestra)
         AppState.DisplayState.DisplayForms(finestra).RefreshStatus(False)
         ' Controls are refreshed by the panel's base name, which may have just been written to the
         ' selected controls above.

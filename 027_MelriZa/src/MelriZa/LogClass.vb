@@ -1245,7 +1245,7 @@ Public Class LogClass
         End Select
 
         'colonna MARKER
-        If LogManager.MarkerActive And MYLOGMODE = LogModeEnum.GENERAL Then
+        If LogManager.LogBlinkOn And MYLOGMODE = LogModeEnum.GENERAL Then
             ' The marker is always the last column, matching the MARKER row that Stampa_scale adds
             ' after the channels. It is 1 only while MarkerActive is set in GENERAL mode.
             index = index + 1

@@ -643,7 +643,7 @@ fine_scrittura_potenziometro_f4:
             ' ConnectionMode 2.
             If AppState.DisplayState.FormStates(WindowIndex).Sottomodalita_comunicazione = DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART Then
                 If BitSequenceConversion.BitSequenceHelper.ConnectionMode = 2 Then
-                    RealTimeStripChartObject.Aggiorna_variabili_form_test_funzionale()
+                    RealTimeStripChartObject.UpdateChartValues()
                 End If
             End If
 

@@ -107,7 +107,7 @@ Namespace App.Calibration
             ' Not binds tighter than Or, so this reads (no service authorization) Or frozen. It
             ' must run after the unconditional enables above, which it partly undoes.
             ' CONTAINER_PROPERTIES is not in this list, so it stays enabled even when frozen.
-            If Not (ServiceAuthorization.Enabled) Or (DisplayState.FormStates(WindowIndex).Frozen) Then
+            If Not (hMt90rerO9e4DGddxWvK.ManageAuthorizations.SD_ManagerLog) Or (DisplayState.FormStates(WindowIndex).Frozen) Then
                 ContentPanel.ContextMS.Items("WINEDITOR_POPUP_ENABLE").Enabled = False
                 ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SORT").Enabled = False
                 ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SAVE").Enabled = False

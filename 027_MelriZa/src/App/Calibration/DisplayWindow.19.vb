@@ -455,7 +455,7 @@ Namespace App.Calibration
 
                 AppState.DisplayState.FormStates(WindowIndex).Redraw_control_from_variable_DbDeviceDiverso_Azzeramento()
 
-                ControlConfiguration.CalibrationWindowLoader.LoadDeviceBuffers(WindowIndex)
+                ControlConfiguration.CalibrationWindowLoader.RefreshCommunicationSlots(WindowIndex)
                 Call DeviceLink.DeviceLinkModule.ReconnectIfNeeded()
 
                 UpdateStatusItems()

@@ -519,7 +519,7 @@ Namespace App.Calibration
 							WindowMessageNotifier.SendCopyDataPayload(DisplayState.FormStates(WindowIndex).CalibrazionePassaggio, 1100, Nothing)
 						End If
 					Else
-						CalibrationWindowLoader.CleanClassAllocation(Ctrl)
+						Ctrl.Dispose()
 					End If
 				Next
 				' The cache entry is removed, not just emptied. RebuildLayout and RefreshControls

@@ -594,7 +594,7 @@ Partial Friend Class DisplayWindow
                     ' settings apply only to LEDs (b = 11). Splitting this into several lines
                     ' needs an explicit If block, or the later settings would apply to descriptors
                     ' too.
-                    If b = 11 Then tmse.CustomTitlePosition = 1 : tmse.CustomAuxiliaryTextPosition = 1 : tmse.CustomFormat = "##0" : tmse.CustomAuxiliaryText = "" : tmse.RepresentationAndControlType = VallaLin.RepresentationControlType.LedLabel
+                    If b = 11 Then tmse.CustomTitlePosition = 1 : tmse.CustomAuxiliaryTextPosition = 1 : tmse.CustomFormat = "##0" : tmse.CustomAuxiliaryText = "" : tmse.RepresentationAndControlType = ECTBlockClass.DATA_INTEGER
                     If b = 13 Then tmse.CustomTitlePosition = 0 : tmse.CustomAuxiliaryTextPosition = 0
 
 

@@ -139,7 +139,7 @@ Partial Friend Class DisplayWindow
                     Dim tsk As String = TBX.Text
                     ' The timer is stopped before QueueWrite, so QueueWrite writes synchronously
                     ' instead of leaving the value to the timer.
-                    _autoUpdateTimer.Enabled = False 'in ogni caso stoppa l'update automatico che stavi eseguendo
+                    _valueWriterTimer.Enabled = False 'in ogni caso stoppa l'update automatico che stavi eseguendo
 
                     QueueWrite(actu_DBctrl, tsk) ' QUI SCRIVIAMO IL VALORE QUANDO DIGITIAMO IL RETURN
                     ' This drains anything still pending after QueueWrite returns.
@@ -623,15 +623,13 @@ Partial Friend Class DisplayWindow
 
         ' With the auto-update timer off, the queue is drained at once on the UI thread. The
         ' window blocks until WritePendingCalibration returns False.
-        If _autoUpdateTimer.Enabled = True Then
+        If _valueWriterTimer.Enabled = True Then
             ' in automatico va avanti dopo un po'
         Else
             Do : Loop Until WritePendingCalibration() = False 'non ha uno stop update vuole l'update immediato
         End If
 
     End Sub
-
-    Private _autoUpdateTimer As Timer
 
 
 #End Region

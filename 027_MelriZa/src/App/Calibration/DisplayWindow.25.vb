@@ -129,7 +129,7 @@ Partial Friend Class DisplayWindow
                 tfm = ""
                 ' If the dialog is not confirmed, the selection stays empty and the check after
                 ' this block returns False.
-                If SelectCalibrationId(DisplayState.FormStates(WindowIndex).Base.CalibrationCategory, DisplayState.FormStates(WindowIndex).Base.ProgressiveMemoryMapCalibration1BasedIndex, tfm, DbDs, WindowIndex, ActualCtrl.VarAddressAndSize.VarSource.FactoryName, "") = System.Windows.Forms.DialogResult.OK Then
+                If SelectCalibrationDescriptor(DisplayState.FormStates(WindowIndex).Base.CalibrationCategory, DisplayState.FormStates(WindowIndex).Base.ProgressiveMemoryMapCalibration1BasedIndex, tfm, DbDs, WindowIndex, ActualCtrl.VarAddressAndSize.VarSource.FactoryName, "") = System.Windows.Forms.DialogResult.OK Then
                     DisplayState.FormStates(WindowIndex).Base.CalibrationDescriptorName = tfm
                     CalibrationTypes_Filtered_From_ID_Selection = DbDs.Tables.Item("CalibrationTypes").Select("ID = '" & DisplayState.FormStates(WindowIndex).Base.CalibrationDescriptorName & "'")
                     Select Case CByte(CalibrationTypes_Filtered_From_ID_Selection(0)("Category"))

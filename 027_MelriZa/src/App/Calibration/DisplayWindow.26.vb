@@ -35,7 +35,7 @@ Namespace App.Calibration
             Dim local_controlli_disegnabili As Boolean
 
 
-            If LogManager.LoggingEnabled And DisplayState.FormStates(WindowIndex).LogEnable Then
+            If LogManager.LogBlinkOn And DisplayState.FormStates(WindowIndex).LogEnable Then
                 local_controlli_disegnabili = False
                 Select Case DisplayState.FormStates(WindowIndex).Sottomodalita_comunicazione
                     Case DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_CALIBRAZIONE

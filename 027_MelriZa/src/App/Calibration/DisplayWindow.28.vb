@@ -412,7 +412,7 @@ Namespace App.Calibration
                     DisplayState.FormStates(index).QuantitaOggettiFinestra += 1
                 End If
             Next
-            CalibrationWindowLoader.UpdateObjectCounts()
+            CalibrationWindowLoader.RefreshStatusBar()
         End Sub
 
         Private Function RoundToLong(ByVal value As Double) As Long

@@ -458,7 +458,7 @@ Partial Friend Class DisplayWindow
         ' Non-string variables are rounded to a whole number before clamping, while strga values
         ' are clamped as doubles. In both paths an in-range value is painted light green and a
         ' clamped one grey. For example, min 0, max 100 and value 130.6 give 100 in grey.
-        If c.DtbELFVarType <> TalvaLor.ELFVariableType.strga Then
+        If c.DtbELFVarType <> ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.StringType Then
             Dim xx As Long
             Try
                 xx = RoundToLong(value)
@@ -519,7 +519,7 @@ Partial Friend Class DisplayWindow
         ' nbytes is taken from the first server node only.
         Dim nbytes As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(c, (MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CInt(c.DbMisBasePuro_get)).ElfOriented))
         Dim bg As Double = c.PotLimMinCustom_NOT_scaled
-        If c.DtbELFVarType <> TalvaLor.ELFVariableType.strga Then
+        If c.DtbELFVarType <> ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.StringType Then
             ' For signed representations the raw limit is passed to CONV_COMP2_Limite_con_segno
             ' together with the variable's byte width. String variables skip this step.
             If IsSigned(c.RepresentationAndControlType) Then CONV_COMP2_Limite_con_segno(bg, nbytes)

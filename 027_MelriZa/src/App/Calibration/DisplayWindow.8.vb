@@ -133,7 +133,7 @@ Partial Friend Class DisplayWindow
         End If
         ' Only fields that need a calibration password get a bit position and a linked side table.
         If DeviceLink.DeviceLinkModule.HasCalibrationPassword(oFieldData) Then
-            oControl.Bp_3d_corrente = Access.PotentiometerCalibrationModule.FieldBitPosition(oFieldData)
+            oControl.Bp_3d_corrente = Access.PotentiometerCalibrationModule.FindNearestBreakPoint3Index(oFieldData)
 
             'se non abbiamo caricato ancora i dati significativi del controllo leggiamoli
             If Not oControl.TabellaCollegatacaricataCorrettamente Or IsSideGridMapDisplayed Then
