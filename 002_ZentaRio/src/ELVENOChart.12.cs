@@ -108,7 +108,7 @@ namespace ZentaRio
             if (isSplitterInitialized == false)
             {
                 Apply_CurrentFormLayout();
-                SetGridAndChartSplit(ChannelGridAndChartSplitAutoPosition);
+                SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
                 ChannelSplitter.SplitterMoved += new SplitterEventHandler(LeftSplitterMoved);
                 isSplitterInitialized = true;
             }
@@ -677,13 +677,13 @@ namespace ZentaRio
             if (ChartToolTip)
             {
                 helpTooltip.SetSuperTooltip(mainChart, new SuperTooltipInfo("", "", LanguageAndUIStaticClass.Tooltip_tr("Viewer3"), null, null, (eTooltipColor)16)); // Chart
-                helpTooltip.SetSuperTooltip(this.navigatorChart, new SuperTooltipInfo("", "", LanguageAndUIStaticClass.Tooltip_tr("Navigator3"), null, null, (eTooltipColor)16)); // Navigator
+                helpTooltip.SetSuperTooltip(this.overviewChart, new SuperTooltipInfo("", "", LanguageAndUIStaticClass.Tooltip_tr("Navigator3"), null, null, (eTooltipColor)16)); // Navigator
                 helpTooltip.SetSuperTooltip(this.seriesDataGrid, new SuperTooltipInfo("", "", LanguageAndUIStaticClass.Tooltip_tr("Grid3"), null, null, (eTooltipColor)16)); // SeriesDataGrid
             }
             else
             {
                 helpTooltip.SetSuperTooltip(mainChart, null); // Chart
-                helpTooltip.SetSuperTooltip(this.navigatorChart, null); // Navigator
+                helpTooltip.SetSuperTooltip(this.overviewChart, null); // Navigator
                 helpTooltip.SetSuperTooltip(this.seriesDataGrid, null); // SeriesDataGrid
             }
         }
@@ -717,7 +717,7 @@ namespace ZentaRio
         public void SetAutoSplitPosition(bool _AutoSplitPosition)
         {
             ChannelGridAndChartSplitAutoPosition = _AutoSplitPosition;
-            SetGridAndChartSplit(ChannelGridAndChartSplitAutoPosition);
+            SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
         }
 
         private void HandleGridCellClick(System.Object sender, DataGridViewCellEventArgs e)
@@ -760,7 +760,7 @@ namespace ZentaRio
                     // this apart from the user dragging.
                     areGridEventsHooked = true;
 
-                    switch (CursorMode)
+                    switch (activeCursorIndex)
                     {
                         case 0:
                             // The current value is compared with a Y sample here, while the other
@@ -794,7 +794,7 @@ namespace ZentaRio
                 {
                     areGridEventsHooked = true;
 
-                    switch (CursorMode)
+                    switch (activeCursorIndex)
                     {
                         case 0:
                             if (SeriesData.GetCurrentValues1(sGUID) != GetXValueFromGUID(mainChart, sGUID, iMaximumBetweenCursorsindex))
@@ -838,7 +838,7 @@ namespace ZentaRio
                 {
                     areGridEventsHooked = true;
 
-                    switch (CursorMode)
+                    switch (activeCursorIndex)
                     {
                         case 0:
                             if (SeriesData.GetCurrentValues1(sGUID) != GetXValueFromGUID(mainChart, sGUID, iLinearIndex))
@@ -880,7 +880,7 @@ namespace ZentaRio
                 {
                     areGridEventsHooked = true;
 
-                    switch (CursorMode)
+                    switch (activeCursorIndex)
                     {
                         case 0:
                             if (SeriesData.GetCurrentValues1(sGUID) != yvalues[iLinearIndex])
@@ -917,7 +917,7 @@ namespace ZentaRio
 
                 // If the active layout is being removed, layout 0 is selected first so the active
                 // index is never left pointing at a removed entry.
-                if (activeLayoutIndex == SelectedIndex)
+                if (lastSelectedIndex == SelectedIndex)
                 {
                     SelectLayout(0, true, false, true);
                 }

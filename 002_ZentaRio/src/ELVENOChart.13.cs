@@ -22,18 +22,18 @@ namespace ZentaRio
         {
             // -1 means no layout is selected, and then nothing is saved; a snapshot that cannot be
             // read gives an empty table name instead of stopping the save.
-            if (selectedLayoutIndex != -1)
+            if (lastSelectedIndex != -1)
             {
                 string tableName;
                 try
                 {
-                    tableName = ((ChartLayout.DataSnapshot)snapshots[selectedLayoutIndex]).TableName;
+                    tableName = ((ChartLayout.DataSnapshot)snapshots[lastSelectedIndex]).TableName;
                 }
                 catch
                 {
                     tableName = "";
                 }
-                SaveLayoutIfChanged(selectedLayoutIndex, tableName);
+                SaveLayoutIfChanged(lastSelectedIndex, tableName);
             }
             // The binding of every file entry is cleared, the first entry being flagged as the
             // main one.
@@ -228,7 +228,7 @@ namespace ZentaRio
                             {
                                 int thickness = (int)row["Thickness"];
                                 SeriesData.SetThickness(guid, thickness);
-                                SetLineThickness(guid, thickness);
+                                SetLineWidth(guid, thickness);
                             }
                             if (hasLineType)
                             {
@@ -274,7 +274,7 @@ namespace ZentaRio
                 }
             }
             RecalculateLabelWidths();
-            UpdateSplitPosition(ChannelGridAndChartSplitAutoPosition);
+            SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
         }
 
         private void OnSeriesTitleMouseMove(object sender, MouseEventArgs e)
@@ -434,7 +434,7 @@ namespace ZentaRio
 
         private void OnLayoutChanged(object sender, EventArgs e)
         {
-            UpdateSplitPosition(ChannelGridAndChartSplitAutoPosition);
+            SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
         }
 
         public void RegenEvents()
@@ -501,7 +501,7 @@ namespace ZentaRio
         {
             get
             {
-                return playTask;
+                return isPlaying;
             }
             set
             {
@@ -516,7 +516,7 @@ namespace ZentaRio
                         primaryCursor.AllowUserInteraction = false;
                         secondaryCursor.AllowUserInteraction = false;
                         OverviewCursorA.AllowUserInteraction = false;
-                        overviewCursorB.AllowUserInteraction = false;
+                        OverviewCursorB.AllowUserInteraction = false;
                     }
                     else
                     {
@@ -524,7 +524,7 @@ namespace ZentaRio
                         primaryCursor.AllowUserInteraction = false;
                         secondaryCursor.AllowUserInteraction = false;
                         OverviewCursorA.AllowUserInteraction = false;
-                        overviewCursorB.AllowUserInteraction = false;
+                        OverviewCursorB.AllowUserInteraction = false;
                     }
                     StartUpdateCurrentValuesWorker("PLAYTASK");
                 }
@@ -533,10 +533,10 @@ namespace ZentaRio
                     primaryCursor.AllowUserInteraction = true;
                     secondaryCursor.AllowUserInteraction = true;
                     OverviewCursorA.AllowUserInteraction = true;
-                    overviewCursorB.AllowUserInteraction = true;
+                    OverviewCursorB.AllowUserInteraction = true;
                 }
                 // The flag is set last, after the start values are stored.
-                playTask = value;
+                isPlaying = value;
             }
         }
 
@@ -558,7 +558,7 @@ namespace ZentaRio
 
         private void OnParentResized(object sender, EventArgs e)
         {
-            UpdateSplitPosition(true);
+            SetPropertiesChartLayout(true);
         }
 
         public void ClearChannelHistoy()

@@ -1,3 +1,4 @@
+using LandaVik;
 namespace ZentaRio
 {
     using System;
@@ -18,7 +19,6 @@ namespace ZentaRio
     using DevComponents.DotNetBar.SuperGrid;
     using DevComponents.DotNetBar.Controls;
 
-    using LandaVik;
     using GallaNor;
     using AlsaVo;
     using static ElneTix.CommonEnums;
@@ -41,11 +41,11 @@ namespace ZentaRio
         {
             if (!attach)
                 mainChart.ViewXY.LineSeriesCursors[1].MouseUp -= new System.Windows.Forms.MouseEventHandler(OnBottomLeftCursorMouseUp);
-            else if (!fmmepNIEeGs)
+            else if (!cursor1MouseUpHooked)
                 mainChart.ViewXY.LineSeriesCursors[1].MouseUp += new System.Windows.Forms.MouseEventHandler(OnBottomLeftCursorMouseUp);
             // The flag must mirror the subscription state; it is set after the branch so a second
             // attach sees true and skips the +=.
-            fmmepNIEeGs = attach;
+            cursor1MouseUpHooked = attach;
         }
 
         /// <summary>
@@ -56,9 +56,9 @@ namespace ZentaRio
         {
             if (!attach)
                 overviewChart.MouseDoubleClick -= new System.Windows.Forms.MouseEventHandler(OnMouseSeek);
-            else if (!z1BepdSY6rQ)
+            else if (!chartDoubleClickAttached)
                 overviewChart.MouseDoubleClick += new System.Windows.Forms.MouseEventHandler(OnMouseSeek);
-            z1BepdSY6rQ = attach;
+            chartDoubleClickAttached = attach;
         }
 
         private void ToggleChartPreviewKeyDown(bool attach)
@@ -78,9 +78,9 @@ namespace ZentaRio
         {
             if (!attach)
                 overviewChart.Resize -= new System.EventHandler(OnViewChanged);
-            else if (!sIbepunSg7e)
+            else if (!chartResizeAttached)
                 overviewChart.Resize += new System.EventHandler(OnViewChanged);
-            sIbepunSg7e = attach;
+            chartResizeAttached = attach;
         }
 
         /// <summary>
@@ -165,9 +165,9 @@ namespace ZentaRio
         {
             if (!attach)
                 overviewChart.ViewXY.ChartEventMarkers[SecondMarkerIndex].PositionChanged -= new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
-            else if (!hTneptELedO)
+            else if (!SecondMarkerPositionAttached)
                 overviewChart.ViewXY.ChartEventMarkers[SecondMarkerIndex].PositionChanged += new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
-            hTneptELedO = attach;
+            SecondMarkerPositionAttached = attach;
         }
 
         /// <summary>
@@ -360,7 +360,7 @@ namespace ZentaRio
         private void ImportTemplate(object sender, EventArgs e)
         {
             string[] fileNames = new string[1];
-            string[] extensions = new string[] { ProjectExtension.Replace(".", ""), TemplateExtension.Replace(".", ""), BZEew55ecam.Replace(".", "") };
+            string[] extensions = new string[] { ProjectExtension.Replace(".", ""), TemplateExtension.Replace(".", ""), CatalogExtension.Replace(".", "") };
             string filter = ElneTix.LanguageAndUIStaticClass.VoceDiDatabaseMenu("Interface", "LayoutTemplate", (string[])null)
                             + "|*." + extensions[0] + ";*." + extensions[1] + ";*." + extensions[2];
             string templateDirectory = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("TemplateDirectory", "").settingValue;
@@ -382,7 +382,7 @@ namespace ZentaRio
                         if (LoadLayoutFile(false, fileName, ref layoutIndex, false) && i == fileNames.Length - 1 && layoutIndex != -1)
                             SelectLayout(layoutIndex, true, true, true);
                     }
-                    else if (fileExtension == BZEew55ecam)
+                    else if (fileExtension == CatalogExtension)
                     {
                         string[] listedFiles;
                         try
@@ -513,7 +513,7 @@ namespace ZentaRio
             {
                 CompattaCanali();
             }
-            nPHeTksed5P(ChannelGridAndChartSplitAutoPosition);
+            SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
             if (ChannelListToggled != null)
                 ChannelListToggled(this, EventArgs.Empty);
         }
@@ -574,7 +574,7 @@ settingValue, out i);
                     SetGeneralSetting("SplitContainerPropChart_CurrentOrientation", new AppLevelECTSetting(newOrientation));
             }
             Apply_CurrentFormLayout();
-            nPHeTksed5P(ChannelGridAndChartSplitAutoPosition);
+            SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
             string r = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonPropertiesSplitterIsExpanded", bool.FalseString).settingValue;
             // Any stored value other than the exact TrueString text leaves the splitter collapsed.
             commonPropertiesSplitter.Expanded = (r == bool.TrueString);
@@ -597,7 +597,7 @@ settingValue, out i);
 
         private void OnSplitterExpandedChanged(object sender, DevComponents.DotNetBar.ExpandedChangeEventArgs e)
         {
-            nPHeTksed5P(ChannelGridAndChartSplitAutoPosition);
+            SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
         }
 
 #endregion

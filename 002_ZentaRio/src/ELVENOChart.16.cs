@@ -39,7 +39,7 @@ namespace ZentaRio
 
         public bool ShowMarkerBands
         {
-            set { Rtbeolo4XP9 = value; SetBandsVisible(Rtbeolo4XP9); }
+            set { showMarkerBands = value; SetBandsVisible(showMarkerBands); }
         }
 
         public string ChannelFileId
@@ -92,18 +92,18 @@ namespace ZentaRio
         {
             // Width taken by the other toolbar items plus a 10 px margin. The combo gets whatever
             // is left of the strip width and drops to 0 when nothing is left.
-            int gapBefore_CB_TreeViewMode = nepepJab4Vo.Width + ToggleDetailsButton.Width + detailsButton.Width + aFcepUtlNNA.Width + Et1emejeLlS.Width + 10;
-            if (eogepAjrMMl.Width > gapBefore_CB_TreeViewMode)
+            int gapBefore_CB_TreeViewMode = importTemplateButton.Width + ToggleDetailsButton.Width + detailsButton.Width + layoutSeparator1.Width + layoutSeparator2.Width + 10;
+            if (layoutToolStrip.Width > gapBefore_CB_TreeViewMode)
             {
-                FileSelectorComboBox.Size = new Size(eogepAjrMMl.Width - gapBefore_CB_TreeViewMode, FileSelectorComboBox.Height);
+                FileSelectorComboBox.Size = new Size(layoutToolStrip.Width - gapBefore_CB_TreeViewMode, FileSelectorComboBox.Height);
             }
             else
             {
                 FileSelectorComboBox.Width = 0;
             }
 
-            eogepAjrMMl.PerformLayout();
-            eogepAjrMMl.Refresh();
+            layoutToolStrip.PerformLayout();
+            layoutToolStrip.Refresh();
         }
 
         private void expandableSplitterUpperLower_ExpandedChanged(object sender, ExpandedChangeEventArgs e)
@@ -275,10 +275,10 @@ namespace ZentaRio
             try
             {
                 Screen scr = Screen.FromControl(this);
-                // veVeox2jp2H is a percentage of the container height. Example: a 400 px container
+                // mainOverviewRatio is a percentage of the container height. Example: a 400 px container
                 // at 75 gives a SplitterDistance of 300. Any exception from an out-of-range
                 // distance is swallowed, so a failed apply leaves the splitter where it was.
-                chartSplitContainer.SplitterDistance = (int)(this.chartSplitContainer.Height * (veVeox2jp2H / 100f));
+                chartSplitContainer.SplitterDistance = (int)(this.chartSplitContainer.Height * (mainOverviewRatio / 100f));
                 chartSplitContainer.Refresh();
             }
             catch (Exception) { }
@@ -360,10 +360,10 @@ namespace ZentaRio
             // ratio matches what is actually shown. The setting is written only when this value
             // changes.
             int newRatio = (int)Math.Round(100d * ((float)h / (float)chartSplitContainer.Height));
-            if (newRatio != veVeox2jp2H)
+            if (newRatio != mainOverviewRatio)
             {
-                veVeox2jp2H = newRatio;
-                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("MainAndOverview_Ratio", new LandaVik.AppLevelECTSetting(StringModule.NUM_to_STRINGA_decimali_significativi(veVeox2jp2H, 10, ".")));
+                mainOverviewRatio = newRatio;
+                SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("MainAndOverview_Ratio", new LandaVik.AppLevelECTSetting(StringModule.NUM_to_STRINGA_decimali_significativi(mainOverviewRatio, 10, ".")));
             }
         }
 

@@ -342,7 +342,7 @@ namespace ZentaRio
             this.ToggleChartPreviewKeyDown(false);
             this.ToggleChartResize(false);
 
-            this.ToggleChartMouseMove(false);
+            this.SetMouseMoveHandler(false);
 
             this.ToggleFirstCursorMouseClick(false);
 

@@ -205,8 +205,8 @@ namespace ZentaRio
 
         private void SetBeforeRenderingHandler(bool enable)
         {
-            if (!enable) { this.mainChart.BeforeRendering -= this.OnBeforeRendering; } else if (!this.lapewCuL6Su) { this.mainChart.BeforeRendering += this.OnBeforeRendering; }
-            this.lapewCuL6Su = enable;
+            if (!enable) { this.mainChart.BeforeRendering -= this.OnBeforeRendering; } else if (!this.beforeRenderingHooked) { this.mainChart.BeforeRendering += this.OnBeforeRendering; }
+            this.beforeRenderingHooked = enable;
         }
         private void SetSizeChangedHandler(bool enable)
         {
@@ -220,13 +220,13 @@ namespace ZentaRio
         }
         private void SetRangeChangedHandler(bool enable)
         {
-            if (!enable) { this.mainChart.ViewXY.XAxes[0].RangeChanged -= this.OnXAxisRangeChanged2; } else if (!this.TgSepg4qE1y) { this.mainChart.ViewXY.XAxes[0].RangeChanged += this.OnXAxisRangeChanged2; }
-            this.TgSepg4qE1y = enable;
+            if (!enable) { this.mainChart.ViewXY.XAxes[0].RangeChanged -= this.OnXAxisRangeChanged2; } else if (!this.xRangeChangedHooked) { this.mainChart.ViewXY.XAxes[0].RangeChanged += this.OnXAxisRangeChanged2; }
+            this.xRangeChangedHooked = enable;
         }
         private void SetMouseDownHandler(bool enable)
         {
-            if (!enable) { this.mainChart.MouseDown -= this.OnChartMouseDownStartZoom; } else if (!this.y2NepeiGAhW) { this.mainChart.MouseDown += this.OnChartMouseDownStartZoom; }
-            this.y2NepeiGAhW = enable;
+            if (!enable) { this.mainChart.MouseDown -= this.OnChartMouseDownStartZoom; } else if (!this.chartMouseDownHooked) { this.mainChart.MouseDown += this.OnChartMouseDownStartZoom; }
+            this.chartMouseDownHooked = enable;
         }
         private void SetMouseUpHandler(bool enable)
         {
@@ -260,8 +260,8 @@ namespace ZentaRio
         }
         private void SetCursor0MouseDownHandler(bool enable)
         {
-            if (!enable) { this.mainChart.ViewXY.LineSeriesCursors[0].MouseDown -= this.OnTopLeftCursorMouseDown; } else if (!this.ScuepO33WWB) { this.mainChart.ViewXY.LineSeriesCursors[0].MouseDown += this.OnTopLeftCursorMouseDown; }
-            this.ScuepO33WWB = enable;
+            if (!enable) { this.mainChart.ViewXY.LineSeriesCursors[0].MouseDown -= this.OnTopLeftCursorMouseDown; } else if (!this.cursor0MouseDownHooked) { this.mainChart.ViewXY.LineSeriesCursors[0].MouseDown += this.OnTopLeftCursorMouseDown; }
+            this.cursor0MouseDownHooked = enable;
         }
         private void SetCursor0MouseUpHandler(bool enable)
         {

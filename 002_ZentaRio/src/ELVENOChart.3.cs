@@ -8,7 +8,7 @@ namespace ZentaRio
             // Without any series there is nothing to snap to, so the key press is ignored.
             if (SeriesData.Count() > 0)
             {
-                if (KItewqOnwHs == 0)
+                if (activeCursorIndex == 0)
                 {
                     System.Drawing.Point mousePosition = System.Windows.Forms.Cursor.Position;
                     double startX = primaryCursor.ValueAtXAxis;
@@ -37,7 +37,7 @@ namespace ZentaRio
                     Interop.CursorInterop.ClientToScreen(mainChart.Handle, ref point);
                     System.Windows.Forms.Cursor.Position = new System.Drawing.Point(point.X, mousePosition.Y);
                 }
-                else if (KItewqOnwHs == 1)
+                else if (activeCursorIndex == 1)
                 {
                     System.Drawing.Point mousePosition = System.Windows.Forms.Cursor.Position;
                     double startX = secondaryCursor.ValueAtXAxis;
@@ -214,7 +214,7 @@ namespace ZentaRio
             ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)mainChart.ViewXY.XAxes)[0].CoordsToValues(new int[] { pixelX }, out values, false);
             // Boundaries are not checked here, so a click outside the data range never stops
             // playback.
-            AdjustCursorPositionOnActuallyUsedX(KItewqOnwHs, values[0], false);
+            AdjustCursorPositionOnActuallyUsedX(activeCursorIndex, values[0], false);
         }
 
         // Gets cursor X values for the global view.
@@ -371,13 +371,13 @@ namespace ZentaRio
         // Zooms the main chart in or out around the active cursor on mouse wheel.
         private void OnChartMouseWheel(object sender, System.Windows.Forms.MouseEventArgs e)
         {
-            // With any KItewqOnwHs value other than 0 or 1, the zoom centres on 0.
+            // With any activeCursorIndex value other than 0 or 1, the zoom centres on 0.
             double givenPosition = 0.0;
-            if (KItewqOnwHs == 0)
+            if (activeCursorIndex == 0)
             {
                 givenPosition = primaryCursor.ValueAtXAxis;
             }
-            else if (KItewqOnwHs == 1)
+            else if (activeCursorIndex == 1)
             {
                 givenPosition = secondaryCursor.ValueAtXAxis;
             }

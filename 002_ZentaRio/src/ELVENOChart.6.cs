@@ -30,7 +30,7 @@ namespace ZentaRio
                 {
                     seriesDataGrid.SuspendLayout();
                     seriesDataGrid.CellDoubleClick -= HandleGridCellClick;
-                    seriesDataGrid.CellClick -= jwneTSQZu2H;
+                    seriesDataGrid.CellClick -= HandleGridCellClick;
                     seriesDataGrid.CellContentClick -= OnCellContentClick;
                     seriesDataGrid.CurrentCellDirtyStateChanged -= OnSeriesGridCurrentCellChanged;
                     seriesDataGrid.CellValueChanged -= OnCellValueChanged;
@@ -39,7 +39,7 @@ namespace ZentaRio
                     seriesDataGrid.Sorted -= HandleGridSortChanged;
                     seriesDataGrid.ColumnDisplayIndexChanged -= OnColumnDisplayIndexChanged;
                     seriesDataGrid.CellMouseEnter -= OnGridCellSelected;
-                    seriesDataGrid.CellMouseLeave -= AtdeAgvasaN;
+                    seriesDataGrid.CellMouseLeave -= OnGridCellLeave;
                     seriesDataGrid.DataError -= oXpeT75Tetx;
                     seriesDataGrid.VisibleChanged -= HandleGridResize;
                     EventsSuspendCount++;
@@ -48,7 +48,7 @@ namespace ZentaRio
             else if (EventsSuspendCount == 1)
             {
                 seriesDataGrid.CellDoubleClick += HandleGridCellClick;
-                seriesDataGrid.CellClick += jwneTSQZu2H;
+                seriesDataGrid.CellClick += HandleGridCellClick;
                 seriesDataGrid.CellContentClick += OnCellContentClick;
                 seriesDataGrid.CurrentCellDirtyStateChanged += OnSeriesGridCurrentCellChanged;
                 seriesDataGrid.CellValueChanged += OnCellValueChanged;
@@ -57,7 +57,7 @@ namespace ZentaRio
                 seriesDataGrid.Sorted += HandleGridSortChanged;
                 seriesDataGrid.ColumnDisplayIndexChanged += OnColumnDisplayIndexChanged;
                 seriesDataGrid.CellMouseEnter += OnGridCellSelected;
-                seriesDataGrid.CellMouseLeave += AtdeAgvasaN;
+                seriesDataGrid.CellMouseLeave += OnGridCellLeave;
                 seriesDataGrid.DataError += oXpeT75Tetx;
                 seriesDataGrid.VisibleChanged += HandleGridResize;
                 // ResumeLayout pairs with the SuspendLayout in the lock branch, so the grid lays
@@ -91,9 +91,9 @@ namespace ZentaRio
 
                 // Clearing the items also drops the Click handlers attached to the old items, so
                 // handlers do not pile up across right clicks.
-                n4PeprDtY3W.Items.Clear();
-                n4PeprDtY3W.Items.Add(LanguageAndUIStaticClass.Tr("ChannelDetails")).Click += ShowChannelDetails;
-                n4PeprDtY3W.Items.Add(LanguageAndUIStaticClass.Tr("AutoMinMax")).Click += AutoMinMax;
+                channelContextMenuStrip.Items.Clear();
+                channelContextMenuStrip.Items.Add(LanguageAndUIStaticClass.Tr("ChannelDetails")).Click += ShowChannelDetails;
+                channelContextMenuStrip.Items.Add(LanguageAndUIStaticClass.Tr("AutoMinMax")).Click += AutoMinMax;
 
                 // The copy-to-all entry only makes sense with two or more selected channels.
                 // Header clicks have a column index of -1 and are excluded here.
@@ -118,7 +118,7 @@ namespace ZentaRio
                                     // may have moved.
                                     contextColumnIndex = r;
                                     contextRowIndex = o;
-                                    n4PeprDtY3W.Items.Add(LanguageAndUIStaticClass.Tr("ApplyCellValueToAllSelectedChannels") + " (" + seriesDataGrid.Columns[r].HeaderText + " = " + seriesDataGrid.Rows[o].Cells[r].Value + ")").Click += ApplyCellValueToAllSelectedChannels;
+                                    channelContextMenuStrip.Items.Add(LanguageAndUIStaticClass.Tr("ApplyCellValueToAllSelectedChannels") + " (" + seriesDataGrid.Columns[r].HeaderText + " = " + seriesDataGrid.Rows[o].Cells[r].Value + ")").Click += ApplyCellValueToAllSelectedChannels;
                                 }
                                 break;
                             }
@@ -128,7 +128,7 @@ namespace ZentaRio
                 // The menu is placed relative to this control. The cursor's screen position is
                 // shifted by the control's Left and by its Top plus the owner form's top, then
                 // moved 30 pixels down.
-                n4PeprDtY3W.Show(this, new Point(Cursor.Position.X - Left, Cursor.Position.Y + 30 - (Top + OwnerForm.ActualTop())));
+                channelContextMenuStrip.Show(this, new Point(Cursor.Position.X - Left, Cursor.Position.Y + 30 - (Top + OwnerForm.ActualTop())));
             }
         }
         /// <summary>

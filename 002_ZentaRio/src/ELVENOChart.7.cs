@@ -508,7 +508,7 @@ namespace ZentaRio
 				var thickness = Convert.ToInt32(SeriesData.GetThickness(guid));
 				if (guid != "")
 				{
-					SetThicknessMarkersLineStyle(guid, thickness);
+					SetLineWidth(guid, thickness);
 				}
 			}
 			EndChartUpdate();

@@ -883,7 +883,7 @@ namespace ZentaRio
                     if (SeriesData.GetThickness(seriesGUID) != newSegnoTipoLinea)
                     {
                         SeriesData.SetThickness(seriesGUID, newSegnoTipoLinea);
-                        SetLineThickness(seriesGUID, newSegnoTipoLinea);
+                        SetLineWidth(seriesGUID, newSegnoTipoLinea);
                     }
                     int newLineType = seriesManager.GetModifiedSeriesDataList()[seriesGUID].LineType;
                     if (SeriesData.GetLineType(seriesGUID) != newLineType)

@@ -572,13 +572,13 @@ namespace ZentaRio
 			currentStatusText = layoutPath;
 
 			// 不等于默认布局索引时
-			if (KDeewR4VoA9 != -1)
+			if (lastSelectedIndex != -1)
 			{
 				// 关闭原来当前的布局对象
 				string previousPath;
 				try
 				{
-					previousPath = ((ChartLayout.DataSnapshot)snapshots[KDeewR4VoA9]).TableName;
+					previousPath = ((ChartLayout.DataSnapshot)snapshots[lastSelectedIndex]).TableName;
 				}
 				catch
 				{
@@ -586,12 +586,12 @@ namespace ZentaRio
 				}
 				if (layoutPath != previousPath)
 				{
-					CaptureLayout(KDeewR4VoA9, previousPath);
+					CaptureLayout(lastSelectedIndex, previousPath);
 				}
 			}
 			
 			// 修改当前布局对象索引
-			KDeewR4VoA9 = layoutIndex;
+			lastSelectedIndex = layoutIndex;
 			
 			// 加载当前布局
 			if (applyLayout)
@@ -599,7 +599,7 @@ namespace ZentaRio
 				try 
 				{
 					// 当前布局的对象标签
-					DataSet Dsx = ((ChartLayout.DataSnapshot)snapshots[KDeewR4VoA9]).DataCopy;
+					DataSet Dsx = ((ChartLayout.DataSnapshot)snapshots[lastSelectedIndex]).DataCopy;
 
 					// 关闭光标事件处理
 					SetCursorPositionHandler(false);
@@ -680,12 +680,12 @@ namespace ZentaRio
 			// 公共布局文件路径
 			if (SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonLayout", bool.FalseString).settingValue == bool.TrueString || ChartName[0] == "")
 			{
-				catalogPath = LandaVik.Folders.Directory_Common_BRISATIX() + @"\DefaultLayoutCatalog" + BZEew55ecam;
+				catalogPath = LandaVik.Folders.Directory_Common_BRISATIX() + @"\DefaultLayoutCatalog" + CatalogExtension;
 			}
 			// 试验文件路径
 			else 
 			{
-				catalogPath = System.IO.Path.GetDirectoryName(ChartName[0]) + @"\" + System.IO.Path.GetFileNameWithoutExtension(ChartName[0]) + BZEew55ecam;
+				catalogPath = System.IO.Path.GetDirectoryName(ChartName[0]) + @"\" + System.IO.Path.GetFileNameWithoutExtension(ChartName[0]) + CatalogExtension;
 			}
 
 			// 当只有一个图表布局选项时,清除布局文件
@@ -810,12 +810,12 @@ namespace ZentaRio
 			// 指向公共布局文件
 			if (SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonLayout", bool.FalseString).settingValue == bool.TrueString || ChartName[0] == "")
 			{
-				catalogPath = LandaVik.Folders.Directory_Common_BRISATIX() + @"\DefaultLayoutCatalog" + BZEew55ecam;
+				catalogPath = LandaVik.Folders.Directory_Common_BRISATIX() + @"\DefaultLayoutCatalog" + CatalogExtension;
 			}
 			// 指向试验文件路径
 			else 
 			{
-				catalogPath = System.IO.Path.GetDirectoryName(ChartName[0]) + @"\" + System.IO.Path.GetFileNameWithoutExtension(ChartName[0]) + BZEew55ecam;
+				catalogPath = System.IO.Path.GetDirectoryName(ChartName[0]) + @"\" + System.IO.Path.GetFileNameWithoutExtension(ChartName[0]) + CatalogExtension;
 			}
 
 			// 查看布局文件是否存在
@@ -847,14 +847,14 @@ namespace ZentaRio
 			int layoutIndex = 0;
 			// If the flag is off, the default slot holds only an empty capture of the chart and no
 			// file is read.
-			if (abpew82uluy)
+			if (isDynamicLayoutEnabled)
 			{
-				bool loaded = LoadLayoutFile(true, e1newiBVeqW, ref layoutIndex, true);
+				bool loaded = LoadLayoutFile(true, dynamicLayoutTableName, ref layoutIndex, true);
 				SelectLayout(layoutIndex, loaded, false, hideGridDuringUpdate);
 			}
 			else 
 			{
-				CaptureLayout(layoutIndex, e1newiBVeqW);
+				CaptureLayout(layoutIndex, dynamicLayoutTableName);
 				((ChartLayout.DataSnapshot)snapshots[layoutIndex]).DataCopy.Tables["Channel"].Rows.Clear();
 			}
 
@@ -862,7 +862,7 @@ namespace ZentaRio
 			FileSelectorComboBox.SelectedItem = FileSelectorComboBox.Items[layoutIndex];
 
 			// 更新布局对象索引
-			KDeewR4VoA9 = layoutIndex;
+			lastSelectedIndex = layoutIndex;
 		}
 
 		/// <summary>

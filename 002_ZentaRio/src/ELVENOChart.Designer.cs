@@ -158,7 +158,7 @@ namespace ZentaRio
             }
 
             double valueSelected;
-            if (gCursoreUsato == 0)
+            if (activeCursorIndex == 0)
             {
                 valueSelected = valueA;
             }
@@ -195,18 +195,18 @@ namespace ZentaRio
                             uno += " (" + dummy2 + ")";
                     }
 
-                    this.Label4.Text = uno;
+                    this.firstCursorLabel.Text = uno;
                 }
                 else
                 {
                     TimeSpan t = TimeSpan.FromSeconds(primaryCursor.ValueAtXAxis);
-                    double CoordDimensionalLength = OverviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
+                    double CoordDimensionalLength = overviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
 
                     double deltaTime = t.TotalSeconds - CoordDimensionalLength;
 
                     DateTime dt = MainPart.DataInizioParte.AddSeconds(deltaTime);
                     string dString = dt.ToString("yyyy/MM/dd HH:mm:ss.FFFFFFF", System.Globalization.CultureInfo.InvariantCulture);
-                    this.Label4.Text = dString;
+                    this.firstCursorLabel.Text = dString;
                 }
 
 
@@ -229,7 +229,7 @@ namespace ZentaRio
                     else
                     {
                         TimeSpan t = TimeSpan.FromSeconds(secondaryCursor.ValueAtXAxis);
-                        double CoordDimensionalLength = OverviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
+                        double CoordDimensionalLength = overviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
 
                         double deltaTime = t.TotalSeconds - CoordDimensionalLength;
 
@@ -255,9 +255,9 @@ namespace ZentaRio
             }
             else
             {
-                if (this.Label4.Text != "")
+                if (this.firstCursorLabel.Text != "")
                 {
-                    this.Label4.Text = "";
+                    this.firstCursorLabel.Text = "";
                 }
                 if (this.SecondCursorLabel.Text != "")
                 {
@@ -507,7 +507,7 @@ namespace ZentaRio
                         int dummy15;
                         int wiset;
 
-                        if (gCursoreUsato == 0)
+                        if (activeCursorIndex == 0)
                         {
                             valore = labelname.PadRight(maxNameLength) + " " + res1.PadLeft(8);
                             if (maxUnitLength > 0)
@@ -652,10 +652,10 @@ namespace ZentaRio
 
         public void SetLastUsedCursorIndex(int cursorindex)
         {
-            if (gCursoreUsato != cursorindex)
+            if (activeCursorIndex != cursorindex)
             {
                 isChangingCursor = true;
-                gCursoreUsato = cursorindex;
+                activeCursorIndex = cursorindex;
                 if (SeriesData.Count() > 0)
                 {
                     BeginChartUpdate();
@@ -665,12 +665,12 @@ namespace ZentaRio
                 switch (cursorindex)
                 {
                     case 0:
-                        Label4.Font = new Font(Label4.Font.FontFamily, 13f / fontScale, FontStyle.Bold);
+                        firstCursorLabel.Font = new Font(firstCursorLabel.Font.FontFamily, 13f / fontScale, FontStyle.Bold);
                         SecondCursorLabel.Font = new Font(SecondCursorLabel.Font.FontFamily, (float)FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier), FontStyle.Regular);
                         break;
 
                     case 1:
-                        Label4.Font = new Font(Label4.Font.FontFamily, (float)FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier), FontStyle.Regular);
+                        firstCursorLabel.Font = new Font(firstCursorLabel.Font.FontFamily, (float)FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier), FontStyle.Regular);
                         SecondCursorLabel.Font = new Font(SecondCursorLabel.Font.FontFamily, 13f / fontScale, FontStyle.Bold);
                         break;
                 }

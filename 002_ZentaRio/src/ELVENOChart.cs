@@ -331,6 +331,36 @@ namespace ZentaRio
 
         private bool SecondMarkerClickAttached;
 
+        private bool beforeRenderingHooked;
+
+        private bool xRangeChangedHooked;
+
+        private bool chartMouseDownHooked;
+
+        private bool chartDoubleClickAttached;
+
+        private bool chartResizeAttached;
+
+        private long playingStartTime;
+
+        private double playingStartX;
+
+        private bool showMarkerBands;
+
+        private bool MostraSolodicifra;
+
+        private bool yValuesAreInterpolated;
+
+        private bool applySavedChannelProperties;
+
+        private string channelHistoryFilePath = "";
+
+        private bool isSplitterInitialized;
+
+        private bool isDynamicLayoutEnabled;
+
+        private string dynamicLayoutTableName = "";
+
         private bool isGridReadOnly;
 
         private System.ComponentModel.IContainer components;

@@ -244,7 +244,7 @@ namespace ZentaRio
             // Item 0 of the selector must already exist; assigning it on an empty list throws.
             FileSelectorComboBox.Items[0] = ElneTix.LanguageAndUIStaticClass.Tr("DefaultChannelList");
             HelpButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("Properties");
-            DeviceInfoButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("DeviceInfo");
+            deviceInfoButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("DeviceInfo");
             channelGroupBox.Text = ElneTix.LanguageAndUIStaticClass.Tr("LayoutGroup");
             OpenButton.Text = ElneTix.LanguageAndUIStaticClass.Tr("Hide_all");
             SaveButton.Text = ElneTix.LanguageAndUIStaticClass.Tr("Show_all");
@@ -253,7 +253,7 @@ namespace ZentaRio
             DetailsCompactButton.Text = ElneTix.LanguageAndUIStaticClass.Tr("CompactDetails");
             ToggleChannelsButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("ColumnConfiguration");
             ToggleDetailsButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("ExportCTT");
-            ImportButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("ImportCTT");
+            importTemplateButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("ImportCTT");
             detailsButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("RemoveLayout");
 
             // column name and translation key; a null key leaves the header empty
@@ -419,9 +419,9 @@ namespace ZentaRio
             List<ElneTix.BandClass> BackupBandC2Values = new List<ElneTix.BandClass>();
             BackupBandC2Values.Clear();
 
-            for (int i = 0; i <= secondaryChart.ViewXY.Bands.Count - 1; i++)
+            for (int i = 0; i <= overviewChart.ViewXY.Bands.Count - 1; i++)
             {
-                ElneTix.BandClass TempBand = new ElneTix.BandClass(secondaryChart.ViewXY.Bands[i].ValueBegin, secondaryChart.ViewXY.Bands[i].ValueEnd, i);
+                ElneTix.BandClass TempBand = new ElneTix.BandClass(overviewChart.ViewXY.Bands[i].ValueBegin, overviewChart.ViewXY.Bands[i].ValueEnd, i);
                 BackupBandC2Values.Add(TempBand);
             }
 
@@ -490,8 +490,8 @@ namespace ZentaRio
                     for (int j = 0; j < BackupBandC2Values.Count; j++)
                     {
                         ElneTix.BandClass TempBand = BackupBandC2Values[j];
-                        secondaryChart.ViewXY.Bands[TempBand.BandIndex].ValueBegin = TempBand.StartValue;
-                        secondaryChart.ViewXY.Bands[TempBand.BandIndex].ValueEnd = TempBand.EndValue;
+                        overviewChart.ViewXY.Bands[TempBand.BandIndex].ValueBegin = TempBand.StartValue;
+                        overviewChart.ViewXY.Bands[TempBand.BandIndex].ValueEnd = TempBand.EndValue;
                     }
             }
 
