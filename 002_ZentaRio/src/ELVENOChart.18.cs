@@ -115,7 +115,7 @@ namespace ZentaRio
         {
             // The status is set to RUNNING by the thread itself, so it reads RUNNING only once the
             // thread has actually started.
-            myControl.UpdateCurrentValuesWorkerStatus = ELVENOChart.WORKERSTATUS.RUNNING;
+            myControl.UpdateCurrentValuesWorkerStatus = (int)ELVENOChart.WORKERSTATUS.RUNNING;
             bool delayedSend = false;
             long delayStartTime = Environment.TickCount;
             while (true)
@@ -226,7 +226,7 @@ namespace ZentaRio
             }
             // The status returns to STILL only after the loop has left. A caller can wait on this
             // status to know the thread has finished.
-            myControl.UpdateCurrentValuesWorkerStatus = ELVENOChart.WORKERSTATUS.STILL;
+            myControl.UpdateCurrentValuesWorkerStatus = (int)ELVENOChart.WORKERSTATUS.STILL;
         }
 
         // Member variables

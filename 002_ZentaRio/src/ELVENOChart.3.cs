@@ -29,12 +29,12 @@ namespace ZentaRio
                     // After a failed first search, newX holds the cursor's current value, so the
                     // pointer is placed on the cursor where it already is.
                     float[] coords = ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)mainChart.ViewXY.XAxes)[0].ValuesToCoords(new double[] { newX }, false);
-                    Interop.CursorInterop.ScreenPoint point = new Interop.CursorInterop.ScreenPoint()
+                    ZentaRio.Interop.CursorInterop.ScreenPoint point = new ZentaRio.Interop.CursorInterop.ScreenPoint()
                     {
                         X = (int)coords[0],
-                        BopeIBgwg7v = 0
+                        Y = 0
                     };
-                    Interop.CursorInterop.ClientToScreen(mainChart.Handle, ref point);
+                    ZentaRio.Interop.CursorInterop.ClientToScreen(mainChart.Handle, ref point);
                     System.Windows.Forms.Cursor.Position = new System.Drawing.Point(point.X, mousePosition.Y);
                 }
                 else if (activeCursorIndex == 1)
@@ -52,12 +52,12 @@ namespace ZentaRio
                         step *= 2;
                     } while (ProjectLibrary.DoubleAreEqual(secondaryCursor.ValueAtXAxis, startX, ElneTix.TimeAndFrequencyStaticClass.GetTolleranzaTempi()));
                     float[] coords = ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)mainChart.ViewXY.XAxes)[0].ValuesToCoords(new double[] { newX }, false);
-                    Interop.CursorInterop.ScreenPoint point = new Interop.CursorInterop.ScreenPoint()
+                    ZentaRio.Interop.CursorInterop.ScreenPoint point = new ZentaRio.Interop.CursorInterop.ScreenPoint()
                     {
                         X = (int)coords[0],
-                        BopeIBgwg7v = 0
+                        Y = 0
                     };
-                    Interop.CursorInterop.ClientToScreen(mainChart.Handle, ref point);
+                    ZentaRio.Interop.CursorInterop.ClientToScreen(mainChart.Handle, ref point);
                     System.Windows.Forms.Cursor.Position = new System.Drawing.Point(point.X, mousePosition.Y);
                 }
             }

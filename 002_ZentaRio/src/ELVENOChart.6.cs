@@ -128,7 +128,7 @@ namespace ZentaRio
                 // The menu is placed relative to this control. The cursor's screen position is
                 // shifted by the control's Left and by its Top plus the owner form's top, then
                 // moved 30 pixels down.
-                channelContextMenuStrip.Show(this, new Point(Cursor.Position.X - Left, Cursor.Position.Y + 30 - (Top + OwnerForm.ActualTop())));
+                channelContextMenuStrip.Show(this, new Point(Cursor.Position.X - Left, Cursor.Position.Y + 30 - (Top + IxneLor.FormAndControlModule.ActualTop(OwnerForm))));
             }
         }
         /// <summary>

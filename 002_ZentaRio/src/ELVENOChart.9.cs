@@ -680,7 +680,7 @@ namespace ZentaRio
 			// 公共布局文件路径
 			if (SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonLayout", bool.FalseString).settingValue == bool.TrueString || ChartName[0] == "")
 			{
-				catalogPath = LandaVik.Folders.Directory_Common_BRISATIX() + @"\DefaultLayoutCatalog" + CatalogExtension;
+				catalogPath = LandaVik.Folders.Directory_Common_ECT() + @"\DefaultLayoutCatalog" + CatalogExtension;
 			}
 			// 试验文件路径
 			else 
@@ -810,7 +810,7 @@ namespace ZentaRio
 			// 指向公共布局文件
 			if (SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CommonLayout", bool.FalseString).settingValue == bool.TrueString || ChartName[0] == "")
 			{
-				catalogPath = LandaVik.Folders.Directory_Common_BRISATIX() + @"\DefaultLayoutCatalog" + CatalogExtension;
+				catalogPath = LandaVik.Folders.Directory_Common_ECT() + @"\DefaultLayoutCatalog" + CatalogExtension;
 			}
 			// 指向试验文件路径
 			else 

@@ -784,7 +784,7 @@ namespace ZentaRio
             }
             // The default properties template path depends on the mode, so this must run after
             // TemplateExtension is chosen.
-            defaultChannelPropertiesPath = Folders.Directory_Common_BRISATIX() + "\\DefaultChannelProperties" + TemplateExtension;
+            defaultChannelPropertiesPath = Folders.Directory_Common_ECT() + "\\DefaultChannelProperties" + TemplateExtension;
             // Alpha 150 of 255 keeps both series colours partly see-through, so overlapping traces
             // from two files stay visible.
             SeriesColors[0] = Color.FromArgb(150, Color.Red);
@@ -804,7 +804,7 @@ namespace ZentaRio
             EndLabel.Font = new Font(EndLabel.Font.FontFamily, EndLabel.Font.Size / fontScale);
             channelGroupBox.Font = new Font(channelGroupBox.Font.FontFamily, channelGroupBox.Font.Size / fontScale);
             FileSelectorComboBox.Font = new Font(FileSelectorComboBox.Font.FontFamily, 10f / fontScale);
-            LanguageAndUIStaticClass.MacroCaricaLinguaForm(this, Name, valuesOnly: false, ProjectLibrary.screenBasedMultiplier);
+            LanguageAndUIStaticClass.MacroCaricaLinguaForm(this, Name, DoNotStretch: false, ProjectLibrary.screenBasedMultiplier);
             ApplyLocalizedTexts();
             channelProperties.SetTexts();
             seriesDataGrid.ColumnHeadersHeight = (int)(seriesDataGrid.Font.Size * 2f) + 3;
@@ -989,7 +989,7 @@ namespace ZentaRio
         {
             // Moves the active cursor, which starts at -1 before any cursor is chosen, and scrolls
             // the view so the new position is visible.
-            AdjustCursorPositionOnActuallyUsedX(activeCursorIndex, x, _SetScrollingPositionAccordingly: true);
+            AdjustCursorPositionOnActuallyUsedX(activeCursorIndex, x, checkBoundaries: true);
         }
 
         public int GetSeriesCount()

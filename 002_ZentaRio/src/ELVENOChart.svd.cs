@@ -612,7 +612,7 @@ namespace ZentaRio
             seriesDataGrid.Columns["SamplingRateC"].Visible = (SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("Column_Visibility_SamplingRateC", bool.FalseString).settingValue == bool.TrueString) && !ListaDettagliCompattata;
 
             // The splitter is set again because changing column visibility changes the grid width.
-            SetSplitter(ChannelGridAndChartSplitAutoPosition);
+            SetSplitter();
         }
     }
 }

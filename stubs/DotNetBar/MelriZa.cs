@@ -12,7 +12,7 @@ namespace DevComponents.DotNetBar
     public enum eStyle { Office2007Blue, Metro }
     public enum eOrientation { Horizontal, Vertical }
     public enum eSplitterStyle { Office2007, Style2007 }
-    public enum eTooltipColor { Default, System }
+    public enum eTooltipColor { Default, System, Yellow }
     public enum eStyleTextAlignment { Near, Center, Far }
     public enum eStyleBorderType { None, Solid }
     public enum eTabItemColor { Default, Blue }
@@ -77,7 +77,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>Super tooltips shown as plain tooltips: header and body text.</summary>
-    public class SuperTooltip : Component
+    public partial class SuperTooltip : Component
     {
         private readonly ToolTip tip = new ToolTip();
         private readonly Dictionary<object, SuperTooltipInfo> infos = new Dictionary<object, SuperTooltipInfo>();
@@ -98,7 +98,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A splitter that can collapse the control it sizes (ExpandableControl).</summary>
-    public class ExpandableSplitter : Splitter
+    public partial class ExpandableSplitter : Splitter
     {
         private bool expanded = true;
         private Control expandable;

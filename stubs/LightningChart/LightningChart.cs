@@ -15,10 +15,10 @@ namespace LightningChartLib.WinForms.Charting
     public enum AxisValueType { Number, Time, DateTime, MapCoordsDegrees, MapCoordsDegNESW, MapCoordsDMS, MapCoordsDMSNESW }
     public enum XAxisScrollMode { None, Scrolling, Stepping, Sweeping, Triggering }
     public enum XAxisAutoPlacement { AllBottom, AllTop, BottomThenTop, TopThenBottom, Off }
-    public enum YAxisAutoPlacement { AllLeft, AllRight, LeftThenRight, RightThenLeft, Off }
-    public enum YAxesLayout { Layered, Stacked, Segmented }
+    public enum YAxisAutoPlacement { AllLeft, AllRight, LeftThenRight, RightThenLeft, Off, None }
+    public enum YAxesLayout { Layered, Stacked, Segmented, StackedSegmentsNoRange }
     public enum Shape { Rectangle, RoundedRectangle, Circle, Triangle, Cross, Bow, Star, Basic, CrossDiagonal, RightTriangle, Bitmap }
-    public enum LinePattern { Solid, Dash, Dot, DashDot, DashDotDot, SmallDot, Undefined }
+    public enum LinePattern { Solid, Dash, Dot, DashDot, DashDotDot, SmallDot, Undefined, None }
     public enum LineAntialias { None, Normal }
     public enum LineAntiAliasingType { Off, QLAA, Normal }
     public enum Highlight { None, Simple, Blink }
@@ -33,10 +33,16 @@ namespace LightningChartLib.WinForms.Charting
     public enum AnnotationXYSizing { Automatic, ScreenCoordinates, AxisValuesBoundaries }
     public enum CoordinateSystem { AxisValues, ScreenCoordinates, RelativeCoordinatesToTarget }
     public enum WheelZooming { Off, Horizontal, Vertical, HorizontalAndVertical }
-    public enum RightToLeftZoomActionXY { ZoomOut, PopFromZoomStack, Fit }
-    public enum UserInteractiveDeviceButtonAction { None, Zoom, Pan, UnzoomFit }
+    public enum RightToLeftZoomActionXY { ZoomOut, PopFromZoomStack, Fit, NoAction }
+    public enum UserInteractiveDeviceButtonAction { None, Zoom, Pan, UnzoomFit, RectangleZoom }
     public enum LineSeriesSolveStatus { OK, Success, NotFound, InvalidData, OutOfXRange }
-    public enum RectangleZoomModeXY { Horizontal, Vertical, HorizontalAndVertical }
+    public enum RectangleZoomMode { AllDirections, Horizontal, Vertical }
+
+    /// <summary>Base of the objects the user can move: keeps the caller's tag.</summary>
+    public class UserInteractiveObjectInt
+    {
+        public object Tag { get; set; }
+    }
 
     /// <summary>A point of a line series.</summary>
     public struct SeriesPoint
@@ -130,6 +136,8 @@ namespace LightningChartLib.WinForms.Charting
 
     public class BeforeRenderingEventArgs : EventArgs
     {
+        public int Width { get; set; }
+        public int Height { get; set; }
         public bool CancelRendering { get; set; }
     }
 
@@ -167,7 +175,7 @@ namespace LightningChartLib.WinForms.Charting
 
         internal bool RaiseBeforeRendering()
         {
-            var e = new BeforeRenderingEventArgs();
+            var e = new BeforeRenderingEventArgs { Width = ClientSize.Width, Height = ClientSize.Height };
             BeforeRendering?.Invoke(this, e);
             return !e.CancelRendering;
         }

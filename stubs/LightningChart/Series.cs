@@ -151,7 +151,7 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
     }
 
     /// <summary>A band between two X values.</summary>
-    public class Band
+    public class Band : UserInteractiveObjectInt
     {
         private double begin, end;
         internal ViewXY View;
@@ -169,7 +169,7 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
         public double ValueBegin { get => begin; set { begin = value; Changed(); } }
         public double ValueEnd { get => end; set { end = value; Changed(); } }
         public bool Visible { get; set; } = true;
-        public object Tag { get; set; }
+        
         public Fill Fill { get; set; } = new Fill { Color = Color.FromArgb(60, Color.Gray), GradientColor = Color.FromArgb(60, Color.Gray) };
         public LineStyle BorderLineStyle { get; set; } = new LineStyle();
         public bool AllowUserInteraction { get; set; } = true;

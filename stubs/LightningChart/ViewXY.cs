@@ -39,7 +39,7 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
     public class ZoomPanOptions : ZoomPanOptionsBase
     {
         public RightToLeftZoomActionXY RightToLeftZoomAction { get; set; } = RightToLeftZoomActionXY.ZoomOut;
-        public RectangleZoomModeXY RectangleZoomMode { get; set; } = RectangleZoomModeXY.HorizontalAndVertical;
+        public RectangleZoomMode RectangleZoomMode { get; set; } = RectangleZoomMode.AllDirections;
     }
 
     public class LegendBoxXY : LegendBoxBase { }
@@ -71,9 +71,9 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
 
     public class GraphSegmentInfo
     {
-        public float SegmentTop { get; set; }
-        public float SegmentBottom { get; set; }
-        public float SegmentHeight { get; set; }
+        public float[] SegmentTops { get; set; }
+        public float[] SegmentBottoms { get; set; }
+        public float[] SegmentHeights { get; set; }
     }
 
     public static class SegmentListExtensions
@@ -175,16 +175,16 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
         public Rectangle GetMarginsRect() => GraphRectangle;
 
         /// <summary>Each segment's graph area, top to bottom.</summary>
-        public List<GraphSegmentInfo> GetGraphSegmentInfo()
+        public GraphSegmentInfo GetGraphSegmentInfo()
         {
             int n = Math.Max(1, AxisLayout.Segments.Count);
-            var list = new List<GraphSegmentInfo>();
+            var info = new GraphSegmentInfo { SegmentTops = new float[n], SegmentBottoms = new float[n], SegmentHeights = new float[n] };
             for (int i = 0; i < n; i++)
             {
                 Rectangle r = SegmentRectangle(i);
-                list.Add(new GraphSegmentInfo { SegmentTop = r.Top, SegmentBottom = r.Bottom, SegmentHeight = r.Height });
+                info.SegmentTops[i] = r.Top; info.SegmentBottoms[i] = r.Bottom; info.SegmentHeights[i] = r.Height;
             }
-            return list;
+            return info;
         }
         public Rectangle GetMarginsRect(bool useDIP) => GraphRectangle;
 
