@@ -232,7 +232,7 @@ namespace ZentaRio
             this.DetailsCompactButton.Name = "CompactExpandDetailsToolStripButton";
             this.DetailsCompactButton.Size = new System.Drawing.Size(24, 28);
             this.DetailsCompactButton.Text = "cd";
-            this.DetailsCompactButton.Click += new System.EventHandler(this.OnDetailsToggleClicked);
+            this.DetailsCompactButton.Click += new System.EventHandler(this.hlistaDettagli_DoubleClick);
             // 
             // CompactExpandComboBox
             // 
@@ -262,7 +262,7 @@ namespace ZentaRio
             this.HelpButton.Name = "PropertiesButton";
             this.HelpButton.Size = new System.Drawing.Size(28, 28);
             this.HelpButton.ToolTipText = "P";
-            this.HelpButton.Click += new System.EventHandler(this.OnPropertiesButtonClicked);
+            this.HelpButton.Click += new System.EventHandler(this.ShowFileProperties);
             // 
             // DeviceInfoButton
             // 
@@ -386,7 +386,7 @@ namespace ZentaRio
             this.layoutToolStrip.Size = new System.Drawing.Size(426, 31);
             this.layoutToolStrip.TabIndex = 1;
             this.layoutToolStrip.Text = "ToolStrip1";
-            this.layoutToolStrip.SizeChanged += new System.EventHandler(this.OnLayoutToolStripSizeChanged);
+            this.layoutToolStrip.SizeChanged += new System.EventHandler(this.eventMarkerChartToolStrip_Resize);
             // 
             // EsportaInModello
             // 
