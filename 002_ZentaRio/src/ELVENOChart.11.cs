@@ -562,10 +562,10 @@ namespace ZentaRio
                 {
                     channelProperties.LineTypeClear();
                 }
-                channelProperties.SArevmFwKIM(true);
+                channelProperties.SetOverallVisibility(true);
             } else
             {
-                channelProperties.SArevmFwKIM(false);
+                channelProperties.SetOverallVisibility(false);
             }
             EnableQuickPropertiesEvents();
         }

@@ -33,7 +33,7 @@ namespace ZentaRio
                 {
                     tableName = "";
                 }
-                SaveLayoutIfChanged(lastSelectedIndex, tableName);
+                CaptureLayout(lastSelectedIndex, tableName);
             }
             // The binding of every file entry is cleared, the first entry being flagged as the
             // main one.

@@ -235,6 +235,19 @@ namespace ZentaRio
         ECTSharedChartingTooolChannelValueClass ECTSharedDataClassObj;
     }
 
+    /// <summary>
+    /// The sixteen series colours handed out in turn (ProjectLibrary.GetColorFromIndex), bright
+    /// enough to stand on the black background.
+    /// </summary>
+    public static class DefaultColors
+    {
+        public static readonly Color[] SeriesForBlackBackground =
+        {
+            Color.Yellow, Color.Cyan, Color.Lime, Color.Magenta, Color.Orange, Color.DodgerBlue, Color.Red, Color.White,
+            Color.Gold, Color.Aquamarine, Color.GreenYellow, Color.Violet, Color.Coral, Color.SkyBlue, Color.HotPink, Color.Silver
+        };
+    }
+
     public static class ProjectLibrary
     {
         public static int currentProcessPID;

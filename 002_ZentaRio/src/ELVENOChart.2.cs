@@ -83,7 +83,7 @@ namespace ZentaRio
             
             //Display grid settings
 
-            this.ApplyGridSettings(this.mainChart, true);
+            this.SetDistanceBetweenEachYAxes(this.mainChart, true);
             
             this.CreateLineSeriesCursors();
 
@@ -448,7 +448,7 @@ namespace ZentaRio
         public void SizeChanged_Code()
         {
             this.BeginChartUpdate();
-            this.UpdateChartLayout();
+            this.Axis_SetIndex();
             this.EndChartUpdate();
            
         }

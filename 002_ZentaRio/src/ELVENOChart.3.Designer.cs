@@ -208,6 +208,11 @@ namespace ZentaRio
             if (!enable) { this.mainChart.BeforeRendering -= this.OnBeforeRendering; } else if (!this.beforeRenderingHooked) { this.mainChart.BeforeRendering += this.OnBeforeRendering; }
             this.beforeRenderingHooked = enable;
         }
+        private void SetTitleClickHandler(bool enable)
+        {
+            if (!enable) { this.mainChart.Title.MouseClick -= this.OnMouseNoOp; } else if (!this.titleClickHooked) { this.mainChart.Title.MouseClick += this.OnMouseNoOp; }
+            this.titleClickHooked = enable;
+        }
         private void SetSizeChangedHandler(bool enable)
         {
             if (!enable) { this.mainChart.SizeChanged -= this.HandleSizeChanged; } else if (!this.isSplitPanelCollapsed) { this.mainChart.SizeChanged += this.HandleSizeChanged; }

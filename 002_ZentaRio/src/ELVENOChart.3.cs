@@ -501,7 +501,7 @@ namespace ZentaRio
             overviewChart.ViewXY.AxisLayout.YAxisAutoPlacement = LightningChartLib.WinForms.Charting.YAxisAutoPlacement.AllLeft;
             ConfigureOverviewXAxis();
             ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisY>)overviewChart.ViewXY.YAxes).Clear();
-            orfeTfgIaBP(overviewChart, false);
+            SetDistanceBetweenEachYAxes(overviewChart, false);
             CreateOverviewBand();
             AddEventMarkers();
             CreateCursors();
@@ -548,7 +548,7 @@ namespace ZentaRio
                 Visible = false
             };
             ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor>)overviewChart.ViewXY.LineSeriesCursors).Add(this.OverviewCursorA);
-            hwQeAVaicHR(true);
+            ToggleFirstCursorPositionChanged(true);
             ToggleFirstCursorMouseClick(true);
             this.OverviewCursorA.LineStyle.Color = GetSeriesColor(0);
             ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorA.TrackPoint).Color1 = GetBackgroundColor();

@@ -40,7 +40,7 @@ namespace ZentaRio
                     seriesDataGrid.ColumnDisplayIndexChanged -= OnColumnDisplayIndexChanged;
                     seriesDataGrid.CellMouseEnter -= OnGridCellSelected;
                     seriesDataGrid.CellMouseLeave -= OnGridCellLeave;
-                    seriesDataGrid.DataError -= oXpeT75Tetx;
+                    seriesDataGrid.DataError -= SeriesDataGrid_DataError;
                     seriesDataGrid.VisibleChanged -= HandleGridResize;
                     EventsSuspendCount++;
                 }
@@ -58,7 +58,7 @@ namespace ZentaRio
                 seriesDataGrid.ColumnDisplayIndexChanged += OnColumnDisplayIndexChanged;
                 seriesDataGrid.CellMouseEnter += OnGridCellSelected;
                 seriesDataGrid.CellMouseLeave += OnGridCellLeave;
-                seriesDataGrid.DataError += oXpeT75Tetx;
+                seriesDataGrid.DataError += SeriesDataGrid_DataError;
                 seriesDataGrid.VisibleChanged += HandleGridResize;
                 // ResumeLayout pairs with the SuspendLayout in the lock branch, so the grid lays
                 // out once after the bulk change.

@@ -926,7 +926,7 @@ namespace ZentaRio
             RecalculateLabelWidths();
 
 
-            RefreshLayoutStatusOnGUI(ChannelGridAndChartSplitAutoPosition);
+            SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
 
             // The control is re-enabled whether the changes are accepted or discarded.
             Enabled = true;

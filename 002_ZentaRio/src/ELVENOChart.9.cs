@@ -610,7 +610,7 @@ namespace ZentaRio
 					ToggleCursorMouseUp(false);
 
 					// 关闭主图表更新事件
-					hwQeAVaicHR(false);
+					ToggleFirstCursorPositionChanged(false);
 					ToggleFirstCursorMouseClick(false);
 					ToggleSecondCursorPositionChanged(false);
 					ToggleSecondCursorMouseClick(false);
@@ -620,7 +620,7 @@ namespace ZentaRio
 					BeginOverviewUpdate();
 					
 					// 设置布局对象的标签
-					Jcreh6lWj2G(Dsx);
+					ApplyChannelLayout(Dsx);
 					
 					// 更新图表
 					SetSeriesSegment();
@@ -635,12 +635,12 @@ namespace ZentaRio
 					RegenChartSeriesAndAxesVisibility_WithChartUpdate();
 					BeginChartUpdate();
 					BeginOverviewUpdate();
-					nsheTmbmGxl();
+					FixYAxesPositionMainChart_WithoutMainChartUpdate();
 					EndChartUpdate();
 					EndOverviewUpdate();
 					
 					// 恢复主图表更新事件
-					hwQeAVaicHR(true);
+					ToggleFirstCursorPositionChanged(true);
 					ToggleFirstCursorMouseClick(true);
 					ToggleSecondCursorPositionChanged(true);
 					ToggleSecondCursorMouseClick(true);

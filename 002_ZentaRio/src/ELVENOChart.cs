@@ -332,6 +332,7 @@ namespace ZentaRio
         private bool SecondMarkerClickAttached;
 
         private bool beforeRenderingHooked;
+        private bool titleClickHooked;
 
         private bool xRangeChangedHooked;
 

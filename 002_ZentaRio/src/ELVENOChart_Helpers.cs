@@ -229,6 +229,15 @@ namespace ZentaRio
         }
 
 
+        /// <summary>
+        /// The GUID a chart series carries in its Tag (set when the series is added); "" for
+        /// anything that is not a tagged series.
+        /// </summary>
+        private string GetGUIDFromObject(object sender)
+        {
+            return (sender as LightningChartLib.WinForms.Charting.SeriesXY.SeriesBaseXY)?.Tag as string ?? "";
+        }
+
         private void SeriesDataGrid_DataError(object sender, DataGridViewDataErrorEventArgs e)
         {
             // Constraint errors from the bound data are suppressed; other data errors keep the

@@ -270,7 +270,13 @@ namespace LightningChartLib.WinForms.Charting.Titles
         public Font Font { get; set; } = SystemFonts.DefaultFont;
     }
 
-    public class ChartTitle : TitleBase { }
+    /// <summary>The chart's title; its MouseClick is raised by nothing here (the stand-in draws no title box).</summary>
+    public class ChartTitle : TitleBase
+    {
+#pragma warning disable CS0067
+        public event MouseEventHandler MouseClick;
+#pragma warning restore CS0067
+    }
     public class AxisXTitle : TitleBase { }
     public class AxisYTitle : TitleBase
     {
