@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace DevComponents.DotNetBar
 {
     public enum eDockSide { None, Left, Right, Top, Bottom, Document }
-    public enum eDoubleClickBarBehavior { Dock, Hide, Nothing, None }
+    public enum eDoubleClickBarBehavior { Dock, Hide, Nothing, Always }
     public enum eButtonStyle { Default, TextOnlyAlways, ImageAndText, Image }
     public enum eItemAlignment { Near, Center, Far }
 
@@ -61,7 +61,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A button of a bar: image, text or both as ButtonStyle says.</summary>
-    public class ButtonItem : BaseItem
+    public partial class ButtonItem : BaseItem
     {
         /// <summary>The size the image is drawn at.</summary>
         public Size ImageFixedSize { get; set; }
