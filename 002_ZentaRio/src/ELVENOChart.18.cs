@@ -70,6 +70,7 @@ namespace ZentaRio
         public enum ChartMode
         {
             FILEMODE,
+            Multichannel = FILEMODE,
             OSCILLOSCOPEMODE
         }
     }

@@ -221,7 +221,7 @@ namespace ECTChartingTool
             remotingStartStop.InitRemoting(ref remotableChartValueGetSet);
             sharedChannelValues = new GallaNor.ECTSharedChartingTooolChannelValueClass();
             projectLibrary = new ProjectLibrary();
-            ElneTix.LanguageAndUIStaticClass.MacroCaricaLinguaForm(this, Name, usewinbasedscreenmultiplier: false, ProjectLibrary.screenBasedMultiplier);
+            ElneTix.LanguageAndUIStaticClass.MacroCaricaLinguaForm(this, Name, DoNotStretch: false, ProjectLibrary.screenBasedMultiplier);
             // The settings object must exist before ApplySettingsToChart and TranslateMenus read
             // from it.
             ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj = new LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, Assembly.GetExecutingAssembly().GetName().Name);
@@ -302,7 +302,7 @@ namespace ECTChartingTool
             // Hidden until a load yields at least one series.
             chart.Visible = false;
             chart.Dock = DockStyle.Fill;
-            chart.SnapToNearestDataPoint(chooseSnapToNearestDataPointOn: true);
+            chart.SnapToNearestDataPoint(value: true);
             chartcontainer.Controls.Add(chart);
         }
 
@@ -394,9 +394,9 @@ namespace ECTChartingTool
             }
             // Grid events are locked so removing rows does not fire selection handlers against
             // half-cleared data.
-            chart.LockSeriesDataGridEvents(bLockEvents: true);
+            chart.LockSeriesDataGridEvents(lockFlag: true);
             chart.ClearSeriesGroup(side, "");
-            chart.LockSeriesDataGridEvents(bLockEvents: false);
+            chart.LockSeriesDataGridEvents(lockFlag: false);
             if (side == ElneTix.CommonEnums.SIDE.SIDE0)
             {
                 // The control is removed and its events are unsubscribed before Dispose, so no
@@ -436,7 +436,7 @@ namespace ECTChartingTool
             // passes fromstartup true, so it gets the same flag value as a startup open.
             bool fileorfolder = !fromstartup;
             List<int> ExporterType = new List<int>();
-            if (ElneTix.SessionAndPartStaticClass.LoadSessionsAndParts(this, progressBarX1, SingleSelectSession, num, fileorfolder, ExporterType, ref fileName, ref sessions_found, ref loadResult, ref loadMessage))
+            if (ElneTix.SessionAndPartStaticClass.LoadSessionsAndParts(this, progressBarX1, SingleSelectSession, num, fileorfolder, ExporterType, ref fileName, ref sessions_found, out loadResult, out loadMessage))
             {
                 int iSessionIndex = 0;
                 int iPartIndex = 0;
@@ -455,7 +455,7 @@ namespace ECTChartingTool
                         {
                             chart.SetSideCount(1);
                         }
-                        chart.StartLayouts(UpdateCurrentValuesWorkerNeedToBeStarted: true);
+                        chart.StartLayouts(hideGridDuringUpdate: true);
                         ApplySettingsToChart();
                         UpdateDateAxisMenu();
                     }
@@ -867,7 +867,7 @@ namespace ECTChartingTool
             string text = SegmentCountCombo.Items[SegmentCountCombo.SelectedIndex].ToString();
             int num = Convert.ToInt32(text);
             chart.SegmentCount = num;
-            chart.SetSegmentCount_WithoutUpdate(doascrolldown: true);
+            chart.SetSegmentCount_WithoutUpdate(force: true);
             chart.SizeChanged_Code();
         }
 
@@ -987,7 +987,7 @@ namespace ECTChartingTool
             {
                 text4 = ((AssemblyProductAttribute)customAttributes[0]).Product;
             }
-            new IxneLor.AboutBox(text, result, result2, s, text2, text3, text4, use_h_instead_info: true).ShowDialog(ApplicationStarter.MainWindow);
+            new IxneLor.AboutBox(text, result, result2, s, text2, text3, text4, ShowDisclaimer: true).ShowDialog(ApplicationStarter.MainWindow);
         }
 
         private void TranslateMenus()
@@ -1550,7 +1550,7 @@ namespace ECTChartingTool
             List<int> ExporterType = new List<int>();
             int loadResult = 0;
             string loadMessage = null;
-            if (ElneTix.SessionAndPartStaticClass.LoadSessionsAndParts(this, progressBarX1, SingleSelectSession, misc_flag, fileorfolder, ExporterType, ref fileName, ref sessions_found, ref loadResult, ref loadMessage))
+            if (ElneTix.SessionAndPartStaticClass.LoadSessionsAndParts(this, progressBarX1, SingleSelectSession, misc_flag, fileorfolder, ExporterType, ref fileName, ref sessions_found, out loadResult, out loadMessage))
             {
                 int iSessionIndex = 0;
                 int iPartIndex = 0;
@@ -1563,7 +1563,7 @@ namespace ECTChartingTool
                     {
                         // The grid is refreshed before the side count changes to 2, so settings
                         // then apply to both sides.
-                        chart.UpdateSeriesDataGrid(refreshAlsoCurrentValues: true);
+                        chart.UpdateSeriesDataGrid(hideGridDuringGridUpdate: true);
                         if (chart.GetSideCount() < 2)
                         {
                             chart.SetSideCount(2);
