@@ -24,9 +24,13 @@ Public Module FontModule
     ''' logical lines gives 1.5.
     ''' </summary>
     Function FontScale() As Single
-        Dim graphicsHandle = Graphics.FromHwnd(IntPtr.Zero).GetHdc()
+        Dim screenGraphics = Graphics.FromHwnd(IntPtr.Zero)
+        Dim graphicsHandle = screenGraphics.GetHdc()
         Dim logicalPixelsY = GetDeviceCaps(graphicsHandle, DeviceCap.VERTRES)
         Dim nativePixelsY = GetDeviceCaps(graphicsHandle, DeviceCap.DESKTOPVERTRES)
+        ' The device context is handed back before the Graphics goes (Mono's finalizer fails on a held one).
+        screenGraphics.ReleaseHdc(graphicsHandle)
+        screenGraphics.Dispose()
         Return CSng(nativePixelsY) / CSng(logicalPixelsY)
     End Function
 

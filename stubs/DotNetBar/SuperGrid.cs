@@ -171,7 +171,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         public GridRow() { Cells = new GridCellCollection(this); }
     }
 
-    public class GridItemsCollection : Primitives.CustomCollection<GridElement>
+    public partial class GridItemsCollection : Primitives.CustomCollection<GridElement>
     {
         private readonly GridContainer owner;
         internal GridItemsCollection(GridContainer owner) { this.owner = owner; }

@@ -19,6 +19,15 @@ namespace DevComponents.DotNetBar
 
 namespace DevComponents.DotNetBar.SuperGrid
 {
+    public partial class GridItemsCollection
+    {
+        /// <summary>Adds each row as Add does (joined to the panel and shown).</summary>
+        public void AddRange(System.Collections.Generic.IEnumerable<GridRow> rows)
+        {
+            foreach (GridRow row in rows) Add(row);
+        }
+    }
+
     public partial class GridRow
     {
         /// <summary>A row holding one cell per value, in column order.</summary>
