@@ -71,7 +71,8 @@ namespace ZentaRio
         {
             FILEMODE,
             Multichannel = FILEMODE,
-            OSCILLOSCOPEMODE
+            OSCILLOSCOPEMODE,
+            V4 = OSCILLOSCOPEMODE
         }
     }
 }

@@ -184,7 +184,7 @@ namespace ZentaRio
             {
                 string uno;
                 bool relative;
-                if (LightningChartLib.WinForms.Charting.AxisValueType.Time == mainChart.ViewXY.XAxes[0].ValueType)
+                if (LightningChartLib.WinForms.Charting.AxisValueType.DateTime != mainChart.ViewXY.XAxes[0].ValueType)
                 {
                     relative = false;
                     uno = StringModule.NUM_to_STRINGA_decimali_significativi(primaryCursor.ValueAtXAxis, TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");
@@ -216,7 +216,7 @@ namespace ZentaRio
                 {
                     bool relative2 = false;
                     uno1 = StringModule.NUM_to_STRINGA_decimali_significativi(secondaryCursor.ValueAtXAxis, TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");
-                    if (LightningChartLib.WinForms.Charting.AxisValueType.Time == mainChart.ViewXY.XAxes[0].ValueType)
+                    if (LightningChartLib.WinForms.Charting.AxisValueType.DateTime != mainChart.ViewXY.XAxes[0].ValueType)
                     {
                         if (Duration[0] > 0.0)
                         {

@@ -55,6 +55,8 @@ namespace ZentaRio
             PartMDFInfoParte[s] = part.MDFInfoParte;
 
             SuperPreSeriesChange(false);
+            // The side shows this part alone: what an earlier load put there goes.
+            ClearSeriesGroup(side, "");
             int colorIndex = SeriesData.Count();
             foreach (int channel in channels)
             {

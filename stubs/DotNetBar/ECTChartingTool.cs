@@ -14,33 +14,37 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>
-    /// A combo box item of a menu: keeps its items and the selected one (shown as its text); a
-    /// click selects the next item.
+    /// A combo box item: keeps its items and the selected one (shown as its text) in a
+    /// ToolStripComboBox; in a menu a click selects the next item (on a bar the box itself shows,
+    /// see EvteLio.cs).
     /// </summary>
-    public class ComboBoxItem : BaseItem
+    public partial class ComboBoxItem : BaseItem
     {
-        private int selectedIndex = -1;
-        public ComboBox.ObjectCollection Items { get; } = new ComboBox.ObjectCollection(new ComboBox());
-        public int DropDownHeight { get; set; }
+        internal readonly ToolStripComboBox Box = new ToolStripComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
+        public ComboBox.ObjectCollection Items => Box.Items;
+        public int DropDownHeight { get => Box.DropDownHeight; set => Box.DropDownHeight = value; }
         public int ItemHeight { get; set; }
         public event EventHandler SelectedIndexChanged;
 
+        public ComboBoxItem()
+        {
+            Box.SelectedIndexChanged += (s, e) =>
+            {
+                if (Box.SelectedItem != null) base.Text = Box.SelectedItem.ToString();
+                SelectedIndexChanged?.Invoke(this, EventArgs.Empty);
+            };
+        }
+
         public int SelectedIndex
         {
-            get { return selectedIndex; }
-            set
-            {
-                if (value == selectedIndex) return;
-                selectedIndex = value;
-                if (value >= 0 && value < Items.Count) Text = Items[value].ToString();
-                SelectedIndexChanged?.Invoke(this, EventArgs.Empty);
-            }
+            get { return Box.SelectedIndex; }
+            set { if (value != Box.SelectedIndex && value < Items.Count) Box.SelectedIndex = value; }
         }
 
         protected override void OnClick(EventArgs e)
         {
             base.OnClick(e);
-            if (Items.Count > 0) SelectedIndex = (selectedIndex + 1) % Items.Count;
+            if (Items.Count > 0) SelectedIndex = (SelectedIndex + 1) % Items.Count;
         }
     }
 }

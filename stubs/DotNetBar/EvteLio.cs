@@ -1,5 +1,5 @@
-// Stand-in for DevComponents DotNetBar (not served): the members the oscilloscope (044 EvteLio) adds: the bar's
-// combo box item (a ToolStripComboBox standing in the item's place), the bar's circular progress item (a percentage
+// Stand-in for DevComponents DotNetBar (not served): the members the oscilloscope (044 EvteLio) adds: the
+// combo box item on a bar (its ToolStripComboBox standing in the item's place), the bar's circular progress item (a percentage
 // label) and the SuperGrid's cell double click.
 using System;
 using System.Drawing;
@@ -9,38 +9,32 @@ namespace DevComponents.DotNetBar
 {
     public enum eCircularProgressType { Line, Dot, Pie, Spoke, Donut, Ring }
 
-    /// <summary>A combo box in a bar: its ToolStripComboBox stands next to the (hidden) item once the item is on a bar.</summary>
-    public class ComboBoxItem : BaseItem
+    /// <summary>A combo box item on a bar: its ToolStripComboBox stands next to the (hidden) item.</summary>
+    public partial class ComboBoxItem
     {
-        internal readonly ToolStripComboBox Box = new ToolStripComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
-        public ComboBoxItem() { Box.SelectedIndexChanged += (s, e) => SelectedIndexChanged?.Invoke(this, e); }
-        public event EventHandler SelectedIndexChanged;
-        public ComboBox.ObjectCollection Items => Box.Items;
         public int ComboWidth { get => Box.Width; set => Box.Width = value; }
-        public int DropDownHeight { get => Box.DropDownHeight; set => Box.DropDownHeight = value; }
         public int DropDownWidth { get => Box.DropDownWidth; set => Box.DropDownWidth = value; }
-        public int ItemHeight { get; set; }
-        public int SelectedIndex { get => Box.SelectedIndex; set => Box.SelectedIndex = value; }
         public object SelectedItem { get => Box.SelectedItem; set => Box.SelectedItem = value; }
 
-        /// <summary>The text selects the item of that text (a list box takes no other text).</summary>
+        /// <summary>The text selects the item of that text; no item has it, none is selected.</summary>
         public override string Text
         {
-            get => Box.SelectedItem == null ? "" : Box.SelectedItem.ToString();
+            get => base.Text;
             set
             {
                 int i = -1;
                 for (int k = 0; k < Box.Items.Count && i < 0; k++) if (Convert.ToString(Box.Items[k]) == value) i = k;
                 Box.SelectedIndex = i;
+                base.Text = value;
             }
         }
 
-        public new bool Enabled { get => Box.Enabled; set => Box.Enabled = value; }
+        public new bool Enabled { get => base.Enabled; set { base.Enabled = value; Box.Enabled = value; } }
 
         protected override void OnOwnerChanged(EventArgs e)
         {
             base.OnOwnerChanged(e);
-            if (Owner != null && !Owner.Items.Contains(Box))
+            if (Owner is Bar && !Owner.Items.Contains(Box))
             {
                 base.Visible = false;
                 Owner.Items.Insert(Owner.Items.IndexOf(this) + 1, Box);

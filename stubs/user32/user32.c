@@ -31,6 +31,9 @@ unsigned int RegisterWindowMessageA(const char *name)
     return id;
 }
 
+/* The same under its undecorated name (a C# declaration naming the entry point RegisterWindowMessage). */
+unsigned int RegisterWindowMessage(const char *name) { return RegisterWindowMessageA(name); }
+
 void *FindWindowA(const char *className, const char *windowName) { return NULL; }
 void *GetDesktopWindow(void) { return NULL; }
 void *GetWindow(void *hwnd, unsigned int cmd) { return NULL; }
