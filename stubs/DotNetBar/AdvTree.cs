@@ -21,7 +21,7 @@ namespace DevComponents.DotNetBar.Controls
 
 namespace DevComponents.AdvTree
 {
-    public class Cell
+    public partial class Cell
     {
         public string Name { get; set; }
         public string Text { get; set; }
@@ -29,7 +29,7 @@ namespace DevComponents.AdvTree
     }
 
     /// <summary>A tree node: its cells (the first one always there) and its style.</summary>
-    public class Node
+    public partial class Node
     {
         public Node() { Cells = new List<Cell> { new Cell() }; }
         public List<Cell> Cells { get; }

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace DevComponents.DotNetBar
 {
     public enum eDockSide { None, Left, Right, Top, Bottom, Document }
-    public enum eDoubleClickBarBehavior { Dock, Hide, Nothing }
+    public enum eDoubleClickBarBehavior { Dock, Hide, Nothing, Always }
     public enum eButtonStyle { Default, TextOnlyAlways, ImageAndText, Image }
     public enum eItemAlignment { Near, Center, Far }
 

@@ -7,8 +7,8 @@ using System.Windows.Forms;
 namespace DevComponents.DotNetBar
 {
     public enum eDotNetBarStyle { Office2003, Metro, StyleManagerControlled, OfficeXP, Windows7, OfficeMobile2014, Office2007 }
-    public enum eColorSchemePart { None, PanelBackground, PanelBackground2, PanelBorder, PanelText, ItemText, BarBackground, ItemPressedBackground, ItemPressedBackground2 }
-    public enum eBorderType { None, SingleLine }
+    public enum eColorSchemePart { None, PanelBackground, PanelBackground2, PanelBorder, PanelText, ItemText, BarBackground, ItemPressedBackground, ItemPressedBackground2, ItemCheckedBackground }
+    public enum eBorderType { None, SingleLine, RaisedInner }
     public enum eToastGlowColor { None, Blue, Red, Green, Orange, Custom }
     public enum eToastPosition { TopLeft, TopCenter, TopRight, MiddleLeft, MiddleCenter, MiddleRight, BottomLeft, BottomCenter, BottomRight }
 

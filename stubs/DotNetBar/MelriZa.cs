@@ -12,7 +12,7 @@ namespace DevComponents.DotNetBar
     public enum eStyle { Office2007Blue, Metro }
     public enum eOrientation { Horizontal, Vertical }
     public enum eSplitterStyle { Office2007, Style2007 }
-    public enum eTooltipColor { Default, System }
+    public enum eTooltipColor { Default, System, Yellow, Office2003 }
     public enum eStyleTextAlignment { Near, Center, Far }
     public enum eStyleBorderType { None, Solid }
     public enum eTabItemColor { Default, Blue }

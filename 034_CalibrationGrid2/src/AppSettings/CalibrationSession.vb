@@ -23,7 +23,7 @@ Imports ReportServices
 Imports StatusBarUpdates
 Imports TJDW1rqDmNK9v1rddAR
 
-Namespace AppSettings
+Namespace CalibrationEditorCore
 Module CalibrationSession
 
     Public IconBlinkTimer As New Stopwatch

@@ -66,8 +66,8 @@ Namespace CalibrationExport
 
 						' Row 0 holds the two headers and rows 1 to Bp1Count hold one point each.
 						' Column 0 is the 1-based point number and column 1 the axis value.
-						ReDim TestoValore(.Bp1Count(), 1)
-						ReDim TestoValoreBin(.Bp1Count(), 1)
+						ReDim TestoValore(.Bp1Count, 1)
+						ReDim TestoValoreBin(.Bp1Count, 1)
 
 						rowHeader = ""
 
@@ -99,7 +99,7 @@ Namespace CalibrationExport
 						TestoValorePhysSingolo = ""
 						RepreesentataioneStringaRowData = ""
 
-						For j = 0 To .Bp1Count() - 1
+						For j = 0 To .Bp1Count - 1
 
 							' Column 0 stores the point number, not a breakpoint. For this type
 							' the top row's Values and BinValues therefore read "1; 2; 3", while
@@ -169,8 +169,8 @@ Namespace CalibrationExport
 
 					Case 2, 62, 72
 
-						ReDim TestoValore(.Bp1Count(), 1)
-						ReDim TestoValoreBin(.Bp1Count(), 1)
+						ReDim TestoValore(.Bp1Count, 1)
+						ReDim TestoValoreBin(.Bp1Count, 1)
 
 						If .BpVirtuali Then
 							rowHeader = " # "
@@ -211,7 +211,7 @@ Namespace CalibrationExport
 							' TestoValore was sized from this curve's Bp1Count, so the shared axis
 							' Bp1Count must not be larger, or this loop writes past the array. The
 							' joined rows below take only this curve's Bp1Count points.
-							For j = 0 To ss.Bp1Count() - 1
+							For j = 0 To ss.Bp1Count - 1
 
 								Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(ss.byte_inizio.QByte + j)
 								delta = ss.riga(3).Scaling.BintoingDouble_X(Value, ss.BytesSingolaVar, ss.Signed)
@@ -223,7 +223,7 @@ Namespace CalibrationExport
 							' AssoluteStart is never set in this case, so with a shared axis the
 							' values begin at byte_inizio. The axis cells are not part of this
 							' object.
-							For j = 0 To .Bp1Count() - 1
+							For j = 0 To .Bp1Count - 1
 
 								Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + j + AssoluteStart)
 								delta = .riga(2).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -255,7 +255,7 @@ Namespace CalibrationExport
 								dr("BreakPoint1_MaxEdit") = ""
 								dr("BreakPoint1_Unit") = ""
 
-								For j = 0 To .Bp1Count() - 1
+								For j = 0 To .Bp1Count - 1
 									TestoValore(j + 1, 0) = CStr(j + 1)
 									TestoValoreBin(j + 1, 0) = CStr(j + 1)
 								Next
@@ -275,7 +275,7 @@ Namespace CalibrationExport
 									' the breakpoints at 100 to 107 and the values at 108 to 115.
 									Case 0
 
-										For j = 0 To .Bp1Count() - 1
+										For j = 0 To .Bp1Count - 1
 
 											Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + j)
 											delta = .riga(3).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -328,11 +328,11 @@ Namespace CalibrationExport
 											divisore = (.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False))
 											' divido per 256-1
 
-											divisore = divisore / ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count()
+											divisore = divisore / ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count
 											delta = .Scaling.BintoingDouble_X(0, 1, False)
 
 											' ora Delta corrisponde al valore del breakpoint iniziale
-											For j = 0 To (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count() - 1)
+											For j = 0 To (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count - 1)
 												TestoValore(j + 1, 0) = FORMATTA_VALORE(delta, FormatOrMax(useMax, .Format))
 
 												TestoValoreBin(j + 1, 0) = EvneZa.SegnaBinario(.Scaling.Ingtobin_X(delta, 1, False, False), ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex)).ToString.Trim
@@ -356,11 +356,11 @@ Namespace CalibrationExport
 											divisore = (.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False))
 											' divido per 256-1
 
-											divisore = divisore / (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count() - 1)
+											divisore = divisore / (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count - 1)
 											delta = .Scaling.BintoingDouble_X(0, 1, False)
 
 											' ora Delta corrisponde al valore del breakpoint iniziale
-											For j = 0 To (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count() - 1)
+											For j = 0 To (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count - 1)
 												TestoValore(j + 1, 0) = FORMATTA_VALORE(delta, FormatOrMax(useMax, .Format))
 
 												TestoValoreBin(j + 1, 0) = EvneZa.SegnaBinario(.Scaling.Ingtobin_X(delta, 1, False, False), ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex)).ToString.Trim
@@ -377,7 +377,7 @@ Namespace CalibrationExport
 
 							' Values use riga(2) scaling at byte_inizio + AssoluteStart + j, so
 							' this loop must run after the branch above has set AssoluteStart.
-							For j = 0 To .Bp1Count() - 1
+							For j = 0 To .Bp1Count - 1
 
 								Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + j + AssoluteStart)
 								delta = .riga(2).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -407,7 +407,7 @@ Namespace CalibrationExport
 						TestoValorePhysSingolo = ""
 						RepreesentataioneStringaRowData = ""
 
-						For j = 0 To .Bp1Count() - 1
+						For j = 0 To .Bp1Count - 1
 
 							If RepreesentataioneStringaRowData <> "" Then RepreesentataioneStringaRowData = RepreesentataioneStringaRowData & "; "
 							RepreesentataioneStringaRowData = RepreesentataioneStringaRowData & TestoValoreBin(j + 1, 0)
@@ -443,8 +443,8 @@ Namespace CalibrationExport
 
 					Case 7, 67
 
-						ReDim TestoValore(.Bp1Count(), 1)
-						ReDim TestoValoreBin(.Bp1Count(), 1)
+						ReDim TestoValore(.Bp1Count, 1)
+						ReDim TestoValoreBin(.Bp1Count, 1)
 
 						rowHeader = " " & Trim(.riga(3).VarName) & " "
 						TestoValore(0, 0) = Trim(rowHeader)
@@ -475,7 +475,7 @@ Namespace CalibrationExport
 							dr("BreakPoint1_MaxEdit") = FORMATTA_VALORE(ss.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 							dr("BreakPoint1_Unit") = PULISCI_STRINGA_PER_XML(ss.riga(3).Unita)
 
-							For j = 0 To ss.Bp1Count() - 1
+							For j = 0 To ss.Bp1Count - 1
 
 								Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(ss.byte_inizio.QByte + j)
 								delta = ss.riga(3).Scaling.BintoingDouble_X(Value, ss.BytesSingolaVar, ss.Signed)
@@ -500,7 +500,7 @@ Namespace CalibrationExport
 							dr("BreakPoint1_MaxEdit") = FORMATTA_VALORE(.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 							dr("BreakPoint1_Unit") = PULISCI_STRINGA_PER_XML(.riga(3).Unita)
 
-							For j = 0 To .Bp1Count() - 1
+							For j = 0 To .Bp1Count - 1
 
 								Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + j)
 								delta = .riga(3).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -516,7 +516,7 @@ Namespace CalibrationExport
 						' when the axis is shared and its points were read from the other object.
 						AssoluteStart = .Bp1Count
 
-						For j = 0 To .Bp1Count() - 1
+						For j = 0 To .Bp1Count - 1
 
 							Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + j + AssoluteStart)
 							delta = .riga(2).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -544,7 +544,7 @@ Namespace CalibrationExport
 						TestoValorePhysSingolo = ""
 						RepreesentataioneStringaRowData = ""
 
-						For j = 0 To .Bp1Count() - 1
+						For j = 0 To .Bp1Count - 1
 
 							If RepreesentataioneStringaRowData <> "" Then RepreesentataioneStringaRowData = RepreesentataioneStringaRowData & "; "
 							RepreesentataioneStringaRowData = RepreesentataioneStringaRowData & TestoValoreBin(j + 1, 0)
@@ -584,8 +584,8 @@ Namespace CalibrationExport
 						' texts (row headers). Cell (k, j) is the value at axis 2 point k and axis
 						' 1 point j. Both arrays keep one spare row and column beyond Bp2Count and
 						' Bp1Count.
-						ReDim TestoValore(.Bp2Count() + 1, .Bp1Count() + 1)
-						ReDim TestoValoreBin(.Bp2Count() + 1, .Bp1Count() + 1)
+						ReDim TestoValore(.Bp2Count + 1, .Bp1Count + 1)
+						ReDim TestoValoreBin(.Bp2Count + 1, .Bp1Count + 1)
 
 						dr = ds.Tables("CalibrationMaps").Rows.Add(New Object() {1})
 						dr("ArrayIndex") = objIndex
@@ -622,19 +622,19 @@ Namespace CalibrationExport
 								If CalibrationGridModule.DownloadCalibrationRange(calIndex, .byte_inizio.QByte, .byte_inizio.QByte + AssoluteStart + .lunghezza_in_bytes.QByte - 1, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.MaxDownloadBuffer) Then .GiaLetto = True
 							End If
 
-							For j = 0 To .Bp1Count() - 1
+							For j = 0 To .Bp1Count - 1
 								TestoValore(0, j + 1) = CStr(j + 1)
 								TestoValoreBin(0, j + 1) = CStr(j + 1)
 							Next
 
-							For j = 0 To .Bp2Count() - 1
+							For j = 0 To .Bp2Count - 1
 								TestoValore(j + 1, 0) = CStr(j + 1)
 								TestoValoreBin(j + 1, 0) = CStr(j + 1)
 							Next
 
 							AssoluteStart = 0
-							For j = 1 To .Bp2Count()
-								For k = 1 To .Bp1Count()
+							For j = 1 To .Bp2Count
+								For k = 1 To .Bp1Count
 
 									' Virtual axes take no cells, so AssoluteStart is 0 and the
 									' first value is at byte_inizio.
@@ -688,7 +688,7 @@ Namespace CalibrationExport
 										dr("BreakPoint1_MaxEdit") = FORMATTA_VALORE(ss.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 										dr("BreakPoint1_Unit") = PULISCI_STRINGA_PER_XML(ss.riga(3).Unita)
 
-										For j = 0 To ss.Bp1Count() - 1
+										For j = 0 To ss.Bp1Count - 1
 
 											Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(ss.byte_inizio.QByte + j + AssoluteStart)
 											delta = ss.riga(3).Scaling.BintoingDouble_X(Value, ss.BytesSingolaVar, ss.Signed)
@@ -699,7 +699,7 @@ Namespace CalibrationExport
 
 									Else
 
-										For j = 0 To .Bp1Count() - 1
+										For j = 0 To .Bp1Count - 1
 
 											Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + j + AssoluteStart)
 											delta = .riga(3).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -728,7 +728,7 @@ Namespace CalibrationExport
 										dr("BreakPoint2_MaxEdit") = FORMATTA_VALORE(ss.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 										dr("BreakPoint2_Unit") = PULISCI_STRINGA_PER_XML(ss.riga(3).Unita)
 
-										For k = 0 To ss.Bp1Count() - 1
+										For k = 0 To ss.Bp1Count - 1
 
 											Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(ss.byte_inizio.QByte + k + AssoluteStart)
 											delta = ss.riga(3).Scaling.BintoingDouble_X(Value, ss.BytesSingolaVar, ss.Signed)
@@ -739,7 +739,7 @@ Namespace CalibrationExport
 
 									Else
 
-										For k = 0 To .Bp2Count() - 1
+										For k = 0 To .Bp2Count - 1
 
 											Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + k + AssoluteStart)
 											delta = .riga(4).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -772,7 +772,7 @@ Namespace CalibrationExport
 										End If
 									End If
 
-									For j = 0 To .Bp1Count() - 1
+									For j = 0 To .Bp1Count - 1
 
 										Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + j + AssoluteStart)
 										delta = .riga(3).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -783,7 +783,7 @@ Namespace CalibrationExport
 
 									AssoluteStart = AssoluteStart + .Bp1Count
 
-									For k = 0 To .Bp2Count() - 1
+									For k = 0 To .Bp2Count - 1
 
 										Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + k + AssoluteStart)
 										delta = .riga(4).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -814,11 +814,11 @@ Namespace CalibrationExport
 									divisore = CInt(.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False))
 									' divido per 256-1
 
-									divisore = divisore / (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count() - 1)
+									divisore = divisore / (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count - 1)
 									delta = .Scaling.BintoingDouble_X(0, 1, False)
 
 									' ora Delta corrisponde al valore del breakpoint iniziale
-									For j = 0 To (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count() - 1)
+									For j = 0 To (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp1Count - 1)
 										TestoValore(0, j + 1) = FORMATTA_VALORE(delta, FormatOrMax(useMax, .Format))
 										TestoValoreBin(0, j + 1) = EvneZa.SegnaBinario(.Scaling.Ingtobin_X(delta, 1, False, False), ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex)).ToString.Trim
 										delta = delta + divisore
@@ -833,11 +833,11 @@ Namespace CalibrationExport
 									divisore = CInt(.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False))
 									' divido per 256-1
 
-									divisore = divisore / (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp2Count() - 1)
+									divisore = divisore / (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp2Count - 1)
 									delta = .Scaling.BintoingDouble_X(0, 1, False)
 
 									' ora Delta corrisponde al valore del breakpoint iniziale
-									For j = 0 To (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp2Count() - 1)
+									For j = 0 To (ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex).Bp2Count - 1)
 										TestoValore(j + 1, 0) = FORMATTA_VALORE(delta, FormatOrMax(useMax, .Format))
 										TestoValoreBin(j + 1, 0) = EvneZa.SegnaBinario(.Scaling.Ingtobin_X(delta, 1, False, False), ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex)).ToString.Trim
 										delta = delta + divisore
@@ -847,8 +847,8 @@ Namespace CalibrationExport
 
 							End If
 
-							For k = 1 To .Bp2Count()
-								For j = 1 To .Bp1Count()
+							For k = 1 To .Bp2Count
+								For j = 1 To .Bp1Count
 
 									' Cells are stored row by row, Bp1Count cells per row, after
 									' AssoluteStart cells of stored axes. The index moves by one
@@ -883,13 +883,13 @@ Namespace CalibrationExport
 							' axis 2 point's text. Index carries k so the rows keep grid order.
 							' Values and BinValues are joined with "; ", for example "10; 20; 30".
 							' With Bp2Count 0 only the top row is added.
-							For k = 0 To .Bp2Count()
+							For k = 0 To .Bp2Count
 
 								TestoValorePhysSingolo = ""
 								RepreesentataioneStringaRowData = ""
 								rowheader2 = TestoValore(k, 0)
 
-								For j = 1 To .Bp1Count()
+								For j = 1 To .Bp1Count
 									If TestoValorePhysSingolo <> "" Then TestoValorePhysSingolo = TestoValorePhysSingolo & "; "
 									TestoValorePhysSingolo = TestoValorePhysSingolo & TestoValore(k, j)
 									If RepreesentataioneStringaRowData <> "" Then RepreesentataioneStringaRowData = RepreesentataioneStringaRowData & "; "
@@ -913,8 +913,8 @@ Namespace CalibrationExport
 
 					Case 8, 68
 
-						ReDim TestoValore(.Bp2Count() + 1, .Bp1Count() + 1)
-						ReDim TestoValoreBin(.Bp2Count() + 1, .Bp1Count() + 1)
+						ReDim TestoValore(.Bp2Count + 1, .Bp1Count + 1)
+						ReDim TestoValoreBin(.Bp2Count + 1, .Bp1Count + 1)
 
 						AssoluteStart = 0
 						If ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.TabelType = 1 And Not .GiaLetto Then
@@ -964,7 +964,7 @@ Namespace CalibrationExport
 							dr("BreakPoint1_MaxEdit") = FORMATTA_VALORE(ss.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 							dr("BreakPoint1_Unit") = PULISCI_STRINGA_PER_XML(ss.riga(3).Unita)
 
-							For j = 0 To ss.Bp1Count() - 1
+							For j = 0 To ss.Bp1Count - 1
 
 								Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(ss.byte_inizio.QByte + j + AssoluteStart)
 								delta = ss.riga(3).Scaling.BintoingDouble_X(Value, ss.BytesSingolaVar, ss.Signed)
@@ -975,7 +975,7 @@ Namespace CalibrationExport
 
 						Else
 
-							For j = 0 To .Bp1Count() - 1
+							For j = 0 To .Bp1Count - 1
 
 								Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + j + AssoluteStart)
 								delta = .riga(3).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -1001,7 +1001,7 @@ Namespace CalibrationExport
 							dr("BreakPoint2_MaxEdit") = FORMATTA_VALORE(ss.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 							dr("BreakPoint2_Unit") = PULISCI_STRINGA_PER_XML(ss.riga(3).Unita)
 
-							For k = 0 To ss.Bp1Count() - 1
+							For k = 0 To ss.Bp1Count - 1
 
 								Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(ss.byte_inizio.QByte + k + AssoluteStart)
 								delta = ss.riga(3).Scaling.BintoingDouble_X(Value, ss.BytesSingolaVar, ss.Signed)
@@ -1012,7 +1012,7 @@ Namespace CalibrationExport
 
 						Else
 
-							For k = 0 To .Bp2Count() - 1
+							For k = 0 To .Bp2Count - 1
 
 								Value = ApplicationState.Calibrations(calIndex).Calibration_0based_Array(.byte_inizio.QByte + k + AssoluteStart)
 								delta = .riga(4).Scaling.BintoingDouble_X(Value, .BytesSingolaVar, .Signed)
@@ -1028,8 +1028,8 @@ Namespace CalibrationExport
 
 						End If
 
-						For k = 1 To .Bp2Count()
-							For j = 1 To .Bp1Count()
+						For k = 1 To .Bp2Count
+							For j = 1 To .Bp1Count
 
 								sottotabella = .byte_inizio.QByte + AssoluteStart
 								sottotabella = sottotabella + (k - 1) * .Bp1Count
@@ -1054,13 +1054,13 @@ Namespace CalibrationExport
 
 						If ds.Tables("CalibrationArrayTopRow").Select("ArrayIndex = " & CStr(objIndex)).Length = 0 Then
 
-							For k = 0 To .Bp2Count()
+							For k = 0 To .Bp2Count
 
 								TestoValorePhysSingolo = ""
 								RepreesentataioneStringaRowData = ""
 								rowheader2 = TestoValore(k, 0)
 
-								For j = 1 To .Bp1Count()
+								For j = 1 To .Bp1Count
 									If TestoValorePhysSingolo <> "" Then TestoValorePhysSingolo = TestoValorePhysSingolo & "; "
 									TestoValorePhysSingolo = TestoValorePhysSingolo & TestoValore(k, j)
 									If RepreesentataioneStringaRowData <> "" Then RepreesentataioneStringaRowData = RepreesentataioneStringaRowData & "; "
@@ -1084,8 +1084,8 @@ Namespace CalibrationExport
 
 					Case 4, 64, 74
 
-						ReDim TestoValore(.Bp1Count(), 1)
-						ReDim TestoValoreBin(.Bp1Count(), 1)
+						ReDim TestoValore(.Bp1Count, 1)
+						ReDim TestoValoreBin(.Bp1Count, 1)
 
 						If .BpVirtuali Then
 							rowHeader = " # "
@@ -1136,7 +1136,7 @@ Namespace CalibrationExport
 							dr("BreakPoint1_MaxEdit") = FORMATTA_VALORE(ss.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 							dr("BreakPoint1_Unit") = PULISCI_STRINGA_PER_XML(ss.riga(3).Unita)
 
-							For j = 0 To ss.Bp1Count() - 1
+							For j = 0 To ss.Bp1Count - 1
 								If Not CalibrationGridModule.ReadValueFromBytes(calIndex, ss, ss.byte_inizio.QByte + j * ss.BytesSingolaVar, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, Value, ReadAlwaysFromPC) Then
 
 								End If
@@ -1158,7 +1158,7 @@ Namespace CalibrationExport
 								dr("BreakPoint1_MaxEdit") = ""
 								dr("BreakPoint1_Unit") = ""
 
-								For j = 0 To .Bp1Count() - 1
+								For j = 0 To .Bp1Count - 1
 									TestoValore(j + 1, 0) = CStr(j + 1)
 									TestoValoreBin(j + 1, 0) = CStr(j + 1)
 								Next
@@ -1171,7 +1171,7 @@ Namespace CalibrationExport
 								dr("BreakPoint1_MaxEdit") = FORMATTA_VALORE(.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 								dr("BreakPoint1_Unit") = PULISCI_STRINGA_PER_XML(.riga(3).Unita)
 
-								For j = 0 To .Bp1Count() - 1
+								For j = 0 To .Bp1Count - 1
 									If Not CalibrationGridModule.ReadValueFromBytes(calIndex, ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex), .byte_inizio.QByte + j * .BytesSingolaVar, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, Value, ReadAlwaysFromPC) Then
 
 									End If
@@ -1189,7 +1189,7 @@ Namespace CalibrationExport
 
 						End If
 
-						For k = 0 To .Bp1Count() - 1
+						For k = 0 To .Bp1Count - 1
 
 							' Offsets here step by 2 bytes per cell, while the axis loops above
 							' step by BytesSingolaVar. The two address the same cells only when
@@ -1211,7 +1211,7 @@ Namespace CalibrationExport
 						TestoValorePhysSingolo = ""
 						RepreesentataioneStringaRowData = ""
 
-						For j = 0 To .Bp1Count() - 1
+						For j = 0 To .Bp1Count - 1
 
 							If RepreesentataioneStringaRowData <> "" Then RepreesentataioneStringaRowData = RepreesentataioneStringaRowData & "; "
 							RepreesentataioneStringaRowData = RepreesentataioneStringaRowData & TestoValoreBin(j + 1, 0)
@@ -1247,8 +1247,8 @@ Namespace CalibrationExport
 
 					Case 5, 65, 75
 
-						ReDim TestoValore(.Bp2Count() + 1, .Bp1Count() + 1)
-						ReDim TestoValoreBin(.Bp2Count() + 1, .Bp1Count() + 1)
+						ReDim TestoValore(.Bp2Count + 1, .Bp1Count + 1)
+						ReDim TestoValoreBin(.Bp2Count + 1, .Bp1Count + 1)
 
 						AssoluteStart = 0 ' nessuno spostamento
 						If ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.TabelType = 1 And Not .GiaLetto Then
@@ -1317,7 +1317,7 @@ Namespace CalibrationExport
 							dr("BreakPoint1_MaxEdit") = FORMATTA_VALORE(ss.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 							dr("BreakPoint1_Unit") = PULISCI_STRINGA_PER_XML(ss.riga(3).Unita)
 
-							For j = 0 To ss.Bp1Count() - 1
+							For j = 0 To ss.Bp1Count - 1
 								If Not CalibrationGridModule.ReadValueFromBytes(calIndex, ss, ss.byte_inizio.QByte + j * ss.BytesSingolaVar, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, Value, ReadAlwaysFromPC) Then
 
 								End If
@@ -1333,7 +1333,7 @@ Namespace CalibrationExport
 							' A virtual axis 1 writes points 1 to Bp1Count into both texts, yet
 							' AssoluteStart still moves past Bp1Count cells. The check after the
 							' axis loops undoes this.
-							For j = 0 To .Bp1Count() - 1
+							For j = 0 To .Bp1Count - 1
 								If .BpVirtuali Then
 									delta = j + 1
 									TestoValore(0, j + 1) = CStr(delta)
@@ -1364,7 +1364,7 @@ Namespace CalibrationExport
 							dr("BreakPoint2_MaxEdit") = FORMATTA_VALORE(ss.riga(3).MaxEdit, FormatOrMax(useMax, .riga(3).Format))
 							dr("BreakPoint2_Unit") = PULISCI_STRINGA_PER_XML(ss.riga(3).Unita)
 
-							For k = 0 To ss.Bp1Count() - 1
+							For k = 0 To ss.Bp1Count - 1
 								If Not CalibrationGridModule.ReadValueFromBytes(calIndex, ss, ss.byte_inizio.QByte + k * ss.BytesSingolaVar, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, Value, ReadAlwaysFromPC) Then
 
 								End If
@@ -1377,7 +1377,7 @@ Namespace CalibrationExport
 
 						Else
 
-							For k = 0 To .Bp2Count() - 1
+							For k = 0 To .Bp2Count - 1
 								If .BpVirtuali Then
 									delta = k + 1
 									TestoValore(k + 1, 0) = CStr(delta)
@@ -1402,8 +1402,8 @@ Namespace CalibrationExport
 						' a 4 by 3 virtual map would start reading at cell 7.
 						If .BpVirtuali Then AssoluteStart = 0
 
-						For j = 1 To .Bp2Count()
-							For k = 1 To .Bp1Count()
+						For j = 1 To .Bp2Count
+							For k = 1 To .Bp1Count
 
 								' This is the cell position in 2-byte units. Here j is the row
 								' along axis 2 and k the column along axis 1, the reverse of the
@@ -1444,13 +1444,13 @@ Namespace CalibrationExport
 
 						If ds.Tables("CalibrationArrayTopRow").Select("ArrayIndex = " & CStr(objIndex)).Length = 0 Then
 
-							For k = 0 To .Bp2Count()
+							For k = 0 To .Bp2Count
 
 								TestoValorePhysSingolo = ""
 								RepreesentataioneStringaRowData = ""
 								rowheader2 = TestoValore(k, 0)
 
-								For j = 1 To .Bp1Count()
+								For j = 1 To .Bp1Count
 									If TestoValorePhysSingolo <> "" Then TestoValorePhysSingolo = TestoValorePhysSingolo & "; "
 									TestoValorePhysSingolo = TestoValorePhysSingolo & TestoValore(k, j)
 									If RepreesentataioneStringaRowData <> "" Then RepreesentataioneStringaRowData = RepreesentataioneStringaRowData & "; "

@@ -259,39 +259,6 @@ Partial Module CalibrationGridModule
     End Sub
 
     ''' <summary>
-    ''' Writes one byte for 1-based column x at byte_inizio + (x - 1). For example, with byte_inizio
-    ''' 0x100 and x = 3, the byte goes to 0x102. Column 0 writes nothing.
-    ''' </summary>
-    Public Sub WriteSingleByte(ByVal e As Integer, ByVal m As GallaNor.OggettoDescrittoreClassFromDatabase, ByVal o As UInt64, ByVal s As Integer, ByVal x As Integer)
-
-        Dim who, pos_colonna As Integer
-        Dim val_intero_byte As Byte
-        Dim appoggio(10) As Byte
-
-        If x = 0 Then Exit Sub
-
-        pos_colonna = x - 1
-
-
-        With CType(m, GallaNor.OggettoDescrittoreClassFromDatabase)
-
-
-            who = 0
-            ' Narrowing UInt64 to Byte is overflow-checked, so a raw value above 255 throws here
-            ' instead of being truncated.
-            val_intero_byte = o
-
-            appoggio(0) = val_intero_byte
-            StoreCalibrationBytes(e, CType(m, GallaNor.OggettoDescrittoreClass).byte_inizio.QByte + pos_colonna + who, appoggio, 1)
-            ' The displayed array is updated only after the store, so the grid mirrors what was
-            ' written.
-            StartupModule.ContentArray.Vettore_visualizzato(e, s, x) = val_intero_byte
-
-        End With
-
-    End Sub
-
-    ''' <summary>
     ''' Writes one 16-bit word for column x at byte_inizio + (x - 1) * 2, in the byte order the
     ''' device declares in LSBMSB. For example, x = 4 writes at byte_inizio + 6.
     ''' </summary>

@@ -69,7 +69,7 @@ Partial Module CalibrationGridModule
                             ' An index outside the memory image is logged and read as 0, so a
                             ' table running past the image shows zeros instead of stopping the
                             ' load.
-                            accessvalue = ApplicationState.Calibrations(e).Calibration_0based_Array(.byte_inizio.QByte() + y2)
+                            accessvalue = ApplicationState.Calibrations(e).Calibration_0based_Array(.byte_inizio.QByte + y2)
                         Catch ex As Exception
                             SuperDebugPrint(ex.Message)
                             accessvalue = 0
@@ -193,7 +193,7 @@ Partial Module CalibrationGridModule
                 Try
                     ' k0 is Bp1Count when breakpoints are stored (mode 0) and 0 when they are
                     ' computed; changing the read order in either branch misaligns the value row.
-                    accessvalue = ApplicationState.Calibrations(e).Calibration_0based_Array(.byte_inizio.QByte() + y + k0)
+                    accessvalue = ApplicationState.Calibrations(e).Calibration_0based_Array(.byte_inizio.QByte + y + k0)
                 Catch ex As Exception
                     SuperDebugPrint(ex.Message)
                     accessvalue = 0

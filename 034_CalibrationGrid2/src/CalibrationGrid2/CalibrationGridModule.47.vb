@@ -17,7 +17,6 @@ Namespace CalibrationGrid2
 Module CalibrationGridModule
 
     Public CalibrationMinValue As Integer
-    Public CalibrationMaxValue As Integer
 
     Public CalibrationStepSize As Integer
 

@@ -281,9 +281,9 @@ Partial Module CalibrationGridModule
                 Dim TableLengthInBytes As Integer
                 If CalibrationTreeView.CalibrationTreeBuilder.TrySelectCalibration(DbDoc, LorneNex.SoftwareCategory.Calibration, e, firsttableAddress, "", datifield, Nofield) Then
                     'begin: l'indirizzo assoluto relativo è il byte iniziale dei campi LBUS supponendo che neil file delle tabelle statiche statico il byte iniziale dei campi dati LBUS sia $xxxxxx01 (campo xml byte inizio =0)
-                    BeginAddress.SetAddress(Convert.ToUInt64(CDec(firsttableAddress.ReadOnlyAddressValue()) + CDec(datifield.byte_inizio.QByte())))
+                    BeginAddress.SetAddress(Convert.ToUInt64(CDec(firsttableAddress.ReadOnlyAddressValue()) + CDec(datifield.byte_inizio.QByte)))
                     'end: l'indirizzo assoluto relativo è il byte iniziale dei campi LBUS supponendo che neil file delle tabelle statiche statico il byte iniziale dei campi dati LBUS sia $xxxxxx01 (campo xml byte inizio =0)
-                    TableLengthInBytes = datifield.lunghezza_in_bytes.QByte()
+                    TableLengthInBytes = datifield.lunghezza_in_bytes.QByte
                 Else
                     TableLengthInBytes = 0
                 End If

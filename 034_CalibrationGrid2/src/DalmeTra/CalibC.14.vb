@@ -56,12 +56,12 @@ Partial Public Class CalibC
         ' XML import picks its key from SecondaryKeyField; any value other than these three
         ' imports nothing.
         Select Case ApplicationState.SecondaryKeyField
-            Case Calibration.KeyFieldEnum.NameCol
-                Call ImportCalibrationFile(Calibration.KeyFieldEnum.NameCol, "|ECSX|")
-            Case Calibration.KeyFieldEnum.TitleCol
-                Call ImportCalibrationFile(Calibration.KeyFieldEnum.TitleCol, "|ECSX|")
-            Case Calibration.KeyFieldEnum.KeyCol
-                Call ImportCalibrationFile(Calibration.KeyFieldEnum.KeyCol, "|ECSX|")
+            Case TalvaLor.Calibration.KeyFieldEnum.NameCol
+                Call ImportCalibrationFile(TalvaLor.Calibration.KeyFieldEnum.NameCol, "|ECSX|")
+            Case TalvaLor.Calibration.KeyFieldEnum.TitleCol
+                Call ImportCalibrationFile(TalvaLor.Calibration.KeyFieldEnum.TitleCol, "|ECSX|")
+            Case TalvaLor.Calibration.KeyFieldEnum.KeyCol
+                Call ImportCalibrationFile(TalvaLor.Calibration.KeyFieldEnum.KeyCol, "|ECSX|")
         End Select
     End Sub
 
@@ -70,12 +70,12 @@ Partial Public Class CalibC
 
         ' CDFX import uses PrimaryKeyField, not the secondary key used by the XML import.
         Select Case ApplicationState.PrimaryKeyField
-            Case Calibration.KeyFieldEnum.NameCol
-                Call ImportCalibrationFile(Calibration.KeyFieldEnum.NameCol, "|CDFX|")
-            Case Calibration.KeyFieldEnum.TitleCol
-                Call ImportCalibrationFile(Calibration.KeyFieldEnum.TitleCol, "|CDFX|")
-            Case Calibration.KeyFieldEnum.KeyCol
-                Call ImportCalibrationFile(Calibration.KeyFieldEnum.KeyCol, "|CDFX|")
+            Case TalvaLor.Calibration.KeyFieldEnum.NameCol
+                Call ImportCalibrationFile(TalvaLor.Calibration.KeyFieldEnum.NameCol, "|CDFX|")
+            Case TalvaLor.Calibration.KeyFieldEnum.TitleCol
+                Call ImportCalibrationFile(TalvaLor.Calibration.KeyFieldEnum.TitleCol, "|CDFX|")
+            Case TalvaLor.Calibration.KeyFieldEnum.KeyCol
+                Call ImportCalibrationFile(TalvaLor.Calibration.KeyFieldEnum.KeyCol, "|CDFX|")
         End Select
 
     End Sub

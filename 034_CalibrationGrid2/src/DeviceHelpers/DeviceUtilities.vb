@@ -12,7 +12,7 @@ Imports App.State
 
 
 Namespace DeviceHelpers
-Module DeviceUtilities
+Partial Module DeviceUtilities
     Public IsSettingsLoaded As Boolean
 
 

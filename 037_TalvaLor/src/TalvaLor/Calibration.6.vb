@@ -18,6 +18,13 @@ Partial Public Class Calibration
         FactoryName = 0
         DisplayName = 1
         ASAPName = 2
+        ' The calibration editor's names of the same fields: the display identifier is the object's VarName, and its
+        ' import menus name the three keys by their columns (name, title, key).
+        varName = DisplayName
+        Identifier = DisplayName
+        NameCol = FactoryName
+        TitleCol = DisplayName
+        KeyCol = ASAPName
     End Enum
     Public Structure CalibrationInfo
         Public ECURetrievedName As String

@@ -10,7 +10,7 @@ Imports App.State
 Imports CalibrationEditor
 
 Namespace App.Messages
-Module GeneralUtilities
+Partial Module GeneralUtilities
 
     Public SharedCounter As Integer
 

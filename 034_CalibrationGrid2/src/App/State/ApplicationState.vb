@@ -35,7 +35,7 @@ Module ApplicationState
 
     End Structure
 
-    Public Calibrations() As Calibration
+    Public Calibrations() As TalvaLor.Calibration
     Public CalibrationEditors() As CalibC
 
     ''' <summary>
@@ -58,8 +58,8 @@ Module ApplicationState
     Public LanguageIndex As Integer
     Public DefaultLanguageFlag As Integer
     Public PixelColors(,,) As System.Drawing.Color
-    Public PrimaryKeyField As Calibration.KeyFieldEnum
-    Public SecondaryKeyField As Calibration.KeyFieldEnum
+    Public PrimaryKeyField As TalvaLor.Calibration.KeyFieldEnum
+    Public SecondaryKeyField As TalvaLor.Calibration.KeyFieldEnum
     ''' <summary>
     ''' ZoomLevel starts at 1 rather than 0.
     ''' </summary>

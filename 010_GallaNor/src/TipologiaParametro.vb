@@ -1,0 +1,47 @@
+''' <summary>
+''' The older parameter type codes (OggettoDescrittoreClass.tipo) that the calibration editor's value text and byte
+''' writers (034 CalibrationGridModule.12) select on. The single-value codes are the ones its type label hands to the value
+''' text (1, 6, 9, 12-20, 22-30, in that order); the multi-value writer codes belong to no current descriptor type and
+''' follow above them.
+''' </summary>
+Public Enum TipologiaParametro
+    CALDIR_EEP_ASSSOLUTO_SINGOLO_VALORE_SCALED = 1
+    SINGLE_VALUE_WITH_CALIBRATION_RANGE_VAR = 6
+    SINGOLO_VALORE_SENZA_CALIBRAZIONE = 9
+    RAW_X = 12
+    INGEG_X = 13
+    INGEG_X1 = 14
+    INGEG_X2 = 15
+    INGEG_Y = 16
+    INGEG_Y1 = 17
+    INGEG_Y2 = 18
+    INGEG_Z = 19
+    SINGLE_RAW_X_LIM = 20
+    SINGLE_RAW_X_LIM2 = 22
+    SINGLE_RAW_Y_LIM = 23
+    SINGLE_RAW_Y_LIM1 = 24
+    SINGLE_RAW_Y_LIM2 = 25
+    CALC_STATUS = 26
+    DELTA_X_BPm1_Bp0 = 27
+    DELTA_X_BPm2_Bp1 = 28
+    DELTA_X_BPm3_Bp2 = 29
+    ECHO_SOGLIA_RICHIESTO = 30
+    CALDIR_EEP_ASS_MULTIPLO_VALORE_VAR = 200
+    CALDIR_EEP_ASSSOLUTO_MULTIPLO_LEGGI1_VALORE_SCALED_WORDINV_Stack96 = 201
+    CALDIR_EEP_ASSOLUTO_MULTIPLO_LEGGI1_VALORE_VAR = 202
+    CALDIR_EEP_ASSSOLUTO_MULTIPLO_VALORE_ARPW18 = 203
+    CALDIR_EEP_RPA_MULTIPLO_VALORE_VAR = 204
+    VALUE_2BYTE_FIRST_BP1COUNTXBP2COUNT_VAR = 205
+    VALUE_2BYTE_FIRST_VAR = 206
+    CALDIR_EE_START_ADDRESS_VAR = 207
+    ZERO = 208
+    MULTIPLE_SUB_FUNCTION_OPTION = 209
+    FIX_CALDIR_EEP_ASS_MULTIPLO_PRIMA_WORD = 210
+    CALDIR_EE_INSERT_PASSWORD_VAR = 211
+    MULTIPLE_SUB_FUNCTION_OPTION_VIC = 212
+    MULTIPLE_SUB_FUNCTION_OPTION_LINKED = 213
+    PASSWORD_SETTINGS = 214
+    FATTORE_D_CORREZIONE = 215
+    TYPE_OF_BP_POSITION = 216
+    BPnCORR_2BYTES = 217
+End Enum

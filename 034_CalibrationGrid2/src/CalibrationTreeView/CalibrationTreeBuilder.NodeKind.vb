@@ -1,0 +1,34 @@
+Namespace CalibrationTreeView
+	Partial Module CalibrationTreeBuilder
+
+		''' <summary>
+		''' What a node of the editor's trees stands for (NodeTag.Kind and the kinds the tree, comparison and history code
+		''' compare): a group and an object under their Italian and English names, the value groups, the channels, the
+		''' comparison results and the file-tree kinds.
+		''' </summary>
+		Public Enum NodeKind
+			Normal = 0
+			GRUPPO = 1
+			Group = GRUPPO
+			SubGroup = 2
+			OGGETTO = 3
+			Item = OGGETTO
+			RAGGRUPPAMENTO = 4
+			GruppoValori = 5
+			GruppoValoriReference = 6
+			variabile = 7
+			channel = 8
+			classe = 9
+			modOGGGroup = 10
+			TitoloGruppo = 11
+			TitoloGruppoUtente = 12
+			FLAG_NODALIBERO = 13
+			CalibResultOk = 14
+			CalibResultPartial = 15
+			type_dir = 16
+			type_filedat = 17
+			type_array = 18
+		End Enum
+
+	End Module
+End Namespace

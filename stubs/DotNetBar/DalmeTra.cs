@@ -1,0 +1,299 @@
+// Stand-in for the DevComponents types the calibration editor (034 DalmeTra) uses, each on the nearest WinForms type:
+// AdvTree a TreeView whose nodes (AdvTree.Node) are TreeNodes with cells and a data key, the older TreeGX likewise,
+// NavigationPane/SuperTabControl panels of controls, RadialMenuContainer/ComboBoxItem bar items.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace DevComponents.DotNetBar
+{
+    public class ComboBoxItem : BaseItem
+    {
+        public ComboBox ComboBoxEx { get; } = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
+        public System.Collections.IList Items => ComboBoxEx.Items;
+        public int SelectedIndex { get { return ComboBoxEx.SelectedIndex; } set { ComboBoxEx.SelectedIndex = value; } }
+        public object SelectedItem { get { return ComboBoxEx.SelectedItem; } set { ComboBoxEx.SelectedItem = value; } }
+        public int ComboWidth { get { return ComboBoxEx.Width; } set { ComboBoxEx.Width = value; } }
+        public int ItemHeight { get; set; }
+        public ComboBoxStyle DropDownStyle { get { return ComboBoxEx.DropDownStyle; } set { ComboBoxEx.DropDownStyle = value; } }
+        public event EventHandler SelectedIndexChanged { add { ComboBoxEx.SelectedIndexChanged += value; } remove { ComboBoxEx.SelectedIndexChanged -= value; } }
+    }
+
+    public class RadialMenuContainer : BaseItem
+    {
+        public SubItemsCollection SubItems { get; } = new SubItemsCollection();
+    }
+
+    public class NavigationPanePanel : Panel
+    {
+        public BaseItem ParentItem { get; set; }
+        public eDotNetBarStyle ColorSchemeStyle { get; set; }
+        public ElementStyle Style { get; } = new ElementStyle();
+        public bool CanvasColor { get; set; }
+    }
+
+    public class NavigationPane : Panel
+    {
+        public bool CanCollapse { get; set; }
+        public bool ConfigureAddRemoveVisible { get; set; }
+        public bool ConfigureItemVisible { get; set; }
+        public bool ConfigureNavOptionsVisible { get; set; }
+        public bool ConfigureShowHideVisible { get; set; }
+        public int ItemPaddingBottom { get; set; }
+        public int ItemPaddingTop { get; set; }
+        public SubItemsCollection Items { get; } = new SubItemsCollection();
+        public int NavigationBarHeight { get; set; }
+        public eDotNetBarStyle Style { get; set; }
+        public PanelEx TitlePanel { get; } = new PanelEx();
+        private bool expanded = true;
+        public bool Expanded { get { return expanded; } set { if (expanded == value) return; expanded = value; ExpandedChanged?.Invoke(this, new ExpandedChangeEventArgs(eEventSource.Code, value)); } }
+        public event ExpandedChangeEventHandler ExpandedChanged;
+    }
+
+    public class SuperTabControlPanel : Panel
+    {
+        public SuperTabItem TabItem { get; set; }
+    }
+
+    public class SuperTabControl : System.Windows.Forms.TabControl, ISupportInitialize
+    {
+        public void BeginInit() { }
+        public void EndInit() { }
+        public SubItemsCollection Tabs { get; } = new SubItemsCollection();
+        public Color ControlBox { get; set; }
+        public bool ReorderTabsEnabled { get; set; }
+        public Font SelectedTabFont { get; set; }
+        public int SelectedTabIndex { get { return SelectedIndex; } set { SelectedIndex = value; } }
+        public Font TabFont { get; set; }
+        public eTabStripStyle TabStyle { get; set; }
+    }
+
+    public enum eTabStripStyle { Office2007Document, Office2010BackstageBlue, VisualStudio2008Dock, Metro }
+}
+
+namespace DevComponents.AdvTree
+{
+    public enum eExpandButtonType { Triangle, Rectangle, Ellipse }
+
+    /// <summary>An AdvTree node is a tree-view node with cells and a data key.</summary>
+    public partial class Node : TreeNode
+    {
+        public Node(string text) : this() { Text = text; }
+        public object DataKey { get; set; }
+        public bool Expanded { get { return IsExpanded; } set { if (value) Expand(); else Collapse(); } }
+        public new Node Parent => base.Parent as Node;
+    }
+
+    public partial class Cell
+    {
+        public Cell(string text) : this() { Text = text; }
+        public Cell() { }
+    }
+
+    public class ColumnHeader : Component
+    {
+        public ColumnHeader() { }
+        public ColumnHeader(string text) { Text = text; }
+        public string Name { get; set; }
+        public string Text { get; set; }
+        public string DataFieldName { get; set; }
+        public ColumnWidth Width { get; } = new ColumnWidth();
+        public bool Visible { get; set; } = true;
+        public bool SortingEnabled { get; set; }
+        public int DisplayIndex { get; set; }
+    }
+
+    public class ColumnWidth { public int Absolute { get; set; } public int Relative { get; set; } public bool AutoSize { get; set; } }
+
+    public class ColumnHeaderCollection : List<ColumnHeader> { }
+
+    public class NodeConnector : Component
+    {
+        public Color LineColor { get; set; }
+        public int LineWidth { get; set; }
+    }
+
+    public class TreeNodeMouseEventArgs : MouseEventArgs
+    {
+        public TreeNodeMouseEventArgs(Node node, MouseButtons button, int clicks, int x, int y) : base(button, clicks, x, y, 0) { Node = node; }
+        public Node Node { get; }
+    }
+    public delegate void TreeNodeMouseEventHandler(object sender, TreeNodeMouseEventArgs e);
+
+    public class AdvTreeNodeEventArgs : EventArgs
+    {
+        public AdvTreeNodeEventArgs(eTreeAction action, Node node) { Action = action; Node = node; }
+        public eTreeAction Action { get; }
+        public Node Node { get; }
+    }
+    public delegate void AdvTreeNodeEventHandler(object sender, AdvTreeNodeEventArgs e);
+    public enum eTreeAction { Code, Mouse, Keyboard, Expand, Collapse }
+
+    public class SortEventArgs : CancelEventArgs
+    {
+        public SortEventArgs(ColumnHeader column) { Column = column; }
+        public ColumnHeader Column { get; }
+    }
+
+    /// <summary>The multi-column tree: a TreeView of Nodes with its column headers.</summary>
+    public class AdvTree : TreeView, ISupportInitialize
+    {
+        public void BeginInit() { }
+        public void EndInit() { }
+        public ColumnHeaderCollection Columns { get; } = new ColumnHeaderCollection();
+        public new Node SelectedNode { get { return base.SelectedNode as Node; } set { base.SelectedNode = value; } }
+        public DevComponents.DotNetBar.ElementStyle BackgroundStyle { get; } = new DevComponents.DotNetBar.ElementStyle();
+        public NodeConnector NodesConnector { get; set; }
+        public string NodeStyle { get; set; }
+        public List<DevComponents.DotNetBar.ElementStyle> Styles { get; } = new List<DevComponents.DotNetBar.ElementStyle>();
+        public eExpandButtonType ExpandButtonType { get; set; }
+        public bool ColumnsVisible { get; set; } = true;
+        public bool GridRowLines { get; set; }
+        public bool GridColumnLines { get; set; }
+        public bool DragDropEnabled { get; set; }
+        public bool MultiSelect { get; set; }
+        public DevComponents.DotNetBar.eDotNetBarStyle Style { get; set; }
+
+        public event AdvTreeNodeEventHandler AfterNodeSelect;
+        public new event AdvTreeNodeEventHandler AfterExpand;
+        public new event AdvTreeNodeEventHandler AfterCollapse;
+        public event TreeNodeMouseEventHandler NodeClick;
+        public event TreeNodeMouseEventHandler NodeDoubleClick;
+        public event TreeNodeMouseEventHandler NodeMouseDown;
+        public event EventHandler SelectionChanged;
+        public event MouseEventHandler ColumnHeaderMouseDown;
+        public event EventHandler<SortEventArgs> BeforeSort;
+
+        protected override void OnAfterSelect(TreeViewEventArgs e)
+        {
+            base.OnAfterSelect(e);
+            AfterNodeSelect?.Invoke(this, new AdvTreeNodeEventArgs(eTreeAction.Code, e.Node as Node));
+            SelectionChanged?.Invoke(this, EventArgs.Empty);
+        }
+        protected override void OnAfterExpand(TreeViewEventArgs e)
+        {
+            base.OnAfterExpand(e);
+            AfterExpand?.Invoke(this, new AdvTreeNodeEventArgs(eTreeAction.Expand, e.Node as Node));
+        }
+        protected override void OnAfterCollapse(TreeViewEventArgs e)
+        {
+            base.OnAfterCollapse(e);
+            AfterCollapse?.Invoke(this, new AdvTreeNodeEventArgs(eTreeAction.Collapse, e.Node as Node));
+        }
+        protected override void OnNodeMouseClick(TreeNodeMouseClickEventArgs e)
+        {
+            base.OnNodeMouseClick(e);
+            NodeClick?.Invoke(this, new TreeNodeMouseEventArgs(e.Node as Node, e.Button, e.Clicks, e.X, e.Y));
+        }
+        protected override void OnNodeMouseDoubleClick(TreeNodeMouseClickEventArgs e)
+        {
+            base.OnNodeMouseDoubleClick(e);
+            NodeDoubleClick?.Invoke(this, new TreeNodeMouseEventArgs(e.Node as Node, e.Button, e.Clicks, e.X, e.Y));
+        }
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            var n = GetNodeAt(e.X, e.Y) as Node;
+            if (n != null) NodeMouseDown?.Invoke(this, new TreeNodeMouseEventArgs(n, e.Button, e.Clicks, e.X, e.Y));
+        }
+    }
+}
+
+namespace DevComponents.Tree
+{
+    public enum eStyleBorderType { None, Solid }
+    public enum eCornerType { Square, Rounded }
+    public enum eColorSchemePart { None, PanelBackground, PanelBackground2, PanelBorder, ButtonMouseOver }
+
+    public class ElementStyle : Component
+    {
+        public string Name { get; set; }
+        public Color BackColor { get; set; }
+        public Color BackColor2 { get; set; }
+        public eColorSchemePart BackColorSchemePart { get; set; }
+        public eColorSchemePart BackColor2SchemePart { get; set; }
+        public eColorSchemePart BorderColorSchemePart { get; set; }
+        public int BackColorGradientAngle { get; set; }
+        public eStyleBorderType BorderBottom { get; set; }
+        public eStyleBorderType BorderLeft { get; set; }
+        public eStyleBorderType BorderRight { get; set; }
+        public eStyleBorderType BorderTop { get; set; }
+        public int BorderBottomWidth { get; set; }
+        public int BorderLeftWidth { get; set; }
+        public int BorderRightWidth { get; set; }
+        public int BorderTopWidth { get; set; }
+        public Color BorderColor { get; set; }
+        public eCornerType CornerType { get; set; }
+        public int CornerDiameter { get; set; }
+        public int PaddingBottom { get; set; }
+        public int PaddingLeft { get; set; }
+        public int PaddingRight { get; set; }
+        public int PaddingTop { get; set; }
+        public Color TextColor { get; set; }
+        public Font Font { get; set; }
+    }
+
+    public class NodeConnector : Component
+    {
+        public Color LineColor { get; set; }
+        public int LineWidth { get; set; }
+    }
+
+    /// <summary>A node of the map tree: a tree-view node.</summary>
+    public class Node : TreeNode
+    {
+        public Node() { }
+        public Node(string text) { Text = text; }
+        public object DataKey { get; set; }
+        public bool Expanded { get { return IsExpanded; } set { if (value) Expand(); else Collapse(); } }
+        public ElementStyle Style { get; set; }
+    }
+
+    /// <summary>The map tree: a TreeView of Nodes.</summary>
+    public class TreeGX : TreeView, ISupportInitialize
+    {
+        public void BeginInit() { }
+        public void EndInit() { }
+        public ElementStyle BackgroundStyle { get; set; } = new ElementStyle();
+        public NodeConnector NodesConnector { get; set; }
+        public NodeConnector RootConnector { get; set; }
+        public NodeConnector LinkConnector { get; set; }
+        public ElementStyle NodeStyle { get; set; }
+        public List<ElementStyle> Styles { get; } = new List<ElementStyle>();
+        public bool CommandBackColorGradientAngle { get; set; }
+    }
+}
+
+namespace DevComponents.DotNetBar.SuperGrid
+{
+    public class GridRowActivatedEventArgs : GridEventArgs
+    {
+        public GridRowActivatedEventArgs(GridPanel panel, GridRow oldRow, GridRow newRow) : base(panel) { OldActiveRow = oldRow; NewActiveRow = newRow; }
+        public GridRow OldActiveRow { get; }
+        public GridRow NewActiveRow { get; }
+    }
+
+    /// <summary>A block of merged cells (rows and columns from start to end).</summary>
+    public class CellRange
+    {
+        public int RowStart { get; set; }
+        public int RowEnd { get; set; }
+        public int ColumnStart { get; set; }
+        public int ColumnEnd { get; set; }
+    }
+
+    public class GridUpdateCellDisplayRangesEventArgs : EventArgs
+    {
+        public GridUpdateCellDisplayRangesEventArgs(GridEventArgs args, List<CellRange> ranges) { GridEventArgs = args; CellRanges = ranges; }
+        public GridEventArgs GridEventArgs { get; }
+        public List<CellRange> CellRanges { get; }
+    }
+
+    public partial class SuperGridControl
+    {
+        /// <summary>Raised where merged cells are laid out; the plain grid shows every cell on its own (no merging).</summary>
+        public event EventHandler<GridUpdateCellDisplayRangesEventArgs> UpdateCellDisplayRanges { add { } remove { } }
+    }
+}
