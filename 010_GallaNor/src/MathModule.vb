@@ -41,6 +41,9 @@ Public Module MathModule
         ' first: maggiore, the limit is above the value (value below the minimum); minore, below it.
         maggiore = DIREZIONE_MINORE
         minore = DIREZIONE_MAGGIORE
+        ' The calibration editor's spelling of the same two.
+        maggiore_ = maggiore
+        minore_ = minore
     End Enum
     Public Function ConfrontoTollerante(primoTermine As Double,
                                         DIREZIONE As DirezioniCOnfronto,

@@ -45,3 +45,20 @@ Public Enum TipologiaParametro
     TYPE_OF_BP_POSITION = 216
     BPnCORR_2BYTES = 217
 End Enum
+
+''' <summary>
+''' How a calibration's table is held (CalibrationInfoClass.TabelType): 0 the whole table read at once (the calibration
+''' table, the basic data), 1 read object by object as it is shown (progressive, by points, the raw data).
+''' </summary>
+Public Enum GlobalRawDataTabelType
+    BASICDATATABEL = 0
+    RAWDATATABEL = 1
+    ' The calibration editor's other names of the two.
+    taratura = BASICDATATABEL
+    CalibrationTable = BASICDATATABEL
+    Calibration = BASICDATATABEL
+    fcode = RAWDATATABEL
+    adc = RAWDATATABEL
+    PROGRESSIVO = RAWDATATABEL
+    BY_POINTS = RAWDATATABEL
+End Enum

@@ -363,6 +363,39 @@ Public Module LorneNex
         RomCalibration = SetupCalibration
         ParameterByPercentage = CustomCalibration
         BinaryFile = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
+        ' The calibration editor's (034) names: the four categories as its toolbar, lists and loaders take them
+        ' (main 1: Edit, Classic, BlockData, Plug_in_Machine, MapCalibration; learn 2: UDS, SbyteAreaMap, Smart_Machine;
+        ' setup 3: EasyFlash_EMP, Intelligent_Plug_in, DeviceSetup; custom 4: SingleRead, AscInAreaMap, BUS_HandCat,
+        ' MultiMapCalibration, Extension, Generic), the file kinds (.ECF Map), a file opened without a category (Legacy),
+        ' the system area and the firmware.
+        MAIN_ECT_SOFT_CAT = MainCalibration
+        STATISTICAL_ECT_SOFT_CAT = LearnCalibration
+        SET_UP_ECT_SOFT_CAT = SetupCalibration
+        CUSTOM_ECT_SOFT_CAT = CustomCalibration
+        ECT_LEARN = LearnCalibration
+        DeviceSetup = SetupCalibration
+        ParameterCalibration = SetupCalibration
+        Edit = MainCalibration
+        Classic = MainCalibration
+        BlockData = MainCalibration
+        Plug_in_Machine = MainCalibration
+        MapCalibration = MainCalibration
+        SubCalibration = MainCalibration
+        UDS = LearnCalibration
+        SbyteAreaMap = LearnCalibration
+        Smart_Machine = LearnCalibration
+        EasyFlash_EMP = SetupCalibration
+        Intelligent_Plug_in = SetupCalibration
+        Map = SetupCalibration
+        SingleRead = CustomCalibration
+        AscInAreaMap = CustomCalibration
+        BUS_HandCat = CustomCalibration
+        MultiMapCalibration = CustomCalibration
+        Extension = CustomCalibration
+        Generic = CustomCalibration
+        SYSTEMCALIBRATION = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
+        Legacy = NotACalibration
+        Firmware = NotACalibration
     End Enum
 
 #End Region
@@ -873,6 +906,8 @@ Public Module LorneNex
         BOOTLOADER = K_LINE_CODE
         EthernetSocket = ETHERNET_LINE_CODE
         RawEthernet = ETHERNET_LINE_CODE
+        ' The calibration editor's name of the line that shows no bit rate (Ethernet).
+        Edc16 = 4
     End Enum
 
     ' The RP1210 line is the CAN FD line code.

@@ -61,7 +61,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A button of a bar: image, text or both as ButtonStyle says.</summary>
-    public class ButtonItem : BaseItem
+    public partial class ButtonItem : BaseItem
     {
         /// <summary>The size the image is drawn at.</summary>
         public Size ImageFixedSize { get; set; }

@@ -17,6 +17,7 @@ namespace DevComponents.DotNetBar
         public object SelectedItem { get { return ComboBoxEx.SelectedItem; } set { ComboBoxEx.SelectedItem = value; } }
         public int ComboWidth { get { return ComboBoxEx.Width; } set { ComboBoxEx.Width = value; } }
         public int ItemHeight { get; set; }
+        public int DropDownHeight { get { return ComboBoxEx.DropDownHeight; } set { ComboBoxEx.DropDownHeight = value; } }
         public ComboBoxStyle DropDownStyle { get { return ComboBoxEx.DropDownStyle; } set { ComboBoxEx.DropDownStyle = value; } }
         public event EventHandler SelectedIndexChanged { add { ComboBoxEx.SelectedIndexChanged += value; } remove { ComboBoxEx.SelectedIndexChanged -= value; } }
     }
@@ -24,10 +25,39 @@ namespace DevComponents.DotNetBar
     public class RadialMenuContainer : BaseItem
     {
         public SubItemsCollection SubItems { get; } = new SubItemsCollection();
+        public Point MenuLocation { get; set; }
+        public int Diameter { get; set; }
+        private bool expanded;
+        public bool Expanded { get { return expanded; } set { bool was = expanded; expanded = value; if (was && !value) Closed?.Invoke(this, EventArgs.Empty); } }
+        public event EventHandler Closed;
+    }
+
+    public partial class ButtonItem
+    {
+        public string OptionGroup { get; set; }
+        public bool AutoExpandOnClick { get; set; }
+        public bool AutoCheckOnClick { get { return CheckOnClick; } set { CheckOnClick = value; } }
+    }
+
+    public partial class SuperTabItem
+    {
+        public bool GlobalItem { get; set; }
+        public Control AttachedControl { get; set; }
+    }
+
+    public partial class ElementStyle
+    {
+        public string Description { get; set; }
+        public int PaddingTop { get; set; }
+        public int PaddingRight { get; set; }
+        public int PaddingLeft { get; set; }
+        public int PaddingBottom { get; set; }
+        public int MarginLeft { get; set; }
     }
 
     public class NavigationPanePanel : Panel
     {
+        public Color DisabledBackColor { get; set; }
         public BaseItem ParentItem { get; set; }
         public eDotNetBarStyle ColorSchemeStyle { get; set; }
         public ElementStyle Style { get; } = new ElementStyle();
@@ -84,12 +114,18 @@ namespace DevComponents.AdvTree
         public object DataKey { get; set; }
         public bool Expanded { get { return IsExpanded; } set { if (value) Expand(); else Collapse(); } }
         public new Node Parent => base.Parent as Node;
+        public ColumnHeaderCollection NodesColumns { get; } = new ColumnHeaderCollection();
+        public bool DragDropEnabled { get; set; } = true;
+        public string Tooltip { get { return ToolTipText; } set { ToolTipText = value; } }
+        public bool Visible { get; set; } = true;
     }
 
     public partial class Cell
     {
         public Cell(string text) : this() { Text = text; }
         public Cell() { }
+        public string Tooltip { get; set; }
+        public Rectangle Bounds { get; set; }
     }
 
     public class ColumnHeader : Component
@@ -103,11 +139,20 @@ namespace DevComponents.AdvTree
         public bool Visible { get; set; } = true;
         public bool SortingEnabled { get; set; }
         public int DisplayIndex { get; set; }
+        public eSortDirection SortDirection { get; set; }
+        public bool StretchToFill { get; set; }
+        public bool Editable { get; set; }
+        public void Sort() { }
+        public void Sort(bool reverse) { }
     }
+    public enum eSortDirection { None, Ascending, Descending }
 
-    public class ColumnWidth { public int Absolute { get; set; } public int Relative { get; set; } public bool AutoSize { get; set; } }
+    public class ColumnWidth { public bool AutoSizeMinHeader { get; set; } public int Absolute { get; set; } public int Relative { get; set; } public bool AutoSize { get; set; } }
 
-    public class ColumnHeaderCollection : List<ColumnHeader> { }
+    public class ColumnHeaderCollection : List<ColumnHeader>
+    {
+        public ColumnHeader this[string name] => Find(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase));
+    }
 
     public class NodeConnector : Component
     {
@@ -155,6 +200,12 @@ namespace DevComponents.AdvTree
         public bool DragDropEnabled { get; set; }
         public bool MultiSelect { get; set; }
         public DevComponents.DotNetBar.eDotNetBarStyle Style { get; set; }
+        public string LicenseKey { get; set; }
+        public bool DragDropNodeCopyEnabled { get; set; }
+        public bool DeepSort { get; set; }
+        public string NodeStyleSelected { get; set; }
+        public List<Node> SelectedNodes => SelectedNode == null ? new List<Node>() : new List<Node> { SelectedNode };
+        public void ClearAndDisposeAllNodes() { Nodes.Clear(); }
 
         public event AdvTreeNodeEventHandler AfterNodeSelect;
         public new event AdvTreeNodeEventHandler AfterExpand;
@@ -210,6 +261,7 @@ namespace DevComponents.Tree
     public class ElementStyle : Component
     {
         public string Name { get; set; }
+        public string Description { get; set; }
         public Color BackColor { get; set; }
         public Color BackColor2 { get; set; }
         public eColorSchemePart BackColorSchemePart { get; set; }
@@ -241,14 +293,18 @@ namespace DevComponents.Tree
         public int LineWidth { get; set; }
     }
 
-    /// <summary>A node of the map tree: a tree-view node.</summary>
-    public class Node : TreeNode
+    /// <summary>A node of the map tree: the AdvTree node.</summary>
+    public class Node : DevComponents.AdvTree.Node
     {
         public Node() { }
-        public Node(string text) { Text = text; }
-        public object DataKey { get; set; }
-        public bool Expanded { get { return IsExpanded; } set { if (value) Expand(); else Collapse(); } }
-        public ElementStyle Style { get; set; }
+        public Node(string text) : base(text) { }
+        public new ElementStyle Style { get; set; }
+    }
+
+    public class Cell : DevComponents.AdvTree.Cell
+    {
+        public Cell() { }
+        public Cell(string text) : base(text) { }
     }
 
     /// <summary>The map tree: a TreeView of Nodes.</summary>
@@ -263,6 +319,13 @@ namespace DevComponents.Tree
         public ElementStyle NodeStyle { get; set; }
         public List<ElementStyle> Styles { get; } = new List<ElementStyle>();
         public bool CommandBackColorGradientAngle { get; set; }
+        public int CommandMouseOverBackColorGradientAngle { get; set; }
+        public eColorSchemePart CommandMouseOverBackColor2SchemePart { get; set; }
+        public eColorSchemePart ExpandLineColorSchemePart { get; set; }
+        public string LicenseKey { get; set; }
+        public float Zoom { get; set; } = 1;
+        public bool SuspendPaint { get; set; }
+        public Size AutoScrollMinSize { get; set; }
     }
 }
 
@@ -295,5 +358,47 @@ namespace DevComponents.DotNetBar.SuperGrid
     {
         /// <summary>Raised where merged cells are laid out; the plain grid shows every cell on its own (no merging).</summary>
         public event EventHandler<GridUpdateCellDisplayRangesEventArgs> UpdateCellDisplayRanges { add { } remove { } }
+
+        private EventHandler<GridRowActivatedEventArgs> rowActivated;
+        private bool rowActivatedHooked;
+        /// <summary>Raised when the active cell moves to another row.</summary>
+        public event EventHandler<GridRowActivatedEventArgs> RowActivated
+        {
+            add
+            {
+                rowActivated += value;
+                if (rowActivatedHooked) return;
+                rowActivatedHooked = true;
+                CellActivated += (s, e) =>
+                {
+                    GridRow oldRow = e.OldActiveCell?.GridRow, newRow = e.NewActiveCell?.GridRow;
+                    if (oldRow != newRow) rowActivated?.Invoke(this, new GridRowActivatedEventArgs(PrimaryGrid, oldRow, newRow));
+                };
+            }
+            remove { rowActivated -= value; }
+        }
+    }
+}
+
+namespace DevComponents.DotNetBar.Controls
+{
+    public partial class ComboTree
+    {
+        public DevComponents.AdvTree.ColumnHeaderCollection Columns { get; } = new DevComponents.AdvTree.ColumnHeaderCollection();
+        public bool ColumnsVisible { get; set; }
+    }
+}
+
+namespace DevComponents.Editors
+{
+    /// <summary>The common base of the numeric inputs.</summary>
+    public class NumericInputBase : NumericUpDown { }
+}
+
+namespace DevComponents.DotNetBar.SuperGrid
+{
+    public partial class GridContainer
+    {
+        public int RowIndex => GridPanel == null ? -1 : GridPanel.Rows.IndexOf(this);
     }
 }

@@ -273,7 +273,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A page tab of a SuperTabStrip.</summary>
-    public class SuperTabItem : BaseItem
+    public partial class SuperTabItem : BaseItem
     {
         public SuperTabItem() { DoubleClickEnabled = true; }
         public Font TabFont { get; set; }

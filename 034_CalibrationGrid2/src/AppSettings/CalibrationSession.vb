@@ -101,7 +101,7 @@ Module CalibrationSession
         StartupModule.DeviceTable = StartupModule.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(StartupModule.DeviceManagement, StartupModule.Remotable32Agent, StartupModule.AlterDeviceMode, CalibrationBridge.GetCalibrationWindowName(), False, True, False)
         ' The device list is validated only when no window named TELLARODN_MAINMENU_MSG_MANAGER
         ' exists.
-        If ProcessAndWindowModule.ProcessDefinedByWindowNameExists("TELLARODN_MAINMENU_MSG_MANAGER") = False Then
+        If LandaVik.ProcessAndWindowModule.ProcessDefinedByWindowNameExists("TELLARODN_MAINMENU_MSG_MANAGER") = False Then
 
             If StartupModule.DeviceXmlStore.deviceListDataSet Is Nothing Then
                 ' Message 12 is shown when the device list could not be loaded or holds no tables,
@@ -431,8 +431,8 @@ Module CalibrationSession
                         ' Only a switch between minimized and not minimized is applied. A request
                         ' to go from normal to maximized, or back, while the window is not
                         ' minimized changes nothing.
-                        If (My.Forms.MainForm.WindowState = FormWindowState.Minimized And ProcessAndWindowModule.NumeroInWindowState(CalibrationBridge.CalibrationShortValue) <> FormWindowState.Minimized) Or (My.Forms.MainForm.WindowState <> FormWindowState.Minimized And ProcessAndWindowModule.NumeroInWindowState(CalibrationBridge.CalibrationShortValue) = FormWindowState.Minimized) Then
-                            My.Forms.MainForm.WindowState = ProcessAndWindowModule.NumeroInWindowState(CalibrationBridge.CalibrationShortValue)
+                        If (My.Forms.MainForm.WindowState = FormWindowState.Minimized And LandaVik.ProcessAndWindowModule.NumeroInWindowState(CalibrationBridge.CalibrationShortValue) <> FormWindowState.Minimized) Or (My.Forms.MainForm.WindowState <> FormWindowState.Minimized And LandaVik.ProcessAndWindowModule.NumeroInWindowState(CalibrationBridge.CalibrationShortValue) = FormWindowState.Minimized) Then
+                            My.Forms.MainForm.WindowState = LandaVik.ProcessAndWindowModule.NumeroInWindowState(CalibrationBridge.CalibrationShortValue)
                         End If
 
                     Catch ex As Exception
@@ -592,7 +592,7 @@ Module CalibrationSession
                         ' checked at most every ChartingCheckIntervalMs (250 ms). dc is True only
                         ' on the tick where that changes, so the clean-up below runs once each
                         ' time that tool opens or closes.
-                        ApplicationState.IsReadOnly = ProcessAndWindowModule.ProcessDefinedByWindowNameExists("ECT Charting Tool")
+                        ApplicationState.IsReadOnly = LandaVik.ProcessAndWindowModule.ProcessDefinedByWindowNameExists("ECT Charting Tool")
                         Dim dc As Boolean = (ApplicationState.IsReadOnly <> backup)
 
                         ChartingCheckTimer.Restart()

@@ -30,7 +30,7 @@ Partial Module CalibrationCommands
                     System.IO.File.WriteAllText(nomefile, NotaIniziale)
                     ' The file is read back as soon as this call returns, so the edited text is
                     ' picked up only if the editor has exited by then.
-                    ExecProcess(Folders.GET_Directory_Installation_ECT("") & "\Bin\ECTRTFEditor.exe", " /SLAVEMODE /HIDDENNAME " & StringModule.Virgolette & nomefile & StringModule.Virgolette, True)
+                    LandaVik.ProcessAndWindowModule.ExecProcess(Folders.GET_Directory_Installation_ECT("") & "\Bin\ECTRTFEditor.exe", " /SLAVEMODE /HIDDENNAME " & StringModule.Virgolette & nomefile & StringModule.Virgolette, True)
                     Dim NotaFinale As String = System.IO.File.ReadAllText(nomefile)
                     System.IO.File.Delete(nomefile)
                     ' Only a changed note is stored and marks the table modified. Identical text

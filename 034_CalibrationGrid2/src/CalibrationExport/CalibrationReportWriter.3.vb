@@ -82,27 +82,27 @@ Partial Module CalibrationReportWriter
         Dim Number_of_Items_In_Preview_List As Integer
         Dim Preview_Line_Index As Integer
 
-        PrintId_Description = My.Forms.FrmPrint.id_description.Checked
-        PrintId_DisplayID = My.Forms.FrmPrint.id_displayid.Checked
-        PrintID_FactoryName = My.Forms.FrmPrint.id_factoryname.Checked
+        PrintId_Description = My.Forms.PrinterSetupForm.id_description.Checked
+        PrintId_DisplayID = My.Forms.PrinterSetupForm.id_displayid.Checked
+        PrintID_FactoryName = My.Forms.PrinterSetupForm.id_factoryname.Checked
 
-        PrintLocalLimits = (My.Forms.FrmPrint.Export_Limits.CheckState = CheckState.Checked)
-        PrintValuesArray = (My.Forms.FrmPrint.Export_Values.CheckState = CheckState.Checked)
-        PrintCurves = (My.Forms.FrmPrint.Export_Curves.CheckState = CheckState.Checked)
-        Printmaps = (My.Forms.FrmPrint.Export_Maps.CheckState = CheckState.Checked)
+        PrintLocalLimits = (My.Forms.PrinterSetupForm.Export_Limits.CheckState = CheckState.Checked)
+        PrintValuesArray = (My.Forms.PrinterSetupForm.Export_Values.CheckState = CheckState.Checked)
+        PrintCurves = (My.Forms.PrinterSetupForm.Export_Curves.CheckState = CheckState.Checked)
+        Printmaps = (My.Forms.PrinterSetupForm.Export_Maps.CheckState = CheckState.Checked)
 
-        SortBy_VariableOrSequentialOrder = (My.Forms.FrmPrint.DataAreSortedByVariable.CheckState = CheckState.Checked)
+        SortBy_VariableOrSequentialOrder = (My.Forms.PrinterSetupForm.DataAreSortedByVariable.CheckState = CheckState.Checked)
 
-        extracted_separator = Trim(My.Forms.FrmPrint.separatore.Text) & " "
+        extracted_separator = Trim(My.Forms.PrinterSetupForm.separatore.Text) & " "
         ' The result keeps at most four characters plus one trailing space. Example: "ABCDEF"
         ' becomes "ABCD ", while "AB" becomes "AB ".
         If Len(extracted_separator) > 4 Then 'MASSIMO 4 caratteri
             extracted_separator = Left(extracted_separator, 4) & " "
         End If
 
-        letters(0) = UCase(Trim(My.Forms.FrmPrint._lettere_incluse_0.Text))
-        letters(1) = UCase(Trim(My.Forms.FrmPrint._lettere_incluse_1.Text))
-        letters(2) = UCase(Trim(My.Forms.FrmPrint._lettere_incluse_2.Text))
+        letters(0) = UCase(Trim(My.Forms.PrinterSetupForm._lettere_incluse_0.Text))
+        letters(1) = UCase(Trim(My.Forms.PrinterSetupForm._lettere_incluse_1.Text))
+        letters(2) = UCase(Trim(My.Forms.PrinterSetupForm._lettere_incluse_2.Text))
 
         ' Example: MaxLineLength 80 gives 68. CShort throws OverflowException when the difference
         ' is outside the Short range.
@@ -213,7 +213,7 @@ Partial Module CalibrationReportWriter
         End If
 
         ' Index 0, and also -1 when nothing is selected, both fall through to listing all groups.
-        If My.Forms.FrmPrint.gruppi.SelectedIndex > 0 Then
+        If My.Forms.PrinterSetupForm.gruppi.SelectedIndex > 0 Then
 
 
             'Estrae un gruppo soltanto
@@ -223,7 +223,7 @@ Partial Module CalibrationReportWriter
 
             'scrittura iniziale di GRUPPO SELEZIONATO
 
-            gindex = CType(My.Forms.FrmPrint.gruppi.Items(My.Forms.FrmPrint.gruppi.SelectedIndex), ExportState).ItemData
+            gindex = CType(My.Forms.PrinterSetupForm.gruppi.Items(My.Forms.PrinterSetupForm.gruppi.SelectedIndex), ExportState).ItemData
 
             If ApplicationState.Calibrations(cIndex).GRUPPI_ARRAY(gindex).GroupISVisible Then
 
@@ -285,7 +285,7 @@ Partial Module CalibrationReportWriter
 
             ' Without group sorting, every object is passed in index order, with no group headings
             ' and no group visibility check.
-            If My.Forms.FrmPrint.DataAreSortedByGroup.CheckState = CheckState.Unchecked Then
+            If My.Forms.PrinterSetupForm.DataAreSortedByGroup.CheckState = CheckState.Unchecked Then
                 For i = 1 To ApplicationState.Calibrations(cIndex).num_oggetti
                     Call AppendObjectLine(cIndex, i, letters, PrintId_Description, PrintId_DisplayID, PrintID_FactoryName, PrintLocalLimits, PrintValuesArray, PrintCurves, Printmaps, _
                     PrintTheseObjects, device_name, device_description_result, rem_remarks, Preview_Line_Index, Length_SelectionString, extracted_separator, SomethingPrinted, _

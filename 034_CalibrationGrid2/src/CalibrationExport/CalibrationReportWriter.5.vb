@@ -206,12 +206,12 @@ Namespace CalibrationExport
                                     ' Raw 0 and 255 give the two ends of the axis, so the axis is
                                     ' treated as a single byte. The optional arguments are left at
                                     ' their defaults.
-                                    rangeSpan = axisRow.Scaling.BintoingDouble_X(255, , ) - axisRow.Scaling.BintoingDouble_X(0, , )
+                                    rangeSpan = axisRow.Scaling.BintoingDouble_X(255, 1, False) - axisRow.Scaling.BintoingDouble_X(0, 1, False)
                                     stepValue = rangeSpan / ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp1Count
                                     ' Mode 1 starts one step above the minimum and ends exactly at
                                     ' the maximum. With ends 0 and 255 and 5 points, the step is
                                     ' 51 and the headings are 51, 102, 153, 204, 255.
-                                    value = axisRow.Scaling.BintoingDouble_X(0, , ) + stepValue
+                                    value = axisRow.Scaling.BintoingDouble_X(0, 1, False) + stepValue
                                     For i = 0 To ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp1Count - 1
                                         cellText(i + 1, 0) = FORMATTA_VALORE(value, axisRow.Format)
                                         ' Computed headings have no stored byte, so their binary
@@ -219,7 +219,7 @@ Namespace CalibrationExport
                                         ' through Ingtobin_X. Because each step is added to the
                                         ' running value, Double rounding can build up from one
                                         ' heading to the next.
-                                        cellBinary(i + 1, 0) = SegnaBinario(axisRow.Scaling.Ingtobin_X(value), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
+                                        cellBinary(i + 1, 0) = SegnaBinario(axisRow.Scaling.Ingtobin_X(value, 1, False), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
                                         value = value + stepValue
 
                                     Next i
@@ -232,15 +232,15 @@ Namespace CalibrationExport
                                     ' gestione Scaling non prevista
                                     Dim axisRow As RigaClassFromDatabase
                                     axisRow = .riga(3)
-                                    rangeSpan = axisRow.Scaling.BintoingDouble_X(255, , ) - axisRow.Scaling.BintoingDouble_X(0, , )
+                                    rangeSpan = axisRow.Scaling.BintoingDouble_X(255, 1, False) - axisRow.Scaling.BintoingDouble_X(0, 1, False)
                                     stepValue = rangeSpan / ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp1Count
                                     ' Mode 2 starts at the minimum and never reaches the maximum.
                                     ' With ends 0 and 255 and 5 points, the headings are 0, 51,
                                     ' 102, 153, 204.
-                                    value = axisRow.Scaling.BintoingDouble_X(0, , )
+                                    value = axisRow.Scaling.BintoingDouble_X(0, 1, False)
                                     For i = 0 To ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp1Count - 1
                                         cellText(i + 1, 0) = FORMATTA_VALORE(value, axisRow.Format)
-                                        cellBinary(i + 1, 0) = SegnaBinario(axisRow.Scaling.Ingtobin_X(value), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
+                                        cellBinary(i + 1, 0) = SegnaBinario(axisRow.Scaling.Ingtobin_X(value, 1, False), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
                                         value = value + stepValue
 
                                     Next i
@@ -252,16 +252,16 @@ Namespace CalibrationExport
                                     ' gestione Scaling non prevista
                                     Dim axisRow As RigaClassFromDatabase
                                     axisRow = .riga(3)
-                                    rangeSpan = axisRow.Scaling.BintoingDouble_X(255, , ) - axisRow.Scaling.BintoingDouble_X(0, , )
+                                    rangeSpan = axisRow.Scaling.BintoingDouble_X(255, 1, False) - axisRow.Scaling.BintoingDouble_X(0, 1, False)
                                     ' Mode 3 includes both ends. With ends 0 and 255 and 5 points,
                                     ' the step is 63.75 and the headings are 0, 63.75, 127.5,
                                     ' 191.25, 255. With a single point the Double division by zero
                                     ' gives no error, and only the minimum is shown.
                                     stepValue = rangeSpan / (ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp1Count - 1)
-                                    value = axisRow.Scaling.BintoingDouble_X(0, , )
+                                    value = axisRow.Scaling.BintoingDouble_X(0, 1, False)
                                     For i = 0 To ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp1Count - 1
                                         cellText(i + 1, 0) = FORMATTA_VALORE(value, axisRow.Format)
-                                        cellBinary(i + 1, 0) = SegnaBinario(axisRow.Scaling.Ingtobin_X(value), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
+                                        cellBinary(i + 1, 0) = SegnaBinario(axisRow.Scaling.Ingtobin_X(value, 1, False), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
                                         value = value + stepValue
 
                                     Next i
@@ -559,18 +559,18 @@ Namespace CalibrationExport
                                 ' CInt rounds the span to a whole number (ties go to even) before
                                 ' it is divided, so a span of 12.5 becomes 12. This loop always
                                 ' computes the headings, even for virtual breakpoints.
-                                rangeSpan = CInt(.Scaling.BintoingDouble_X(255, , ) - .Scaling.BintoingDouble_X(0, , ))
+                                rangeSpan = CInt(.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False))
                                 ' The step is span / (points - 1), so the headings run from the
                                 ' minimum to the rounded maximum. With a single point the Double
                                 ' division by zero raises no error, and only the minimum is
                                 ' printed.
                                 stepValue = rangeSpan / (ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp1Count - 1)
-                                value = .Scaling.BintoingDouble_X(0, , )
+                                value = .Scaling.BintoingDouble_X(0, 1, False)
 
                                 'BpVirtuali non previsto
                                 For i = 0 To ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp1Count - 1
                                     cellText(0, i + 1) = FORMATTA_VALORE(value, .Format)
-                                    cellBinary(0, i + 1) = SegnaBinario(.Scaling.Ingtobin_X(value), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
+                                    cellBinary(0, i + 1) = SegnaBinario(.Scaling.Ingtobin_X(value, 1, False), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
                                     value = value + stepValue
 
                                 Next i
@@ -578,15 +578,15 @@ Namespace CalibrationExport
 
 
                             With .riga(4)
-                                rangeSpan = CInt(.Scaling.BintoingDouble_X(255, , ) - .Scaling.BintoingDouble_X(0, , ))
+                                rangeSpan = CInt(.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False))
                                 ' The Bp2 headings are computed the same way, from riga(4) and
                                 ' Bp2Count.
                                 stepValue = rangeSpan / (ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp2Count - 1)
-                                value = .Scaling.BintoingDouble_X(0, , )
+                                value = .Scaling.BintoingDouble_X(0, 1, False)
 
                                 For i = 0 To ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex).Bp2Count - 1
                                     cellText(i + 1, 0) = FORMATTA_VALORE(value, .Format)
-                                    cellBinary(i + 1, 0) = SegnaBinario(.Scaling.Ingtobin_X(value), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
+                                    cellBinary(i + 1, 0) = SegnaBinario(.Scaling.Ingtobin_X(value, 1, False), ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim
                                     value = value + stepValue
 
                                 Next i

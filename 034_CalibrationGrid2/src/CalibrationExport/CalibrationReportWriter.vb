@@ -39,7 +39,7 @@ Partial Module CalibrationReportWriter
         wasDialogOpen = CalibrationEditor.CalibrationHelpers.IsFileDialogOpen
         CalibrationEditor.CalibrationHelpers.IsFileDialogOpen = True
         ' Blocks until the print form closes; the main window owns it.
-        My.Forms.FrmPrint.ShowDialog(My.Forms.MainForm)
+        My.Forms.PrinterSetupForm.ShowDialog(My.Forms.MainForm)
         CalibrationEditor.CalibrationHelpers.IsFileDialogOpen = wasDialogOpen
     End Sub
 #End Region

@@ -234,7 +234,7 @@ Partial Friend Module CalibrationGridModule
                 ApplicationState.Calibrations(DevIndex).Parola_richiesta = ApplicationState.Calibrations(DevIndex).ECTCommObj. _
                                                            CheckEuroCondition(tbMemoryMapElementi(0), _
                                                                               DeviceRefDb, _
-                                                                              EvneZa.GetMapDcpOrLegacyDefault(mapDcpContent), _
+                                                                              GallaNor.EvneZa.GetMapDcpOrLegacyDefault(mapDcpContent), _
                                                                               ApplicationState.Calibrations(DevIndex).BasicCalibrationInfo. _
                                                                                  mapDcpOrLegacyDefaultAddress)
 

@@ -281,7 +281,7 @@ Partial Module CalibrationGridModule
             ' Int32.MaxValue.
             val_intero_int = o
 
-            SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).BRISATIXCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
+            SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).ECTCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
             ' When SplitIntToBytes reports failure, neither memory nor the displayed array is
             ' touched.
             If ritornovalue Then
@@ -384,7 +384,7 @@ Partial Module CalibrationGridModule
 
                     who = 0
                     val_intero_int = o
-                    SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).BRISATIXCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
+                    SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).ECTCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
                     If ritornovalue Then
                         Exit Sub
                     End If
@@ -416,7 +416,7 @@ Partial Module CalibrationGridModule
             If s > 0 And x > 0 Then
 
                 val_intero_int = o
-                SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).BRISATIXCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
+                SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).ECTCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
                 If ritornovalue Then
                     Exit Sub
                 End If
@@ -593,7 +593,7 @@ Partial Module CalibrationGridModule
 
                     who = 0
                     val_intero_int = o
-                    SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).BRISATIXCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
+                    SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).ECTCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
                     If ritornovalue Then
                         Exit Sub
                     End If
@@ -624,7 +624,7 @@ Partial Module CalibrationGridModule
             If s > 0 And x > 0 Then
 
                 val_intero_int = o
-                SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).BRISATIXCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
+                SplitIntToBytes(val_intero_int, appoggio, ApplicationState.Calibrations(e).ECTCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB, ritornovalue)
                 If ritornovalue Then
                     Exit Sub
                 End If

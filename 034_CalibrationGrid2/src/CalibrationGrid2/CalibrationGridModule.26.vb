@@ -104,8 +104,8 @@ Partial Module CalibrationGridModule
 
             ' Displayed and default get the same raw value, so a freshly loaded axis compares as
             ' unmodified. CInt throws OverflowException for raw values above Int32.MaxValue.
-            StartupModule.ContentArray.set_Vettore_visualizzato(FormIndex, 0, j + 1, CInt(IndirizzoSupAssoluto))
-            StartupModule.ContentArray.set_Vettore_default(FormIndex, 0, j + 1, CInt(IndirizzoSupAssoluto))
+            StartupModule.ContentArray.Vettore_visualizzato(FormIndex, 0, j + 1) = CInt(IndirizzoSupAssoluto)
+            StartupModule.ContentArray.Vettore_default(FormIndex, 0, j + 1) = CInt(IndirizzoSupAssoluto)
 
             WriteCellValue(FormIndex, 0, j + 1, LinearVarValue, ID_Tabella, 3)
 
@@ -127,9 +127,9 @@ Partial Module CalibrationGridModule
             LinearVarValue = ScaleRawValue(ByteValue, CurDescrBlocco.riga(2), CType(CurDescrBlocco, OggettoDescrittoreClass).BytesSingolaVar, CType(CurDescrBlocco, OggettoDescrittoreClass).Signed)
 
             ' Row 1 keeps the raw byte, while the cell shows the scaled value.
-            StartupModule.ContentArray.set_Vettore_visualizzato(FormIndex, 1, j + 1, ByteValue)
+            StartupModule.ContentArray.Vettore_visualizzato(FormIndex, 1, j + 1) = ByteValue
 
-            StartupModule.ContentArray.set_Vettore_default(FormIndex, 1, j + 1, ByteValue)
+            StartupModule.ContentArray.Vettore_default(FormIndex, 1, j + 1) = ByteValue
 
             WriteCellValue(FormIndex, 1, j + 1, LinearVarValue, ID_Tabella, 2)
 
@@ -237,7 +237,7 @@ Partial Module CalibrationGridModule
         ApplicationState.Calibrations(FormIndex).LastDatoX_Grid(1) = ""
         ApplicationState.Calibrations(FormIndex).LastDatoX_Grid(2) = ""
 
-        StartupModule.ContentArray.set_Vettore_colori(FormIndex, 0, 0, LandaVik.LorneNex.COLORE_VALORI)
+        StartupModule.ContentArray.Vettore_colori(FormIndex, 0, 0) = LandaVik.LorneNex.COLORE_VALORI
 
         ' When skip_graph is set, the memo matrix and the toolbar state are left as they were.
         If Not skip_graph Then

@@ -94,8 +94,8 @@ Partial Module CalibrationGridModule
                 scale_factor = ScaleRawValue(campo1_byte, .riga(3), .BytesSingolaVar, .Signed)
                 ' The raw value is stored both as displayed and as default, so a freshly loaded
                 ' table starts with no differences.
-                StartupModule.ContentArray.set_Vettore_visualizzato(e, 0, i + 1, CInt(campo1_byte))
-                StartupModule.ContentArray.set_Vettore_default(e, 0, i + 1, CInt(campo1_byte))
+                StartupModule.ContentArray.Vettore_visualizzato(e, 0, i + 1) = CInt(campo1_byte)
+                StartupModule.ContentArray.Vettore_default(e, 0, i + 1) = CInt(campo1_byte)
                 WriteCellValue(e, 0, i + 1, scale_factor, m, 3)
 
             Next i
@@ -110,8 +110,8 @@ Partial Module CalibrationGridModule
                 End If
 
                 scale_factor = ScaleRawValue(campo1_byte, .riga(4), .BytesSingolaVar, .Signed)
-                StartupModule.ContentArray.set_Vettore_visualizzato(e, i + 1, 0, CInt(campo1_byte))
-                StartupModule.ContentArray.set_Vettore_default(e, i + 1, 0, CInt(campo1_byte))
+                StartupModule.ContentArray.Vettore_visualizzato(e, i + 1, 0) = CInt(campo1_byte)
+                StartupModule.ContentArray.Vettore_default(e, i + 1, 0) = CInt(campo1_byte)
                 WriteCellValue(e, i + 1, 0, scale_factor, m, 4)
 
             Next i
@@ -132,9 +132,9 @@ Partial Module CalibrationGridModule
                     End Try
                     scale_factor = ScaleRawValue(campo1_byte, .riga(2), .BytesSingolaVar, .Signed)
 
-                    StartupModule.ContentArray.set_Vettore_visualizzato(e, i, k, CInt(campo1_byte))
+                    StartupModule.ContentArray.Vettore_visualizzato(e, i, k) = CInt(campo1_byte)
 
-                    StartupModule.ContentArray.set_Vettore_default(e, i, k, CInt(campo1_byte))
+                    StartupModule.ContentArray.Vettore_default(e, i, k) = CInt(campo1_byte)
                     WriteCellValue(e, i, k, scale_factor, m, 2)
                 Next
             Next
@@ -241,7 +241,7 @@ Partial Module CalibrationGridModule
         ApplicationState.Calibrations(e).LastDatoX_Grid(1) = ""
         ApplicationState.Calibrations(e).LastDatoX_Grid(2) = ""
 
-        StartupModule.ContentArray.set_Vettore_colori(e, 0, 0, COLORE_VALORI)
+        StartupModule.ContentArray.Vettore_colori(e, 0, 0) = COLORE_VALORI
 
         ' A filter refresh keeps the memo matrix and toolbar state. Only a full load resets them.
         If Not Refresh_Filter Then

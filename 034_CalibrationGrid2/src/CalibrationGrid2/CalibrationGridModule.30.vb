@@ -102,8 +102,8 @@ Namespace CalibrationGrid2
 				ValoreNum = ScaleRawValue(indice, descrittore.riga(3), descrittore.BytesSingolaVar, descrittore.Signed)
 
 				' The displayed and default copies both start with the same raw value.
-				ContentArray.set_Vettore_visualizzato(indice_form, 0, index1 + 1, CType(indice, Integer))
-				ContentArray.set_Vettore_default(indice_form, 0, index1 + 1, CType(indice, Integer))
+				ContentArray.Vettore_visualizzato(indice_form, 0, index1 + 1) = CType(indice, Integer)
+				ContentArray.Vettore_default(indice_form, 0, index1 + 1) = CType(indice, Integer)
 				WriteCellValue(indice_form, 0, index1 + 1, ValoreNum, index_oggetto, 3)
 			Next
 
@@ -123,8 +123,8 @@ Namespace CalibrationGrid2
 
 				' Bp2 breakpoints go into column 0, one per row, while the Bp1 breakpoints fill
 				' row 0.
-				ContentArray.set_Vettore_visualizzato(indice_form, index1 + 1, 0, CType(indice, Integer))
-				ContentArray.set_Vettore_default(indice_form, index1 + 1, 0, CType(indice, Integer))
+				ContentArray.Vettore_visualizzato(indice_form, index1 + 1, 0) = CType(indice, Integer)
+				ContentArray.Vettore_default(indice_form, index1 + 1, 0) = CType(indice, Integer)
 
 				WriteCellValue(indice_form, index1 + 1, 0, ValoreNum, index_oggetto, 4)
 
@@ -154,8 +154,8 @@ Namespace CalibrationGrid2
 					End Try
 
 					ValoreNum = ScaleRawValue(indice, descrittore.riga(2), descrittore.BytesSingolaVar, descrittore.Signed)
-					ContentArray.set_Vettore_visualizzato(indice_form, index2, index1, CType(indice, Integer))
-					ContentArray.set_Vettore_default(indice_form, index2, index1, CType(indice, Integer))
+					ContentArray.Vettore_visualizzato(indice_form, index2, index1) = CType(indice, Integer)
+					ContentArray.Vettore_default(indice_form, index2, index1) = CType(indice, Integer)
 
 					WriteCellValue(indice_form, index2, index1, ValoreNum, index_oggetto, 2)
 				Next
@@ -275,7 +275,7 @@ Namespace CalibrationGrid2
 			Calibrations(indice_form).LastDatoX_Grid(1) = ""
 			Calibrations(indice_form).LastDatoX_Grid(2) = ""
 
-			ContentArray.set_Vettore_colori(indice_form, 0, 0, LorneNex.COLORE_VALORI)
+			ContentArray.Vettore_colori(indice_form, 0, 0) = LorneNex.COLORE_VALORI
 
 			' When NoDoEvents is True, the memo matrix is not reset and the toolbar state is not
 			' updated.

@@ -70,10 +70,10 @@ Partial Module CalibrationGridModule
 
                 ' Row 0 holds the Bp1 headers from column 1 on. Column 0 holds the Bp2 headers,
                 ' and cell (0,0) is the corner.
-                StartupModule.ContentArray.set_Vettore_visualizzato(indice, 0, rr + 1, CInt(ValoreHEX))
+                StartupModule.ContentArray.Vettore_visualizzato(indice, 0, rr + 1) = CInt(ValoreHEX)
                 ' The displayed and default arrays get the same value, so a freshly loaded object
                 ' starts with no difference between them.
-                StartupModule.ContentArray.set_Vettore_default(indice, 0, rr + 1, CInt(ValoreHEX))
+                StartupModule.ContentArray.Vettore_default(indice, 0, rr + 1) = CInt(ValoreHEX)
 
                 WriteCellValue(indice, 0, rr + 1, ValoreINTDEC, indice_oggetto, 3)
 
@@ -84,8 +84,8 @@ Partial Module CalibrationGridModule
                 ValoreHEX = CULng(i + ApplicationState.ZoomLevel)
                 ValoreINTDEC = ValoreHEX
 
-                StartupModule.ContentArray.set_Vettore_visualizzato(indice, i + 1, 0, CInt(ValoreHEX))
-                StartupModule.ContentArray.set_Vettore_default(indice, i + 1, 0, CInt(ValoreHEX))
+                StartupModule.ContentArray.Vettore_visualizzato(indice, i + 1, 0) = CInt(ValoreHEX)
+                StartupModule.ContentArray.Vettore_default(indice, i + 1, 0) = CInt(ValoreHEX)
 
                 WriteCellValue(indice, i + 1, 0, ValoreINTDEC, indice_oggetto, 4)
             Next i
@@ -114,8 +114,8 @@ Partial Module CalibrationGridModule
 
                     ' The grid arrays hold the raw value, while the cell text shows the scaled
                     ' value. CInt throws OverflowException for raw values above Int32.MaxValue.
-                    StartupModule.ContentArray.set_Vettore_visualizzato(indice, totCol_temp, totRow_temp, CInt(ValoreHEX))
-                    StartupModule.ContentArray.set_Vettore_default(indice, totCol_temp, totRow_temp, CInt(ValoreHEX))
+                    StartupModule.ContentArray.Vettore_visualizzato(indice, totCol_temp, totRow_temp) = CInt(ValoreHEX)
+                    StartupModule.ContentArray.Vettore_default(indice, totCol_temp, totRow_temp) = CInt(ValoreHEX)
 
                     WriteCellValue(indice, totCol_temp, totRow_temp, ValoreINTDEC, indice_oggetto, 2)
                 Next totRow_temp
@@ -187,7 +187,7 @@ Partial Module CalibrationGridModule
 
         ApplicationState.Calibrations(indice).LastDatoX_Grid(1) = ""
         ApplicationState.Calibrations(indice).LastDatoX_Grid(2) = ""
-        StartupModule.ContentArray.set_Vettore_colori(indice, 0, 0, COLORE_VALORI)
+        StartupModule.ContentArray.Vettore_colori(indice, 0, 0) = COLORE_VALORI
 
         ' When the grid is only being initialised, the memo matrix and toolbar state stay as they
         ' were.

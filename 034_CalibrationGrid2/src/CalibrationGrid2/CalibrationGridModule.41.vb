@@ -99,8 +99,8 @@ Partial Friend Module CalibrationGridModule
         End If
 
         ' riga(3) and riga(4) must exist on every object that reaches this method.
-        SelectedNodeKey = CType(obj, GallaNor.OggettoDescrittoreClass).riga(3).VarName
-        LastFilterText = CType(obj, GallaNor.OggettoDescrittoreClass).riga(4).VarName
+        SelectedNodeKey = CType(obj, GallaNor.OggettoDescrittoreClassFromDatabase).riga(3).VarName
+        LastFilterText = CType(obj, GallaNor.OggettoDescrittoreClassFromDatabase).riga(4).VarName
 
         'ATTIVA FORM FILTRI
         If (My.Forms.FrmExport.ShowDialog(My.Forms.MainForm) <> Windows.Forms.DialogResult.Cancel) Then
@@ -422,7 +422,7 @@ Partial Friend Module CalibrationGridModule
                     If y = GetFirstVisibleBp1Index(numero, itemnum) Then
                         bytenum = 0
                         bitnumfrom0_toconvert = 0
-                        GallaNor.EvneZa.MinMaxIngCalcolato(CType(OggettoMax, GallaNor.OggettoDescrittoreClass).riga(bp2).Scaling, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).lunghezza_in_bytes.QBit, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).Signed, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).FloatValue, myminformatabella, mymaxformatabella, bytenum, bitnumfrom0_toconvert)
+                        GallaNor.EvneZa.MinMaxIngCalcolato(CType(OggettoMax, GallaNor.OggettoDescrittoreClassFromDatabase).riga(bp2).Scaling, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).lunghezza_in_bytes.QBit, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).Signed, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).FloatValue, myminformatabella, mymaxformatabella, bytenum, bitnumfrom0_toconvert)
                         mytmpout = myminformatabella
                     Else
                         ' y - 1 reads the breakpoint to the left, so the bound is the preceding
@@ -431,8 +431,8 @@ Partial Friend Module CalibrationGridModule
                         mytmpout = tmpconverted
                     End If
 
-                    tmpstr1 = Trim(LandaVik.StringModule.FORMATTA_VALORE(mytmpout, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).riga(bp2).Format))
-                    tmpstr2 = Trim(LandaVik.StringModule.FORMATTA_VALORE(NewValoreDouble, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).riga(bp2).Format))
+                    tmpstr1 = Trim(LandaVik.StringModule.FORMATTA_VALORE(mytmpout, CType(OggettoMax, GallaNor.OggettoDescrittoreClassFromDatabase).riga(bp2).Format))
+                    tmpstr2 = Trim(LandaVik.StringModule.FORMATTA_VALORE(NewValoreDouble, CType(OggettoMax, GallaNor.OggettoDescrittoreClassFromDatabase).riga(bp2).Format))
                     tmpStr = ""
                     ' Only column 1 opens with "[". With previous 10, new 20 and Format "0",
                     ' column 1 gets "[10 , 20]" and column 3 gets "]10 , 20]".
@@ -449,7 +449,7 @@ Partial Friend Module CalibrationGridModule
                         If (x = GetFirstVisibleBp2Index(numero, itemnum)) Then
                             bitnumfrom0_toconvert = 0
                             bytenum = 0
-                            GallaNor.EvneZa.MinMaxIngCalcolato(CType(OggettoMax, GallaNor.OggettoDescrittoreClass).riga(bp2).Scaling, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).lunghezza_in_bytes.QBit, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).Signed, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).FloatValue, myminformatabella, mymaxformatabella, bitnumfrom0_toconvert, bytenum)
+                            GallaNor.EvneZa.MinMaxIngCalcolato(CType(OggettoMax, GallaNor.OggettoDescrittoreClassFromDatabase).riga(bp2).Scaling, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).lunghezza_in_bytes.QBit, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).Signed, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).FloatValue, myminformatabella, mymaxformatabella, bitnumfrom0_toconvert, bytenum)
                             mytmpout = myminformatabella
 
                         Else
@@ -457,8 +457,8 @@ Partial Friend Module CalibrationGridModule
                             ReadScaledValues(numero, itemnum, x - 1, y, bp2, tmpconverted, tmpconvertedmax, tmpingmin, tmpingmax)
                             mytmpout = tmpconverted
                         End If
-                        tmpstr1 = Trim(LandaVik.StringModule.FORMATTA_VALORE(mytmpout, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).riga(bp2).Format))
-                        tmpstr2 = Trim(LandaVik.StringModule.FORMATTA_VALORE(NewValoreDouble, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).riga(bp2).Format))
+                        tmpstr1 = Trim(LandaVik.StringModule.FORMATTA_VALORE(mytmpout, CType(OggettoMax, GallaNor.OggettoDescrittoreClassFromDatabase).riga(bp2).Format))
+                        tmpstr2 = Trim(LandaVik.StringModule.FORMATTA_VALORE(NewValoreDouble, CType(OggettoMax, GallaNor.OggettoDescrittoreClassFromDatabase).riga(bp2).Format))
                         'carica cella temporanea script
                         tmpStr = ""
                         If x = 1 Then
@@ -470,14 +470,14 @@ Partial Friend Module CalibrationGridModule
 
                     Else
                         ' Data cells get only the formatted value, with an empty second text.
-                        ApplicationState.CalibrationEditors(numero).Grid_Filter.SetCelltext(x, y, LandaVik.StringModule.FORMATTA_VALORE(NewValoreDouble, CType(OggettoMax, GallaNor.OggettoDescrittoreClass).riga(bp2).Format), "")
+                        ApplicationState.CalibrationEditors(numero).Grid_Filter.SetCelltext(x, y, LandaVik.StringModule.FORMATTA_VALORE(NewValoreDouble, CType(OggettoMax, GallaNor.OggettoDescrittoreClassFromDatabase).riga(bp2).Format), "")
                         'carica cella temporanea script
                     End If
                 End If
             Case Else
                 ' one or two dimensional array, so as to show new values in the BD line of strings
                 Dim myformat As String
-                myformat = CType(OggettoMax, GallaNor.OggettoDescrittoreClass).riga(bp2).Format
+                myformat = CType(OggettoMax, GallaNor.OggettoDescrittoreClassFromDatabase).riga(bp2).Format
                 ' With virtual breakpoints, every row except bp2 = 2 is shown with format "0".
                 If (CType(OggettoMax, GallaNor.OggettoDescrittoreClass).BpVirtuali) And Not (bp2 = 2) Then
                     'il format della lista degli errori deve sempre essere di valori puri

@@ -268,7 +268,7 @@ Partial Module CalibrationGridModule
                     pswornotfound = True
                     Calibrations(e).ECTCommObj.ApriMappa(Devicename, CampoID_Macro, m, IsOnline)
                     If currentdataBaseMapPswIsOk Then
-                        ProcessAndWindowModule.CalibrationPasswordHasChanged(LorneNex.SoftwareCategory.Calibration, m, CalibrationMessaging.CalibrationBridge.GetCalibrationWindowName())
+                        LandaVik.ProcessAndWindowModule.CalibrationPasswordHasChanged(LorneNex.SoftwareCategory.Calibration, m, CalibrationMessaging.CalibrationBridge.GetCalibrationWindowName())
                     End If
                 End If
             End If

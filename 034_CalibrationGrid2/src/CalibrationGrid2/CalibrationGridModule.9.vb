@@ -246,7 +246,7 @@ Partial Module CalibrationGridModule
                             ' The change is reported only when the password check set
                             ' confirmedPwd.
                             If confirmedPwd Then
-                                ProcessAndWindowModule.CalibrationPasswordHasChanged(SoftwareCategory.Legacy, NumMaxTabelle, CalibrationBridge.GetCalibrationWindowName())
+                                LandaVik.ProcessAndWindowModule.CalibrationPasswordHasChanged(SoftwareCategory.Legacy, NumMaxTabelle, CalibrationBridge.GetCalibrationWindowName())
                             End If
                         Case Else
                             ' Every result other than True ends the load. This branch exits at

@@ -15,6 +15,79 @@ Namespace CalibrationTreeView
 			Public ChildIndex As Integer
 			Public Spare As Integer
 			Public NodeColor As System.Drawing.Color
+			' The tree, comparison and history code read the same fields under these names.
+			Public Property TypeOfCDE As CalibrationTreeBuilder.NodeKind
+				Get
+					Return Kind
+				End Get
+				Set(value As CalibrationTreeBuilder.NodeKind)
+					Kind = value
+				End Set
+			End Property
+			Public Property tiponodo As CalibrationTreeBuilder.NodeKind
+				Get
+					Return Kind
+				End Get
+				Set(value As CalibrationTreeBuilder.NodeKind)
+					Kind = value
+				End Set
+			End Property
+			Public Property Tipo As CalibrationTreeBuilder.NodeKind
+				Get
+					Return Kind
+				End Get
+				Set(value As CalibrationTreeBuilder.NodeKind)
+					Kind = value
+				End Set
+			End Property
+			Public Property GroupId As Integer
+				Get
+					Return GroupIndex
+				End Get
+				Set(value As Integer)
+					GroupIndex = value
+				End Set
+			End Property
+			Public Property ObjectIndex As Integer
+				Get
+					Return ChildIndex
+				End Get
+				Set(value As Integer)
+					ChildIndex = value
+				End Set
+			End Property
+			Public Property Code As Integer
+				Get
+					Return ChildIndex
+				End Get
+				Set(value As Integer)
+					ChildIndex = value
+				End Set
+			End Property
+			Public Property progr_id_obj As Integer
+				Get
+					Return ChildIndex
+				End Get
+				Set(value As Integer)
+					ChildIndex = value
+				End Set
+			End Property
+			Public Property ultimavariabilericercata As Integer
+				Get
+					Return Spare
+				End Get
+				Set(value As Integer)
+					Spare = value
+				End Set
+			End Property
+			Public Property DrawMode As Integer
+				Get
+					Return Spare
+				End Get
+				Set(value As Integer)
+					Spare = value
+				End Set
+			End Property
 		End Structure
 		Public Structure DelimitedEntry
 			Public Text As String

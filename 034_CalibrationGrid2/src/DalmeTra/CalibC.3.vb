@@ -143,7 +143,7 @@ Partial Public Class CalibC
         ' set it keeps it set.
         Dim old_flag1 = CalibrationHelpers.IsFileDialogOpen
         CalibrationHelpers.IsFileDialogOpen = True
-        Call My.Forms.frmGraphProp.ShowDialog(My.Forms.MainForm)
+        Call My.Forms.GraphPropertiesForm.ShowDialog(My.Forms.MainForm)
         CalibrationHelpers.IsFileDialogOpen = old_flag1
 
         ' Rebuilt after the modal dialog returns, whatever the user did in it.

@@ -330,7 +330,7 @@ Partial Public Class CalibC
         Dim NomeVariabile As String = "BUTTON" & Microsoft.VisualBasic.Right("0" & LTrim(Str$(indicedatabase)), lunpul)
         Dim testo_tooltip As String = NomeVariabile
         Dim GetMyItemFound As Boolean
-        Dim stringafinestra As String = GetMenuItem(StartupModule.SettingsDataSet, nometabella, ApplicationState.LanguageCode, NomeVariabile, "", Nothing, GetMyItemFound)
+        Dim stringafinestra As String = GallaNor.EvneZa.GetMenuItem(StartupModule.SettingsDataSet, nometabella, ApplicationState.LanguageCode, NomeVariabile, "", Nothing, GetMyItemFound)
         ' GetMyItemFound tells whether the language table had the entry. Without it, the tooltip
         ' stays as the button name.
         If GetMyItemFound Then
@@ -371,7 +371,7 @@ Partial Public Class CalibC
         Dim NomeVariabile As String = "BUTTON" & Microsoft.VisualBasic.Right("0" & Trim$(Str$(indicedatabase)), 2)
         Dim testo_tooltip As String = NomeVariabile
         Dim GetMyItemFound As Boolean
-        Dim stringafinestra As String = GetMenuItem(StartupModule.SettingsDataSet, nometabella, ApplicationState.LanguageCode, NomeVariabile, "", Nothing, GetMyItemFound)
+        Dim stringafinestra As String = GallaNor.EvneZa.GetMenuItem(StartupModule.SettingsDataSet, nometabella, ApplicationState.LanguageCode, NomeVariabile, "", Nothing, GetMyItemFound)
         If GetMyItemFound Then
             testo_tooltip = stringafinestra
         End If
@@ -459,7 +459,7 @@ Partial Public Class CalibC
         Dim NomeVariabile As String = "BUTTON" & Microsoft.VisualBasic.Right("0" & Trim$(Str$(indicedatabase)), 2)
         Dim testo_tooltip As String = NomeVariabile
         Dim GetMyItemFound As Boolean
-        Dim stringafinestra As String = GetMenuItem(StartupModule.SettingsDataSet, nometabella, ApplicationState.LanguageCode, NomeVariabile, "", Nothing, GetMyItemFound)
+        Dim stringafinestra As String = GallaNor.EvneZa.GetMenuItem(StartupModule.SettingsDataSet, nometabella, ApplicationState.LanguageCode, NomeVariabile, "", Nothing, GetMyItemFound)
         If GetMyItemFound Then
             testo_tooltip = stringafinestra
         End If
@@ -476,7 +476,7 @@ Partial Public Class CalibC
         Dim NomeVariabile As String = "BUTTON" & Microsoft.VisualBasic.Right("0" & Trim$(Str$(indicedatabase)), 2)
         Dim testo_tooltip As String = NomeVariabile
         Dim GetMyItemFound As Boolean
-        Dim stringafinestra As String = GetMenuItem(StartupModule.SettingsDataSet, nometabella, ApplicationState.LanguageCode, NomeVariabile, "", Nothing, GetMyItemFound)
+        Dim stringafinestra As String = GallaNor.EvneZa.GetMenuItem(StartupModule.SettingsDataSet, nometabella, ApplicationState.LanguageCode, NomeVariabile, "", Nothing, GetMyItemFound)
         If GetMyItemFound Then
             testo_tooltip = stringafinestra
         End If

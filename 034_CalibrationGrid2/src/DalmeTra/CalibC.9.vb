@@ -155,7 +155,7 @@ Partial Public Class CalibC
       ' The file is deleted only after that program has been run.
       If CalibrationReportWriter.ExportCalibrationToXml(myWindowIndex, FileName1, "", True, False, False, True, True, True, True, False, Nothing, -1, elementlist, False, False) Then
         If File.Exists(Executable) And File.Exists(FileName1) Then
-          ProcessAndWindowModule.ExecProcess(Executable, FileName1, True)
+          LandaVik.ProcessAndWindowModule.ExecProcess(Executable, FileName1, True)
           If File.Exists(FileName1) Then File.Delete(FileName1)
         End If
       End If
@@ -236,7 +236,7 @@ Partial Public Class CalibC
 
       ' The external program is expected to fill the temporary file. If the program is missing,
       ' the empty temporary file is still applied.
-      If File.Exists(Executable) Then ProcessAndWindowModule.ExecProcess(Executable, CSVFILE_NAME, True)
+      If File.Exists(Executable) Then LandaVik.ProcessAndWindowModule.ExecProcess(Executable, CSVFILE_NAME, True)
 
       Dim elemcount As Integer = CalibrationManager.ApplyCalibrationValues(myWindowIndex, CSVFILE_NAME, Nothing)
       If File.Exists(CSVFILE_NAME) Then

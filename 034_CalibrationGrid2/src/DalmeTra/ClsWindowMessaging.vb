@@ -90,7 +90,7 @@ Namespace DalmeTra
                 Case WM_ECTDN_WINDOWSTATE
                     CalibrationBridge.CalibrationFlagEight = True
                     CalibrationBridge.CalibrationShortValue = m.WParam.ToInt32
-                Case WM_COPYDATA
+                Case LandaVik.LorneNex.WM_COPYDATA
                     Dim cd As COPYDATASTRUCT
                     Select Case m.WParam.ToInt32
                         Case 1001 'se ricevo richiesta

@@ -83,7 +83,7 @@ Module WorkspaceState
                         drif("OnLine") = CalibrationSession.IsOnline
                         ' This pairs with NumeroInWindowState in ImportWorkspace, which turns the
                         ' stored number back into a window state.
-                        drif("WindowState") = ProcessAndWindowModule.WindowStateInNumero(My.Forms.MainForm.WindowState)
+                        drif("WindowState") = LandaVik.ProcessAndWindowModule.WindowStateInNumero(My.Forms.MainForm.WindowState)
                         drif("Left") = My.Forms.MainForm.Left
                         ' The right and bottom edges are stored instead of the size. On import,
                         ' Width and Height are derived from them.
@@ -569,7 +569,7 @@ Module WorkspaceState
                                         ' The window size is rebuilt from the stored edges. For
                                         ' example, Left 100 and Right 1300 give a Width of 1200,
                                         ' and Top 50 and Bottom 850 give a Height of 800.
-                                        My.Forms.MainForm.WindowState = ProcessAndWindowModule.NumeroInWindowState(CShort(dr("WindowState")))
+                                        My.Forms.MainForm.WindowState = LandaVik.ProcessAndWindowModule.NumeroInWindowState(CShort(dr("WindowState")))
                                         My.Forms.MainForm.Left = CInt(dr("Left"))
                                         My.Forms.MainForm.Width = CInt(dr("Right")) - CInt(dr("Left"))
                                         My.Forms.MainForm.Top = CInt(dr("Top"))

@@ -13,7 +13,7 @@ Module StatusBarIpUpdater
                 'impostazione dell'IP con setup della connessione
                 myIP = ""
                 ' Without a comm object the IP stays empty, and the panel shows only "IP: ".
-                If Not App.State.ApplicationState.Calibrations(k).BRISATIXCommObj Is Nothing Then myIP = App.State.ApplicationState.Calibrations(k).BRISATIXCommObj.Server_IP
+                If Not App.State.ApplicationState.Calibrations(k).ECTCommObj Is Nothing Then myIP = App.State.ApplicationState.Calibrations(k).ECTCommObj.Server_IP
                 myTXT = "IP: " & Trim(myIP)
                 My.Forms.MainForm.StatusBar.Items(1).Text = myTXT   'stato SW/IP
                 My.Forms.MainForm.StatusBar.Items(1).Visible = True

@@ -159,10 +159,10 @@ Partial Module StartupModule
             DeviceXmlStore.Salva_Settaggi(DeviceManagement, AlterDeviceMode, DeviceUtilities.PModel, "EditorAlwaysAlternateTreeArray", "Enabled", CStr(CalibrationWindowManager.PendingCount))
         End If
 
-        ' Touching My.Forms.FrmMDI creates the main form's default instance if none exists yet, so
+        ' Touching My.Forms.MainForm creates the main form's default instance if none exists yet, so
         ' this loader needs that form to be creatable. The menu is checked only when the stored
         ' value is 1.
-        My.Forms.FrmMDI.alternatetreearrayviewmenu2.Checked = (CalibrationWindowManager.PendingCount = 1)
+        My.Forms.MainForm.alternatetreearrayviewmenu2.Checked = (CalibrationWindowManager.PendingCount = 1)
 
         '' check for sort enable
         DeviceXmlStore.Carica_SingoloSettaggio(DeviceManagement, AlterDeviceMode, DeviceUtilities.PModel, "Editor", "SortedColumn0", bAlterDevice)
@@ -592,9 +592,9 @@ Partial Module StartupModule
     ''' &lt;label&gt;: &lt;model&gt; ".
     ''' </summary>
     Sub UpdateStatusBarUser()
-        My.Forms.FrmMDI.StatusBar.Items.Item(0).Text = " " & MenuTextHelper.GetMenuItemText("frmMDI", "STATUSBAR_USER", Nothing).Trim & ": " & DeviceUtilities.PModel & " "
-        My.Forms.FrmMDI.StatusBar.Items.Item(0).AutoSize = True
-        My.Forms.FrmMDI.StatusBar.Items.Item(0).Visible = True
+        My.Forms.MainForm.StatusBar.Items.Item(0).Text = " " & MenuTextHelper.GetMenuItemText("frmMDI", "STATUSBAR_USER", Nothing).Trim & ": " & DeviceUtilities.PModel & " "
+        My.Forms.MainForm.StatusBar.Items.Item(0).AutoSize = True
+        My.Forms.MainForm.StatusBar.Items.Item(0).Visible = True
     End Sub
 
     ''' <summary>
@@ -630,11 +630,11 @@ Partial Module StartupModule
 
         End If
 
-        My.Forms.FrmMDI.Show()
+        My.Forms.MainForm.Show()
 
-        SettaFontMenu(My.Forms.FrmMDI, False, ApplicationState.LanguageFont)
+        SettaFontMenu(My.Forms.MainForm, False, ApplicationState.LanguageFont)
 
-        My.Forms.FrmMDI.Start1.SetText()
+        My.Forms.MainForm.Start1.SetText()
 
 
         '' the main form is analysing if there is a model file to open
@@ -677,7 +677,7 @@ Partial Module StartupModule
         End If
 
         '' enabling the menu's function and voices
-        My.Forms.FrmMDI.Enabled = True
+        My.Forms.MainForm.Enabled = True
 
         ' Only a value of 1 moves on to 2. Other values are left unchanged.
         If CalibrationBridge.CalibrationCounterTwo = 1 Then
@@ -694,7 +694,7 @@ Partial Module StartupModule
         CalibrationSession.ChartingCheckTimer.Start()
 
         ' The main menu is enabled separately from the form, as the final step.
-        My.Forms.FrmMDI.GetMainMenu().Enabled = True
+        My.Forms.MainForm.GetMainMenu().Enabled = True
     End Sub
 
     ''' <summary>
@@ -702,13 +702,13 @@ Partial Module StartupModule
     ''' selection layout.
     ''' </summary>
     Sub ApplyPanelLayout()
-        My.Forms.FrmMDI.ContainerSContainer.RowStyles(0).Height = 0
-        My.Forms.FrmMDI.ContainerSContainer.RowStyles(1).Height = 0
-        My.Forms.FrmMDI.Start1.Visible = True
-        My.Forms.FrmMDI.Start1.SelectionLayout.Visible = True
-        My.Forms.FrmMDI.Start1.SetOptions(-1)
-        My.Forms.FrmMDI.ContainerSContainer.RowStyles(2).Height = 100
-        My.Forms.FrmMDI.ContainerSContainer.Refresh()
+        My.Forms.MainForm.ContainerSContainer.RowStyles(0).Height = 0
+        My.Forms.MainForm.ContainerSContainer.RowStyles(1).Height = 0
+        My.Forms.MainForm.Start1.Visible = True
+        My.Forms.MainForm.Start1.SelectionLayout.Visible = True
+        My.Forms.MainForm.Start1.SetOptions(-1)
+        My.Forms.MainForm.ContainerSContainer.RowStyles(2).Height = 100
+        My.Forms.MainForm.ContainerSContainer.Refresh()
         ' DoEvents processes queued messages so the new layout paints before returning. Other
         ' queued event handlers may run during this call.
         My.Application.DoEvents()

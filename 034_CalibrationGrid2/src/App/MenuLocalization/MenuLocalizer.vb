@@ -196,7 +196,7 @@ Module MenuLocalizer
 
         Item = cMenuItem.Tag
 
-        mItem = EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
+        mItem = GallaNor.EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
 
         cMenuItem.Tooltip = Replace(mItem, "&", "") & tooltip
 
@@ -209,7 +209,7 @@ Module MenuLocalizer
 
         Item = cMenuItem.Tag
 
-        mItem = EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
+        mItem = GallaNor.EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
 
         ' Ampersands are dropped for button items. The ToolStrip variants below keep them in the
         ' text.
@@ -223,7 +223,7 @@ Module MenuLocalizer
 
         Item = cMenuItem.Tag
 
-        mItem = EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
+        mItem = GallaNor.EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
 
         cMenuItem.Text = mItem
 
@@ -235,7 +235,7 @@ Module MenuLocalizer
 
         Item = cMenuItem.Tag
 
-        mItem = EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
+        mItem = GallaNor.EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
 
         cMenuItem.Text = mItem
 
@@ -247,7 +247,7 @@ Module MenuLocalizer
 
         Item = cMenuItem.Tag
 
-        mItem = EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
+        mItem = GallaNor.EvneZa.GetMenuItem(SettingsDataSet, form, LanguageCode, Item, "", Nothing, False)
 
         cMenuItem.Text = mItem
 

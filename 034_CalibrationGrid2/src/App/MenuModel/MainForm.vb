@@ -171,7 +171,7 @@ Partial Friend Class MainForm
         CalibrationSession.LoadCalibrationEditor()
 
         ' The function name is negated, so this branch runs when the main menu module is running.
-        If ProcessAndWindowModule.MainManuModuleIsNOTRunning() = False Then
+        If LandaVik.ProcessAndWindowModule.MainManuModuleIsNOTRunning() = False Then
             CalibrationBridge.CalibrationCounterTwo = 1
         End If
 

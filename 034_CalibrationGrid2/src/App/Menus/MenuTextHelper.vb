@@ -25,7 +25,7 @@ Module MenuTextHelper
 		GetOpenFileCommandText = GallaNor.EvneZa.GetMenuItem(App.Data.StartupModule.SettingsDataSet, "CmdOpenFile", App.State.ApplicationState.LanguageCode, sID, DialogText, Nothing, False)
 	End Function
 
-	Public Function GetMenuItemText(ByVal sID As String, ByVal DefaultText As String, Optional ByVal Values() As String = Nothing) As String
+	Public Function GetMenuItemText(ByVal sID As String, ByVal DefaultText As String, ByVal ParamArray Values() As String) As String
 
 		' Escaped line breaks are turned into real ones after the lookup, so one translated entry
 		' can span several lines.

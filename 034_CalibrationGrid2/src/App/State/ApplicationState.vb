@@ -15,7 +15,7 @@ Namespace App.State
 ''' Shared application state. Calibrations and CalibrationEditors are always read with the same
 ''' index, so they must be allocated to the same bounds and kept in step.
 ''' </summary>
-Module ApplicationState
+Partial Module ApplicationState
 
     Public IsBusy As Boolean = False
     ''' <summary>
