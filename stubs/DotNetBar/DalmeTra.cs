@@ -118,6 +118,7 @@ namespace DevComponents.AdvTree
         public bool DragDropEnabled { get; set; } = true;
         public string Tooltip { get { return ToolTipText; } set { ToolTipText = value; } }
         public bool Visible { get; set; } = true;
+        public void SetSelectedCell(Cell cell) { }
     }
 
     public partial class Cell
@@ -326,6 +327,7 @@ namespace DevComponents.Tree
         public float Zoom { get; set; } = 1;
         public bool SuspendPaint { get; set; }
         public Size AutoScrollMinSize { get; set; }
+        public new Node SelectedNode { get { return base.SelectedNode as Node; } set { base.SelectedNode = value; } }
     }
 }
 

@@ -247,7 +247,7 @@ namespace DevComponents.Editors
     using DevComponents.DotNetBar;
 
     /// <summary>A number input: a NumericUpDown of doubles shown with DisplayFormat's decimals.</summary>
-    public class DoubleInput : NumericUpDown
+    public class DoubleInput : NumericInputBase
     {
         private string displayFormat;
         public DoubleInput() { Minimum = decimal.MinValue; Maximum = decimal.MaxValue; DecimalPlaces = 2; }
