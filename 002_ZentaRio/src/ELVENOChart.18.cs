@@ -70,6 +70,7 @@ namespace ZentaRio
         public enum ChartMode
         {
             FILEMODE,
+            Multichannel = FILEMODE,
             OSCILLOSCOPEMODE
         }
     }
@@ -115,7 +116,7 @@ namespace ZentaRio
         {
             // The status is set to RUNNING by the thread itself, so it reads RUNNING only once the
             // thread has actually started.
-            myControl.UpdateCurrentValuesWorkerStatus = ELVENOChart.WORKERSTATUS.RUNNING;
+            myControl.UpdateCurrentValuesWorkerStatus = (int)ELVENOChart.WORKERSTATUS.RUNNING;
             bool delayedSend = false;
             long delayStartTime = Environment.TickCount;
             while (true)
@@ -226,13 +227,26 @@ namespace ZentaRio
             }
             // The status returns to STILL only after the loop has left. A caller can wait on this
             // status to know the thread has finished.
-            myControl.UpdateCurrentValuesWorkerStatus = ELVENOChart.WORKERSTATUS.STILL;
+            myControl.UpdateCurrentValuesWorkerStatus = (int)ELVENOChart.WORKERSTATUS.STILL;
         }
 
         // Member variables
         ELVENOChart myControl;
         IRemotableChartValueGetSetInterface MyXGPServer_AC;
         ECTSharedChartingTooolChannelValueClass ECTSharedDataClassObj;
+    }
+
+    /// <summary>
+    /// The sixteen series colours handed out in turn (ProjectLibrary.GetColorFromIndex), bright
+    /// enough to stand on the black background.
+    /// </summary>
+    public static class DefaultColors
+    {
+        public static readonly Color[] SeriesForBlackBackground =
+        {
+            Color.Yellow, Color.Cyan, Color.Lime, Color.Magenta, Color.Orange, Color.DodgerBlue, Color.Red, Color.White,
+            Color.Gold, Color.Aquamarine, Color.GreenYellow, Color.Violet, Color.Coral, Color.SkyBlue, Color.HotPink, Color.Silver
+        };
     }
 
     public static class ProjectLibrary

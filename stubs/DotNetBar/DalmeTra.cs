@@ -12,7 +12,7 @@ namespace DevComponents.DotNetBar
     public class ComboBoxItem : BaseItem
     {
         public ComboBox ComboBoxEx { get; } = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
-        public System.Collections.IList Items => ComboBoxEx.Items;
+        public ComboBox.ObjectCollection Items => ComboBoxEx.Items;
         public int SelectedIndex { get { return ComboBoxEx.SelectedIndex; } set { ComboBoxEx.SelectedIndex = value; } }
         public object SelectedItem { get { return ComboBoxEx.SelectedItem; } set { ComboBoxEx.SelectedItem = value; } }
         public int ComboWidth { get { return ComboBoxEx.Width; } set { ComboBoxEx.Width = value; } }
