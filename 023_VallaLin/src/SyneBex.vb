@@ -108,6 +108,14 @@ Public Class SyneBex
         AUTHORIZATION_DENIED = 103
         PASSWORD_ERRATA = 104
         READ_DISABLED = 105
+        ' Reasons the memory interface (024) tells apart for a link in GPRS transparent mode
+        ' (its messages ErrComm1 to ErrComm6); the server here reports none of them.
+        GPRSTRANSPARENTMODE_CHECKED_CHECKPARTITA_ONLY = 111
+        GPRSTRANSPARENTMODE_CHECKED_ONLY_SIM_NOT_CONNECTED = 112
+        GPRSTRANSPARENTMODE_NOTCHECKED_APN_INVALID = 113
+        GPRSTRANSPARENTMODE_CHECKED_CHECKRIF_WRONG = 114
+        GPRSTRANSPARENTMODE_CHECKED_CHECKPASSWORD_WRONG = 115
+        GPRSTRANSPARENTMODE_NOTCHECKED_GPRS_NOT_ENABLED = 116
     End Enum
     Public RisultatoLetturaAutorizzazioni_RagioneFallimento As RAGIONE_FALLIMENTO
     ''' <summary>

@@ -363,6 +363,31 @@ Public Module LorneNex
         RomCalibration = SetupCalibration
         ParameterByPercentage = CustomCalibration
         BinaryFile = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
+        ' The memory interface's (024) names: the pages' categories (None, the four engines), the
+        ' target calibrations (MAIN_/LEARN_/SETUP_/CUSTOM_CALIBRATION), Settings and Setup_Data the
+        ' setup (.ECF) files, SoftwareCalibration and Calibration_Exchangeable_Datas the general
+        ' (main) calibration, the transmit page's general list shown for Firmware_C04/C73/C40 (main,
+        ' learn, custom) and its setup list for Firmware_C41, NessunSoftware no file, BinaryData a
+        ' plain binary image.
+        None = NotACalibration
+        NessunSoftware = NotACalibration
+        MainEngine = MainCalibration
+        LearnEngine = LearnCalibration
+        SetupEngine = SetupCalibration
+        CustomizationEngine = CustomCalibration
+        MAIN_CALIBRATION = MainCalibration
+        LEARN_CALIBRATION = LearnCalibration
+        SETUP_CALIBRATION = SetupCalibration
+        CUSTOM_CALIBRATION = CustomCalibration
+        Settings = SetupCalibration
+        Setup_Data = SetupCalibration
+        SoftwareCalibration = MainCalibration
+        Calibration_Exchangeable_Datas = MainCalibration
+        Firmware_C04 = MainCalibration
+        Firmware_C73 = LearnCalibration
+        Firmware_C40_UniversalArch = CustomCalibration
+        Firmware_C41 = SetupCalibration
+        BinaryData = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
     End Enum
 
 #End Region
@@ -781,6 +806,8 @@ Public Module LorneNex
         Standard = CanAlterDevice
         Unknown = CanAlterDevice
         Void = CanAlterDevice
+        ' The memory interface's (024) start value: nothing chosen, the formulas apply.
+        [Nothing] = CanAlterDevice
 
     End Enum
 
@@ -1009,6 +1036,8 @@ Public Module LorneNex
         ' The device editor's names: its settings file and a data set written to a temporary file.
         DeviceDbf = Device_settings
         DatabaseInMemory = unspecified
+        ' The memory interface's (024) name of its workspace hand-over file.
+        XML_FILE = Workspace
     End Enum
 
     ''' <summary>

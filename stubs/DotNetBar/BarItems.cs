@@ -6,12 +6,12 @@ using System.Windows.Forms;
 namespace DevComponents.DotNetBar
 {
     public enum eDockSide { None, Left, Right, Top, Bottom, Document }
-    public enum eDoubleClickBarBehavior { Dock, Hide, Nothing }
+    public enum eDoubleClickBarBehavior { Dock, Hide, Nothing, None = Nothing }
     public enum eButtonStyle { Default, TextOnlyAlways, ImageAndText, Image }
     public enum eItemAlignment { Near, Center, Far }
 
     /// <summary>The colours a bar is drawn with; the plain bar takes its background from BarBackground.</summary>
-    public class ColorScheme
+    public partial class ColorScheme
     {
         public Color BarBackground { get; set; }
         public Color ItemExpandedBackground { get; set; }
@@ -61,7 +61,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A button of a bar: image, text or both as ButtonStyle says.</summary>
-    public class ButtonItem : BaseItem
+    public partial class ButtonItem : BaseItem
     {
         /// <summary>The size the image is drawn at.</summary>
         public Size ImageFixedSize { get; set; }

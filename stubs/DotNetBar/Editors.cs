@@ -4,7 +4,7 @@ using System.Windows.Forms;
 namespace DevComponents.DotNetBar
 {
     public enum eCornerType { Square, Rounded, Diagonal }
-    public enum eShortcut { None, F2, F1, Ins, Del, CtrlA, CtrlC, CtrlV, CtrlX, CtrlY, CtrlZ }
+    public enum eShortcut { None, F2, F1, Ins, Del, CtrlA, CtrlC, CtrlV, CtrlX, CtrlY, CtrlZ, AltF1 = (int)(Keys.Alt | Keys.F1), AltF2 = (int)(Keys.Alt | Keys.F2), AltF3 = (int)(Keys.Alt | Keys.F3), AltF4 = (int)(Keys.Alt | Keys.F4), AltF5 = (int)(Keys.Alt | Keys.F5) }
 
     public partial class ElementStyle
     {

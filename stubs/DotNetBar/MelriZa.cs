@@ -16,7 +16,7 @@ namespace DevComponents.DotNetBar
     public enum eStyleTextAlignment { Near, Center, Far }
     public enum eStyleBorderType { None, Solid }
     public enum eTabItemColor { Default, Blue }
-    public enum eButtonColor { None, OrangeWithBackground }
+    public enum eButtonColor { None, OrangeWithBackground, BlueOrb }
     public enum eButtonTextAlignment { Left, Center, Right }
     public enum eCheckBoxPosition { Left, Top, Right, Bottom }
     public enum ePropertyGridHelpType { None, Panel, HelpHidden, SuperTooltip }
@@ -33,7 +33,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A button with an image and a colour table: a plain button.</summary>
-    public class ButtonX : Button
+    public partial class ButtonX : Button
     {
         public eButtonColor ColorTable { get; set; }
         public eDotNetBarStyle Style { get; set; }

@@ -12,7 +12,7 @@ namespace DevComponents.DotNetBar.SuperGrid
     public enum ColumnSortMode { None, Single, Multiple }
     /// <summary>The dialogs' default 0 reads as ascending (rows from bit 0 up, read back bottom up).</summary>
     public enum SortDirection { Ascending, Descending, None }
-    public enum TabSelection { Cell, CurrentElement, Row }
+    public enum TabSelection { Cell, CurrentElement, Row, Grid }
 
     public class GridEventArgs : EventArgs
     {
@@ -142,7 +142,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         internal readonly Dictionary<GridColumn, GridCell> Cells = new Dictionary<GridColumn, GridCell>();
 
         public GridCell this[string name] => this[row.GridPanel.Columns[name]];
-        public GridCell this[int index] => this[row.GridPanel.Columns[index]];
+        public GridCell this[int index] => row.GridPanel == null && index < added.Count ? added[index] : this[row.GridPanel.Columns[index]];
 
         public GridCell this[GridColumn column]
         {
@@ -180,6 +180,7 @@ namespace DevComponents.DotNetBar.SuperGrid
         {
             base.Add(item);
             if (owner is GridPanel panel) { item.GridPanel = panel; panel.Grid?.AddViewRow((GridRow)item); }
+            else if (item is GridRow child) { child.GridPanel = owner.GridPanel; child.ParentContainer = owner; }
         }
 
         public new void Clear()

@@ -11,7 +11,7 @@ using System.Windows.Forms;
 namespace DevComponents.DotNetBar.SuperGrid
 {
     public enum ColumnHeaderClickBehavior { None, Default, Select, SortAndReorder }
-    public enum RelativeSelection { None, FirstCell, Cell, Row, LastCell }
+    public enum RelativeSelection { None, FirstCell, Cell, Row, LastCell, Nothing = None }
     public enum ImageVisibility { Auto, Never, Always, True = Always }
     public enum FilterMatchType { None, RegularExpressions, Wildcards }
     public enum ColumnResizeMode { None, MoveFollowingElements, MaintainTotalWidth }

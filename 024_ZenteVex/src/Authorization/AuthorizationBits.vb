@@ -1,5 +1,5 @@
 Imports ECTDbClassLibrary.JalvaNo
-Imports RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface
+Imports RemoteDeviceManagementInterface
 Imports GallaNor.MessageModule
 Imports GallaNor.MathModule
 Imports GallaNor.CryptographyModule

@@ -984,7 +984,7 @@ SkipSave:
 
                     If Not DeviceSetupModule.IsOfflineMode Then
 
-                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_ReadableCalibration", DeviceSetupModule.LanguageCode, Nothing), False)
+                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, GallaNor.EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_ReadableCalibration", DeviceSetupModule.LanguageCode, Nothing), False)
 
                     End If
                     Return False
@@ -1012,7 +1012,7 @@ SkipSave:
 
                     If Not DeviceSetupModule.IsOfflineMode Then
 
-                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_FirstCalibration_Address", DeviceSetupModule.LanguageCode, Nothing), False)
+                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, GallaNor.EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_FirstCalibration_Address", DeviceSetupModule.LanguageCode, Nothing), False)
 
                     End If
 
@@ -1079,7 +1079,7 @@ SkipSave:
 
                 If Not DeviceSetupModule.IsOfflineMode Then
 
-                    DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_CalibrationSize", DeviceSetupModule.LanguageCode, Nothing), False)
+                    DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, GallaNor.EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_CalibrationSize", DeviceSetupModule.LanguageCode, Nothing), False)
 
                 End If
 
@@ -1134,7 +1134,7 @@ SkipSave:
 
         Private Sub CheckEuroCondition(ByVal ecu As String, ByVal DescriptorMapContent As String, ByVal PrmDataTableRows() As DataRow, ByRef address_type_indirizzo_mappa_inizio As AddressS, ByRef euro_condition As Boolean)
 
-            euro_condition = DeviceSetupModule.ServerNodes(0).ECTCommObj.CheckEuroCondition(PrmDataTableRows(0), ecu, EvneZa.GetMapDcpOrLegacyDefault(DescriptorMapContent), address_type_indirizzo_mappa_inizio)
+            euro_condition = DeviceSetupModule.ServerNodes(0).ECTCommObj.CheckEuroCondition(PrmDataTableRows(0), ecu, GallaNor.EvneZa.GetMapDcpOrLegacyDefault(DescriptorMapContent), address_type_indirizzo_mappa_inizio)
 
         End Sub
 
@@ -1154,7 +1154,7 @@ SkipSave:
 
                     If Not DeviceSetupModule.IsOfflineMode Then
 
-                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_FirstCalibration_Address", DeviceSetupModule.LanguageCode, Nothing), False)
+                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, GallaNor.EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_FirstCalibration_Address", DeviceSetupModule.LanguageCode, Nothing), False)
 
                     End If
 
@@ -1215,7 +1215,7 @@ SkipSave:
 
         Private Sub OpenDeviceDatabase(ByVal device_id As String, ByRef dataset As DataSet, ByVal calibration_flag As Boolean, ByRef PrmworkingPath As String, ByRef MapSwitchFieldContent As String, ByRef cp_version As Short, ByRef DescriptorMapContent As String)
 
-            DeviceCalibrationBridge.LoadDeviceDataset(dataset, calibration_flag, device_id, PrmworkingPath)
+            DeviceCalibrationBridge.ReadDeviceProperties(dataset, calibration_flag, device_id, PrmworkingPath)
             MapSwitchFieldContent = DeviceSetupModule.ServerNodes(0).ECTCommObj.GetMapSwitchFieldContent(dataset)
 
             ' The version is looked up with PrmworkingPath as it stands after LoadDeviceDataset,
@@ -1262,7 +1262,7 @@ SkipSave:
 
             End If
 
-            Dim descriptor_ids As List(Of String) = DeviceSetupModule.DescriptorManager.GetCurrentDescriptorECU(MainFormHelper.IsOnlineMode, DeviceSetupModule.ServerNodes(0).ECTCommObj, DeviceSetupModule.DevicesXml, ecu, dataset, software_category, caltype_index, variableOffsetInDocumentoCorrente)
+            Dim descriptor_ids As List(Of String) = DeviceSetupModule.ScanForDevice.GetCurrentDescriptorECU(MainFormHelper.IsOnlineMode, DeviceSetupModule.ServerNodes(0).ECTCommObj, DeviceSetupModule.DevicesXml, ecu, dataset, software_category, caltype_index, variableOffsetInDocumentoCorrente)
 
             ' se l'utente sta inserendo un file diverso da quello associato al descrittore
             If descriptor_ids.Count > 0 Then
@@ -1464,7 +1464,7 @@ SkipSave:
                 ' 10200 with the buffer and the file as the earlier save left them.
                 If Not DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, ecu, CULng(boost_learn_address + counter), 1, read_count, read_value, read_buffer) Then
                     If Not DeviceSetupModule.IsOfflineMode Then
-                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_BoostLearnMap", DeviceSetupModule.LanguageCode, Nothing), False)
+                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, GallaNor.EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_BoostLearnMap", DeviceSetupModule.LanguageCode, Nothing), False)
                     End If
                     operation_result = 10200
                     Return operation_result
@@ -1478,7 +1478,7 @@ SkipSave:
             For counter = 0 To UBound(boost_values) - 1
                 If Not DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, ecu, CULng(boost_map_address + counter), 1, read_count, read_value, read_buffer) Then
                     If Not DeviceSetupModule.IsOfflineMode Then
-                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_BoostMap", DeviceSetupModule.LanguageCode, Nothing), False)
+                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, GallaNor.EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_BoostMap", DeviceSetupModule.LanguageCode, Nothing), False)
                     End If
                     operation_result = 10200
                     Return operation_result
@@ -1639,7 +1639,7 @@ SkipSave:
                 ' num_brk_y is 0, UBound is -1 and nothing is read.
                 If Not DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, ecu, CULng(learn_map_address + counter * fuel_learn_value_size), fuel_learn_value_size, read_count, read_value, read_buffer) Then
                     If Not DeviceSetupModule.IsOfflineMode Then
-                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_FuelLearnMap", DeviceSetupModule.LanguageCode, Nothing), False)
+                        DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, GallaNor.EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_FuelLearnMap", DeviceSetupModule.LanguageCode, Nothing), False)
                     End If
                     operation_result = 10200
                     Return operation_result
@@ -1734,7 +1734,7 @@ SkipSave:
                         For counter = 0 To UBound(tinj_values)
                             If Not DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, ecu, CULng(tinj_map_address + counter * tinj_value_size), tinj_value_size, read_count, read_value, read_buffer) Then
                                 If Not DeviceSetupModule.IsOfflineMode Then
-                                    DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_FuelMap", DeviceSetupModule.LanguageCode, Nothing), False)
+                                    DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(ecu, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, GallaNor.EvneZa.VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_FuelMap", DeviceSetupModule.LanguageCode, Nothing), False)
                                 End If
                                 operation_result = 10200
                                 Return operation_result

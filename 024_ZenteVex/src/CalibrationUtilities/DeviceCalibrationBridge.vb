@@ -37,6 +37,17 @@ Module DeviceCalibrationBridge
 
     End Sub
 
+    ''' <summary>
+    ''' After a device database read (MyRead_DEVICE_MACRO): takes the device's communication
+    ''' properties from its tables into the communication object (DevIDVAR) and hands back the key
+    ''' they are kept under, as ReadMainDeviceProgrammingMemoryMap does for the main device.
+    ''' </summary>
+    Public Sub ReadDeviceProperties(ByRef DeviceData As DataSet, ByVal databaseIsEncrypted As Boolean, ByVal DeviceFileWithMultiDeviceId As String, ByRef DeviceKey As String)
+        Dim changed As Boolean = False
+
+        DeviceProperties.Get_Properties_ByDeviceName(DeviceSetupModule.Remotable32Agent, DeviceSetupModule.DevicesXml, DeviceSetupModule.ServerNodes(0).ECTCommObj, Constants.DeviceHelpers.ErrorMessages, False, changed, False, False, DeviceData, databaseIsEncrypted, DeviceFileWithMultiDeviceId, DeviceKey)
+    End Sub
+
 #End Region
 
 End Module

@@ -6,7 +6,7 @@ Imports TelvaVik
 Namespace Constants
 #Region "UTILITIES_MODULE"
 Module DeviceHelpers
-    Public ElapsedStopwatch As Stopwatch = New Stopwatch
+    Public AnimationStopwatch As Stopwatch = New Stopwatch
     Public IsBusy As Boolean
     Public ErrorMessages As List(Of String)
     Dim warningMessages As List(Of String)

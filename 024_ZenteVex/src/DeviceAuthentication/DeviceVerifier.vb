@@ -168,7 +168,7 @@ Module DeviceVerifier
                                                    readFlag, False, False, "", False, logToJSON, False, False, True)
 
         If (ret1) Then
-            DeviceCalibrationBridge.OpenXmlFile(deviceMACROS, logToJSON, deviceFileWithMultiDeviceSuffix, deviceFileInRootENCRYPTED)
+            DeviceCalibrationBridge.ReadDeviceProperties(deviceMACROS, logToJSON, deviceFileWithMultiDeviceSuffix, deviceFileInRootENCRYPTED)
 
             If MainFormHelper.AskResumeCommunication(False) = Microsoft.VisualBasic.MsgBoxResult.Ok Then
                 tableAddress = DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_get_indirizzo_inizio_tab_statica(MainFormHelper.IsOnlineMode, deviceFileInRootENCRYPTED, False, True)

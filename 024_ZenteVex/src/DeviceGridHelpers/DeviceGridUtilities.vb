@@ -392,7 +392,7 @@ ErrComm2:
                     System.IO.File.WriteAllText(ss, s)
                     ' ssValue is read from the same temp file right after this call, which only
                     ' reflects the editor's changes once the editor has finished.
-                    ExecProcess(Folders.GET_Directory_Installation_ECT("") & "\Bin\ECTRTFEditor.exe", " /SLAVEMODE /HIDDENNAME " & Virgolette() & ss & Virgolette(), True)
+                    GallaNor.ProcessAndWindowModule.ExecProcess(Folders.GET_Directory_Installation_ECT("") & "\Bin\ECTRTFEditor.exe", " /SLAVEMODE /HIDDENNAME " & Virgolette() & ss & Virgolette(), True)
                     Dim ssValue As String = System.IO.File.ReadAllText(ss)
                     System.IO.File.Delete(ss)
                     ' Notes and the file are rewritten only when the text changed.

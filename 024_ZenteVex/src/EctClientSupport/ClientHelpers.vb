@@ -21,7 +21,7 @@ Module ClientHelpers
 
         ' The message key is "MSG" followed by group and number without padding. Example: group 3,
         ' number 12 gives "MSG312".
-        msgText = GetMenuItem(MenuData.MenuItems.MainMenuData, "frmProgress", AppSession.DeviceSetupModule.LanguageCode, "MSG" & VB6_Formatxx(msgGroup, "#0") & VB6_Formatxx(msgNumber, "#0"), "", Nothing, False)
+        msgText = GallaNor.EvneZa.GetMenuItem(MenuData.MenuItems.MainMenuData, "frmProgress", AppSession.DeviceSetupModule.LanguageCode, "MSG" & VB6_Formatxx(msgGroup, "#0") & VB6_Formatxx(msgNumber, "#0"), "", Nothing, False)
         If msgText <> "" Then
             ' Any mode other than SINGLE or APPEND leaves the text empty, so only extraText is
             ' shown.
@@ -132,7 +132,7 @@ Module ClientHelpers
         ' Does nothing while already online. The result is then never assigned and stays 0, which
         ' is neither Ok nor No.
         If Not (EcuInterfaceControl.MainFormHelper.IsOnlineMode) Then
-            SendDebugMessage(6, "Enabling communication ...")
+            GallaNor.MessageModule.SendDebugMessage(6, "Enabling communication ...")
             Cursor.Current = Cursors.WaitCursor
             ServerAddress = Tipocom
             AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj.LanciaServer()
@@ -141,13 +141,13 @@ Module ClientHelpers
             EcuInterfaceControl.MainFormHelper.IsOnlineMode = AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_InitComunicazione("")
             Cursor.Current = Cursors.Default
             If (AppSession.DeviceSetupModule.IsOfflineMode <> True) Then
-                My.Forms.frmMDI.GetTmrMDI().Interval = 350
+                My.Forms.frmMDI.MainTime.Interval = 350
             End If
             If (EcuInterfaceControl.MainFormHelper.IsOnlineMode = True) Then
-                SendDebugMessage(6, "Communication successfully enabled")
+                GallaNor.MessageModule.SendDebugMessage(6, "Communication successfully enabled")
                 EnableCommunication = MsgBoxResult.Ok
             Else
-                SendDebugMessage(6, "Unable to enable communication")
+                GallaNor.MessageModule.SendDebugMessage(6, "Unable to enable communication")
                 EnableCommunication = MsgBoxResult.No
             End If
         End If
@@ -164,7 +164,7 @@ Module ClientHelpers
             EcuInterfaceControl.MainFormHelper.IsOnlineMode = False
             DeviceSession.StatusBarUpdater.UpdateStatusBar()
             System.Windows.Forms.Cursor.Current = Cursors.Default
-            My.Forms.frmMDI.GetTmrMDI().Interval = 350
+            My.Forms.frmMDI.MainTime.Interval = 350
 
         End If
     End Sub

@@ -89,8 +89,8 @@ Module MainFormHelper
 		End Try
 
 		' IsHidden is cleared before navigating, so the start menu opens only once.
-		If My.Forms.frmMDI.Enabled AndAlso (MainMenuMessenger.MainMenuMessenger.IsHidden And Not AppSession.DeviceSetupModule.IsStartupComplete) Then
-			MainMenuMessenger.MainMenuMessenger.IsHidden = False
+		If My.Forms.frmMDI.Enabled AndAlso (MainMenuMessaging.MainMenuMessenger.IsHidden And Not AppSession.DeviceSetupModule.IsStartupComplete) Then
+			MainMenuMessaging.MainMenuMessenger.IsHidden = False
 			Call NavigateToProgramMenu()
 		End If
 
@@ -148,13 +148,13 @@ Module MainFormHelper
 				' Timer12 is stopped while a resume may block in the retry loop, so the tick
 				' cannot re-enter. It is switched back on only when RefreshTimer is not running;
 				' otherwise it stays off.
-				My.Forms.frmMDI.Timer12.Enabled = False
+				My.Forms.frmMDI.MainTime.Enabled = False
 
 				Call ResumeCommunicationIfNeeded()
 
 				If Not Constants.DeviceHelpers.RefreshTimer.Enabled Then
 
-					My.Forms.frmMDI.Timer12.Enabled = True
+					My.Forms.frmMDI.MainTime.Enabled = True
 
 					If MainMenuMessaging.MainMenuMessenger.IsReadOnlyMode Then
 						MainMenuMessaging.MainMenuMessenger.IsReadOnlyMode = False
@@ -252,7 +252,7 @@ Module MainFormHelper
 			' Applies the 150 ms poll interval and the green state only once per transition,
 			' because ConnectionState becomes 1 afterwards.
 			If IsOnlineMode AndAlso ConnectionState <> 1 Then
-				My.Forms.frmMDI.Timer12.Interval = 150
+				My.Forms.frmMDI.MainTime.Interval = 150
 				Call DeviceSession.StatusBarUpdater.UpdateStatusBar()
 				Call SetConnectionState(1)
 			End If
@@ -654,7 +654,7 @@ Module MainFormHelper
 					Dim bMidOrFinalValue As Boolean
 					' Message 301 is shown on scan failure. Otherwise message 302 or 303 is shown
 					' with the CAN id found, depending on bMidOrFinalValue.
-					If AppSession.DeviceSetupModule.DeviceScanner.ScanForDevices2(AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj, AppSession.DeviceSetupModule.DevicesXml, MainMenuMessaging.MainMenuMessenger.GetProgrammerWindowName(), AppSession.DeviceSetupModule.AlterDevice, sDevname, eCanID, eParameter, bMidOrFinalValue) = False Then
+					If AppSession.DeviceSetupModule.ScanForDevice.ScanForDevices2(AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj, AppSession.DeviceSetupModule.DevicesXml, MainMenuMessaging.MainMenuMessenger.GetProgrammerWindowName(), AppSession.DeviceSetupModule.AlterDevice, sDevname, eCanID, eParameter, bMidOrFinalValue) = False Then
 
 						Call UiHelpers.AppUtilities.ShowDataMessageBox(My.Forms.frmMDI, MenuData.MenuItems.MainMenuData, MenuData.MenuItems.ContextMenuData, AppSession.DeviceSetupModule.LanguageCode, MsgBoxStyle.Exclamation, 301, Nothing)
 

@@ -33,6 +33,7 @@ Module MainMenuMessenger
     Public ProtocolVersion As Short
     Public IsEnabledByUser As Boolean
     Public IsCancelRequested As Boolean
+    Public IsTopAlignRequested As Boolean
 
     Public Sub NotifyMainMenu(ByVal lValue As Integer)
         ' Errors from the lookup or the send are ignored, so a failed notification never reaches

@@ -76,7 +76,7 @@ Module WorkspaceTransfer
         row.Item("ID") = "MemoryInterface"
         row.Item("OnLine") = EcuInterfaceControl.MainFormHelper.IsOnlineMode
         ' Must stay the inverse of NumeroInWindowState, which reads this value back as a Short.
-        row.Item("WindowState") = WindowStateInNumero(My.Forms.frmMDI.WindowState)
+        row.Item("WindowState") = GallaNor.ProcessAndWindowModule.WindowStateInNumero(My.Forms.frmMDI.WindowState)
         row.Item("Left") = My.Forms.frmMDI.Left
         ' Right and Bottom are saved rather than Width and Height. Import works the size out
         ' again, e.g. Left 100 and Right 900 give a Width of 800.
@@ -140,7 +140,7 @@ Module WorkspaceTransfer
                   ' Only the first row with this ID is applied.
                   If CStr(toolRow.Item("ID")) = "MemoryInterface" Then
                     ' The window state is set before the bounds.
-                    My.Forms.frmMDI.WindowState = NumeroInWindowState(CShort(toolRow.Item("WindowState")))
+                    My.Forms.frmMDI.WindowState = GallaNor.ProcessAndWindowModule.NumeroInWindowState(CShort(toolRow.Item("WindowState")))
 
                     My.Forms.frmMDI.Left = CInt(toolRow.Item("Left"))
                     My.Forms.frmMDI.Width = CInt(toolRow.Item("Right")) - CInt(toolRow.Item("Left"))

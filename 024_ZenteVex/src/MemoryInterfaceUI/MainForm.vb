@@ -9,7 +9,7 @@ Imports MemoryInterfaceIO
 Imports MenuNavigation
 
 Namespace MemoryInterfaceUI
-Partial Friend Class MainForm
+Partial Friend Class frmMDI
 
     Private lastWindowState As FormWindowState
 
@@ -82,10 +82,10 @@ Partial Friend Class MainForm
     Private Shared Sub OnFileChanged(ByVal e As Object, ByVal m As System.IO.FileSystemEventArgs)
         ' This is a shared handler, so it reads the watcher through the default MainForm instance,
         ' not through the sender.
-        If My.Forms.MainForm.MyFileSystemWatcher.EnableRaisingEvents Then MainMenuMessenger.IsHidden = True
+        If My.Forms.frmMDI.MyFileSystemWatcher.EnableRaisingEvents Then MainMenuMessenger.IsHidden = True
     End Sub
     Private Shared Sub OnFileRenamed(ByVal e As Object, ByVal m As System.IO.RenamedEventArgs)
-        If My.Forms.MainForm.MyFileSystemWatcher.EnableRaisingEvents Then MainMenuMessenger.IsHidden = True
+        If My.Forms.frmMDI.MyFileSystemWatcher.EnableRaisingEvents Then MainMenuMessenger.IsHidden = True
     End Sub
 
     Private Sub frmMDI_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing

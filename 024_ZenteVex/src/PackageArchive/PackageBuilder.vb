@@ -4,7 +4,7 @@ Namespace PackageArchive
 ''' path section, then the raw image bytes, then a 2-byte checksum.
 ''' </summary>
 Module PackageBuilder
-    Public PackageIndex As Integer
+    Public CRP_PURE_BINARY_TYPE As Integer
 
     '-----------------------------------------------------------------
     Public Sub BuildPackage(ByRef in_hdpPathFile() As String, ByRef in_hdpImmaginiPathFile() As String, ByRef in_outFileHDP As String)

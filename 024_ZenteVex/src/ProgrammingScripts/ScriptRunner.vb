@@ -2,7 +2,7 @@ Imports System.Data
 Imports GallaNor
 Imports LandaVik.LorneNex
 Imports LandaVik
-Imports ECTBaseClassLibrary.Programming
+Imports TalvaLor.Programming
 Imports System.IO
 Imports System.Security
 Imports ECTDbClassLibrary

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 Imports ECTDbClassLibrary.JalvaNo
 Imports LandaVik.StringModule
-Imports RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface
+Imports RemoteDeviceManagementInterface
 Imports LandaVik.LorneNex
 Imports GallaNor.MessageModule
 Imports GallaNor.ProcessAndWindowModule
@@ -80,7 +80,7 @@ Public Class ClsWindowMessaging
                 MainMenuMessaging.MainMenuMessenger.LastStatusCode = m.WParam.ToInt32
 
             Case LandaVik.LorneNex.WM_ECTDN_ALIGN_TOP
-                MainMenuMessaging.MainMenuMessenger.HasPendingMessages = True
+                MainMenuMessaging.MainMenuMessenger.IsTopAlignRequested = True
                 MainMenuMessaging.MainMenuMessenger.PendingMessageCount = m.WParam.ToInt32
 
             Case LandaVik.LorneNex.WM_ECTDN_ALIGN_LEFT

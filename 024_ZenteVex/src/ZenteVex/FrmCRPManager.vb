@@ -503,7 +503,7 @@ Public Class FrmCRPManager
 
             Dim isSwEcUpdate As Boolean = False
             Dim categorySel As LandaVik.LorneNex.SoftwareCategory = LandaVik.LorneNex.SoftwareCategory.NessunSoftware
-            DeviceGridSelection.GetHexCategoryInd(System.IO.Path.GetExtension(myFullPath), device_folder_data, isSwEcUpdate, categorySel)
+            DeviceGridSelection.CheckCalibrationExtension(System.IO.Path.GetExtension(myFullPath), device_folder_data, isSwEcUpdate, categorySel)
 
             Dim specificFiletype As String = ""
             If categorySel = LandaVik.LorneNex.SoftwareCategory.BinaryData Then
@@ -689,7 +689,7 @@ Public Class FrmCRPManager
         Dim ExtractPureDataFromSubDeviceATML As Boolean = False
         If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, device_folder_data, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(folderfile), OkCodificato, DeviceIDFound, SubDeviceMD5, CodifiedFileName, False, SubDeviceATML, ExtractPureDataFromSubDeviceATML, False, True) Then
             Dim foundCode As String = ""
-            DeviceCalibrationBridge.GetFindCriteria(device_folder_data, SubDeviceATML, Lastidurl, foundCode)
+            DeviceCalibrationBridge.ReadDeviceProperties(device_folder_data, SubDeviceATML, Lastidurl, foundCode)
             FindIDCode = foundCode
         End If
 
@@ -1274,14 +1274,14 @@ Public Class FrmCRPManager
     ''' </summary>
     Public Sub ChiusuraControllo()
 
-        My.Forms.frmMDI.GetFileWatcher().EnableRaisingEvents = False
+        My.Forms.frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
 
         indirizzo.Enabled = False
         Me.TreeDirectoryControl.Enabled = False
         ListaDevice.Enabled = False
         fillSelectedDeviceList()
-        If Not My.Forms.frmMDI.GetMainTimer().Enabled Then
-            My.Forms.frmMDI.GetMainTimer().Enabled = True
+        If Not My.Forms.frmMDI.MainToolStripDev.Enabled Then
+            My.Forms.frmMDI.MainToolStripDev.Enabled = True
         End If
         RaiseEvent CloseMe()
     End Sub
@@ -1379,9 +1379,9 @@ Public Class FrmCRPManager
     Public Function Validazione_indirizzo() As Boolean
         If indirizzo.Text.ToUpper = AppUtilities.FindActiveRowTag(TreeDirectoryControl).ToUpper Then
             indirizzo.BackColor = Color.White
-            Using New FileSystemWatcherDisabling(My.Forms.frmMDI.GetFileWatcher())
+            Using New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                 Try
-                    My.Forms.frmMDI.GetFileWatcher().Path = indirizzo.Text.ToUpper
+                    My.Forms.frmMDI.MyFileSystemWatcher.Path = indirizzo.Text.ToUpper
                 Catch
                 End Try
             End Using

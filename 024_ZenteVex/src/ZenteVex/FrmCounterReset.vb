@@ -138,7 +138,7 @@ Public Class FrmCounterReset
                     Dim MaskedDataOrPasswordProtected As Boolean = False
                     If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), LetturaAbilitata, DownloadEnabled, UploadEnabled, DeviceID, False, dbIsEncrypted, MaskedDataOrPasswordProtected, False, True) Then
                         Dim CampoReset As String = ""
-                        DeviceCalibrationBridge.ConversioneDatasetDatabaseIfRequired(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, CampoReset)
+                        DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, CampoReset)
                         Dim lettura As DataTable
                         lettura = dsx.Tables("TabCounterReset")
                         CaricaTipiDiCounterResetDisponibili(lettura)
@@ -181,7 +181,7 @@ Public Class FrmCounterReset
             Dim conta As Integer = tabelladtb.Rows.Count
             For index = 1 To conta
                 CampoMemoria = CStr(tabelladtb.Rows(index - 1)("ID"))
-                Dim testo As String = EvneZa.GetMenuItem(MenuItems.MainMenuData, "frmCounterReset", DeviceSetupModule.LanguageCode, CampoMemoria, "", Nothing, Trovato)
+                Dim testo As String = GallaNor.EvneZa.GetMenuItem(MenuItems.MainMenuData, "frmCounterReset", DeviceSetupModule.LanguageCode, CampoMemoria, "", Nothing, Trovato)
                 If Trovato Then
                     Dim indice As Integer = TipoDiReset.Items.Add(testo)
                     ' listacmd only grows. Entries past Items.Count can hold IDs from a previously
@@ -207,7 +207,7 @@ Public Class FrmCounterReset
 
     Sub ChiusuraControllo()
 
-        My.Forms.frmMDI.frmExplorer.EnableRaisingEvents = False
+        My.Forms.frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
 
         ' Aggiorno la scelta sul database e trasporto le modifiche in resident database
         DeviceGridSelection.ClearDeviceSettings(dsn, "Device")
@@ -232,8 +232,8 @@ Public Class FrmCounterReset
         ListaDevice.Enabled = False
         MyTimer.Enabled = False
 
-        If My.Forms.frmMDI.MainMenuControl.Enabled = False Then
-            My.Forms.frmMDI.MainMenuControl.Enabled = True
+        If My.Forms.frmMDI.MainToolStripDev.Enabled = False Then
+            My.Forms.frmMDI.MainToolStripDev.Enabled = True
         End If
 
 
@@ -265,7 +265,7 @@ Public Class FrmCounterReset
             If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), dummy, DownloadEnabled, UploadEnabled, DeviceID, False, dbIsEncrypted, MaskedDataOrPasswordProtected, False, True) Then
 
 
-                DeviceCalibrationBridge.ConversioneDatasetDatabaseIfRequired(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, StValueWhereFound)
+                DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, StValueWhereFound)
 
                 DeviceSetupModule.ServerNodes(0).ECTCommObj.GetMapSwitchFieldContent(dsx)
                 Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(StValueWhereFound).CpVersion
@@ -414,7 +414,7 @@ Public Class FrmCounterReset
                 Dim dbIsEncrypted As Boolean = False
                 Dim MaskedDataOrPasswordProtected As Boolean = False
                 If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), LetturaAbilitata, downEnb, upload_En, dev_ID, False, dbIsEncrypted, MaskedDataOrPasswordProtected, False, True) Then
-                    DeviceCalibrationBridge.ConversioneDatasetDatabaseIfRequired(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, Sub_reference)
+                    DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, Sub_reference)
                     Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(Sub_reference).CpVersion
 
                     Dim lettura As DataTable
@@ -487,7 +487,7 @@ Public Class FrmCounterReset
         IndagaPswtabella = False
 
         Dim CampoReset As String = ""
-        DeviceCalibrationBridge.ConversioneDatasetDatabaseIfRequired(db, databaseIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, CampoReset)
+        DeviceCalibrationBridge.ReadDeviceProperties(db, databaseIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, CampoReset)
         Dim ObjectCalibration As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.GetMapSwitchFieldContent(db)
         Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(CampoReset).CpVersion
         Dim Codice_DCP As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.ContenutoCampoMapDcpFromOpenedDatabase(db)
@@ -515,7 +515,7 @@ Public Class FrmCounterReset
 
                 If indirizzo_assoluto_PSW_tav.IsOK Then
                     Dim indirizzoPSWpresenteNelTSDS As New AddressS
-                    Dim NoDCPInfo As Boolean = DeviceSetupModule.ServerNodes(0).ECTCommObj.CheckEuroCondition(RigheMainCalibrazioniTOT(NumeroCalibrazionePerCalcoloPsw - 1), CampoReset, EvneZa.GetMapDcpOrLegacyDefault(Codice_DCP), indirizzoPSWpresenteNelTSDS)
+                    Dim NoDCPInfo As Boolean = DeviceSetupModule.ServerNodes(0).ECTCommObj.CheckEuroCondition(RigheMainCalibrazioniTOT(NumeroCalibrazionePerCalcoloPsw - 1), CampoReset, GallaNor.EvneZa.GetMapDcpOrLegacyDefault(Codice_DCP), indirizzoPSWpresenteNelTSDS)
                     Dim PswCoincide As Boolean
                     If NoDCPInfo Then
                         If Not indirizzoPSWpresenteNelTSDS.IsOK Then
@@ -620,7 +620,7 @@ Public Class FrmCounterReset
                     ' Leaving the Using blocks disposes both disabling objects, even when the
                     ' reset throws.
                     Using MyControlDisabling = New ControlDisabling(Me, MyTimer)
-                        Using MyDisabling = New FileSystemWatcherDisabling(My.Forms.frmMDI.frmExplorer)
+                        Using MyDisabling = New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                             MainFormState.DisableMainForm()
                             Reset_CounterReset(listacmd(TipoDiReset.SelectedIndex))
                             MainFormState.EnableMainForm()

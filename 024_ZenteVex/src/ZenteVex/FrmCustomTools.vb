@@ -45,7 +45,7 @@ Public Class FrmCustomTools
     ''' The saved device is cleared first, so with no selected row nothing is saved on close.
     ''' </summary>
     Public Sub ChiusuraControllo()
-        frmMDI.MonitorFileSystemWatcherModifiche.EnableRaisingEvents = False
+        frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
         DeviceGridSelection.ClearDeviceSettings(StrMenu, "Device")
 
         If (ListaDevice.SelectedRows.Count > 0) Then
@@ -195,7 +195,7 @@ Public Class FrmCustomTools
             Dim newnamedev As String = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, IndListControl)
             Global.Constants.DeviceHelpers.SaveDeviceSettingsFromFile(StrMenu, "Device", newnamedev, DeviceIndex)
             ' Both helpers are disposed when the block ends, even when the launch throws.
-            Using cd As New ControlDisabling(Me, MyTimer), fsd As New FileSystemWatcherDisabling(frmMDI.MonitorFileSystemWatcherModifiche)
+            Using cd As New ControlDisabling(Me, MyTimer), fsd As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
                 ' Any exception here is caught, so the menu strip below is still re-enabled and
                 ' the panel comes back to the front.
                 Try
@@ -233,12 +233,12 @@ Public Class FrmCustomTools
         ListaDevice.Columns("DeviceDescription").HeaderText = DeviceGridUtilities.GetLocalizedMenuItem("Common", "COLUMN_DEVICE_DESCRIPTION", Nothing)
         Dim Riga As Integer
         Dim DeviceCounter As Integer = 0
-        For Riga = 0 To DeviceSetupModule.DevicesDB.Rows.Count - 1
-            Dim id_device As Integer = DeviceSetupModule.DevicesDB.Rows(Riga).Item("ID")
-            Dim NomeDevice As String = DeviceSetupModule.DevicesDB.Rows(Riga).Item("DeviceName")
-            Dim NomeELF As String = DeviceSetupModule.DevicesDB.Rows(Riga).Item("ELFName")
-            Dim DeviceDescription As String = DeviceSetupModule.DevicesDB.Rows(Riga).Item("Description")
-            Dim ChildrenCount As Integer = DeviceSetupModule.DevicesDB.Rows(Riga).Item("ChildrenCount")
+        For Riga = 0 To DeviceSetupModule.DeviceListTable.Rows.Count - 1
+            Dim id_device As Integer = DeviceSetupModule.DeviceListTable.Rows(Riga).Item("ID")
+            Dim NomeDevice As String = DeviceSetupModule.DeviceListTable.Rows(Riga).Item("DeviceName")
+            Dim NomeELF As String = DeviceSetupModule.DeviceListTable.Rows(Riga).Item("ELFName")
+            Dim DeviceDescription As String = DeviceSetupModule.DeviceListTable.Rows(Riga).Item("Description")
+            Dim ChildrenCount As Integer = DeviceSetupModule.DeviceListTable.Rows(Riga).Item("ChildrenCount")
             ' Devices with no children are listed without an ELF name. The ELF name is shown only
             ' for rows with a negative count and Main set. Rows with a positive count are never
             ' listed.
@@ -250,7 +250,7 @@ Public Class FrmCustomTools
                 ListaDevice.Rows(IndListaDevice).Cells("ValueColumn").Value = NomeDevice
                 ListaDevice.Rows(IndListaDevice).Cells("DeviceDescription").Value = DeviceDescription
             ElseIf ChildrenCount <= 0 Then 'in codesys vi possono essere casi in cui ChildrenCount run-time sia diverso da quello in caricamento (SB1000 vecchio)
-                If DeviceSetupModule.DevicesDB.Rows(Riga).Item("Main") Then
+                If DeviceSetupModule.DeviceListTable.Rows(Riga).Item("Main") Then
                     DeviceCounter += 1
                     Dim IndListaDevice As Integer = ListaDevice.Rows.Add(1)
                     ListaDevice.Rows(IndListaDevice).Cells("DeviceIndexColumn").Value = id_device

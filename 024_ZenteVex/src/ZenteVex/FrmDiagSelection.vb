@@ -118,7 +118,7 @@ Public Class FrmDiagSelection
 
     Public Sub ChiusuraControllo()
         ' Device file events are turned off before the ECU reset and the settings save.
-        My.Forms.frmMDI.InstDevice.EnableRaisingEvents = False
+        My.Forms.frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
 
         'controllo la ecu mantenga i valori originali
         Reset_ECU_dopo_Diag()
@@ -142,7 +142,7 @@ Public Class FrmDiagSelection
         ' The timer is stopped before CloseMe, so SelezioneDevice does not run on a closing
         ' control.
         MyTimer.Enabled = False
-        If My.Forms.frmMDI.Default_MainMenu.Enabled = False Then My.Forms.frmMDI.Default_MainMenu.Enabled = True
+        If My.Forms.frmMDI.MainToolStripDev.Enabled = False Then My.Forms.frmMDI.MainToolStripDev.Enabled = True
         RaiseEvent CloseMe()
     End Sub
     Public Sub Controlla_tempi()
@@ -173,7 +173,7 @@ Public Class FrmDiagSelection
 
         If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
             Dim MyDeviceDescription As String = ""
-            Call DeviceCalibrationBridge.SostituisciLoopVariableConVariabiliFissoIE9(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, MyDeviceDescription)
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, MyDeviceDescription)
 
             ' Selects the definition row by group (ShortCode) and Command. If nothing matches,
             ' nothing is saved.
@@ -388,7 +388,7 @@ Public Class FrmDiagSelection
         Dim UseExcludedDeviceIDAlso As Boolean = False
 
         If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
-            Call DeviceCalibrationBridge.SostituisciLoopVariableConVariabiliFissoIE9(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
 
             Dim DiagOutTable As DataTable
             DiagOutTable = DSDiagOut.Tables("TabDiagOUT")
@@ -450,7 +450,7 @@ Public Class FrmDiagSelection
                 TempoAttesaLettura = NumTimeON * Moltiplicatore * NumTimes
                 TempoAttesaLettura = TempoAttesaLettura + (NumTimeOFF * Moltiplicatore2 * (NumTimes - 1))
                 TempoAttesaLettura = TempoAttesaLettura + 200
-                Call DeviceCalibrationBridge.SostituisciLoopVariableConVariabiliFissoIE9(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
+                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
                 Dim PorTotocolversion As Integer = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceid).CpVersion
 
                 Dim LetturaStatoFinale As Integer
@@ -706,7 +706,7 @@ Public Class FrmDiagSelection
             If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
 
                 Dim MyDeviceDescription As String = ""
-                Call DeviceCalibrationBridge.SostituisciLoopVariableConVariabiliFissoIE9(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, MyDeviceDescription)
+                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, MyDeviceDescription)
 
                 Dim DiagOutTable As DataTable
                 If DSDiagOut.Tables.Contains("TabDiagOUT") = True Then
@@ -753,7 +753,7 @@ Public Class FrmDiagSelection
             ' The control, the timer and the device file watcher stay disabled for the whole test
             ' and come back when the Using blocks end.
             Using New ControlDisabling(Me, MyTimer)
-                Using New FileSystemWatcherDisabling(My.Forms.frmMDI.InstDevice)
+                Using New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                     MainFormState.DisableMainForm()
                     Call IniziaTest()
                     MainFormState.EnableMainForm()
@@ -803,7 +803,7 @@ Public Class FrmDiagSelection
         If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
 
             Dim MyDeviceDescription As String = ""
-            Call DeviceCalibrationBridge.SostituisciLoopVariableConVariabiliFissoIE9(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, MyDeviceDescription)
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, MyDeviceDescription)
 
             Dim DiagOutTable As DataTable
             Dim Rows() As DataRow = New DataRow() {}
@@ -944,7 +944,7 @@ Public Class FrmDiagSelection
                 Dim UseExcludedDeviceIDAlso As Boolean = False
 
                 If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
-                    Call DeviceCalibrationBridge.SostituisciLoopVariableConVariabiliFissoIE9(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
+                    Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
 
                     If DSDiagOut.Tables.Contains("TabDiagOUT") = True Then
                         Dim DiagOutTable As DataTable
@@ -954,7 +954,7 @@ Public Class FrmDiagSelection
                             Dim VarCOMMIndex As Integer
                             VarCOMMIndex = CInt(DiagOutTable.Rows(0).Item("CommandST"))
 
-                            Call DeviceCalibrationBridge.SostituisciLoopVariableConVariabiliFissoIE9(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
+                            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
 
 
                             Dim PorTotocolversion As Integer = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceid).CpVersion

@@ -108,7 +108,7 @@ Public Class FrmLearn
                     sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
 
                     Dim error1008Book As String = ""
-                    DeviceCalibrationBridge.ConfigurazioneBook_load(DataSet, sistema_di_caricamento_originale_e_DES, DeviceSetupModule.ReferenceKey, error1008Book)
+                    DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceSetupModule.ReferenceKey, error1008Book)
 
                     ' One ListaDestTab entry per learn-enabled row, in Select order; Reset_Learn
                     ' relies on that order.
@@ -315,16 +315,16 @@ Public Class FrmLearn
     ''' re-enabled, handler removed. CloseMe is raised last.
     ''' </summary>
     Public Sub ChiusuraControllo()
-        My.Forms.frmMDI.DeviceFolderWatcher.EnableRaisingEvents = False
+        My.Forms.frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
 
         Salva_settaggi_learn()
 
         MyTimer.Enabled = False ' disabilitazione timer in chiusura per riemissione dei messaggi d'errore sulla status bar
 
         ' riabilitazione voci di menu
-        If My.Forms.frmMDI.MainMenuBar.Enabled Then
+        If My.Forms.frmMDI.MainToolStripDev.Enabled Then
         Else
-            My.Forms.frmMDI.MainMenuBar.Enabled = True
+            My.Forms.frmMDI.MainToolStripDev.Enabled = True
         End If
 
         ' rimuove le gestioni on-the-fly
@@ -394,7 +394,7 @@ Public Class FrmLearn
                 v_apri_in_scrittura_display_lettura_false, setting_only_reading, deviceName, False,
                 sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
 
-                DeviceCalibrationBridge.ConfigurazioneBook_load(DataSet, sistema_di_caricamento_originale_e_DES, DeviceFileFullPath, DescStruct_par)
+                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceFileFullPath, DescStruct_par)
 
                 ' The expected reply text comes from the first row of TabCan and is checked only
                 ' for the generic reset.
@@ -564,7 +564,7 @@ Public Class FrmLearn
                 v_apri_in_scrittura_display_lettura_false, setting_only_reading, deviceName, False,
                 sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
 
-                DeviceCalibrationBridge.ConfigurazioneBook_load(DataSet, sistema_di_caricamento_originale_e_DES, DeviceFileFullPath, DescStruct_par)
+                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceFileFullPath, DescStruct_par)
 
 
                 Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).CpVersion
@@ -683,7 +683,7 @@ Public Class FrmLearn
                 v_apri_in_scrittura_display_lettura_false, setting_only_reading, deviceName, False,
                 sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
 
-                DeviceCalibrationBridge.ConfigurazioneBook_load(DataSet, sistema_di_caricamento_originale_e_DES, DeviceFileFullPath, DescStruct_par)
+                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceFileFullPath, DescStruct_par)
 
                 Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).CpVersion
 
@@ -830,7 +830,7 @@ Public Class FrmLearn
         Else
             'eseguo il reset scelto dall utente
             Using D_C As New ControlDisabling(Me, MyTimer)
-                Using DWD = New FileSystemWatcherDisabling(My.Forms.frmMDI.DeviceFolderWatcher)
+                Using DWD = New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                     MainFormState.DisableMainForm()
                     ' The ID at the combo's index becomes the column name, so "ResetKnockLearn"
                     ' gives "XA_ResetKnockLearnAddress".
@@ -857,7 +857,7 @@ Public Class FrmLearn
         Else
             'eseguo l'apprendimento del minimo per il tipo di regolazione scelto
             Using D_C As New ControlDisabling(Me, MyTimer)
-                Using DWD = New FileSystemWatcherDisabling(My.Forms.frmMDI.DeviceFolderWatcher)
+                Using DWD = New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                     MainFormState.DisableMainForm()
                     ' Passes the stored column name unchanged.
                     Ok_apprendimento_minimo(campiRegolazione(TipoDiRegolazione.SelectedIndex))
@@ -883,7 +883,7 @@ Public Class FrmLearn
         Else
             'eseguo l'apprendimento del massimo per il tipo di regolazione scelto
             Using D_C As New ControlDisabling(Me, MyTimer)
-                Using DWD = New FileSystemWatcherDisabling(My.Forms.frmMDI.DeviceFolderWatcher)
+                Using DWD = New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                     MainFormState.DisableMainForm()
                     Ok_apprendimento_massimo(campiRegolazione(TipoDiRegolazione.SelectedIndex))
                     MainFormState.EnableMainForm()

@@ -56,7 +56,7 @@ Public Class FrmMemoryDownload
         Dim CurrentMultiDeviceID As String
 
         ' File watcher events are stopped before the panel closes.
-        My.Forms.frmMDI.SentiRfr.EnableRaisingEvents = False
+        My.Forms.frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
         DeviceGridSelection.ClearDeviceSettings(MenuPage, "Device")
         ' Settings are cleared first. The current device is saved only when a visible row is
         ' selected, so nothing stale remains under MenuPage.
@@ -68,8 +68,8 @@ Public Class FrmMemoryDownload
         End If
         ListaDevice.Enabled = False
         Me.MyTimer.Enabled = False
-        If My.Forms.frmMDI.ChildSelect.Enabled = False Then
-            My.Forms.frmMDI.ChildSelect.Enabled = True
+        If My.Forms.frmMDI.MainToolStripDev.Enabled = False Then
+            My.Forms.frmMDI.MainToolStripDev.Enabled = True
         End If
         RaiseEvent CloseMe()
     End Sub
@@ -171,7 +171,7 @@ Public Class FrmMemoryDownload
         If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, MyDataSet, CleanMultiDeviceSuffix(CurrentDeviceFile), DeletedNodesCount, False, False, NomiDispositiviOrdinati, False, EncryptionIfCan, Az, False, True) Then
             Dim myKey As String = ""
             'carica in .Frntdecider le colonne correzte con i nomi anagr/dati
-            DeviceCalibrationBridge.SetFrontDecider(MyDataSet, EncryptionIfCan, CurrentDeviceFile, myKey)
+            DeviceCalibrationBridge.ReadDeviceProperties(MyDataSet, EncryptionIfCan, CurrentDeviceFile, myKey)
 
             If MyDataSet.Tables.Contains("TabDownloadAddresses") Then
                 TabDownloadInd = MyDataSet.Tables("TabDownloadAddresses")
@@ -235,7 +235,7 @@ Public Class FrmMemoryDownload
                 LowSpeed = TabDownloader.Rows(0)("LowSpeedDownload")
 
                 'carica in .Frntdecider le colonne correzte con i nomi anagrafici
-                DeviceCalibrationBridge.SetFrontDecider(MyDataSet, EncryptionIfCan, CurrentDeviceFile, DeviceKey)
+                DeviceCalibrationBridge.ReadDeviceProperties(MyDataSet, EncryptionIfCan, CurrentDeviceFile, DeviceKey)
                 ' DeviceKey is filled in by SetFrontDecider just above, so this lookup must come
                 ' after that call.
                 CpVersion = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR.Item(DeviceKey).CpVersion
@@ -314,7 +314,7 @@ Public Class FrmMemoryDownload
                     ' Using guarantees that Dispose runs on these helpers when the block ends,
                     ' also on an exception.
                     Using ControlDisabling = New ControlDisabling(Me, MyTimer)
-                        Using FSW = New FileSystemWatcherDisabling(My.Forms.frmMDI.SentiRfr)
+                        Using FSW = New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
 
                             My.Forms.frmMDI.MainToolStripDev.Enabled = False
 

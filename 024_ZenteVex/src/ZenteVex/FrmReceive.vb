@@ -8,7 +8,7 @@ Imports ECTDbListClassLibrary.ECTDeviceListModule
 Imports IxneLor.FormAndControlModule
 Imports GallaNor.CommonModuleAC
 Imports LandaVik.ECTDeviceFunctions
-Imports ECTBaseClassLibrary.AdvancedDataGridViewModule
+Imports TalvaLor.AdvancedDataGridViewModule
 Imports UiHelpers
 Imports EctClientSupport
 Imports DeviceGridHelpers
@@ -172,9 +172,9 @@ Public Class FrmReceive
             indirizzo.BackColor = Color.White
             ' The watcher is disabled while its Path changes. The Try swallows the case where the
             ' folder disappeared after the check.
-            Using fsDis As New FileSystemWatcherDisabling(frmMDI.allow_file_watching)
+            Using fsDis As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
                 Try 'ATTENZIONE: il path potrebbe essere diventato invalido nel frattempo.
-                    frmMDI.allow_file_watching.Path = indirizzo.Text.ToUpper
+                    frmMDI.MyFileSystemWatcher.Path = indirizzo.Text.ToUpper
                 Catch
                 End Try
             End Using
@@ -215,7 +215,7 @@ Public Class FrmReceive
 
     Public Sub ChiusuraControllo()
 
-        frmMDI.allow_file_watching.EnableRaisingEvents = False
+        frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
 
         ' The address box and tree are disabled first, so refilling the combo below does not
         ' trigger their handlers during shutdown.
@@ -281,8 +281,8 @@ Public Class FrmReceive
 
         ' Disattivazione timer 
         MyTimer.Enabled = False
-        If Not frmMDI.MainToolStrip.Enabled Then
-            frmMDI.MainToolStrip.Enabled = True
+        If Not frmMDI.MainToolStripDev.Enabled Then
+            frmMDI.MainToolStripDev.Enabled = True
         End If
 
         ' Raised last, after every setting has been saved and the grid and timer stopped.
@@ -416,7 +416,7 @@ Public Class FrmReceive
         ' throws. Nothing is read outside online mode.
         If MainFormHelper.IsOnlineMode Then
             Using CD As New ControlDisabling(Me, MyTimer)
-                Using FSD As New FileSystemWatcherDisabling(frmMDI.allow_file_watching)
+                Using FSD As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
 
                     frmMDI.MainToolStripDev.Enabled = False
 
@@ -620,7 +620,7 @@ Public Class FrmReceive
         ' paths.
         If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, db2, CleanMultiDeviceSuffix(SelDevice), EmptyFlagDevices, upload_da_device, NoWarning, Password, False, EncryptionRequired, DeviceInMemoryDbHasBeenModified, False, True) Then
             Dim anotherfilename As String = ""
-            DeviceCalibrationBridge.curve_del_dispositivi_get_macrocategoria_selezionata(db2, EncryptionRequired, SelDevice, anotherfilename)
+            DeviceCalibrationBridge.ReadDeviceProperties(db2, EncryptionRequired, SelDevice, anotherfilename)
             'Selezione Automatica Descrittore
             Call Gestione_frmReceive_aggiorna_lista_descrittori(SelectedDescriptorCategory, db2)
 
@@ -876,7 +876,7 @@ Public Class FrmReceive
             ' The selected device's data is read once here for the category step, then disposed.
             If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, db, CleanMultiDeviceSuffix(sDeviceAddress), EmptyFlagDevices, upload_da_device, NoWarning, PasswordCrypt, False, CryptionRequired, DeviceInMemoryDbHasBeenModified, False, True) Then
                 Dim anotherFilename As String = ""
-                DeviceCalibrationBridge.curve_del_dispositivi_get_macrocategoria_selezionata(db, CryptionRequired, sDeviceAddress, anotherFilename)
+                DeviceCalibrationBridge.ReadDeviceProperties(db, CryptionRequired, sDeviceAddress, anotherFilename)
             End If
             db.Dispose()
         End If
@@ -1046,7 +1046,7 @@ Public Class FrmReceive
 
         If MainFormHelper.IsOnlineMode Then
             Using CD As New ControlDisabling(Me, MyTimer)
-                Using FSD As New FileSystemWatcherDisabling(frmMDI.allow_file_watching)
+                Using FSD As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
                     frmMDI.MainToolStripDev.Enabled = False
 
                     RicezioneCalibrazione_LetturaDatiDaUIEStart(SoftwareCategoryType, True)

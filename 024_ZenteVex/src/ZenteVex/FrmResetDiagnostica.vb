@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports ECTBaseClassLibrary.AdvancedDataGridViewModule
+Imports TalvaLor.AdvancedDataGridViewModule
 Imports ECTDbListClassLibrary
 Imports GallaNor
 Imports LandaVik
@@ -101,7 +101,7 @@ Public Class FrmResetDiagnostica
         Dim DeviceCollectionIndex As Integer
         Dim DeviceFileFullPathWithMultiDeviceIDIFRequired As String
 
-        frmMDI.DeviceFileSystemWatcher.EnableRaisingEvents = False
+        frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
 
         MyTimer.Enabled = False
 
@@ -120,7 +120,7 @@ Public Class FrmResetDiagnostica
             End If
         End If
 
-        If Not frmMDI.ToolBarAbilitata.Enabled Then frmMDI.ToolBarAbilitata.Enabled = True
+        If Not frmMDI.MainToolStripDev.Enabled Then frmMDI.MainToolStripDev.Enabled = True
 
         RaiseEvent CloseMe()
 
@@ -149,7 +149,7 @@ Public Class FrmResetDiagnostica
 
             'read ChParam data from dataset 
             Dim DevID As String = ""
-            DeviceCalibrationBridge.MsgBoxUsaChParamDaFileDBSePresenteAltrimentiDaDispositivoException(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+            DeviceCalibrationBridge.ReadDeviceProperties(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
 
             If (ds.Tables.Contains("TabDiagReset")) Then
                 Dim MyTable As DataTable
@@ -193,7 +193,7 @@ Public Class FrmResetDiagnostica
 
         ' Both Using objects are disposed even when the reset throws, so the control, timer and
         ' file watcher come back on. EnableMainForm below is skipped if ResetDiag_Main throws.
-        Using ControlDisabler As New ControlDisabling(Me, MyTimer), WatcherDisabler As New FileSystemWatcherDisabling(frmMDI.DeviceFileSystemWatcher)
+        Using ControlDisabler As New ControlDisabling(Me, MyTimer), WatcherDisabler As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
             MainFormState.DisableMainForm()
             ResetDiag_Main(DeviceFileFullPathWithMultiDeviceIDIFRequired)
             MainFormState.EnableMainForm()
@@ -285,7 +285,7 @@ Public Class FrmResetDiagnostica
 
                 If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DsDati, DeviceFileFullPath, DeviceExist, RestoreData, DevFoundNotRestorable, IdDevice, False, DevOldFirmwareRelease, VxGuest, False, True) Then
                     Dim DevID As String = ""
-                    DeviceCalibrationBridge.MsgBoxUsaChParamDaFileDBSePresenteAltrimentiDaDispositivoException(DsDati, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+                    DeviceCalibrationBridge.ReadDeviceProperties(DsDati, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
                 End If
                 DsDati.Dispose()
             End If
@@ -340,7 +340,7 @@ Public Class FrmResetDiagnostica
 
 
             'read ChParam data from dataset 
-            DeviceCalibrationBridge.MsgBoxUsaChParamDaFileDBSePresenteAltrimentiDaDispositivoException(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+            DeviceCalibrationBridge.ReadDeviceProperties(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
 
             cpversion = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DevID).CpVersion
 
@@ -509,7 +509,7 @@ fine:
         If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, DeviceFileFullPath, DeviceExist, RestoreData, DevFoundNotRestorable, IdDevice, False, DevOldFirmwareRelease, VxGuest, False, True) Then 'legge dati da dispositivo o , se non possibile, da file
 
             'read ChParam data from dataset 
-            DeviceCalibrationBridge.MsgBoxUsaChParamDaFileDBSePresenteAltrimentiDaDispositivoException(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+            DeviceCalibrationBridge.ReadDeviceProperties(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
 
             cpversion = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DevID).CpVersion
 
@@ -601,7 +601,7 @@ fine:
                                                                  False, True) Then  'legge dati da dispositivo o , se non possibile, da file
 
                 'read ChParam data from dataset 
-                DeviceCalibrationBridge.MsgBoxUsaChParamDaFileDBSePresenteAltrimentiDaDispositivoException(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+                DeviceCalibrationBridge.ReadDeviceProperties(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
 
                 cpversion = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DevID).CpVersion
 

@@ -31,13 +31,13 @@ Public Class FrmSetCom
     Public Event CloseMe()
 
     ''' <summary>
-    ''' Stops frmMDI.MyTimer from raising events and turns ShutdownTimer on if it is off. Only then
+    ''' Stops frmMDI.MyFileSystemWatcher from raising events and turns the menu bar (MainToolStripDev) on if it is off. Only then
     ''' does it ask the host to close this page.
     ''' </summary>
     Public Sub ChiusuraControllo()
-        frmMDI.MyTimer.EnableRaisingEvents = False
-        If Not (frmMDI.ShutdownTimer.Enabled) Then
-            frmMDI.ShutdownTimer.Enabled = True
+        frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
+        If Not (frmMDI.MainToolStripDev.Enabled) Then
+            frmMDI.MainToolStripDev.Enabled = True
         End If
         RaiseEvent CloseMe()
     End Sub

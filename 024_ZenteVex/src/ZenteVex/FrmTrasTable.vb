@@ -9,9 +9,7 @@ Namespace ZenteVex
         ''' new object to one of these fields moves those handlers to the new object.
         ''' </summary>
         Friend WithEvents _myTimer As System.Windows.Forms.Timer
-        Friend WithEvents _mainContainer As System.Windows.Forms.SplitContainer
         Friend WithEvents _deviceList As AdvancedDataGridView.TreeGridView
-        Friend WithEvents _splitFiles As System.Windows.Forms.SplitContainer
         Friend WithEvents _pathGroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _pathLayout As System.Windows.Forms.TableLayoutPanel
         Friend WithEvents _binariesTablesSplitContainer As System.Windows.Forms.SplitContainer
@@ -21,7 +19,6 @@ Namespace ZenteVex
         Friend WithEvents _sendBothButton As DevComponents.DotNetBar.ButtonX
         Friend WithEvents _saveBinButton As DevComponents.DotNetBar.ButtonX
         Friend WithEvents _binariesGrid As System.Windows.Forms.DataGridView
-        Friend WithEvents _generalCalibrationGroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _tablesContainer As System.Windows.Forms.TableLayoutPanel
         Friend WithEvents _tablesCommandsPanel As System.Windows.Forms.Panel
         Friend WithEvents _saveGeneralCalibrationNkButton As DevComponents.DotNetBar.ButtonX
@@ -30,29 +27,23 @@ Namespace ZenteVex
         Friend WithEvents _generalCalibrationGrid As System.Windows.Forms.DataGridView
         Friend WithEvents _generalTargetGroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _generalTargetList As System.Windows.Forms.CheckedListBox
-        Friend WithEvents _mainLayout As System.Windows.Forms.TableLayoutPanel
         Friend WithEvents _statusStrip As System.Windows.Forms.StatusStrip
         Friend WithEvents _statusLabel As System.Windows.Forms.ToolStripStatusLabel
         Friend WithEvents _saveSRecordBButton As DevComponents.DotNetBar.ButtonX
         Friend WithEvents _saveGeneralSRecordButton As DevComponents.DotNetBar.ButtonX
         Friend WithEvents _addressComboBox As System.Windows.Forms.ComboBox
-        Friend WithEvents _calibrationSplitContainer As System.Windows.Forms.SplitContainer
         Friend WithEvents _setupCalibrationGrid As System.Windows.Forms.DataGridView
-        Friend WithEvents _setupCalibrationGroupBox As System.Windows.Forms.GroupBox
         Friend WithEvents _setupCalibrationContainer As System.Windows.Forms.TableLayoutPanel
         Friend WithEvents _saveSetupSRecordButton As DevComponents.DotNetBar.ButtonX
         Friend WithEvents _saveSetupNkButton As DevComponents.DotNetBar.ButtonX
         Friend WithEvents _sendSetupCalibrationButton As DevComponents.DotNetBar.ButtonX
         Friend WithEvents _setupTabPanel As System.Windows.Forms.Panel
-        Friend WithEvents _panel1 As System.Windows.Forms.Panel
         Friend WithEvents _encryptionKeyTimer As System.Windows.Forms.Timer
         Friend WithEvents _binariesCommandsLayout As System.Windows.Forms.TableLayoutPanel
         Friend WithEvents _tablesCommandsLayout As System.Windows.Forms.TableLayoutPanel
         Friend WithEvents _setupCommandsLayout As System.Windows.Forms.TableLayoutPanel
         Friend WithEvents _sendFirmwareButton As DevComponents.DotNetBar.ButtonX
         Friend WithEvents _sendBinaryButton As DevComponents.DotNetBar.ButtonX
-        Friend WithEvents _treeDirectoryControl As DevComponents.DotNetBar.SuperGrid.SuperGridControl
-        Friend WithEvents _infoLabel As System.Windows.Forms.Label
         Friend WithEvents _toolTip As System.Windows.Forms.ToolTip
         Friend WithEvents _gridColumn As DevComponents.DotNetBar.SuperGrid.GridColumn
 

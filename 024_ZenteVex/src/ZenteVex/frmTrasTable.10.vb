@@ -124,7 +124,7 @@ Partial Public Class frmTrasTable
         If AppSession.DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(AppSession.DeviceSetupModule.RemoteDevice, AppSession.DeviceSetupModule.Remotable32Agent, AppSession.DeviceSetupModule.AlterDevice, DataSetGenerale, CleanMultiDeviceSuffix(BinaryDataDescriptionTemp), MacroFound, DirectoryFlag, Trovato, PcPath, False, MyFullPagesFlag, ReadOnlyFlag, False, True) = True Then
 
             Dim tmpFilePath As String = ""
-            CalibrationUtilities.DeviceCalibrationBridge.ResolveMemoryMapPath(DataSetGenerale, MyFullPagesFlag, BinaryDataDescription, tmpFilePath)
+            CalibrationUtilities.DeviceCalibrationBridge.ReadDeviceProperties(DataSetGenerale, MyFullPagesFlag, BinaryDataDescription, tmpFilePath)
 
             Dim MemoryMap As System.Data.DataTable = DataSetGenerale.Tables("MemoryMap")
 
@@ -403,11 +403,11 @@ Partial Public Class frmTrasTable
         If indirizzo.Text.ToUpper = UiHelpers.AppUtilities.FindActiveRowTag(TreeDirectoryControl).ToUpper Then
             indirizzo.BackColor = Color.White
 
-            Using New FileSystemWatcherDisabling(My.Forms.frmMDI.GetFileSystemWatcher())
+            Using New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                 Try
                     ' FileSystemWatcher.Path throws ArgumentException for a folder that does not
                     ' exist.
-                    My.Forms.frmMDI.GetFileSystemWatcher().Path = indirizzo.Text.ToUpper
+                    My.Forms.frmMDI.MyFileSystemWatcher.Path = indirizzo.Text.ToUpper
                 Catch
                 End Try
             End Using

@@ -257,7 +257,7 @@ Partial Public Class frmTrasTable
                 If AppUtilities.SelectGridPath(TreeDirectoryControl, SelectedPath) Then
                     ' Effettua la selezione del treeview solo ali raggiungimento della fine della lista
                     ' 22/05/2012
-                    Call ExpandDirectoryPath(SelectedPath)
+                    Call CambioDirectoryTramiteTreeDirectory(SelectedPath)
                 End If
             End If
 

@@ -145,7 +145,7 @@ Partial Public Class frmTrasTable
                 Dim filename_HEX As String = ""
                 Dim F_DATA_SAMEFILE As New List(Of String)
                 Dim F_DATA_INTEL As Boolean
-                Using watcherDisabling As New FileSystemWatcherDisabling(My.Forms.frmMDI.GetFileWatcher())
+                Using watcherDisabling As New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                     Using HybridRif As New GallaNor.HybridData(_fullpath)
                         If Constants.DeviceHelpers.ProgrammingContext.Gestione_frmTrasTable_SAVE_FIRMWARE_NK(My.Forms.frmMDI,
                                                                   0, DeviceTools.DeviceGridSelection.CachedDataSet,

@@ -17,10 +17,10 @@ Partial Public Class frmTrasTable
     ''' any other sender leaves without doing anything.
     ''' </summary>
     Private Sub OnSaveCalibrationClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveGeneralCalibrationNK.Click, SaveSetupCalibrationNK.Click
-        SendDebugMessage(6, "frmTrasTable - save calibration command - start")
+        GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - save calibration command - start")
         Dim category As LandaVik.LorneNex.SoftwareCategory
         Dim extension As String = ""
-        SendDebugMessage(6, "frmTrasTable - command name: " & CType(sender, DevComponents.DotNetBar.ButtonX).Name)
+        GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - command name: " & CType(sender, DevComponents.DotNetBar.ButtonX).Name)
         Dim grid As DataGridView
         If CType(sender, DevComponents.DotNetBar.ButtonX).Name = SaveGeneralCalibrationNK.Name Then
             grid = Me.GeneralCalibrationList
@@ -35,16 +35,16 @@ Partial Public Class frmTrasTable
         Else
             Exit Sub
         End If
-        SendDebugMessage(6, "frmTrasTable - calibration extension: " & extension)
+        GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - calibration extension: " & extension)
         If Not EcuInterfaceControl.MainFormHelper.AskResumeCommunication(False) = MsgBoxResult.Cancel Then
-            SendDebugMessage(6, "frmTrasTable - communication on")
+            GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - communication on")
             LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
-            SendDebugMessage(6, "frmTrasTable - transmission device: ")
+            GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - transmission device: ")
             Dim fileName As String = Me.GetSelectedFileName(grid)
             Dim filePath As String = UiHelpers.AppUtilities.UnescapeBackslashes(UiHelpers.AppUtilities.FindActiveRowTag(TreeDirectoryControl) & "\" & fileName)
-            SendDebugMessage(6, "frmTrasTable - calibration file: " & filePath)
+            GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - calibration file: " & filePath)
             If DeviceGridHelpers.DeviceGridUtilities.CheckFileExists(filePath) Then
-                SendDebugMessage(6, "frmTrasTable - File exists")
+                GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - File exists")
                 Dim filelock_timespent As New Stopwatch
                 filelock_timespent.Start()
                 ' Polls until the source file is no longer in use. The timeout is tested before
@@ -61,13 +61,13 @@ Partial Public Class frmTrasTable
                 ' A negative index skips the whole save without telling the user. This index is
                 ' read from the general target list for both categories.
                 Dim targetIndex As Integer = IndiceAssolutoInBase0InMemoryMapCalibrazioneDestinazioneDaSelezioneControllo(Me.GeneralTargetCalibrationList)
-                SendDebugMessage(6, "frmTrasTable - target ECU calibration index: " & targetIndex.ToString)
+                GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - target ECU calibration index: " & targetIndex.ToString)
                 If targetIndex >= 0 Then
                     Dim calibrationBytes() As Byte = {}
                     Dim outputFilePath As String = ""
                     Dim calibrationObject As New TalvaLor.Calibration(AppSession.DeviceSetupModule.DefaultLanguage, AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj, AppSession.DeviceSetupModule.IsExpertMode, AppSession.DeviceSetupModule.DevicesXml, AppSession.DeviceSetupModule.RemoteDevice, AppSession.DeviceSetupModule.Remotable32Agent, AppSession.DeviceSetupModule.AlterDevice, Constants.DeviceHelpers.ErrorMessages)
                     calibrationObject.Requested_Calibration_Category_assignment = category
-                    SendDebugMessage(6, "frmTrasTable - calibration object created")
+                    GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - calibration object created")
                     calibrationObject.BasicCalibrationInfo.Devicename = AppSession.DeviceSetupModule.CurrentDeviceId
                     calibrationObject.BasicCalibrationInfo.TabelType = 0
                     calibrationObject.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceTools.DeviceGridSelection.IsTreeLoaded
@@ -81,20 +81,20 @@ Partial Public Class frmTrasTable
                     ' conversion_temp_file_container may be filled by this call. It is disposed
                     ' further down whether or not the conversion succeeds.
                     If calibrationObject.CreaFileBinarioCheContieneIDatiDellaCalibrazione(False, My.Forms.frmMDI, EcuInterfaceControl.MainFormHelper.IsOnlineMode, DeviceTools.DeviceGridSelection.LastSearchText, DeviceTools.DeviceGridSelection.CachedDataSet, DeviceTools.DeviceGridSelection.IsTreeLoaded, targetIndex, burning_file_content, extension, System.IO.Path.GetExtension(filePath), "", conversion_temp_file_container, AppSession.DeviceSetupModule.KeyFieldMode, 0) Then
-                        SendDebugMessage(6, "frmTrasTable - binary file created")
+                        GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - binary file created")
                         Dim outputMessages As New List(Of String)
                         Dim resultFlag As Boolean
                         ' Disabling lasts to the end of the Using block, even on an exception, so
                         ' the application's watchdog does not react to the file written here.
-                        Using watcherDisabling As New FileSystemWatcherDisabling(My.Forms.frmMDI.FileWatchdogInstance())
-                            SendDebugMessage(6, "frmTrasTable - file system watcher disabled")
+                        Using watcherDisabling As New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
+                            GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - file system watcher disabled")
                             ' A return of 0 means success. outputFilePath and calibrationBytes are
                             ' only written to disk when it is 0.
                             If Constants.DeviceHelpers.ProgrammingContext.Gestione_frmTrasTable_SAVE_MAP_NK(My.Forms.frmMDI, 0, DeviceTools.DeviceGridSelection.CachedDataSet, DeviceTools.DeviceGridSelection.IsTreeLoaded, DeviceTools.DeviceGridSelection.LastSearchText, conversion_temp_file_container, category, targetIndex, calibrationBytes, outputFilePath, resultFlag, outputMessages, AppSession.DeviceSetupModule.CrpOutputEnabled, False) = 0 Then
                                 Try
                                     IO.File.WriteAllBytes(outputFilePath, calibrationBytes)
                                     Constants.DeviceHelpers.ShowSuccessToast(outputFilePath)
-                                    SendDebugMessage(6, "frmTrasTable - file successfully saved")
+                                    GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - file successfully saved")
                                     ' Turns the source extension into a MemoryMap ID, for example
                                     ' ".ecf" becomes "ECF". With no extension the ID is empty.
                                     Dim Bin_extension As String = System.IO.Path.GetExtension(fileName)
@@ -123,7 +123,7 @@ Partial Public Class frmTrasTable
                                 End Try
                             End If
                         End Using
-                        SendDebugMessage(6, "frmTrasTable - file system watcher enabled")
+                        GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - file system watcher enabled")
                         ' Reached only when the binary conversion succeeded, whatever the save
                         ' result.
                         MainMenuMessaging.MainMenuMessenger.IsHidden = True
@@ -133,14 +133,14 @@ Partial Public Class frmTrasTable
                     ' Runs for both conversion outcomes, so the calibration object and the
                     ' temporary container are always released here.
                     calibrationObject.Close()
-                    SendDebugMessage(6, "frmTrasTable - deleting temporary files ...")
+                    GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - deleting temporary files ...")
                     If conversion_temp_file_container IsNot Nothing Then
                         conversion_temp_file_container.Dispose()
                         conversion_temp_file_container = Nothing
                     End If
-                    SendDebugMessage(6, "frmTrasTable - temporary files deleted")
+                    GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - temporary files deleted")
                 End If
-                SendDebugMessage(6, "frmTrasTable - save calibration command - end")
+                GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - save calibration command - end")
             End If
         End If
     End Sub
@@ -152,7 +152,7 @@ Partial Public Class frmTrasTable
     Private Sub OnTransmitWithoutFirmwareClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrasmettiBinario.Click
         If Not EcuInterfaceControl.MainFormHelper.AskResumeCommunication(False) = MsgBoxResult.Cancel Then
             Using controlsDisabled As New ControlDisabling(Me, GetRefreshTimer())
-                Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.FileWatchdogInstance())
+                Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                     AppStartup.MainFormState.DisableMainForm()
                     SendCalibrationToDevice(False)
                     AppStartup.MainFormState.EnableMainForm()
@@ -178,7 +178,7 @@ Partial Public Class frmTrasTable
                 End If
             Else
                 Using controlsDisabled As New ControlDisabling(Me, GetRefreshTimer())
-                    Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.FileWatchdogInstance())
+                    Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                         AppStartup.MainFormState.DisableMainForm()
                         LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
                         SendCalibrationToDevice(False)
@@ -203,7 +203,7 @@ Partial Public Class frmTrasTable
                 End If
             Else
                 Using controlsDisabled As New ControlDisabling(Me, GetRefreshTimer())
-                    Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.FileWatchdogInstance())
+                    Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                         AppStartup.MainFormState.DisableMainForm()
                         LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
                         SendCalibrationToDevice(True)
@@ -265,7 +265,7 @@ Partial Public Class frmTrasTable
             End If
             ' Reached only once the bit for the pressed button is set.
             Using controlsDisabled As New ControlDisabling(Me, GetRefreshTimer())
-                Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.FileWatchdogInstance())
+                Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                     AppStartup.MainFormState.DisableMainForm()
                     LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
                     ConvertAndSendCalibration(grid)

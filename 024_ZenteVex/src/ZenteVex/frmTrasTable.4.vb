@@ -338,7 +338,7 @@ SkipMin:
             Dim sourceFile As String
 
             sourceFile = ""
-            DeviceCalibrationBridge.BoHa_MemMapTable_With_WRITE_Source_File(CachedDataSet, treeLoaded, deviceId, sourceFile)
+            DeviceCalibrationBridge.ReadDeviceProperties(CachedDataSet, treeLoaded, deviceId, sourceFile)
             LastSearchText = _currentDeviceId
             IsTreeLoaded = treeLoaded
             ' The column is added before RefreshMemoryMap so the refreshed view can use it.

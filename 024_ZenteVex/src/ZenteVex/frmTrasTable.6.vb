@@ -1,5 +1,5 @@
 Imports TalvaLor
-Imports ECTBaseClassLibrary.Programming
+Imports TalvaLor.Programming
 Imports GallaNor
 Imports GallaNor.CommonModuleAC
 Imports LandaVik.StringModule

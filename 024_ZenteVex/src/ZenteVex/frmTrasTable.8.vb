@@ -23,7 +23,7 @@ Partial Public Class frmTrasTable
     Private _waitTimeoutMs As Integer = 5000
 
     Public Sub New()
-        SendDebugMessage(6, "frmTrasTable - start")
+        GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - start")
         'This call is required by the Component Designer.
         InitializeComponent()
 
@@ -272,7 +272,7 @@ Partial Public Class frmTrasTable
 
     Sub ChiusuraControllo()
 
-        My.Forms.frmMDI.GetFileWatcher().EnableRaisingEvents = False
+        My.Forms.frmMDI.MyFileSystemWatcher.EnableRaisingEvents = False
 
         indirizzo.Enabled = False
         TreeDirectoryControl.Enabled = False
@@ -322,7 +322,7 @@ Partial Public Class frmTrasTable
 
         Call ReleaseDatabase()
 
-        If My.Forms.frmMDI.GetMainMenu().Enabled = False Then My.Forms.frmMDI.GetMainMenu().Enabled = True
+        If My.Forms.frmMDI.MainToolStripDev.Enabled = False Then My.Forms.frmMDI.MainToolStripDev.Enabled = True
 
         RaiseEvent CloseMe()
     End Sub

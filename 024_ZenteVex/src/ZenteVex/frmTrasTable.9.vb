@@ -1,5 +1,5 @@
 Imports TalvaLor
-Imports ECTBaseClassLibrary.Programming
+Imports TalvaLor.Programming
 Imports LandaVik
 Imports ECTDbClassLibrary
 Imports ExpandableGridView
@@ -110,7 +110,7 @@ Again1:
             If strFileName <> "" Then
                 ' The watcher wrapper is scoped by Using, so it is disposed even if the save
                 ' throws.
-                Using obj1 As New FileSystemWatcherDisabling(frmMDI.GetFileSystemWatcher())
+                Using obj1 As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
 
                     ' The source file's extension is passed upper-cased, so "dev.bin" gives "BIN".
                     SaveMemoryBuffer(devicepath, fileContents, UCase(FileModule.GetFileExtWithoutDot(DeviceFileName)), False, strFileName)
@@ -221,7 +221,7 @@ Again:
                 InfoCalObj.BasicCalibrationInfo.TabelType = 0
 
                 InfoCalObj.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsTreeLoaded
-                Using objfscla As New FileSystemWatcherDisabling(frmMDI.GetFileSystemWatcher())
+                Using objfscla As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
                     'LOAD NORMAL FILE
 
                     Dim InputFilebyteArray As Byte() = Nothing

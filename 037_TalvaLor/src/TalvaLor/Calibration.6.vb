@@ -18,6 +18,8 @@ Partial Public Class Calibration
         FactoryName = 0
         DisplayName = 1
         ASAPName = 2
+        ' The memory interface's (024) default key of its HDR/CRP and CDFX transfers.
+        KEY_HDR_CRP = FactoryName
     End Enum
     Public Structure CalibrationInfo
         Public ECURetrievedName As String

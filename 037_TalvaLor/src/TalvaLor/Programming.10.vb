@@ -486,6 +486,8 @@ Namespace TalvaLor
 
 		Public Enum MEMORYINTERFACEERRORS_enum
 			NoError = 0
+			MEMINTERR_NONE_OK = NoError				' the memory interface's (024) names of no error
+			NO_ERROR = NoError
 			' XML file Variable list or TestSteps Parsing Errors
 
 			XMLParsingError = 10001						' unable to parse a file: ex document mal-formed.
