@@ -1,0 +1,106 @@
+Imports ECTDbClassLibrary
+Imports GallaNor
+Imports LandaVik
+Imports Microsoft.Win32
+Imports VallaLin
+Imports Session = AppSession.DeviceSetupModule
+
+''' <summary>
+''' The memory interface's session as its start makes it: the agent (ECT32Agent.exe from the install folder), the
+''' database manager hosted in process, the communication node online with the simulated ECU, the device list,
+''' the menus and the programming engine; a device database (PRGECU) with one area of 256 bytes at &amp;H5000 written
+''' through memory requests, in the device list.
+''' </summary>
+Public Class MemoryInterfaceSession
+    Implements IDisposable
+
+    Public Const Device As String = "PRGECU"
+    Public ReadOnly DeviceFile As String
+    Public ReadOnly DataFolder As String
+    Private ReadOnly agentsBefore As Integer()
+
+    Public Sub New()
+        Dim dir = Path.GetDirectoryName(GetType(MemoryInterfaceSession).Assembly.Location)
+        While Not File.Exists(Path.Combine(dir, "install", "Bin", "ECT32Agent.exe"))
+            dir = Path.GetDirectoryName(dir)
+        End While
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", Path.Combine(dir, "install"))
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        agentsBefore = RunningAgents()
+        Session.ServerNodes = ECTCommunicationModule.GetIps(False)
+        Assert.True(ECT32AgentLibrary.Inizializzazione32AgentRemoting(Session.Remotable32AgentStarter, Session.Remotable32Agent))
+        Assert.True(ECTDatabaseServerCode.SearchForDatabaseServerAndSetALocalOneIfMissing(False, True, Session.RemoteDeviceStarter, Session.RemoteDevice))
+        Assert.True(Session.ServerNodes(0).ECTCommObj.SCO_InitComunicazione("ZenteVex.Tests"))
+        EcuInterfaceControl.MainFormHelper.IsOnlineMode = True
+
+        DataFolder = Path.Combine(Path.GetTempPath(), "zv" & Guid.NewGuid().ToString("N"))
+        Folders.SET_Directory_Data_ECT(DataFolder)
+        DeviceFile = WriteDevice()
+
+        Session.DevicesXml = New JalvaNo
+        Session.DeviceListTable = Session.DevicesXml.LoadDeviceListDataTableFromFileAndAddMultiDevice(Session.RemoteDevice, Session.Remotable32Agent, Session.AlterDevice, "ZenteVex.Tests", False, False, False)
+        Constants.DeviceHelpers.SettingsSection = "DEFAULT"
+        MenuData.MenuItems.CreateDataSets()
+        EcuInterfaceControl.MainFormHelper.LoadLanguageSetting()
+        ECTCommunicationModule.GetAvailableLinesList(Session.Remotable32Agent, Constants.DeviceHelpers.ErrorMessages)
+        Constants.DeviceHelpers.ProgrammingContext = New TalvaLor.Programming(MenuData.MenuItems.MainMenuData, MenuData.MenuItems.ContextMenuData, Session.LanguageCode, Session.ServerNodes(0).ECTCommObj, Session.DevicesXml, Session.RemoteDevice, Session.Remotable32Agent)
+    End Sub
+
+    ' A device database with one area: 256 bytes at &H5000 of the ECU, written in pages of 16 (as the programmer's own tests make it).
+    Private Function WriteDevice() As String
+        Dim ds As New DataSet(Device)
+        ds.Tables.Add("TabCan").Columns.Add("Descrizione")
+        ds.Tables("TabCan").Rows.Add("Programmed ECU")
+        With ds.Tables.Add("Microchip")
+            .Columns.Add("MC_LSBMSB", GetType(Boolean))
+            .Rows.Add(True)
+        End With
+        With ds.Tables.Add("CommunicationLineSettings")
+            .Columns.Add("Line") : .Columns.Add("BitRate", GetType(Integer)) : .Columns.Add("Line_Kernel") : .Columns.Add("BitRate_Kernel", GetType(Integer))
+            .Rows.Add("CAN", 500, "CAN", 500)
+        End With
+        With ds.Tables.Add("CAN_Id")
+            .Columns.Add("ToEcu_App_CAN_Id") : .Columns.Add("App_CAN_Id") : .Columns.Add("ToEcu_Kernel_CAN_Id") : .Columns.Add("Kernel_CAN_Id")
+            .Rows.Add("0x600", "0x680", "0x601", "0x681")
+        End With
+        Dim changed As Boolean
+        ZenbeDor.VerificaMemoryMap(ds, changed)
+        Dim area = ds.Tables("MemoryMap").NewRow()
+        For Each c As DataColumn In area.Table.Columns
+            If c.DataType Is GetType(String) Then area(c) = ""
+        Next
+        area("Counter") = 1 : area("ID") = "LRN" : area("ToDeviceVia") = LorneNex.ToDeviceVia.l5_fram
+        area("CalibrationType") = LorneNex.SoftwareCategory.Lrn : area("Editable") = False
+        area("XA_AMMStartAddress_PermanentWrite") = "e(0x5000)" : area("XAV_SizeValue_PermanentWrite") = "e(256)" : area("XAV_PageSizeValue") = "16" : area("ByteUpdateDelay") = 0
+        ds.Tables("MemoryMap").Rows.Add(area)
+
+        Dim folder = Path.Combine(DataFolder, "DEVICE", Device & ".DEV")
+        Directory.CreateDirectory(folder)
+        Dim file = Path.Combine(folder, Device & ".XML")
+        Dim locked, encrypted, protectedDb As Boolean
+        Assert.True(Session.RemoteDevice.Remotable_Write_DATABASE_MACRO(file, LorneNex.DatabaseTypeEnum.Device, ds, Device, False, False, False, "", locked, encrypted, protectedDb))
+        Return file
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Session.ServerNodes(0).ECTCommObj.LiberaClientEChiudiServer()
+        Session.Remotable32AgentStarter.EndRemoting()
+        For Each started In RunningAgents().Except(agentsBefore)
+            Process.GetProcessById(started).Kill()
+        Next
+    End Sub
+
+    ' Under Mono the agent's process is named after the runtime: it is found by its command line, this checkout's agent only.
+    Private Shared Function RunningAgents() As Integer()
+        Dim agent = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(MemoryInterfaceSession).Assembly.Location), "..", "..", "..", "install"))
+        Return Process.GetProcesses().Where(Function(p) CommandLine(p.Id).Contains(agent) AndAlso CommandLine(p.Id).Contains("ECT32Agent.exe")).Select(Function(p) p.Id).ToArray()
+    End Function
+
+    Private Shared Function CommandLine(id As Integer) As String
+        Try
+            Return File.ReadAllText($"/proc/{id}/cmdline")
+        Catch ex As IOException
+            Return ""
+        End Try
+    End Function
+End Class

@@ -1,0 +1,32 @@
+Imports GallaNor
+Imports LandaVik
+Imports DeviceTools
+Imports MemoryDownloadTools
+
+''' <summary>Programming the ECU and uploading its memory, through the memory interface's own calls, against the simulated ECU.</summary>
+Public Class MemoryTests
+    Implements IClassFixture(Of MemoryInterfaceSession)
+
+    Private ReadOnly session As MemoryInterfaceSession
+
+    Public Sub New(fixture As MemoryInterfaceSession)
+        session = fixture
+    End Sub
+
+    Private Function Program(image() As Byte) As Integer
+        Dim changedId, newId As Boolean
+        Return DeviceGridSelection.RunOmniProgram(Nothing, True, "", "", 0, "", 0, New HybridData(image), "MAP.LRN", LorneNex.SoftwareCategory.Lrn, 0, session.DeviceFile, "",
+                                                  New TalvaLor.Programming.Instruction() {}, New CommonModuleAC.KeyValue() {}, 0, "", "", changedId, newId)
+    End Function
+
+    <Fact>
+    Public Sub ProgrammedImageIsUploadedBackEqual()
+        Dim image(255) As Byte
+        Call New Random(11).NextBytes(image)
+        Assert.Equal(0, Program(image))
+
+        Dim back() As Byte = {}
+        Assert.True(MemoryDownloadModule.DownloadMemoryWithProgress(0, MemoryInterfaceSession.Device, &H5000UL, 256, False, False, "", 1, 256, False, back, True))
+        Assert.Equal(image, back)
+    End Sub
+End Class
