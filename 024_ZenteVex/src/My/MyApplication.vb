@@ -48,6 +48,7 @@ Namespace My
             VallaLin.ECTCommunicationModule.GetAvailableLinesList(DeviceSetupModule.Remotable32Agent, Constants.DeviceHelpers.ErrorMessages)
             ' A close request (WM_CLOSE, WM_ECTDN_CLOSE) starts this timer; its tick closes the program.
             AddHandler Constants.DeviceHelpers.RefreshTimer.Tick, Sub() My.Forms.frmMDI.Close()
+            GallaNor.CommonModuleAC.Register_WM_ECTDN_x()
             _windowMessaging = New ZenteVex.ClsWindowMessaging()
 
             DeviceSetupModule.StartApplication()

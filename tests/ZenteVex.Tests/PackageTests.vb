@@ -1,0 +1,55 @@
+Imports PackageArchive
+
+''' <summary>HDP packages: the files of the package list built into one package and extracted again.</summary>
+Public Class PackageTests
+
+    Private Shared Function TempFile(name As String, content() As Byte) As String
+        Dim dir = Path.Combine(Path.GetTempPath(), "hdp" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim f = Path.Combine(dir, name)
+        File.WriteAllBytes(f, content)
+        Return f
+    End Function
+
+    Private Shared Function Build(ByRef first() As Byte, ByRef second() As Byte) As String
+        first = New Byte(299) {} : second = New Byte(40) {}
+        Call New Random(7).NextBytes(first)
+        Call New Random(8).NextBytes(second)
+        Dim images = {TempFile("MAIN.HDR", first), TempFile("SETUP.HDR", second)}
+        Dim titles = {"ECU_A", "ECU_B"}
+        Dim package = Path.Combine(Path.GetDirectoryName(images(0)), "PACK.HDP")
+        PackageBuilder.BuildPackage(titles, images, package)
+        Return package
+    End Function
+
+    <Fact>
+    Public Sub BuiltPackageExtractsToTheSameFiles()
+        Dim first() As Byte = Nothing, second() As Byte = Nothing
+        Dim package = Build(first, second)
+        Dim titles() As String = Nothing, files() As String = Nothing
+        Assert.True(PackageBuilder.ExtractPackage(Nothing, package, titles, files, Path.GetTempPath()))
+        Assert.Equal({"ECU_A", "ECU_B"}, titles)
+        Assert.Equal({"MAIN.HDR", "SETUP.HDR"}, files.Select(Function(f) Path.GetFileName(f.Replace("\", "/"))).ToArray())
+        Assert.Equal(first, File.ReadAllBytes(files(0)))
+        Assert.Equal(second, File.ReadAllBytes(files(1)))
+    End Sub
+
+    <Fact>
+    Public Sub DamagedOrTruncatedPackageIsRefused()
+        Dim first() As Byte = Nothing, second() As Byte = Nothing
+        Dim package = Build(first, second)
+        Dim bytes = File.ReadAllBytes(package)
+        Dim titles() As String = Nothing, files() As String = Nothing
+
+        ' one image byte changed: the checksum no longer matches (message 172)
+        bytes(bytes.Length - 10) = CByte(bytes(bytes.Length - 10) Xor &HFF)
+        File.WriteAllBytes(package, bytes)
+        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm", Sub(c) CType(c, Button).PerformClick())
+        Assert.False(PackageBuilder.ExtractPackage(Nothing, package, titles, files, Path.GetTempPath()))
+
+        ' one byte short: the length the index gives is not the file's (message 171)
+        File.WriteAllBytes(package, bytes.Take(bytes.Length - 1).ToArray())
+        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm", Sub(c) CType(c, Button).PerformClick())
+        Assert.False(PackageBuilder.ExtractPackage(Nothing, package, titles, files, Path.GetTempPath()))
+    End Sub
+End Class
