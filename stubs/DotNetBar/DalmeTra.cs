@@ -35,8 +35,6 @@ namespace DevComponents.DotNetBar
     public partial class ButtonItem
     {
         public string OptionGroup { get; set; }
-        public bool AutoExpandOnClick { get; set; }
-        public bool AutoCheckOnClick { get { return CheckOnClick; } set { CheckOnClick = value; } }
     }
 
     public partial class SuperTabItem

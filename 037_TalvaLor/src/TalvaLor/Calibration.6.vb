@@ -25,6 +25,8 @@ Partial Public Class Calibration
         NameCol = FactoryName
         TitleCol = DisplayName
         KeyCol = ASAPName
+        ' The memory interface's (024) default key of its HDR/CRP and CDFX transfers.
+        KEY_HDR_CRP = FactoryName
     End Enum
     Public Structure CalibrationInfo
         Public ECURetrievedName As String
