@@ -28,7 +28,7 @@ namespace ZentaRio
             CollectManagedChannels(side, part, part.Channels.Rows.Count, ref channels);
             if (selectChannels)
             {
-                using (TimeRangeSelector selector = new TimeRangeSelector(part, partIndex, int.MaxValue))
+                using (TimeRangeSelector selector = new TimeRangeSelector(part, partIndex, int.Parse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("MaximumPointCount", "50000000").settingValue)))
                 {
                     if (selector.ShowDialog(ownerForm) != DialogResult.OK)
                         return false;

@@ -377,10 +377,10 @@ namespace ElneTix
 
                 var mdfDate = "";
                 // The date and time text is turned into a parseable string, e.g. "24:12:2019" with
-                // "10:30:00" becomes "24/12/2019 10:30:00". DateTime.Parse follows the current
-                // culture, and a failure ends in the general read error below.
+                // "10:30:00" becomes "24/12/2019 10:30:00", read day first as the block stores it
+                // (whatever the current culture); a failure ends in the general read error below.
                 mdfDate = dateString.Replace(":", "/") + " " + timeString;
-                var dt = DateTime.Parse(mdfDate);
+                var dt = DateTime.ParseExact(mdfDate, "dd/MM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture);
                 var dt0 = new DateTime(1970, 1, 1);
 
                 // DateTime ticks are 100 ns units, so the tick difference from 1970-01-01 times

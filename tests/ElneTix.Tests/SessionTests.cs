@@ -1,0 +1,115 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using ElneTix;
+using Xunit;
+
+namespace ElneTix.Tests
+{
+    /// <summary>Loading data files into sessions and parts, and writing MDF 3, as the charting tool does.</summary>
+    public class SessionTests : IDisposable
+    {
+        private readonly string dir = Path.Combine(Path.GetTempPath(), "ElneTixTests_" + Guid.NewGuid().ToString("N"));
+        private readonly Form owner = new Form();
+
+        public SessionTests()
+        {
+            Directory.CreateDirectory(dir);
+            SettingsStaticClass.ApplicationLevelSettingsObj = new LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "ElneTix.Tests");
+            // The language tables the charting tool loads at its start (its ProjectLibrary).
+            LanguageAndUIStaticClass.IndividuaLingua(0);
+            LanguageAndUIStaticClass.InizializzaDizionario("ECTChartingTool");
+        }
+
+        public void Dispose()
+        {
+            owner.Dispose();
+            Directory.Delete(dir, true);
+        }
+
+        /// <summary>Presses the "ok" button of the time-column list once it shows.</summary>
+        private static void PressOkWhenShown()
+        {
+            Timer t = new Timer { Interval = 150 };
+            t.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().ToArray())
+                {
+                    Button ok = f.Controls.Find("ok", true).OfType<Button>().FirstOrDefault();
+                    if (ok != null) { t.Stop(); t.Dispose(); ok.PerformClick(); return; }
+                }
+            };
+            t.Start();
+        }
+
+        private List<SessionClass> Load(string file, bool withTimeColumnDialog)
+        {
+            if (withTimeColumnDialog) PressOkWhenShown();
+            List<SessionClass> sessions = new List<SessionClass>();
+            Assert.True(SessionAndPartStaticClass.LoadSessionsAndParts(owner, new ProgressBar(), false, 0, true, new List<int>(), ref file, ref sessions, out int code, out string message), "load " + code + " " + message);
+            return sessions;
+        }
+
+        private static double[] Values(PartClass part, string name)
+        {
+            int i = part.Channels.Rows.Cast<DataRow>().ToList().FindIndex(r => (string)r["Name"] == name && (bool)r["Managed"]);
+            Assert.True(i >= 0, name + " not among the managed channels");
+            double[] v = new double[0];
+            part.CoordinatePuntiCanale[i].GetValues(ref v);
+            return v;
+        }
+
+        private string Csv(string name, string text)
+        {
+            string path = Path.Combine(dir, name);
+            File.WriteAllText(path, text);
+            return path;
+        }
+
+        [Fact]
+        public void CsvWithSemicolonsLoadsIntoOneSessionAndPart()
+        {
+            string file = Csv("engine.csv", "Time;Speed;Temp\n0;1000;20\n0.1;1100;20.5\n0.2;1250.5;21\n");
+            List<SessionClass> sessions = Load(file, true);
+            Assert.Single(sessions);
+            PartClass part = Assert.Single(sessions[0].parti);
+            Assert.Equal(new[] { 1000, 1100, 1250.5 }, Values(part, "Speed"));
+            Assert.Equal(new[] { 20, 20.5, 21 }, Values(part, "Temp"));
+            double[] times = new double[0];
+            part.CanaleTempi[1].GetValues(ref times);
+            Assert.Equal(new[] { 0, 0.1, 0.2 }, times.Select(t => Math.Round(t, 6)).ToArray());
+        }
+
+        [Fact]
+        public void DuplicateChannelOfTheSameConversionIsLeftOut()
+        {
+            string file = Csv("dup.csv", "Time;Speed;Speed\n0;1000;1000\n0.5;1100;1100\n1;1250.5;1250.5\n");
+            PartClass part = Load(file, true)[0].parti[0];
+            Assert.Single(part.Channels.Rows.Cast<DataRow>().Where(r => (string)r["Name"] == "Speed" && (bool)r["Managed"]));
+        }
+
+        [Fact]
+        public void PartWrittenAsMdf3ReadsBackWithTheSameValues()
+        {
+            string csv = Csv("source.csv", "Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            PartClass part = Load(csv, true)[0].parti[0];
+            string mdf = Path.Combine(dir, "copy.mdf");
+            Assert.True(MDFUtility.GeneraMDF2(owner, new List<BandClass>(), mdf, part, true));
+            PartClass back = Assert.Single(Load(mdf, false)[0].parti);
+            Assert.Equal(new[] { 1000, 1100, 1250.5 }, Values(back, "Speed"));
+            Assert.Equal(new[] { 20, 20.5, 21 }, Values(back, "Temp"));
+        }
+
+        [Fact]
+        public void FileThatIsNoDataFileIsRefused()
+        {
+            string file = Path.Combine(dir, "notes.txt");
+            File.WriteAllText(file, "not a log");
+            List<SessionClass> sessions = new List<SessionClass>();
+            Assert.False(SessionAndPartStaticClass.LoadSessionsAndParts(owner, new ProgressBar(), false, 0, true, new List<int>(), ref file, ref sessions, out int code, out string message));
+        }
+    }
+}
