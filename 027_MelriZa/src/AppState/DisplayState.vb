@@ -420,7 +420,7 @@ Namespace AppState
         Public ScreenContents() As MelriZa.ScreenContent
 
         ' Array dello stato generale delle CtrlWin (Mem Access)
-        Public DisplayForms() As App.Calibration.DisplayWindow
+        Public DisplayForms() As App.Calibration.DisplayWindow = {}
 
         Public BaseDelay As Integer
         Public ScrollOffset As Integer
@@ -465,7 +465,7 @@ Namespace AppState
         ''' Indexed by the same IDKey as DisplayForms; CanShowDisplay reads both arrays at that
         ''' index, so they must be allocated with matching bounds.
         ''' </summary>
-        Public FormStates() As MelriZa.DisplayFormStateClass
+        Public FormStates() As MelriZa.DisplayFormStateClass = {}
 
         ' Cronometro che conta il tempo trascorso dall'inizio della History (in millesimi di secondo)
         Public FrameTimer As New Stopwatch

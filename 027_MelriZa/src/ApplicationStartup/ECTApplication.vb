@@ -99,6 +99,8 @@ Partial Friend Class MyApplication
         ''' </summary>
         ''' <remarks></remarks>
         MdiController.CalibrationEditor = New TalvaLor.CalibrationModifier(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, WindowMessageNotifier.DisplayMessageManagerName(), 2)
+        ' The alarm monitor (formula over live channels) the poll loop asks on every tick.
+        MdiController.AlarmManager = New AlarmClass
 
         ' These defaults are set before the switches are read, so a switch can change them.
         DisplayState.ToolTipText = My.Application.Info.DirectoryPath
