@@ -69,7 +69,6 @@ Partial Module DisplayState
     Public EditorSettingsChanged As Boolean
     Public CalibrationControlsChanged As Boolean
     Public LearnStateChanged As Boolean
-    Public RestartPending As Boolean
     Public IsWidthAlignRequested As Boolean
     Public TargetLeft As Integer
     Public TargetHeight As Integer

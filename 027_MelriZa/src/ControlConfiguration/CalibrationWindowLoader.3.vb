@@ -73,10 +73,10 @@ Partial Module CalibrationWindowLoader
 
         End If
 
-        ' The path is replaced by its latest version and upper-cased before any comparison. The
-        ' already-open check, DatabaseName and the later ultimo_dtb_aperto comparison all rely on
-        ' this same upper-case form.
-        winFilePath = GetLastVersionDb(winFilePath, MdiController.ManageDisplayInXml).ToUpper
+        ' The path is replaced by its latest version. The already-open check compares upper-cased
+        ' paths and DatabaseName is upper-cased; the file itself is opened by its own name (file
+        ' names are case-sensitive outside Windows).
+        winFilePath = GetLastVersionDb(winFilePath, MdiController.ManageDisplayInXml)
 
         FileModule.Split_FileName_Into_Parts(winFilePath, percorsoSplit, nomesplit, estensioneSplit)
 
@@ -283,7 +283,7 @@ Partial Module CalibrationWindowLoader
                 DisplayState.FormStates(selectedWin).Flag_disegna_puntini = True
             End If
 
-            DisplayState.DisplayForms(selectedWin).RebuildLayout()
+            RenumberControlOrder(selectedWin)
 
             ' Pixel bounds are converted to grid cells with CInt, which rounds halves to even. For
             ' example, top 130 with 20 page rows gives 6.5, which becomes 6, while 150 gives 7.5,

@@ -16,15 +16,16 @@ Public Class DisplayFormStateClass
         MODALITA_COMUNICAZIONE_CALIBRAZIONE = 3
         MODALITA_COMUNICAZIONE_CONFIG_DISPLAY_PIPE = 2
         MODALITA_COMUNICAZIONE_INDEFINITA = 10
-        ' The names the other files use for the same modes: a standard display window, a
-        ' strip chart, a window without communication.
+        ' The names the other files use for the same modes: a standard display window (also
+        ' MODALITA_NOCOMM, the mode the display file writer saves with the strip chart's), a strip
+        ' chart.
         MODALITA_STANDARD = MODALITA_COMUNICAZIONE_DISPLAY
         MODALITA_COMUNICAZIONE_NORMALE = MODALITA_COMUNICAZIONE_DISPLAY
         MODALITA_COMUNICAZIONE_DISPLAY_MULTIDIGITALE = MODALITA_COMUNICAZIONE_DISPLAY
         MODALITA_COMUNICAZIONE_LETTURA = MODALITA_COMUNICAZIONE_DISPLAY
         MODALITA_COMUNICAZIONE_MONITOR = MODALITA_COMUNICAZIONE_DISPLAY
         MODALITA_SCAMBIO_VARIABILI = MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART
-        MODALITA_NOCOMM = MODALITA_COMUNICAZIONE_INDEFINITA
+        MODALITA_NOCOMM = MODALITA_COMUNICAZIONE_DISPLAY
     End Enum
 
     Public Enum CONTAINER_TYPE As Integer

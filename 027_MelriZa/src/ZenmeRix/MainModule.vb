@@ -105,8 +105,8 @@ Module MainModule
                     DisplayState.IsUpdating = False
                     DisplayWorkspaceModule.RestoreWorkspaceQuietly()
                 End If
-                If DisplayState.RestartPending Then
-                    DisplayState.RestartPending = False
+                If DisplayState.ARGS_Workspace_File Then
+                    DisplayState.ARGS_Workspace_File = False
                     DisplayWorkspaceModule.LoadWorkspaceAndStart()
                 End If
             End If

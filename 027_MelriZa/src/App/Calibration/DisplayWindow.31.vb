@@ -223,9 +223,8 @@ Partial Friend Class DisplayWindow
         ContentPanel.RollToolBar_R.RecalcLayout()
     End Sub
 
-    ''' <summary>The edit mode changed: context menu, selection frame and dot grid follow it.</summary>
+    ''' <summary>The edit mode changed: the selection frame and the dot grid follow it.</summary>
     Private Sub RefreshEditState()
-        UpdateContextMenuState()
         RefreshSelection(3, False)
         ContentPanel.Invalidate()
     End Sub

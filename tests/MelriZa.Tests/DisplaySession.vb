@@ -1,0 +1,167 @@
+Imports System.Data
+Imports App.Devices
+Imports AppState
+Imports LandaVik
+Imports Microsoft.Win32
+
+' What the displays' start (My.MyApplication's Startup handler) sets up, without its dialogs: the
+' install folder, a data folder of its own holding the device ENGINE, the agent started from
+' install/Bin, the database manager (in process, as 006 hosts it when no service answers), the
+' communication nodes, device store, scanner, calibration editor, alarm monitor and the language
+' tables; then the main window (frmMDI) as the application framework shows it.
+Public Class DisplaySession
+    Implements IDisposable
+
+    Public Shared Install As String
+    Public Shared Data As String
+    Private ReadOnly agentsBefore As Integer()
+    Private ReadOnly dataBefore As String
+
+    Public Sub New()
+        Dim dir = Path.GetDirectoryName(GetType(DisplaySession).Assembly.Location)
+        While Not Directory.Exists(Path.Combine(dir, "install", "Templates"))
+            dir = Path.GetDirectoryName(dir.TrimEnd("/"c))
+        End While
+        Install = Path.Combine(dir, "install")
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", Install)
+        Dim server = "HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommServer"
+        Registry.SetValue(server, "Class", "ECServer")
+        Registry.SetValue(server, "WinName", "ECServer TCP/IP")
+        Registry.SetValue(server, "FileName", Path.Combine(Install, "Bin", "ecucommserver"))
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        Data = Path.Combine(Path.GetTempPath(), "melriza" & Guid.NewGuid().ToString("N"))
+        ' The code names these folders in either case (and upper-cases the paths it builds).
+        For Each f In {"USER", "DEVICE", "WORKSPACE"}
+            Directory.CreateDirectory(Path.Combine(Data, f))
+        Next
+        Process.Start("ln", $"-s USER {Data}/User").WaitForExit()
+        Process.Start("ln", $"-s DEVICE {Data}/Device").WaitForExit()
+        Process.Start("ln", $"-s WORKSPACE {Data}/Workspace").WaitForExit()
+        dataBefore = Folders.GET_Directory_Data_ECT("")
+        Folders.SET_Directory_Data_ECT(Data)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Data, "config"))
+        agentsBefore = RunningAgents()
+        Assert.True(GallaNor.ECT32AgentLibrary.Inizializzazione32AgentRemoting(MdiController.RemoteAgentStarter, MdiController.RemoteAgent))
+        Assert.True(ECTDbClassLibrary.ECTDatabaseServerCode.SearchForDatabaseServerAndSetALocalOneIfMissing(False, True, MdiController.RemoteDeviceStarter, MdiController.RemoteDeviceManager))
+        WriteEngineDevice()
+        MdiController.AppSettings = New ECTGPSettings(Environment.SpecialFolder.ApplicationData, "MelriZa")
+        MdiController.ServerNodes = VallaLin.ECTCommunicationModule.GetIps(False)
+        MdiController.DeviceXmlStore = New ECTDbClassLibrary.JalvaNo
+        MdiController.DeviceScanner = New TalvaLor.ECTScanForDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent)
+        MdiController.CalibrationEditor = New TalvaLor.CalibrationModifier(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), 2)
+        MdiController.AlarmManager = New MelriZa.AlarmClass
+        VallaLin.ECTCommunicationModule.GetAvailableLinesList(MdiController.RemoteAgent, StreamCopy.AppUtilities.RecentItems)
+        MdiController.ChangeLanguage(1)
+        Dim main = Global.My.MyProject.Forms.frmMDI
+        main.Show()
+        Pump(2000)
+        ' a page to hold the display windows, named as the user names a new page
+        AnswerInputBox("PAGE1")
+        ZenmeRix.MainModule.OpenNewPage(Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Types text into the next input box the program shows and confirms it.</summary>
+    Public Shared Sub AnswerInputBox(text As String)
+        WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo" AndAlso c.Visible,
+                  Sub(c)
+                      c.Text = text
+                      AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Name = "_comandi_0").PerformClick()
+                  End Sub)
+    End Sub
+
+    ''' <summary>Lets the main window's timers and the poll loop run for ms milliseconds.</summary>
+    Public Shared Sub Pump(ms As Integer)
+        Dim sw = Stopwatch.StartNew()
+        While sw.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+    End Sub
+
+    ''' <summary>Pumps until cond holds (at most ms milliseconds); True when it does.</summary>
+    Public Shared Function PumpUntil(cond As Func(Of Boolean), ms As Integer) As Boolean
+        Dim sw = Stopwatch.StartNew()
+        While sw.ElapsedMilliseconds < ms
+            If cond() Then Return True
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+        Return cond()
+    End Function
+
+    ''' <summary>The device ENGINE: rpm (2 bytes at 0x10000) and coolant (1 byte at 0x10002).</summary>
+    Private Shared Sub WriteEngineDevice()
+        Directory.CreateDirectory(Path.Combine(Data, "DEVICE", "ENGINE.DEV"))
+        Dim ds As New DataSet("ENGINE")
+        ds.Tables.Add("TabCan").Columns.Add("Descrizione")
+        ds.Tables("TabCan").Rows.Add("Engine ECU")
+        With ds.Tables.Add("Microchip")
+            .Columns.Add("MC_LSBMSB", GetType(Boolean))
+            .Rows.Add(True)
+        End With
+        With ds.Tables.Add("CommunicationLineSettings")
+            .Columns.Add("Line") : .Columns.Add("BitRate", GetType(Integer)) : .Columns.Add("Line_Kernel") : .Columns.Add("BitRate_Kernel", GetType(Integer))
+            .Rows.Add("CAN", 500, "CAN", 500)
+        End With
+        With ds.Tables.Add("CAN_Id")
+            .Columns.Add("ToEcu_App_CAN_Id") : .Columns.Add("App_CAN_Id") : .Columns.Add("ToEcu_Kernel_CAN_Id") : .Columns.Add("Kernel_CAN_Id")
+            .Rows.Add("0x7e0", "0x7e8", "0x7a0", "0x7a8")
+        End With
+        With ds.Tables.Add("Channels")
+            For Each c In {"FactoryName", "VarNameL0", "VarNameL1", "DescL0", "DescL1", "Address", "Format", "GroupID", "Unit"}
+                .Columns.Add(c)
+            Next
+            .Columns.Add("NByte", GetType(Integer)) : .Columns.Add("Type", GetType(Integer)) : .Columns.Add("TabAdr", GetType(Integer)) : .Columns.Add("Validated", GetType(Boolean))
+            .Rows.Add("rpm", "Giri motore", "Engine speed", "", "", "0x10000", "", "", "rpm", 2, 0, 0, False)
+            .Rows.Add("coolant", "Temperatura", "Coolant temperature", "", "", "0x10002", "", "", "degC", 1, 256, 1, False)
+        End With
+        With ds.Tables.Add("ELFData")
+            For Each c In {"ELFName", "ELFDate", "ELFIDStringName", "ELFIDStringAddress", "ELFIDStringSize", "ELFIDStringValue"}
+                .Columns.Add(c)
+            Next
+            .Rows.Add("", "", "", "", "0", "")
+        End With
+        Dim changed, locked, encrypted, protectedDb As Boolean
+        ECTDbClassLibrary.ZenbeDor.VerificaMemoryMap(ds, changed)
+        Assert.True(MdiController.RemoteDeviceManager.Remotable_Write_DATABASE_MACRO(Path.Combine(Data, "DEVICE", "ENGINE.DEV", "ENGINE.XML"), LorneNex.DatabaseTypeEnum.Device, ds, "ENGINE", False, False, False, "", locked, encrypted, protectedDb))
+    End Sub
+
+    ''' <summary>A display file with no controls yet (its geometry only), as a saved empty display.</summary>
+    Public Shared Function WriteEmptyDisplay(name As String) As String
+        Dim file = Path.Combine(Data, "USER", name & ".WDBX")
+        Dim ds As New DataSet("DataWindow")
+        With ds.Tables.Add("Main")
+            For Each c In {"WindowState", "Top", "Left", "Width", "Height", "SmoothingLevel"}
+                .Columns.Add(c, GetType(Integer))
+            Next
+            .Columns.Add("Loggable", GetType(Boolean)) : .Columns.Add("ZoomRatio", GetType(Double))
+            .Columns.Add("StripChartVisible", GetType(Boolean)) : .Columns.Add("StripChartSingleTrack", GetType(Boolean)) : .Columns.Add("StripChartSecondsInterval", GetType(Double))
+            .Rows.Add(0, 1, 1, 40, 30, 0, True, 1.0, False, True, 8.0)
+        End With
+        ' one (empty) table per kind of control the display can hold
+        For Each t In {"Text", "Value", "MemoryAddress", "MemoryView", "Led", "Gauge", "Slider"}
+            ds.Tables.Add(t).Columns.Add("DeviceName")
+        Next
+        ds.WriteXml(file, XmlWriteMode.WriteSchema)
+        Return file
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Folders.SET_Directory_Data_ECT(dataBefore)
+        MdiController.RemoteAgentStarter.EndRemoting()
+        For Each started In RunningAgents().Except(agentsBefore)
+            Process.GetProcessById(started).Kill()
+        Next
+    End Sub
+
+    ' Under Mono the agent's process is named after the runtime: it is found by its command line.
+    Private Shared Function RunningAgents() As Integer()
+        Return Process.GetProcesses().Where(Function(p) File.Exists($"/proc/{p.Id}/cmdline") AndAlso
+                                                File.ReadAllText($"/proc/{p.Id}/cmdline").Contains("ECT32Agent.exe")).Select(Function(p) p.Id).ToArray()
+    End Function
+End Class
+
+<CollectionDefinition("Displays")>
+Public Class DisplayCollection
+    Implements ICollectionFixture(Of DisplaySession)
+End Class
