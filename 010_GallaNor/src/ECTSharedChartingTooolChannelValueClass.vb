@@ -1,7 +1,7 @@
 ''' <summary>
-''' The tools' side of the chart-value server (018, hosted by the main menu): the charting tool sets the live value of a
-''' channel, the calibration editor reads it to move its working point. Every call goes through the server handed in;
-''' without one (Nothing) or when the server no longer answers, nothing is read or set (False).
+''' The tools' access to the chart-value store (the main menu's chart-value server): the charting tool puts the value
+''' at its first cursor for each channel, the calibration editor reads it back. A store that is not there (Nothing, or
+''' not answering) gives False.
 ''' </summary>
 Public Class ECTSharedChartingTooolChannelValueClass
 
