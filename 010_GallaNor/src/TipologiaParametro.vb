@@ -61,4 +61,15 @@ Public Enum GlobalRawDataTabelType
     adc = RAWDATATABEL
     PROGRESSIVO = RAWDATATABEL
     BY_POINTS = RAWDATATABEL
+    CompleteTable = BASICDATATABEL
+    VariableLength = RAWDATATABEL
+    Array = RAWDATATABEL
 End Enum
+
+Partial Public Module ECTCalibrationMethods
+    ''' <summary>The calibration editor's names of the table kinds (GlobalRawDataTabelType): offset/gain tables are read by points.</summary>
+    Public Enum TabelTypeGenerator
+        Complete = GlobalRawDataTabelType.BASICDATATABEL
+        OffsetGain = GlobalRawDataTabelType.RAWDATATABEL
+    End Enum
+End Module

@@ -108,6 +108,11 @@ Public Class SyneBex
         AUTHORIZATION_DENIED = 103
         PASSWORD_ERRATA = 104
         READ_DISABLED = 105
+        ' The calibration editor's names of the reasons it tells apart (messages 1400-1403).
+        RAGIONEFALLIMENTO_GENERICA = CAUSA_INDETERMINATA
+        RAGIONEFALLIMENTO_NONOPCENTER = SERVER
+        RAGIONEFALLIMENTO_MAINTERROR = DLL
+        RAGIONEFALLIMENTO_READTIMEOUT = COMUNICAZIONE
     End Enum
     Public RisultatoLetturaAutorizzazioni_RagioneFallimento As RAGIONE_FALLIMENTO
     ''' <summary>

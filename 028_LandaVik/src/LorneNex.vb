@@ -1009,6 +1009,22 @@ Public Module LorneNex
     ''' Values here are implicit, from 0 (unspecified) to 8 (ConversionFormulas). Inserting a member
     ''' moves every later one up by one; for example, Workspace would go from 5 to 6.
     ''' </summary>
+    ''' <summary>How a calibration table is held (GallaNor.GlobalRawDataTabelType: 0 whole, 1 object by object).</summary>
+    Public Enum tipo_calibrazione
+        CompleteTable = 0
+        VariableLength = 1
+    End Enum
+    Public Enum TablesStructure
+        CompleteTable = tipo_calibrazione.CompleteTable
+        VariableLength = tipo_calibrazione.VariableLength
+    End Enum
+
+    ''' <summary>A device map's requested location (DeviceMapClass.StRequestedLocation): none, or the application's or else the device's.</summary>
+    Public Enum LocationType As Byte
+        NotDefined = 0
+        ApplOrDevice = 1
+    End Enum
+
     Public Enum DatabaseTypeEnum As Integer
         unspecified
         Device
@@ -1021,6 +1037,7 @@ Public Module LorneNex
         Workspace
         WorkSpace_DB_Type = Workspace ' (name the main menu uses)
         CalibrationRecentWorkspaces
+        XMLDatabase = CalibrationRecentWorkspaces ' the calibration editor's recent list
         Device_settings
 
         ConversionFormulas

@@ -90,4 +90,7 @@ Public Enum dbELVENODbTypeNumber
     Int32 = 4
     [Double] = 7
     [String] = 10
+    ' The calibration editor's names (SearchField) of the text and number columns of its lists.
+    Testo = [String]
+    NumF = Int32
 End Enum

@@ -11,7 +11,7 @@ namespace DevComponents.DotNetBar
     public enum eItemAlignment { Near, Center, Far }
 
     /// <summary>The colours a bar is drawn with; the plain bar takes its background from BarBackground.</summary>
-    public class ColorScheme
+    public partial class ColorScheme
     {
         public Color BarBackground { get; set; }
         public Color ItemExpandedBackground { get; set; }

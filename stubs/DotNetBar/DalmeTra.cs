@@ -9,6 +9,18 @@ using System.Windows.Forms;
 
 namespace DevComponents.DotNetBar
 {
+    public partial class ColorScheme
+    {
+        public Color BarCaptionInactiveBackground { get; set; }
+        public Color MenuSide2 { get; set; }
+        public Color MenuUnusedBackground { get; set; }
+    }
+
+    public partial class SuperTooltip
+    {
+        public bool PositionBelowControl { get; set; }
+    }
+
     public class ComboBoxItem : BaseItem
     {
         public ComboBox ComboBoxEx { get; } = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
@@ -79,7 +91,7 @@ namespace DevComponents.DotNetBar
         public PanelEx TitlePanel { get; } = new PanelEx();
         private bool expanded = true;
         public bool Expanded { get { return expanded; } set { if (expanded == value) return; expanded = value; ExpandedChanged?.Invoke(this, new ExpandedChangeEventArgs(eEventSource.Code, value)); } }
-        public event ExpandedChangeEventHandler ExpandedChanged;
+        public event ExpandChangeEventHandler ExpandedChanged;
     }
 
     public class SuperTabControlPanel : Panel
@@ -92,7 +104,7 @@ namespace DevComponents.DotNetBar
         public void BeginInit() { }
         public void EndInit() { }
         public SubItemsCollection Tabs { get; } = new SubItemsCollection();
-        public Color ControlBox { get; set; }
+        public SuperTabControlBox ControlBox { get; } = new SuperTabControlBox();
         public bool ReorderTabsEnabled { get; set; }
         public Font SelectedTabFont { get; set; }
         public int SelectedTabIndex { get { return SelectedIndex; } set { SelectedIndex = value; } }
@@ -145,6 +157,8 @@ namespace DevComponents.AdvTree
         public bool Editable { get; set; }
         public void Sort() { }
         public void Sort(bool reverse) { }
+        public System.Collections.IComparer SortComparer { get; set; }
+        public System.Collections.IComparer SortComparerReverse { get; set; }
     }
     public enum eSortDirection { None, Ascending, Descending }
 
@@ -153,7 +167,11 @@ namespace DevComponents.AdvTree
     public class ColumnHeaderCollection : List<ColumnHeader>
     {
         public ColumnHeader this[string name] => Find(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase));
+        public event SortEventHandler SortCells;
+        public void OnSortCells(ColumnHeader column) { SortCells?.Invoke(this, new SortEventArgs(column)); }
     }
+    public delegate void SortEventHandler(object sender, SortEventArgs e);
+
 
     public class NodeConnector : Component
     {
@@ -180,6 +198,7 @@ namespace DevComponents.AdvTree
     public class SortEventArgs : CancelEventArgs
     {
         public SortEventArgs(ColumnHeader column) { Column = column; }
+        public ColumnHeader ColumnHeader => Column;
         public ColumnHeader Column { get; }
     }
 
@@ -192,7 +211,7 @@ namespace DevComponents.AdvTree
         public new Node SelectedNode { get { return base.SelectedNode as Node; } set { base.SelectedNode = value; } }
         public DevComponents.DotNetBar.ElementStyle BackgroundStyle { get; } = new DevComponents.DotNetBar.ElementStyle();
         public NodeConnector NodesConnector { get; set; }
-        public string NodeStyle { get; set; }
+        public DevComponents.DotNetBar.ElementStyle NodeStyle { get; set; }
         public List<DevComponents.DotNetBar.ElementStyle> Styles { get; } = new List<DevComponents.DotNetBar.ElementStyle>();
         public eExpandButtonType ExpandButtonType { get; set; }
         public bool ColumnsVisible { get; set; } = true;
@@ -204,7 +223,7 @@ namespace DevComponents.AdvTree
         public string LicenseKey { get; set; }
         public bool DragDropNodeCopyEnabled { get; set; }
         public bool DeepSort { get; set; }
-        public string NodeStyleSelected { get; set; }
+        public DevComponents.DotNetBar.ElementStyle NodeStyleSelected { get; set; }
         public List<Node> SelectedNodes => SelectedNode == null ? new List<Node>() : new List<Node> { SelectedNode };
         public void ClearAndDisposeAllNodes() { Nodes.Clear(); }
 
@@ -394,7 +413,16 @@ namespace DevComponents.DotNetBar.Controls
 namespace DevComponents.Editors
 {
     /// <summary>The common base of the numeric inputs.</summary>
-    public class NumericInputBase : NumericUpDown { }
+    public class NumericInputBase : NumericUpDown
+    {
+        private string displayFormat = "";
+        /// <summary>A number format such as "0.####": the decimals shown are the places after its point.</summary>
+        public string DisplayFormat
+        {
+            get { return displayFormat; }
+            set { displayFormat = value ?? ""; int p = displayFormat.IndexOf('.'); DecimalPlaces = p < 0 ? 0 : displayFormat.Length - p - 1; }
+        }
+    }
 }
 
 namespace DevComponents.DotNetBar.SuperGrid
@@ -402,5 +430,29 @@ namespace DevComponents.DotNetBar.SuperGrid
     public partial class GridContainer
     {
         public int RowIndex => GridPanel == null ? -1 : GridPanel.Rows.IndexOf(this);
+    }
+}
+
+// In the global namespace so every file of the editor sees these node members.
+/// <summary>The node members the editor reaches through the tree view's plain node collections.</summary>
+public static class TreeNodeExtensions
+{
+    public static bool Visible(this TreeNode n) => !(n is DevComponents.AdvTree.Node) || ((DevComponents.AdvTree.Node)n).Visible;
+    public static object DataKey(this TreeNode n) => (n as DevComponents.AdvTree.Node)?.DataKey;
+    public static DevComponents.AdvTree.Cell Cells(this TreeNode n, int index) => ((DevComponents.AdvTree.Node)n).Cells[index];
+    public static DevComponents.AdvTree.Cell Cells(this TreeNode n, string columnName)
+    {
+        var node = (DevComponents.AdvTree.Node)n;
+        int i = node.Parent == null ? -1 : node.Parent.NodesColumns.FindIndex(c => string.Equals(c.Name, columnName, System.StringComparison.OrdinalIgnoreCase));
+        return i >= 0 && i < node.Cells.Count ? node.Cells[i] : node.Cells[0];
+    }
+    public static void SetSelectedCell(this TreeNode n, DevComponents.AdvTree.Cell cell, DevComponents.AdvTree.eTreeAction action) { if (n.TreeView != null) n.TreeView.SelectedNode = n; }
+    public static void Sort(this TreeNodeCollection nodes)
+    {
+        var list = new System.Collections.Generic.List<TreeNode>();
+        foreach (TreeNode t in nodes) list.Add(t);
+        list.Sort((a, b) => string.Compare(a.Text, b.Text, System.StringComparison.CurrentCulture));
+        nodes.Clear();
+        nodes.AddRange(list.ToArray());
     }
 }

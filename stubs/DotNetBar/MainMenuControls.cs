@@ -19,7 +19,7 @@ namespace DevComponents.DotNetBar
         public StringAlignment Alignment { get; set; }
         public ColorEx BackColor1 { get; } = new ColorEx();
         public ColorEx BackColor2 { get; set; } = new ColorEx();
-        public ColorEx BorderColor { get; } = new ColorEx();
+        public ColorEx BorderColor { get; set; } = new ColorEx();
         public ColorEx ForeColor { get; } = new ColorEx();
         public eBorderType Border { get; set; }
         public int GradientAngle { get; set; }

@@ -77,7 +77,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>Super tooltips shown as plain tooltips: header and body text.</summary>
-    public class SuperTooltip : Component
+    public partial class SuperTooltip : Component
     {
         private readonly ToolTip tip = new ToolTip();
         private readonly Dictionary<object, SuperTooltipInfo> infos = new Dictionary<object, SuperTooltipInfo>();

@@ -11,8 +11,8 @@ using System.Windows.Forms;
 namespace DevComponents.DotNetBar.SuperGrid
 {
     public enum ColumnHeaderClickBehavior { None, Default, Select, SortAndReorder }
-    public enum RelativeSelection { None, FirstCell, Cell, Row, LastCell }
-    public enum ImageVisibility { Auto, Never, Always, True = Always }
+    public enum RelativeSelection { None, FirstCell, Cell, Row, LastCell, First = FirstCell }
+    public enum ImageVisibility { Auto, Never, Always, True = Always, False = Never }
     public enum FilterMatchType { None, RegularExpressions, Wildcards }
     public enum ColumnResizeMode { None, MoveFollowingElements, MaintainTotalWidth }
 

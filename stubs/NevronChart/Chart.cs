@@ -12,7 +12,7 @@ namespace Nevron.Chart
     public enum AxisOrientation { Horizontal, Vertical }
     public enum AxisDockZone { FrontLeft, FrontRight, FrontBottom, FrontTop }
     public enum ChartWallType { Back, Left, Floor }
-    public enum ChartElement { None, Plot, DataPoint, SurfaceDataPoint }
+    public enum ChartElement { None, Plot, DataPoint, SurfaceDataPoint, ChartAreaBackground = Plot }
     public enum LegendMode { Disabled, Automatic, Manual }
     public enum LegendExpandMode { RowsOnly, ColsOnly, RowsFixed, ColsFixed, HorzWrap }
     public enum LegendMarkShape { None, Rectangle, Line }
@@ -26,14 +26,13 @@ namespace Nevron.Chart
         public static NStyleSheet CreatePredefinedStyleSheet(PredefinedStyleSheet kind) { return new NStyleSheet { Kind = kind }; }
     }
 
-    public partial class NDockPanel : NPanel
+    public partial class NDockPanel : NContentPanel
     {
         public PanelDockMode DockMode { get; set; }
         public NMarginsL Margins { get; set; } = new NMarginsL(0, 0, 0, 0);
         public NMarginsL Padding { get; set; } = new NMarginsL(0, 0, 0, 0);
         public NMarginsL DockMargins { get; set; } = new NMarginsL(0, 0, 0, 0);
         public bool PositionChildPanelsInContentBounds { get; set; }
-        public bool Visible { get; set; } = true;
         public List<NDockPanel> ChildPanels { get; } = new List<NDockPanel>();
         /// <summary>Where the panel lies in the control, set by the control's layout.</summary>
         public RectangleF Bounds { get; internal set; }

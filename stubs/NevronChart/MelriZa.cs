@@ -55,8 +55,6 @@ namespace Nevron.Chart
     public class NAxisMarker : NAxisConstLine { }
     public class NValueAxisMarker : NAxisMarker { }
 
-    public enum PredefinedProjection { Orthogonal, Perspective, OrthogonalElevated }
-    public enum PredefinedLightModel { None, ShinyTopLeft }
 
     public class NProjection
     {

@@ -904,7 +904,7 @@ Namespace AppOptions
 
          ApplicationState.Calibrations(calEditorIndex).file_tabella = ""
          ApplicationState.Calibrations(calEditorIndex).CalibrazioneCaricata = True
-         CalibrationGridModule.RefreshCalibrationState(calEditorIndex)
+         CalibrationGridModule.SetCalibrationWindowNameSetup(calEditorIndex)
 
          ' The wait cursor covers only the descriptor read. It is restored before the download and
          ' the checksum work below.
@@ -1021,7 +1021,7 @@ Namespace AppOptions
          ' A custom category needs its extension before the dialog filter is built. Notes and
          ' extension are read from the descriptor settings when none is set yet.
          If defaultCalibrationCategory = SoftwareCategory.CUSTOMCALIBRATION And currentDescriptorCustomCalibrationExtensionWithStartingDot = "" Then
-            CalibrationGridModule.GetDescriptorNotesAndExtension(calEditorIndex, defaultCalibrationCategory, parametersFolderPath,
+            CalibrationGridModule.LoadDescriptorNotesAndDefaultExtension(calEditorIndex, defaultCalibrationCategory, parametersFolderPath,
                                                                  currentDescriptorNotes, currentDescriptorCustomCalibrationExtensionWithStartingDot)
             ApplicationState.Calibrations(calEditorIndex).descriptorNotes = currentDescriptorNotes
             ApplicationState.Calibrations(calEditorIndex).descriptorCustomCalibrationExtensionWithStartingDot = FileModule.AddStartingDotToExtensionIfMissingAndConvertToUpperCase(currentDescriptorCustomCalibrationExtensionWithStartingDot)
@@ -1260,7 +1260,7 @@ Namespace AppOptions
          ' CalibrazioneCaricata must be False before RefreshCalibrationState and UpdateSizeLabels
          ' below. Otherwise the size labels would be filled again instead of cleared.
          ApplicationState.Calibrations(calEditorIndex).CalibrazioneCaricata = False
-         CalibrationGridModule.RefreshCalibrationState(calEditorIndex)
+         CalibrationGridModule.SetCalibrationWindowNameSetup(calEditorIndex)
          CalibrationGridModule.MarkAllObjectsUnread(calEditorIndex)
          ApplicationState.Calibrations(calEditorIndex).GiaLettaTutta = False
          ApplicationState.Calibrations(calEditorIndex).CalibrationEditingGUID = ""
@@ -1851,7 +1851,7 @@ Namespace AppOptions
             ' LoadCalibrationDatabase. An empty folder gives a path that starts with "\".
             ApplicationState.Calibrations(calEditorIndex).file_tabella = ApplicationState.Calibrations(calEditorIndex).DIRTROVATA_EDITOR & "\" & calibrationFileName
             ApplicationState.Calibrations(calEditorIndex).CalibrazioneCaricata = True
-            CalibrationGridModule.RefreshCalibrationState(calEditorIndex)
+            CalibrationGridModule.SetCalibrationWindowNameSetup(calEditorIndex)
             ' An invalid calibration dataset resets the whole view.
             If ECTCalibrationMethods.CalibrazioniValide(calibrationDataset) Then
                If LoadCalibrationTable(calEditorIndex, readedFromDevice, calibrationDataset) Then

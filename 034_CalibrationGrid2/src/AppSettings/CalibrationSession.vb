@@ -352,7 +352,7 @@ Module CalibrationSession
                 For x = 0 To UBound(ApplicationState.Calibrations)
                     If ApplicationState.Calibrations(x).FormLoaded Then
                         If ApplicationState.Calibrations(x).BasicCalibrationInfo.TabelType = 1 Then
-                            CalibrationCommands.UpdateChannelToolbar(x, toolbarChanged, False)
+                            CalibrationCommands.SetSpin_Pronta(x, toolbarChanged, False)
                         End If
                     End If
                 Next
@@ -402,7 +402,7 @@ Module CalibrationSession
                     For x = 0 To UBound(ApplicationState.Calibrations)
                         If ApplicationState.Calibrations(x).FormLoaded Then
                             If ApplicationState.Calibrations(x).BasicCalibrationInfo.TabelType = 1 Then
-                                CalibrationCommands.UpdateChannelToolbar(x, toolbarChanged, False)
+                                CalibrationCommands.SetSpin_Pronta(x, toolbarChanged, False)
                             End If
                         End If
                     Next
@@ -423,7 +423,7 @@ Module CalibrationSession
                 ' later tick.
                 If CalibrationBridge.CalibrationFlagSeven Then
                     CalibrationBridge.CalibrationFlagSeven = False
-                    MenuLocalizer.SwitchToDocument(CalibrationBridge.CalibrationCounterOne)
+                    MenuLocalizer.ChangeLanguage(CalibrationBridge.CalibrationCounterOne)
 
                 ElseIf CalibrationBridge.CalibrationFlagEight Then
                     CalibrationBridge.CalibrationFlagEight = False

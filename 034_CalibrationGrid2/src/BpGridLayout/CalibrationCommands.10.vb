@@ -228,7 +228,7 @@ Partial Module CalibrationCommands
             End If
 
             Dim indice_oggetto As Integer = ApplicationState.Calibrations(i_idx).indice_oggetto
-            Call CalibrationGridModule.StoreCurrentObject(My.Forms.MainForm, i_idx, indice_oggetto)
+            Call CalibrationGridModule.ConfirmArrayEdit(My.Forms.MainForm, i_idx, indice_oggetto)
 
             ' Type 0 asks to save and may be cancelled, returning before the modified flag is
             ' cleared. Type 1 only shows its page, and other types do neither.

@@ -74,7 +74,7 @@ Partial Module CalibrationCommands
         If DownArrowIsActive Then CalibrationGridModule.UpdateToolbarForDevice(indiceFinestra)
 
         ' The result is not checked; True is returned regardless.
-        SetObjectValue(indiceFinestra, indiceOggetto, True, False)  'in teoria non può mai fallire la chiamato qui se il primo Set ha funzionato
+        Apply_SettaggioBP(indiceFinestra, indiceOggetto, True, False)  'in teoria non può mai fallire la chiamato qui se il primo Set ha funzionato
 
         Return True
 

@@ -115,7 +115,7 @@ Partial Module CalibrationCommands
 
                         ' The third argument is True on the edit paths and False on the select-all
                         ' path.
-                        RefreshGridView(canale_index_based, indice, True, False)
+                        Apply_SettaggioBP(canale_index_based, indice, True, False)
 
                     End If
                     '****************************************************************************************
@@ -184,7 +184,7 @@ Partial Module CalibrationCommands
 
                         StartupModule.ActiveCalibrationModifier.RecuperaDatiModificati(StartupModule.ContentArray, ApplicationState.Calibrations(canale_index_based).Calibration_0based_Array, canale_LSB_first, ApplicationState.Calibrations(canale_index_based).StepChangedBufferInfo)
 
-                        RefreshGridView(canale_index_based, indice, True, False)
+                        Apply_SettaggioBP(canale_index_based, indice, True, False)
 
                     End If
                     '****************************************************************************************
@@ -266,7 +266,7 @@ Partial Module CalibrationCommands
 
                         StartupModule.ActiveCalibrationModifier.RecuperaDatiModificati(StartupModule.ContentArray, ApplicationState.Calibrations(canale_index_based).Calibration_0based_Array, canale_LSB_first, ApplicationState.Calibrations(canale_index_based).StepChangedBufferInfo)
 
-                        RefreshGridView(canale_index_based, indice, True, False)
+                        Apply_SettaggioBP(canale_index_based, indice, True, False)
 
                     End If
                     '****************************************************************************************
@@ -308,7 +308,7 @@ Partial Module CalibrationCommands
 
                         'calcolo l'ultimo punto per ogni riga e quindi lo coloro
                         'Se è possibile comporre la lista dei punti da marcare per una certa riga allora lo facciamo
-                        RefreshGridView(canale_index_based, indice, False, False)
+                        Apply_SettaggioBP(canale_index_based, indice, False, False)
 
                     End If
 

@@ -243,7 +243,7 @@ Partial Module CalibrationCommands
                     If ApplicationState.Calibrations(i).FormLoaded Then
                         If ApplicationState.CalibrationEditors(i).GetToolbarItemVisibility(ApplicationState.CalibrationEditors(i).ToolStripOnLine.Items("BUTTON20")) Then CalibrationGridModule.HighlightFoundCell(i, oggetto_corrente)
                     End If
-                    CalibrationGridModule.UpdateMainFormObjectInfo(My.Forms.MainForm, i, oggetto_corrente)
+                    CalibrationGridModule.ConfirmArrayEdit(My.Forms.MainForm, i, oggetto_corrente)
                     CalibrationGridModule.SetFilterEnabled(i, True)
                     CalibrationGridModule.HideGridFilter(i)
                     CalibrationGridModule.SetArrayCalibrationView(i, False)

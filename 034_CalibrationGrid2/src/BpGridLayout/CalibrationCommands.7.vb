@@ -81,7 +81,7 @@ Partial Module CalibrationCommands
 							StartupModule.ActiveCalibrationModifier.RecuperaDatiModificati(StartupModule.ContentArray, ApplicationState.Calibrations(m).Calibration_0based_Array, AsseCondivisoInCorso, ApplicationState.Calibrations(m).StepChangedBufferInfo)
 
 
-							RefreshObjectGrid(m, num_oggetto, True, False)
+							Apply_SettaggioBP(m, num_oggetto, True, False)
 
 
 						End If

@@ -328,7 +328,7 @@ Partial Module CalibrationCommands
             Exit Sub
         Else
             Dim IdO As Int32 = ApplicationState.Calibrations(StripIndex).indice_oggetto
-            CalibrationGrid2.CalibrationGridModule.InitializeGridColumns(My.Forms.MainForm, StripIndex, IdO)
+            CalibrationGrid2.CalibrationGridModule.ConfirmArrayEdit(My.Forms.MainForm, StripIndex, IdO)
             ' Table types other than these two only get their grid columns initialized.
             Select Case ApplicationState.Calibrations(StripIndex).BasicCalibrationInfo.TabelType
                 Case GallaNor.GlobalRawDataTabelType.BASICDATATABEL

@@ -46,14 +46,12 @@ Namespace CalibrationEditor
 			' indexed in step with Calibrations. With an empty array the loop does not run and the
 			' name counts as available.
 			For index = 0 To CShort(UBound(App.State.ApplicationState.Calibrations))
-				With App.State.ApplicationState
-					If .Calibrations(index).FormLoaded Then
-						If UCase(.CalibrationEditors(index).Text) = UCase(editorName) Then
+					If App.State.ApplicationState.Calibrations(index).FormLoaded Then
+						If UCase(App.State.ApplicationState.CalibrationEditors(index).Text) = UCase(editorName) Then
 							available = False
 							Exit For
 						End If
 					End If
-				End With
 			Next
 			IsNameAvailable = available
 		End Function
@@ -277,14 +275,12 @@ Namespace CalibrationEditor
 			' torna il primo form di calibrazione che trova come comunicazione inizializzata
 			Dim index As Int32
 			For index = 0 To CShort(UBound(App.State.ApplicationState.Calibrations))
-				With App.State.ApplicationState
-					If .Calibrations(index).FormLoaded = True Then
-						If .Calibrations(index).ComunicazioneInizializzata = True Then
+					If App.State.ApplicationState.Calibrations(index).FormLoaded = True Then
+						If App.State.ApplicationState.Calibrations(index).ComunicazioneInizializzata = True Then
 							FindCommunicatingForm = index
 							Exit Function
 						End If
 					End If
-				End With
 			Next
 			' -1 means no loaded form has communication initialized.
 			FindCommunicatingForm = -1

@@ -299,7 +299,7 @@ Partial Module CalibrationReportWriter
                 End If
                 ReDim nameBuffer(nameLength - 1)
 
-                CalibrationGridModule.InserireNomeAmmComeStringaInBuffer_DACopiareInDataSet_WithPrefilledByteArray(calibrationIndex, ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectNumber), nameBuffer, ApplicationState.Calibrations(calibrationIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calibrationIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), nameLength, firstRow, ApplicationState.Calibrations(calibrationIndex).Calibration_0based_Array)
+                CalibrationGridModule.ReadObjectValues(calibrationIndex, ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectNumber), nameBuffer, ApplicationState.Calibrations(calibrationIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calibrationIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), nameLength, firstRow, ApplicationState.Calibrations(calibrationIndex).Calibration_0based_Array)
 
                 ' Each Int16 element goes through CByte, so every element must lie in 0 to 255.
                 ' Any other value raises OverflowException, and nothing in this method catches it.
@@ -366,7 +366,7 @@ Partial Module CalibrationReportWriter
                 outputSet.Tables("Group").Rows(outputSet.Tables("Group").Rows.Count - 1)("DisplayedName") = LandaVik.StringModule.PULISCI_STRINGA_PER_XML(groupDisplayName)
 
                 For objectNumber As Integer = 1 To ApplicationState.Calibrations(calibrationIndex).num_oggetti
-                    RimpiazzaGruppiINXMLLines(outputSet, calibrationIndex,
+                    AppendObjectRow(outputSet, calibrationIndex,
                                                                                             objectNumber,
                                                                                             groupId, nameFilters, filterOptionA, filterOptionB, filterOptionC, True,
                                                                                             True, True, True, writeState, firstRow,
@@ -421,7 +421,7 @@ Partial Module CalibrationReportWriter
                         Dim lastItem As Integer = itemCount - 1
                         For itemNumber As Integer = 0 To lastItem
                             Dim objectNumber As Integer = VisibleGroups(itemNumber).ObjectIndex
-                            RimpiazzaGruppiINXMLLines(outputSet, calibrationIndex,
+                            AppendObjectRow(outputSet, calibrationIndex,
                                                                                                     objectNumber,
                                                                                                     groupId, nameFilters, filterOptionA, filterOptionB, filterOptionC, includeValues, includeSharedAxes, includeCurves, includeMaps, writeState, firstRow,
                                                                                                     exportFlag
@@ -487,7 +487,7 @@ Partial Module CalibrationReportWriter
                                 ' objects were all written already still gets its Group row,
                                 ' because that row is added before this check.
                                 If Not writtenObjects.Contains(objectNumber) Then
-                                    RimpiazzaGruppiINXMLLines(outputSet, calibrationIndex,
+                                    AppendObjectRow(outputSet, calibrationIndex,
                                                                                                             objectNumber,
                                                                                                             groupId, nameFilters, filterOptionA, filterOptionB, filterOptionC, includeValues, includeSharedAxes, includeCurves, includeMaps, writeState, firstRow,
                                                                                                             exportFlag

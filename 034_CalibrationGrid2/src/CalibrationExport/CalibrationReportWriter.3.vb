@@ -297,7 +297,7 @@ Partial Module CalibrationReportWriter
 
                 ' An empty tree leaves allNodes empty, so only the header block is produced.
                 If ApplicationState.CalibrationEditors(cIndex).ElencoGruppiEOggettiTreeDEV.Nodes.Count > 0 Then
-                    Call CalibrationGrid2.CalibrationGridModule.CollectAllNodes(ApplicationState.CalibrationEditors(cIndex).ElencoGruppiEOggettiTreeDEV.Nodes(0), allNodes)
+                    Call CalibrationGrid2.CalibrationGridModule.CollectTreeNodes(ApplicationState.CalibrationEditors(cIndex).ElencoGruppiEOggettiTreeDEV.Nodes(0), allNodes)
                 End If
                 For TreeNodeIndex As Integer = 0 To allNodes.Count - 1
 

@@ -279,7 +279,7 @@ Partial Module CalibrationReportWriter
                         myNewRow("Var_BinValue") = ""
                         myNewRow("Var_MaxEdit") = Trim(FORMATTA_VALORE(CType(cal_obj.riga(2), RigaClass).MaxEdit, CType(cal_obj.riga(2), RigaClass).Format))
                         myNewRow("Var_Unit") = PULISCI_STRINGA_PER_XML(CType(cal_obj.riga(2), RigaClass).Unita)
-                        myNewRow("Var_Scaling") = CType(cal_obj.riga(2), RigaClass).Scaling.Show("", "; ")
+                        myNewRow("Var_Scaling") = cal_obj.riga(2).Scaling.Show("", "; ")
                         myNewRow("Var_Signed") = cal_obj.Signed
                         myNewRow("Var_ItemSize") = cal_obj.BytesSingolaVar
                         myNewRow("Exportable") = cal_obj.Exportable
@@ -306,7 +306,7 @@ Partial Module CalibrationReportWriter
                         myNewRow("Var_BinValue") = ""
                         myNewRow("Var_MaxEdit") = Trim(FORMATTA_VALORE(CType(cal_obj.riga(2), RigaClass).MaxEdit, FormatOrMax(ColonneKill, CType(cal_obj.riga(2), RigaClass).Format)))
                         myNewRow("Var_Unit") = PULISCI_STRINGA_PER_XML(CType(cal_obj.riga(2), RigaClass).Unita)
-                        myNewRow("Var_Scaling") = CType(cal_obj.riga(2), RigaClass).Scaling.Show("", "; ")
+                        myNewRow("Var_Scaling") = cal_obj.riga(2).Scaling.Show("", "; ")
                         myNewRow("Var_Signed") = cal_obj.Signed
                         myNewRow("Var_ItemSize") = cal_obj.BytesSingolaVar
                         myNewRow("Exportable") = cal_obj.Exportable

@@ -9,6 +9,45 @@ Partial Module CalibrationReportWriter
         Dim Limit As Integer
         Dim TotalTime As Integer
         Dim IsEnabled As Boolean
+        ' The print page set-up reads the same fields as the chosen printer, the page height and width in hundredths
+        ' of an inch and the orientation.
+        Public Property PrinterName As String
+            Get
+                Return Label
+            End Get
+            Set(value As String)
+                Label = value
+            End Set
+        End Property
+        Public ReadOnly Property DefaultPRTFile As String
+            Get
+                Return Label
+            End Get
+        End Property
+        Public Property PaperHeight As Integer
+            Get
+                Return Limit
+            End Get
+            Set(value As Integer)
+                Limit = value
+            End Set
+        End Property
+        Public Property PaperWidth As Integer
+            Get
+                Return TotalTime
+            End Get
+            Set(value As Integer)
+                TotalTime = value
+            End Set
+        End Property
+        Public Property IsLandscape As Boolean
+            Get
+                Return IsEnabled
+            End Get
+            Set(value As Boolean)
+                IsEnabled = value
+            End Set
+        End Property
     End Structure
 
     ' Calcolo quantità massima di calibrazioni su impianto AI

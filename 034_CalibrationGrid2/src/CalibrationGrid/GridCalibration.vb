@@ -952,7 +952,7 @@ Module GridCalibration
                     If SyncDefaultVector(indice_applicazione, ObjIndex, inizio_bp1, fine_bp1, inizio_dati, fine_dati, inizio_bp2, fine_bp2) Then
                         CalibrationCommands.SaveGridSelection(indice_applicazione)
                         CalibrationGridModule.StartCalibrationSession(My.Forms.MainForm, indice_applicazione, ObjIndex, True)
-                        CalibrationCommands.RefreshObjectView(indice_applicazione, ObjIndex, True, True)
+                        CalibrationCommands.Apply_SettaggioBP(indice_applicazione, ObjIndex, True, True)
                         ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(ObjIndex).DaRiordinare = False
                         DaRiordinaEdEseguitoList.Add(DaRiordinareStr)
                     Else
@@ -980,7 +980,7 @@ Module GridCalibration
                     If SyncDefaultVector(indice_applicazione, ObjIndex, inizio_bp1, fine_bp1, inizio_dati, fine_dati, inizio_bp2, fine_bp2) Then
                         CalibrationCommands.SaveGridSelection(indice_applicazione)
                         CalibrationGridModule.StartCalibrationSession(My.Forms.MainForm, indice_applicazione, ObjIndex, True)
-                        CalibrationCommands.RefreshObjectView(indice_applicazione, ObjIndex, True, True)
+                        CalibrationCommands.Apply_SettaggioBP(indice_applicazione, ObjIndex, True, True)
                         ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(ObjIndex).DaRiassegnareInBpNascosti = False
                         RiassegnatiInBpNascostiList.Add(RiassegnareInBpNascostiStr)
                     Else

@@ -435,7 +435,7 @@ Namespace CalibrationGrid2
                     ResultOk = ApplicationState.Calibrations(deviceIndex).ECTCommObj.SCO_ReadSWNAmeString(CalibrationSession.IsOnline, _DbCalibVnt_Editor_VariazioneRiferimento, addressToRead, txtLungElencoCamp, NomeTabella)
 
                     ' Nome Calibrazione
-                    IsolaPartiNomeTabella(NomeTabella, ret, CategDescr, XcpBasedName)
+                    TalvaLor.CalibrationModule.IsolaPartiNomeTabella(NomeTabella, ret, CategDescr, XcpBasedName)
 
                 Else
 
@@ -455,7 +455,7 @@ Namespace CalibrationGrid2
                     NomeTabella = Trim$(Str$(ModifierValue))
 
                     ' Nome Calibrazione
-                    IsolaPartiNomeTabella(NomeTabella, ret, CategDescr, XcpBasedName)
+                    TalvaLor.CalibrationModule.IsolaPartiNomeTabella(NomeTabella, ret, CategDescr, XcpBasedName)
 
                 End If
 

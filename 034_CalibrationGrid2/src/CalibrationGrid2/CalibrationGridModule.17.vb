@@ -560,7 +560,7 @@ Partial Module CalibrationGridModule
 
                     Calibrations(Index_slave).Leggi_1_valore_per_oggetto(CalibrationSession.IsOnline, Calibrations(Index_slave).OGGETTI_ARRAY(index_OGGETTI_ARRAY), valori_default, Calibrations(Index_slave).BasicCalibrationInfo.Devicename, Calibrations(Index_slave).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, True)
                     Dim value As Double = .riga(2).Scaling.Bintoing_edit_bit(valori_default(0), .lunghezza_in_bytes.QBit, .Signed)
-                    EditBitFieldValue(CalibrationEditors(Index_slave), value, .lunghezza_in_bytes.QBit, .DescrizioneOggetto(LanguageIndex + 1), Calibrations(Index_slave).OGGETTI_ARRAY(index_OGGETTI_ARRAY), .riga(2).VarName, .riga(2).Format, .riga(2).Unita, .riga(2).Scaling, .riga(2).MinEdit, .riga(2).MaxEdit, .Signed, cancel, consentiValoriFuoriRange, rif_modifica)
+                    EditCalibrationBitValue(CalibrationEditors(Index_slave), value, .lunghezza_in_bytes.QBit, .DescrizioneOggetto(LanguageIndex + 1), Calibrations(Index_slave).OGGETTI_ARRAY(index_OGGETTI_ARRAY), .riga(2).VarName, .riga(2).Format, .riga(2).Unita, .riga(2).Scaling, .riga(2).MinEdit, .riga(2).MaxEdit, .Signed, cancel, consentiValoriFuoriRange, rif_modifica)
                     If cancel Then Exit Sub
                     Dim value_da_inviare As Byte = .riga(2).Scaling.Ingtobin_edit_bit(value, .lunghezza_in_bytes.QBit, .Signed)
                     ' This is a read-modify-write. The current byte is copied from

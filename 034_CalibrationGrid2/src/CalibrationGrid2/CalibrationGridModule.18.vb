@@ -90,7 +90,7 @@ Partial Module CalibrationGridModule
                         Exit Sub
                     Else
 
-                        SetVectorEditState(tabCounter, True)
+                        SetBpsInEditPhase(tabCounter, True)
                         SetCorrectionFieldsVisible(tabCounter, False)
                         Dim mitem As ToolStripItem
 
@@ -154,7 +154,7 @@ Partial Module CalibrationGridModule
 
                     End If
                 Else
-                    SetVectorEditState(tabCounter, False)
+                    SetBpsInEditPhase(tabCounter, False)
                     SetCorrectionFieldsVisible(tabCounter, True)
                     Dim mitem As ToolStripItem
 

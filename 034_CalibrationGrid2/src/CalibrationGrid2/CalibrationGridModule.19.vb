@@ -136,7 +136,7 @@ Namespace CalibrationGrid2
 
                 StartupModule.ActiveCalibrationModifier.RecuperaDatiModificati(StartupModule.ContentArray, ApplicationState.Calibrations(NumPanel).Calibration_0based_Array, all_rows_enabled_to_modify, ApplicationState.Calibrations(NumPanel).StepChangedBufferInfo)
 
-                CalibrationCommands.SetArrayValueSessionData(NumPanel, Id_Gruppo, True, False)
+                CalibrationCommands.Apply_SettaggioBP(NumPanel, Id_Gruppo, True, False)
 
                 FocusUtilities.FocusCalibrationControl(ApplicationState.CalibrationEditors(NumPanel))
 

@@ -158,7 +158,7 @@ Namespace CalibrationGrid2
                     LoadCalibrationTable2(i, paramsTypeConfidential, forza_doppio_calib)
                     FocusUtilities.FocusDataGridView(ApplicationState.CalibrationEditors(i).Grid_New)
                 Case 72
-                    LoadObjectIntoGrid6(i, paramsTypeConfidential, forza_doppio_calib)
+                    ShowVectorCalibration(i, paramsTypeConfidential, forza_doppio_calib)
                     FocusUtilities.FocusDataGridView(ApplicationState.CalibrationEditors(i).Grid_New)
                 Case 73
                     LoadObjectIntoGrid3(i, paramsTypeConfidential, forza_doppio_calib)

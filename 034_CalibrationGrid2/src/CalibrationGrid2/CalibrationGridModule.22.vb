@@ -32,7 +32,7 @@ Public Function ReopenCalibration(ByVal Tabindex As Integer, ByVal ApplyImmediat
         ApplicationState.CalibrationEditors(Tabindex).Savetofilemenu2.Enabled = Not (ApplicationState.Calibrations(Tabindex).NewToBeSaved)
         ApplicationState.CalibrationEditors(Tabindex).Closemenu2.Visible = True
         ' The third argument is the inverse of ApplyImmediatly.
-        GridCalibration.ReorderObjectsAndReport(Tabindex, True, Not ApplyImmediatly)
+        CalibrationGrid.GridCalibration.ReorderObjectsAndReport(Tabindex, True, Not ApplyImmediatly)
         ApplicationState.CalibrationEditors(Tabindex).ValutaCompare()
         CalibrationWindowManager.ResetDeviceTree(Tabindex)
         ' The workspace is exported only after a successful open.
@@ -53,7 +53,7 @@ Public Function ReopenCalibration(ByVal Tabindex As Integer, ByVal ApplyImmediat
 End Function
 '--------------------------------------------------------------------------------------------------------------------------------------------------------
 Public Sub RefreshNameAndDateView(ByVal Tabindex As Integer)
-    OnUserChanged(Tabindex)
+    SetCalibrationWindowNameSetup(Tabindex)
     CalibrationManager.UpdateSizeLabels(Tabindex)
     CalibrationManager.UpdateDescriptorLabel(Tabindex)
     ' The name and date controls show only when the calibration has a name-and-date object.

@@ -85,7 +85,7 @@ Partial Module CalibrationGridModule
 		oggetto = Nothing 'dealloca
 
 		'**********settaggi generali
-		SetButtonEnable(o_indice_cal, False)
+		SetBpsInEditPhase(o_indice_cal, False)
 		' The array view is switched on only when the vector flag is not already set.
 		If Not IsVectorFlagSet(o_indice_cal) Then SetArrayCalibrationView(o_indice_cal, True)
 		UpdateChartLayout(o_indice_cal, o_indice_OGGETTI_ARRAY_para)
@@ -214,7 +214,7 @@ Partial Module CalibrationGridModule
 		oggetto = Nothing 'dealloca
 
 		'**********settaggi generali
-		SetButtonEnable(o_indice_cal, False)
+		SetBpsInEditPhase(o_indice_cal, False)
 		If Not IsVectorFlagSet(o_indice_cal) Then SetArrayCalibrationView(o_indice_cal, True)
 		UpdateChartLayout(o_indice_cal, o_indice_OGGETTI_ARRAY_para)
 		UpdateObjectLabel(o_indice_cal, o_indice_OGGETTI_ARRAY_para)

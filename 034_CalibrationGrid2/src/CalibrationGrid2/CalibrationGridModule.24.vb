@@ -117,7 +117,7 @@ Partial Module CalibrationGridModule
             .GiaLetto = True
         End With
 
-        UpdateGridMode(device, False)
+        SetBpsInEditPhase(device, False)
         If Not IsVectorFlagSet(device) Then SetArrayCalibrationView(device, True)
         UpdateChartLayout(device, MemoPannelloSelezionato)
         UpdateObjectLabel(device, MemoPannelloSelezionato)

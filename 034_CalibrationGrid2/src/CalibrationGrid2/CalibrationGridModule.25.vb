@@ -123,7 +123,7 @@ Partial Module CalibrationGridModule
 
         'GESTIONE GRAFICI
 
-        GRAFICI_CHART_CONTROLLI(IndiceMDIform, False)
+        SetBpsInEditPhase(IndiceMDIform, False)
 
 
         'END GESTIONE GRAFICI

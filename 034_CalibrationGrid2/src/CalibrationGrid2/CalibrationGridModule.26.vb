@@ -150,7 +150,7 @@ Partial Module CalibrationGridModule
 
         CurDescrBlocco = Nothing
 
-        UpdateGridEditState(FormIndex, False)
+        SetBpsInEditPhase(FormIndex, False)
 
         If Not IsVectorFlagSet(FormIndex) Then SetArrayCalibrationView(FormIndex, True)
 

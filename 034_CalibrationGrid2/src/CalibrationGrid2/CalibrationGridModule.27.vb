@@ -48,9 +48,9 @@ Partial Module CalibrationGridModule
 		If ReadCalibrationObject(idx_Progetto, liv) Then
 		End If
 
-		Dim oggetto As OggettoDescrittoreClassFromDatabase = Calibrations(idx_Progetto).OGGETTI_ARRAY.Item(liv)
+		Dim oggetto As OggettoDescrittoreClassFromDatabase = Calibrations(idx_Progetto).OGGETTI_ARRAY(liv)
 
-		With Calibrations(idx_Progetto).OGGETTI_ARRAY.Item(liv)
+		With Calibrations(idx_Progetto).OGGETTI_ARRAY(liv)
 			Call UpdateBpsCount(idx_Progetto, 1, .Bp1Count, CType(.riga(2), RigaClass).Format)
 			Call ResetFilterHeaderHeight(idx_Progetto)
 
@@ -136,7 +136,7 @@ Partial Module CalibrationGridModule
 
 		End With
 
-		Call ApplyGridSettings(idx_Progetto, False)
+		Call SetBpsInEditPhase(idx_Progetto, False)
 
 		If Not IsVectorFlagSet(idx_Progetto) Then
 			Call SetArrayCalibrationView(idx_Progetto, True)

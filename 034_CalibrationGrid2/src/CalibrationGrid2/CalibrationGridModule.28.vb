@@ -227,7 +227,7 @@ Partial Module CalibrationGridModule
 
         End With
 
-        Do_Blink(e, False)
+        SetBpsInEditPhase(e, False)
 
         If Not IsVectorFlagSet(e) Then
             SetArrayCalibrationView(e, True)

@@ -171,7 +171,7 @@ Partial Module CalibrationGridModule
             .GiaLetto = True
         End With
 
-        SettaGrigliaFilterVisibility(e, False)
+        SetBpsInEditPhase(e, False)
         If Not IsVectorFlagSet(e) Then
             SetArrayCalibrationView(e, True)
         End If

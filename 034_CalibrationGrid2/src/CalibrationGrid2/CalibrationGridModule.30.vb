@@ -85,7 +85,7 @@ Namespace CalibrationGrid2
 
 			CalibrationEditors(indice_form).LayOutVettore.Refresh()
 
-			CalibrationEditors(indice_form).Grid_Filter.Top = FormAndControlModule.TwipsToPixelsY(CalibrationEditors(indice_form), Calibrations(indice_form).GPaneltop)
+			CalibrationEditors(indice_form).Grid_Filter.Top = IxneLor.FormAndControlModule.TwipsToPixelsY(CalibrationEditors(indice_form), Calibrations(indice_form).GPaneltop)
 
 			For index1 As Integer = 0 To (descrittore.Bp1Count - 1)
 				Try
@@ -201,7 +201,7 @@ Namespace CalibrationGrid2
 
 			descrittore = Nothing
 
-			SetVectorView(indice_form, False)
+			SetBpsInEditPhase(indice_form, False)
 
 			If IsVectorFlagSet(indice_form) = False Then
 				SetArrayCalibrationView(indice_form, True)

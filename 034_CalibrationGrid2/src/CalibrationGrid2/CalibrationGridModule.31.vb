@@ -182,7 +182,7 @@ Partial Module CalibrationGridModule
         ' This marks the table as read after all cells are filled.
         MyObj.GiaLetto = True
 
-        Grid_disable_edit(e, False)
+        SetBpsInEditPhase(e, False)
 
         If Not IsVectorFlagSet(e) Then
             SetArrayCalibrationView(e, True)

@@ -140,7 +140,7 @@ Partial Module CalibrationGridModule
             .GiaLetto = True
 
         End With
-        RefreshGridsValues(indice, False)
+        SetBpsInEditPhase(indice, False)
         If Not IsVectorFlagSet(indice) Then
             SetArrayCalibrationView(indice, True)
         End If

@@ -254,7 +254,7 @@ Namespace CalibrationGrid2
             ' through OGGETTI_ARRAY(iobj).
             oss = Nothing
             'passo 7 Disattivo protezione se variabile di stato
-            SetStateProtection(index_, False)
+            SetBpsInEditPhase(index_, False)
             If Not IsVectorFlagSet(index_) Then SetArrayCalibrationView(index_, True)
 
             'passo 8 eseguo calcoli

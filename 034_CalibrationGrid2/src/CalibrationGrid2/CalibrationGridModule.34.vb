@@ -134,7 +134,7 @@ Partial Module CalibrationGridModule
             .GiaLetto = True
         End With
 
-        EnableGrids(e, False)
+        SetBpsInEditPhase(e, False)
 
         If Not IsVectorFlagSet(e) Then
             SetArrayCalibrationView(e, True)

@@ -125,7 +125,7 @@ Partial Module CalibrationGridModule
         ' through objDescriptor.
         objDescriptor = Nothing
 
-        SetVectorEditMode(e, False)
+        SetBpsInEditPhase(e, False)
         ' The array view is switched on only when the vector flag is not already set.
         If IsVectorFlagSet(e) = False Then
             SetArrayCalibrationView(e, True)

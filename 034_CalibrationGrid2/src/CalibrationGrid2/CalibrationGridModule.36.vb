@@ -107,7 +107,7 @@ Namespace CalibrationGrid2
 
 			End With
 
-			RefreshVectorEditState(deviceIndex, False)
+			SetBpsInEditPhase(deviceIndex, False)
 			If Not IsVectorFlagSet(deviceIndex) Then SetArrayCalibrationView(deviceIndex, True)
 			UpdateObjectLabel(deviceIndex, ObjIndex)
 

@@ -149,7 +149,7 @@ Namespace CalibrationGrid2
 
             End With
 
-            SetVectorEditMode(e, False)
+            SetBpsInEditPhase(e, False)
 
             If IsVectorFlagSet(e) = False Then SetArrayCalibrationView(e, True)
 

@@ -139,7 +139,7 @@ Partial Module CalibrationGridModule
 
         End With
 
-        Call SetGridEditMode(e, False)
+        Call SetBpsInEditPhase(e, False)
         ' The array view is switched on only when the vector flag is clear.
         If Not IsVectorFlagSet(e) Then Call SetArrayCalibrationView(e, True)
 

@@ -260,7 +260,7 @@ Partial Module CalibrationGridModule
             .GiaLetto = True
         End With
 
-        SetVectorEditMode(ActualPageNumber, False)
+        SetBpsInEditPhase(ActualPageNumber, False)
         If Not IsVectorFlagSet(ActualPageNumber) Then SetArrayCalibrationView(ActualPageNumber, True)
         UpdateObjectLabel(ActualPageNumber, IndiceCorrente)
         CalibrationEditors(ActualPageNumber).InfoAssiCondivisi.Text = ""

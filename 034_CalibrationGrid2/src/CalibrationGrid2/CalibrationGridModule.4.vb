@@ -353,7 +353,7 @@ Partial Module CalibrationGridModule
                                         ' Byte_count has already moved past this packet, so
                                         ' subtracting max_data_count gives the device address
                                         ' where the packet starts.
-                                        ApplicationState.Calibrations(idxDevice).ECTCommObj.SCO_WriteCAN_ArrayBytes_Versioni((ApplicationState.Calibrations(idxDevice).BasicCalibrationInfo.Devicename), (tmpULONG + (Byte_count - max_data_count)), cmd_write_array, 1, max_data_count)
+                                        ApplicationState.Calibrations(idxDevice).ECTCommObj.SCO_WriteCAN_ArrayBytes_Versioni((ApplicationState.Calibrations(idxDevice).BasicCalibrationInfo.Devicename), CULng(tmpULONG + (Byte_count - max_data_count)), cmd_write_array, 1, max_data_count)
 
                                         ' The pause is sized for a full packet even when the last
                                         ' packet is shorter.
@@ -370,7 +370,7 @@ Partial Module CalibrationGridModule
 
                                         cmd_write_array(1) = in0basedarray(i - 1)
 
-                                        ApplicationState.Calibrations(idxDevice).ECTCommObj.SCO_WriteCAN_ArrayBytes_Versioni((ApplicationState.Calibrations(idxDevice).BasicCalibrationInfo.Devicename), (tmpULONG + (Byte_count - 1)), cmd_write_array, 1, 1)
+                                        ApplicationState.Calibrations(idxDevice).ECTCommObj.SCO_WriteCAN_ArrayBytes_Versioni((ApplicationState.Calibrations(idxDevice).BasicCalibrationInfo.Devicename), CULng(tmpULONG + (Byte_count - 1)), cmd_write_array, 1, 1)
 
                                         'realtime
                                         msPause(ApplicationState.Calibrations(idxDevice).BasicCalibrationInfo.DD_ByteUpdateDelay)

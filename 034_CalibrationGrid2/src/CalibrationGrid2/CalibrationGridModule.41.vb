@@ -287,7 +287,7 @@ Partial Friend Module CalibrationGridModule
 
         If (tmp_int_local > -1) Then
             ClampGridValues(tmp_int_local)
-            BpGridLayout.CalibrationCommands.CloseTargetTable(tmp_int_local, mytmp_int_local2, True, False)
+            BpGridLayout.CalibrationCommands.Apply_SettaggioBP(tmp_int_local, mytmp_int_local2, True, False)
         End If
 
 

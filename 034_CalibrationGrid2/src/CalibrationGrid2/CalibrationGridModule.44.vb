@@ -104,7 +104,7 @@ Partial Module CalibrationGridModule
             End If
 
             ' This is called only after the displayed values have been restored from the memo.
-            CalibrationCommands.Sub_oggetto(e, indice, True, False)
+            CalibrationCommands.Apply_SettaggioBP(e, indice, True, False)
 
         End If
 

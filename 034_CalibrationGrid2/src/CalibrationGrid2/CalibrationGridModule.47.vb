@@ -178,7 +178,7 @@ Module CalibrationGridModule
 
                 End If
 
-                CalibrationCommands.RefreshObjectView(calWizID, Iob, True, False)
+                CalibrationCommands.Apply_SettaggioBP(calWizID, Iob, True, False)
 
             End If
 

@@ -178,7 +178,7 @@ Partial Module CalibrationGridModule
         '----------------------
 
         If App.State.ApplicationState.Calibrations(calibrationIndex).CalibJalvaNoObj.MyRead_DEVICE_MACRO _
-               (App.Data.StartupModule.DeviceManagement, App.Data.StartupModule.Remotable32Agent, App.Data.StartupModule.AlterDeviceMode, deviceData, App.State.ApplicationState.Calibrations(calibrationIndex).Device_selezionato_fullPathDeviceName, readFlagE, readFlagA, readFlagB, readText, Not App.Data.StartupModule.DeviceAlterFlag, readFlagC, readFlagD) Then
+               (App.Data.StartupModule.DeviceManagement, App.Data.StartupModule.Remotable32Agent, App.Data.StartupModule.AlterDeviceMode, deviceData, App.State.ApplicationState.Calibrations(calibrationIndex).Device_selezionato_fullPathDeviceName, readFlagE, readFlagA, readFlagB, readText, Not App.Data.StartupModule.DeviceAlterFlag, readFlagC, readFlagD, False) Then
             '---------------------
             Dim foundNotes As String = ""
             Dim foundExtension As String = ""

@@ -129,7 +129,7 @@ Partial Module CalibrationGridModule
 
         ReadEcuMemoryChunked = False 'errore nella chiamata
         ' A NumByteDaLeggere of zero or less returns False without any device access.
-        If Sgn(IndirizzoAssolutoIniziale) < 0 Or NumByteDaLeggere <= 0 Then
+        If Math.Sign(IndirizzoAssolutoIniziale) < 0 Or NumByteDaLeggere <= 0 Then
             Exit Function
         End If
         BytestoDownload = LunghezzaMassimaDownloadBuff

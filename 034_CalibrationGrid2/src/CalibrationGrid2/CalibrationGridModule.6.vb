@@ -487,7 +487,7 @@ Namespace CalibrationGrid2
 
                 ' sempre vero quando ho aperto o salvato tabella
                 ApplicationState.Calibrations(e).CalibrazioneCaricata = True
-                Call UpdateCalibrationStatus(e)
+                Call SetCalibrationWindowNameSetup(e)
                 If ApplicationState.Calibrations(e).BasicCalibrationInfo.TabelType = 0 Then
 
                     Call ApplicationState.SetTableModified(e, False)

@@ -315,7 +315,7 @@ Partial Module CalibrationGridModule
                 Dim nome As String = ""
                 Dim Data As String = ""
                 Dim ora As String = ""
-                IsolaPartiNomeTabella(buff, nome, Data, ora)
+                TalvaLor.CalibrationModule.IsolaPartiNomeTabella(buff, nome, Data, ora)
                 ' The name text counts as empty only after trimming. This flag is passed on to
                 ' EditCalibrationDescriptor.
                 buff = Trim(buff)

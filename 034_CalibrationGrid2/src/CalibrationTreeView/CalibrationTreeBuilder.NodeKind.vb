@@ -13,6 +13,7 @@ Namespace CalibrationTreeView
 			SubGroup = 2
 			OGGETTO = 3
 			Item = OGGETTO
+			[Object] = OGGETTO
 			RAGGRUPPAMENTO = 4
 			GruppoValori = 5
 			GruppoValoriReference = 6

@@ -48,6 +48,62 @@ Namespace CalibrationTreeView
 					GroupIndex = value
 				End Set
 			End Property
+			Public Property ObjectId As Integer
+				Get
+					Return ChildIndex
+				End Get
+				Set(value As Integer)
+					ChildIndex = value
+				End Set
+			End Property
+			Public Property indice_oggetto As Integer
+				Get
+					Return ChildIndex
+				End Get
+				Set(value As Integer)
+					ChildIndex = value
+				End Set
+			End Property
+			Public Property indicevariabile As Integer
+				Get
+					Return ChildIndex
+				End Get
+				Set(value As Integer)
+					ChildIndex = value
+				End Set
+			End Property
+			Public Property CalibrationIndex As Integer
+				Get
+					Return ChildIndex
+				End Get
+				Set(value As Integer)
+					ChildIndex = value
+				End Set
+			End Property
+			Public Property IndexNodeInGroup As Integer
+				Get
+					Return Spare
+				End Get
+				Set(value As Integer)
+					Spare = value
+				End Set
+			End Property
+			Public Property GROUP_IS_NODE_IF_MINUS_ONE_THIS_IS_A_MULTIVME_FOLDER As Integer
+				Get
+					Return GroupIndex
+				End Get
+				Set(value As Integer)
+					GroupIndex = value
+				End Set
+			End Property
+			Public Property NodeType As CalibrationTreeBuilder.NodeKind
+				Get
+					Return Kind
+				End Get
+				Set(value As CalibrationTreeBuilder.NodeKind)
+					Kind = value
+				End Set
+			End Property
 			Public Property ObjectIndex As Integer
 				Get
 					Return ChildIndex

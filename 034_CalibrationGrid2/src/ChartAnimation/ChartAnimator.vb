@@ -87,7 +87,7 @@ Module ChartAnimator
 											' If either axis is marked "no", only the min marker
 											' is updated and the point is not flagged valid.
 											If App.State.ApplicationState.Calibrations(i).LastDatoX_Grid(1) = "no" Or App.State.ApplicationState.Calibrations(i).LastDatoX_Grid(2) = "no" Then
-												Call apUwtN4N1vqDmGc7W8t.StripChartHelper.UpdateMinMarker(i)
+												Call CalibrationViewHelper.StripChartHelper.UpdateMinMarker(i)
 											Else
 												
 												App.State.ApplicationState.Calibrations(i).ChartVar_ValidAnimationPoint = True
@@ -108,7 +108,7 @@ Module ChartAnimator
 												If GetStripChannelIndex(i, Ind_OGGETTO) = 1 And is_active_strip Then
 													'currently tab is left
 													'*** verifica parte dello STRIP ATTIVO
-													Call apUwtN4N1vqDmGc7W8t.StripChartHelper.UpdateWorkingPoint(i, Ind_OGGETTO, d_riga, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MinEdit, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MaxEdit, pagina_corrente)
+													Call CalibrationViewHelper.StripChartHelper.UpdateWorkingPoint(i, Ind_OGGETTO, d_riga, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MinEdit, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MaxEdit, pagina_corrente)
 												End If
 												
 											End If
@@ -139,7 +139,7 @@ Module ChartAnimator
 										
 										If CalibrationGrid2.CalibrationGridModule.Is2dVisible(i) Then
 											If App.State.ApplicationState.Calibrations(i).LastDatoX_Grid(1) = "no" Or App.State.ApplicationState.Calibrations(i).LastDatoX_Grid(2) = "no" Then
-												Call apUwtN4N1vqDmGc7W8t.StripChartHelper.UpdateMinMarker(i)
+												Call CalibrationViewHelper.StripChartHelper.UpdateMinMarker(i)
 											Else
 												
 												App.State.ApplicationState.Calibrations(i).ChartVar_ValidAnimationPoint = True
@@ -154,7 +154,7 @@ Module ChartAnimator
 												If GetStripChannelIndex(i, Ind_OGGETTO) = 1 And is_active_strip Then
 													'currently tab is left
 													'*** verifica parte dello STRIP ATTIVO
-													Call apUwtN4N1vqDmGc7W8t.StripChartHelper.UpdateWorkingPoint(i, Ind_OGGETTO, d_riga, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MinEdit, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MaxEdit, pagina_corrente)
+													Call CalibrationViewHelper.StripChartHelper.UpdateWorkingPoint(i, Ind_OGGETTO, d_riga, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MinEdit, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MaxEdit, pagina_corrente)
 												End If
 												
 											End If
@@ -192,7 +192,7 @@ Module ChartAnimator
 										
 										If CalibrationGrid2.CalibrationGridModule.Is2dVisible(i) Then
 											If App.State.ApplicationState.Calibrations(i).LastDatoX_Grid(1) = "no" Or App.State.ApplicationState.Calibrations(i).LastDatoX_Grid(2) = "no" Then
-												Call apUwtN4N1vqDmGc7W8t.StripChartHelper.UpdateMinMarker(i)
+												Call CalibrationViewHelper.StripChartHelper.UpdateMinMarker(i)
 											Else
 												
 												App.State.ApplicationState.Calibrations(i).ChartVar_ValidAnimationPoint = True
@@ -208,7 +208,7 @@ Module ChartAnimator
 													End If
 													
 													'*** verifica parte dello STRIP ATTIVO
-													Call apUwtN4N1vqDmGc7W8t.StripChartHelper.UpdateWorkingPoint(i, Ind_OGGETTO, d_riga, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MinEdit, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MaxEdit, pagina_corrente)
+													Call CalibrationViewHelper.StripChartHelper.UpdateWorkingPoint(i, Ind_OGGETTO, d_riga, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MinEdit, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_corrente), RigaClass).MaxEdit, pagina_corrente)
 												End If
 												
 												' StripRC 3 gives channel index 2 and page 4, so
@@ -224,7 +224,7 @@ Module ChartAnimator
 													End If
 													
 													'*** verifica parte dello STRIP ATTIVO
-													Call apUwtN4N1vqDmGc7W8t.StripChartHelper.UpdateWorkingPoint(i, Ind_OGGETTO, d_x, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_destra), RigaClass).MinEdit, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_destra), RigaClass).MaxEdit, pagina_destra)
+													Call CalibrationViewHelper.StripChartHelper.UpdateWorkingPoint(i, Ind_OGGETTO, d_x, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_destra), RigaClass).MinEdit, CType(App.State.ApplicationState.Calibrations(i).OGGETTI_ARRAY(Ind_OGGETTO).riga(pagina_destra), RigaClass).MaxEdit, pagina_destra)
 												End If
 												
 											End If
@@ -485,7 +485,7 @@ Module ChartAnimator
 			' also clears the found cell so the next good read is treated as new.
 			If App.State.ApplicationState.Calibrations(whichform).FormLoaded Then
 				If CalibrationEditorCore.CalibrationSession.IsOnline Then
-					Call oG3t1yqo2CRm5PIC7Q7.CalibrationFlags.Hgjqwnyi35(False)
+					Call CalibrationFlags.SetEnabled(False)
 					If App.State.ApplicationState.Calibrations(whichform).CanaliAnimazioni(location).DbMisBasePuro_get() <> vbNullString Then
 						If App.State.ApplicationState.Calibrations(whichform).ECTCommObj.DevIDVAR.ContainsKey(App.State.ApplicationState.Calibrations(whichform).CanaliAnimazioni(location).DbMisBasePuro_get) Then
 							App.State.ApplicationState.Calibrations(whichform).ECTCommObj.DevIDVAR(App.State.ApplicationState.Calibrations(whichform).CanaliAnimazioni(location).DbMisBasePuro_get).StaticTableStartAddress.Initialize()
@@ -848,7 +848,7 @@ Module ChartAnimator
 			' grid "no" flags and the found cell as they are.
 			If App.State.ApplicationState.Calibrations(whichform).FormLoaded Then
 				If CalibrationEditorCore.CalibrationSession.IsOnline Then
-					Call oG3t1yqo2CRm5PIC7Q7.CalibrationFlags.Hgjqwnyi35(False)
+					Call CalibrationFlags.SetEnabled(False)
 					If App.State.ApplicationState.Calibrations(whichform).CanaliAnimazioni(location).DbMisBasePuro_get() <> vbNullString Then
 						If App.State.ApplicationState.Calibrations(whichform).ECTCommObj.DevIDVAR.ContainsKey(App.State.ApplicationState.Calibrations(whichform).CanaliAnimazioni(location).DbMisBasePuro_get()) Then
 							App.State.ApplicationState.Calibrations(whichform).ECTCommObj.DevIDVAR(App.State.ApplicationState.Calibrations(whichform).CanaliAnimazioni(location).DbMisBasePuro_get).StaticTableStartAddress.Initialize()

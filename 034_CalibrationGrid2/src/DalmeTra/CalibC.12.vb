@@ -13,7 +13,7 @@ Partial Public Class CalibC
     Inherits System.Windows.Forms.UserControl
 
     Private Sub ShowTreeContextMenu(ByVal sender As Object, ByVal e As DevComponents.AdvTree.TreeNodeMouseEventArgs) Handles ElencoGruppiEOggettiTreeDEV.NodeMouseDown
-        If e.Button <> Windows.Forms.MouseButtons.Right Then Exit Sub
+        If e.Button <> System.Windows.Forms.MouseButtons.Right Then Exit Sub
         Dim myIndex As Integer = myWindowIndex
         ' The shared module collections are cleared before collecting, because every menu entry
         ' below is offered only when GroupIds is not empty.
@@ -173,7 +173,7 @@ Partial Public Class CalibC
         Dim ExistingObject As Integer = App.State.ApplicationState.Calibrations(myIndex).indice_oggetto
         ' The object currently being edited is left before switching. Index 0 means no object is
         ' open, so nothing is left.
-        If ExistingObject > 0 Then CalibrationGrid2.CalibrationGridModule.LeaveObjectEditing(My.Forms.MainForm, myIndex, ExistingObject)
+        If ExistingObject > 0 Then CalibrationGrid2.CalibrationGridModule.ConfirmArrayEdit(My.Forms.MainForm, myIndex, ExistingObject)
         Dim newObject As Integer = (CType(ElencoGruppiEOggettiTreeDEV.SelectedNode.DataKey, CalibrationTreeView.CalibrationTreeBuilder.NodeTag).ObjectIndex)
         ' A tag with object index 0 stops here, and indice_oggetto is not updated.
         If newObject = 0 Then Exit Sub

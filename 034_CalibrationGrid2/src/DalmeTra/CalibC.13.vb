@@ -141,7 +141,7 @@ Partial Public Class CalibC
         If Pre_Richiesta_editazione_Valore_o_Caricamento_Array_in_corso Then Exit Sub
         indice = ApplicationState.Calibrations(sourceform).indice_oggetto
         If indice = 0 Then Exit Sub
-        Surface3dEditor.aggiornaSeriesInChartOnResize(sourceform)
+        Surface3dEditor.RefreshChart(sourceform)
     End Sub
 
 #Region "azioni del 3d chart"

@@ -211,7 +211,7 @@ Partial Public Class CalibC
 
 
                     Call ApplicationState.SetTableModified(myWindowIndex, CalibrationRead_as_LSB_MSB)
-                    Call CalibrationCommands.RefreshCalibValueinFileCalibrationCellStep_Changed(myWindowIndex, row_index, True, False)
+                    Call CalibrationCommands.Apply_SettaggioBP(myWindowIndex, row_index, True, False)
 
 
                 End If

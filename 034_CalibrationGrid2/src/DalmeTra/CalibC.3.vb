@@ -119,7 +119,7 @@ Partial Public Class CalibC
 
                     Call ApplicationState.SetTableModified(kk, isChangedFinestra)
 
-                    Call CalibrationCommands.PuntoEsclamativoRosso2d(kk, Id_Tabella, True, False)
+                    Call CalibrationCommands.Apply_SettaggioBP(kk, Id_Tabella, True, False)
                 End If
 
                 ApplicationState.Calibrations(kk).selchange_proibito = False
@@ -141,10 +141,10 @@ Partial Public Class CalibC
 
         ' The previous value is restored rather than set to False, so a caller that had already
         ' set it keeps it set.
-        Dim old_flag1 = CalibrationHelpers.IsFileDialogOpen
-        CalibrationHelpers.IsFileDialogOpen = True
+        Dim old_flag1 = CalibrationEditor.CalibrationHelpers.IsFileDialogOpen
+        CalibrationEditor.CalibrationHelpers.IsFileDialogOpen = True
         Call My.Forms.GraphPropertiesForm.ShowDialog(My.Forms.MainForm)
-        CalibrationHelpers.IsFileDialogOpen = old_flag1
+        CalibrationEditor.CalibrationHelpers.IsFileDialogOpen = old_flag1
 
         ' Rebuilt after the modal dialog returns, whatever the user did in it.
         Call StripChartHelper.BuildStripChart(locWindowIndex)
@@ -359,7 +359,7 @@ Partial Public Class CalibC
         kk = myWindowIndex
 
         Dim flagUserMulch As Boolean
-        Call CalibrationCommands.ContaFinestreAperte(kk, flagUserMulch, False)
+        Call CalibrationCommands.SetSpin_Pronta(kk, flagUserMulch, False)
         ' Other loaded forms and the main window are redrawn after the window count is handled.
         CalibrationCommands.RefreshLoadedForms()
         My.Forms.MainForm.Refresh()

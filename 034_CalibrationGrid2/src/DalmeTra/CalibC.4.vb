@@ -239,7 +239,7 @@ Partial Public Class CalibC
         Valore_input_diretto.BorderStyle = BorderStyle.FixedSingle
         Valore_input_diretto.Font = New Font(Valore_input_diretto.Font.FontFamily, FontModule.GetCustomFontSize(ApplicationState.TextboxFontSizeType))
         Valore_input_diretto.ToolTipText = MenuTextHelper.GetMenuItemText("frmWinEditor", "BUTTON27", Nothing)
-        AddHandler Valore_input_diretto.KeyDown, AddressOf Valore_input_diretto_KeyDown
+        AddHandler Valore_input_diretto.KeyDown, AddressOf HandleGridKeyDown
         ToolStripVettore.Items.Add(Valore_input_diretto_separatore)
         ToolStripVettore.Items.Add(Valore_input_diretto)
 

@@ -68,7 +68,7 @@ Partial Public Class CalibC
                     ApplicationState.SetTableModified(m_Idx, key_check)
                     ' Reloading current values after the write-back lets the window show the
                     ' edited table.
-                    CalibrationCommands.CaricaValoriCorrenti(m_Idx, m_Idx_DispConf, True, False)
+                    CalibrationCommands.Apply_SettaggioBP(m_Idx, m_Idx_DispConf, True, False)
                 End If
 
                 ApplicationState.Calibrations(m_Idx).selchange_proibito = False

@@ -414,7 +414,7 @@ Partial Public Class CalibC
             Dim indice_della_tabellacorrente As Integer = ApplicationState.Calibrations(Me.myWindowIndex).indice_oggetto
             ' An object index of 0 or less causes no reselection.
             If indice_della_tabellacorrente > 0 Then
-                CalibrationCommands.SelectGridObject(myWindowIndex, indice_della_tabellacorrente, True, False)
+                CalibrationCommands.Apply_SettaggioBP(myWindowIndex, indice_della_tabellacorrente, True, False)
             End If
         End If
 

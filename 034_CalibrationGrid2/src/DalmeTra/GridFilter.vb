@@ -765,7 +765,7 @@ Public Class GridFilter
             ' The value, its position and its dimension kind go to ClampAndWriteValue, then the
             ' charts are refreshed.
             CalibrationGridModule.ClampAndWriteValue(IndiceFinestra, indice_oggetto, bpgn, CURBP2, CURBP1, valore, True)
-            CalibrationCommands.RefreshCharts(IndiceFinestra, indice_oggetto, True, False)
+            CalibrationCommands.Apply_SettaggioBP(IndiceFinestra, indice_oggetto, True, False)
         End If
 
         ApplicationState.CalibrationEditors(IndiceFinestra).ToolStripVettore.Enabled = True
@@ -801,7 +801,7 @@ Public Class GridFilter
                     CalibrationGridModule.ClampGridValues(CommonChartIndex)
                     Dim indice_oggetto As Integer = ApplicationState.Calibrations(CommonChartIndex).indice_oggetto
                     If indice_oggetto > 0 Then
-                        CalibrationCommands.RefreshCharts(CommonChartIndex, indice_oggetto, True, False)
+                        CalibrationCommands.Apply_SettaggioBP(CommonChartIndex, indice_oggetto, True, False)
                     End If
                     e.Handled = True
                 End If
@@ -874,7 +874,7 @@ Public Class GridFilter
             If StartupModule.ActiveCalibrationModifier.Grid_key_filter(My.Forms.MainForm, ApplicationState.Calibrations(IndiceFinestra).BPsInFaseEditazione, 7, DX_CurBp2, DX_CurBp1, DX_Psc, DX_global_correction, DX_last_corrected_value, DX_ZpPoint, DX_title_Y, Dx_points_X_value, Dx_Grid_Bps_indexes, sx_BpMaxValueY, sx_BpMinValueY, sx_NamePoint, sx_ZpPoint, sx_title_Y, sx_global_correction_Vector, sx_points_x_value, sx_points_x_nameZ, sx_points_y_name, sx_ZpPoint_values_vector, ApplicationState.CalibrationEditors(IndiceFinestra).correzione_assoluta_valore, ApplicationState.CalibrationEditors(IndiceFinestra).correzione_percentuale_valore, ApplicationState.CalibrationEditors(IndiceFinestra).Valore_input_diretto) Then
                 StartupModule.ActiveCalibrationModifier.RecuperaDatiModificati(StartupModule.ContentArray, ApplicationState.Calibrations(IndiceFinestra).Calibration_0based_Array, updatechartdata, ApplicationState.Calibrations(IndiceFinestra).StepChangedBufferInfo)
                 ApplicationState.SetTableModified(IndiceFinestra, updatechartdata)
-                CalibrationCommands.RefreshCharts(IndiceFinestra, indice_oggetto, True, False)
+                CalibrationCommands.Apply_SettaggioBP(IndiceFinestra, indice_oggetto, True, False)
             End If
 
             ApplicationState.Calibrations(IndiceFinestra).selchange_proibito = False
@@ -1005,7 +1005,7 @@ Public Class GridFilter
                 If StartupModule.ActiveCalibrationModifier.Grid_key_filter(My.Forms.MainForm, ApplicationState.Calibrations(IndiceFinestra).BPsInFaseEditazione, 7, bp2, bp1, DX_Psc, DX_global_correction, DX_last_corrected_value, DX_ZpPoint, DX_title_Y, Dx_points_X_value, Dx_Grid_Bps_indexes, sx_BpMaxValueY, sx_BpMinValueY, sx_NamePoint, sx_ZpPoint, sx_title_Y, sx_global_correction_Vector, sx_points_x_value, sx_points_x_nameZ, sx_points_y_name, sx_ZpPoint_values_vector, ApplicationState.CalibrationEditors(IndiceFinestra).correzione_assoluta_valore, ApplicationState.CalibrationEditors(IndiceFinestra).correzione_percentuale_valore, ApplicationState.CalibrationEditors(IndiceFinestra).Valore_input_diretto) Then
                     StartupModule.ActiveCalibrationModifier.RecuperaDatiModificati(StartupModule.ContentArray, ApplicationState.Calibrations(IndiceFinestra).Calibration_0based_Array, updatechartdata, ApplicationState.Calibrations(IndiceFinestra).StepChangedBufferInfo)
                     ApplicationState.SetTableModified(IndiceFinestra, updatechartdata)
-                    CalibrationCommands.RefreshCharts(IndiceFinestra, indice_oggetto, True, False)
+                    CalibrationCommands.Apply_SettaggioBP(IndiceFinestra, indice_oggetto, True, False)
                 End If
 
                 ApplicationState.Calibrations(IndiceFinestra).selchange_proibito = False
@@ -1130,7 +1130,7 @@ Public Class GridFilter
                 If StartupModule.ActiveCalibrationModifier.Grid_key_filter(My.Forms.MainForm, ApplicationState.Calibrations(IndiceFinestra).BPsInFaseEditazione, 7, bp2, bp1, DX_Psc, DX_global_correction, DX_last_corrected_value, DX_ZpPoint, DX_title_Y, Dx_points_X_value, Dx_Grid_Bps_indexes, sx_BpMaxValueY, sx_BpMinValueY, sx_NamePoint, sx_ZpPoint, sx_title_Y, sx_global_correction_Vector, sx_points_x_value, sx_points_x_nameZ, sx_points_y_name, sx_ZpPoint_values_vector, ApplicationState.CalibrationEditors(IndiceFinestra).correzione_assoluta_valore, ApplicationState.CalibrationEditors(IndiceFinestra).correzione_percentuale_valore, ApplicationState.CalibrationEditors(IndiceFinestra).Valore_input_diretto) Then
                     StartupModule.ActiveCalibrationModifier.RecuperaDatiModificati(StartupModule.ContentArray, ApplicationState.Calibrations(IndiceFinestra).Calibration_0based_Array, updatechartdata, ApplicationState.Calibrations(IndiceFinestra).StepChangedBufferInfo)
                     ApplicationState.SetTableModified(IndiceFinestra, updatechartdata)
-                    CalibrationCommands.RefreshCharts(IndiceFinestra, indice_oggetto, True, False)
+                    CalibrationCommands.Apply_SettaggioBP(IndiceFinestra, indice_oggetto, True, False)
                 End If
 
                 ApplicationState.Calibrations(IndiceFinestra).selchange_proibito = False

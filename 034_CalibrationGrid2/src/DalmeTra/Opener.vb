@@ -306,7 +306,7 @@ Public Class Opener
 
         ' On success the menus are refreshed and the dialog closes; otherwise it is shown again so
         ' another source can be chosen.
-        If CalibrationGridModule.OpenCalibrationDialog(finestra, False) Then
+        If CalibrationGridModule.ReopenCalibration(finestra, False) Then
             App.MenuLocalization.MenuLocalizer.UpdateCalibrationMenus()
             App.MenuLocalization.MenuLocalizer.UpdateMainMenuState()
             Timer1.Enabled = False
@@ -1746,7 +1746,7 @@ Public Class Opener
         ' Set before the dialog and cleared again if it is cancelled or fails.
         ApplicationState.Calibrations(finestra).NewToBeSaved = True
 
-        If CalibrationGridModule.OpenCalibrationDialog(finestra, True) Then
+        If CalibrationGridModule.ReopenCalibration(finestra, True) Then
             App.MenuLocalization.MenuLocalizer.UpdateCalibrationMenus()
             App.MenuLocalization.MenuLocalizer.UpdateMainMenuState()
             Timer1.Enabled = False

@@ -68,7 +68,7 @@ Partial Friend Class PrinterSetupForm
             e.HasMorePages = False
             ' At end of file the reader is reopened so that a later preview or print starts again
             ' from the first line.
-            _previewReader = New System.IO.StreamReader(_textFilePath)
+            _previewReader = New System.IO.StreamReader(UserSelectedTmpFileName)
         End If
     End Sub
 
@@ -207,11 +207,11 @@ Partial Friend Class PrinterSetupForm
     ''' Text edits and selection changes in gruppi both refresh the field list.
     ''' </summary>
     Private Sub OnXmlNameTextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles gruppi.TextChanged
-        Set_Field_List_File()
+        UpdateSortOptions()
     End Sub
 
     Private Sub OnXsltNameTextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles gruppi.SelectedIndexChanged
-        Set_Field_List_File()
+        UpdateSortOptions()
     End Sub
 
     ''' <summary>

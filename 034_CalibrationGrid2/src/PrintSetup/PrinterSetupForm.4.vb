@@ -37,7 +37,7 @@ Partial Friend Class PrinterSetupForm
         ' relies on this.
         gruppi.Items.Add(tuttiigruppi.Text)
         Dim MyNodes As New List(Of DevComponents.AdvTree.Node)
-        If ApplicationState.CalibrationEditors(editorIndex).ElencoGruppiEOggettiTreeDEV.Nodes.Count > 0 Then CalibrationGridModule.CollectNodes(ApplicationState.CalibrationEditors(editorIndex).ElencoGruppiEOggettiTreeDEV.Nodes(0), MyNodes)
+        If ApplicationState.CalibrationEditors(editorIndex).ElencoGruppiEOggettiTreeDEV.Nodes.Count > 0 Then CalibrationGridModule.CollectTreeNodes(ApplicationState.CalibrationEditors(editorIndex).ElencoGruppiEOggettiTreeDEV.Nodes(0), MyNodes)
         'Riempie Gruppi Nodes
         For ddd = 0 To MyNodes.Count - 1
             Dim T_TAG As Object = MyNodes(ddd).DataKey, Tmp_Array_Idx As Integer
@@ -46,7 +46,7 @@ Partial Friend Class PrinterSetupForm
             Tmp_Array_Idx = TMP_GSEL
             ' Group names are indexed from 1 per language, hence the +1.
             tmp_corr1 = ApplicationState.Calibrations(editorIndex).GRUPPI_ARRAY(Tmp_Array_Idx).nome(ApplicationState.LanguageIndex + 1)
-            Dim tamp1 As New CalibrationReportWriter.ExportState : tamp1.SetData(tmp_corr1) : tamp1.ItemData = Tmp_Array_Idx
+            Dim tamp1 As New CalibrationReportWriter.ExportState : tamp1.SetLabel(tmp_corr1) : tamp1.ItemData = Tmp_Array_Idx
             gruppi.Items.Add(tamp1)
         Next
         If CalibrationCommands.GetSelectedNodeIndex(ApplicationState.CalibrationEditors(editorIndex)) > 0 Then

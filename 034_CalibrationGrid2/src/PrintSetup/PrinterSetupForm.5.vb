@@ -107,7 +107,7 @@ Partial Friend Class PrinterSetupForm
                 needsolving = False
                 ' The first pass uses the typed width so ComputeMaxLineLength can measure the real
                 ' line length.
-                CalibrationReportWriter.DataProcess(ApplicationState.ColumnCount, needsolving)
+                CalibrationReportWriter.PrintTextReport(ApplicationState.ColumnCount, needsolving)
                 CalibrationReportWriter.ComputeMaxLineLength()
 
                 ' The width is raised to at least the typed column count, never lowered below it.
@@ -120,7 +120,7 @@ Partial Friend Class PrinterSetupForm
                 ' needsolving is reset, and the data is processed again so the table is laid out
                 ' with the final MaxLineLength.
                 needsolving = False
-                CalibrationReportWriter.DataProcess(ApplicationState.ColumnCount, needsolving)
+                CalibrationReportWriter.PrintTextReport(ApplicationState.ColumnCount, needsolving)
 
                 ComputePages(CalibrationReportWriter.IsLandscape)
 
@@ -189,7 +189,7 @@ Partial Friend Class PrinterSetupForm
 
         CalibrationReportWriter.ComputeRoundedValue()
         Dim needsolving As Boolean = False
-        CalibrationReportWriter.DataProcess(ApplicationState.ColumnCount, needsolving)
+        CalibrationReportWriter.PrintTextReport(ApplicationState.ColumnCount, needsolving)
         ComputePages(_Option1_0.Checked)
 
         WriteReportFile(UserSelectedTmpFileName)

@@ -760,7 +760,7 @@ Module WorkspaceState
                 descriptorNotes = ApplicationState.Calibrations(CalibrationEditorwindowIndex).descriptorNotes
                 descriptorCustomCalibrationExtensionWithStartingDot = ApplicationState.Calibrations(CalibrationEditorwindowIndex).descriptorCustomCalibrationExtensionWithStartingDot
 
-                CalibrationGridModule.RiempieNotaEDescrittoreSeNonSpecificato(CalibrationEditorwindowIndex, Category, Descriptor, descriptorNotes, descriptorCustomCalibrationExtensionWithStartingDot)
+                CalibrationGridModule.LoadDescriptorNotesAndDefaultExtension(CalibrationEditorwindowIndex, Category, Descriptor, descriptorNotes, descriptorCustomCalibrationExtensionWithStartingDot)
 
                 ApplicationState.Calibrations(CalibrationEditorwindowIndex).descriptorNotes = descriptorNotes
                 ApplicationState.Calibrations(CalibrationEditorwindowIndex).descriptorCustomCalibrationExtensionWithStartingDot = FileModule.AddStartingDotToExtensionIfMissingAndConvertToUpperCase(descriptorCustomCalibrationExtensionWithStartingDot)

@@ -7,6 +7,11 @@ Module SettingsLoader
 
     Public CurrentCalibrationDatabaseFullFileName As String = ""
 
+    ' The editor options stored in the profile (read again by the start-up after the other settings).
+    Public Sub LoadAll()
+        App.Data.StartupModule.LoadEditorOptions()
+    End Sub
+
     Public Function Get_UniqueWindowId() As Integer
         Return LandaVik.LorneNex.APP_IDs.ECT_CALIBRATIONEDITOR
     End Function

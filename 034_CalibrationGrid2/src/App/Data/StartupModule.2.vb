@@ -579,7 +579,7 @@ Partial Module StartupModule
     Sub ResetRuntimeState()
         CalibrationWindowManager.LastOnlineStatus = 0
         CalibrationWindowManager.LastServerAccessible = True
-        CalibrationDefaults.CalibrationFlags.Index3D = -1
+        CalibrationFlags.Index3D = -1
         AppOptions.CalibrationManager.XmlFiltersEnabled = True
         ContentArray = New ContenutoArray(4)
         ' Array bounds are upper limits, so (4, 2, 2) gives 5 x 3 x 3 = 45 colours, all

@@ -78,6 +78,10 @@ Partial Friend Class MainForm
         Return view_controlcontainter
     End Function
 
+    Public Function GetMainMenu() As DevComponents.DotNetBar.Bar
+        Return MainToolStripDev
+    End Function
+
     Public ReadOnly Property MainMenuBar As DevComponents.DotNetBar.Bar
         Get
             Return MainToolStripDev

@@ -208,7 +208,7 @@ Partial Friend Class MainForm
             For f = 0 To UBound(ApplicationState.Calibrations)
                 If ApplicationState.Calibrations(f).ReferenceCalibrationType = False Then
                     If ApplicationState.Calibrations(f).FormLoaded Then
-                        CalibrationCommands.FormNeedForceClose(f, Cancel, True)
+                        CalibrationCommands.SetSpin_Pronta(f, Cancel, True)
                         If Cancel Then
                             Exit For
                         End If

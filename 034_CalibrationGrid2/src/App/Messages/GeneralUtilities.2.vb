@@ -36,7 +36,7 @@ Partial Module GeneralUtilities
         Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
     End Function
 
-    Public Function GetErrMsgWinDic_MSGBOX(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, Optional ByVal messageArgs As String() = Nothing) As MsgBoxResult
+    Public Function GetErrMsgWinDic_MSGBOX(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, ByVal ParamArray messageArgs As String()) As MsgBoxResult
         Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
     End Function
 

@@ -784,7 +784,7 @@ Module CalibrationWindowManager
         ' On success the main window records the reference index and swaps the load and unload
         ' menus. On failure loading stays available. The tree, menus and label are refreshed
         ' either way.
-        If CalibrationGridModule.visualizza_calibrazione(new_editor_window_idx, False) Then
+        If CalibrationGridModule.ReopenCalibration(new_editor_window_idx, False) Then
             Calibrations(iWindow).ReferenceCalibrationIndex = new_editor_window_idx
             Calibrations(iWindow).ReferenceCalibrationLoaded = True
             CalibrationEditors(iWindow).loadreferencecalibrationmenu.Enabled = False

@@ -104,7 +104,7 @@ Partial Module ComparisonModule
     Public Sub ClearReferenceCalibration(ByVal indice_strumento As Integer)
         Dim UniqueLinkWithNightDb As Boolean
         If ApplicationState.Calibrations(indice_strumento).ReferenceCalibrationLoaded = True Then
-            CalibrationCommands.CloseCalibrationSession(ApplicationState.Calibrations(indice_strumento).ReferenceCalibrationIndex, UniqueLinkWithNightDb, False)
+            CalibrationCommands.SetSpin_Pronta(ApplicationState.Calibrations(indice_strumento).ReferenceCalibrationIndex, UniqueLinkWithNightDb, False)
             ' Resetting the index to -1 makes the -1 checks in MergeCalibrationArrays treat the
             ' reference as absent.
             ApplicationState.Calibrations(indice_strumento).ReferenceCalibrationIndex = -1

@@ -78,11 +78,11 @@ Partial Module ComparisonModule
 
             ' Both reads are attempted even when the first fails. The result is checked once both
             ' are done.
-            If Not CalibrationGrid2.CalibrationGridModule.MyReadCalibrationMemoryAreaAddressF(Layout, ApplicationState.Calibrations(Layout).OGGETTI_ARRAY(Member), PrimoValoreRaw, ApplicationState.Calibrations(Layout).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(Layout).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), ApplicationState.Calibrations(Layout).OGGETTI_ARRAY(Member).lunghezza_in_bytes.QByte, True, ApplicationState.Calibrations(Layout).Calibration_0based_Array) Then
+            If Not CalibrationGrid2.CalibrationGridModule.ReadObjectValues(Layout, ApplicationState.Calibrations(Layout).OGGETTI_ARRAY(Member), PrimoValoreRaw, ApplicationState.Calibrations(Layout).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(Layout).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), ApplicationState.Calibrations(Layout).OGGETTI_ARRAY(Member).lunghezza_in_bytes.QByte, True, ApplicationState.Calibrations(Layout).Calibration_0based_Array) Then
                 Indirizzo = 0 : readdev = 0 : success = False
             End If
 
-            If Not CalibrationGrid2.CalibrationGridModule.MyReadCalibrationMemoryAreaAddressF(LayoutCompare, ApplicationState.Calibrations(LayoutCompare).OGGETTI_ARRAY(membro_che_compara), SecondoValoreRaw, ApplicationState.Calibrations(LayoutCompare).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(LayoutCompare).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), ApplicationState.Calibrations(LayoutCompare).OGGETTI_ARRAY(membro_che_compara).lunghezza_in_bytes.QByte, True, ApplicationState.Calibrations(LayoutCompare).Calibration_0based_Array) Then
+            If Not CalibrationGrid2.CalibrationGridModule.ReadObjectValues(LayoutCompare, ApplicationState.Calibrations(LayoutCompare).OGGETTI_ARRAY(membro_che_compara), SecondoValoreRaw, ApplicationState.Calibrations(LayoutCompare).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(LayoutCompare).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), ApplicationState.Calibrations(LayoutCompare).OGGETTI_ARRAY(membro_che_compara).lunghezza_in_bytes.QByte, True, ApplicationState.Calibrations(LayoutCompare).Calibration_0based_Array) Then
                 Indirizzo = 0 : readdev = 0 : success = False
             End If
 

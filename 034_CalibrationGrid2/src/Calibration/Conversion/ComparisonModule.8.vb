@@ -108,7 +108,7 @@ Partial Module ComparisonModule
                             ' object (above -1).
                             If CompareObject(i, False, k, idx_dest) = True Then
                             ElseIf idx_dest > -1 Then
-                                If DiffersInCompareWindow(i, ApplicationState.Calibrations(i).finestra_confronto, k, idx_dest) = True Then
+                                If uguaglianzaLeggiTipoCurva(i, ApplicationState.Calibrations(i).finestra_confronto, k, idx_dest) = True Then
                                     WriteChangedBytes(i, CurrCalibIndex, ApplicationState.Calibrations(i).OGGETTI_ARRAY(k), ApplicationState.Calibrations(CurrCalibIndex).OGGETTI_ARRAY(idx_dest), k, idx_dest, ApplicationState.Calibrations(CurrCalibIndex).StepChangedBufferInfo, NumOfByteChanged)
                                     ' GiaLetto = False makes the destination object be read again.
                                     ' CodeStructuresFound triggers the descriptor reload after the
@@ -128,7 +128,7 @@ Partial Module ComparisonModule
                                 If CompareObject(i, False, k, idx_dest) = True Then
                                 ElseIf idx_dest > -1 Then
 
-                                    If DiffersInCompareWindow(i, ApplicationState.Calibrations(i).finestra_confronto, k, idx_dest) = True Then
+                                    If uguaglianzaLeggiTipoCurva(i, ApplicationState.Calibrations(i).finestra_confronto, k, idx_dest) = True Then
                                         WriteChangedBytes(i, CurrCalibIndex, ApplicationState.Calibrations(i).OGGETTI_ARRAY(k), ApplicationState.Calibrations(CurrCalibIndex).OGGETTI_ARRAY(idx_dest), k, idx_dest, ApplicationState.Calibrations(CurrCalibIndex).StepChangedBufferInfo, NumOfByteChanged)
                                         ApplicationState.SetTableModified(CurrCalibIndex, True)
                                         CType(ApplicationState.Calibrations(CurrCalibIndex).OGGETTI_ARRAY(idx_dest), OggettoDescrittoreClass).GiaLetto = False
@@ -204,7 +204,7 @@ Partial Module ComparisonModule
                         Case 12 To 20, 22 To 30
                             If CompareObject(i, False, k, idx_dest) = True Then
                             ElseIf idx_dest > -1 Then
-                                If DiffersInCompareWindow(i, ApplicationState.Calibrations(i).finestra_confronto, k, idx_dest) = True Then
+                                If uguaglianzaLeggiTipoCurva(i, ApplicationState.Calibrations(i).finestra_confronto, k, idx_dest) = True Then
                                     WriteChangedBytes(i, CurrCalibIndex, ApplicationState.Calibrations(i).OGGETTI_ARRAY(k), ApplicationState.Calibrations(CurrCalibIndex).OGGETTI_ARRAY(idx_dest), k, idx_dest, ApplicationState.Calibrations(CurrCalibIndex).StepChangedBufferInfo, NumOfByteChanged)
                                     ApplicationState.SetTableModified(CurrCalibIndex, True)
                                     CType(ApplicationState.Calibrations(CurrCalibIndex).OGGETTI_ARRAY(idx_dest), OggettoDescrittoreClass).GiaLetto = False
