@@ -10,13 +10,6 @@ using System.Windows.Forms;
 
 namespace DevComponents.DotNetBar
 {
-    public partial class ColorScheme
-    {
-        public Color BarCaptionInactiveBackground { get; set; }
-        public Color MenuSide2 { get; set; }
-        public Color MenuUnusedBackground { get; set; }
-    }
-
     public partial class ButtonItem
     {
         public eButtonColor ColorTable { get; set; }
