@@ -73,6 +73,12 @@ Public Class MemoryInterfaceSession
         area("CalibrationType") = LorneNex.SoftwareCategory.Lrn : area("Editable") = False
         area("XA_AMMStartAddress_PermanentWrite") = "e(0x5000)" : area("XAV_SizeValue_PermanentWrite") = "e(256)" : area("XAV_PageSizeValue") = "16" : area("ByteUpdateDelay") = 0
         ds.Tables("MemoryMap").Rows.Add(area)
+        ' and a binary (calibration type 0): 512 bytes at &H6000, written the same way
+        Dim binary = ds.Tables("MemoryMap").NewRow()
+        binary.ItemArray = area.ItemArray
+        binary("Counter") = 2 : binary("ID") = "BIN" : binary("CalibrationType") = LorneNex.SoftwareCategory.NotACalibration
+        binary("XA_AMMStartAddress_PermanentWrite") = "e(0x6000)" : binary("XAV_SizeValue_PermanentWrite") = "e(512)"
+        ds.Tables("MemoryMap").Rows.Add(binary)
 
         Dim folder = Path.Combine(DataFolder, "DEVICE", Device & ".DEV")
         Directory.CreateDirectory(folder)

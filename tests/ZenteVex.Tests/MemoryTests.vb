@@ -13,9 +13,9 @@ Public Class MemoryTests
         session = fixture
     End Sub
 
-    Private Function Program(image() As Byte) As Integer
+    Private Function Program(image() As Byte, Optional file As String = "MAP.LRN", Optional category As LorneNex.SoftwareCategory = LorneNex.SoftwareCategory.Lrn) As Integer
         Dim changedId, newId As Boolean
-        Return DeviceGridSelection.RunOmniProgram(Nothing, True, "", "", 0, "", 0, New HybridData(image), "MAP.LRN", LorneNex.SoftwareCategory.Lrn, 0, session.DeviceFile, "",
+        Return DeviceGridSelection.RunOmniProgram(Nothing, True, "", "", 0, "", 0, New HybridData(image), file, category, 0, session.DeviceFile, "",
                                                   New TalvaLor.Programming.Instruction() {}, New CommonModuleAC.KeyValue() {}, 0, "", "", changedId, newId)
     End Function
 
