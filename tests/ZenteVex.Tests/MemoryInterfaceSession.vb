@@ -72,6 +72,8 @@ Public Class MemoryInterfaceSession
         area("Counter") = 1 : area("ID") = "LRN" : area("ToDeviceVia") = LorneNex.ToDeviceVia.l5_fram
         area("CalibrationType") = LorneNex.SoftwareCategory.Lrn : area("Editable") = False
         area("XA_AMMStartAddress_PermanentWrite") = "e(0x5000)" : area("XAV_SizeValue_PermanentWrite") = "e(256)" : area("XAV_PageSizeValue") = "16" : area("ByteUpdateDelay") = 0
+        ' read back from the same place
+        area("XA_AMMStartAddress") = "e(0x5000)" : area("XAV_SizeValue") = "e(256)"
         ds.Tables("MemoryMap").Rows.Add(area)
         ' and a binary (calibration type 0): 512 bytes at &H6000, written the same way
         Dim binary = ds.Tables("MemoryMap").NewRow()

@@ -29,4 +29,27 @@ Public Class MemoryTests
         Assert.True(MemoryDownloadModule.DownloadMemoryWithProgress(0, MemoryInterfaceSession.Device, &H5000UL, 256, False, False, "", 1, 256, False, back, True))
         Assert.Equal(image, back)
     End Sub
+
+    <Fact>
+    Public Sub TransmittedLearnMapIsReceivedIntoAFileWithItsMd5()
+        Dim map(255) As Byte
+        Call New Random(31).NextBytes(map)
+        Assert.Equal(0, Program(map))
+
+        Dim folder = Path.Combine(session.DataFolder, "received")
+        Directory.CreateDirectory(folder)
+        Dim file = Path.Combine(folder, "BACK.LRN")
+        AppSession.DeviceSetupModule.IsOfflineMode = True
+        AppSession.DeviceSetupModule.CalculateMd5Enabled = 1
+        Try
+            Assert.Equal(0, CalibrationTransfer.CalibrationTransferModule.DownloadCalibration("", False, 1, LorneNex.SoftwareCategory.Learn, 1, "", file, session.DeviceFile, Nothing, folder, ""))
+        Finally
+            AppSession.DeviceSetupModule.IsOfflineMode = False
+        End Try
+        ' a learn map is saved as its byte values in text, eight a line
+        Dim saved = IO.File.ReadAllText(file).Split({" "c, vbCr(0), vbLf(0)}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) CByte(v)).ToArray()
+        Assert.Equal(map, saved)
+        Dim md5 = String.Concat(Security.Cryptography.MD5.Create().ComputeHash(map).Select(Function(b) b.ToString("x2")))
+        Assert.Equal(md5, IO.File.ReadAllText(file & ".MD5"))
+    End Sub
 End Class
