@@ -63,6 +63,7 @@ Public Class MemoryInterfaceSession
             .Columns.Add("ToEcu_App_CAN_Id") : .Columns.Add("App_CAN_Id") : .Columns.Add("ToEcu_Kernel_CAN_Id") : .Columns.Add("Kernel_CAN_Id")
             .Rows.Add("0x600", "0x680", "0x601", "0x681")
         End With
+        ds.Tables.Add("CalibrationTypes").Columns.Add("Category", GetType(Integer))
         Dim changed As Boolean
         ZenbeDor.VerificaMemoryMap(ds, changed)
         Dim area = ds.Tables("MemoryMap").NewRow()

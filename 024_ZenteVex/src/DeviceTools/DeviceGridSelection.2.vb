@@ -3,9 +3,9 @@ Partial Friend Module DeviceGridSelection
 
     ''' <summary>
     ''' Classifies a file by its extension through the device's memory map: the row whose ID is the
-    ''' extension gives the calibration category (CalibrationType); the file is a binary image when
-    ''' that area goes to the ECU through the boot loader (ToDeviceVia 2). An extension the map
-    ''' does not hold leaves both values as they are.
+    ''' extension gives the calibration category (CalibrationType); a calibration (any category but
+    ''' 0, the binaries) is one whose table is built into the binary image sent to its area. An
+    ''' extension the map does not hold leaves both values as they are.
     ''' </summary>
     Public Sub CheckCalibrationExtension(ByVal extension As String, ByVal deviceData As DataSet, ByRef isBinary As Boolean, ByRef category As LandaVik.LorneNex.SoftwareCategory)
         If deviceData Is Nothing OrElse Not deviceData.Tables.Contains("MemoryMap") Then Exit Sub
@@ -15,9 +15,7 @@ Partial Friend Module DeviceGridSelection
         If deviceData.Tables("MemoryMap").Columns.Contains("CalibrationType") AndAlso Not IsDBNull(rows(0)("CalibrationType")) Then
             category = CType(CInt(rows(0)("CalibrationType")), LandaVik.LorneNex.SoftwareCategory)
         End If
-        If deviceData.Tables("MemoryMap").Columns.Contains("ToDeviceVia") AndAlso Not IsDBNull(rows(0)("ToDeviceVia")) Then
-            isBinary = CInt(rows(0)("ToDeviceVia")) = 2
-        End If
+        isBinary = category <> LandaVik.LorneNex.SoftwareCategory.NotACalibration
     End Sub
 
 End Module

@@ -1,0 +1,79 @@
+Imports ProgrammingScripts
+
+''' <summary>The scripted batch job (ScriptRunner): a script with dictionary placeholders, run against the simulated ECU.</summary>
+Public Class ScriptTests
+    Implements IClassFixture(Of MemoryInterfaceSession)
+
+    Private ReadOnly session As MemoryInterfaceSession
+
+    Public Sub New(fixture As MemoryInterfaceSession)
+        session = fixture
+    End Sub
+
+    Private Function WriteScript(ParamArray assignments()() As String) As String
+        Dim ds As New DataSet("Script")
+        Dim t = ds.Tables.Add("Assignments")
+        t.Columns.Add("Type") : t.Columns.Add("Parameters")
+        For Each a In assignments
+            t.Rows.Add(a)
+        Next
+        Dim file = Path.Combine(session.DataFolder, Guid.NewGuid().ToString("N") & ".xml")
+        ds.WriteXml(file)
+        Return file
+    End Function
+
+    Private Function WriteDictionary(ParamArray entries()() As String) As String
+        Dim ds As New DataSet("Dictionary")
+        Dim t = ds.Tables.Add("Dictionary")
+        t.Columns.Add("Name") : t.Columns.Add("Value")
+        For Each e In entries
+            t.Rows.Add(e)
+        Next
+        Dim file = Path.Combine(session.DataFolder, Guid.NewGuid().ToString("N") & ".dic")
+        ds.WriteXml(file, XmlWriteMode.WriteSchema)
+        Return file
+    End Function
+
+    Private Shared Function Run(script As String, dictionary As String) As ScriptRunner.OperationResult
+        Dim result As New ScriptRunner.OperationResult
+        Dim efinet As Boolean
+        ScriptRunner.RunScript(Nothing, script, dictionary, efinet, result)
+        Return result
+    End Function
+
+    <Fact>
+    Public Sub ScriptTransfersTheLearnMapNamedInItsDictionary()
+        Dim map(255) As Byte
+        Call New Random(41).NextBytes(map)
+        Dim mapFile = Path.Combine(session.DataFolder, "SCRIPT.LRN")
+        File.WriteAllText(mapFile, String.Join(vbCrLf, map.Select(Function(b, i) New With {b, i}).GroupBy(Function(x) x.i \ 8).Select(Function(g) String.Concat(g.Select(Function(x) x.b.ToString().PadLeft(4))))))
+        Dim script = WriteScript({"setTargetDeviceName", "[DEVICE]"}, {"setCalibrationFile", "[MAP]"}, {"setCalibrationType", "2"})
+        Dim dictionary = WriteDictionary({"[DEVICE]", session.DeviceFile}, {"[MAP]", mapFile})
+
+        Dim result = Run(script, dictionary)
+        Assert.Equal(0, result.ReturnCode)
+        ' the placeholders are replaced in the script itself
+        Assert.Contains(mapFile, File.ReadAllText(script))
+        Dim back() As Byte = {}
+        Assert.True(MemoryDownloadTools.MemoryDownloadModule.DownloadMemoryWithProgress(0, MemoryInterfaceSession.Device, &H5000UL, 256, False, False, "", 1, 256, False, back, True))
+        Assert.Equal(map, back)
+    End Sub
+
+    <Fact>
+    Public Sub BadScriptsAreRefusedWithTheirCodes()
+        Dim notXml = Path.Combine(session.DataFolder, "broken.xml")
+        File.WriteAllText(notXml, "<Script><Assignments>")
+        Assert.Equal(10001, Run(notXml, "").ReturnCode)
+        Dim noAssignments = Path.Combine(session.DataFolder, "empty.xml")
+        File.WriteAllText(noAssignments, "<Script><Other><A>1</A></Other></Script>")
+        Assert.Equal(10002, Run(noAssignments, "").ReturnCode)
+        ' the exchange flag takes 0 or 1 only; the value comes through the dictionary
+        Assert.Equal(10017, Run(WriteScript({"setEfinetExchangeFilesFlag", "[FLAG]"}), WriteDictionary({"[FLAG]", "2"})).ReturnCode)
+        ' a source and a target device together
+        Assert.Equal(10003, Run(WriteScript({"setSourceDeviceName", "A"}, {"setTargetDeviceName", "B"}), "").ReturnCode)
+        ' a calibration file that does not exist
+        Assert.Equal(10012, Run(WriteScript({"setTargetDeviceName", session.DeviceFile}, {"setCalibrationFile", Path.Combine(session.DataFolder, "missing.LRN")}), "").ReturnCode)
+        ' a category outside 1 to 4
+        Assert.Equal(10016, Run(WriteScript({"setCalibrationType", "7"}), "").ReturnCode)
+    End Sub
+End Class
