@@ -1,7 +1,7 @@
 // Stand-in for DevComponents DotNetBar (continued), as the memory interface (024) uses it: the SuperGrid folder tree
 // (rows made from their cell values, nested rows whose children are loaded when first expanded: BeforeExpand with
 // RowsUnresolved; the active row), the grid panels' behaviour settings, the buttons' keyboard shortcuts and the
-// menu bar's colours and drop-down items.
+// menu bar's colours and drop-down items (a bar item's sub-items open as a menu).
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -22,6 +22,31 @@ namespace DevComponents.DotNetBar
         /// <summary>A click opens the item's sub-items.</summary>
         public bool AutoExpandOnClick { get; set; }
         public eButtonColor ColorTable { get; set; }
+
+        /// <summary>A bar item with sub-items drops them down as a menu; choosing one clicks it.</summary>
+        protected override void OnClick(EventArgs e)
+        {
+            base.OnClick(e);
+            if (Parent == null || SubItems.Count == 0) return;
+            var menu = new ContextMenuStrip();
+            menu.Items.AddRange(MenuItems(SubItems));
+            menu.Show(Parent, new Point(Bounds.Left, Bounds.Bottom));
+        }
+
+        private static ToolStripItem[] MenuItems(IEnumerable<BaseItem> items)
+        {
+            var shown = new List<ToolStripItem>();
+            foreach (BaseItem item in items)
+            {
+                if (!item.Available) continue;
+                if (!(item is ButtonItem)) { shown.Add(new ToolStripSeparator()); continue; }
+                var entry = new ToolStripMenuItem(item.Text, item.Image) { Enabled = item.Enabled };
+                if (item.SubItems.Count > 0) entry.DropDownItems.AddRange(MenuItems(item.SubItems));
+                else entry.Click += (s, a) => item.PerformClick();
+                shown.Add(entry);
+            }
+            return shown.ToArray();
+        }
     }
 
     public partial class ButtonX

@@ -442,7 +442,8 @@ Module AppUtilities
         ascShort = ASCASCII(folderPath.Substring(0, 1).ToUpper)
         ' The path must start with a drive letter. For example "C:\Data" splits into "C:" and
         ' "Data".
-        If ascShort < ASCASCII("A") Or ascShort > ASCASCII("Z") Then
+        ' Under Mono a path rooted at "/" starts at the root drive row "/".
+        If (ascShort < ASCASCII("A") Or ascShort > ASCASCII("Z")) And Not folderPath.StartsWith("/") Then
             Return False
         End If
         folderPath = Replace(folderPath, "/", "\")
@@ -454,7 +455,7 @@ Module AppUtilities
         For Each row As DevComponents.DotNetBar.SuperGrid.GridRow In grid.PrimaryGrid.Rows
             ' Drive rows show text like "C:\", so backslashes are stripped before comparing with
             ' the first part, "C:".
-            If Replace(CStr(row.Cells(0).Value), "\", "").ToUpper = aascParts(0).ToUpper Then
+            If Replace(Replace(CStr(row.Cells(0).Value), "\", ""), "/", "").ToUpper = aascParts(0).ToUpper Then
                 ' Folder rows start with RowsUnresolved set and get their children when expanded,
                 ' so each row is expanded before its children are searched.
                 row.Expanded = True
