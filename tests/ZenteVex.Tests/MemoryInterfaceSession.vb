@@ -63,6 +63,7 @@ Public Class MemoryInterfaceSession
             .Columns.Add("ToEcu_App_CAN_Id") : .Columns.Add("App_CAN_Id") : .Columns.Add("ToEcu_Kernel_CAN_Id") : .Columns.Add("Kernel_CAN_Id")
             .Rows.Add("0x600", "0x680", "0x601", "0x681")
         End With
+        ds.Tables.Add("CalibrationTypes").Columns.Add("Category", GetType(Integer))
         Dim changed As Boolean
         ZenbeDor.VerificaMemoryMap(ds, changed)
         Dim area = ds.Tables("MemoryMap").NewRow()
@@ -72,7 +73,15 @@ Public Class MemoryInterfaceSession
         area("Counter") = 1 : area("ID") = "LRN" : area("ToDeviceVia") = LorneNex.ToDeviceVia.l5_fram
         area("CalibrationType") = LorneNex.SoftwareCategory.Lrn : area("Editable") = False
         area("XA_AMMStartAddress_PermanentWrite") = "e(0x5000)" : area("XAV_SizeValue_PermanentWrite") = "e(256)" : area("XAV_PageSizeValue") = "16" : area("ByteUpdateDelay") = 0
+        ' read back from the same place
+        area("XA_AMMStartAddress") = "e(0x5000)" : area("XAV_SizeValue") = "e(256)"
         ds.Tables("MemoryMap").Rows.Add(area)
+        ' and a binary (calibration type 0): 512 bytes at &H6000, written the same way
+        Dim binary = ds.Tables("MemoryMap").NewRow()
+        binary.ItemArray = area.ItemArray
+        binary("Counter") = 2 : binary("ID") = "BIN" : binary("CalibrationType") = LorneNex.SoftwareCategory.NotACalibration
+        binary("XA_AMMStartAddress_PermanentWrite") = "e(0x6000)" : binary("XAV_SizeValue_PermanentWrite") = "e(512)"
+        ds.Tables("MemoryMap").Rows.Add(binary)
 
         Dim folder = Path.Combine(DataFolder, "DEVICE", Device & ".DEV")
         Directory.CreateDirectory(folder)

@@ -13,9 +13,9 @@ Public Class MemoryTests
         session = fixture
     End Sub
 
-    Private Function Program(image() As Byte) As Integer
+    Private Function Program(image() As Byte, Optional file As String = "MAP.LRN", Optional category As LorneNex.SoftwareCategory = LorneNex.SoftwareCategory.Lrn) As Integer
         Dim changedId, newId As Boolean
-        Return DeviceGridSelection.RunOmniProgram(Nothing, True, "", "", 0, "", 0, New HybridData(image), "MAP.LRN", LorneNex.SoftwareCategory.Lrn, 0, session.DeviceFile, "",
+        Return DeviceGridSelection.RunOmniProgram(Nothing, True, "", "", 0, "", 0, New HybridData(image), file, category, 0, session.DeviceFile, "",
                                                   New TalvaLor.Programming.Instruction() {}, New CommonModuleAC.KeyValue() {}, 0, "", "", changedId, newId)
     End Function
 
@@ -28,5 +28,28 @@ Public Class MemoryTests
         Dim back() As Byte = {}
         Assert.True(MemoryDownloadModule.DownloadMemoryWithProgress(0, MemoryInterfaceSession.Device, &H5000UL, 256, False, False, "", 1, 256, False, back, True))
         Assert.Equal(image, back)
+    End Sub
+
+    <Fact>
+    Public Sub TransmittedLearnMapIsReceivedIntoAFileWithItsMd5()
+        Dim map(255) As Byte
+        Call New Random(31).NextBytes(map)
+        Assert.Equal(0, Program(map))
+
+        Dim folder = Path.Combine(session.DataFolder, "received")
+        Directory.CreateDirectory(folder)
+        Dim file = Path.Combine(folder, "BACK.LRN")
+        AppSession.DeviceSetupModule.IsOfflineMode = True
+        AppSession.DeviceSetupModule.CalculateMd5Enabled = 1
+        Try
+            Assert.Equal(0, CalibrationTransfer.CalibrationTransferModule.DownloadCalibration("", False, 1, LorneNex.SoftwareCategory.Learn, 1, "", file, session.DeviceFile, Nothing, folder, ""))
+        Finally
+            AppSession.DeviceSetupModule.IsOfflineMode = False
+        End Try
+        ' a learn map is saved as its byte values in text, eight a line
+        Dim saved = IO.File.ReadAllText(file).Split({" "c, vbCr(0), vbLf(0)}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) CByte(v)).ToArray()
+        Assert.Equal(map, saved)
+        Dim md5 = String.Concat(Security.Cryptography.MD5.Create().ComputeHash(map).Select(Function(b) b.ToString("x2")))
+        Assert.Equal(md5, IO.File.ReadAllText(file & ".MD5"))
     End Sub
 End Class
