@@ -95,7 +95,9 @@ Public Class MemoryInterfaceSession
         Session.ServerNodes(0).ECTCommObj.LiberaClientEChiudiServer()
         Session.Remotable32AgentStarter.EndRemoting()
         For Each started In RunningAgents().Except(agentsBefore)
-            Process.GetProcessById(started).Kill()
+            Dim p = Process.GetProcessById(started)
+            p.Kill()
+            p.WaitForExit()
         Next
     End Sub
 
