@@ -50,6 +50,7 @@ Public Class DisplaySession
         MdiController.DeviceScanner = New TalvaLor.ECTScanForDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent)
         MdiController.CalibrationEditor = New TalvaLor.CalibrationModifier(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), 2)
         MdiController.AlarmManager = New MelriZa.AlarmClass
+        MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
         VallaLin.ECTCommunicationModule.GetAvailableLinesList(MdiController.RemoteAgent, StreamCopy.AppUtilities.RecentItems)
         MdiController.ChangeLanguage(1)
         Dim main = Global.My.MyProject.Forms.frmMDI
@@ -58,6 +59,23 @@ Public Class DisplaySession
         ' a page to hold the display windows, named as the user names a new page
         AnswerInputBox("PAGE1")
         ZenmeRix.MainModule.OpenNewPage(Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>
+    ''' Picks, in the channel dialog (FrmDeviceChannel) the program shows next, the channel
+    ''' factoryName of the device ENGINE (the only one, selected at the dialog's start) and confirms.
+    ''' </summary>
+    Public Shared Sub PickChannel(factoryName As String)
+        WhenShown(Function(x) x.Name = "ListaCanali" AndAlso x.Visible AndAlso CType(x, DataGridView).Rows.Cast(Of DataGridViewRow).Any(Function(r) CStr(r.Cells("FactoryName").Value) = factoryName),
+                  Sub(x)
+                      Dim channels = CType(x, DataGridView)
+                      Dim row = channels.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("FactoryName").Value) = factoryName)
+                      channels.ClearSelection()
+                      row.Selected = True
+                      ' several channels at once are ticked in the Chk column
+                      If channels.Columns.Contains("Chk") Then row.Cells("Chk").Value = True
+                      AllControls(x.FindForm()).OfType(Of Button).First(Function(b) b.Name = "SelectB").PerformClick()
+                  End Sub)
     End Sub
 
     ''' <summary>Types text into the next input box the program shows and confirms it.</summary>

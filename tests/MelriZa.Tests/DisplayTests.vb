@@ -14,3 +14,16 @@ Public Class DisplayTests
         Assert.NotNull(DisplayState.DisplayForms(w))
     End Sub
 End Class
+
+<Collection("Displays")>
+Public Class MonitoringTests
+
+    <Fact>
+    Public Sub MeasureBoxShowsTheValueTheEcuHolds()
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("LIVE"))
+        DisplaySession.PickChannel("rpm")
+        DisplayState.DisplayForms(w).BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
+        Dim rpm = DisplayState.ControlCache(w).Values.Single()
+        Assert.Equal("rpm", rpm.VarAddressAndSize.VarSource.FactoryName)
+    End Sub
+End Class

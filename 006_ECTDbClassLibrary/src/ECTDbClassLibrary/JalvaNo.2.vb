@@ -292,8 +292,8 @@ Partial Public Class JalvaNo
     End Function
 
     ''' <summary>
-    ''' Returns the whole path in upper case, with any non-XML extension replaced. For example
-    ''' d:\dev\a.ddb becomes D:\DEV\A.XML.
+    ''' Returns the path in upper case below the data folder (as DevicePathInUpperCase), with any
+    ''' non-XML extension replaced. For example <data>\dev\a.ddb becomes <data>\DEV\A.XML.
     ''' </summary>
     Public Function Xmlforce(ByVal NomeCompleto As String) As String
 
@@ -309,9 +309,9 @@ Partial Public Class JalvaNo
         Tmp = NomeCompleto
         FileModule.Split_FileName_Into_Parts(Tmp, mp, fl, ext)
         If UCase(ext) <> "XML" Then
-            Xmlforce = UCase(mp & "\" & fl & ".XML")
+            Xmlforce = DevicePathInUpperCase(mp & "\" & fl & ".XML")
         Else
-            Xmlforce = UCase(NomeCompleto)
+            Xmlforce = DevicePathInUpperCase(NomeCompleto)
         End If
 
     End Function

@@ -155,7 +155,6 @@ Namespace AppState
             Public DeviceShortName As String
             Public DialogAccepted As Boolean
             Public ELFnamewithoutextension As String
-            Public EditCalibration As Boolean
             Public ElementNumber As Integer
             Public ElfOriented As Boolean
             Public ElfPath_And_DeviceName As String
@@ -170,7 +169,6 @@ Namespace AppState
             Public GroupName As String
             Public Host As String
             Public IsCalibrationRequest As Boolean
-            Public IsChannel As Boolean
             Public IsDrawingBehaviour As Boolean
             Public IsEditMode As Boolean
             Public IsLineVariable As Boolean
@@ -195,7 +193,6 @@ Namespace AppState
             Public RequestedCalibrationNumber As Integer
             Public RequestedCalibrationSource As String
             Public RequiredElvenoId As String
-            Public SZN As String
             Public SearchToBeRemovedLinkedDevices As Boolean
             Public SelectChannel As Boolean
             Public SelectedChannelIndex As Integer
@@ -205,13 +202,11 @@ Namespace AppState
             Public SelectedDeviceName As String
             Public SelectedFormDeviceName As String
             Public SelectedFormName As String
-            Public SelectedVariable As String
             Public SelectionCategory As String
             Public ShowCurves As Boolean
             Public ShowElementNumber As Boolean
             Public ShowTabAndAdr As Boolean
             Public ShowUnitCodeGroup As Boolean
-            Public ShowVariables As Boolean
             Public SingleSelection As Boolean
             Public SpecificDeviceDataBasePath As String
             Public SpecificDeviceElfPath As String

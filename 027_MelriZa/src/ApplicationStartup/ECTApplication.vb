@@ -101,6 +101,9 @@ Partial Friend Class MyApplication
         MdiController.CalibrationEditor = New TalvaLor.CalibrationModifier(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, WindowMessageNotifier.DisplayMessageManagerName(), 2)
         ' The alarm monitor (formula over live channels) the poll loop asks on every tick.
         MdiController.AlarmManager = New AlarmClass
+        ' The device list the channel dialogs and the windows' devices are looked up in (read again
+        ' when the main menu reports a change of it).
+        MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
 
         ' These defaults are set before the switches are read, so a switch can change them.
         DisplayState.ToolTipText = My.Application.Info.DirectoryPath

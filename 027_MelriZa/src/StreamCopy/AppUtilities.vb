@@ -46,7 +46,7 @@ Module AppUtilities
         If SZN <> "" Then
             ' An empty SZN leaves every stored setting unchanged. Otherwise SZN is turned into the
             ' multi-ID device key before anything is stored.
-            Settings.SZN = DeviceXmlStore.GetDevice_DeviceKeyWITHMultipleID_FromDeviceIDInAnyForm(SZN)
+            Settings.DeviceFileName = DeviceXmlStore.GetDevice_DeviceKeyWITHMultipleID_FromDeviceIDInAnyForm(SZN)
             Dim DBNAME As String
             Dim BASEFORMPATH As String
             Dim FULLFORMPATH As String
@@ -58,7 +58,7 @@ Module AppUtilities
             ' This must run before the complete device is stored, because that call reads
             ' ELFnamewithoutextension. For example, a form path ending in "Base.elf" gives "Base".
             Settings.ELFnamewithoutextension = Path.GetFileNameWithoutExtension(Settings.formpath)
-            DeviceXmlStore.MemorizzaDeviceBaseInRegistro_WITHMultiDeviceId(Settings.SZN)
+            DeviceXmlStore.MemorizzaDeviceBaseInRegistro_WITHMultiDeviceId(Settings.DeviceFileName)
             DeviceXmlStore.MemorizzaDeviceCompletoInRegistro_WITHMultiDeviceId(Settings.ELFnamewithoutextension)
         End If
     End Sub

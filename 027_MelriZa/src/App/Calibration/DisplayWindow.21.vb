@@ -86,10 +86,10 @@ Partial Friend Class DisplayWindow
                 AppState.DisplayState.Settings.FilterIndex = 0
                 StreamCopy.AppUtilities.SaveDeviceInformation(cc)
 
-                AppState.DisplayState.Settings.ShowVariables = True
-                AppState.DisplayState.Settings.EditCalibration = False
+                AppState.DisplayState.Settings.SelectChannel = True
+                AppState.DisplayState.Settings.CalibrationMode = False
                 AppState.DisplayState.Settings.TableName = "Channels"
-                AppState.DisplayState.Settings.IsChannel = False
+                AppState.DisplayState.Settings.SingleSelection = False
                 AppState.DisplayState.Settings.ShowCurves = False
 
                 ' The dialog fills PageRecords; it is reset to one empty record first. An empty
@@ -109,7 +109,7 @@ Partial Friend Class DisplayWindow
 
                 ' Both parts are evaluated because And does not short-circuit. PageRecords(0)
                 ' always exists because of the ReDim above.
-                If AppState.DisplayState.Settings.SelectedVariable <> "" And AppState.DisplayState.PageRecords(0).Caption <> "" Then
+                If AppState.DisplayState.Settings.DeviceFileName <> "" And AppState.DisplayState.PageRecords(0).Caption <> "" Then
 
                     Dim origrpnm As String = ""
 
@@ -244,10 +244,10 @@ Partial Friend Class DisplayWindow
                 AppState.DisplayState.Settings.FilterIndex = 0
                 StreamCopy.AppUtilities.SaveDeviceInformation(cc)
 
-                AppState.DisplayState.Settings.ShowVariables = True
-                AppState.DisplayState.Settings.EditCalibration = False
+                AppState.DisplayState.Settings.SelectChannel = True
+                AppState.DisplayState.Settings.CalibrationMode = False
                 AppState.DisplayState.Settings.TableName = "Channels"
-                AppState.DisplayState.Settings.IsChannel = True
+                AppState.DisplayState.Settings.SingleSelection = True
                 AppState.DisplayState.Settings.ShowCurves = False
                 'New channeL
                 ReDim AppState.DisplayState.PageRecords(0)
@@ -382,8 +382,8 @@ Partial Friend Class DisplayWindow
                 AppState.DisplayState.Settings.FilterIndex = 0
                 StreamCopy.AppUtilities.SaveDeviceInformation(cc)
 
-                AppState.DisplayState.Settings.ShowVariables = True
-                AppState.DisplayState.Settings.EditCalibration = True
+                AppState.DisplayState.Settings.SelectChannel = True
+                AppState.DisplayState.Settings.CalibrationMode = True
                 ' The base stores a 1-based calibration index and the dialog works 0-based. A
                 ' stored 3 is passed as 2, and a returned 2 is stored back as 3 further down.
                 AppState.DisplayState.Settings.CalibrationIndex = AppState.DisplayState.FormStates(WindowIndex).Base.ProgressiveMemoryMapCalibration1BasedIndex - 1
@@ -399,7 +399,7 @@ Partial Friend Class DisplayWindow
                         AppState.DisplayState.Settings.TableName = "CalibrationMaps"
                         AppState.DisplayState.Settings.ShowCurves = True
                 End Select
-                AppState.DisplayState.Settings.IsChannel = False
+                AppState.DisplayState.Settings.SingleSelection = False
                 ReDim AppState.DisplayState.PageRecords(0)
                 AppState.DisplayState.PageRecords(0).Reset()
 
@@ -565,10 +565,10 @@ Partial Friend Class DisplayWindow
 
                 ' No variable list is shown here. Only the device picked in the dialog is used,
                 ' and PageRecords is not read after the dialog closes.
-                AppState.DisplayState.Settings.ShowVariables = False
-                AppState.DisplayState.Settings.EditCalibration = False
+                AppState.DisplayState.Settings.SelectChannel = False
+                AppState.DisplayState.Settings.CalibrationMode = False
                 AppState.DisplayState.Settings.TableName = "Channels"
-                AppState.DisplayState.Settings.IsChannel = False
+                AppState.DisplayState.Settings.SingleSelection = False
                 AppState.DisplayState.Settings.ShowCurves = False
 
                 ReDim AppState.DisplayState.PageRecords(0)
