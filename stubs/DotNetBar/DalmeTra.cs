@@ -16,6 +16,11 @@ namespace DevComponents.DotNetBar
         public Color MenuUnusedBackground { get; set; }
     }
 
+    public partial class SubItemsCollection
+    {
+        public BaseItem this[string name] => Find(i => string.Equals(i.Name, name, StringComparison.OrdinalIgnoreCase));
+    }
+
     public partial class SuperTooltip
     {
         public bool PositionBelowControl { get; set; }
@@ -94,7 +99,7 @@ namespace DevComponents.DotNetBar
         public event ExpandChangeEventHandler ExpandedChanged;
     }
 
-    public class SuperTabControlPanel : Panel
+    public class SuperTabControlPanel : TabPage
     {
         public SuperTabItem TabItem { get; set; }
     }

@@ -165,7 +165,7 @@ namespace DevComponents.DotNetBar
     public delegate void ExpandChangeEventHandler(object sender, ExpandedChangeEventArgs e);
 
     /// <summary>A list of bar items held by an item (its sub-items).</summary>
-    public class SubItemsCollection : List<BaseItem>
+    public partial class SubItemsCollection : List<BaseItem>
     {
         public void Add(BaseItem item, int index) { Insert(Math.Max(0, Math.Min(index, Count)), item); }
     }

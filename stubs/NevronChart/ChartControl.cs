@@ -16,7 +16,8 @@ namespace Nevron.Chart.WinForm
         public Keys[] InputKeys { get; set; } = new Keys[0];
         public NView View { get; } = new NView();
 
-        public NChartControl() { DoubleBuffered = true; BackColor = Color.White; }
+        // A new control holds one cartesian chart, as the real control does.
+        public NChartControl() { DoubleBuffered = true; BackColor = Color.White; Panels.Add(new NCartesianChart()); }
 
         /// <summary>Every chart among the panels and their children, in panel order.</summary>
         public List<NChart> Charts
