@@ -1,0 +1,2 @@
+' The editor's modules are Friend; its tests reach them.
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("DalmeTra.Tests")>
