@@ -374,7 +374,7 @@ Public Module LorneNex
         CUSTOM_ECT_SOFT_CAT = CustomCalibration
         ECT_LEARN = LearnCalibration
         DeviceSetup = SetupCalibration
-        ParameterCalibration = SetupCalibration
+        ParameterCalibration = MainCalibration
         Edit = MainCalibration
         Classic = MainCalibration
         BlockData = MainCalibration

@@ -55,3 +55,31 @@ Public Class OnlineChecksTests
         Assert.False(opened)
     End Sub
 End Class
+
+''' <summary>Switching an editor window to a calibration of the ECU's memory (CalibrationManager.SetCalibrationMemoryIndex).</summary>
+Public Class MemoryCalibrationTests
+
+    <Fact>
+    Public Sub CategoryTheKeyDoesNotAllowIsNotLoaded()
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        Dim comm = ECTCommunicationModule.GetIps(False)(0).ECTCommObj
+        Assert.True(comm.SCO_InitComunicazione("DalmeTra.Tests"))
+        Try
+            Dim calibration As New TalvaLor.Calibration(1, comm, False, Nothing, Nothing, Nothing, LandaVik.LorneNex.AlterDeviceEnum.CanAlterDevice, New List(Of String))
+            calibration.BasicCalibrationInfo.TabelType = 1
+            calibration.Requested_Calibration_Category_assignment = LandaVik.LorneNex.SoftwareCategory.MainCalibration
+            calibration.default_Calibration_Category = LandaVik.LorneNex.SoftwareCategory.MainCalibration
+            calibration.NomeInCalibrazione = "OLD"
+            App.State.ApplicationState.Calibrations = {calibration}
+            CalibrationFlags.MainCalibrationEnabled = True
+            Dim name = "NEW"
+            Assert.False(AppOptions.CalibrationManager.SetCalibrationMemoryIndex(0, 1, 1, name))
+            ' Nothing was switched: the window keeps its calibration and index.
+            Assert.Equal("OLD", calibration.NomeInCalibrazione)
+            Assert.Equal(0, calibration.ProgressiveMemoryMapCalibration1BasedIndex)
+            Assert.False(CalibrationFlags.MainCalibrationEnabled)
+        Finally
+            comm.LiberaClientEChiudiServer()
+        End Try
+    End Sub
+End Class
