@@ -16,6 +16,8 @@ Public Class MemoryInterfaceSession
 
     Public Const Device As String = "PRGECU"
     Public ReadOnly DeviceFile As String
+    ' A device whose firmware (.FW, 512 bytes of flash code area) the binary generator exports as an HDR.
+    Public ReadOnly FirmwareDeviceFile As String
     Public ReadOnly DataFolder As String
     Private ReadOnly agentsBefore As Integer()
 
@@ -35,7 +37,8 @@ Public Class MemoryInterfaceSession
 
         DataFolder = Path.Combine(Path.GetTempPath(), "zv" & Guid.NewGuid().ToString("N"))
         Folders.SET_Directory_Data_ECT(DataFolder)
-        DeviceFile = WriteDevice()
+        DeviceFile = WriteDevice(Device, False)
+        FirmwareDeviceFile = WriteDevice("FWECU", True)
 
         Session.DevicesXml = New JalvaNo
         Session.DeviceListTable = Session.DevicesXml.LoadDeviceListDataTableFromFileAndAddMultiDevice(Session.RemoteDevice, Session.Remotable32Agent, Session.AlterDevice, "ZenteVex.Tests", False, False, False)
@@ -47,8 +50,8 @@ Public Class MemoryInterfaceSession
     End Sub
 
     ' A device database with one area: 256 bytes at &H5000 of the ECU, written in pages of 16 (as the programmer's own tests make it).
-    Private Function WriteDevice() As String
-        Dim ds As New DataSet(Device)
+    Private Function WriteDevice(name As String, firmware As Boolean) As String
+        Dim ds As New DataSet(name)
         ds.Tables.Add("TabCan").Columns.Add("Descrizione")
         ds.Tables("TabCan").Rows.Add("Programmed ECU")
         With ds.Tables.Add("Microchip")
@@ -82,12 +85,27 @@ Public Class MemoryInterfaceSession
         binary("Counter") = 2 : binary("ID") = "BIN" : binary("CalibrationType") = LorneNex.SoftwareCategory.NotACalibration
         binary("XA_AMMStartAddress_PermanentWrite") = "e(0x6000)" : binary("XAV_SizeValue_PermanentWrite") = "e(512)"
         ds.Tables("MemoryMap").Rows.Add(binary)
+        If firmware Then
+            With ds.Tables.Add("PrgProgrammerHeader")
+                .Columns.Add("KernelID") : .Columns.Add("PhysicalLayer") : .Columns.Add("FrameDelay", GetType(Integer)) : .Columns.Add("EcuInfo")
+                .Rows.Add("3", "1", 10, "ECU")
+            End With
+            If Not ds.Tables("MemoryMap").Columns.Contains("FlashCodeStart") Then ds.Tables("MemoryMap").Columns.Add("FlashCodeStart", GetType(Long))
+            If Not ds.Tables("MemoryMap").Columns.Contains("FlashCodeSize") Then ds.Tables("MemoryMap").Columns.Add("FlashCodeSize", GetType(Long))
+            Dim fw = ds.Tables("MemoryMap").NewRow()
+            For Each c As DataColumn In fw.Table.Columns
+                fw(c) = area(c.ColumnName)
+            Next
+            fw("Counter") = 3 : fw("ID") = "FW" : fw("CalibrationType") = LorneNex.SoftwareCategory.NotACalibration : fw("ToDeviceVia") = 2
+            fw("FlashCodeStart") = &H10000 : fw("FlashCodeSize") = 512
+            ds.Tables("MemoryMap").Rows.Add(fw)
+        End If
 
-        Dim folder = Path.Combine(DataFolder, "DEVICE", Device & ".DEV")
+        Dim folder = Path.Combine(DataFolder, "DEVICE", name & ".DEV")
         Directory.CreateDirectory(folder)
-        Dim file = Path.Combine(folder, Device & ".XML")
+        Dim file = Path.Combine(folder, name & ".XML")
         Dim locked, encrypted, protectedDb As Boolean
-        Assert.True(Session.RemoteDevice.Remotable_Write_DATABASE_MACRO(file, LorneNex.DatabaseTypeEnum.Device, ds, Device, False, False, False, "", locked, encrypted, protectedDb))
+        Assert.True(Session.RemoteDevice.Remotable_Write_DATABASE_MACRO(file, LorneNex.DatabaseTypeEnum.Device, ds, name, False, False, False, "", locked, encrypted, protectedDb))
         Return file
     End Function
 
@@ -112,4 +130,10 @@ Public Class MemoryInterfaceSession
             Return ""
         End Try
     End Function
+End Class
+
+' One session for every class that uses it: the agent and the communication node are the module's own, made once.
+<CollectionDefinition("memory interface")>
+Public Class MemoryInterfaceCollection
+    Implements ICollectionFixture(Of MemoryInterfaceSession)
 End Class

@@ -4,8 +4,8 @@ Imports DeviceTools
 Imports MemoryDownloadTools
 
 ''' <summary>Programming the ECU and uploading its memory, through the memory interface's own calls, against the simulated ECU.</summary>
+<Collection("memory interface")>
 Public Class MemoryTests
-    Implements IClassFixture(Of MemoryInterfaceSession)
 
     Private ReadOnly session As MemoryInterfaceSession
 

@@ -1,8 +1,8 @@
 Imports ProgrammingScripts
 
 ''' <summary>The scripted batch job (ScriptRunner): a script with dictionary placeholders, run against the simulated ECU.</summary>
+<Collection("memory interface")>
 Public Class ScriptTests
-    Implements IClassFixture(Of MemoryInterfaceSession)
 
     Private ReadOnly session As MemoryInterfaceSession
 
@@ -75,5 +75,18 @@ Public Class ScriptTests
         Assert.Equal(10012, Run(WriteScript({"setTargetDeviceName", session.DeviceFile}, {"setCalibrationFile", Path.Combine(session.DataFolder, "missing.LRN")}), "").ReturnCode)
         ' a category outside 1 to 4
         Assert.Equal(10016, Run(WriteScript({"setCalibrationType", "7"}), "").ReturnCode)
+    End Sub
+
+    <Fact>
+    Public Sub FirmwareLargerThanTheFlashCodeAreaIsRefusedByTheGenerator()
+        Dim firmware = Path.Combine(session.DataFolder, "APP.FW")
+        Dim hdr = Path.Combine(session.DataFolder, "APP.HDR")
+        Dim script = {New String() {"setFile", firmware}, New String() {"setTargetDeviceName", session.FirmwareDeviceFile}, New String() {"setOutputFileName", hdr}}
+        ' 300 bytes fit the device's 512-byte flash code area: the HDR is generated
+        File.WriteAllBytes(firmware, New Byte(299) {})
+        Assert.Equal(0, Run(WriteScript(script), "").ReturnCode)
+        ' 1000 bytes do not: the binary generator refuses the image
+        File.WriteAllBytes(firmware, New Byte(999) {})
+        Assert.Equal(CInt(TalvaLor.Programming.MEMORYINTERFACEERRORS_enum.BinGenError), Run(WriteScript(script), "").ReturnCode)
     End Sub
 End Class
