@@ -16,7 +16,7 @@ Public Class MemoryInterfaceSession
 
     Public Const Device As String = "PRGECU"
     Public ReadOnly DeviceFile As String
-    ' A device whose firmware (.FW, 512 bytes of flash code area) the binary generator exports as an HDR.
+    ' A device whose firmware (.FW, 512 bytes of flash code area) the binary generator exports as an HDR, with a new-kernel area.
     Public ReadOnly FirmwareDeviceFile As String
     Public ReadOnly DataFolder As String
     Private ReadOnly agentsBefore As Integer()
@@ -99,6 +99,11 @@ Public Class MemoryInterfaceSession
             fw("Counter") = 3 : fw("ID") = "FW" : fw("CalibrationType") = LorneNex.SoftwareCategory.NotACalibration : fw("ToDeviceVia") = 2
             fw("FlashCodeStart") = &H10000 : fw("FlashCodeSize") = 512
             ds.Tables("MemoryMap").Rows.Add(fw)
+            ' and a new-kernel image area (ToDeviceVia 4), which lists the device on the HDP/CRP page
+            Dim nk = ds.Tables("MemoryMap").NewRow()
+            nk.ItemArray = fw.ItemArray
+            nk("Counter") = 4 : nk("ID") = "NKF" : nk("ToDeviceVia") = 4
+            ds.Tables("MemoryMap").Rows.Add(nk)
         End If
 
         Dim folder = Path.Combine(DataFolder, "DEVICE", name & ".DEV")

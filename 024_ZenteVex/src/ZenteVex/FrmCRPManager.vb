@@ -965,8 +965,9 @@ Public Class FrmCRPManager
     Private Sub ListaDevice_SelectionChanged(e As Object, m As EventArgs) Handles ListaDevice.SelectionChanged
 
         ' Ignored while ListaDevice is disabled. Init_Form and CheckEnableDisableCRP2 rely on this
-        ' to change the selection without reloading the device.
-        If ListaDevice.Enabled Then
+        ' to change the selection without reloading the device. Mono's grid clears its selection
+        ' while the page is disposed, which raises this event too.
+        If ListaDevice.Enabled And Not Disposing Then
 
             Selezione_IndRig()
             Try

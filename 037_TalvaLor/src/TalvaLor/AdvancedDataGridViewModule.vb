@@ -12,6 +12,7 @@ Public Module AdvancedDataGridViewModule
         Dim hidden As New List(Of AdvancedDataGridView.TreeGridNode)
         For Each row As DataGridViewRow In grid.Rows
             If Not row.Visible Then
+                row.Selected = False
                 Dim node As AdvancedDataGridView.TreeGridNode = grid.GetNodeForRow(row)
                 If node IsNot Nothing Then hidden.Add(node)
             End If
