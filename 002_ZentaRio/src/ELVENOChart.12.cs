@@ -16,7 +16,7 @@ using DevComponents.DotNetBar;
 using DevComponents.DotNetBar.SuperGrid;
 using DevComponents.DotNetBar.Controls;
 
-using ElneTix.CommonEnums;
+using static ElneTix.CommonEnums;
 using LightningChartLib.WinForms.Charting;
 using LightningChartLib.WinForms.Charting.Annotations;
 using LightningChartLib.WinForms.Charting.Axes;
@@ -108,7 +108,7 @@ namespace ZentaRio
             if (isSplitterInitialized == false)
             {
                 Apply_CurrentFormLayout();
-                SetGridAndChartSplit(ChannelGridAndChartSplitAutoPosition);
+                SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
                 ChannelSplitter.SplitterMoved += new SplitterEventHandler(LeftSplitterMoved);
                 isSplitterInitialized = true;
             }
@@ -677,13 +677,13 @@ namespace ZentaRio
             if (ChartToolTip)
             {
                 helpTooltip.SetSuperTooltip(mainChart, new SuperTooltipInfo("", "", LanguageAndUIStaticClass.Tooltip_tr("Viewer3"), null, null, (eTooltipColor)16)); // Chart
-                helpTooltip.SetSuperTooltip(this.navigatorChart, new SuperTooltipInfo("", "", LanguageAndUIStaticClass.Tooltip_tr("Navigator3"), null, null, (eTooltipColor)16)); // Navigator
+                helpTooltip.SetSuperTooltip(this.overviewChart, new SuperTooltipInfo("", "", LanguageAndUIStaticClass.Tooltip_tr("Navigator3"), null, null, (eTooltipColor)16)); // Navigator
                 helpTooltip.SetSuperTooltip(this.seriesDataGrid, new SuperTooltipInfo("", "", LanguageAndUIStaticClass.Tooltip_tr("Grid3"), null, null, (eTooltipColor)16)); // SeriesDataGrid
             }
             else
             {
                 helpTooltip.SetSuperTooltip(mainChart, null); // Chart
-                helpTooltip.SetSuperTooltip(this.navigatorChart, null); // Navigator
+                helpTooltip.SetSuperTooltip(this.overviewChart, null); // Navigator
                 helpTooltip.SetSuperTooltip(this.seriesDataGrid, null); // SeriesDataGrid
             }
         }
@@ -717,7 +717,7 @@ namespace ZentaRio
         public void SetAutoSplitPosition(bool _AutoSplitPosition)
         {
             ChannelGridAndChartSplitAutoPosition = _AutoSplitPosition;
-            SetGridAndChartSplit(ChannelGridAndChartSplitAutoPosition);
+            SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
         }
 
         private void HandleGridCellClick(System.Object sender, DataGridViewCellEventArgs e)
@@ -760,7 +760,7 @@ namespace ZentaRio
                     // this apart from the user dragging.
                     areGridEventsHooked = true;
 
-                    switch (CursorMode)
+                    switch (activeCursorIndex)
                     {
                         case 0:
                             // The current value is compared with a Y sample here, while the other
@@ -794,7 +794,7 @@ namespace ZentaRio
                 {
                     areGridEventsHooked = true;
 
-                    switch (CursorMode)
+                    switch (activeCursorIndex)
                     {
                         case 0:
                             if (SeriesData.GetCurrentValues1(sGUID) != GetXValueFromGUID(mainChart, sGUID, iMaximumBetweenCursorsindex))
@@ -838,7 +838,7 @@ namespace ZentaRio
                 {
                     areGridEventsHooked = true;
 
-                    switch (CursorMode)
+                    switch (activeCursorIndex)
                     {
                         case 0:
                             if (SeriesData.GetCurrentValues1(sGUID) != GetXValueFromGUID(mainChart, sGUID, iLinearIndex))
@@ -880,7 +880,7 @@ namespace ZentaRio
                 {
                     areGridEventsHooked = true;
 
-                    switch (CursorMode)
+                    switch (activeCursorIndex)
                     {
                         case 0:
                             if (SeriesData.GetCurrentValues1(sGUID) != yvalues[iLinearIndex])
@@ -917,15 +917,15 @@ namespace ZentaRio
 
                 // If the active layout is being removed, layout 0 is selected first so the active
                 // index is never left pointing at a removed entry.
-                if (activeLayoutIndex == SelectedIndex)
+                if (lastSelectedIndex == SelectedIndex)
                 {
                     SelectLayout(0, true, false, true);
                 }
 
-                // The combo box items and layoutSnapshots are parallel lists and must be removed
+                // The combo box items and snapshots are parallel lists and must be removed
                 // at the same index to stay aligned.
                 this.FileSelectorComboBox.Items.RemoveAt(SelectedIndex);
-                this.layoutSnapshots.RemoveAt(SelectedIndex);
+                this.snapshots.RemoveAt(SelectedIndex);
 
                 SaveLayoutList();
             }
@@ -943,9 +943,9 @@ namespace ZentaRio
         {
             if (index != -1)
             {
-                if (this.layoutSnapshots[index] != null)
+                if (this.snapshots[index] != null)
                 {
-                    DataSnapshot snapshot = (DataSnapshot)this.layoutSnapshots[index];
+                    DataSnapshot snapshot = (DataSnapshot)this.snapshots[index];
                     string tableName = snapshot.TableName;
 
                     if (_Dynamic)

@@ -855,8 +855,8 @@ namespace ZentaRio
                             int yIndex = GetAssignYAxisIndex(mainChart, seriesGUID);
                             mainChart.ViewXY.YAxes[yIndex].Minimum = minValue;
                             InvalidateSeries(mainChart, seriesGUID);
-                            FIrewG9u3lO.ViewXY.YAxes[yIndex].Minimum = minValue;
-                            InvalidateSeries(FIrewG9u3lO, seriesGUID);
+                            overviewChart.ViewXY.YAxes[yIndex].Minimum = minValue;
+                            InvalidateSeries(overviewChart, seriesGUID);
 
                             UpdateMinMaxCellColors(actRowIndex, seriesGUID);
                         }
@@ -872,8 +872,8 @@ namespace ZentaRio
                             int yIndex = GetAssignYAxisIndex(mainChart, seriesGUID);
                             mainChart.ViewXY.YAxes[yIndex].Maximum = maxValue;
                             InvalidateSeries(mainChart, seriesGUID);
-                            FIrewG9u3lO.ViewXY.YAxes[yIndex].Maximum = maxValue;
-                            InvalidateSeries(FIrewG9u3lO, seriesGUID);
+                            overviewChart.ViewXY.YAxes[yIndex].Maximum = maxValue;
+                            InvalidateSeries(overviewChart, seriesGUID);
 
                             UpdateMinMaxCellColors(actRowIndex, seriesGUID);
                         }
@@ -883,7 +883,7 @@ namespace ZentaRio
                     if (SeriesData.GetThickness(seriesGUID) != newSegnoTipoLinea)
                     {
                         SeriesData.SetThickness(seriesGUID, newSegnoTipoLinea);
-                        SetLineThickness(seriesGUID, newSegnoTipoLinea);
+                        SetLineWidth(seriesGUID, newSegnoTipoLinea);
                     }
                     int newLineType = seriesManager.GetModifiedSeriesDataList()[seriesGUID].LineType;
                     if (SeriesData.GetLineType(seriesGUID) != newLineType)
@@ -914,7 +914,7 @@ namespace ZentaRio
             // Aggiunta file gruppo
             for (int fileIndex = 1; fileIndex < FileSelectorComboBox.Items.Count; fileIndex++)
             {
-                string groupFilePathName = ((ChartLayout.DataSnapshot)(GmSeoriol0M[fileIndex])).TableName;
+                string groupFilePathName = ((ChartLayout.DataSnapshot)(snapshots[fileIndex])).TableName;
                 if (System.IO.File.Exists(groupFilePathName))
                 {
                     int toCheck = fileIndex;
@@ -926,7 +926,7 @@ namespace ZentaRio
             RecalculateLabelWidths();
 
 
-            RefreshLayoutStatusOnGUI(ChannelGridAndChartSplitAutoPosition);
+            SetPropertiesChartLayout(ChannelGridAndChartSplitAutoPosition);
 
             // The control is re-enabled whether the changes are accepted or discarded.
             Enabled = true;

@@ -148,7 +148,7 @@ namespace ZentaRio
                 }
             }
 
-            var valueA = LineSeriesCursor1AChartA.ValueAtXAxis;
+            var valueA = primaryCursor.ValueAtXAxis;
             double valueB = valueA;
 
             // Secondo Cursore dinamico passato
@@ -158,7 +158,7 @@ namespace ZentaRio
             }
 
             double valueSelected;
-            if (gCursoreUsato == 0)
+            if (activeCursorIndex == 0)
             {
                 valueSelected = valueA;
             }
@@ -187,26 +187,26 @@ namespace ZentaRio
                 if (LightningChartLib.WinForms.Charting.AxisValueType.Time == mainChart.ViewXY.XAxes[0].ValueType)
                 {
                     relative = false;
-                    uno = StringModule.NUM_to_STRINGA_decimali_significativi(LineSeriesCursor1AChartA.ValueAtXAxis, TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");
+                    uno = StringModule.NUM_to_STRINGA_decimali_significativi(primaryCursor.ValueAtXAxis, TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");
                     if (Duration[0] > 0.0)
                     {
-                        string dummy2 = ProjectLibrary.StringTimeFromSeconds(LineSeriesCursor1AChartA.ValueAtXAxis, ref relative);
+                        string dummy2 = ProjectLibrary.StringTimeFromSeconds(primaryCursor.ValueAtXAxis, ref relative);
                         if (relative)
                             uno += " (" + dummy2 + ")";
                     }
 
-                    this.Label4.Text = uno;
+                    this.firstCursorLabel.Text = uno;
                 }
                 else
                 {
-                    TimeSpan t = TimeSpan.FromSeconds(LineSeriesCursor1AChartA.ValueAtXAxis);
-                    double CoordDimensionalLength = OverviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
+                    TimeSpan t = TimeSpan.FromSeconds(primaryCursor.ValueAtXAxis);
+                    double CoordDimensionalLength = overviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
 
                     double deltaTime = t.TotalSeconds - CoordDimensionalLength;
 
                     DateTime dt = MainPart.DataInizioParte.AddSeconds(deltaTime);
                     string dString = dt.ToString("yyyy/MM/dd HH:mm:ss.FFFFFFF", System.Globalization.CultureInfo.InvariantCulture);
-                    this.Label4.Text = dString;
+                    this.firstCursorLabel.Text = dString;
                 }
 
 
@@ -229,7 +229,7 @@ namespace ZentaRio
                     else
                     {
                         TimeSpan t = TimeSpan.FromSeconds(secondaryCursor.ValueAtXAxis);
-                        double CoordDimensionalLength = OverviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
+                        double CoordDimensionalLength = overviewChart.ViewXY.XAxes[0].DateTimeToAxisValue(MainPart.DataInizioParte);
 
                         double deltaTime = t.TotalSeconds - CoordDimensionalLength;
 
@@ -238,10 +238,10 @@ namespace ZentaRio
                         SecondCursorLabel.Text = dString;
                     }
                     string uno3;
-                    uno3 = StringModule.NUM_to_STRINGA_decimali_significativi((secondaryCursor.ValueAtXAxis - LineSeriesCursor1AChartA.ValueAtXAxis), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");//Cursore 2 - 1
+                    uno3 = StringModule.NUM_to_STRINGA_decimali_significativi((secondaryCursor.ValueAtXAxis - primaryCursor.ValueAtXAxis), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".");//Cursore 2 - 1
                     if (Duration[0] > 0.0)
                     {
-                        string dummy2 = ProjectLibrary.StringTimeFromSeconds((secondaryCursor.ValueAtXAxis - LineSeriesCursor1AChartA.ValueAtXAxis), ref relative2);
+                        string dummy2 = ProjectLibrary.StringTimeFromSeconds((secondaryCursor.ValueAtXAxis - primaryCursor.ValueAtXAxis), ref relative2);
                         if (relative2)
                             uno3 += " (" + dummy2 + ")";
                     }
@@ -255,9 +255,9 @@ namespace ZentaRio
             }
             else
             {
-                if (this.Label4.Text != "")
+                if (this.firstCursorLabel.Text != "")
                 {
-                    this.Label4.Text = "";
+                    this.firstCursorLabel.Text = "";
                 }
                 if (this.SecondCursorLabel.Text != "")
                 {
@@ -303,10 +303,10 @@ namespace ZentaRio
 
                     if (type != 1)
                     {
-                        bool solved = TrySolveYValue(GUID, LineSeriesCursor1AChartA.ValueAtXAxis, out xValue);
+                        bool solved = TrySolveYValue(GUID, primaryCursor.ValueAtXAxis, out xValue);
 
 
-                        SolveNearestDataPoint(GUID, LineSeriesCursor1AChartA.ValueAtXAxis, xValue, out yValue, out xValueFloor, out xIndex);
+                        SolveNearestDataPoint(GUID, primaryCursor.ValueAtXAxis, xValue, out yValue, out xValueFloor, out xIndex);
                         SeriesData.SetCurrentValues1XIndex(GUID, xIndex);
 
                         if (solved && (xIndex >= 0))
@@ -507,7 +507,7 @@ namespace ZentaRio
                         int dummy15;
                         int wiset;
 
-                        if (gCursoreUsato == 0)
+                        if (activeCursorIndex == 0)
                         {
                             valore = labelname.PadRight(maxNameLength) + " " + res1.PadLeft(8);
                             if (maxUnitLength > 0)
@@ -628,19 +628,19 @@ namespace ZentaRio
             ToggleSecondCursorPositionChanged(false);
             ToggleSecondCursorMouseClick(false);
 
-            if (((OverviewCursorA != null) && (LineSeriesCursor1AChartA != null)))
+            if (((OverviewCursorA != null) && (primaryCursor != null)))
             {
-                if ((OverviewCursorA.ValueAtXAxis != LineSeriesCursor1AChartA.ValueAtXAxis))
+                if ((OverviewCursorA.ValueAtXAxis != primaryCursor.ValueAtXAxis))
                 {
-                    OverviewCursorA.ValueAtXAxis = LineSeriesCursor1AChartA.ValueAtXAxis;
+                    OverviewCursorA.ValueAtXAxis = primaryCursor.ValueAtXAxis;
                 }
             }
 
-            if (((LineSeriesCursor2BChartA != null) && (secondaryCursor != null)))
+            if (((secondaryCursor != null) && (secondaryCursor != null)))
             {
-                if ((LineSeriesCursor2BChartA.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
+                if ((secondaryCursor.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
                 {
-                    LineSeriesCursor2BChartA.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
+                    secondaryCursor.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
                 }
             }
 
@@ -652,10 +652,10 @@ namespace ZentaRio
 
         public void SetLastUsedCursorIndex(int cursorindex)
         {
-            if (gCursoreUsato != cursorindex)
+            if (activeCursorIndex != cursorindex)
             {
                 isChangingCursor = true;
-                gCursoreUsato = cursorindex;
+                activeCursorIndex = cursorindex;
                 if (SeriesData.Count() > 0)
                 {
                     BeginChartUpdate();
@@ -665,12 +665,12 @@ namespace ZentaRio
                 switch (cursorindex)
                 {
                     case 0:
-                        Label4.Font = new Font(Label4.Font.FontFamily, 13f / fontScale, FontStyle.Bold);
+                        firstCursorLabel.Font = new Font(firstCursorLabel.Font.FontFamily, 13f / fontScale, FontStyle.Bold);
                         SecondCursorLabel.Font = new Font(SecondCursorLabel.Font.FontFamily, (float)FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier), FontStyle.Regular);
                         break;
 
                     case 1:
-                        Label4.Font = new Font(Label4.Font.FontFamily, (float)FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier), FontStyle.Regular);
+                        firstCursorLabel.Font = new Font(firstCursorLabel.Font.FontFamily, (float)FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier), FontStyle.Regular);
                         SecondCursorLabel.Font = new Font(SecondCursorLabel.Font.FontFamily, 13f / fontScale, FontStyle.Bold);
                         break;
                 }
@@ -693,11 +693,11 @@ namespace ZentaRio
                 if ((type == 0 || type == -1))
                 {
                     // Aggiorna Cursore in caso di moviementi del grafico : master A
-                    if (((OverviewCursorA != null) && (LineSeriesCursor1AChartA != null)))
+                    if (((OverviewCursorA != null) && (primaryCursor != null)))
                     {
-                        if ((OverviewCursorA.ValueAtXAxis != LineSeriesCursor1AChartA.ValueAtXAxis))
+                        if ((OverviewCursorA.ValueAtXAxis != primaryCursor.ValueAtXAxis))
                         {
-                            LineSeriesCursor1AChartA.ValueAtXAxis = OverviewCursorA.ValueAtXAxis;
+                            primaryCursor.ValueAtXAxis = OverviewCursorA.ValueAtXAxis;
                         }
                     }
                 }
@@ -705,11 +705,11 @@ namespace ZentaRio
                 // Aggiorna Cursore in caso di moviementi del grafico : master A
                 if ((type == 1 || type == -1))
                 {
-                    if (((LineSeriesCursor2BChartA != null) && (secondaryCursor != null)))
+                    if (((secondaryCursor != null) && (secondaryCursor != null)))
                     {
-                        if ((LineSeriesCursor2BChartA.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
+                        if ((secondaryCursor.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
                         {
-                            secondaryCursor.ValueAtXAxis = LineSeriesCursor2BChartA.ValueAtXAxis;
+                            secondaryCursor.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
                         }
                     }
                 }

@@ -331,13 +331,44 @@ namespace ZentaRio
 
         private bool SecondMarkerClickAttached;
 
+        private bool beforeRenderingHooked;
+        private bool titleClickHooked;
+
+        private bool xRangeChangedHooked;
+
+        private bool chartMouseDownHooked;
+
+        private bool chartDoubleClickAttached;
+
+        private bool chartResizeAttached;
+
+        private long playingStartTime;
+
+        private double playingStartX;
+
+        private bool showMarkerBands;
+
+        private bool MostraSolodicifra;
+
+        private bool yValuesAreInterpolated;
+
+        private bool applySavedChannelProperties;
+
+        private string channelHistoryFilePath = "";
+
+        private bool isSplitterInitialized;
+
+        private bool isDynamicLayoutEnabled;
+
+        private string dynamicLayoutTableName = "";
+
         private bool isGridReadOnly;
 
         private System.ComponentModel.IContainer components;
 
         private TableLayoutPanel mainLayoutPanel;
 
-        internal ToolStrip mainToolStrip;
+        internal ToolStrip layoutToolStrip;
 
         internal ToolStripButton OpenButton;
 
@@ -359,7 +390,7 @@ namespace ZentaRio
 
         internal ToolStripButton ToggleDetailsButton;
 
-        internal ToolStripButton SettingsButton;
+        internal ToolStripButton deviceInfoButton;
 
         internal ToolStripButton HelpButton;
 
@@ -379,7 +410,7 @@ namespace ZentaRio
 
         internal Label EndLabel;
 
-        internal Label FirstCursorLabel;
+        internal Label firstCursorLabel;
 
         internal Button SplitOrientationButton;
 
@@ -387,7 +418,7 @@ namespace ZentaRio
 
         private SuperTooltip helpTooltip;
 
-        private ContextMenuStrip gridContextMenu;
+        private ContextMenuStrip channelContextMenuStrip;
 
         private PanelEx channelGridPanel;
 
@@ -395,7 +426,7 @@ namespace ZentaRio
 
         private ToolStrip detailsToolStrip;
 
-        private ToolStripSeparator detailsSeparator;
+        private ToolStripSeparator layoutSeparator2;
 
         private ToolStripButton detailsButton;
 
@@ -405,23 +436,23 @@ namespace ZentaRio
 
         private ToolStripButton zoomButton;
 
-        private ToolStripSeparator zoomSeparator;
+        private ToolStripSeparator layoutSeparator1;
 
         private ToolStripComboBox FileSelectorComboBox;
 
         private PanelEx detailsPanel;
 
-        private ExpandableSplitter DetailsSplitter;
+        private ExpandableSplitter commonPropertiesSplitter;
 
         private ChannelPropertiesControl2 channelProperties;
 
-        private DataGridViewTextBoxColumn nameColumn;
+        private DataGridViewTextBoxColumn fileColumn;
 
         private DataGridViewCheckBoxColumn visibleColumn;
 
         private DataGridViewTextBoxColumn unitColumn;
 
-        private DataGridViewTextBoxColumn colorColumn;
+        private DataGridViewTextBoxColumn channelNameColumn;
 
         private DataGridViewButtonColumn actionColumn;
 
@@ -445,7 +476,7 @@ namespace ZentaRio
 
         private DataGridViewTextBoxColumn startColumn;
 
-        private DataGridViewTextBoxColumn endColumn;
+        private DataGridViewTextBoxColumn maximumValueColumn;
 
         private DataGridViewTextBoxColumn durationColumn;
 
@@ -453,27 +484,27 @@ namespace ZentaRio
 
         private DataGridViewComboBoxColumn unitComboColumn;
 
-        private DataGridViewComboBoxColumn colorComboColumn;
+        private DataGridViewComboBoxColumn thicknessColumn;
 
         private DataGridViewComboBoxColumn styleComboColumn;
 
         private DataGridViewTextBoxColumn commentColumn;
 
-        private DataGridViewTextBoxColumn groupColumn;
+        private DataGridViewTextBoxColumn formulaColumn;
 
         private DataGridViewTextBoxColumn sourceColumn;
 
-        private DataGridViewTextBoxColumn guidColumn;
+        private DataGridViewTextBoxColumn deviceNameColumn;
 
         private DataGridViewTextBoxColumn stateColumn;
 
         private DataGridViewTextBoxColumn rankColumn;
 
-        private ToolStripButton footerButton;
+        private ToolStripButton searchIconButton;
 
         private ToolStrip footerToolStrip;
 
-        private ToolStripButton footerOptionsButton;
+        private ToolStripButton importTemplateButton;
 
         public event EventHandler ZoomEvent
         {
@@ -664,7 +695,7 @@ namespace ZentaRio
         /// split orientation from settings, and ends by starting the background worker, so the
         /// control is live once construction returns.
         /// </summary>
-        public ELVENOChart(int currentoProcessPID_in, ChartMode ChartMode_in, Form ParentForm_in, IRemotableChartValueGetSetInterface MyGPServer_AC_in, BRISATIXSharedChartingTooolChannelValueClass BRISATIXSharedDataClassObj_in, ProgressBar myProgressBar_in)
+        public ELVENOChart(int currentoProcessPID_in, ChartMode ChartMode_in, Form ParentForm_in, IRemotableChartValueGetSetInterface MyGPServer_AC_in, ECTSharedChartingTooolChannelValueClass ECTSharedDataClassObj_in, ProgressBar myProgressBar_in)
         {
             // Field defaults are set again here so they hold before InitializeComponent runs
             // designer code that may read them.
@@ -713,14 +744,14 @@ namespace ZentaRio
             // Starts empty rather than null so code that reads its Length before the first load
             // sees zero.
             XValuesBuffer = new double[0];
-            ((Control)DetailsSplitter).Enabled = true;
-            DetailsSplitter.Expandable = true;
-            ((Control)DetailsSplitter).Visible = true;
+            ((Control)commonPropertiesSplitter).Enabled = true;
+            commonPropertiesSplitter.Expandable = true;
+            ((Control)commonPropertiesSplitter).Visible = true;
             chartControlMode = ChartMode_in;
             OwnerForm = ParentForm_in;
             ProjectLibrary.currentProcessPID = currentoProcessPID_in;
             ProjectLibrary.MyRemotableInterfaceAC = MyGPServer_AC_in;
-            ProjectLibrary.BRISATIXSharedDataClassObj = BRISATIXSharedDataClassObj_in;
+            ProjectLibrary.ECTSharedDataClassObj = ECTSharedDataClassObj_in;
             loadProgressBar = myProgressBar_in;
             // DoubleBuffered is protected on DataGridView, so it is set through reflection to cut
             // flicker when the grid repaints often.
@@ -754,7 +785,7 @@ namespace ZentaRio
             }
             // The default properties template path depends on the mode, so this must run after
             // TemplateExtension is chosen.
-            defaultChannelPropertiesPath = Folders.Directory_Common_BRISATIX() + "\\DefaultChannelProperties" + TemplateExtension;
+            defaultChannelPropertiesPath = Folders.Directory_Common_ECT() + "\\DefaultChannelProperties" + TemplateExtension;
             // Alpha 150 of 255 keeps both series colours partly see-through, so overlapping traces
             // from two files stay visible.
             SeriesColors[0] = Color.FromArgb(150, Color.Red);
@@ -769,12 +800,12 @@ namespace ZentaRio
             fontScale = FontModule.FontScale();
             // Label sizes are divided by the system font scale so text does not grow twice on
             // scaled displays; at a scale of 1.25 a 10pt font becomes 8pt.
-            FirstCursorLabel.Font = new Font(FirstCursorLabel.Font.FontFamily, FirstCursorLabel.Font.Size / fontScale);
+            firstCursorLabel.Font = new Font(firstCursorLabel.Font.FontFamily, firstCursorLabel.Font.Size / fontScale);
             SecondCursorLabel.Font = new Font(SecondCursorLabel.Font.FontFamily, SecondCursorLabel.Font.Size / fontScale);
             EndLabel.Font = new Font(EndLabel.Font.FontFamily, EndLabel.Font.Size / fontScale);
             channelGroupBox.Font = new Font(channelGroupBox.Font.FontFamily, channelGroupBox.Font.Size / fontScale);
             FileSelectorComboBox.Font = new Font(FileSelectorComboBox.Font.FontFamily, 10f / fontScale);
-            LanguageAndUIStaticClass.MacroCaricaLinguaForm(this, Name, valuesOnly: false, ProjectLibrary.screenBasedMultiplier);
+            LanguageAndUIStaticClass.MacroCaricaLinguaForm(this, Name, DoNotStretch: false, ProjectLibrary.screenBasedMultiplier);
             ApplyLocalizedTexts();
             channelProperties.SetTexts();
             seriesDataGrid.ColumnHeadersHeight = (int)(seriesDataGrid.Font.Size * 2f) + 3;
@@ -855,7 +886,7 @@ namespace ZentaRio
         /// </summary>
         private void RunBackgroundUpdate()
         {
-            MyThreadClass myThreadClass = new MyThreadClass(this, ProjectLibrary.MyRemotableInterfaceAC, ProjectLibrary.BRISATIXSharedDataClassObj);
+            MyThreadClass myThreadClass = new MyThreadClass(this, ProjectLibrary.MyRemotableInterfaceAC, ProjectLibrary.ECTSharedDataClassObj);
             myThreadClass.Run();
         }
 
@@ -959,7 +990,7 @@ namespace ZentaRio
         {
             // Moves the active cursor, which starts at -1 before any cursor is chosen, and scrolls
             // the view so the new position is visible.
-            AdjustCursorPositionOnActuallyUsedX(activeCursorIndex, x, _SetScrollingPositionAccordingly: true);
+            AdjustCursorPositionOnActuallyUsedX(activeCursorIndex, x, checkBoundaries: true);
         }
 
         public int GetSeriesCount()

@@ -363,6 +363,39 @@ Public Module LorneNex
         RomCalibration = SetupCalibration
         ParameterByPercentage = CustomCalibration
         BinaryFile = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
+        ' The calibration editor's (034) names: the four categories as its toolbar, lists and loaders take them
+        ' (main 1: Edit, Classic, BlockData, Plug_in_Machine, MapCalibration; learn 2: UDS, SbyteAreaMap, Smart_Machine;
+        ' setup 3: EasyFlash_EMP, Intelligent_Plug_in, DeviceSetup; custom 4: SingleRead, AscInAreaMap, BUS_HandCat,
+        ' MultiMapCalibration, Extension, Generic), the file kinds (.ECF Map), a file opened without a category (Legacy),
+        ' the system area and the firmware.
+        MAIN_ECT_SOFT_CAT = MainCalibration
+        STATISTICAL_ECT_SOFT_CAT = LearnCalibration
+        SET_UP_ECT_SOFT_CAT = SetupCalibration
+        CUSTOM_ECT_SOFT_CAT = CustomCalibration
+        ECT_LEARN = LearnCalibration
+        DeviceSetup = SetupCalibration
+        ParameterCalibration = SetupCalibration
+        Edit = MainCalibration
+        Classic = MainCalibration
+        BlockData = MainCalibration
+        Plug_in_Machine = MainCalibration
+        MapCalibration = MainCalibration
+        SubCalibration = MainCalibration
+        UDS = LearnCalibration
+        SbyteAreaMap = LearnCalibration
+        Smart_Machine = LearnCalibration
+        EasyFlash_EMP = SetupCalibration
+        Intelligent_Plug_in = SetupCalibration
+        Map = SetupCalibration
+        SingleRead = CustomCalibration
+        AscInAreaMap = CustomCalibration
+        BUS_HandCat = CustomCalibration
+        MultiMapCalibration = CustomCalibration
+        Extension = CustomCalibration
+        Generic = CustomCalibration
+        SYSTEMCALIBRATION = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
+        Legacy = NotACalibration
+        Firmware = NotACalibration
         ' The memory interface's (024) names: the pages' categories (None, the four engines), the
         ' target calibrations (MAIN_/LEARN_/SETUP_/CUSTOM_CALIBRATION), Settings and Setup_Data the
         ' setup (.ECF) files, SoftwareCalibration and Calibration_Exchangeable_Datas the general
@@ -900,6 +933,8 @@ Public Module LorneNex
         BOOTLOADER = K_LINE_CODE
         EthernetSocket = ETHERNET_LINE_CODE
         RawEthernet = ETHERNET_LINE_CODE
+        ' The calibration editor's name of the line that shows no bit rate (Ethernet).
+        Edc16 = 4
     End Enum
 
     ' The RP1210 line is the CAN FD line code.
@@ -1001,6 +1036,22 @@ Public Module LorneNex
     ''' Values here are implicit, from 0 (unspecified) to 8 (ConversionFormulas). Inserting a member
     ''' moves every later one up by one; for example, Workspace would go from 5 to 6.
     ''' </summary>
+    ''' <summary>How a calibration table is held (GallaNor.GlobalRawDataTabelType: 0 whole, 1 object by object).</summary>
+    Public Enum tipo_calibrazione
+        CompleteTable = 0
+        VariableLength = 1
+    End Enum
+    Public Enum TablesStructure
+        CompleteTable = tipo_calibrazione.CompleteTable
+        VariableLength = tipo_calibrazione.VariableLength
+    End Enum
+
+    ''' <summary>A device map's requested location (DeviceMapClass.StRequestedLocation): none, or the application's or else the device's.</summary>
+    Public Enum LocationType As Byte
+        NotDefined = 0
+        ApplOrDevice = 1
+    End Enum
+
     Public Enum DatabaseTypeEnum As Integer
         unspecified
         Device
@@ -1013,6 +1064,7 @@ Public Module LorneNex
         Workspace
         WorkSpace_DB_Type = Workspace ' (name the main menu uses)
         CalibrationRecentWorkspaces
+        XMLDatabase = CalibrationRecentWorkspaces ' the calibration editor's recent list
         Device_settings
 
         ConversionFormulas
@@ -1074,6 +1126,7 @@ Public Module LorneNex
         ' The displays' (027) names: no address; an absolute (physical, ELF, memory) address; a
         ' static-table entry; a variable found by its factory name; an address plus offset.
         AddrNone = UnKnown
+        AreaDatiBinari = StaticTable
         AbsoluteAddress = Direct
         RealAddress = Direct
         PhysicalAddress = Direct

@@ -10,17 +10,8 @@ using System.Windows.Forms;
 
 namespace DevComponents.DotNetBar
 {
-    public partial class ColorScheme
-    {
-        public Color BarCaptionInactiveBackground { get; set; }
-        public Color MenuSide2 { get; set; }
-        public Color MenuUnusedBackground { get; set; }
-    }
-
     public partial class ButtonItem
     {
-        /// <summary>A click opens the item's sub-items.</summary>
-        public bool AutoExpandOnClick { get; set; }
         public eButtonColor ColorTable { get; set; }
 
         /// <summary>A bar item with sub-items drops them down as a menu; choosing one clicks it.</summary>
@@ -107,9 +98,6 @@ namespace DevComponents.DotNetBar.SuperGrid
 
     public partial class GridRow
     {
-        /// <summary>A row of the given cell values, the n-th value in the n-th column.</summary>
-        public GridRow(params object[] values) : this() { foreach (object v in values) Cells.Add(new GridCell(v)); }
-
         /// <summary>The row or panel the row is nested in.</summary>
         public GridContainer ParentContainer { get; internal set; }
         public bool IsActive => GridPanel != null && GridPanel.ActiveRow == this;
