@@ -35,7 +35,7 @@ namespace LightningChartLib.WinForms.Charting
     public enum WheelZooming { Off, Horizontal, Vertical, HorizontalAndVertical }
     public enum RightToLeftZoomActionXY { ZoomOut, PopFromZoomStack, Fit, NoAction }
     public enum UserInteractiveDeviceButtonAction { None, Zoom, Pan, UnzoomFit, RectangleZoom }
-    public enum LineSeriesSolveStatus { OK, Success, NotFound, InvalidData, OutOfXRange }
+    public enum LineSeriesSolveStatus { OK, NotFound, InvalidData, OutOfXRange, Success = OK }
     public enum RectangleZoomMode { AllDirections, Horizontal, Vertical }
 
     /// <summary>Base of the objects the user can move: keeps the caller's tag.</summary>

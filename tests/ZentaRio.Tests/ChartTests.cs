@@ -1,0 +1,95 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using ElneTix;
+using Xunit;
+using ZentaRio;
+
+namespace ZentaRio.Tests
+{
+    /// <summary>The chart control as the charting tool creates and loads it (FrmMDI.CreateChart, OpenMainFile).</summary>
+    public class ChartTests : IDisposable
+    {
+        private readonly string dir = Path.Combine(Path.GetTempPath(), "ZentaRioTests_" + Guid.NewGuid().ToString("N"));
+        private readonly Form owner = new Form { Width = 1000, Height = 700 };
+        private readonly ELVENOChart chart;
+
+        public ChartTests()
+        {
+            Directory.CreateDirectory(dir);
+            // An installed copy: its folder in the registry, the data folder here.
+            Microsoft.Win32.Registry.SetValue(@"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", dir);
+            LandaVik.Folders.SET_Directory_Data_ECT(dir);
+            SettingsStaticClass.ApplicationLevelSettingsObj = new LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "ZentaRio.Tests");
+            LanguageAndUIStaticClass.IndividuaLingua(0);
+            LanguageAndUIStaticClass.InizializzaDizionario("ECTChartingTool");
+            chart = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.Multichannel, owner, null, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
+            // The background refresh of the current values (a thread that reports them to the main
+            // menu's chart-value store) stays off here: it would outlive the test's form.
+            chart.itIsForbiddenToStartNewUpdateCurrentValuesWorkerBecauseTheApplicationIsClosing = true;
+            owner.Controls.Add(chart);
+            owner.Show();
+        }
+
+        public void Dispose()
+        {
+            // As the tool's FormClosing: the chart's current-values worker ends.
+            chart.StopUpdateCurrentValuesWorker2();
+            owner.Dispose();
+            Directory.Delete(dir, true);
+        }
+
+        /// <summary>A CSV file loaded into a session as the tool's open does (the time column list answered "ok").</summary>
+        private SessionClass LoadCsv(string text)
+        {
+            string file = Path.Combine(dir, "log.csv");
+            File.WriteAllText(file, text);
+            Timer t = new Timer { Interval = 150 };
+            t.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().ToArray())
+                {
+                    Button ok = f.Controls.Find("ok", true).OfType<Button>().FirstOrDefault();
+                    if (ok != null) { t.Stop(); t.Dispose(); ok.PerformClick(); return; }
+                }
+            };
+            t.Start();
+            List<SessionClass> sessions = new List<SessionClass>();
+            Assert.True(SessionAndPartStaticClass.LoadSessionsAndParts(owner, new ProgressBar(), false, 0, true, new List<int>(), ref file, ref sessions, out int code, out string message));
+            return sessions[0];
+        }
+
+        private string SeriesKey(string name)
+        {
+            return chart.SeriesData.GetACopyOfPrivateDictionary().Single(e => e.Value.ChannelFactoryName == name).Key;
+        }
+
+        [Fact]
+        public void PartLoadedShowsItsChannelsAndTheCursorsGiveTheStatisticsBetweenThem()
+        {
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n1.5;900;21.5\n2;1000;22\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            Assert.Equal(2, chart.GetSeriesCount());
+            chart.ResetFullView(false);
+            double xmin = 0, xmax = 0;
+            chart.GetMainChartXAxisLimits(ref xmin, ref xmax);
+            Assert.Equal(new[] { 0d, 2d }, new[] { xmin, xmax });
+
+            // Two cursors, the channel details expanded (the statistics columns shown).
+            chart.EspandiDettagli();
+            chart.SetCursorsCount(2);
+            chart.AdjustCursorPositionOnActuallyUsedX(0, 0.5, false);
+            chart.AdjustCursorPositionOnActuallyUsedX(1, 1.5, false);
+            string speed = SeriesKey("Speed");
+            // Samples 0.5 .. 1.5 of Speed: 1100, 1250.5, 900.
+            Assert.Equal(1083.5, chart.SeriesData.GetAverageBetweenCursors(speed), 6);
+            Assert.Equal(900, chart.SeriesData.GetMinimumBetweenCursors(speed));
+            Assert.Equal(1250.5, chart.SeriesData.GetMaximumBetweenCursors(speed));
+            Assert.Equal(-200, chart.SeriesData.GetDifferenceBetweenCursors(speed), 6);
+        }
+    }
+}
