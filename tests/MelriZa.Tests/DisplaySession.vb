@@ -53,6 +53,8 @@ Public Class DisplaySession
         MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
         VallaLin.ECTCommunicationModule.GetAvailableLinesList(MdiController.RemoteAgent, StreamCopy.AppUtilities.RecentItems)
         MdiController.ChangeLanguage(1)
+        ' started by the main menu's button: " /ONLINE"
+        DisplayState.PrintMode = DisplayState.ECT_OnlineMode.Online
         Dim main = Global.My.MyProject.Forms.frmMDI
         main.Show()
         Pump(2000)
@@ -76,6 +78,12 @@ Public Class DisplaySession
                       If channels.Columns.Contains("Chk") Then row.Cells("Chk").Value = True
                       AllControls(x.FindForm()).OfType(Of Button).First(Function(b) b.Name = "SelectB").PerformClick()
                   End Sub)
+    End Sub
+
+    ''' <summary>Writes value (size bytes) at address in the simulated ECU's memory, through the comm object.</summary>
+    Public Shared Sub WriteEcu(address As ULong, value As ULong, size As Integer)
+        Dim comm = MdiController.ServerNodes(0).ECTCommObj
+        comm.WriteCAN_numero_versioni("ENGINE", address, value, size, comm.DevIDVAR("ENGINE").LSBMSB)
     End Sub
 
     ''' <summary>Types text into the next input box the program shows and confirms it.</summary>

@@ -1,4 +1,5 @@
 Imports AppState
+Imports App.Devices
 Imports ControlConfiguration
 
 <Collection("Displays")>
@@ -25,5 +26,8 @@ Public Class MonitoringTests
         DisplayState.DisplayForms(w).BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
         Dim rpm = DisplayState.ControlCache(w).Values.Single()
         Assert.Equal("rpm", rpm.VarAddressAndSize.VarSource.FactoryName)
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        DisplaySession.WriteEcu(&H10000UL, 1234UL, 2)
+        Assert.True(DisplaySession.PumpUntil(Function() ("" & DisplayState.DisplayForms(w).GetValueText(rpm)).Trim().StartsWith("1234"), 15000), "shown: " & DisplayState.DisplayForms(w).GetValueText(rpm))
     End Sub
 End Class

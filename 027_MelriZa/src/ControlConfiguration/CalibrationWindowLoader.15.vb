@@ -64,7 +64,7 @@ Namespace ControlConfiguration
         Public Function IsExcelVersionSupported() As Boolean
             Dim isvalid As Boolean
             'intall Excel in our PC
-            Dim masterReg As RegistryKey = Registry.ClassesRoot.OpenSubKey("\Excel.Application\CurVer", False)
+            Dim masterReg As RegistryKey = Registry.ClassesRoot.OpenSubKey("Excel.Application\CurVer", False)
             If masterReg Is Nothing Then
                 Return False
             End If

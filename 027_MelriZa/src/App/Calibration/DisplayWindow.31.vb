@@ -157,11 +157,12 @@ Partial Friend Class DisplayWindow
         Next
     End Sub
 
-    ''' <summary>The memory dumps of the window show the states and alarms they acknowledge.</summary>
+    ''' <summary>
+    ''' Each cycle of a steady communication: the window's controls show the values (and alarm
+    ''' states) the poll read.
+    ''' </summary>
     Public Sub UpdateAlarmAckTable()
-        For Each ctrl As CtrlWinClass In DisplayState.ControlCache(WindowIndex).Values
-            If ctrl.tipo = 13 Then RefreshMemoryDump(ctrl, True)
-        Next
+        UpdateDisplayValues()
     End Sub
 #End Region
 
