@@ -1042,20 +1042,21 @@ Public Module LorneNex
         ' The ASAP3 server's names: the static-table index and the factory name.
         StaticTableIndex = StaticTable
         Factory = FactoryNameInDb
-        ' The displays' (027) names: no address; an absolute (physical, ELF, memory) address; a
-        ' static-table entry; a variable found by its factory name; an address plus offset.
+        ' The displays' (027) names: no address; an absolute (memory) address; a static-table entry
+        ' (a channel of a device without ELF, by the table index its channel list gives); a variable
+        ' found by its factory name (a channel of an ELF device); an address plus offset.
         AddrNone = UnKnown
         AreaDatiBinari = StaticTable
+        PhysicalAddress = StaticTable
         AbsoluteAddress = Direct
         RealAddress = Direct
-        PhysicalAddress = Direct
         MemoryAddress = Direct
         ECTAddressPhysical = Direct
         FullAddress = Direct
         Fixed = Direct
         ADDT_ADR = Direct
         AddrSolverAbsElfV = Direct
-        ElfAddress = Direct
+        ElfAddress = FactoryNameInDb
         DatabaseAddress = Direct
         Modbus = Direct
         Web = Direct

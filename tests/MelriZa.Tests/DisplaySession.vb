@@ -86,6 +86,18 @@ Public Class DisplaySession
         comm.WriteCAN_numero_versioni("ENGINE", address, value, size, comm.DevIDVAR("ENGINE").LSBMSB)
     End Sub
 
+    ''' <summary>
+    ''' An entry of the ECU's static table (6 bytes each from its start, 0x10000): the variable's
+    ''' address, then its size in bytes.
+    ''' </summary>
+    Public Shared Sub WriteStaticTableEntry(index As Integer, address As ULong, size As Integer)
+        Dim comm = MdiController.ServerNodes(0).ECTCommObj
+        Dim addrSize = comm.DevIDVAR("ENGINE").GetStaticTableAddressSize
+        Dim entry = &H10000UL + CULng(index * 6)
+        WriteEcu(entry, address, addrSize)
+        WriteEcu(entry + CULng(addrSize), CULng(size), 1)
+    End Sub
+
     ''' <summary>Types text into the next input box the program shows and confirms it.</summary>
     Public Shared Sub AnswerInputBox(text As String)
         WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo" AndAlso c.Visible,

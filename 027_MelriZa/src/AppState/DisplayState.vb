@@ -466,7 +466,7 @@ Namespace AppState
         Public FrameTimer As New Stopwatch
         ' Definisce gli aggiornamenti dinamici
         Public ScreenFlags() As Boolean
-        Public ColumnInfos() As ColumnInfo
+        Public ColumnInfos(0) As ColumnInfo
 
         ' Gestione della Finestra Grafica (Di Navigazione)
         Public RefreshTimer As New Stopwatch   ' Watch che indica quanto tempo è passato dall'accensione

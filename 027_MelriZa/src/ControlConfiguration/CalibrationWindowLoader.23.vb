@@ -14,9 +14,13 @@ Partial Module CalibrationWindowLoader
         Next
     End Sub
 
-    ''' <summary>The window's background is drawn again after its controls changed.</summary>
+    ''' <summary>
+    ''' After a change of a window's controls their background (polling) group is built again: the
+    ''' controls are enabled for communication and get their device slots, as when the window opens.
+    ''' </summary>
     Public Sub RefreshBackgroundGroup(ByVal windowIndex As Integer)
-        DisplayState.DisplayForms(windowIndex).UpdateBackground()
+        EnableControlsCommunication(windowIndex)
+        RefreshCommunicationSlots(windowIndex)
     End Sub
 
     ''' <summary>The properties editor shows the window's current control again, when it is open.</summary>
