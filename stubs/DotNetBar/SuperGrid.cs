@@ -213,6 +213,8 @@ namespace DevComponents.DotNetBar.SuperGrid
         public bool SetActiveCell(GridCell cell)
         {
             ActiveCell = cell;
+            // The active cell's row is the active row.
+            if (cell?.GridRow != null) ActiveRow = cell.GridRow;
             Grid?.ShowActive(cell);
             return true;
         }
