@@ -38,6 +38,8 @@ namespace ZentaRio.Tests
         {
             // As the tool's FormClosing: the chart's current-values worker ends.
             chart.StopUpdateCurrentValuesWorker2();
+            // and the window keeps answering its calls until it has (the tool's message loop runs on while it closes)
+            for (int i = 0; i < 200 && chart.UpdateCurrentValuesWorkerStatus != (int)ELVENOChart.WORKERSTATUS.STILL; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(25); }
             owner.Dispose();
             Directory.Delete(dir, true);
         }
