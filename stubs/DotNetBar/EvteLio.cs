@@ -1,5 +1,5 @@
 // Stand-in for DevComponents DotNetBar (not served): the members the oscilloscope (044 EvteLio) adds: the
-// combo box item on a bar (its ToolStripComboBox standing in the item's place), the bar's circular progress item (a percentage
+// combo box item on a bar (its combo box standing in the item's place), the bar's circular progress item (a percentage
 // label) and the SuperGrid's cell double click.
 using System;
 using System.Drawing;
@@ -9,35 +9,36 @@ namespace DevComponents.DotNetBar
 {
     public enum eCircularProgressType { Line, Dot, Pie, Spoke, Donut, Ring }
 
-    /// <summary>A combo box item on a bar: its ToolStripComboBox stands next to the (hidden) item.</summary>
+    /// <summary>A combo box item on a bar: its combo box stands next to the (hidden) item.</summary>
     public partial class ComboBoxItem
     {
-        public int ComboWidth { get => Box.Width; set => Box.Width = value; }
-        public int DropDownWidth { get => Box.DropDownWidth; set => Box.DropDownWidth = value; }
-        public object SelectedItem { get => Box.SelectedItem; set => Box.SelectedItem = value; }
+        private ToolStripControlHost host;
 
-        /// <summary>The text selects the item of that text; no item has it, none is selected.</summary>
+        public int DropDownWidth { get => ComboBoxEx.DropDownWidth; set => ComboBoxEx.DropDownWidth = value; }
+
+        /// <summary>The selected item's text; setting it selects the item of that text (none has it, none is selected).</summary>
         public override string Text
         {
-            get => base.Text;
+            get => ComboBoxEx.SelectedIndex >= 0 ? Convert.ToString(ComboBoxEx.SelectedItem) : base.Text;
             set
             {
                 int i = -1;
-                for (int k = 0; k < Box.Items.Count && i < 0; k++) if (Convert.ToString(Box.Items[k]) == value) i = k;
-                Box.SelectedIndex = i;
+                for (int k = 0; k < ComboBoxEx.Items.Count && i < 0; k++) if (Convert.ToString(ComboBoxEx.Items[k]) == value) i = k;
+                ComboBoxEx.SelectedIndex = i;
                 base.Text = value;
             }
         }
 
-        public new bool Enabled { get => base.Enabled; set { base.Enabled = value; Box.Enabled = value; } }
+        public new bool Enabled { get => base.Enabled; set { base.Enabled = value; ComboBoxEx.Enabled = value; } }
 
         protected override void OnOwnerChanged(EventArgs e)
         {
             base.OnOwnerChanged(e);
-            if (Owner is Bar && !Owner.Items.Contains(Box))
+            if (Owner is Bar && host == null)
             {
+                host = new ToolStripControlHost(ComboBoxEx);
                 base.Visible = false;
-                Owner.Items.Insert(Owner.Items.IndexOf(this) + 1, Box);
+                Owner.Items.Insert(Owner.Items.IndexOf(this) + 1, host);
             }
         }
     }

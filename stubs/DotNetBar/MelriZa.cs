@@ -12,11 +12,11 @@ namespace DevComponents.DotNetBar
     public enum eStyle { Office2007Blue, Metro }
     public enum eOrientation { Horizontal, Vertical }
     public enum eSplitterStyle { Office2007, Style2007 }
-    public enum eTooltipColor { Default, System, Yellow }
+    public enum eTooltipColor { Default, System, Yellow, Office2003 }
     public enum eStyleTextAlignment { Near, Center, Far }
     public enum eStyleBorderType { None, Solid }
     public enum eTabItemColor { Default, Blue }
-    public enum eButtonColor { None, OrangeWithBackground }
+    public enum eButtonColor { None, OrangeWithBackground, BlueOrb }
     public enum eButtonTextAlignment { Left, Center, Right }
     public enum eCheckBoxPosition { Left, Top, Right, Bottom }
     public enum ePropertyGridHelpType { None, Panel, HelpHidden, SuperTooltip }
@@ -33,7 +33,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A button with an image and a colour table: a plain button.</summary>
-    public class ButtonX : Button
+    public partial class ButtonX : Button
     {
         public eButtonColor ColorTable { get; set; }
         public eDotNetBarStyle Style { get; set; }
@@ -165,7 +165,7 @@ namespace DevComponents.DotNetBar
     public delegate void ExpandChangeEventHandler(object sender, ExpandedChangeEventArgs e);
 
     /// <summary>A list of bar items held by an item (its sub-items).</summary>
-    public class SubItemsCollection : List<BaseItem>
+    public partial class SubItemsCollection : List<BaseItem>
     {
         public void Add(BaseItem item, int index) { Insert(Math.Max(0, Math.Min(index, Count)), item); }
     }

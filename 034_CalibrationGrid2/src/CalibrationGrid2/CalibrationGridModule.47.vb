@@ -17,7 +17,6 @@ Namespace CalibrationGrid2
 Module CalibrationGridModule
 
     Public CalibrationMinValue As Integer
-    Public CalibrationMaxValue As Integer
 
     Public CalibrationStepSize As Integer
 
@@ -179,7 +178,7 @@ Module CalibrationGridModule
 
                 End If
 
-                CalibrationCommands.RefreshObjectView(calWizID, Iob, True, False)
+                CalibrationCommands.Apply_SettaggioBP(calWizID, Iob, True, False)
 
             End If
 
