@@ -47,6 +47,11 @@ namespace ZentaRio.Tests
         {
             string file = Path.Combine(dir, "log.csv");
             File.WriteAllText(file, text);
+            return LoadFile(file);
+        }
+
+        private SessionClass LoadFile(string file)
+        {
             Timer t = new Timer { Interval = 150 };
             t.Tick += (s, e) =>
             {
@@ -90,6 +95,25 @@ namespace ZentaRio.Tests
             Assert.Equal(900, chart.SeriesData.GetMinimumBetweenCursors(speed));
             Assert.Equal(1250.5, chart.SeriesData.GetMaximumBetweenCursors(speed));
             Assert.Equal(-200, chart.SeriesData.GetDifferenceBetweenCursors(speed), 6);
+        }
+
+        [Fact]
+        public void ChannelsExportedAsCsvLoadBackWithTheirValues()
+        {
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            string export = Path.Combine(dir, "export.csv");
+            Assert.True(chart.ExportToCSVFile(false, export, true));
+            PartClass back = LoadFile(export).parti[0];
+            foreach (string name in new[] { "Speed", "Temp" })
+            {
+                int i = back.Channels.Rows.Cast<System.Data.DataRow>().ToList().FindIndex(r => ((string)r["Name"]).StartsWith(name));
+                Assert.True(i >= 0, name);
+                double[] v = new double[0];
+                back.CoordinatePuntiCanale[i].GetValues(ref v);
+                Assert.Equal(name == "Speed" ? new[] { 1000, 1100, 1250.5 } : new[] { 20, 20.5, 21 }, v);
+            }
         }
     }
 }
