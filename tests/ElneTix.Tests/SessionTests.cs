@@ -104,6 +104,23 @@ namespace ElneTix.Tests
         }
 
         [Fact]
+        public void SessionWrittenAsEblReadsBackWithTheSameValues()
+        {
+            SessionClass session = Load(Csv("source.csv", "Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n"), true)[0];
+            // An EBL file as the chart's export writes it: format version 2, the session count, the sessions.
+            string ebl = Path.Combine(dir, "copy.EBL");
+            using (BinaryWriter writer = new BinaryWriter(File.Create(ebl)))
+            {
+                writer.Write(2);
+                writer.Write(1);
+                session.WriteToEBLFile(owner, writer);
+            }
+            PartClass back = Assert.Single(Assert.Single(Load(ebl, false)).parti);
+            Assert.Equal(new[] { 1000, 1100, 1250.5 }, Values(back, "Speed"));
+            Assert.Equal(new[] { 20, 20.5, 21 }, Values(back, "Temp"));
+        }
+
+        [Fact]
         public void FileThatIsNoDataFileIsRefused()
         {
             string file = Path.Combine(dir, "notes.txt");
