@@ -260,6 +260,8 @@ namespace DevComponents.Instrumentation
 
         public GaugeControl()
         {
+            // a gauge is drawn over its parent (the designers give it a transparent background)
+            SetStyle(ControlStyles.SupportsTransparentBackColor, true);
             DoubleBuffered = true;
             CircularScales.OnAdd = s => s.Attach(this);
             LinearScales.OnAdd = s => s.Attach(this);

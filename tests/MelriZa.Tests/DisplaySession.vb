@@ -98,6 +98,48 @@ Public Class DisplaySession
         WriteEcu(entry + CULng(addrSize), CULng(size), 1)
     End Sub
 
+    ''' <summary>
+    ''' The simulated interface's permission key (32 bytes in its state file, after the client ids
+    ''' and the lock; the read/write, manager and export/mail rights are bits of it): every byte
+    ''' takes value. A test grants them itself; nothing in the program does.
+    ''' </summary>
+    Public Shared Sub SetInterfaceRights(value As Byte)
+        Using f As New FileStream(Path.Combine(Path.GetTempPath(), "EcbClientDLL-server.bin"), FileMode.Open, FileAccess.Write, FileShare.ReadWrite)
+            f.Position = 8
+            f.Write(Enumerable.Repeat(value, 32).ToArray(), 0, 32)
+        End Using
+        hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(True)
+    End Sub
+
+    ''' <summary>Reads size bytes at address from the simulated ECU (as an unsigned number, LSB first).</summary>
+    Public Shared Function ReadEcu(address As ULong, size As Integer) As ULong
+        Dim bytes() As Byte = {}
+        MdiController.ServerNodes(0).ECTCommObj.SCO_ReadCAN_ArrayBytes_Versioni(True, "ENGINE", address, bytes, size)
+        Dim v As ULong = 0
+        For i = size To 1 Step -1
+            v = (v << 8) Or bytes(i)
+        Next
+        Return v
+    End Function
+
+    ''' <summary>
+    ''' A display window with a measure box of rpm (2 bytes at 0x20000 through the ECU's static
+    ''' table, holding value), as the channel dialog adds it.
+    ''' </summary>
+    Public Shared Function OpenRpmDisplay(name As String, value As ULong, ByRef rpm As VallaLin.CtrlWinClass) As Integer
+        Assert.True(PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(WriteEmptyDisplay(name))
+        PickChannel("rpm")
+        DisplayState.DisplayForms(w).BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
+        rpm = DisplayState.ControlCache(w).Values.Single()
+        ' the ECU's static table (at 0x10000): entry 0, rpm, 2 bytes at 0x20000; the window reads
+        ' the device's addresses again as after a change of the table
+        WriteStaticTableEntry(0, &H20000UL, 2)
+        WriteEcu(&H20000UL, value, 2)
+        DisplayState.DisplayForms(w).ReactivateDevice("ENGINE", False)
+        Return w
+    End Function
+
     ''' <summary>Types text into the next input box the program shows and confirms it.</summary>
     Public Shared Sub AnswerInputBox(text As String)
         WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo" AndAlso c.Visible,
@@ -127,7 +169,7 @@ Public Class DisplaySession
         Return cond()
     End Function
 
-    ''' <summary>The device ENGINE: rpm (2 bytes at 0x10000) and coolant (1 byte at 0x10002).</summary>
+    ''' <summary>The device ENGINE: rpm (2 bytes, 0 to 65535) and coolant (1 byte, -40 to 215).</summary>
     Private Shared Sub WriteEngineDevice()
         Directory.CreateDirectory(Path.Combine(Data, "DEVICE", "ENGINE.DEV"))
         Dim ds As New DataSet("ENGINE")
@@ -150,8 +192,9 @@ Public Class DisplaySession
                 .Columns.Add(c)
             Next
             .Columns.Add("NByte", GetType(Integer)) : .Columns.Add("Type", GetType(Integer)) : .Columns.Add("TabAdr", GetType(Integer)) : .Columns.Add("Validated", GetType(Boolean))
-            .Rows.Add("rpm", "Giri motore", "Engine speed", "", "", "0x10000", "", "", "rpm", 2, 0, 0, False)
-            .Rows.Add("coolant", "Temperatura", "Coolant temperature", "", "", "0x10002", "", "", "degC", 1, 256, 1, False)
+            .Columns.Add("MinGraph", GetType(Double)) : .Columns.Add("MaxGraph", GetType(Double))
+            .Rows.Add("rpm", "Giri motore", "Engine speed", "", "", "0x10000", "", "", "rpm", 2, 0, 0, False, 0, 65535)
+            .Rows.Add("coolant", "Temperatura", "Coolant temperature", "", "", "0x10002", "", "", "degC", 1, 256, 1, False, -40, 215)
         End With
         With ds.Tables.Add("ELFData")
             For Each c In {"ELFName", "ELFDate", "ELFIDStringName", "ELFIDStringAddress", "ELFIDStringSize", "ELFIDStringValue"}

@@ -21,20 +21,36 @@ Public Class MonitoringTests
 
     <Fact>
     Public Sub MeasureBoxShowsTheValueTheEcuHolds()
-        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
-        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("LIVE"))
-        DisplaySession.PickChannel("rpm")
-        DisplayState.DisplayForms(w).BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
-        Dim rpm = DisplayState.ControlCache(w).Values.Single()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("LIVE", 1234UL, rpm)
         Assert.Equal("rpm", rpm.VarAddressAndSize.VarSource.FactoryName)
-        ' the ECU's static table (at 0x10000): entry 0, rpm, 2 bytes at 0x20000; the window reads
-        ' the device's addresses again as after a change of the table
-        DisplaySession.WriteStaticTableEntry(0, &H20000UL, 2)
-        DisplaySession.WriteEcu(&H20000UL, 1234UL, 2)
-        DisplayState.DisplayForms(w).ReactivateDevice("ENGINE", False)
         ' the channel has no format: its value shows in hex
         Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x04D2", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
         DisplaySession.WriteEcu(&H20000UL, 4321UL, 2)
         Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x10E1", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
+    End Sub
+End Class
+
+<Collection("Displays")>
+Public Class WritingTests
+
+    <Fact>
+    Public Sub ValueEditorOpensOnlyWithTheInterfacesWriteRight()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("WRITE", 100UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x0064", 15000), window.GetValueText(rpm))
+        Try
+            ' the simulated interface grants nothing: no value editor opens
+            DisplaySession.SetInterfaceRights(0)
+            window.EditMeasureValue(rpm)
+            Assert.False(window.ValueWriters.ContainsKey(rpm.MyKeyInCollection))
+            ' granted by the test: the measure box gets its value editor
+            DisplaySession.SetInterfaceRights(&HFF)
+            window.EditMeasureValue(rpm)
+            Assert.True(window.ValueWriters(rpm.MyKeyInCollection).Enabled)
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
     End Sub
 End Class
