@@ -76,7 +76,7 @@ namespace ZentaRio
 
         public void ClonedSeriesToZoomChartOnCurrentZoomXAxis(string GUIDs, LightningChartLib.WinForms.Charting.Axes.AxisY axisY2, bool Visible)
         {
-            var axisX = FIrewG9u3lO.ViewXY.XAxes[0];
+            var axisX = overviewChart.ViewXY.XAxes[0];
             var lineType = System.Convert.ToInt32(SeriesData.GetLineType(GUIDs));
             switch (lineType)
             {
@@ -85,12 +85,12 @@ namespace ZentaRio
                 case (int)LineType.ConstantLine:
                 case (int)LineType.ConstantSpline:
                     {
-                        RemoveSeriesFromChart(FIrewG9u3lO, GUIDs);
+                        RemoveSeriesFromChart(overviewChart, GUIDs);
                         int index = GetSeriesIndex(mainChart, GUIDs);
                         if (index >= 0)
                         {
                             var v_Source = mainChart.ViewXY.PointLineSeries[index];
-                            var v_NewSerie = new LightningChartLib.WinForms.Charting.SeriesXY.PointLineSeries(FIrewG9u3lO.ViewXY, axisX, axisY2);
+                            var v_NewSerie = new LightningChartLib.WinForms.Charting.SeriesXY.PointLineSeries(overviewChart.ViewXY, axisX, axisY2);
                             v_NewSerie.LineStyle.AntiAliasing = LightningChartLib.WinForms.Charting.LineAntialias.None;
                             v_NewSerie.Tag = v_Source.Tag;
                             v_NewSerie.LineStyle.Width = v_Source.LineStyle.Width;
@@ -136,7 +136,7 @@ namespace ZentaRio
                             }
 
                             v_NewSerie.Visible = Visible;
-                            FIrewG9u3lO.ViewXY.PointLineSeries.Add(v_NewSerie);
+                            overviewChart.ViewXY.PointLineSeries.Add(v_NewSerie);
                         }
                         break;
                     }
@@ -145,14 +145,14 @@ namespace ZentaRio
                 case (int)LineType.Stick:
                 case (int)LineType.Column:
                     {
-                        RemoveSeriesFromChart(FIrewG9u3lO, GUIDs);
+                        RemoveSeriesFromChart(overviewChart, GUIDs);
 
                         int areaIndex = GetCachedAreaSeriesIndex(mainChart, GUIDs);
 
                         if (areaIndex >= 0)
                         {
                             var v_Source = mainChart.ViewXY.AreaSeries[areaIndex];
-                            var v_NewSerie = new LightningChartLib.WinForms.Charting.SeriesXY.AreaSeries(FIrewG9u3lO.ViewXY, axisX, axisY2);
+                            var v_NewSerie = new LightningChartLib.WinForms.Charting.SeriesXY.AreaSeries(overviewChart.ViewXY, axisX, axisY2);
 
                             v_NewSerie.Tag = v_Source.Tag;
                             v_NewSerie.LineStyle.Width = v_Source.LineStyle.Width;
@@ -196,7 +196,7 @@ namespace ZentaRio
                             }
 
                             v_NewSerie.Visible = Visible;
-                            FIrewG9u3lO.ViewXY.AreaSeries.Add(v_NewSerie);
+                            overviewChart.ViewXY.AreaSeries.Add(v_NewSerie);
                         }
                         break;
                     }
@@ -205,8 +205,13 @@ namespace ZentaRio
 
         private void SetBeforeRenderingHandler(bool enable)
         {
-            if (!enable) { this.mainChart.BeforeRendering -= this.OnBeforeRendering; } else if (!this.lapewCuL6Su) { this.mainChart.BeforeRendering += this.OnBeforeRendering; }
-            this.lapewCuL6Su = enable;
+            if (!enable) { this.mainChart.BeforeRendering -= this.OnBeforeRendering; } else if (!this.beforeRenderingHooked) { this.mainChart.BeforeRendering += this.OnBeforeRendering; }
+            this.beforeRenderingHooked = enable;
+        }
+        private void SetTitleClickHandler(bool enable)
+        {
+            if (!enable) { this.mainChart.Title.MouseClick -= this.OnMouseNoOp; } else if (!this.titleClickHooked) { this.mainChart.Title.MouseClick += this.OnMouseNoOp; }
+            this.titleClickHooked = enable;
         }
         private void SetSizeChangedHandler(bool enable)
         {
@@ -220,13 +225,13 @@ namespace ZentaRio
         }
         private void SetRangeChangedHandler(bool enable)
         {
-            if (!enable) { this.mainChart.ViewXY.XAxes[0].RangeChanged -= this.OnXAxisRangeChanged2; } else if (!this.TgSepg4qE1y) { this.mainChart.ViewXY.XAxes[0].RangeChanged += this.OnXAxisRangeChanged2; }
-            this.TgSepg4qE1y = enable;
+            if (!enable) { this.mainChart.ViewXY.XAxes[0].RangeChanged -= this.OnXAxisRangeChanged2; } else if (!this.xRangeChangedHooked) { this.mainChart.ViewXY.XAxes[0].RangeChanged += this.OnXAxisRangeChanged2; }
+            this.xRangeChangedHooked = enable;
         }
         private void SetMouseDownHandler(bool enable)
         {
-            if (!enable) { this.mainChart.MouseDown -= this.OnChartMouseDownStartZoom; } else if (!this.y2NepeiGAhW) { this.mainChart.MouseDown += this.OnChartMouseDownStartZoom; }
-            this.y2NepeiGAhW = enable;
+            if (!enable) { this.mainChart.MouseDown -= this.OnChartMouseDownStartZoom; } else if (!this.chartMouseDownHooked) { this.mainChart.MouseDown += this.OnChartMouseDownStartZoom; }
+            this.chartMouseDownHooked = enable;
         }
         private void SetMouseUpHandler(bool enable)
         {
@@ -260,8 +265,8 @@ namespace ZentaRio
         }
         private void SetCursor0MouseDownHandler(bool enable)
         {
-            if (!enable) { this.mainChart.ViewXY.LineSeriesCursors[0].MouseDown -= this.OnTopLeftCursorMouseDown; } else if (!this.ScuepO33WWB) { this.mainChart.ViewXY.LineSeriesCursors[0].MouseDown += this.OnTopLeftCursorMouseDown; }
-            this.ScuepO33WWB = enable;
+            if (!enable) { this.mainChart.ViewXY.LineSeriesCursors[0].MouseDown -= this.OnTopLeftCursorMouseDown; } else if (!this.cursor0MouseDownHooked) { this.mainChart.ViewXY.LineSeriesCursors[0].MouseDown += this.OnTopLeftCursorMouseDown; }
+            this.cursor0MouseDownHooked = enable;
         }
         private void SetCursor0MouseUpHandler(bool enable)
         {

@@ -363,6 +363,64 @@ Public Module LorneNex
         RomCalibration = SetupCalibration
         ParameterByPercentage = CustomCalibration
         BinaryFile = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
+        ' The calibration editor's (034) names: the four categories as its toolbar, lists and loaders take them
+        ' (main 1: Edit, Classic, BlockData, Plug_in_Machine, MapCalibration; learn 2: UDS, SbyteAreaMap, Smart_Machine;
+        ' setup 3: EasyFlash_EMP, Intelligent_Plug_in, DeviceSetup; custom 4: SingleRead, AscInAreaMap, BUS_HandCat,
+        ' MultiMapCalibration, Extension, Generic), the file kinds (.ECF Map), a file opened without a category (Legacy),
+        ' the system area and the firmware.
+        MAIN_ECT_SOFT_CAT = MainCalibration
+        STATISTICAL_ECT_SOFT_CAT = LearnCalibration
+        SET_UP_ECT_SOFT_CAT = SetupCalibration
+        CUSTOM_ECT_SOFT_CAT = CustomCalibration
+        ECT_LEARN = LearnCalibration
+        DeviceSetup = SetupCalibration
+        ParameterCalibration = MainCalibration
+        Edit = MainCalibration
+        Classic = MainCalibration
+        BlockData = MainCalibration
+        Plug_in_Machine = MainCalibration
+        MapCalibration = MainCalibration
+        SubCalibration = MainCalibration
+        UDS = LearnCalibration
+        SbyteAreaMap = LearnCalibration
+        Smart_Machine = LearnCalibration
+        EasyFlash_EMP = SetupCalibration
+        Intelligent_Plug_in = SetupCalibration
+        Map = SetupCalibration
+        SingleRead = CustomCalibration
+        AscInAreaMap = CustomCalibration
+        BUS_HandCat = CustomCalibration
+        MultiMapCalibration = CustomCalibration
+        Extension = CustomCalibration
+        Generic = CustomCalibration
+        SYSTEMCALIBRATION = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
+        Legacy = NotACalibration
+        Firmware = NotACalibration
+        ' The memory interface's (024) names: the pages' categories (None, the four engines), the
+        ' target calibrations (MAIN_/LEARN_/SETUP_/CUSTOM_CALIBRATION), Settings and Setup_Data the
+        ' setup (.ECF) files, SoftwareCalibration and Calibration_Exchangeable_Datas the general
+        ' (main) calibration, the transmit page's general list shown for Firmware_C04/C73/C40 (main,
+        ' learn, custom) and its setup list for Firmware_C41, NessunSoftware no file, BinaryData a
+        ' plain binary image.
+        None = NotACalibration
+        NessunSoftware = NotACalibration
+        MainEngine = MainCalibration
+        LearnEngine = LearnCalibration
+        SetupEngine = SetupCalibration
+        CustomizationEngine = CustomCalibration
+        MAIN_CALIBRATION = MainCalibration
+        LEARN_CALIBRATION = LearnCalibration
+        SETUP_CALIBRATION = SetupCalibration
+        CUSTOM_CALIBRATION = CustomCalibration
+        Settings = SetupCalibration
+        Setup_Data = SetupCalibration
+        SoftwareCalibration = MainCalibration
+        Calibration_Exchangeable_Datas = MainCalibration
+        Firmware_C04 = MainCalibration
+        Firmware_C73 = LearnCalibration
+        Firmware_C40_UniversalArch = CustomCalibration
+        Firmware_C41 = SetupCalibration
+        BinaryData = CALIBRATIONTYPELEARNWITHDISABLEDONLINEEDITING
     End Enum
 
 #End Region
@@ -781,6 +839,8 @@ Public Module LorneNex
         Standard = CanAlterDevice
         Unknown = CanAlterDevice
         Void = CanAlterDevice
+        ' The memory interface's (024) start value: nothing chosen, the formulas apply.
+        [Nothing] = CanAlterDevice
 
     End Enum
 
@@ -873,6 +933,8 @@ Public Module LorneNex
         BOOTLOADER = K_LINE_CODE
         EthernetSocket = ETHERNET_LINE_CODE
         RawEthernet = ETHERNET_LINE_CODE
+        ' The calibration editor's name of the line that shows no bit rate (Ethernet).
+        Edc16 = 4
     End Enum
 
     ' The RP1210 line is the CAN FD line code.
@@ -974,6 +1036,22 @@ Public Module LorneNex
     ''' Values here are implicit, from 0 (unspecified) to 8 (ConversionFormulas). Inserting a member
     ''' moves every later one up by one; for example, Workspace would go from 5 to 6.
     ''' </summary>
+    ''' <summary>How a calibration table is held (GallaNor.GlobalRawDataTabelType: 0 whole, 1 object by object).</summary>
+    Public Enum tipo_calibrazione
+        CompleteTable = 0
+        VariableLength = 1
+    End Enum
+    Public Enum TablesStructure
+        CompleteTable = tipo_calibrazione.CompleteTable
+        VariableLength = tipo_calibrazione.VariableLength
+    End Enum
+
+    ''' <summary>A device map's requested location (DeviceMapClass.StRequestedLocation): none, or the application's or else the device's.</summary>
+    Public Enum LocationType As Byte
+        NotDefined = 0
+        ApplOrDevice = 1
+    End Enum
+
     Public Enum DatabaseTypeEnum As Integer
         unspecified
         Device
@@ -986,6 +1064,7 @@ Public Module LorneNex
         Workspace
         WorkSpace_DB_Type = Workspace ' (name the main menu uses)
         CalibrationRecentWorkspaces
+        XMLDatabase = CalibrationRecentWorkspaces ' the calibration editor's recent list
         Device_settings
 
         ConversionFormulas
@@ -1009,6 +1088,8 @@ Public Module LorneNex
         ' The device editor's names: its settings file and a data set written to a temporary file.
         DeviceDbf = Device_settings
         DatabaseInMemory = unspecified
+        ' The memory interface's (024) name of its workspace hand-over file.
+        XML_FILE = Workspace
     End Enum
 
     ''' <summary>

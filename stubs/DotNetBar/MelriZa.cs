@@ -12,11 +12,11 @@ namespace DevComponents.DotNetBar
     public enum eStyle { Office2007Blue, Metro }
     public enum eOrientation { Horizontal, Vertical }
     public enum eSplitterStyle { Office2007, Style2007 }
-    public enum eTooltipColor { Default, System }
+    public enum eTooltipColor { Default, System, Yellow, Office2003 }
     public enum eStyleTextAlignment { Near, Center, Far }
     public enum eStyleBorderType { None, Solid }
     public enum eTabItemColor { Default, Blue }
-    public enum eButtonColor { None, OrangeWithBackground }
+    public enum eButtonColor { None, OrangeWithBackground, BlueOrb }
     public enum eButtonTextAlignment { Left, Center, Right }
     public enum eCheckBoxPosition { Left, Top, Right, Bottom }
     public enum ePropertyGridHelpType { None, Panel, HelpHidden, SuperTooltip }
@@ -33,7 +33,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A button with an image and a colour table: a plain button.</summary>
-    public class ButtonX : Button
+    public partial class ButtonX : Button
     {
         public eButtonColor ColorTable { get; set; }
         public eDotNetBarStyle Style { get; set; }
@@ -77,7 +77,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>Super tooltips shown as plain tooltips: header and body text.</summary>
-    public class SuperTooltip : Component
+    public partial class SuperTooltip : Component
     {
         private readonly ToolTip tip = new ToolTip();
         private readonly Dictionary<object, SuperTooltipInfo> infos = new Dictionary<object, SuperTooltipInfo>();
@@ -98,7 +98,7 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A splitter that can collapse the control it sizes (ExpandableControl).</summary>
-    public class ExpandableSplitter : Splitter
+    public partial class ExpandableSplitter : Splitter
     {
         private bool expanded = true;
         private Control expandable;
@@ -128,7 +128,7 @@ namespace DevComponents.DotNetBar
         public eSplitterStyle Style { get; set; }
         public bool ExpandableControlVisible { get; set; }
 
-        public event ExpandedChangeEventHandler ExpandedChanged;
+        public event ExpandChangeEventHandler ExpandedChanged;
 
         public Control ExpandableControl
         {
@@ -162,10 +162,10 @@ namespace DevComponents.DotNetBar
         public bool NewExpandedValue => NewExpandedState;
     }
 
-    public delegate void ExpandedChangeEventHandler(object sender, ExpandedChangeEventArgs e);
+    public delegate void ExpandChangeEventHandler(object sender, ExpandedChangeEventArgs e);
 
     /// <summary>A list of bar items held by an item (its sub-items).</summary>
-    public class SubItemsCollection : List<BaseItem>
+    public partial class SubItemsCollection : List<BaseItem>
     {
         public void Add(BaseItem item, int index) { Insert(Math.Max(0, Math.Min(index, Count)), item); }
     }
