@@ -4,8 +4,6 @@ using System.Windows.Forms;
 using LightningChartLib.WinForms.Charting;
 using LightningChartLib.WinForms.Charting.Axes;
 using LightningChartLib.WinForms.Charting.SeriesXY;
-using LightningChartLib.WinForms.Charting.ChartManager;
-using LightningChartLib.WinForms.Charting.DataCursor;
 using LightningChartLib.WinForms.Charting.Views.ViewXY;
 
 namespace MelveRia
@@ -1066,6 +1064,9 @@ namespace MelveRia
 
         private void _container_Resize(object sender, EventArgs e)
         {
+            // The designer's auto-scaling resizes the control before InizializzaControlloChart has made the chart
+            // (whenever the font's size differs from the designed one, as under Mono).
+            if (this.stripChart_LightningChart == null) return;
             UpdateMarginAndLegendPosition();
         }
 
