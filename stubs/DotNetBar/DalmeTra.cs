@@ -3,6 +3,7 @@
 // NavigationPane/SuperTabControl panels of controls, RadialMenuContainer/ComboBoxItem bar items.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
@@ -456,7 +457,11 @@ public static class TreeNodeExtensions
     {
         var list = new System.Collections.Generic.List<TreeNode>();
         foreach (TreeNode t in nodes) list.Add(t);
-        list.Sort((a, b) => string.Compare(a.Text, b.Text, System.StringComparison.CurrentCulture));
+        var sorted = new System.Collections.Generic.List<TreeNode>(list);
+        sorted.Sort((a, b) => string.Compare(a.Text, b.Text, System.StringComparison.CurrentCulture));
+        // Nodes already in order stay where they are (and keep their expanded state).
+        if (sorted.SequenceEqual(list)) return;
+        list = sorted;
         nodes.Clear();
         nodes.AddRange(list.ToArray());
     }

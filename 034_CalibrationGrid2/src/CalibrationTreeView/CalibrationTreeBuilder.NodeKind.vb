@@ -24,8 +24,9 @@ Namespace CalibrationTreeView
 			TitoloGruppo = 11
 			TitoloGruppoUtente = 12
 			FLAG_NODALIBERO = 13
-			CalibResultOk = 14
-			CalibResultPartial = 15
+			' The tree's leaves (objects) and branches (groups) under the names its search and pruning use.
+			CalibResultOk = OGGETTO
+			CalibResultPartial = GRUPPO
 			type_dir = 16
 			type_filedat = 17
 			type_array = 18
