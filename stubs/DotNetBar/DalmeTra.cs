@@ -211,6 +211,18 @@ namespace DevComponents.AdvTree
     /// <summary>The multi-column tree: a TreeView of Nodes with its column headers.</summary>
     public class AdvTree : TreeView, ISupportInitialize
     {
+        // A node whose own text is empty shows its cells (the columns) side by side.
+        public AdvTree() { DrawMode = TreeViewDrawMode.OwnerDrawText; }
+        protected override void OnDrawNode(DrawTreeNodeEventArgs e)
+        {
+            string text = e.Node.Text;
+            if (string.IsNullOrEmpty(text) && e.Node is Node n) text = string.Join("   ", n.Cells.FindAll(c => !string.IsNullOrEmpty(c.Text)).ConvertAll(c => c.Text));
+            bool selected = (e.State & TreeNodeStates.Selected) != 0;
+            var bounds = new Rectangle(e.Bounds.X, e.Bounds.Y, Math.Max(e.Bounds.Width, TextRenderer.MeasureText(text ?? "", Font).Width + 4), e.Bounds.Height);
+            if (selected) e.Graphics.FillRectangle(SystemBrushes.Highlight, bounds);
+            TextRenderer.DrawText(e.Graphics, text, Font, bounds, selected ? SystemColors.HighlightText : ForeColor, TextFormatFlags.VerticalCenter | TextFormatFlags.Left);
+            base.OnDrawNode(e);
+        }
         public void BeginInit() { }
         public void EndInit() { }
         public ColumnHeaderCollection Columns { get; } = new ColumnHeaderCollection();
