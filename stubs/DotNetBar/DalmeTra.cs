@@ -216,7 +216,12 @@ namespace DevComponents.AdvTree
         protected override void OnDrawNode(DrawTreeNodeEventArgs e)
         {
             string text = e.Node.Text;
-            if (string.IsNullOrEmpty(text) && e.Node is Node n) text = string.Join("   ", n.Cells.FindAll(c => !string.IsNullOrEmpty(c.Text)).ConvertAll(c => c.Text));
+            if (string.IsNullOrEmpty(text) && e.Node is Node n)
+            {
+                text = string.Join("   ", n.Cells.FindAll(c => !string.IsNullOrEmpty(c.Text)).ConvertAll(c => c.Text));
+                // Taken as the node's text, so the node can be clicked where it is shown.
+                if (text.Length > 0) { BeginInvoke((Action)(() => { if (string.IsNullOrEmpty(n.Text)) n.Text = text; })); }
+            }
             bool selected = (e.State & TreeNodeStates.Selected) != 0;
             var bounds = new Rectangle(e.Bounds.X, e.Bounds.Y, Math.Max(e.Bounds.Width, TextRenderer.MeasureText(text ?? "", Font).Width + 4), e.Bounds.Height);
             if (selected) e.Graphics.FillRectangle(SystemBrushes.Highlight, bounds);
