@@ -17,7 +17,7 @@ namespace LightningChartLib.WinForms.Charting.Axes
         public RangeChangedEventArgs(AxisBase axis, double newMin, double newMax) { Axis = axis; NewMin = newMin; NewMax = newMax; }
     }
 
-    public class AxisTickStyle
+    public partial class AxisTickStyle
     {
         public bool Visible { get; set; } = true;
         public Color Color { get; set; } = Color.Gray;
@@ -46,7 +46,7 @@ namespace LightningChartLib.WinForms.Charting.Axes
         public Color Color { get; set; } = Color.Black;
     }
 
-    public abstract class AxisBase
+    public abstract partial class AxisBase
     {
         private double minimum;
         private double maximum = 10;
@@ -181,7 +181,7 @@ namespace LightningChartLib.WinForms.Charting.Axes
         }
     }
 
-    public class AxisY : AxisBase
+    public partial class AxisY : AxisBase
     {
         public AxisY() : base(null) { }
         public AxisY(ViewXY view) : base(view) { }
@@ -191,7 +191,7 @@ namespace LightningChartLib.WinForms.Charting.Axes
         public float Position { get; set; }
         public int PositionOffset { get; set; }
         public AlignmentHorizontal Alignment { get; set; }
-        public bool MiniScale { get; set; }
+        public MiniScale MiniScale { get; } = new MiniScale();
 
         /// <summary>Y grows upwards: Minimum sits at the bottom of the axis's segment.</summary>
         internal override void Span(out float start, out float length)

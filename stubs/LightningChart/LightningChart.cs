@@ -21,7 +21,7 @@ namespace LightningChartLib.WinForms.Charting
     public enum LinePattern { Solid, Dash, Dot, DashDot, DashDotDot, SmallDot, Undefined, None }
     public enum LineAntialias { None, Normal }
     public enum LineAntiAliasingType { Off, QLAA, Normal }
-    public enum Highlight { None, Simple, Blink }
+    public enum Highlight { None, Simple, Blink, Color }
     public enum RectFillStyle { None, ColorOnly, Bitmap }
     public enum GradientFill { Solid, Linear, Radial, Cylindrical }
     public enum AlignmentHorizontal { Left, Center, Right }
@@ -33,7 +33,7 @@ namespace LightningChartLib.WinForms.Charting
     public enum AnnotationXYSizing { Automatic, ScreenCoordinates, AxisValuesBoundaries }
     public enum CoordinateSystem { AxisValues, ScreenCoordinates, RelativeCoordinatesToTarget }
     public enum WheelZooming { Off, Horizontal, Vertical, HorizontalAndVertical }
-    public enum RightToLeftZoomActionXY { ZoomOut, PopFromZoomStack, Fit, NoAction }
+    public enum RightToLeftZoomActionXY { ZoomOut, PopFromZoomStack, Fit, NoAction, Off = NoAction }
     public enum UserInteractiveDeviceButtonAction { None, Zoom, Pan, UnzoomFit, RectangleZoom }
     public enum LineSeriesSolveStatus { OK, NotFound, InvalidData, OutOfXRange, Success = OK }
     public enum RectangleZoomMode { AllDirections, Horizontal, Vertical }
@@ -62,7 +62,7 @@ namespace LightningChartLib.WinForms.Charting
         public AreaSeriesPoint(double x, double y) { X = x; Y = y; }
     }
 
-    public struct PointIntXY
+    public partial struct PointIntXY
     {
         public int X;
         public int Y;
@@ -148,7 +148,7 @@ namespace LightningChartLib.WinForms.Charting
     }
 
     /// <summary>A margin set of the graph area.</summary>
-    public class ChartManager : Component2 { }
+    public partial class ChartManager : Component2 { }
 
     /// <summary>Plain component base the chart manager stands on.</summary>
     public class Component2 : System.ComponentModel.Component { }

@@ -42,7 +42,7 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
         public RectangleZoomMode RectangleZoomMode { get; set; } = RectangleZoomMode.AllDirections;
     }
 
-    public class LegendBoxXY : LegendBoxBase { }
+    public partial class LegendBoxXY : LegendBoxBase { }
 
     public class AxisLayout
     {
@@ -137,7 +137,7 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
     }
 
     /// <summary>The XY view.</summary>
-    public class ViewXY : ViewBase
+    public partial class ViewXY : ViewBase
     {
         public ViewXY() : this(null) { }
 
@@ -236,7 +236,7 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
             g.SetClip(r);
             foreach (AreaSeries s in AreaSeries.Where(s => s.Visible))
                 DrawLine(g, s.AxisXOf, s.AxisYOf, s.Points.Select(p => new PointF((float)p.X, (float)p.Y)), s.LineStyle);
-            foreach (PointLineSeriesBase s in PointLineSeries.Cast<PointLineSeriesBase>().Concat(FreeformPointLineSeries).Where(s => s.Visible))
+            foreach (PointLineSeriesBase s in PointLineSeries.Cast<PointLineSeriesBase>().Concat(FreeformPointLineSeries).Concat(LiteLineSeries).Where(s => s.Visible))
             {
                 var pts = s.Points.Select(p => new PointF((float)p.X, (float)p.Y));
                 if (s.LineVisible) DrawLine(g, s.AxisXOf, s.AxisYOf, pts, s.LineStyle);

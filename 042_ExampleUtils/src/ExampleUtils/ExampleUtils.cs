@@ -1,13 +1,10 @@
 using LightningChartLib.WinForms.Charting;
 using LightningChartLib.WinForms.Charting.Axes;
-using LightningChartLib.WinForms.Charting.ChartTools;
 using System.Windows.Forms;
 using System.Drawing;
 using LightningChartLib.WinForms.Charting.Views.ViewXY;
-using LightningChartLib.WinForms.Charting.EventGridLib;
 using LightningChartLib.WinForms.Charting.SeriesXY;
 using System.Drawing.Drawing2D;
-using LightningChartLib.WinForms.Charting.Charts;
 
 
 namespace ExampleUtils

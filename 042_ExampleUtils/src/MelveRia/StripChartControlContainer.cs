@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using LightningChartLib.WinForms.Charting;
 using LightningChartLib.WinForms.Charting.Axes;
 using LightningChartLib.WinForms.Charting.SeriesXY;
-using LightningChartLib.WinForms.Charting.ChartManager;
 using LightningChartLib.WinForms.Charting.DataCursor;
 using LightningChartLib.WinForms.Charting.Views.ViewXY;
 
@@ -1066,6 +1065,9 @@ namespace MelveRia
 
         private void _container_Resize(object sender, EventArgs e)
         {
+            // Mono scales the new control to its font inside InitializeComponent, a resize that
+            // comes before the chart exists (InizializzaControlloChart creates it).
+            if (this.stripChart_LightningChart == null) return;
             UpdateMarginAndLegendPosition();
         }
 
