@@ -36,8 +36,15 @@ namespace ZentaRio.Tests
 
         public void Dispose()
         {
-            // As the tool's FormClosing: the chart's current-values worker ends.
+            // As the tool's FormClosing: the chart's current-values worker ends; its last calls into
+            // the form are served before the form goes.
             chart.StopUpdateCurrentValuesWorker2();
+            Stopwatch wait = Stopwatch.StartNew();
+            while (chart.UpdateCurrentValuesWorkerStatus != 0 && wait.ElapsedMilliseconds < 5000)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(20);
+            }
             owner.Dispose();
             Directory.Delete(dir, true);
         }
@@ -114,6 +121,21 @@ namespace ZentaRio.Tests
                 back.CoordinatePuntiCanale[i].GetValues(ref v);
                 Assert.Equal(name == "Speed" ? new[] { 1000, 1100, 1250.5 } : new[] { 20, 20.5, 21 }, v);
             }
+        }
+
+        [Fact]
+        public void SecondFileComparedAddsItsChannelsOnTheComparedSide()
+        {
+            SessionClass main = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            Assert.True(chart.LoadPartData(owner, main, 0, main.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            SessionClass compared = LoadCsv("Time;Speed\n0;900.25\n0.5;950.25\n1;990.5\n1.5;1000.75\n2;1010.5\n");
+            Assert.True(chart.LoadPartData(owner, compared, 0, compared.parti[0], 0, CommonEnums.SIDE.SIDE1, false));
+            chart.SetSideCount(2);
+            var series = chart.SeriesData.GetACopyOfPrivateDictionary().Values.ToList();
+            Assert.Equal(3, chart.GetSeriesCount());
+            Assert.Equal(new[] { "Speed", "Temp" }, series.Where(v => v.Side == CommonEnums.SIDE.MAIN).Select(v => v.ChannelFactoryName).OrderBy(n => n));
+            Assert.Equal(2, Assert.Single(series, v => v.Side == CommonEnums.SIDE.COMPARED).xValues_Last);
         }
     }
 }
