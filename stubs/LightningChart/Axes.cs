@@ -191,6 +191,7 @@ namespace LightningChartLib.WinForms.Charting.Axes
         public float Position { get; set; }
         public int PositionOffset { get; set; }
         public AlignmentHorizontal Alignment { get; set; }
+        public MiniScale MiniScale { get; } = new MiniScale();
 
         /// <summary>Y grows upwards: Minimum sits at the bottom of the axis's segment.</summary>
         internal override void Span(out float start, out float length)

@@ -33,7 +33,7 @@ namespace LightningChartLib.WinForms.Charting
     public enum AnnotationXYSizing { Automatic, ScreenCoordinates, AxisValuesBoundaries }
     public enum CoordinateSystem { AxisValues, ScreenCoordinates, RelativeCoordinatesToTarget }
     public enum WheelZooming { Off, Horizontal, Vertical, HorizontalAndVertical }
-    public enum RightToLeftZoomActionXY { ZoomOut, PopFromZoomStack, Fit, NoAction, Off }
+    public enum RightToLeftZoomActionXY { ZoomOut, PopFromZoomStack, Fit, NoAction, Off = NoAction }
     public enum UserInteractiveDeviceButtonAction { None, Zoom, Pan, UnzoomFit, RectangleZoom }
     public enum LineSeriesSolveStatus { OK, NotFound, InvalidData, OutOfXRange, Success = OK }
     public enum RectangleZoomMode { AllDirections, Horizontal, Vertical }

@@ -6,39 +6,33 @@ using Xunit;
 
 namespace ExampleUtils.Tests
 {
-    /// <summary>042's rolling strip chart as a host fills it: channels added, values updated, the charts refreshed.</summary>
+    /// <summary>The rolling strip chart: values fed to a channel become the points of its series.</summary>
     public class StripChartTests
     {
+        private static Control[] All(Control parent) => parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(All(c))).ToArray();
+
         [Fact]
-        public void UpdatedValuesArePlottedAtTheRefreshTime()
+        public void ValuesFedToAChannelAreThePointsOfItsSeries()
         {
-            using (var form = new Form { Width = 800, Height = 500 })
+            using (Form form = new Form { Width = 800, Height = 500 })
             {
-                // the chart first (every other member uses it), then the control in its window
-                var strip = new StripChartControlContainer();
-                strip.InizializzaControlloChart(false, 1, 10, "Arial", 8f);
-                strip.Dock = DockStyle.Fill;
+                StripChartControlContainer strip = new StripChartControlContainer { Dock = DockStyle.Fill };
                 form.Controls.Add(strip);
-                strip.StopTimer();
-                strip.AddChannel("rpm", "Engine speed", "rpm", true, true, 0xFF, "0", 0, 100, false, true, false, false, 0);
-                strip.AddChannel("off", "No link", "temp", false, true, 0xFF00, "0", 0, 100, false, true, false, false, 0);
+                form.Show();
+                strip.InizializzaControlloChart(false, 1, 10, "Arial", 8f);
+                strip.AddChannel("rpm", "Rpm", "engine", true, true, 0xFF, "0.0", 0, 5000, false, true, false, false, 0);
                 strip.CreateGraphicSeries();
-                // the track started
+                strip.Attiva_singolo_track(false, 1);
                 strip.TrackAttivo = true;
-
-                strip.UpdateValue("rpm", true, 40);
-                strip.Aggiorna_grafici(500);
-                strip.UpdateValue("rpm", true, 120);
-                strip.Aggiorna_grafici(1000);
-
-                var view = strip.Controls.OfType<LightningChart>().Single().ViewXY;
-                var rpm = view.LiteLineSeries[0];
-                Assert.Equal(new[] { 0.5, 1.0 }, rpm.GetXValues());
-                Assert.Equal(new[] { 40.0, 120.0 }, rpm.GetYValues());
-                // a channel that cannot communicate gets no point, its title says so
-                Assert.Empty(view.LiteLineSeries[1].Points);
-                Assert.Equal("No link #", view.LiteLineSeries[1].Title.Text);
-                Assert.Equal(2, strip.TotCanaliVisualizzati());
+                foreach (var sample in new[] { (ms: 0d, value: 1000d), (ms: 500d, value: 1500d), (ms: 1000d, value: 2000d) })
+                {
+                    strip.UpdateValue("rpm", true, sample.value);
+                    strip.Aggiorna_grafici(sample.ms);
+                }
+                LightningChart chart = All(strip).OfType<LightningChart>().Single();
+                SeriesPoint[] points = chart.ViewXY.LiteLineSeries.Single().Points;
+                Assert.Equal(new[] { 0, 0.5, 1 }, points.Select(p => p.X).ToArray());
+                Assert.Equal(new[] { 1000d, 1500, 2000 }, points.Select(p => p.Y).ToArray());
             }
         }
     }

@@ -4,6 +4,7 @@ using System.Windows.Forms;
 using LightningChartLib.WinForms.Charting;
 using LightningChartLib.WinForms.Charting.Axes;
 using LightningChartLib.WinForms.Charting.SeriesXY;
+using LightningChartLib.WinForms.Charting.DataCursor;
 using LightningChartLib.WinForms.Charting.Views.ViewXY;
 
 namespace MelveRia
@@ -1064,8 +1065,8 @@ namespace MelveRia
 
         private void _container_Resize(object sender, EventArgs e)
         {
-            // The designer's auto-scaling resizes the control before InizializzaControlloChart has made the chart
-            // (whenever the font's size differs from the designed one, as under Mono).
+            // Mono scales the new control to its font inside InitializeComponent, a resize that
+            // comes before the chart exists (InizializzaControlloChart creates it).
             if (this.stripChart_LightningChart == null) return;
             UpdateMarginAndLegendPosition();
         }
