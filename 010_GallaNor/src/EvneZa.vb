@@ -1538,6 +1538,7 @@ Public Module EvneZa
                 O1 = riga.Item("O1")
                 G2 = riga.Item("G2")
                 O2 = riga.Item("O2")
+                scaling = New ScaleConverter(G1, O1, G2, O2, G3, O3, 1, 0, 0, 0, 0)
                 Return True
             Catch ex As Exception
                 Return False

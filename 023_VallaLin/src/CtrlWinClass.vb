@@ -710,13 +710,19 @@ Public Class CtrlWinClass : Implements ICloneable, IDisposable
                          ByVal FullDeviceFilePathWITHELFName As String, _
                          ByVal DBmisDescrizione_IN As String)
         ' Only the file name without extension is kept, upper-cased, so "C:\Dev\motor.elf" gives
-        ' "MOTOR". The next two keep the full path, also upper-cased, while the description keeps
-        ' its case.
+        ' "MOTOR". The next two keep the full path, upper-cased below the data folder (file names
+        ' are case-sensitive here), while the description keeps its case.
         STRdbMisBasePuro = System.IO.Path.GetFileNameWithoutExtension(FullDeviceFilePathWithOUTELFName).ToUpper
-        STRdbMisBase__NO_Domanda_Finale_NO_Estensione = FullDeviceFilePathWithOUTELFName.ToUpper
-        STRdbMisCompleto__Domanda_Finale_e_Estensione = FullDeviceFilePathWITHELFName.ToUpper
+        STRdbMisBase__NO_Domanda_Finale_NO_Estensione = DevicePathInUpperCase(FullDeviceFilePathWithOUTELFName)
+        STRdbMisCompleto__Domanda_Finale_e_Estensione = DevicePathInUpperCase(FullDeviceFilePathWITHELFName)
         STRdbMisDescrizione = DBmisDescrizione_IN
     End Sub
+
+    Private Shared Function DevicePathInUpperCase(ByVal deviceFullPath As String) As String
+        Dim dataFolder As String = LandaVik.Folders.GET_Directory_Data_ECT("")
+        If dataFolder <> "" AndAlso deviceFullPath.StartsWith(dataFolder, StringComparison.OrdinalIgnoreCase) Then Return dataFolder & deviceFullPath.Substring(dataFolder.Length).ToUpper
+        Return deviceFullPath.ToUpper
+    End Function
 
     Public Sub DbMisBasePuro_set(ByVal DeviceName As String)
         STRdbMisBasePuro = DeviceName

@@ -193,8 +193,13 @@ Public Class DisplaySession
             Next
             .Columns.Add("NByte", GetType(Integer)) : .Columns.Add("Type", GetType(Integer)) : .Columns.Add("TabAdr", GetType(Integer)) : .Columns.Add("Validated", GetType(Boolean))
             .Columns.Add("MinGraph", GetType(Double)) : .Columns.Add("MaxGraph", GetType(Double))
-            .Rows.Add("rpm", "Giri motore", "Engine speed", "", "", "0x10000", "", "", "rpm", 2, 0, 0, False, 0, 65535)
-            .Rows.Add("coolant", "Temperatura", "Coolant temperature", "", "", "0x10002", "", "", "degC", 1, 256, 1, False, -40, 215)
+            .Columns.Add("Default", GetType(Long)) : .Columns.Add("CorrectionType", GetType(Integer))
+            ' the scaling (G1 * x + O1) / (G2 * x + O2): rpm as read, coolant offset by -40
+            For Each c In {"G1", "O1", "G2", "O2"}
+                .Columns.Add(c, GetType(Double))
+            Next
+            .Rows.Add("rpm", "Giri motore", "Engine speed", "", "", "0x10000", "", "", "rpm", 2, 0, 0, False, 0, 65535, 0, 0, 1, 0, 0, 1)
+            .Rows.Add("coolant", "Temperatura", "Coolant temperature", "", "", "0x10002", "", "", "degC", 1, 256, 1, False, -40, 215, 0, 0, 1, -40, 0, 1)
         End With
         With ds.Tables.Add("ELFData")
             For Each c In {"ELFName", "ELFDate", "ELFIDStringName", "ELFIDStringAddress", "ELFIDStringSize", "ELFIDStringValue"}
@@ -217,7 +222,7 @@ Public Class DisplaySession
             Next
             .Columns.Add("Loggable", GetType(Boolean)) : .Columns.Add("ZoomRatio", GetType(Double))
             .Columns.Add("StripChartVisible", GetType(Boolean)) : .Columns.Add("StripChartSingleTrack", GetType(Boolean)) : .Columns.Add("StripChartSecondsInterval", GetType(Double))
-            .Rows.Add(0, 1, 1, 40, 30, 0, True, 1.0, False, True, 8.0)
+            .Rows.Add(0, 10, 20, 400, 300, 0, True, 1.0, False, True, 8.0)
         End With
         ' one (empty) table per kind of control the display can hold
         For Each t In {"Text", "Value", "MemoryAddress", "MemoryView", "Led", "Gauge", "Slider"}

@@ -12,7 +12,11 @@ Public Class DisplayTests
         Assert.True(w >= 0)
         Assert.True(DisplayState.FormStates(w).Loaded)
         Assert.Equal("EMPTY", DisplayState.FormStates(w).DatabaseName)
-        Assert.NotNull(DisplayState.DisplayForms(w))
+        ' on screen where and as large as the file places it
+        Dim form = CType(DisplayState.DisplayForms(w).ChildForm, Form)
+        DisplaySession.Pump(500)
+        Assert.True(form.Visible)
+        Assert.Equal(New Drawing.Rectangle(20, 10, 400, 300), form.Bounds)
     End Sub
 End Class
 
@@ -49,6 +53,31 @@ Public Class WritingTests
             DisplaySession.SetInterfaceRights(&HFF)
             window.EditMeasureValue(rpm)
             Assert.True(window.ValueWriters(rpm.MyKeyInCollection).Enabled)
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
+End Class
+
+<Collection("Displays")>
+Public Class ValueWriteTests
+
+    <Fact>
+    Public Sub ValueTypedIntoTheEditorReachesTheEcu()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("TYPED", 100UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x0064", 15000), window.GetValueText(rpm))
+        Try
+            DisplaySession.SetInterfaceRights(&HFF)
+            window.EditMeasureValue(rpm)
+            Dim editor = window.ValueWriters(rpm.MyKeyInCollection).EditFreedomTextBox
+            ' typed as a decimal number and confirmed with Return: written to the ECU
+            editor.Text = "777"
+            window.KeyAction_FormulaEditor(CStr(editor.Tag), 13, False)
+            Assert.Equal(777UL, DisplaySession.ReadEcu(&H20000UL, 2))
+            ' the measure box reads the written value back
+            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x0309", 15000), window.GetValueText(rpm))
         Finally
             DisplaySession.SetInterfaceRights(0)
         End Try
