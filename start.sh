@@ -20,7 +20,8 @@ mkdir -p "$install/USER" "$install/DEVICE" "$install/Workspace" "$install/lang" 
 
 # Mono keeps the registry in files (HKLM in /etc/mono/registry, HKCU in ~/.mono/registry). The
 # installer's values: the install folder, its language (1033 English, 1040 Italian), the
-# communication server program (here the stand-in the EcbClientDLL stand-in comes with) and the installed version.
+# communication server program and the pseudo-programmer (here the stand-ins the EcbClientDLL stand-in comes with) and
+# the installed version.
 lang=${ECT_INSTALLER_LANGUAGE:-1033}
 csharp -e '
 var s = @"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings";
@@ -31,6 +32,7 @@ var c = @"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommServer";
 Microsoft.Win32.Registry.SetValue(c, "Class", "ECServer");
 Microsoft.Win32.Registry.SetValue(c, "WinName", "ECServer TCP/IP");
 Microsoft.Win32.Registry.SetValue(c, "FileName", "'"$bin"'/ecucommserver");
+Microsoft.Win32.Registry.SetValue(@"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommProg", "FileName", "'"$bin"'/ecucommprog");
 ' || exit 1
 
 # The data folder is a machine-wide setting of the suite (kept by LandaVik.Folders, moved from the

@@ -16,7 +16,7 @@ Public Class MemoryInterfaceSession
 
     Public Const Device As String = "PRGECU"
     Public ReadOnly DeviceFile As String
-    ' A device whose firmware (.FW, 512 bytes of flash code area) the binary generator exports as an HDR, with a new-kernel area.
+    ' A device whose firmware (.FW, 512 bytes of flash code area at &H20000, programmed by the pseudo-programmer) the binary generator exports as an HDR, with a new-kernel area.
     Public ReadOnly FirmwareDeviceFile As String
     Public ReadOnly DataFolder As String
     Private ReadOnly agentsBefore As Integer()
@@ -28,6 +28,8 @@ Public Class MemoryInterfaceSession
         End While
         Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", Path.Combine(dir, "install"))
         Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        ' the pseudo-programmer as the installer registers it (its stand-in, stubs/EcbClientDLL/ecucommprog.c)
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommProg", "FileName", Path.Combine(dir, "install", "Bin", "ecucommprog"))
         agentsBefore = RunningAgents()
         Session.ServerNodes = ECTCommunicationModule.GetIps(False)
         Assert.True(ECT32AgentLibrary.Inizializzazione32AgentRemoting(Session.Remotable32AgentStarter, Session.Remotable32Agent))
@@ -97,7 +99,7 @@ Public Class MemoryInterfaceSession
                 fw(c) = area(c.ColumnName)
             Next
             fw("Counter") = 3 : fw("ID") = "FW" : fw("CalibrationType") = LorneNex.SoftwareCategory.NotACalibration : fw("ToDeviceVia") = 2
-            fw("FlashCodeStart") = &H10000 : fw("FlashCodeSize") = 512
+            fw("FlashCodeStart") = &H20000 : fw("FlashCodeSize") = 512
             ds.Tables("MemoryMap").Rows.Add(fw)
             ' and a new-kernel image area (ToDeviceVia 4), which lists the device on the HDP/CRP page
             Dim nk = ds.Tables("MemoryMap").NewRow()

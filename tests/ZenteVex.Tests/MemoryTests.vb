@@ -52,4 +52,39 @@ Public Class MemoryTests
         Dim md5 = String.Concat(Security.Cryptography.MD5.Create().ComputeHash(map).Select(Function(b) b.ToString("x2")))
         Assert.Equal(md5, IO.File.ReadAllText(file & ".MD5"))
     End Sub
+
+    Private Function ProgramFirmware(image() As Byte) As Integer
+        Dim file = Path.Combine(session.DataFolder, "APP.FW")
+        IO.File.WriteAllBytes(file, image)
+        Dim changedId, newId As Boolean
+        Return DeviceGridSelection.RunOmniProgram(Nothing, True, file, "", 0, "", 0, Nothing, "", LorneNex.SoftwareCategory.NotACalibration, 0, session.FirmwareDeviceFile, "",
+                                                  New TalvaLor.Programming.Instruction() {}, New CommonModuleAC.KeyValue() {}, 0, "", "", changedId, newId)
+    End Function
+
+    <Fact>
+    Public Sub ProgrammedBinaryIsUploadedBackEqual()
+        ' the binary is made into an HDR and programmed by the pseudo-programmer into the flash code area
+        Dim image(299) As Byte
+        Call New Random(7).NextBytes(image)
+        Assert.Equal(0, ProgramFirmware(image))
+
+        Dim back() As Byte = {}
+        Assert.True(MemoryDownloadModule.DownloadMemoryWithProgress(0, "FWECU", &H20000UL, 300, False, False, "", 1, 300, False, back, True))
+        Assert.Equal(image, back)
+    End Sub
+
+    <Fact>
+    Public Sub BinaryLargerThanTheFlashCodeAreaIsNotProgrammed()
+        Dim programmed(299) As Byte
+        Call New Random(8).NextBytes(programmed)
+        Assert.Equal(0, ProgramFirmware(programmed))
+        ' 1000 bytes do not fit the 512-byte flash code area: the binary generator refuses them, nothing is sent
+        Dim image(999) As Byte
+        Call New Random(9).NextBytes(image)
+        Assert.Equal(CInt(TalvaLor.Programming.MEMORYINTERFACEERRORS_enum.BinGenError), ProgramFirmware(image))
+
+        Dim back() As Byte = {}
+        Assert.True(MemoryDownloadModule.DownloadMemoryWithProgress(0, "FWECU", &H20000UL, 300, False, False, "", 1, 300, False, back, True))
+        Assert.Equal(programmed, back)
+    End Sub
 End Class
