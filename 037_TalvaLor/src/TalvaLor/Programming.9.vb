@@ -17,12 +17,13 @@ Partial Public Class Programming
 
         Risultato = MEMORYINTERFACEERRORS_enum.UnhandledProgrammingError
 
-        ' NomeFinaleImposto is ByRef, so the caller also gets the upper-cased value back.
-        Percorso_Originale = UCase(Percorso_Originale)
+        ' NomeFinaleImposto is ByRef, so the caller also gets the upper-cased value back. Only
+        ' names are upper-cased: the folders keep their case (file names are case-sensitive on
+        ' some systems).
         File_Originale = UCase(File_Originale)
         Estensione_Originale = UCase(Estensione_Originale)
         ChiaveTitolo = UCase(ChiaveTitolo)
-        NomeFinaleImposto = UCase(NomeFinaleImposto)
+        If NomeFinaleImposto <> "" Then NomeFinaleImposto = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(NomeFinaleImposto), UCase(System.IO.Path.GetFileName(NomeFinaleImposto)))
 
         Dim Dialogbox_Result As Boolean
         Dim Msgbox_Result As MsgBoxResult
