@@ -69,6 +69,11 @@ Public Class MemoryInterfaceSession
             .Rows.Add("0x600", "0x680", "0x601", "0x681")
         End With
         ds.Tables.Add("CalibrationTypes").Columns.Add("Category", GetType(Integer))
+        ' the calibration descriptor LRNCS: a checksum (byte sum, 2 bytes) in the last two bytes of the learn map
+        With ds.Tables.Add("CalibrationValues")
+            .Columns.Add("Type", GetType(Integer)) : .Columns.Add("CalibrationTypeID") : .Columns.Add("OffsetByte", GetType(Integer)) : .Columns.Add("NByte", GetType(Integer)) : .Columns.Add("SubType", GetType(Integer))
+            .Rows.Add(10, "LRNCS", 254, 2, 1)
+        End With
         Dim changed As Boolean
         ZenbeDor.VerificaMemoryMap(ds, changed)
         Dim area = ds.Tables("MemoryMap").NewRow()

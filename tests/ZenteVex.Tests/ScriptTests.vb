@@ -60,6 +60,23 @@ Public Class ScriptTests
     End Sub
 
     <Fact>
+    Public Sub ScriptTransfersTheMapWithTheChecksumOfItsDescriptor()
+        Dim map(255) As Byte
+        Call New Random(43).NextBytes(map)
+        Dim mapFile = Path.Combine(session.DataFolder, "SUMMED.LRN")
+        File.WriteAllText(mapFile, String.Join(vbCrLf, map.Select(Function(b, i) New With {b, i}).GroupBy(Function(x) x.i \ 8).Select(Function(g) String.Concat(g.Select(Function(x) x.b.ToString().PadLeft(4))))))
+        Dim script = WriteScript({"setTargetDeviceName", session.DeviceFile}, {"setCalibrationFile", mapFile}, {"setCalibrationType", "2"}, {"setCalibrationDescriptor", "LRNCS"})
+
+        Assert.Equal(0, Run(script, "").ReturnCode)
+        ' the descriptor's checksum (sum of the bytes before it, low byte first) replaces the map's last two bytes
+        Dim sum = map.Take(254).Sum(Function(b) CInt(b)) Mod 65536
+        map(254) = CByte(sum And &HFF) : map(255) = CByte(sum >> 8)
+        Dim back() As Byte = {}
+        Assert.True(MemoryDownloadTools.MemoryDownloadModule.DownloadMemoryWithProgress(0, MemoryInterfaceSession.Device, &H5000UL, 256, False, False, "", 1, 256, False, back, True))
+        Assert.Equal(map, back)
+    End Sub
+
+    <Fact>
     Public Sub BadScriptsAreRefusedWithTheirCodes()
         Dim notXml = Path.Combine(session.DataFolder, "broken.xml")
         File.WriteAllText(notXml, "<Script><Assignments>")
