@@ -8,7 +8,7 @@ Imports Session = AppSession.DeviceSetupModule
 ''' <summary>
 ''' The memory interface's session as its start makes it: the agent (ECT32Agent.exe from the install folder), the
 ''' database manager hosted in process, the communication node online with the simulated ECU, the device list,
-''' the menus and the programming engine; a device database (PRGECU) with one area of 256 bytes at &amp;H5000 written
+''' the scanner, the menus and the programming engine; a device database (PRGECU) with one area of 256 bytes at &amp;H5000 written
 ''' through memory requests, in the device list.
 ''' </summary>
 Public Class MemoryInterfaceSession
@@ -43,6 +43,7 @@ Public Class MemoryInterfaceSession
         FirmwareDeviceFile = WriteDevice("FWECU", True)
 
         Session.DevicesXml = New JalvaNo
+        Session.ScanForDevice = New TalvaLor.ECTScanForDevice(Session.RemoteDevice, Session.Remotable32Agent)
         Session.DeviceListTable = Session.DevicesXml.LoadDeviceListDataTableFromFileAndAddMultiDevice(Session.RemoteDevice, Session.Remotable32Agent, Session.AlterDevice, "ZenteVex.Tests", False, False, False)
         Constants.DeviceHelpers.SettingsSection = "DEFAULT"
         MenuData.MenuItems.CreateDataSets()
@@ -73,6 +74,7 @@ Public Class MemoryInterfaceSession
         With ds.Tables.Add("CalibrationValues")
             .Columns.Add("Type", GetType(Integer)) : .Columns.Add("CalibrationTypeID") : .Columns.Add("OffsetByte", GetType(Integer)) : .Columns.Add("NByte", GetType(Integer)) : .Columns.Add("SubType", GetType(Integer))
             .Rows.Add(10, "LRNCS", 254, 2, 1)
+            .Rows.Add(10, "MAPCS", 254, 2, 1)
         End With
         Dim changed As Boolean
         ZenbeDor.VerificaMemoryMap(ds, changed)
@@ -92,6 +94,12 @@ Public Class MemoryInterfaceSession
         binary("Counter") = 2 : binary("ID") = "BIN" : binary("CalibrationType") = LorneNex.SoftwareCategory.NotACalibration
         binary("XA_AMMStartAddress_PermanentWrite") = "e(0x6000)" : binary("XAV_SizeValue_PermanentWrite") = "e(512)"
         ds.Tables("MemoryMap").Rows.Add(binary)
+        ' and a main map: 256 bytes at &H7000, its checksum by the descriptor MAPCS
+        Dim main = ds.Tables("MemoryMap").NewRow()
+        main.ItemArray = area.ItemArray
+        main("Counter") = 5 : main("ID") = "ECF" : main("CalibrationType") = LorneNex.SoftwareCategory.Main
+        main("XA_AMMStartAddress_PermanentWrite") = "e(0x7000)" : main("XA_AMMStartAddress") = "e(0x7000)"
+        ds.Tables("MemoryMap").Rows.Add(main)
         If firmware Then
             With ds.Tables.Add("PrgProgrammerHeader")
                 .Columns.Add("KernelID") : .Columns.Add("PhysicalLayer") : .Columns.Add("FrameDelay", GetType(Integer)) : .Columns.Add("EcuInfo")

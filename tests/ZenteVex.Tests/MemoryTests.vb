@@ -53,6 +53,27 @@ Public Class MemoryTests
         Assert.Equal(md5, IO.File.ReadAllText(file & ".MD5"))
     End Sub
 
+    <Fact>
+    Public Sub ReceivedMainMapHasTheChecksumOfItsDescriptor()
+        Dim map(255) As Byte
+        Call New Random(51).NextBytes(map)
+        Assert.Equal(0, Program(map, "MAIN.ECF", LorneNex.SoftwareCategory.Main))
+
+        Dim folder = Path.Combine(session.DataFolder, "received")
+        Directory.CreateDirectory(folder)
+        Dim file = Path.Combine(folder, "MAIN.BIN")
+        AppSession.DeviceSetupModule.IsOfflineMode = True
+        Try
+            Assert.Equal(0, CalibrationTransfer.CalibrationTransferModule.DownloadCalibration("", False, 1, LorneNex.SoftwareCategory.Main, 1, "MAPCS", file, session.DeviceFile, Nothing, folder, ""))
+        Finally
+            AppSession.DeviceSetupModule.IsOfflineMode = False
+        End Try
+        ' the map as read, with the descriptor's checksum (sum of the bytes before it, low byte first) in its last two bytes
+        Dim sum = map.Take(254).Sum(Function(b) CInt(b)) Mod 65536
+        map(254) = CByte(sum And &HFF) : map(255) = CByte(sum >> 8)
+        Assert.Equal(map, IO.File.ReadAllBytes(file))
+    End Sub
+
     Private Function ProgramFirmware(image() As Byte) As Integer
         Dim file = Path.Combine(session.DataFolder, "APP.FW")
         IO.File.WriteAllBytes(file, image)
