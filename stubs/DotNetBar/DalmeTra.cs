@@ -26,7 +26,7 @@ namespace DevComponents.DotNetBar
         public bool PositionBelowControl { get; set; }
     }
 
-    public class ComboBoxItem : BaseItem
+    public partial class ComboBoxItem : BaseItem
     {
         public ComboBox ComboBoxEx { get; } = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
         public ComboBox.ObjectCollection Items => ComboBoxEx.Items;

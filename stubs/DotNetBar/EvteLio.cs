@@ -1,0 +1,111 @@
+// Stand-in for DevComponents DotNetBar (not served): the members the oscilloscope (044 EvteLio) adds: the
+// combo box item on a bar (its combo box standing in the item's place), the bar's circular progress item (a percentage
+// label) and the SuperGrid's cell double click.
+using System;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace DevComponents.DotNetBar
+{
+    public enum eCircularProgressType { Line, Dot, Pie, Spoke, Donut, Ring }
+
+    /// <summary>A combo box item on a bar: its combo box stands next to the (hidden) item.</summary>
+    public partial class ComboBoxItem
+    {
+        private ToolStripControlHost host;
+
+        public int DropDownWidth { get => ComboBoxEx.DropDownWidth; set => ComboBoxEx.DropDownWidth = value; }
+
+        /// <summary>The selected item's text; setting it selects the item of that text (none has it, none is selected).</summary>
+        public override string Text
+        {
+            get => ComboBoxEx.SelectedIndex >= 0 ? Convert.ToString(ComboBoxEx.SelectedItem) : base.Text;
+            set
+            {
+                int i = -1;
+                for (int k = 0; k < ComboBoxEx.Items.Count && i < 0; k++) if (Convert.ToString(ComboBoxEx.Items[k]) == value) i = k;
+                ComboBoxEx.SelectedIndex = i;
+                base.Text = value;
+            }
+        }
+
+        public new bool Enabled { get => base.Enabled; set { base.Enabled = value; ComboBoxEx.Enabled = value; } }
+
+        protected override void OnOwnerChanged(EventArgs e)
+        {
+            base.OnOwnerChanged(e);
+            if (Owner is Bar && host == null)
+            {
+                host = new ToolStripControlHost(ComboBoxEx);
+                base.Visible = false;
+                Owner.Items.Insert(Owner.Items.IndexOf(this) + 1, host);
+            }
+        }
+    }
+
+    public partial class BaseItem
+    {
+        /// <summary>The symbol font's glyph (not drawn here: the item shows its text).</summary>
+        public string Symbol { get; set; }
+        public bool BeginGroup { get; set; }
+    }
+
+    public partial class Bar
+    {
+        public int DockLine { get; set; }
+    }
+
+    public partial class TextBoxItem
+    {
+        public int SelectionStart { get => Box.SelectionStart; set => Box.SelectionStart = value; }
+        public bool Stretch { get; set; }
+    }
+
+    /// <summary>A circular progress in a bar: shows its value as a percentage.</summary>
+    public class CircularProgressItem : BaseItem
+    {
+        private int value;
+        public CircularProgressItem() { Enabled = false; }
+        public int AnimationSpeed { get; set; }
+        public Color PieBorderDark { get; set; }
+        public eCircularProgressType ProgressBarType { get; set; }
+        public Color ProgressColor { get => ForeColor; set => ForeColor = value; }
+        public int Value { get => value; set { this.value = value; base.Text = value + "%"; } }
+    }
+}
+
+namespace DevComponents.DotNetBar.SuperGrid
+{
+    public partial class GridRow
+    {
+        /// <summary>The row's cell of the named column.</summary>
+        public GridCell this[string columnName] => Cells[columnName];
+    }
+
+    public class GridCellDoubleClickEventArgs : GridCellMouseEventArgs
+    {
+        public GridCellDoubleClickEventArgs(GridPanel panel, GridCell cell, MouseEventArgs e) : base(panel, cell, e) { }
+    }
+
+    public partial class SuperGridControl
+    {
+        private EventHandler<GridCellDoubleClickEventArgs> cellDoubleClick;
+
+        /// <summary>A double click on a cell of the view.</summary>
+        public event EventHandler<GridCellDoubleClickEventArgs> CellDoubleClick
+        {
+            add
+            {
+                if (cellDoubleClick == null) View.CellMouseDoubleClick += OnViewCellDoubleClick;
+                cellDoubleClick += value;
+            }
+            remove { cellDoubleClick -= value; }
+        }
+
+        private void OnViewCellDoubleClick(object sender, DataGridViewCellMouseEventArgs e)
+        {
+            if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
+            cellDoubleClick?.Invoke(this, new GridCellDoubleClickEventArgs(PrimaryGrid, ViewCell(e.RowIndex, e.ColumnIndex), e));
+        }
+    }
+}
