@@ -8,7 +8,7 @@ Imports Session = AppSession.DeviceSetupModule
 ''' <summary>
 ''' The memory interface's session as its start makes it: the agent (ECT32Agent.exe from the install folder), the
 ''' database manager hosted in process, the communication node online with the simulated ECU, the device list,
-''' the menus and the programming engine; a device database (PRGECU) with one area of 256 bytes at &amp;H5000 written
+''' the scanner, the menus and the programming engine; a device database (PRGECU) with one area of 256 bytes at &amp;H5000 written
 ''' through memory requests, in the device list.
 ''' </summary>
 Public Class MemoryInterfaceSession
@@ -16,7 +16,7 @@ Public Class MemoryInterfaceSession
 
     Public Const Device As String = "PRGECU"
     Public ReadOnly DeviceFile As String
-    ' A device whose firmware (.FW, 512 bytes of flash code area) the binary generator exports as an HDR, with a new-kernel area.
+    ' A device whose firmware (.FW, 512 bytes of flash code area at &H20000, programmed by the pseudo-programmer) the binary generator exports as an HDR, with a new-kernel area.
     Public ReadOnly FirmwareDeviceFile As String
     Public ReadOnly DataFolder As String
     Private ReadOnly agentsBefore As Integer()
@@ -28,6 +28,8 @@ Public Class MemoryInterfaceSession
         End While
         Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", Path.Combine(dir, "install"))
         Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        ' the pseudo-programmer as the installer registers it (its stand-in, stubs/EcbClientDLL/ecucommprog.c)
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommProg", "FileName", Path.Combine(dir, "install", "Bin", "ecucommprog"))
         agentsBefore = RunningAgents()
         Session.ServerNodes = ECTCommunicationModule.GetIps(False)
         Assert.True(ECT32AgentLibrary.Inizializzazione32AgentRemoting(Session.Remotable32AgentStarter, Session.Remotable32Agent))
@@ -41,6 +43,7 @@ Public Class MemoryInterfaceSession
         FirmwareDeviceFile = WriteDevice("FWECU", True)
 
         Session.DevicesXml = New JalvaNo
+        Session.ScanForDevice = New TalvaLor.ECTScanForDevice(Session.RemoteDevice, Session.Remotable32Agent)
         Session.DeviceListTable = Session.DevicesXml.LoadDeviceListDataTableFromFileAndAddMultiDevice(Session.RemoteDevice, Session.Remotable32Agent, Session.AlterDevice, "ZenteVex.Tests", False, False, False)
         Constants.DeviceHelpers.SettingsSection = "DEFAULT"
         MenuData.MenuItems.CreateDataSets()
@@ -67,6 +70,12 @@ Public Class MemoryInterfaceSession
             .Rows.Add("0x600", "0x680", "0x601", "0x681")
         End With
         ds.Tables.Add("CalibrationTypes").Columns.Add("Category", GetType(Integer))
+        ' the calibration descriptor LRNCS: a checksum (byte sum, 2 bytes) in the last two bytes of the learn map
+        With ds.Tables.Add("CalibrationValues")
+            .Columns.Add("Type", GetType(Integer)) : .Columns.Add("CalibrationTypeID") : .Columns.Add("OffsetByte", GetType(Integer)) : .Columns.Add("NByte", GetType(Integer)) : .Columns.Add("SubType", GetType(Integer))
+            .Rows.Add(10, "LRNCS", 254, 2, 1)
+            .Rows.Add(10, "MAPCS", 254, 2, 1)
+        End With
         Dim changed As Boolean
         ZenbeDor.VerificaMemoryMap(ds, changed)
         Dim area = ds.Tables("MemoryMap").NewRow()
@@ -85,6 +94,12 @@ Public Class MemoryInterfaceSession
         binary("Counter") = 2 : binary("ID") = "BIN" : binary("CalibrationType") = LorneNex.SoftwareCategory.NotACalibration
         binary("XA_AMMStartAddress_PermanentWrite") = "e(0x6000)" : binary("XAV_SizeValue_PermanentWrite") = "e(512)"
         ds.Tables("MemoryMap").Rows.Add(binary)
+        ' and a main map: 256 bytes at &H7000, its checksum by the descriptor MAPCS
+        Dim main = ds.Tables("MemoryMap").NewRow()
+        main.ItemArray = area.ItemArray
+        main("Counter") = 5 : main("ID") = "ECF" : main("CalibrationType") = LorneNex.SoftwareCategory.Main
+        main("XA_AMMStartAddress_PermanentWrite") = "e(0x7000)" : main("XA_AMMStartAddress") = "e(0x7000)"
+        ds.Tables("MemoryMap").Rows.Add(main)
         If firmware Then
             With ds.Tables.Add("PrgProgrammerHeader")
                 .Columns.Add("KernelID") : .Columns.Add("PhysicalLayer") : .Columns.Add("FrameDelay", GetType(Integer)) : .Columns.Add("EcuInfo")
@@ -97,7 +112,7 @@ Public Class MemoryInterfaceSession
                 fw(c) = area(c.ColumnName)
             Next
             fw("Counter") = 3 : fw("ID") = "FW" : fw("CalibrationType") = LorneNex.SoftwareCategory.NotACalibration : fw("ToDeviceVia") = 2
-            fw("FlashCodeStart") = &H10000 : fw("FlashCodeSize") = 512
+            fw("FlashCodeStart") = &H20000 : fw("FlashCodeSize") = 512
             ds.Tables("MemoryMap").Rows.Add(fw)
             ' and a new-kernel image area (ToDeviceVia 4), which lists the device on the HDP/CRP page
             Dim nk = ds.Tables("MemoryMap").NewRow()

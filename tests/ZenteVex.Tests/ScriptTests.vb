@@ -60,6 +60,23 @@ Public Class ScriptTests
     End Sub
 
     <Fact>
+    Public Sub ScriptTransfersTheMapWithTheChecksumOfItsDescriptor()
+        Dim map(255) As Byte
+        Call New Random(43).NextBytes(map)
+        Dim mapFile = Path.Combine(session.DataFolder, "SUMMED.LRN")
+        File.WriteAllText(mapFile, String.Join(vbCrLf, map.Select(Function(b, i) New With {b, i}).GroupBy(Function(x) x.i \ 8).Select(Function(g) String.Concat(g.Select(Function(x) x.b.ToString().PadLeft(4))))))
+        Dim script = WriteScript({"setTargetDeviceName", session.DeviceFile}, {"setCalibrationFile", mapFile}, {"setCalibrationType", "2"}, {"setCalibrationDescriptor", "LRNCS"})
+
+        Assert.Equal(0, Run(script, "").ReturnCode)
+        ' the descriptor's checksum (sum of the bytes before it, low byte first) replaces the map's last two bytes
+        Dim sum = map.Take(254).Sum(Function(b) CInt(b)) Mod 65536
+        map(254) = CByte(sum And &HFF) : map(255) = CByte(sum >> 8)
+        Dim back() As Byte = {}
+        Assert.True(MemoryDownloadTools.MemoryDownloadModule.DownloadMemoryWithProgress(0, MemoryInterfaceSession.Device, &H5000UL, 256, False, False, "", 1, 256, False, back, True))
+        Assert.Equal(map, back)
+    End Sub
+
+    <Fact>
     Public Sub BadScriptsAreRefusedWithTheirCodes()
         Dim notXml = Path.Combine(session.DataFolder, "broken.xml")
         File.WriteAllText(notXml, "<Script><Assignments>")
@@ -78,13 +95,19 @@ Public Class ScriptTests
     End Sub
 
     <Fact>
-    Public Sub FirmwareLargerThanTheFlashCodeAreaIsRefusedByTheGenerator()
+    Public Sub FirmwareIsExportedAsAnHdrOneLargerThanTheFlashCodeAreaRefused()
         Dim firmware = Path.Combine(session.DataFolder, "APP.FW")
         Dim hdr = Path.Combine(session.DataFolder, "APP.HDR")
         Dim script = {New String() {"setFile", firmware}, New String() {"setTargetDeviceName", session.FirmwareDeviceFile}, New String() {"setOutputFileName", hdr}}
-        ' 300 bytes fit the device's 512-byte flash code area: the HDR is generated
-        File.WriteAllBytes(firmware, New Byte(299) {})
+        ' 300 bytes fit the device's 512-byte flash code area: the HDR is generated and written (named .hdr by the
+        ' generator's report), in the folder given
+        Dim image(299) As Byte
+        Call New Random(3).NextBytes(image)
+        File.WriteAllBytes(firmware, image)
         Assert.Equal(0, Run(WriteScript(script), "").ReturnCode)
+        Dim written = File.ReadAllBytes(Path.Combine(session.DataFolder, "APP.hdr"))
+        Assert.Equal("HDR", Text.Encoding.ASCII.GetString(written, 0, 3))
+        Assert.Equal(image, written.Skip(64).ToArray())
         ' 1000 bytes do not: the binary generator refuses the image
         File.WriteAllBytes(firmware, New Byte(999) {})
         Assert.Equal(CInt(TalvaLor.Programming.MEMORYINTERFACEERRORS_enum.BinGenError), Run(WriteScript(script), "").ReturnCode)
