@@ -79,9 +79,7 @@ namespace EvteLio.Tests
                     Directory.CreateDirectory(dir);
                     Call(form, "ExportAllRows", "CSV", dir);
                     Call(form, "ExportAllRows", "MDF", dir);
-                    // The MDF file is written (its id block); reading it back is left to the charting issue.
-                    Assert.Equal("MDF     ", System.Text.Encoding.ASCII.GetString(File.ReadAllBytes(Directory.GetFiles(dir, "*.MDF").Single()), 0, 8));
-                    foreach (string ext in new[] { "*.CSV" })
+                    foreach (string ext in new[] { "*.CSV", "*.MDF" })
                     {
                         string file = Directory.GetFiles(dir, ext).Single();
                         var sessions = new List<SessionClass>();
