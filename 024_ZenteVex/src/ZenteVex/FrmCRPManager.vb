@@ -1074,7 +1074,9 @@ Public Class FrmCRPManager
                 End If
             Next
 
-            ListaDevice.SelectedRows(0).Selected = True
+            ' Mono's grid clears its selection when its window is made (the event comes here with
+            ' no row selected): then there is no row to keep.
+            If ListaDevice.SelectedRows.Count > 0 Then ListaDevice.SelectedRows(0).Selected = True
 
             FormAndControlModule.CorreggiRappresentazioneVerticalScrollBarDataGridView(ListaDevice)
 
