@@ -55,6 +55,8 @@ namespace EvteLio.Tests
                 try
                 {
                     form.Show();
+                    // The window's texts come from the language file (English, as the bench sets it).
+                    Assert.Equal("Single run", ((DevComponents.DotNetBar.ButtonItem)Field(form, "connectButton")).Text);
                     var grid = (SuperGridControl)Field(form, "channelGrid");
                     Assert.Equal(new[] { "*20", "*21" }, grid.PrimaryGrid.Rows.Cast<GridRow>().Select(r => (string)r.Cells["ChannelName"].Value).ToArray());
                     foreach (GridRow row in grid.PrimaryGrid.Rows) row.Cells["EnabledChannel"].Value = true;
