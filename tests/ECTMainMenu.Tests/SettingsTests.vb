@@ -19,4 +19,22 @@ Public Class SettingsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OscilloscopeButtonShowsAtTheStartOnlyWhenItsBoxIsChecked()
+        Dim menu = Global.My.MyProject.Forms.MainMenuForm
+        ' The start's profile (DEFAULT, made when there is none) holds the setting.
+        UserProfiles.ProfileManager2.LoadCurrentUser()
+        For Each wanted In {True, False}
+            Using dialog As New ECTMainMenu.Settings
+                dialog.Show()
+                dialog.OSCILLOSCOPEMenu.Checked = wanted
+                dialog.OK_Button.PerformClick()
+            End Using
+            ' The next start loads the profile and its settings anew.
+            menu.EvteLioT.Visible = Not wanted
+            UserProfiles.ProfileManager2.LoadCurrentUser()
+            Assert.Equal(wanted, menu.EvteLioT.Available)
+        Next
+    End Sub
+
 End Class
