@@ -3,6 +3,7 @@
 // NavigationPane/SuperTabControl panels of controls, RadialMenuContainer/ComboBoxItem bar items.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
@@ -208,6 +209,23 @@ namespace DevComponents.AdvTree
     /// <summary>The multi-column tree: a TreeView of Nodes with its column headers.</summary>
     public class AdvTree : TreeView, ISupportInitialize
     {
+        // A node whose own text is empty shows its cells (the columns) side by side.
+        public AdvTree() { DrawMode = TreeViewDrawMode.OwnerDrawText; }
+        protected override void OnDrawNode(DrawTreeNodeEventArgs e)
+        {
+            string text = e.Node.Text;
+            if (string.IsNullOrEmpty(text) && e.Node is Node n)
+            {
+                text = string.Join("   ", n.Cells.FindAll(c => !string.IsNullOrEmpty(c.Text)).ConvertAll(c => c.Text));
+                // Taken as the node's text, so the node can be clicked where it is shown.
+                if (text.Length > 0) { BeginInvoke((Action)(() => { if (string.IsNullOrEmpty(n.Text)) n.Text = text; })); }
+            }
+            bool selected = (e.State & TreeNodeStates.Selected) != 0;
+            var bounds = new Rectangle(e.Bounds.X, e.Bounds.Y, Math.Max(e.Bounds.Width, TextRenderer.MeasureText(text ?? "", Font).Width + 4), e.Bounds.Height);
+            if (selected) e.Graphics.FillRectangle(SystemBrushes.Highlight, bounds);
+            TextRenderer.DrawText(e.Graphics, text, Font, bounds, selected ? SystemColors.HighlightText : ForeColor, TextFormatFlags.VerticalCenter | TextFormatFlags.Left);
+            base.OnDrawNode(e);
+        }
         public void BeginInit() { }
         public void EndInit() { }
         public ColumnHeaderCollection Columns { get; } = new ColumnHeaderCollection();
@@ -454,7 +472,11 @@ public static class TreeNodeExtensions
     {
         var list = new System.Collections.Generic.List<TreeNode>();
         foreach (TreeNode t in nodes) list.Add(t);
-        list.Sort((a, b) => string.Compare(a.Text, b.Text, System.StringComparison.CurrentCulture));
+        var sorted = new System.Collections.Generic.List<TreeNode>(list);
+        sorted.Sort((a, b) => string.Compare(a.Text, b.Text, System.StringComparison.CurrentCulture));
+        // Nodes already in order stay where they are (and keep their expanded state).
+        if (sorted.SequenceEqual(list)) return;
+        list = sorted;
         nodes.Clear();
         nodes.AddRange(list.ToArray());
     }
