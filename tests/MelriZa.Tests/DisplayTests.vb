@@ -32,6 +32,8 @@ Public Class MonitoringTests
         Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x04D2", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
         DisplaySession.WriteEcu(&H20000UL, 4321UL, 2)
         Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x10E1", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
+        ' the window with its channel stays on screen
+        Assert.True(CType(DisplayState.DisplayForms(w).ChildForm, Form).Visible)
     End Sub
 End Class
 

@@ -323,17 +323,16 @@ Namespace App.Calibration
                 Next
             End If
             Dim ChangedIsVisible As Boolean = False
-            ' Visible here is this window's own visibility, not the strip's. With no sessions, the
-            ' whole window is hidden.
+            ' The calibration session strip is shown only while the window has sessions.
             If ContentPanel.GetCalibrationSessionStrip().Items.Count = 0 Then
-                If Visible Then
-                    Visible = False
+                If ContentPanel.GetCalibrationSessionStrip().Visible Then
+                    ContentPanel.GetCalibrationSessionStrip().Visible = False
                     GnaAdded = True
                     ChangedIsVisible = True
                 End If
             Else
 
-                ' The window is shown only if at least one session has StartTick above zero, or if
+                ' The strip is shown only if at least one session has StartTick above zero, or if
                 ' CheckDev is on.
                 Dim CheckDevOrTick As Boolean = False
                 For CalIndex As Integer = 0 To CalList.Count - 1
@@ -362,14 +361,14 @@ Namespace App.Calibration
                         End If
                     Next
 
-                    If Not Visible Then
-                        Visible = True
+                    If Not ContentPanel.GetCalibrationSessionStrip().Visible Then
+                        ContentPanel.GetCalibrationSessionStrip().Visible = True
                         GnaAdded = True
                         ChangedIsVisible = True
                     End If
                 Else
-                    If Visible Then
-                        Visible = False
+                    If ContentPanel.GetCalibrationSessionStrip().Visible Then
+                        ContentPanel.GetCalibrationSessionStrip().Visible = False
                         GnaAdded = True
                         ChangedIsVisible = True
                     End If
