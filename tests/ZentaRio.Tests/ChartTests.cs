@@ -137,5 +137,39 @@ namespace ZentaRio.Tests
             Assert.Equal(new[] { "Speed", "Temp" }, series.Where(v => v.Side == CommonEnums.SIDE.MAIN).Select(v => v.ChannelFactoryName).OrderBy(n => n));
             Assert.Equal(2, Assert.Single(series, v => v.Side == CommonEnums.SIDE.COMPARED).xValues_Last);
         }
+
+        [Fact]
+        public void CursorValuesReachTheMainMenusChartValueStore()
+        {
+            // The main menu's chart-value server (018), as the tool's remoting start hands it to the chart.
+            var server = new RemotableChartValueGetSetTypeLib.RemotableChartValueGetSetTypeLibClass();
+            ELVENOChart served = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.Multichannel, owner, server, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
+            owner.Controls.Add(served);
+            try
+            {
+                SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+                Assert.True(served.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+                served.SetSideCount(1);
+                served.AdjustCursorPositionOnActuallyUsedX(0, 0.5, false);
+                double value = double.NaN;
+                Stopwatch wait = Stopwatch.StartNew();
+                while (!(server.GetChartingToolChannelValue("", "", "Speed", ref value) && value == 1100) && wait.ElapsedMilliseconds < 5000)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(20);
+                }
+                Assert.Equal(1100, value);
+            }
+            finally
+            {
+                served.StopUpdateCurrentValuesWorker2();
+                Stopwatch wait = Stopwatch.StartNew();
+                while (served.UpdateCurrentValuesWorkerStatus != 0 && wait.ElapsedMilliseconds < 5000)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(20);
+                }
+            }
+        }
     }
 }
