@@ -174,7 +174,9 @@ Public Class DisplaySession
         Directory.CreateDirectory(Path.Combine(Data, "DEVICE", "ENGINE.DEV"))
         Dim ds As New DataSet("ENGINE")
         ds.Tables.Add("TabCan").Columns.Add("Descrizione")
-        ds.Tables("TabCan").Rows.Add("Engine ECU")
+        ' the measure boxes' colours: value in black on white
+        ds.Tables("TabCan").Columns.Add("ColoreTestoValori", GetType(Integer)) : ds.Tables("TabCan").Columns.Add("ColoreSfondoValori", GetType(Integer))
+        ds.Tables("TabCan").Rows.Add("Engine ECU", 0, &HFFFFFF)
         With ds.Tables.Add("Microchip")
             .Columns.Add("MC_LSBMSB", GetType(Boolean))
             .Rows.Add(True)
