@@ -28,11 +28,11 @@ for p in "${projects[@]}"; do
   xml="tests/results/$p.xml"
   rm -f "$xml"
   # Forms tests need a display: use the one given, else a private Xvfb. A runner that does not end (a thread
-  # of the code left waiting on a window) is ended after 10 minutes; the results it wrote still count.
+  # of the code left waiting on a window) is ended after 5 minutes; the results it wrote still count.
   if [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null; then
-    HOME="$runhome" timeout -k 10 600 xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
+    HOME="$runhome" timeout -k 10 300 xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
   else
-    HOME="$runhome" timeout -k 10 600 mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
+    HOME="$runhome" timeout -k 10 300 mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
   fi
   leftovers
   if [ -f "$xml" ]; then
