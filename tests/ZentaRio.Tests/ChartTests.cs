@@ -162,6 +162,8 @@ namespace ZentaRio.Tests
             }
             finally
             {
+                // as the tool's FormClosing: no new worker, then the running one stops
+                served.itIsForbiddenToStartNewUpdateCurrentValuesWorkerBecauseTheApplicationIsClosing = true;
                 served.StopUpdateCurrentValuesWorker2();
                 Stopwatch wait = Stopwatch.StartNew();
                 while (served.UpdateCurrentValuesWorkerStatus != 0 && wait.ElapsedMilliseconds < 5000)
