@@ -1000,23 +1000,23 @@ Module GridCalibration
         If DeclareMessagesToBlockingModeView Then
             If DaRiordinaEdEseguitoList.Count > 0 Then
                 Dim messaggi() As String = {String.Join(vbCrLf, DaRiordinaEdEseguitoList.ToArray())}
-                GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 47, messaggi)
+                GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 47, messaggi)
             End If
             If DaRiordinareList.Count > 0 Then
                 Dim messaggi() As String = {String.Join(vbCrLf, DaRiordinareList.ToArray())}
-                GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 49, messaggi)
+                GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 49, messaggi)
             End If
             If RiassegnatiInBpNascostiList.Count > 0 Then
                 Dim messaggi() As String = {String.Join(vbCrLf, RiassegnatiInBpNascostiList.ToArray())}
-                GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 48, messaggi)
+                GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 48, messaggi)
             End If
             If DaRiassegnareInBpNascostiList.Count > 0 Then
                 Dim messaggi() As String = {String.Join(vbCrLf, DaRiassegnareInBpNascostiList.ToArray())}
-                GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 50, messaggi)
+                GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 50, messaggi)
             End If
             If NonRaggiungibiliList.Count > 0 Then
                 Dim messaggi() As String = {String.Join(vbCrLf, NonRaggiungibiliList.ToArray())}
-                GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 53, messaggi)
+                GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 53, messaggi)
             End If
 
             ' This prompt appears only in loading mode while changes are pending. Answering No
@@ -1026,10 +1026,10 @@ Module GridCalibration
                 Dim messages4() As String
 
                 messages4 = {ApplicationState.Calibrations(indice_applicazione).Device_selezionato_DeviceKey, ApplicationState.Calibrations(indice_applicazione).descriptorName, CStr(ApplicationState.Calibrations(indice_applicazione).BasicCalibrationInfo.num_bytes_descrittore), ApplicationState.Calibrations(indice_applicazione).NomeInCalibrazione, CStr(ApplicationState.Calibrations(indice_applicazione).BasicCalibrationInfo.num_bytes_tabella)}
-                Select Case GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo, 51, messages4)
+                Select Case GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo, 51, messages4)
                     Case MsgBoxResult.Yes
                         If Not ApplicationState.Calibrations(indice_applicazione).ReferenceCalibrationType Then
-                            GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 52, Nothing)
+                            GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 52, Nothing)
                         End If
 
                     Case MsgBoxResult.No

@@ -238,7 +238,7 @@ Namespace CalibrationGrid2
             Dim msgstr(0) As String
             msgstr(0) = nomefile
             Dim risultato As MsgBoxResult
-            risultato = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, App.Data.StartupModule.SettingsDataSet, App.Data.StartupModule.ResourceDataSet, App.State.ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 33, msgstr)
+            risultato = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, App.Data.StartupModule.SettingsDataSet, App.Data.StartupModule.ResourceDataSet, App.State.ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 33, msgstr)
             ' Offline, only the message is shown. Online, CalibrationFlags is also disabled and
             ' the StaticTableStartAddress of the device keyed by nomefile is initialized.
             If CalibrationEditorCore.CalibrationSession.IsOnline = True Then
@@ -351,7 +351,7 @@ Namespace CalibrationGrid2
                                 If primaitemcorretto Then
                                     buttontyperesult = MsgBoxStyle.YesNo
                                 End If
-                                risultato = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, App.Data.StartupModule.SettingsDataSet, App.Data.StartupModule.ResourceDataSet, App.State.ApplicationState.LanguageCode, buttontyperesult, 37, msgstr)
+                                risultato = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, App.Data.StartupModule.SettingsDataSet, App.Data.StartupModule.ResourceDataSet, App.State.ApplicationState.LanguageCode, buttontyperesult, 37, msgstr)
                                 If risultato = MsgBoxResult.Yes Then
                                     CalibrationGrid.GridCalibration.ReorderObjectsAndReport(codice, True, True)
                                     If skiptoleave = False Then SaveCalibrationTable(codice, App.State.ApplicationState.Calibrations(codice).file_tabella, False, skiptoleave)
@@ -370,7 +370,7 @@ Namespace CalibrationGrid2
                                 If primaitemcorretto Then
                                     buttontyperesult = MsgBoxStyle.YesNo
                                 End If
-                                risultato = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, App.Data.StartupModule.SettingsDataSet, App.Data.StartupModule.ResourceDataSet, App.State.ApplicationState.LanguageCode, buttontyperesult, 37, msgstr)
+                                risultato = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, App.Data.StartupModule.SettingsDataSet, App.Data.StartupModule.ResourceDataSet, App.State.ApplicationState.LanguageCode, buttontyperesult, 37, msgstr)
                                 If risultato = MsgBoxResult.Yes Then
                                     ' CollectNonEditableItems may set skiptoleave, and in that
                                     ' case Save As is not called.

@@ -194,7 +194,7 @@ Namespace CalibrationGrid2
 
                 Dim messageParameters() As String = {"1"}
 
-                Dim messageResult As MsgBoxResult = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 94, messageParameters)
+                Dim messageResult As MsgBoxResult = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 94, messageParameters)
 
                 abortRequested = True
 
@@ -216,7 +216,7 @@ Namespace CalibrationGrid2
 
                     Dim messageParameters() As String = {"1"}
 
-                    Dim messageResult As MsgBoxResult = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 94, messageParameters)
+                    Dim messageResult As MsgBoxResult = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 94, messageParameters)
 
                     abortRequested = True
 
@@ -260,7 +260,7 @@ Namespace CalibrationGrid2
 
                             Dim messageParameters() As String = {Trim$(Str$(CalibrationTabellDownloadingListCounter))}
 
-                            Dim messageResult As MsgBoxResult = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 94, messageParameters)
+                            Dim messageResult As MsgBoxResult = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 94, messageParameters)
 
                         End If
 

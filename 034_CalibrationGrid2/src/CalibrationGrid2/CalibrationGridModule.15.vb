@@ -136,7 +136,7 @@ Partial Module CalibrationGridModule
         If Not INDIRIZZO_FISICO_VARIABILE_PAR_DAQ_STRUMENTO_DI_CALIBRAZIONE.IsOK() Then
             Dim disp(0) As String
             disp(0) = "1"
-            Dim m2 As MsgBoxResult = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, _
+            Dim m2 As MsgBoxResult = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, _
                                                StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 94, disp)
             errorOccurred = True
 
@@ -157,7 +157,7 @@ Partial Module CalibrationGridModule
                     Dim disp2(0) As String
                     disp2(0) = "1"
 
-                    Dim m2 As MsgBoxResult = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, _
+                    Dim m2 As MsgBoxResult = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, _
                                                        StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 94, disp2)
                     errorOccurred = True
 
@@ -197,7 +197,7 @@ Partial Module CalibrationGridModule
                         If Not messageAlreadyShown Then
                             Dim disp(0) As String
                             disp(0) = Trim(Str(indMem))
-                            Dim m2 As MsgBoxResult = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet,
+                            Dim m2 As MsgBoxResult = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet,
                                                                StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 94, disp)
                         End If
                         errorOccurred = True

@@ -171,7 +171,7 @@ Namespace CalibrationGrid2
                 ' Str reserves a leading sign position, so a delay of 5 becomes " 5" in the
                 ' message parameters.
                 Dim Parametri As String() = New String() {Str(ApplicationState.Calibrations(NumPanel).BasicCalibrationInfo.DD_ByteUpdateDelay)}
-                Dim Risposta As MsgBoxResult = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 34, Parametri)
+                Dim Risposta As MsgBoxResult = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 34, Parametri)
             End If
 
             ' This runs whether or not the write succeeded, so the skip-check flag is always

@@ -136,7 +136,7 @@ Module CalibrationGridModule
                 Dim answer As MsgBoxResult
                 Dim msgParams() As String = {}
 
-                answer = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, _
+                answer = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, _
                                                   StartupModule.SettingsDataSet, _
                                                   StartupModule.ResourceDataSet, _
                                                   ApplicationState.LanguageCode, _

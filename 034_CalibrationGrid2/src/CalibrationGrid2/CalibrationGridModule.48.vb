@@ -680,9 +680,9 @@ Partial Module CalibrationGridModule
         ' was also caught.
         If rVal = False Then
             If num_var_no_name = 0 Then
-                GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 230, New String() {dest_file_name, mess})
+                GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 230, New String() {dest_file_name, mess})
             Else
-                GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 231, New String() {dest_file_name, Convert.ToString(num_var_no_name)})
+                GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 231, New String() {dest_file_name, Convert.ToString(num_var_no_name)})
             End If
         End If
 

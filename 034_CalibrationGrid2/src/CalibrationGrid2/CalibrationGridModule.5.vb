@@ -318,7 +318,7 @@ tornamelo:
         If System.IO.File.Exists(My.Forms.MainForm.SaveFileDialog1.FileName) Then
             Dim UserRet As Microsoft.VisualBasic.MsgBoxResult
             Dim MyExtraMsg As String() = {vbCrLf + My.Forms.MainForm.SaveFileDialog1.FileName}
-            UserRet = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet,
+            UserRet = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet,
                                                                                         StartupModule.ResourceDataSet, ApplicationState.LanguageCode,
                                                                                         vbYesNoCancel, 25, MyExtraMsg)
 
@@ -368,7 +368,7 @@ tornamelo:
                                     ' 8, 12 and "ENGINE_M". The file is still saved under the full
                                     ' name.
                                     Dim MyExtraMsg As String() = {GetType50ObjectLength(IndiceEditor), Len(NomeSaveas), Microsoft.VisualBasic.Left(NomeSaveas, GetType50ObjectLength(IndiceEditor))}
-                                    UserRet = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, _
+                                    UserRet = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, _
                                                                                                                           StartupModule.ResourceDataSet, _
                                                                                                                           ApplicationState.LanguageCode, vbYesNoCancel, 45, MyExtraMsg)
                                     If UserRet = MsgBoxResult.Cancel Then
@@ -382,7 +382,7 @@ tornamelo:
                                     ' through and reopens the dialog.
                                     Dim UserRet As Microsoft.VisualBasic.MsgBoxResult
                                     Dim MyExtraMsg As String() = {GetType50ObjectLength(IndiceEditor), Len(NomeSaveas), Microsoft.VisualBasic.Left(NomeSaveas, GetType50ObjectLength(IndiceEditor))}
-                                    UserRet = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, _
+                                    UserRet = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, _
                                                                                                                           StartupModule.ResourceDataSet, _
                                                                                                                           ApplicationState.LanguageCode, vbYesNoCancel, 46, MyExtraMsg)
                                     If UserRet = MsgBoxResult.Cancel Then

@@ -94,7 +94,7 @@ Namespace CalibrationGrid2
 
                         ' Default button is No. Cancel sets s and returns False before any file is
                         ' touched. Passing o as True skips this question and renames.
-                        Select Case GeneralUtilities.ShowMessageForm(My.Forms.MainForm,
+                        Select Case GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm,
                                     StartupModule.SettingsDataSet,
                                     StartupModule.ResourceDataSet,
                                     ApplicationState.LanguageCode,
@@ -192,7 +192,7 @@ Namespace CalibrationGrid2
 
                 Else
                     ' errore, algoritmo non trovato
-                    GeneralUtilities.ShowMessageForm(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 95, New String() {CStr(bytesread)})
+                    GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 95, New String() {CStr(bytesread)})
                 End If
 
             End If
@@ -338,7 +338,7 @@ Namespace CalibrationGrid2
                     If Not ok_save_buffer Then
                         Dim devs() As String = New String() {messaggio}
 
-                        GeneralUtilities.ShowMessageForm(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 225, devs)
+                        GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 225, devs)
 
                         ' non devo andare avanti
                         z = True
@@ -374,7 +374,7 @@ Namespace CalibrationGrid2
                     Else
                         If bRes = False Then
                             Dim myparamms As String() = New String() {}
-                            GeneralUtilities.ShowMessageForm(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 226, myparamms)
+                            GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 226, myparamms)
                         End If
                         ' Returns False with no status or display update. Message 226 is shown
                         ' only when bRes is False.
@@ -403,7 +403,7 @@ Namespace CalibrationGrid2
                     ' default. For example, range 0x8000–0x80FF is 256 bytes against a 512-byte
                     ' table.
                     If (addr_end - addr) + 1 < mystorage.Length Then
-                        risposta = GeneralUtilities.ShowMessageForm(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2, 228, New String() {Str((addr_end - addr) + 1), Str(mystorage.Length)})
+                        risposta = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2, 228, New String() {Str((addr_end - addr) + 1), Str(mystorage.Length)})
                     Else
                         risposta = MsgBoxResult.Yes
                     End If
@@ -434,7 +434,7 @@ Namespace CalibrationGrid2
                             If error_found Then
                                 Dim messaggi_print(0) As String
                                 messaggi_print(0) = err_message
-                                GeneralUtilities.ShowMessageForm(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 225, messaggi_print)
+                                GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Critical, 225, messaggi_print)
                             End If
                             ' Any SRecord failure blocks the state update, even when no message
                             ' was shown.

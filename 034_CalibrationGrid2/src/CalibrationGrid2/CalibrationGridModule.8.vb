@@ -206,7 +206,7 @@ Partial Module CalibrationGridModule
                 DbDoc.Dispose()
                 Dim Dummy() As String = New String(-1) {}
 
-                Dim Res2 As MsgBoxResult = App.Messages.GeneralUtilities.DisplayMessage(My.Forms.MainForm, SettingsDataSet, ResourceDataSet, LanguageCode, MsgBoxStyle.OkOnly, 175, Dummy)
+                Dim Res2 As MsgBoxResult = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, SettingsDataSet, ResourceDataSet, LanguageCode, MsgBoxStyle.OkOnly, 175, Dummy)
                 AppOptions.CalibrationManager.ResetCalibrationView(e)
                 Exit Sub
             End If
@@ -303,7 +303,7 @@ Partial Module CalibrationGridModule
                         FocusHelpers.FocusUtilities.FocusCalibrationControl(CalibrationEditors(e))
                         Dim Dummy() As String = New String(-1) {}
 
-                        Dim Res2 As MsgBoxResult = App.Messages.GeneralUtilities.DisplayMessage(My.Forms.MainForm, SettingsDataSet, ResourceDataSet, LanguageCode, MsgBoxStyle.OkOnly, 176, Dummy)
+                        Dim Res2 As MsgBoxResult = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, SettingsDataSet, ResourceDataSet, LanguageCode, MsgBoxStyle.OkOnly, 176, Dummy)
                         FocusHelpers.FocusUtilities.FocusCalibrationControl(CalibrationEditors(e))
                         DbDoc.Dispose()
                         AppOptions.CalibrationManager.ResetCalibrationView(e)

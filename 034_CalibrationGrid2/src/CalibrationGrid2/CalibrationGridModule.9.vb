@@ -302,7 +302,7 @@ Partial Module CalibrationGridModule
                     db.Dispose()
                     ' An upper bound of -1 declares an empty array.
                     Dim dummyStr(-1) As String
-                    TempReturnValue = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 175, dummyStr)
+                    TempReturnValue = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 175, dummyStr)
                     CalibrationManager.ResetCalibrationView(m_ValoreIndice)
                     Exit Sub
                 End If
@@ -350,7 +350,7 @@ Partial Module CalibrationGridModule
                         FocusUtilities.FocusCalibrationControl(ApplicationState.CalibrationEditors(m_ValoreIndice))
 
                         Dim dummyStr(-1) As String
-                        TempReturnValue = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 176, dummyStr)
+                        TempReturnValue = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 176, dummyStr)
 
                         FocusUtilities.FocusCalibrationControl(ApplicationState.CalibrationEditors(m_ValoreIndice))
                         db.Dispose()

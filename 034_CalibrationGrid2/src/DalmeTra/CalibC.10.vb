@@ -409,7 +409,7 @@ Partial Public Class CalibC
 
     Private Sub OnResetConfirmClick(sender As System.Object, e As System.EventArgs) Handles FixArrays.Click
         Dim ind As Integer = Me.myWindowIndex
-        Dim ris As MsgBoxResult = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo, 56, Nothing)
+        Dim ris As MsgBoxResult = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo, 56, Nothing)
         ' Objects are reordered only on an explicit Yes. Any other answer leaves them as they are.
         If ris = MsgBoxResult.Yes Then CalibrationGrid.GridCalibration.ReorderObjectsAndReport(ind, False, True)
     End Sub

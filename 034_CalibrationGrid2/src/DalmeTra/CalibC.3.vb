@@ -317,7 +317,7 @@ Partial Public Class CalibC
         ' exist is written without asking.
         If IO.File.Exists(ApplicationState.Calibrations(kk).file_tabella) Then
             Dim extr_Str() As String = {vbCrLf & ApplicationState.Calibrations(kk).file_tabella}
-            msgRes2 = GeneralUtilities.MessageBoxMio(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo, 25, extr_Str)
+            msgRes2 = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo, 25, extr_Str)
             If msgRes2 = MsgBoxResult.Yes Then flagUserMulch = True
         Else
             flagUserMulch = True

@@ -45,7 +45,7 @@ Partial Public Class CalibC
                 Dim str(0) As String
                 str(0) = infolo.ToolTipText
                 ' Message 300 shows the tooltip text. Only a Yes answer starts the device scan.
-                Dim sig As MsgBoxResult = GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Question + MsgBoxStyle.YesNo, 300, str)
+                Dim sig As MsgBoxResult = GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Question + MsgBoxStyle.YesNo, 300, str)
                 If sig = vbYes Then
 
                     Dim archivio As String = ""
@@ -54,12 +54,12 @@ Partial Public Class CalibC
                     ' A failed scan gives message 301. Otherwise the result flag selects message
                     ' 302 or 303, both showing the archive found.
                     If Not StartupModule.DeviceScanner.ScanForDevices2(ApplicationState.Calibrations(myWin).ECTCommObj, StartupModule.DeviceXmlStore, CalibrationBridge.GetCalibrationWindowName(), StartupModule.AlterDeviceMode, nCode, archivio, num, result) Then
-                        GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 301, Nothing)
+                        GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 301, Nothing)
                     Else
                         If result Then
-                            GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 302, New String() {archivio})
+                            GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 302, New String() {archivio})
                         Else
-                            GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 303, New String() {archivio})
+                            GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 303, New String() {archivio})
                         End If
 
                     End If
@@ -391,7 +391,7 @@ Partial Public Class CalibC
 
         ' On a duplicate, this window's view is reset, not the other one.
         If returnValue = False Then
-            GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 97, Nothing)
+            GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 97, Nothing)
             Call AppOptions.CalibrationManager.ResetCalibrationView(finestra)
             ComparisonModule.RefreshCalibrationMenus(False)
         End If

@@ -1279,7 +1279,7 @@ Public Class Opener
             Dim tempstring1(0) As String
 
             tempstring1(0) = infolo.ToolTipText
-            MyMsgBoxResult = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, 300, tempstring1)
+            MyMsgBoxResult = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, 300, tempstring1)
             If MyMsgBoxResult = MsgBoxResult.Yes Then
                 MessaggioErrore = ""
                 Dim resultoci As Integer
@@ -1288,12 +1288,12 @@ Public Class Opener
                 ' Message 301 reports a failed scan. Messages 302 and 303 show the scan's error
                 ' text, 302 when a device that is not selected was found.
                 If Not StartupModule.DeviceScanner.ScanForDevices2(ApplicationState.Calibrations(finestra).ECTCommObj, StartupModule.DeviceXmlStore, CalibrationMessaging.CalibrationBridge.GetCalibrationWindowName(), StartupModule.AlterDeviceMode, CStr(keypreso), MessaggioErrore, resultoci, unselecteddeviceFound) Then
-                    App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 301, Nothing)
+                    App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 301, Nothing)
                 Else
                     If unselecteddeviceFound Then
-                        MyMsgBoxResult = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 302, New String() {MessaggioErrore})
+                        MyMsgBoxResult = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 302, New String() {MessaggioErrore})
                     Else
-                        MyMsgBoxResult = App.Messages.GeneralUtilities.ShowLocalizedMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 303, New String() {MessaggioErrore})
+                        MyMsgBoxResult = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 303, New String() {MessaggioErrore})
 
                     End If
                 End If

@@ -371,7 +371,7 @@ Public Class Start
         If Not WorkspaceState.AssignCalibrationSilently(MyWindowIndex, CStr(RigaDaEliminare.Cells("CalibrationName").Value), CStr(RigaDaEliminare.Cells("DeviceName").Value), CStr(RigaDaEliminare.Cells("DeviceDescription").Value), CType(RigaDaEliminare.Cells("Category").Value, LorneNex.SoftwareCategory), CInt(RigaDaEliminare.Cells("Mode").Value), CStr(RigaDaEliminare.Cells("CalibrationType").Value), CalibrationIndex, CalibrationObjectIndex) Then
             Dim ConnectionErrors() As String = {}
             ' Shows the message with an empty error list.
-            GeneralUtilities.MsgBox2(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode,
+            GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode,
                     MsgBoxStyle.OkOnly, 99, ConnectionErrors)
             ' Pulisce ogni selezione precedente
             DataGridViewMain.ClearSelection()

@@ -4,35 +4,11 @@ Partial Module GeneralUtilities
     ' The editor calls its message, input and clipboard helpers under other names as well; each of these is the
     ' helper above it names.
 
-    Public Function ShowLocalizedMessage(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, Optional ByVal messageArgs As String() = Nothing) As MsgBoxResult
-        Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
-    End Function
-
     Public Function ShowMessage(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, Optional ByVal messageArgs As String() = Nothing) As MsgBoxResult
         Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
     End Function
 
     Public Function ShowMessageBox(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, Optional ByVal messageArgs As String() = Nothing) As MsgBoxResult
-        Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
-    End Function
-
-    Public Function VisualizzaMsgBox(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, Optional ByVal messageArgs As String() = Nothing) As MsgBoxResult
-        Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
-    End Function
-
-    Public Function MessageBoxMio(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, Optional ByVal messageArgs As String() = Nothing) As MsgBoxResult
-        Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
-    End Function
-
-    Public Function MsgBox2(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, Optional ByVal messageArgs As String() = Nothing) As MsgBoxResult
-        Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
-    End Function
-
-    Public Function ShowMessageForm(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, Optional ByVal messageArgs As String() = Nothing) As MsgBoxResult
-        Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
-    End Function
-
-    Public Function DisplayMessage(ByVal owner As System.Windows.Forms.Form, ByVal messageData As System.Data.DataSet, ByVal localizedData As System.Data.DataSet, ByVal messageKey As String, ByVal style As MsgBoxStyle, ByVal messageNumber As Short, Optional ByVal messageArgs As String() = Nothing) As MsgBoxResult
         Return ShowDatabaseMessage(owner, messageData, localizedData, messageKey, style, messageNumber, messageArgs)
     End Function
 

@@ -82,20 +82,20 @@ Partial Module ApplicationState
 
             Case SyneBex.RAGIONE_FALLIMENTO.RAGIONEFALLIMENTO_GENERICA
 
-                Call GeneralUtilities.VisualizzaMsgBox(My.Forms.MainForm, messagesDataSet, DsLinguaApp, IdFrmLingua, MsgBoxStyle.OkOnly, 1400, campi)
+                Call GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, messagesDataSet, DsLinguaApp, IdFrmLingua, MsgBoxStyle.OkOnly, 1400, campi)
 
             Case SyneBex.RAGIONE_FALLIMENTO.RAGIONEFALLIMENTO_NONOPCENTER
 
-                Call GeneralUtilities.VisualizzaMsgBox(My.Forms.MainForm, messagesDataSet, DsLinguaApp, IdFrmLingua, MsgBoxStyle.OkOnly, 1401, campi)
+                Call GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, messagesDataSet, DsLinguaApp, IdFrmLingua, MsgBoxStyle.OkOnly, 1401, campi)
 
 
             Case SyneBex.RAGIONE_FALLIMENTO.RAGIONEFALLIMENTO_MAINTERROR
 
-                Call GeneralUtilities.VisualizzaMsgBox(My.Forms.MainForm, messagesDataSet, DsLinguaApp, IdFrmLingua, MsgBoxStyle.OkOnly, 1402, campi)
+                Call GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, messagesDataSet, DsLinguaApp, IdFrmLingua, MsgBoxStyle.OkOnly, 1402, campi)
 
             Case SyneBex.RAGIONE_FALLIMENTO.RAGIONEFALLIMENTO_READTIMEOUT
 
-                Call GeneralUtilities.VisualizzaMsgBox(My.Forms.MainForm, messagesDataSet, DsLinguaApp, IdFrmLingua, MsgBoxStyle.OkOnly, 1403, campi)
+                Call GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, messagesDataSet, DsLinguaApp, IdFrmLingua, MsgBoxStyle.OkOnly, 1403, campi)
 
         End Select
 
