@@ -13,6 +13,15 @@ projects=("$@")
 passed=0; failed=0
 rm -rf tests/results
 mkdir -p tests/results/home
+# Forms tests need a display: the one given, else one private Xvfb for the whole run (it picks a free
+# display itself; a new server per test project could take the number of the one just ended).
+if [ -z "${DISPLAY:-}" ] && command -v Xvfb >/dev/null; then
+  Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3>tests/results/display >/dev/null 2>&1 &
+  xvfb=$!
+  trap 'kill $xvfb' EXIT
+  for i in $(seq 300); do [ -s tests/results/display ] && break; sleep 0.1; done
+  export DISPLAY=:$(cat tests/results/display)
+fi
 # The tests keep the registry (machine and user) and the user's folders inside this checkout.
 export MONO_REGISTRY_PATH="$PWD/tests/results/registry"
 runhome="$PWD/tests/results/home"
@@ -26,15 +35,16 @@ for p in "${projects[@]}"; do
   dll="tests/$p/bin/$p.dll"
   [ -f "$dll" ] || { echo "missing $dll"; failed=$((failed+1)); continue; }
   xml="tests/results/$p.xml"
-  rm -f "$xml"
-  # Forms tests need a display: use the one given, else a private Xvfb. A runner that does not end (a thread
-  # of the code left waiting on a window) is ended after 5 minutes; the results it wrote still count.
-  if [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null; then
-    HOME="$runhome" timeout -k 10 300 xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
-  else
-    HOME="$runhome" timeout -k 10 300 mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml"
-  fi
-  leftovers
+  # A runner that does not end (a thread of the code left waiting on a window) is ended after 5 minutes;
+  # the results it wrote still count. Now and then Mono fails to open the display in a program it starts
+  # (XOpenDisplay gives nothing on a live server): such a project runs again, three times at most.
+  for attempt in 1 2 3; do
+    rm -f "$xml"
+    HOME="$runhome" timeout -k 10 300 mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml" >"tests/results/$p.log" 2>&1
+    leftovers
+    cat "tests/results/$p.log"
+    grep -q "Could not open display" "tests/results/$p.log" || break
+  done
   if [ -f "$xml" ]; then
     t=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*' | head -1)
     f=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*' | head -1)
