@@ -950,12 +950,12 @@ namespace ZentaRio
 
                     if (_Dynamic)
                     {
-                        if (!isDynamicLayoutEnabled)
+                        if (!applySavedChannelProperties)
                         {
                             return;
                         }
 
-                        tableName = dynamicLayoutTableName;
+                        tableName = defaultChannelPropertiesPath;
                     }
 
                     MergeLayoutFile(snapshot.DataCopy, tableName, index);

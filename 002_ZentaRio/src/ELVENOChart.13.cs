@@ -256,8 +256,10 @@ namespace ZentaRio
                     }
                 }
                 // Any series not matched by a row, including every formula series since those skip
-                // the row search, is hidden with its axis, so a layout shows only what it lists.
-                if (!matched)
+                // the row search, is hidden with its axis, so a layout shows only what it lists. The
+                // default list (slot 0: the saved channel properties, empty until the chart first
+                // saves them) only restores the channels it holds and leaves the others as loaded.
+                if (!matched && lastSelectedIndex != 0)
                 {
                     if (GetSeriesVisible(mainChart, guid))
                     {
@@ -570,7 +572,7 @@ namespace ZentaRio
             {
                 try
                 {
-                    File.Delete(channelHistoryFilePath);
+                    File.Delete(defaultChannelPropertiesPath);
                 }
                 catch
                 {

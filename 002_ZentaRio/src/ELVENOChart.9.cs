@@ -847,14 +847,14 @@ namespace ZentaRio
 			int layoutIndex = 0;
 			// If the flag is off, the default slot holds only an empty capture of the chart and no
 			// file is read.
-			if (isDynamicLayoutEnabled)
+			if (applySavedChannelProperties)
 			{
-				bool loaded = LoadLayoutFile(true, dynamicLayoutTableName, ref layoutIndex, true);
+				bool loaded = LoadLayoutFile(true, defaultChannelPropertiesPath, ref layoutIndex, true);
 				SelectLayout(layoutIndex, loaded, false, hideGridDuringUpdate);
 			}
 			else 
 			{
-				CaptureLayout(layoutIndex, dynamicLayoutTableName);
+				CaptureLayout(layoutIndex, defaultChannelPropertiesPath);
 				((ChartLayout.DataSnapshot)snapshots[layoutIndex]).DataCopy.Tables["Channel"].Rows.Clear();
 			}
 

@@ -57,6 +57,7 @@ namespace ZentaRio
             SuperPreSeriesChange(false);
             // The side shows this part alone: what an earlier load put there goes.
             ClearSeriesGroup(side, "");
+            Duration[s] = part.Duration;
             int colorIndex = SeriesData.Count();
             foreach (int channel in channels)
             {

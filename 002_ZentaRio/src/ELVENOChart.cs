@@ -354,13 +354,7 @@ namespace ZentaRio
 
         private bool applySavedChannelProperties;
 
-        private string channelHistoryFilePath = "";
-
         private bool isSplitterInitialized;
-
-        private bool isDynamicLayoutEnabled;
-
-        private string dynamicLayoutTableName = "";
 
         private bool isGridReadOnly;
 

@@ -18,6 +18,9 @@ namespace ElneTix.Tests
         public SessionTests()
         {
             Directory.CreateDirectory(dir);
+            // An installed copy whose lang folder is the repository's data/lang.
+            string data = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(SessionTests).Assembly.Location), "..", "..", "..", "data"));
+            Microsoft.Win32.Registry.SetValue(@"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", data);
             SettingsStaticClass.ApplicationLevelSettingsObj = new LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "ElneTix.Tests");
             // The language tables the charting tool loads at its start (its ProjectLibrary).
             LanguageAndUIStaticClass.IndividuaLingua(0);
@@ -121,12 +124,43 @@ namespace ElneTix.Tests
         }
 
         [Fact]
+        public void TheChartingToolsMenusTakeTheirTextsFromItsLanguageFile()
+        {
+            // FrmMDI.TranslateMenus: the export, play and option menus and the export tool tips.
+            Assert.Equal("Esporta MDF", LanguageAndUIStaticClass.Tr("ExportMDF"));
+            Assert.Equal("Riproduci", LanguageAndUIStaticClass.Tr("Play"));
+            Assert.Equal("Applica proprietà dei canali salvati nello storico", LanguageAndUIStaticClass.Tr("ApplySavedChannelProperties"));
+            Assert.Equal("I tempi di campionamento sono definiti", LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined"));
+        }
+
+        [Fact]
         public void FileThatIsNoDataFileIsRefused()
         {
             string file = Path.Combine(dir, "notes.txt");
             File.WriteAllText(file, "not a log");
             List<SessionClass> sessions = new List<SessionClass>();
             Assert.False(SessionAndPartStaticClass.LoadSessionsAndParts(owner, new ProgressBar(), false, 0, true, new List<int>(), ref file, ref sessions, out int code, out string message));
+
+            // A file named as MDF that holds no MDF, opened as the tool opens a file (with the user):
+            // the read error's message from the tool's language file.
+            file = Path.Combine(dir, "notes.mdf");
+            File.WriteAllText(file, "not a log");
+            string shown = null;
+            Timer t = new Timer { Interval = 150 };
+            t.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().ToArray())
+                {
+                    var text = f.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                    if (text == null) continue;
+                    shown = (string)text.GetValue(f);
+                    t.Stop();
+                    f.Close();
+                }
+            };
+            t.Start();
+            Assert.False(SessionAndPartStaticClass.LoadSessionsAndParts(owner, new ProgressBar(), true, 0, true, new List<int>(), ref file, ref sessions, out code, out message));
+            Assert.StartsWith("Il file MDF non può essere letto: ", shown);
         }
     }
 }

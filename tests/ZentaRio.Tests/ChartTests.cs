@@ -124,6 +124,25 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void ChannelsExportedAsMdfLoadBackWithTheirValues()
+        {
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            string export = Path.Combine(dir, "export.mdf");
+            Assert.Equal(export, chart.ExportToMDFFile(export, true));
+            PartClass back = LoadFile(export).parti[0];
+            foreach (string name in new[] { "Speed", "Temp" })
+            {
+                int i = back.Channels.Rows.Cast<System.Data.DataRow>().ToList().FindIndex(r => ((string)r["Name"]).StartsWith(name));
+                Assert.True(i >= 0, name);
+                double[] v = new double[0];
+                back.CoordinatePuntiCanale[i].GetValues(ref v);
+                Assert.Equal(name == "Speed" ? new[] { 1000, 1100, 1250.5 } : new[] { 20, 20.5, 21 }, v);
+            }
+        }
+
+        [Fact]
         public void SecondFileComparedAddsItsChannelsOnTheComparedSide()
         {
             SessionClass main = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
@@ -136,6 +155,45 @@ namespace ZentaRio.Tests
             Assert.Equal(3, chart.GetSeriesCount());
             Assert.Equal(new[] { "Speed", "Temp" }, series.Where(v => v.Side == CommonEnums.SIDE.MAIN).Select(v => v.ChannelFactoryName).OrderBy(n => n));
             Assert.Equal(2, Assert.Single(series, v => v.Side == CommonEnums.SIDE.COMPARED).xValues_Last);
+        }
+
+        [Fact]
+        public void ChannelPropertiesSavedAsTheToolClosesAreAppliedAtTheNextLoad()
+        {
+            // As the tool opens a main file: the part loaded, then its layouts, then the default list shown.
+            string file = Path.Combine(dir, "log.csv");
+            File.WriteAllText(file, "Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            SessionClass session = LoadFile(file);
+            chart.SetApplySavedChannelProperties(true);
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.StartLayouts(true);
+            chart.ClickDefaultChannelButton();
+            // No saved properties yet: every channel is shown.
+            Assert.True(chart.SeriesData.GetSeriesVisible(SeriesKey("Speed")));
+            Assert.True(chart.SeriesData.GetSeriesVisible(SeriesKey("Temp")));
+
+            // Temp hidden and Speed recoloured, then the tool closes.
+            chart.SeriesData.SetSeriesVisible(SeriesKey("Temp"), false);
+            chart.SeriesData.SetColor(SeriesKey("Speed"), System.Drawing.Color.Blue);
+            chart.SaveAllLayoutIfChanged();
+            Assert.True(File.Exists(Path.Combine(dir, "Common", "DefaultChannelProperties.CTTX")));
+
+            ELVENOChart next = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.Multichannel, owner, null, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
+            next.itIsForbiddenToStartNewUpdateCurrentValuesWorkerBecauseTheApplicationIsClosing = true;
+            owner.Controls.Add(next);
+            next.SetApplySavedChannelProperties(true);
+            session = LoadFile(file);
+            Assert.True(next.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            next.SetSideCount(1);
+            next.StartLayouts(true);
+            next.ClickDefaultChannelButton();
+            var series = next.SeriesData.GetACopyOfPrivateDictionary();
+            string speed = series.Single(e => e.Value.ChannelFactoryName == "Speed").Key;
+            string temp = series.Single(e => e.Value.ChannelFactoryName == "Temp").Key;
+            Assert.True(next.SeriesData.GetSeriesVisible(speed));
+            Assert.False(next.SeriesData.GetSeriesVisible(temp));
+            Assert.Equal(System.Drawing.Color.Blue.ToArgb(), next.SeriesData.GetColor(speed).ToArgb());
         }
 
         [Fact]
