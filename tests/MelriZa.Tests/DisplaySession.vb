@@ -53,6 +53,9 @@ Public Class DisplaySession
         MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
         VallaLin.ECTCommunicationModule.GetAvailableLinesList(MdiController.RemoteAgent, StreamCopy.AppUtilities.RecentItems)
         MdiController.ChangeLanguage(1)
+        ' the user's profile, as the main menu leaves it in the registry
+        Directory.CreateDirectory(Path.Combine(Data, "USER", "DEFAULT.USR"))
+        StreamCopy.AppUtilities.LastStatusText = StreamCopy.AppUtilities.GetRegistryValue(False, "UserName", "DEFAULT")
         ' started by the main menu's button: " /ONLINE"
         DisplayState.PrintMode = DisplayState.ECT_OnlineMode.Online
         Dim main = Global.My.MyProject.Forms.frmMDI

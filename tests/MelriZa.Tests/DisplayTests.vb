@@ -1,6 +1,7 @@
 Imports AppState
 Imports App.Devices
 Imports ControlConfiguration
+Imports LandaVik
 
 <Collection("Displays")>
 Public Class DisplayTests
@@ -83,5 +84,59 @@ Public Class ValueWriteTests
         Finally
             DisplaySession.SetInterfaceRights(0)
         End Try
+    End Sub
+End Class
+
+<Collection("Displays")>
+Public Class LoggingTests
+
+    <Fact>
+    Public Sub GeneralLogWritesTheLiveValuesToFilesTheChartingToolReads()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("LOGGED", 1234UL, rpm)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x04D2", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
+        ' the log dialog (F3): text, binary and MDF files into the user's folder, started with OK
+        DialogDriver.WhenShown(Function(c) c.Name = "OK_Button" AndAlso c.FindForm().Name = "frmLog_generale",
+                               Sub(c)
+                                   For Each box In {"ETL", "EBL", "MDF"}
+                                       CType(c.FindForm().Controls.Find(box, True)(0), CheckBox).Checked = True
+                                   Next
+                                   CType(c, Button).PerformClick()
+                               End Sub)
+        Dim main = Global.My.MyProject.Forms.frmMDI
+        main.LogF3Command.PerformClick()
+        Assert.True(DisplayLogging.LogManager.GeneralLogActive)
+        DisplaySession.Pump(1000)
+        DisplaySession.WriteEcu(&H20000UL, 4321UL, 2)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x10E1", 15000))
+        DisplaySession.Pump(1000)
+        ' F3 again ends the log and saves its files
+        main.LogF3Command.PerformClick()
+        Assert.False(DisplayLogging.LogManager.GeneralLogActive)
+        Dim folder = Path.Combine(DisplaySession.Data, "USER", "DEFAULT.USR")
+        Dim logFile = Function(ext As String) Directory.GetFiles(folder, "LOG*." & ext).Single()
+        ' the text file: the channel's title, then one row per sample, time ; rpm ; marker
+        Dim rows = File.ReadAllLines(logFile("ETL"))
+        Assert.Contains("Time ; Engine speed ;  MARKER ;", rows)
+        Dim values = rows.Where(Function(r) r.Trim().EndsWith("; 0 ;")).Select(Function(r) r.Split(";"c)(1).Trim()).ToList()
+        Assert.Equal("1234", values.First())
+        Assert.Equal("4321", values.Last())
+        ' the binary and the MDF file, read back as the charting tool opens them
+        ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj = New ECTGPSettings(Environment.SpecialFolder.ApplicationData, "ElneTix.Tests")
+        ElneTix.LanguageAndUIStaticClass.IndividuaLingua(0)
+        ElneTix.LanguageAndUIStaticClass.InizializzaDizionario("ECTChartingTool")
+        For Each ext In {"EBL", "DAT"}
+            Dim file = logFile(ext)
+            Dim sessions As New List(Of ElneTix.SessionClass)
+            Dim code As Integer, message As String = Nothing
+            Assert.True(ElneTix.SessionAndPartStaticClass.LoadSessionsAndParts(main, New ProgressBar(), False, 0, True, New List(Of Integer), file, sessions, code, message), ext & " " & message)
+            Dim part = sessions.Single().parti.Single()
+            Dim i = part.Channels.Rows.Cast(Of DataRow).ToList().FindIndex(Function(r) CStr(r("Name")) = "rpm")
+            Assert.True(i >= 0, ext & ": " & String.Join(", ", part.Channels.Rows.Cast(Of DataRow).Select(Function(r) r("Name"))))
+            Dim read As Double() = {}
+            part.CoordinatePuntiCanale(i).GetValues(read)
+            Assert.Equal(1234.0, read.First())
+            Assert.Equal(4321.0, read.Last())
+        Next
     End Sub
 End Class

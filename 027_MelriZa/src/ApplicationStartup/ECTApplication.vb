@@ -108,6 +108,8 @@ Partial Friend Class MyApplication
         ' These defaults are set before the switches are read, so a switch can change them.
         DisplayState.ToolTipText = My.Application.Info.DirectoryPath
         DisplayState.IsLocalized = True
+        ' The user's profile (the main menu's active one): USER\<name>.USR holds its settings and logs.
+        AppUtilities.LastStatusText = AppUtilities.GetRegistryValue(False, "UserName", "DEFAULT")
 
         For Each s In E.CommandLine
             ' Trim and ToUpper make these switches case-insensitive, so "/online" matches. Unknown

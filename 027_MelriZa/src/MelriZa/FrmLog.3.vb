@@ -15,7 +15,7 @@ Partial Public Class FrmLog
     ''' The signature matches FormClosingEventHandler, so this can be attached to the form's
     ''' FormClosing event with AddHandler.
     ''' </summary>
-    Private Sub HandleFormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub HandleFormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
         ' SpareFlag is shared state on DisplayLogging.LogManager rather than a field of this form,
         ' so clearing it here affects every reader of the flag. The value of e is not read, so the

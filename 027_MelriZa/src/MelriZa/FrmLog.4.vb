@@ -15,7 +15,7 @@ Namespace MelriZa
 
 #Region " Metodi "
         'Routine di apertura form
-        Private Sub HandleFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub HandleFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
             IxneLor.FormAndControlModule.Carico_lingua_form(App.Devices.MdiController.LanguageDataSet, AppState.DisplayState.TitleText, Me, "frmLog", True)
             Me.ATTIVA_CFG_LOG()
             Dim DirectoryVisibile As String = ""
@@ -182,7 +182,7 @@ Namespace MelriZa
         ''' <summary>
         ''' Escape closes the form without saving.
         ''' </summary>
-        Private Sub HandleEscapeKey(sender As Object, e As KeyEventArgs)
+        Private Sub HandleEscapeKey(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
             Select Case e.KeyCode
                 Case Keys.Escape
                     Me.Close()

@@ -47,7 +47,7 @@ Partial Public Class FrmLog
         MDFCustomExtension.Text = MASCHERA_INPUT_STRINGA_CUSTOM(MDFCustomExtension.Text, "QWERTYUIOPASDFGHJKLZXCVBNMqwertyuiopasdfghjklzxcvbnm1234567890 -_", "")
     End Sub
 
-    Private Sub OnFormResize(sender As Object, e As EventArgs)
+    Private Sub OnFormResize(sender As Object, e As EventArgs) Handles MyBase.Resize
         If Me.Height > Screen.FromControl(Me).Bounds.Height Then
             Me.Height = Screen.FromControl(Me).Bounds.Height
         End If

@@ -251,7 +251,7 @@ Public Class LoggerPartClass
             ' to this channel's file for the record. If a conversion throws, for example valoriL
             ' of 300 into a Byte, the message is logged and this channel gets no bytes for this
             ' record.
-            If CurrentPartControls(vvv).RepresentationAndControlType = ECTBlockClass.DATA_INTEGER And CurrentPartControls(vvv).DtbELFVarType = ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.NumberType Then
+            If CurrentPartControls(vvv).RepresentationAndControlType = ECTBlockClass.DATA_INTEGER And CurrentPartControls(vvv).DtbELFVarType = ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.FloatType Then
                 Select Case CSize
                     Case 1
                         Try

@@ -84,7 +84,7 @@ Module MdiController
     Public ManageDisplayInXml As Boolean = True
     Public CurrentDeviceName As String = ""
     Public PendingMessage As String = ""
-    ''' <summary>Environment.TickCount of the last connect or disconnect.</summary>
+    ''' <summary>Environment.TickCount of the last connect and of the last poll with every channel working.</summary>
     Public ElapsedTicks As Integer
     Public UptimeStopwatch As New Stopwatch
 #End Region
@@ -102,9 +102,9 @@ Module MdiController
     End Sub
 #End Region
 
-    ''' <summary>True within a second of the last connect or disconnect, when a new command is refused.</summary>
+    ''' <summary>True within a second of the uptime stopwatch's start (after an imported workspace), when a new command is refused.</summary>
     Public Function IsStopwatchRecent() As Boolean
-        Return ElapsedTicks <> 0 AndAlso Environment.TickCount - ElapsedTicks < 1000
+        Return UptimeStopwatch.IsRunning AndAlso UptimeStopwatch.ElapsedMilliseconds < 1000
     End Function
 
     ''' <summary>
