@@ -95,6 +95,10 @@ Public Class LoggingTests
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("LOGGED", 1234UL, rpm)
         Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x04D2", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
+        ' this window alone is logged (the others' logging switched off)
+        For i = 0 To UBound(DisplayState.FormStates)
+            If i <> w AndAlso DisplayState.FormStates(i).Loaded Then DisplayState.DisplayForms(i).DisableLogging()
+        Next
         ' the log dialog (F3): text, binary and MDF files into the user's folder, started with OK
         DialogDriver.WhenShown(Function(c) c.Name = "OK_Button" AndAlso c.FindForm().Name = "frmLog_generale",
                                Sub(c)
