@@ -31,8 +31,8 @@ namespace DevComponents.AdvTree
     /// <summary>A tree node: its cells (the first one always there) and its style.</summary>
     public partial class Node
     {
-        public Node() { Cells = new List<Cell> { new Cell() }; }
-        public List<Cell> Cells { get; }
+        public Node() { Cells = new CellCollection { new Cell() }; }
+        public CellCollection Cells { get; }
         public DevComponents.DotNetBar.ElementStyle Style { get; set; }
         public override string ToString() => string.Join(" ", Cells.ConvertAll(c => c.Text));
     }

@@ -137,6 +137,12 @@ namespace DevComponents.AdvTree
         public void SetSelectedCell(Cell cell) { }
     }
 
+    /// <summary>A node's cells, also found by their name (as the editor's tree reads its value and notes cells).</summary>
+    public class CellCollection : List<Cell>
+    {
+        public Cell this[string name] => Find(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase));
+    }
+
     public partial class Cell
     {
         public Cell(string text) : this() { Text = text; }
@@ -325,7 +331,8 @@ namespace DevComponents.Tree
         public int PaddingRight { get; set; }
         public int PaddingTop { get; set; }
         public Color TextColor { get; set; }
-        public Font Font { get; set; }
+        // A style keeps the control font until one is set.
+        public Font Font { get; set; } = Control.DefaultFont;
     }
 
     public class NodeConnector : Component

@@ -216,7 +216,7 @@ Namespace CalibrationGrid2
             ' Only nodes with NodeType 0 are handled, and group 0 below is ignored.
             If CType(ApplicationState.CalibrationEditors(NumPanel).ElencoGruppiEOggettiTreeDEV.SelectedNode.DataKey, CalibrationTreeBuilder.NodeTag).NodeType <> 0 Then Exit Sub
 
-            Dim iGruppo As Integer = CType(ApplicationState.CalibrationEditors(NumPanel).ElencoGruppiEOggettiTreeDEV.SelectedNode.DataKey, CalibrationTreeBuilder.NodeTag).GroupId
+            Dim iGruppo As Integer = CType(ApplicationState.CalibrationEditors(NumPanel).ElencoGruppiEOggettiTreeDEV.SelectedNode.DataKey, CalibrationTreeBuilder.NodeTag).ObjectIndex
             If iGruppo = 0 Then Exit Sub
 
             ' This is a re-entrancy guard. A selection change raised while one is still being
@@ -325,7 +325,7 @@ Namespace CalibrationGrid2
 
                     ' SelectedNode must not be Nothing here. OnCalibrationTreeSelectionChanged
                     ' checks this before calling.
-                    Dim iGruppo As Integer = CType(ApplicationState.CalibrationEditors(NumPanel).ElencoGruppiEOggettiTreeDEV.SelectedNode.DataKey, CalibrationTreeBuilder.NodeTag).GroupId
+                    Dim iGruppo As Integer = CType(ApplicationState.CalibrationEditors(NumPanel).ElencoGruppiEOggettiTreeDEV.SelectedNode.DataKey, CalibrationTreeBuilder.NodeTag).ObjectIndex
 
                     ' Group 0 is not mirrored to the reference panel.
                     If iGruppo > 0 Then

@@ -11,7 +11,8 @@ Namespace CalibrationTreeView
 			GRUPPO = 1
 			Group = GRUPPO
 			SubGroup = 2
-			OGGETTO = 3
+			' An object (a calibration parameter) is the plain node: the grid, cell and edit code test its kind against 0.
+			OGGETTO = Normal
 			Item = OGGETTO
 			[Object] = OGGETTO
 			RAGGRUPPAMENTO = 4

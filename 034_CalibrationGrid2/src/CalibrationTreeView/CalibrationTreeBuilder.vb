@@ -82,10 +82,10 @@ Namespace CalibrationTreeView
 			End Property
 			Public Property IndexNodeInGroup As Integer
 				Get
-					Return Spare
+					Return ChildIndex
 				End Get
 				Set(value As Integer)
-					Spare = value
+					ChildIndex = value
 				End Set
 			End Property
 			Public Property GROUP_IS_NODE_IF_MINUS_ONE_THIS_IS_A_MULTIVME_FOLDER As Integer
@@ -437,9 +437,8 @@ Namespace CalibrationTreeView
 					Case CalibrationTreeBuilder.NodeKind.Item
 						'analizza il contenuto dell'oggetto
 						itemTag = CType(childNode.DataKey, CalibrationTreeBuilder.NodeTag)
-						' For item nodes, GroupIndex holds the OGGETTI_ARRAY index, not a group
-						' index. Index 0 is skipped.
-						objectIndex = itemTag.GroupIndex
+						' An item node's OGGETTI_ARRAY index. Index 0 is skipped.
+						objectIndex = itemTag.ObjectIndex
 
 						If objectIndex > 0 Then
 							' The text is written only when it differs, which avoids redundant

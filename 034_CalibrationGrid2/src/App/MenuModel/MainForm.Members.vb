@@ -122,10 +122,12 @@ Partial Friend Class MainForm
         End Get
     End Property
 
-    ''' <summary>Gives the tool bar and the editor area back to the user once a calibration window is open.</summary>
+    ''' <summary>Gives the tool bar and the editor area back to the user once a calibration window is open: the start
+    ''' panel gives way to the editor rows of the stored layout mode.</summary>
     Public Sub WindowLocks()
         MainToolStripDev.Enabled = True
         CalibSplitter.Enabled = True
+        RestoreViewMode()
     End Sub
 
 End Class
