@@ -41,9 +41,10 @@ Public Module MathModule
         ' first: maggiore, the limit is above the value (value below the minimum); minore, below it.
         maggiore = DIREZIONE_MINORE
         minore = DIREZIONE_MAGGIORE
-        ' The calibration editor's spelling of the same two.
-        maggiore_ = maggiore
-        minore_ = minore
+        ' The calibration editor's spelling, which says how the first term (the value) stands to the second (the
+        ' limit): maggiore_, above it (past the maximum); minore_, below it (under the minimum).
+        maggiore_ = DIREZIONE_MAGGIORE
+        minore_ = DIREZIONE_MINORE
     End Enum
     Public Function ConfrontoTollerante(primoTermine As Double,
                                         DIREZIONE As DirezioniCOnfronto,

@@ -1041,9 +1041,10 @@ Public Module LorneNex
         CompleteTable = 0
         VariableLength = 1
     End Enum
+    ''' <summary>A table by where it is held (TabelType): the ECU memory's table is saved whole, once all its bytes are read.</summary>
     Public Enum TablesStructure
-        CompleteTable = tipo_calibrazione.CompleteTable
-        VariableLength = tipo_calibrazione.VariableLength
+        CompleteTable = 1
+        VariableLength = 0
     End Enum
 
     ''' <summary>A device map's requested location (DeviceMapClass.StRequestedLocation): none, or the application's or else the device's.</summary>
