@@ -1,13 +1,14 @@
 ''' <summary>
 ''' The older parameter type codes (OggettoDescrittoreClass.tipo) that the calibration editor's value text and byte
 ''' writers (034 CalibrationGridModule.12) select on. The single-value codes are the ones its type label hands to the value
-''' text (1, 6, 9, 12-20, 22-30, in that order); the multi-value writer codes belong to no current descriptor type and
-''' follow above them.
+''' text: the text object 6, the bit field 9 and the plain value 1, as the value editor (CalibrationGridModule.17) edits
+''' those types, then 12-20, 22-30 in order; the multi-value writer codes belong to no current descriptor type and follow
+''' above them.
 ''' </summary>
 Public Enum TipologiaParametro
-    CALDIR_EEP_ASSSOLUTO_SINGOLO_VALORE_SCALED = 1
-    SINGLE_VALUE_WITH_CALIBRATION_RANGE_VAR = 6
-    SINGOLO_VALORE_SENZA_CALIBRAZIONE = 9
+    CALDIR_EEP_ASSSOLUTO_SINGOLO_VALORE_SCALED = 6
+    SINGLE_VALUE_WITH_CALIBRATION_RANGE_VAR = 9
+    SINGOLO_VALORE_SENZA_CALIBRAZIONE = 1
     RAW_X = 12
     INGEG_X = 13
     INGEG_X1 = 14

@@ -1,0 +1,48 @@
+Imports GallaNor
+Imports Microsoft.Win32
+Imports VallaLin
+
+''' <summary>
+''' Saving a calibration window's table to an XML calibration file (CalibrationGridModule.SaveCalibrationTable, as save
+''' and save as call it): the file holds the table's bytes with the checksum computed over them.
+''' </summary>
+Public Class SaveTests
+
+    <Fact>
+    Public Sub SavedFileHoldsTheChangedValueAndItsChecksum()
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        Dim comm = ECTCommunicationModule.GetIps(False)(0).ECTCommObj
+        comm.DevIDVAR("ENGINE") = New DeviceMapClass With {.LSBMSB = True}
+        Dim calibration As New TalvaLor.Calibration(1, comm, False, Nothing, Nothing, Nothing, LandaVik.LorneNex.AlterDeviceEnum.CanAlterDevice, New List(Of String))
+        calibration.BasicCalibrationInfo.Devicename = "ENGINE"
+        calibration.descriptorName = "T"
+        calibration.Notes = ""
+        ' IDLE_SPEED 900 (0x0384), MAX_LOAD 90, then the 2-byte checksum (a byte sum) not yet written.
+        calibration.Calibration_0based_Array = {&H84, &H3, 90, 0, 0, 0}
+        calibration.BasicCalibrationInfo.num_bytes_tabella = 6
+        Dim sum As New OggettoDescrittoreClassFromDatabase With {.tipo = 10, .SubType = ZalreTra.CheckSum.SolteViaSumTypeId.ELVENOStandard}
+        sum.byte_inizio.QByte = 4
+        sum.lunghezza_in_bytes.QByte = 2
+        calibration.OGGETTI_ARRAY = {Nothing, sum}
+        calibration.num_oggetti = 1
+        App.State.ApplicationState.Calibrations = {calibration}
+        App.Data.StartupModule.DeviceXmlStore = New ECTDbClassLibrary.JalvaNo() With {.DisableSettingWriteProperty = True}
+        ' The window reads the device list of the data folder (an empty one here).
+        Dim data = IO.Path.Combine(IO.Path.GetTempPath(), "dalmetra" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(data, "DEVICE"))
+        LandaVik.Folders.SET_Directory_Data_ECT(data)
+        App.Data.StartupModule.GpSettings = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "DalmeTra")
+        App.State.ApplicationState.CalibrationEditors = {New DalmeTra.CalibC(0, Nothing)}
+
+        Dim file = IO.Path.Combine(data, "SAVED.TABX")
+        Dim cancelled As Boolean
+        CalibrationGrid2.CalibrationGridModule.SaveCalibrationTable(0, file, True, cancelled)
+
+        Dim saved As New DataSet
+        saved.ReadXml(file)
+        Dim row = saved.Tables("CDFA").Rows(0)
+        Assert.Equal("T", row("Descriptor"))
+        ' 0x84 + 0x03 + 90 = 225, low byte first.
+        Assert.Equal(New Byte() {&H84, &H3, 90, 0, 225, 0}, Convert.FromBase64String(CStr(row("Data"))))
+    End Sub
+End Class
