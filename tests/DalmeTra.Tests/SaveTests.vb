@@ -30,19 +30,24 @@ Public Class SaveTests
         ' The window reads the device list of the data folder (an empty one here).
         Dim data = IO.Path.Combine(IO.Path.GetTempPath(), "dalmetra" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(IO.Path.Combine(data, "DEVICE"))
+        Dim dataBefore = LandaVik.Folders.GET_Directory_Data_ECT("")
         LandaVik.Folders.SET_Directory_Data_ECT(data)
-        App.Data.StartupModule.GpSettings = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "DalmeTra")
-        App.State.ApplicationState.CalibrationEditors = {New DalmeTra.CalibC(0, Nothing)}
+        Try
+            App.Data.StartupModule.GpSettings = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "DalmeTra")
+            App.State.ApplicationState.CalibrationEditors = {New DalmeTra.CalibC(0, Nothing)}
 
-        Dim file = IO.Path.Combine(data, "SAVED.TABX")
-        Dim cancelled As Boolean
-        CalibrationGrid2.CalibrationGridModule.SaveCalibrationTable(0, file, True, cancelled)
+            Dim file = IO.Path.Combine(data, "SAVED.TABX")
+            Dim cancelled As Boolean
+            CalibrationGrid2.CalibrationGridModule.SaveCalibrationTable(0, file, True, cancelled)
 
-        Dim saved As New DataSet
-        saved.ReadXml(file)
-        Dim row = saved.Tables("CDFA").Rows(0)
-        Assert.Equal("T", row("Descriptor"))
-        ' 0x84 + 0x03 + 90 = 225, low byte first.
-        Assert.Equal(New Byte() {&H84, &H3, 90, 0, 225, 0}, Convert.FromBase64String(CStr(row("Data"))))
+            Dim saved As New DataSet
+            saved.ReadXml(file)
+            Dim row = saved.Tables("CDFA").Rows(0)
+            Assert.Equal("T", row("Descriptor"))
+            ' 0x84 + 0x03 + 90 = 225, low byte first.
+            Assert.Equal(New Byte() {&H84, &H3, 90, 0, 225, 0}, Convert.FromBase64String(CStr(row("Data"))))
+        Finally
+            LandaVik.Folders.SET_Directory_Data_ECT(dataBefore)
+        End Try
     End Sub
 End Class
