@@ -86,10 +86,9 @@ namespace ElneTix
                     linecount++;
                     if (read == -1)
                     { //eof detected
-                        // Setting line to rowCount ends the outer loop; line is then also the
-                        // divisor for the average length.
-                        line = rowCount;
-                        continue;
+                        // The loop ends with line = the rows read, the divisor for the average
+                        // length.
+                        break;
                     }
 
                     if (read == '\n')

@@ -84,6 +84,9 @@ namespace ElneTix.Tests
             double[] times = new double[0];
             part.CanaleTempi[1].GetValues(ref times);
             Assert.Equal(new[] { 0, 0.1, 0.2 }, times.Select(t => Math.Round(t, 6)).ToArray());
+
+            // A short log (fewer characters than the 50 rows the separator detector looks at) loads too.
+            Assert.Equal(new[] { 1d, 2 }, Values(Load(Csv("short.csv", "Time;A\n0;1\n1;2\n"), true)[0].parti[0], "A"));
         }
 
         [Fact]
