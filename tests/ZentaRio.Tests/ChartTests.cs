@@ -197,6 +197,21 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void WithoutSavedChannelPropertiesNothingIsSavedAndEveryChannelShows()
+        {
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            chart.SetApplySavedChannelProperties(false);
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.StartLayouts(true);
+            chart.ClickDefaultChannelButton();
+            Assert.True(chart.SeriesData.GetSeriesVisible(SeriesKey("Speed")));
+            Assert.True(chart.SeriesData.GetSeriesVisible(SeriesKey("Temp")));
+            chart.SaveAllLayoutIfChanged();
+            Assert.False(File.Exists(Path.Combine(dir, "Common", "DefaultChannelProperties.CTTX")));
+        }
+
+        [Fact]
         public void CursorValuesReachTheMainMenusChartValueStore()
         {
             // The main menu's chart-value server (018), as the tool's remoting start hands it to the chart.
