@@ -14,13 +14,15 @@ namespace ElneTix.Tests
     {
         private readonly string dir = Path.Combine(Path.GetTempPath(), "ElneTixTests_" + Guid.NewGuid().ToString("N"));
         private readonly Form owner = new Form();
+        private const string Settings = @"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings";
+        private readonly object installPath = Microsoft.Win32.Registry.GetValue(Settings, "Path", null);
 
         public SessionTests()
         {
             Directory.CreateDirectory(dir);
             // An installed copy whose lang folder is the repository's data/lang.
             string data = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(SessionTests).Assembly.Location), "..", "..", "..", "data"));
-            Microsoft.Win32.Registry.SetValue(@"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", data);
+            Microsoft.Win32.Registry.SetValue(Settings, "Path", data);
             SettingsStaticClass.ApplicationLevelSettingsObj = new LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "ElneTix.Tests");
             // The language tables the charting tool loads at its start (its ProjectLibrary).
             LanguageAndUIStaticClass.IndividuaLingua(0);
@@ -31,6 +33,12 @@ namespace ElneTix.Tests
         {
             owner.Dispose();
             Directory.Delete(dir, true);
+            // The test run's registry is shared by the test projects after this one.
+            if (installPath != null)
+                Microsoft.Win32.Registry.SetValue(Settings, "Path", installPath);
+            else
+                using (var key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(@"Software\PelreRen Srl\ECUCommClient\ECTSettings", true))
+                    key?.DeleteValue("Path", false);
         }
 
         /// <summary>Presses the "ok" button of the time-column list once it shows.</summary>

@@ -36,17 +36,23 @@ namespace ZentaRio.Tests
 
         public void Dispose()
         {
-            // As the tool's FormClosing: the chart's current-values worker ends; its last calls into
-            // the form are served before the form goes.
-            chart.StopUpdateCurrentValuesWorker2();
+            Close(chart);
+            owner.Dispose();
+            Directory.Delete(dir, true);
+        }
+
+        /// <summary>As the tool's FormClosing: no new current-values worker, then the running one stops;
+        /// its last calls into the form are served before the form goes.</summary>
+        private static void Close(ELVENOChart c)
+        {
+            c.itIsForbiddenToStartNewUpdateCurrentValuesWorkerBecauseTheApplicationIsClosing = true;
+            c.StopUpdateCurrentValuesWorker2();
             Stopwatch wait = Stopwatch.StartNew();
-            while (chart.UpdateCurrentValuesWorkerStatus != 0 && wait.ElapsedMilliseconds < 5000)
+            while (c.UpdateCurrentValuesWorkerStatus != 0 && wait.ElapsedMilliseconds < 5000)
             {
                 Application.DoEvents();
                 System.Threading.Thread.Sleep(20);
             }
-            owner.Dispose();
-            Directory.Delete(dir, true);
         }
 
         /// <summary>A CSV file loaded into a session as the tool's open does (the time column list answered "ok").</summary>
@@ -180,20 +186,26 @@ namespace ZentaRio.Tests
             Assert.True(File.Exists(Path.Combine(dir, "Common", "DefaultChannelProperties.CTTX")));
 
             ELVENOChart next = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.Multichannel, owner, null, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
-            next.itIsForbiddenToStartNewUpdateCurrentValuesWorkerBecauseTheApplicationIsClosing = true;
             owner.Controls.Add(next);
-            next.SetApplySavedChannelProperties(true);
-            session = LoadFile(file);
-            Assert.True(next.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
-            next.SetSideCount(1);
-            next.StartLayouts(true);
-            next.ClickDefaultChannelButton();
-            var series = next.SeriesData.GetACopyOfPrivateDictionary();
-            string speed = series.Single(e => e.Value.ChannelFactoryName == "Speed").Key;
-            string temp = series.Single(e => e.Value.ChannelFactoryName == "Temp").Key;
-            Assert.True(next.SeriesData.GetSeriesVisible(speed));
-            Assert.False(next.SeriesData.GetSeriesVisible(temp));
-            Assert.Equal(System.Drawing.Color.Blue.ToArgb(), next.SeriesData.GetColor(speed).ToArgb());
+            try
+            {
+                next.SetApplySavedChannelProperties(true);
+                session = LoadFile(file);
+                Assert.True(next.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+                next.SetSideCount(1);
+                next.StartLayouts(true);
+                next.ClickDefaultChannelButton();
+                var series = next.SeriesData.GetACopyOfPrivateDictionary();
+                string speed = series.Single(e => e.Value.ChannelFactoryName == "Speed").Key;
+                string temp = series.Single(e => e.Value.ChannelFactoryName == "Temp").Key;
+                Assert.True(next.SeriesData.GetSeriesVisible(speed));
+                Assert.False(next.SeriesData.GetSeriesVisible(temp));
+                Assert.Equal(System.Drawing.Color.Blue.ToArgb(), next.SeriesData.GetColor(speed).ToArgb());
+            }
+            finally
+            {
+                Close(next);
+            }
         }
 
         [Fact]
@@ -235,15 +247,7 @@ namespace ZentaRio.Tests
             }
             finally
             {
-                // as the tool's FormClosing: no new worker, then the running one stops
-                served.itIsForbiddenToStartNewUpdateCurrentValuesWorkerBecauseTheApplicationIsClosing = true;
-                served.StopUpdateCurrentValuesWorker2();
-                Stopwatch wait = Stopwatch.StartNew();
-                while (served.UpdateCurrentValuesWorkerStatus != 0 && wait.ElapsedMilliseconds < 5000)
-                {
-                    Application.DoEvents();
-                    System.Threading.Thread.Sleep(20);
-                }
+                Close(served);
             }
         }
     }
