@@ -218,8 +218,8 @@ Public Class DisplaySession
     End Sub
 
     ''' <summary>A display file with no controls yet (its geometry only), as a saved empty display.</summary>
-    Public Shared Function WriteEmptyDisplay(name As String) As String
-        Dim file = Path.Combine(Data, "USER", name & ".WDBX")
+    Public Shared Function WriteEmptyDisplay(name As String, Optional folder As String = Nothing) As String
+        Dim file = Path.Combine(If(folder, Path.Combine(Data, "USER")), name & ".WDBX")
         Dim ds As New DataSet("DataWindow")
         With ds.Tables.Add("Main")
             For Each c In {"WindowState", "Top", "Left", "Width", "Height", "SmoothingLevel"}

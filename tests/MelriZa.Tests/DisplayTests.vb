@@ -144,3 +144,67 @@ Public Class LoggingTests
         Next
     End Sub
 End Class
+
+<Collection("Displays")>
+Public Class WorkspaceTests
+
+    ''' <summary>
+    ''' Opens the display name kept in the user's folder as the program saves one
+    ''' (&lt;profile&gt;.USR\name.WIN\name.WDBX), saves the workspace on the main menu's request (its
+    ''' window message reaching the displays' message window), closes the window and hands the
+    ''' saved workspace back as the main menu does before a start with /LOADWORKSPACE (~Import_Display).
+    ''' </summary>
+    Private Shared Function SaveWorkspaceWith(name As String) As String
+        ' the other tests' windows are frozen displays (loading a workspace closes them without asking to save)
+        For i = 0 To UBound(DisplayState.FormStates)
+            If DisplayState.FormStates(i).Loaded Then DisplayState.FormStates(i).Frozen = True
+        Next
+        Dim file = DisplaySession.WriteEmptyDisplay(name, Directory.CreateDirectory(Path.Combine(DisplaySession.Data, "USER", "DEFAULT.USR", name & ".WIN")).FullName)
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(file)
+        DisplaySession.Pump(500)
+        Dim folder = Folders.GetWorkspaceDirectory("")
+        Dim export = Path.Combine(folder, "~Export_Display")
+        If IO.File.Exists(export) Then IO.File.Delete(export)
+        Dim handler = GetType(ZenmeRix.MainModule).GetField("WindowMessaging", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        GetType(MelriZa.ClsWindowMessaging).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(handler, {Message.Create(CType(handler, NativeWindow).Handle, LorneNex.WM_ECTDN_SAVE_WORKSPACE, IntPtr.Zero, IntPtr.Zero)})
+        Dim saved As New DataSet
+        saved.ReadXml(export)
+        Assert.Contains(saved.Tables("DisplayContents").Rows.Cast(Of DataRow), Function(r) CStr(r("DisplayName")) = name)
+        CType(DisplayState.DisplayForms(w).ChildForm, Form).Close()
+        DisplaySession.Pump(500)
+        Assert.False(DisplayState.FormStates.Any(Function(s) s.Loaded AndAlso s.DatabaseName = name))
+        ' handed back holding this window alone (the other tests' windows are not in the user's folder)
+        For Each r In saved.Tables("DisplayContents").Rows.Cast(Of DataRow).Where(Function(x) CStr(x("DisplayName")) <> name).ToArray()
+            r.Delete()
+        Next
+        saved.WriteXml(Path.Combine(folder, "~Import_Display"), XmlWriteMode.WriteSchema)
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub WorkspaceSavedOnTheMainMenusRequestIsRestoredByLoadWorkspace()
+        SaveWorkspaceWith("KEPT")
+        DisplayWorkspace.DisplayWorkspaceModule.LoadWorkspaceAndStart()
+        DisplaySession.Pump(500)
+        Dim back = Array.FindIndex(DisplayState.FormStates, Function(s) s.Loaded AndAlso s.DatabaseName = "KEPT")
+        Assert.True(back >= 0)
+        Assert.True(CType(DisplayState.DisplayForms(back).ChildForm, Form).Visible)
+    End Sub
+
+    <Fact>
+    Public Sub DisplayTheWorkspaceNamesButNoLongerExistsGetsItsMessage()
+        IO.File.Delete(SaveWorkspaceWith("GONE"))
+        Dim shown As String = Nothing
+        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
+                               Sub(c)
+                                   Dim box = c.FindForm()
+                                   shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                   CType(c, Button).PerformClick()
+                               End Sub)
+        DisplayWorkspace.DisplayWorkspaceModule.LoadWorkspaceAndStart()
+        Assert.StartsWith("The display file ", shown)
+        Assert.Contains("GONE.WDB", shown)
+        Assert.EndsWith(" does not exist.", shown)
+        Assert.False(DisplayState.FormStates.Any(Function(s) s.Loaded AndAlso s.DatabaseName = "GONE"))
+    End Sub
+End Class
