@@ -127,6 +127,7 @@ namespace DevComponents.AdvTree
     public partial class Node : TreeNode
     {
         public Node(string text) : this() { Text = text; }
+        internal string CellsText;
         public object DataKey { get; set; }
         public bool Expanded { get { return IsExpanded; } set { if (value) Expand(); else Collapse(); } }
         public new Node Parent => base.Parent as Node;
@@ -220,11 +221,17 @@ namespace DevComponents.AdvTree
         protected override void OnDrawNode(DrawTreeNodeEventArgs e)
         {
             string text = e.Node.Text;
-            if (string.IsNullOrEmpty(text) && e.Node is Node n)
+            if (e.Node is Node n && (string.IsNullOrEmpty(text) || text == n.CellsText))
             {
+                string shown = text;
                 text = string.Join("   ", n.Cells.FindAll(c => !string.IsNullOrEmpty(c.Text)).ConvertAll(c => c.Text));
-                // Taken as the node's text, so the node can be clicked where it is shown.
-                if (text.Length > 0) { BeginInvoke((Action)(() => { if (string.IsNullOrEmpty(n.Text)) n.Text = text; })); }
+                // Taken as the node's text, so the node can be clicked where it is shown; a cell changed later shows
+                // when the node is drawn again.
+                if (text.Length > 0 && text != shown)
+                {
+                    n.CellsText = text;
+                    BeginInvoke((Action)(() => { if (n.Text == shown) n.Text = text; }));
+                }
             }
             bool selected = (e.State & TreeNodeStates.Selected) != 0;
             var bounds = new Rectangle(e.Bounds.X, e.Bounds.Y, Math.Max(e.Bounds.Width, TextRenderer.MeasureText(text ?? "", Font).Width + 4), e.Bounds.Height);
