@@ -30,10 +30,17 @@ Public Class SaveTests
         ' The window reads the device list of the data folder (an empty one here).
         Dim data = IO.Path.Combine(IO.Path.GetTempPath(), "dalmetra" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(IO.Path.Combine(data, "DEVICE"))
+        Dim install = IO.Path.GetDirectoryName(GetType(SaveTests).Assembly.Location)
+        While Not IO.Directory.Exists(IO.Path.Combine(install, "install", "Templates"))
+            install = IO.Path.GetDirectoryName(install.TrimEnd("/"c))
+        End While
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", IO.Path.Combine(install, "install"))
         Dim dataBefore = LandaVik.Folders.GET_Directory_Data_ECT("")
         LandaVik.Folders.SET_Directory_Data_ECT(data)
         Try
             App.Data.StartupModule.GpSettings = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "DalmeTra")
+            ' The database manager the program finds at its start (here one hosted in the test's process when no service answers).
+            Assert.True(ECTDbClassLibrary.ECTDatabaseServerCode.SearchForDatabaseServerAndSetALocalOneIfMissing(False, True, App.Data.StartupModule.DeviceManagementHost, App.Data.StartupModule.DeviceManagement))
             App.State.ApplicationState.CalibrationEditors = {New DalmeTra.CalibC(0, Nothing)}
 
             Dim file = IO.Path.Combine(data, "SAVED.TABX")
