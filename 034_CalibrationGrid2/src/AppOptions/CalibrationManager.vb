@@ -1087,24 +1087,24 @@ Namespace AppOptions
 
             ' A caller that passes a file name skips the dialog entirely.
             If assignedFileName = "" Then
-               My.Forms.MainForm.OpenCalibrationDialog.InitialDirectory = dirTrovata
-               My.Forms.MainForm.OpenCalibrationDialog.FileName = "*" & myFileExtensionWithStartingDot
-               My.Forms.MainForm.OpenCalibrationDialog.Title = titleROW
-               My.Forms.MainForm.OpenCalibrationDialog.DefaultExt = Replace(myFileExtensionWithStartingDot, ".", "")
-               My.Forms.MainForm.OpenCalibrationDialog.Filter = filtroOpenDialog
-               My.Forms.MainForm.OpenCalibrationDialog.CheckFileExists = True
-               My.Forms.MainForm.OpenCalibrationDialog.RestoreDirectory = True
+               My.Forms.MainForm.FiledialogOpen.InitialDirectory = dirTrovata
+               My.Forms.MainForm.FiledialogOpen.FileName = "*" & myFileExtensionWithStartingDot
+               My.Forms.MainForm.FiledialogOpen.Title = titleROW
+               My.Forms.MainForm.FiledialogOpen.DefaultExt = Replace(myFileExtensionWithStartingDot, ".", "")
+               My.Forms.MainForm.FiledialogOpen.Filter = filtroOpenDialog
+               My.Forms.MainForm.FiledialogOpen.CheckFileExists = True
+               My.Forms.MainForm.FiledialogOpen.RestoreDirectory = True
                ' The open-dialog flag is saved and restored, so a dialog opened from inside
                ' another keeps the outer state.
                Dim tempFileDialogOpenFlag As Boolean = CalibrationHelpers.IsFileDialogOpen
                CalibrationHelpers.IsFileDialogOpen = True
 
-               If My.Forms.MainForm.OpenCalibrationDialog.ShowDialog(My.Forms.MainForm) = DialogResult.OK Then
-                  assignedFileName = My.Forms.MainForm.OpenCalibrationDialog.FileName
+               If My.Forms.MainForm.FiledialogOpen.ShowDialog(My.Forms.MainForm) = DialogResult.OK Then
+                  assignedFileName = My.Forms.MainForm.FiledialogOpen.FileName
                End If
 
                CalibrationHelpers.IsFileDialogOpen = tempFileDialogOpenFlag
-               My.Forms.MainForm.OpenCalibrationDialog.CheckFileExists = True
+               My.Forms.MainForm.FiledialogOpen.CheckFileExists = True
             End If
 
             If assignedFileName <> "" Then
@@ -2034,7 +2034,7 @@ Namespace AppOptions
          ' memoryIndex of 0 changes nothing and returns False. It returns True when nothing
          ' aborted, even when no reload was needed.
          Dim indexChanged As Boolean = False
-         My.Forms.MainForm.MainMenuBar.Enabled = False
+         My.Forms.MainForm.MainToolStripDev.Enabled = False
          Dim result As MsgBoxResult
          Dim currentCursor As Cursor = Cursor.Current
          Cursor.Current = Cursors.WaitCursor
@@ -2171,7 +2171,7 @@ Namespace AppOptions
          ' The flags are restored on every path, because the function has no early Return.
          CalibrationGridModule.IsLoaded = False
          Cursor.Current = currentCursor
-         My.Forms.MainForm.MainMenuBar.Enabled = True
+         My.Forms.MainForm.MainToolStripDev.Enabled = True
          Return indexChanged
       End Function
 

@@ -345,7 +345,7 @@ Module CalibrationSession
                 ' SetWaitState and StopCommunication also write 0 to this counter.
                 CalibrationBridge.CalibrationCounterThree = 0
                 My.Forms.MainForm.Enabled = False
-                My.Forms.MainForm.GetMainTimer().Enabled = False
+                My.Forms.MainForm.MainTime.Enabled = False
                 StopCommunication()
 
 
@@ -374,26 +374,26 @@ Module CalibrationSession
                 Next
 
                 My.Forms.MainForm.Line.Enabled = True
-                My.Forms.MainForm.GetMainTimer().Enabled = True
+                My.Forms.MainForm.MainTime.Enabled = True
 
                 My.Forms.MainForm.Enabled = True
                 My.Forms.MainForm.Refresh()
 
             Case 1
                 CalibrationBridge.CalibrationCounterThree = 0
-                My.Forms.MainForm.GetMainTimer().Enabled = False
+                My.Forms.MainForm.MainTime.Enabled = False
 
                 If Not IsOnline Then
                     SetWaitState(False)
                 End If
 
                 My.Forms.MainForm.Line.Enabled = True
-                My.Forms.MainForm.GetMainTimer().Enabled = True
+                My.Forms.MainForm.MainTime.Enabled = True
 
             Case 2
                 Dim toolbarChanged As Boolean
                 CalibrationBridge.CalibrationCounterThree = 0
-                My.Forms.MainForm.GetMainTimer().Enabled = False
+                My.Forms.MainForm.MainTime.Enabled = False
 
                 If IsOnline Then
                     StopCommunication()
@@ -411,7 +411,7 @@ Module CalibrationSession
                 End If
 
                 My.Forms.MainForm.Line.Enabled = True
-                My.Forms.MainForm.GetMainTimer().Enabled = True
+                My.Forms.MainForm.MainTime.Enabled = True
                 My.Forms.MainForm.Refresh()
 
 
@@ -568,13 +568,13 @@ Module CalibrationSession
                         ' The main timer ticks every 10 ms while the last status is 1 and every 60
                         ' ms otherwise. Interval is assigned only when it differs.
                         If CalibrationWindowManager.LastOnlineStatus <> 1 Then
-                            If My.Forms.MainForm.GetMainTimer().Interval <> 60 Then
-                                My.Forms.MainForm.GetMainTimer().Interval = 60
+                            If My.Forms.MainForm.MainTime.Interval <> 60 Then
+                                My.Forms.MainForm.MainTime.Interval = 60
                             End If
                             StatusBarIpUpdater.UpdateIpStatus()
                         ElseIf CalibrationWindowManager.LastOnlineStatus = 1 Then
-                            If My.Forms.MainForm.GetMainTimer().Interval <> 10 Then
-                                My.Forms.MainForm.GetMainTimer().Interval = 10
+                            If My.Forms.MainForm.MainTime.Interval <> 10 Then
+                                My.Forms.MainForm.MainTime.Interval = 10
                             End If
                         End If
 
@@ -655,7 +655,7 @@ Module CalibrationSession
                     ' off. Each entry is removed before it is handled, and unknown entries are
                     ' dropped.
                     If StartupModule.PendingFiles.Count > 0 Then
-                        My.Forms.MainForm.GetMainTimer().Enabled = False
+                        My.Forms.MainForm.MainTime.Enabled = False
                         Dim PendingFileString As String
                         Do
                             PendingFileString = StartupModule.PendingFiles(0)
@@ -720,10 +720,10 @@ Module CalibrationSession
                                 Case "Close"
                                     ' Close only starts the end timer, so any entries behind it in
                                     ' the queue still run in this tick.
-                                    My.Forms.MainForm.GetEndTimer().Enabled = True
+                                    My.Forms.MainForm.EndTimer.Enabled = True
                             End Select
                         Loop Until StartupModule.PendingFiles.Count = 0
-                        My.Forms.MainForm.GetMainTimer().Enabled = True
+                        My.Forms.MainForm.MainTime.Enabled = True
                     End If
                 End If
 
@@ -780,8 +780,8 @@ Module CalibrationSession
         ' being forced on, so a caller that had them off keeps them off.
         Dim formEnabled As Boolean = My.Forms.MainForm.Enabled
         My.Forms.MainForm.Enabled = False
-        Dim timerEnabled As Boolean = My.Forms.MainForm.GetMainTimer().Enabled
-        My.Forms.MainForm.GetMainTimer().Enabled = False
+        Dim timerEnabled As Boolean = My.Forms.MainForm.MainTime.Enabled
+        My.Forms.MainForm.MainTime.Enabled = False
         Dim loadedCount As Byte
 
         For x = 0 To UBound(ApplicationState.Calibrations)
@@ -840,7 +840,7 @@ Module CalibrationSession
         End If
 
         ComparisonModule.RefreshCalibrationMenus(False)
-        My.Forms.MainForm.GetMainTimer().Enabled = timerEnabled
+        My.Forms.MainForm.MainTime.Enabled = timerEnabled
         My.Forms.MainForm.Enabled = formEnabled
         Cursor.Current = cursor_back
 
@@ -871,8 +871,8 @@ Module CalibrationSession
         Cursor.Current = Cursors.WaitCursor
         Dim formEnabled As Boolean = My.Forms.MainForm.Enabled
         My.Forms.MainForm.Enabled = False
-        Dim timerEnabled As Boolean = My.Forms.MainForm.GetMainTimer().Enabled
-        My.Forms.MainForm.GetMainTimer().Enabled = False
+        Dim timerEnabled As Boolean = My.Forms.MainForm.MainTime.Enabled
+        My.Forms.MainForm.MainTime.Enabled = False
 
         For calIdx = 0 To UBound(ApplicationState.Calibrations)
             ' This matches loaded TabelType 1 forms on the same device file name without
@@ -932,7 +932,7 @@ Module CalibrationSession
             End If
         Next
 
-        My.Forms.MainForm.GetMainTimer().Enabled = timerEnabled
+        My.Forms.MainForm.MainTime.Enabled = timerEnabled
         My.Forms.MainForm.Enabled = formEnabled
         Cursor.Current = cursor_back
     End Sub

@@ -143,10 +143,10 @@ Partial Module CalibrationCommands
 
             ' *******************************************************************************
 
-            TmpRetVal_Boolean = My.Forms.MainForm.Menu_Visualizzato_By_idx().Enabled
-            My.Forms.MainForm.Menu_Visualizzato_By_idx().Enabled = False
+            TmpRetVal_Boolean = My.Forms.MainForm.MainToolStripDev.Enabled
+            My.Forms.MainForm.MainToolStripDev.Enabled = False
             Call CalibrationHelpers.ResetFormCommunication(i_idx)
-            My.Forms.MainForm.Menu_Visualizzato_By_idx().Enabled = TmpRetVal_Boolean
+            My.Forms.MainForm.MainToolStripDev.Enabled = TmpRetVal_Boolean
 
             ' *******************************************************************************
 

@@ -294,7 +294,7 @@ Partial Module CalibrationCommands
         End If
 
         ' The menu and status refreshes below run whatever the load result.
-        bMenuEnabled = My.Forms.MainForm.CalibrationMenu().Enabled
+        bMenuEnabled = My.Forms.MainForm.MainToolStripDev.Enabled
         Call MenuLocalizer.UpdateCalibrationMenus()
         Call MenuLocalizer.UpdateMainMenuState()
         Call StatusBarIpUpdater.UpdateIpStatus()

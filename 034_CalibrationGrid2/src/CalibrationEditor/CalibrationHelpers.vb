@@ -201,13 +201,13 @@ Namespace CalibrationEditor
 
 			directory_user = App.Data.StartupModule.DeviceXmlStore.Carica_SingoloSettaggio(App.Data.StartupModule.DeviceManagement, App.Data.StartupModule.AlterDeviceMode, DeviceHelpers.DeviceUtilities.user_name, "Editor", "Path", False)
 
-			My.Forms.MainForm.GetOpenFileDialog().InitialDirectory = directory_user
+			My.Forms.MainForm.FiledialogOpen.InitialDirectory = directory_user
 
-			My.Forms.MainForm.GetOpenFileDialog().FileName = "*.TAB"
+			My.Forms.MainForm.FiledialogOpen.FileName = "*.TAB"
 
-			My.Forms.MainForm.GetOpenFileDialog().Title = stringa
+			My.Forms.MainForm.FiledialogOpen.Title = stringa
 
-			My.Forms.MainForm.GetOpenFileDialog().DefaultExt = Replace(".TAB", ".", "")
+			My.Forms.MainForm.FiledialogOpen.DefaultExt = Replace(".TAB", ".", "")
 			' Filter entries are "description|pattern" pairs joined by "|". The XML entries are
 			' added only when XML filters are enabled.
 			nomefile_temp = "Main calib. file (*.TAB)|*.TAB"
@@ -225,20 +225,20 @@ Namespace CalibrationEditor
 			nomefile_temp = nomefile_temp & LandaVik.LorneNex.filtroAltreCalibrazioniBin
 			nomefile_temp = nomefile_temp & LandaVik.LorneNex.filtroAltreCalibrazioniSxx_Open
 
-			My.Forms.MainForm.GetOpenFileDialog().RestoreDirectory = True
+			My.Forms.MainForm.FiledialogOpen.RestoreDirectory = True
 
-			My.Forms.MainForm.GetOpenFileDialog().Filter = nomefile_temp
+			My.Forms.MainForm.FiledialogOpen.Filter = nomefile_temp
 
 			' The previous flag is saved and put back afterwards, so a nested caller still sees
 			' its own state.
 			Dim musen_new_state As Boolean = IsFileDialogOpen
 			IsFileDialogOpen = True
 
-			If My.Forms.MainForm.GetOpenFileDialog().ShowDialog(My.Forms.MainForm) = Global.System.Windows.Forms.DialogResult.OK Then
+			If My.Forms.MainForm.FiledialogOpen.ShowDialog(My.Forms.MainForm) = Global.System.Windows.Forms.DialogResult.OK Then
 
-				If IO.File.Exists(My.Forms.MainForm.GetOpenFileDialog().FileName) Then
+				If IO.File.Exists(My.Forms.MainForm.FiledialogOpen.FileName) Then
 
-					nomefile_completo = Trim(My.Forms.MainForm.GetOpenFileDialog().FileName)
+					nomefile_completo = Trim(My.Forms.MainForm.FiledialogOpen.FileName)
 					LandaVik.FileModule.Split_FileName_Into_Parts(nomefile_completo, percorso, nomefile, estensione)
 
 					' DefaultButton2 makes "No" the default answer for the delete prompt.
@@ -308,7 +308,7 @@ Namespace CalibrationEditor
 			StatusBarUpdates.StatusBarIpUpdater.UpdateIpStatus()
 			Cursor.Current = previousCursor
 			' The refresh timer is set to 350 ms once the line is up.
-			My.Forms.MainForm.GetRefreshTimer().Interval = 350
+			My.Forms.MainForm.MainTime.Interval = 350
 
 		End Sub
 		Public Sub InitFormCommunication(ByVal formIndex As Int32, ByVal silent As Boolean)

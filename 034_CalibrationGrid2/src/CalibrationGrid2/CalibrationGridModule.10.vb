@@ -51,10 +51,10 @@ Partial Module CalibrationGridModule
                 If CalibrationSession.IsOnline Then
                     ' The device tree is disabled while communication is set up. Afterwards it is
                     ' restored to its earlier state rather than forced back on.
-                    Dim WasEnabled As Boolean = My.Forms.MainForm.DeviceTreeControl1.Enabled
-                    My.Forms.MainForm.DeviceTreeControl1.Enabled = False
+                    Dim WasEnabled As Boolean = My.Forms.MainForm.MainToolStripDev.Enabled
+                    My.Forms.MainForm.MainToolStripDev.Enabled = False
                     CalibrationEditor.CalibrationHelpers.InitFormCommunication(e, False)
-                    My.Forms.MainForm.DeviceTreeControl1.Enabled = WasEnabled
+                    My.Forms.MainForm.MainToolStripDev.Enabled = WasEnabled
                 End If
 
                 ApplicationState.Calibrations(e).BasicCalibrationInfo.CalibrationCategory = LandaVik.LorneNex.SoftwareCategory.calibration

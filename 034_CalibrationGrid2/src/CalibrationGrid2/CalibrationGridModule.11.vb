@@ -104,10 +104,10 @@ Partial Friend Module CalibrationGridModule
                 If CalibrationSession.IsOnline Then
                     ' The zoom text control is disabled while communication is initialised and
                     ' then put back to its previous Enabled state, not forced on.
-                    Dim tempEnabled As Boolean = My.Forms.MainForm.GetZoomOText().Enabled
-                    My.Forms.MainForm.GetZoomOText().Enabled = False
+                    Dim tempEnabled As Boolean = My.Forms.MainForm.view_controlcontainter.Enabled
+                    My.Forms.MainForm.view_controlcontainter.Enabled = False
                     CalibrationHelpers.InitFormCommunication(DevIndex, False)
-                    My.Forms.MainForm.GetZoomOText().Enabled = tempEnabled
+                    My.Forms.MainForm.view_controlcontainter.Enabled = tempEnabled
                 End If
 
                 ApplicationState.Calibrations(DevIndex).BasicCalibrationInfo.CalibrationCategory = LorneNex.SoftwareCategory.Calibration

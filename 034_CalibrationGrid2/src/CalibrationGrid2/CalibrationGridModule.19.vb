@@ -150,8 +150,8 @@ Namespace CalibrationGrid2
 
             ' The menu's previous state is restored at the end rather than forced back to enabled,
             ' so a menu that was already disabled stays disabled.
-            Dim MenuAbilitato As Boolean = My.Forms.MainForm.GetCommandBar().Enabled
-            My.Forms.MainForm.GetCommandBar().Enabled = False
+            Dim MenuAbilitato As Boolean = My.Forms.MainForm.MainToolStripDev.Enabled
+            My.Forms.MainForm.MainToolStripDev.Enabled = False
 
             BeginWriteOperation(NumPanel)
 
@@ -178,7 +178,7 @@ Namespace CalibrationGrid2
             ' cleared and the checksum and error display are refreshed after a failed write too.
             FinishWriteOperation(NumPanel, Id_Gruppo)
 
-            My.Forms.MainForm.GetCommandBar().Enabled = MenuAbilitato
+            My.Forms.MainForm.MainToolStripDev.Enabled = MenuAbilitato
 
         End Sub
 

@@ -264,10 +264,10 @@ Partial Module CalibrationGridModule
         Titolo = App.Menus.MenuTextHelper.GetOpenFileCommandText("SAVE_XCALIBRATION_TITLE", "STANDARD_SAVE")
 tornamelo:
 
-        My.Forms.MainForm.SaveFileDialog1().InitialDirectory = ApplicationState.Calibrations(IndiceEditor).DIRTROVATA_EDITOR  'settata nella load di editor
-        My.Forms.MainForm.SaveFileDialog1().Title = Titolo
-        My.Forms.MainForm.SaveFileDialog1().Filter = Filter
-        My.Forms.MainForm.SaveFileDialog1().DefaultExt = DefaultExt
+        My.Forms.MainForm.FiledialogSave.InitialDirectory = ApplicationState.Calibrations(IndiceEditor).DIRTROVATA_EDITOR  'settata nella load di editor
+        My.Forms.MainForm.FiledialogSave.Title = Titolo
+        My.Forms.MainForm.FiledialogSave.Filter = Filter
+        My.Forms.MainForm.FiledialogSave.DefaultExt = DefaultExt
 
         If DefaultExt <> "" Then
             Dim myArray() As String
@@ -282,7 +282,7 @@ tornamelo:
                         ' an even index i, which is pair i/2 and FilterIndex i/2+1. For example,
                         ' ".ECFX" first appears at i=2, the XML description, giving FilterIndex 2.
                         ' ".TAB" matches i=0 before ".TABX" is reached.
-                        My.Forms.MainForm.SaveFileDialog1().FilterIndex = Convert.ToInt32(i / 2) + 1
+                        My.Forms.MainForm.FiledialogSave.FilterIndex = Convert.ToInt32(i / 2) + 1
                     Catch ex As Exception
                     End Try
                     Exit For
@@ -292,17 +292,17 @@ tornamelo:
 
         End If
 
-        My.Forms.MainForm.SaveFileDialog1().FileName = ApplicationState.Calibrations(IndiceEditor).NomeInCalibrazione
-        My.Forms.MainForm.SaveFileDialog1().AddExtension = True
-        My.Forms.MainForm.SaveFileDialog1().RestoreDirectory = True
+        My.Forms.MainForm.FiledialogSave.FileName = ApplicationState.Calibrations(IndiceEditor).NomeInCalibrazione
+        My.Forms.MainForm.FiledialogSave.AddExtension = True
+        My.Forms.MainForm.FiledialogSave.RestoreDirectory = True
         ' Off because the existence check below asks with its own localized message.
-        My.Forms.MainForm.SaveFileDialog1().OverwritePrompt = False
+        My.Forms.MainForm.FiledialogSave.OverwritePrompt = False
         Dim oldstatelavora As Boolean
         ' Restored on both the cancel and the OK path, so a flag that was already set is not
         ' cleared.
         oldstatelavora = CalibrationEditor.CalibrationHelpers.IsFileDialogOpen
         CalibrationEditor.CalibrationHelpers.IsFileDialogOpen = True
-        If My.Forms.MainForm.SaveFileDialog1.ShowDialog(My.Forms.MainForm) <> System.Windows.Forms.DialogResult.OK Then
+        If My.Forms.MainForm.FiledialogSave.ShowDialog(My.Forms.MainForm) <> System.Windows.Forms.DialogResult.OK Then
             CalibrationEditor.CalibrationHelpers.IsFileDialogOpen = oldstatelavora
             Exit Sub
         End If
@@ -312,12 +312,12 @@ tornamelo:
         Dim NuovoFileDaSaveare As Boolean = False
         ' Stored before the overwrite question, so the chosen folder is remembered even if the
         ' user then declines.
-        ApplicationState.Calibrations(IndiceEditor).DIRTROVATA_EDITOR = LandaVik.FileModule.GetPath(My.Forms.MainForm.SaveFileDialog1.FileName)
+        ApplicationState.Calibrations(IndiceEditor).DIRTROVATA_EDITOR = LandaVik.FileModule.GetPath(My.Forms.MainForm.FiledialogSave.FileName)
         'prima di salvare, controllo che non esista
         Dim NomeSaveas As String
-        If System.IO.File.Exists(My.Forms.MainForm.SaveFileDialog1.FileName) Then
+        If System.IO.File.Exists(My.Forms.MainForm.FiledialogSave.FileName) Then
             Dim UserRet As Microsoft.VisualBasic.MsgBoxResult
-            Dim MyExtraMsg As String() = {vbCrLf + My.Forms.MainForm.SaveFileDialog1.FileName}
+            Dim MyExtraMsg As String() = {vbCrLf + My.Forms.MainForm.FiledialogSave.FileName}
             UserRet = App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet,
                                                                                         StartupModule.ResourceDataSet, ApplicationState.LanguageCode,
                                                                                         vbYesNoCancel, 25, MyExtraMsg)
@@ -335,11 +335,11 @@ tornamelo:
         End If
         If NuovoFileDaSaveare Then
             ' Name without folder or extension; the length limit below is measured on this.
-            NomeSaveas = LandaVik.FileModule.GetFileNameWithoutExtension_WithEmptyStringCheck(My.Forms.MainForm.SaveFileDialog1().FileName)
+            NomeSaveas = LandaVik.FileModule.GetFileNameWithoutExtension_WithEmptyStringCheck(My.Forms.MainForm.FiledialogSave.FileName)
 
             ' Written before the length checks, so the extension is remembered even if the save is
             ' later cancelled.
-            StartupModule.DeviceXmlStore.Salva_Settaggi(StartupModule.DeviceManagement, StartupModule.AlterDeviceMode, DeviceHelpers.DeviceUtilities.CurrentDeviceName, "Editor", "DefaultSaveEXT" + CType(ApplicationState.Calibrations(IndiceEditor).Requested_Calibration_Category, Byte).ToString.Trim, System.IO.Path.GetExtension(My.Forms.MainForm.SaveFileDialog1.FileName).ToUpper, False, False)
+            StartupModule.DeviceXmlStore.Salva_Settaggi(StartupModule.DeviceManagement, StartupModule.AlterDeviceMode, DeviceHelpers.DeviceUtilities.CurrentDeviceName, "Editor", "DefaultSaveEXT" + CType(ApplicationState.Calibrations(IndiceEditor).Requested_Calibration_Category, Byte).ToString.Trim, System.IO.Path.GetExtension(My.Forms.MainForm.FiledialogSave.FileName).ToUpper, False, False)
 
             Dim DescrittoreMaster As OggettoDescrittoreClassFromDatabase
             DescrittoreMaster = FindType50Object(IndiceEditor)
@@ -409,10 +409,10 @@ tornamelo:
 proseguiSave:
 
         'estraggo il file dal save Dialog
-        If Len(Trim(My.Forms.MainForm.SaveFileDialog1().FileName)) > 4 Then
+        If Len(Trim(My.Forms.MainForm.FiledialogSave.FileName)) > 4 Then
             ' From here NomeSaveas is the full trimmed path, not the bare name checked above. A
             ' path of 4 characters or fewer ends the save without a message.
-            NomeSaveas = Trim(My.Forms.MainForm.SaveFileDialog1().FileName)
+            NomeSaveas = Trim(My.Forms.MainForm.FiledialogSave.FileName)
         Else
             Exit Sub
         End If

@@ -51,10 +51,10 @@ Partial Module CalibrationGridModule
             If IsOnline Then
                 ' The toolbar is disabled while communication is set up and then put back to its
                 ' previous state, not forced on.
-                Dim OldState As Boolean = My.Forms.MainForm.MainToolbar().Enabled
-                My.Forms.MainForm.MainToolbar().Enabled = False
+                Dim OldState As Boolean = My.Forms.MainForm.MainToolStripDev.Enabled
+                My.Forms.MainForm.MainToolStripDev.Enabled = False
                 CalibrationEditor.CalibrationHelpers.InitFormCommunication(e, False)
-                My.Forms.MainForm.MainToolbar().Enabled = OldState
+                My.Forms.MainForm.MainToolStripDev.Enabled = OldState
             End If
             Calibrations(e).BasicCalibrationInfo.CalibrationCategory = LorneNex.SoftwareCategory.Calibration
             ' Trimming the dot stores the extension as "TAB", matching the property's no-dot form.

@@ -84,10 +84,10 @@ Partial Module CalibrationGridModule
 
                     ' The toolbar is restored to its previous state, not forced back on, so a
                     ' toolbar that was already disabled stays disabled.
-                    WasEnabled = My.Forms.MainForm.MainToolbar.Enabled
-                    My.Forms.MainForm.MainToolbar.Enabled = False
+                    WasEnabled = My.Forms.MainForm.MainToolStripDev.Enabled
+                    My.Forms.MainForm.MainToolStripDev.Enabled = False
                     CalibrationHelpers.InitFormCommunication(m_ValoreIndice, False)
-                    My.Forms.MainForm.MainToolbar.Enabled = WasEnabled
+                    My.Forms.MainForm.MainToolStripDev.Enabled = WasEnabled
                 End If
 
                 ApplicationState.Calibrations(m_ValoreIndice).BasicCalibrationInfo.CalibrationCategory = SoftwareCategory.Legacy 'openmode

@@ -316,9 +316,9 @@ Partial Public Class CalibC
             ' tries again if the unit still looks up.
             If Not commandcheckifup Then
                 If ApplicationState.Calibrations(myWindowIndex).CalibrazioneCaricata Then
-                    My.Forms.MainForm.ToolStripMenuItem1.Enabled = False
+                    My.Forms.MainForm.MainToolStripDev.Enabled = False
                     UpAndRunning = ReadItAgain()
-                    My.Forms.MainForm.ToolStripMenuItem1.Enabled = True
+                    My.Forms.MainForm.MainToolStripDev.Enabled = True
                 End If
             End If
         End If

@@ -76,9 +76,9 @@ Partial Public Class CalibC
         Dim bbb111life As Integer = Me.myWindowIndex
         ' The editor panel is disabled while the rename prompt runs, so the grid cannot be edited
         ' meanwhile. It is re-enabled afterwards.
-        My.Forms.MainForm.GetEditorPanel().Enabled = False
+        My.Forms.MainForm.CalibSplitter.Enabled = False
         RichiediNuovoNomeTabella(bbb111life, True)
-        My.Forms.MainForm.GetEditorPanel().Enabled = True
+        My.Forms.MainForm.CalibSplitter.Enabled = True
     End Sub
     Sub RichiediNuovoNomeTabella(ByVal finestra As Integer, ByVal CalibrazioneViva As Boolean)
 

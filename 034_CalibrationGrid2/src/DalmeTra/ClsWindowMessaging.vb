@@ -135,7 +135,7 @@ Namespace DalmeTra
                         SuperSendMessage(h_mm, WM_ECTDN_WORKSPACE_SAVED, 0, 0)
                     End If
                 Case WM_ECTDN_CLOSE
-                    My.Forms.MainForm.finestra_recorder.Enabled = True
+                    My.Forms.MainForm.MainToolStripDev.Enabled = True
                 Case WM_ECTDN_NOTIFY_REQUEST
                     CalibrationBridge.CalibrationCounterTwo = 1
                 Case WM_ECTDN_CEILING

@@ -126,10 +126,10 @@ Public Class Opener
             Exit Sub
         End If
 
-        ' EnableStop on the main form is disabled during the switch and set back to its entry
+        ' The main form's tool bar (MainToolStripDev) is disabled during the switch and set back to its entry
         ' value at the end; there is no early exit between the two.
-        CurrentCommandButtonEnabled = My.Forms.MainForm.EnableStop.Enabled
-        My.Forms.MainForm.EnableStop.Enabled = False
+        CurrentCommandButtonEnabled = My.Forms.MainForm.MainToolStripDev.Enabled
+        My.Forms.MainForm.MainToolStripDev.Enabled = False
 
 
         Dim finestra As Integer
@@ -200,7 +200,7 @@ Public Class Opener
 
 
         EvidenziaComunicazioneInInfoBar_finestra()
-        My.Forms.MainForm.EnableStop.Enabled = CurrentCommandButtonEnabled
+        My.Forms.MainForm.MainToolStripDev.Enabled = CurrentCommandButtonEnabled
 
     End Sub
     ''' <summary>

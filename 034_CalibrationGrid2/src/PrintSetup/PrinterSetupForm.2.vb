@@ -93,22 +93,22 @@ Partial Friend Class PrinterSetupForm
 
         ' The save dialog belongs to MainForm and is shared, so every property is set here rather
         ' than relying on values left by other callers.
-        My.Forms.MainForm.SaveFileDialog().FileName = ""
-        My.Forms.MainForm.SaveFileDialog().Title = the_title
-        My.Forms.MainForm.SaveFileDialog().DefaultExt = "prt"
-        My.Forms.MainForm.SaveFileDialog().InitialDirectory = _fontNameText
-        My.Forms.MainForm.SaveFileDialog().Filter = "PRT (*.prt)|*.prt"
-        My.Forms.MainForm.SaveFileDialog().RestoreDirectory = True
+        My.Forms.MainForm.FiledialogSave.FileName = ""
+        My.Forms.MainForm.FiledialogSave.Title = the_title
+        My.Forms.MainForm.FiledialogSave.DefaultExt = "prt"
+        My.Forms.MainForm.FiledialogSave.InitialDirectory = _fontNameText
+        My.Forms.MainForm.FiledialogSave.Filter = "PRT (*.prt)|*.prt"
+        My.Forms.MainForm.FiledialogSave.RestoreDirectory = True
         ' Choosing an existing .prt file replaces it without asking.
-        My.Forms.MainForm.SaveFileDialog().OverwritePrompt = False
+        My.Forms.MainForm.FiledialogSave.OverwritePrompt = False
 
         Dim old_reading As Boolean = CalibrationEditor.CalibrationHelpers.IsFileDialogOpen
         CalibrationEditor.CalibrationHelpers.IsFileDialogOpen = True
-        If My.Forms.MainForm.SaveFileDialog().ShowDialog(My.Forms.MainForm) = System.Windows.Forms.DialogResult.OK Then
-            nome_file_testo.Text = My.Forms.MainForm.SaveFileDialog().FileName
+        If My.Forms.MainForm.FiledialogSave.ShowDialog(My.Forms.MainForm) = System.Windows.Forms.DialogResult.OK Then
+            nome_file_testo.Text = My.Forms.MainForm.FiledialogSave.FileName
             ' The folder and the file name are kept apart; OnFormLoad joins them again with "\".
-            _fontNameText = System.IO.Path.GetDirectoryName(My.Forms.MainForm.SaveFileDialog().FileName)
-            _printFile = System.IO.Path.GetFileName(My.Forms.MainForm.SaveFileDialog().FileName)
+            _fontNameText = System.IO.Path.GetDirectoryName(My.Forms.MainForm.FiledialogSave.FileName)
+            _printFile = System.IO.Path.GetFileName(My.Forms.MainForm.FiledialogSave.FileName)
             ' Both parts are stored in the device settings under "Printer Setup" as PRTDirectory
             ' and PRTFile.
             App.Data.StartupModule.DeviceXmlStore.Salva_Settaggi(App.Data.StartupModule.DeviceManagement, App.Data.StartupModule.AlterDeviceMode, DeviceHelpers.DeviceUtilities.DeviceCode, "Printer Setup", "PRTDirectory", _fontNameText, False, False)
@@ -133,7 +133,7 @@ Partial Friend Class PrinterSetupForm
 
     Private Overloads Sub OnFormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Re-enables the canvas that OnFormLoad disabled while this window is open.
-        My.Forms.MainForm.cvs().Enabled = True
+        My.Forms.MainForm.MainToolStripDev.Enabled = True
         _hasChanges = False
     End Sub
 
@@ -150,7 +150,7 @@ Partial Friend Class PrinterSetupForm
         ' _hasChanges stays False while the controls are filled and becomes True only after
         ' loading finishes.
         _hasChanges = False
-        My.Forms.MainForm.cvs().Enabled = False
+        My.Forms.MainForm.MainToolStripDev.Enabled = False
         IxneLor.FormAndControlModule.Carico_lingua_form(App.Data.StartupModule.SettingsDataSet, App.State.ApplicationState.LanguageCode, Me, Me.Name, True)
 
         ' Needed so Escape reaches OnFormKeyDown even when a child control has focus.

@@ -317,22 +317,22 @@ Partial Friend Class PrinterSetupForm
     Private Sub OnSaveSettingsClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BrowseXMLFile.Click
 
         Dim TmpMsg As String = MenuTextHelper.GetOpenFileCommandText("SAVE_ECSX_TITLE", "STANDARD_SAVE")
-        My.Forms.MainForm.SaveDialog.FileName = ""
-        My.Forms.MainForm.SaveDialog.Title = TmpMsg
-        My.Forms.MainForm.SaveDialog.DefaultExt = "ECSX"
-        My.Forms.MainForm.SaveDialog.InitialDirectory = _xmlDirectory
-        My.Forms.MainForm.SaveDialog.Filter = "ECSX (*.ECSX)|*.ECSX"
-        My.Forms.MainForm.SaveDialog.RestoreDirectory = True
+        My.Forms.MainForm.FiledialogSave.FileName = ""
+        My.Forms.MainForm.FiledialogSave.Title = TmpMsg
+        My.Forms.MainForm.FiledialogSave.DefaultExt = "ECSX"
+        My.Forms.MainForm.FiledialogSave.InitialDirectory = _xmlDirectory
+        My.Forms.MainForm.FiledialogSave.Filter = "ECSX (*.ECSX)|*.ECSX"
+        My.Forms.MainForm.FiledialogSave.RestoreDirectory = True
         ' OverwritePrompt is off because this only picks the target name. The file is written
         ' later by the export.
-        My.Forms.MainForm.SaveDialog.OverwritePrompt = False
+        My.Forms.MainForm.FiledialogSave.OverwritePrompt = False
         Dim ubak As Boolean = CalibrationHelpers.IsFileDialogOpen
         CalibrationHelpers.IsFileDialogOpen = True
 
-        If My.Forms.MainForm.SaveDialog.ShowDialog(My.Forms.MainForm) = System.Windows.Forms.DialogResult.OK Then
-            Me.nome_file_XML.Text = My.Forms.MainForm.SaveDialog.FileName
-            _xmlDirectory = System.IO.Path.GetDirectoryName(My.Forms.MainForm.SaveDialog.FileName)
-            _lastFileName = System.IO.Path.GetFileName(My.Forms.MainForm.SaveDialog.FileName)
+        If My.Forms.MainForm.FiledialogSave.ShowDialog(My.Forms.MainForm) = System.Windows.Forms.DialogResult.OK Then
+            Me.nome_file_XML.Text = My.Forms.MainForm.FiledialogSave.FileName
+            _xmlDirectory = System.IO.Path.GetDirectoryName(My.Forms.MainForm.FiledialogSave.FileName)
+            _lastFileName = System.IO.Path.GetFileName(My.Forms.MainForm.FiledialogSave.FileName)
 
             ' Directory and file name are stored separately under XMLDirectory and XMLFile, the
             ' keys that the export reads back.

@@ -9,25 +9,25 @@ Dim Title As String
 Dim oldcursor As Boolean
         Title = App.Menus.MenuTextHelper.GetOpenFileCommandText("OPEN_XSLT_TITLE", "STANDARD_OPEN")
         ' Cleared so an earlier pick is not offered as the default name.
-        My.Forms.MainForm.CommonDialogXSLT.FileName = ""
-        My.Forms.MainForm.CommonDialogXSLT.Title = Title
-        My.Forms.MainForm.CommonDialogXSLT.DefaultExt = "XSLT"
+        My.Forms.MainForm.FiledialogOpen.FileName = ""
+        My.Forms.MainForm.FiledialogOpen.Title = Title
+        My.Forms.MainForm.FiledialogOpen.DefaultExt = "XSLT"
         ' Opens in the folder of the last pick; RestoreDirectory resets the working directory
         ' afterwards.
-        My.Forms.MainForm.CommonDialogXSLT.InitialDirectory = _xsltDirectory
-        My.Forms.MainForm.CommonDialogXSLT.Filter = "XSLT (*.XSLT)|*.XSLT"
-        My.Forms.MainForm.CommonDialogXSLT.RestoreDirectory = True
+        My.Forms.MainForm.FiledialogOpen.InitialDirectory = _xsltDirectory
+        My.Forms.MainForm.FiledialogOpen.Filter = "XSLT (*.XSLT)|*.XSLT"
+        My.Forms.MainForm.FiledialogOpen.RestoreDirectory = True
 		' The previous flag value is kept and restored after the dialog closes, so a caller that
 		' already had it set does not see it cleared.
 		oldcursor = CalibrationEditor.CalibrationHelpers.IsFileDialogOpen
 		CalibrationEditor.CalibrationHelpers.IsFileDialogOpen = True
-        If My.Forms.MainForm.CommonDialogXSLT.ShowDialog(My.Forms.MainForm) = System.Windows.Forms.DialogResult.OK Then
+        If My.Forms.MainForm.FiledialogOpen.ShowDialog(My.Forms.MainForm) = System.Windows.Forms.DialogResult.OK Then
 
-            nome_file_XSLT.Text = My.Forms.MainForm.CommonDialogXSLT.FileName
+            nome_file_XSLT.Text = My.Forms.MainForm.FiledialogOpen.FileName
             ' Folder and name are saved as separate settings, e.g. "C:\Reports\out.XSLT" gives
             ' "C:\Reports" and "out.XSLT". Cancelling saves nothing.
-            _xsltDirectory = IO.Path.GetDirectoryName(My.Forms.MainForm.CommonDialogXSLT.FileName)
-            _separatorText = IO.Path.GetFileName(My.Forms.MainForm.CommonDialogXSLT.FileName)
+            _xsltDirectory = IO.Path.GetDirectoryName(My.Forms.MainForm.FiledialogOpen.FileName)
+            _separatorText = IO.Path.GetFileName(My.Forms.MainForm.FiledialogOpen.FileName)
             'scrive setting
             App.Data.StartupModule.DeviceXmlStore.Salva_Settaggi(App.Data.StartupModule.DeviceManagement, App.Data.StartupModule.AlterDeviceMode, DeviceHelpers.DeviceUtilities.oCurrentDevice, "Printer Setup", "XSLTDirectory", _xsltDirectory, False, False)
             App.Data.StartupModule.DeviceXmlStore.Salva_Settaggi(App.Data.StartupModule.DeviceManagement, App.Data.StartupModule.AlterDeviceMode, DeviceHelpers.DeviceUtilities.oCurrentDevice, "Printer Setup", "XSLTFile", _separatorText, False, False)

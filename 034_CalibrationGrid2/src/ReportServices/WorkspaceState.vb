@@ -516,11 +516,11 @@ Module WorkspaceState
                                         ' when the session is offline. This block is repeated in
                                         ' AssignCalibrationCore, so keep the two in step.
                                         If Not CalibrationSession.IsOnline Then
-                                            My.Forms.MainForm.GetBaseTimer().Enabled = False
+                                            My.Forms.MainForm.MainTime.Enabled = False
                                             CalibrationSession.SetWaitState(True)
                                             If CalibrationSession.IsOnline Then
-                                                If My.Forms.MainForm.GetBaseTimer().Interval <> 60 Then
-                                                    My.Forms.MainForm.GetBaseTimer().Interval = 60
+                                                If My.Forms.MainForm.MainTime.Interval <> 60 Then
+                                                    My.Forms.MainForm.MainTime.Interval = 60
                                                 End If
                                                 ' When tracing is on, "Communication has been
                                                 ' started" is added to each loaded window whose
@@ -564,7 +564,7 @@ Module WorkspaceState
                                             ' The line and the base timer are re-enabled whether
                                             ' or not the attempt to go online succeeded.
                                             My.Forms.MainForm.Line.Enabled = True
-                                            My.Forms.MainForm.GetBaseTimer().Enabled = True
+                                            My.Forms.MainForm.MainTime.Enabled = True
                                         End If
                                         ' The window size is rebuilt from the stored edges. For
                                         ' example, Left 100 and Right 1300 give a Width of 1200,
@@ -826,11 +826,11 @@ Module WorkspaceState
                     End If
                 Else
                     If Not CalibrationSession.IsOnline Then
-                        My.Forms.MainForm.GetBaseTimer().Enabled = False
+                        My.Forms.MainForm.MainTime.Enabled = False
                         CalibrationSession.SetWaitState(True)
                         If CalibrationSession.IsOnline Then
-                            If My.Forms.MainForm.GetBaseTimer().Interval <> 60 Then
-                                My.Forms.MainForm.GetBaseTimer().Interval = 60
+                            If My.Forms.MainForm.MainTime.Interval <> 60 Then
+                                My.Forms.MainForm.MainTime.Interval = 60
                             End If
                             If CalibrationSession.IsOperationTraceEnabled Then
                                 Dim i2 As Integer
@@ -867,7 +867,7 @@ Module WorkspaceState
 
                         End If
                         My.Forms.MainForm.Line.Enabled = True
-                        My.Forms.MainForm.GetBaseTimer().Enabled = True
+                        My.Forms.MainForm.MainTime.Enabled = True
                     End If
                     ' If going online failed above, nothing is loaded and the function returns
                     ' False.

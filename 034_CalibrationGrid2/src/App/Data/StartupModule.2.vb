@@ -694,7 +694,7 @@ Partial Module StartupModule
         CalibrationSession.ChartingCheckTimer.Start()
 
         ' The main menu is enabled separately from the form, as the final step.
-        My.Forms.MainForm.GetMainMenu().Enabled = True
+        My.Forms.MainForm.MainToolStripDev.Enabled = True
     End Sub
 
     ''' <summary>

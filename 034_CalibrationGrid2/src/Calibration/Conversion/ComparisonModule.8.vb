@@ -44,7 +44,7 @@ Partial Module ComparisonModule
         mycursor = Cursor.Current
         Cursor.Current = Cursors.WaitCursor
         My.Forms.MainForm.Enabled = False
-        My.Forms.MainForm.ProgressWheel.Enabled = False
+        My.Forms.MainForm.Progresso.Enabled = False
 
         ' A PROGRESSIVO table is processed only after the lock is obtained and
         ' VerifyProgressiveTable returns True. Otherwise execution jumps to L1, which only
@@ -265,7 +265,7 @@ Partial Module ComparisonModule
 ' are restored on all these paths.
 L1:
 
-        My.Forms.MainForm.ProgressWheel.Enabled = True 'attiva la rotellina
+        My.Forms.MainForm.Progresso.Enabled = True 'attiva la rotellina
         My.Forms.MainForm.Enabled = True
         Cursor.Current = mycursor
     End Sub
