@@ -235,10 +235,10 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
             Region clip = g.Clip;
             g.SetClip(r);
             foreach (AreaSeries s in AreaSeries.Where(s => s.Visible))
-                DrawLine(g, s.AxisXOf, s.AxisYOf, s.Points.Select(p => new PointF((float)p.X, (float)p.Y)), s.LineStyle);
+                DrawLine(g, s.AxisXOf, s.AxisYOf, s.Points.Select(p => new SeriesPoint(p.X, p.Y)), s.LineStyle);
             foreach (PointLineSeriesBase s in PointLineSeries.Cast<PointLineSeriesBase>().Concat(FreeformPointLineSeries).Concat(LiteLineSeries).Where(s => s.Visible))
             {
-                var pts = s.Points.Select(p => new PointF((float)p.X, (float)p.Y));
+                var pts = s.Points;
                 if (s.LineVisible) DrawLine(g, s.AxisXOf, s.AxisYOf, pts, s.LineStyle);
                 if (s.PointsVisible)
                     using (var pen = new Pen(s.PointStyle.BorderColor))
@@ -285,7 +285,7 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
                 }
         }
 
-        private static void DrawLine(Graphics g, AxisX x, AxisY y, IEnumerable<PointF> values, LineStyle style)
+        private static void DrawLine(Graphics g, AxisX x, AxisY y, IEnumerable<SeriesPoint> values, LineStyle style)
         {
             if (x == null || y == null) return;
             PointF[] pts = values.Select(p => new PointF(x.ValueToCoord(p.X), y.ValueToCoord(p.Y)))

@@ -149,6 +149,25 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void DateAxisShiftsTheMainFileToItsStartDateAndBack()
+        {
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            // As the tool's "Date axis" menu does with one file loaded.
+            chart.OffsetTimeFromSecondsToDateForAllParts();
+            double xmin = 0, xmax = 0;
+            chart.GetMainChartXAxisLimits(ref xmin, ref xmax);
+            Assert.True(xmin > 1e9, "the X axis starts at the part's date: " + xmin);
+            Assert.Equal(1, xmax - xmin, 6);
+            chart.AdjustCursorPositionOnActuallyUsedX(0, xmin + 0.5, false);
+            Assert.Equal(1100, chart.SeriesData.GetCurrentValues1(SeriesKey("Speed")));
+            chart.OffsetTimeFromDateToSecondsForAllParts();
+            chart.GetMainChartXAxisLimits(ref xmin, ref xmax);
+            Assert.Equal(new[] { 0d, 1 }, new[] { xmin, xmax });
+        }
+
+        [Fact]
         public void SecondFileComparedAddsItsChannelsOnTheComparedSide()
         {
             SessionClass main = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
