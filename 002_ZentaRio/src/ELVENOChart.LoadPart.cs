@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using ElneTix;
+using LightningChartLib.WinForms.Charting;
 
 namespace ZentaRio
 {
@@ -59,11 +60,22 @@ namespace ZentaRio
             ClearSeriesGroup(side, "");
             Duration[s] = part.Duration;
             int colorIndex = SeriesData.Count();
+            // With the date axis on, the times are put at the main part's start date, as the date axis
+            // menu does to the series already shown.
+            double dateOffset = 0d;
+            if (SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("DateAxis", false).settingValue == bool.TrueString)
+            {
+                mainChart.ViewXY.XAxes[0].ValueType = AxisValueType.DateTime;
+                overviewChart.ViewXY.XAxes[0].ValueType = AxisValueType.DateTime;
+                OffsetTimeFromSecondsToDate(ref dateOffset, MainPart);
+            }
             foreach (int channel in channels)
             {
                 double[] times = new double[0];
                 double[] values = new double[0];
                 part.CanaleTempi[channel].GetValues(ref times);
+                for (int i = 0; i < times.Length; i++)
+                    times[i] += dateOffset;
                 part.CoordinatePuntiCanale[channel].GetValues(ref values);
                 SimpleSeriesDataClass d = SeriesManager.FromPartChannel(part, channel, side, ProjectLibrary.GetColorFromIndex(colorIndex++, side));
                 if (values.Length > 0)
