@@ -208,3 +208,23 @@ Public Class WorkspaceTests
         Assert.False(DisplayState.FormStates.Any(Function(s) s.Loaded AndAlso s.DatabaseName = "GONE"))
     End Sub
 End Class
+
+<Collection("Displays")>
+Public Class SavedDisplayTests
+
+    <Fact>
+    Public Sub SavedDisplayOpensAgainWithItsMeasureBoxShowingTheLiveValue()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("SAVED", 2345UL, rpm)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x0929", 15000))
+        ' saved, closed and opened again from its file
+        ControlConfiguration.CalibrationWindowLoader.RelocateDatabase(CShort(w))
+        CType(DisplayState.DisplayForms(w).ChildForm, Form).Close()
+        DisplaySession.Pump(500)
+        Dim back = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(Path.Combine(DisplaySession.Data, "USER", "SAVED.WDBX"))
+        Assert.True(back >= 0)
+        Dim box = DisplayState.ControlCache(back).Values.Single()
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(back).GetValueText(box) = "0x0929", 15000), DisplayState.DisplayForms(back).GetValueText(box))
+        Assert.True(CType(DisplayState.DisplayForms(back).ControlsByKey.Item(box.MyKeyInCollection), Control).Visible)
+    End Sub
+End Class

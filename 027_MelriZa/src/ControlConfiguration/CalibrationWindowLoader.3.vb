@@ -431,6 +431,8 @@ Closure:
 
 
         For Each FnzCtrlWin As CtrlWinClass In DisplayState.ControlCache(winIndex).Values
+            ' each control laid out and shown, one progress step each, as the other loader places them
+            DisplayState.DisplayForms(winIndex).PlaceControl(True, FnzCtrlWin, -1, False, True, True, False)
 
             Select Case FnzCtrlWin.tipo
 
