@@ -1,0 +1,26 @@
+''' <summary>
+''' An object chosen in the calibration window's tree (a double-click or Enter: CalibrationGridModule.OnCalibrationTreeSelectionChanged)
+''' opens its value editor; the value typed there goes into the table.
+''' </summary>
+Public Class TreeEditTests
+
+    <Fact>
+    Public Sub ObjectChosenInTheTreeIsEditedThere()
+        Using window As New EngineWindow({&H20, &H3, 90, 0, 125, 0})
+            Dim tree = App.State.ApplicationState.CalibrationEditors(0).ElencoGruppiEOggettiTreeDEV
+            Dim idle = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), 1)
+            Assert.NotNull(idle)
+            tree.SelectedNode = idle
+
+            DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                                   Sub(c)
+                                       c.Text = "1100"
+                                       DialogDriver.Press("_comandi_0")
+                                   End Sub)
+            CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
+
+            ' 1100 = 0x044C, low byte first.
+            Assert.Equal(New Byte() {&H4C, &H4}, window.Calibration.Calibration_0based_Array.Take(2).ToArray())
+        End Using
+    End Sub
+End Class
