@@ -12,6 +12,7 @@ Public Class EngineWindow
 
     Public ReadOnly Calibration As TalvaLor.Calibration
     Public ReadOnly Data As String
+    Public ReadOnly Device As New DataSet
     Private ReadOnly dataBefore As String
 
     Public Sub New(table As Byte())
@@ -24,16 +25,16 @@ Public Class EngineWindow
         Dim comm = ECTCommunicationModule.GetIps(False)(0).ECTCommObj
         comm.DevIDVAR("ENGINE") = New DeviceMapClass With {.LSBMSB = True}
         Dim deviceFile = IO.Path.Combine(root, "tests", "DalmeTra.Tests", "data", "ENGINE.XML")
-        Dim device As New DataSet
-        device.ReadXml(deviceFile)
+        Device.ReadXml(deviceFile)
         Calibration = New TalvaLor.Calibration(1, comm, False, Nothing, Nothing, Nothing, LandaVik.LorneNex.AlterDeviceEnum.CanAlterDevice, New List(Of String))
         Calibration.BasicCalibrationInfo.Devicename = "ENGINE"
         Calibration.Notes = ""
+        Calibration.descriptorName = "T"
         Calibration.memorySize = table.Length
         App.State.ApplicationState.Calibrations = {Calibration}
         ' English, as the editor runs with the installer's language 1033.
         App.State.ApplicationState.LanguageIndex = 1
-        Assert.True(Calibration.Leggi_descrittore_dtb(False, True, Nothing, "All", device, "T", 0, True))
+        Assert.True(Calibration.Leggi_descrittore_dtb(False, True, Nothing, "All", Device, "T", 0, True))
         Calibration.Calibration_0based_Array = table
         Calibration.BasicCalibrationInfo.num_bytes_tabella = table.Length
 

@@ -1,6 +1,7 @@
 ''' <summary>
-''' A calibration exported as ECSX (CalibrationReportWriter.ExportCalibrationToXml, the editor's Export > ECSX) and
-''' imported again by factory name (CalibrationManager.ApplyCalibrationValues, Import > ECSX) gives its values back.
+''' A calibration exported as ECSX (CalibrationReportWriter.ExportCalibrationToXml, the editor's Export > ECSX) or CDFX and
+''' imported again by factory name (CalibrationManager.ApplyCalibrationValues, Import > ECSX; Calibration.ReadCdfx) gives
+''' its values back.
 ''' The objects are read from the device file data/ENGINE.XML (descriptor T) as the editor reads them.
 ''' </summary>
 Public Class ExportImportTests
@@ -15,6 +16,22 @@ Public Class ExportImportTests
             window.Calibration.Calibration_0based_Array = {&HB0, &H4, 50, 0, 225, 0}
 
             Assert.Equal(2, AppOptions.CalibrationManager.ApplyCalibrationValues(0, file, TalvaLor.Calibration.KeyFieldEnum.FactoryName))
+            Assert.Equal(New Byte() {&H84, &H3, 90, 0}, window.Calibration.Calibration_0based_Array.Take(4).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CdfxExportImportsBackTheValues()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            Dim file = IO.Path.Combine(window.Data, "ENGINE.CDFX")
+            ' Objects named by factory name (the CDFX key field), as Export > CDFX writes them: the table with its checksum.
+            App.State.ApplicationState.PrimaryKeyField = TalvaLor.Calibration.KeyFieldEnum.FactoryName
+            Assert.True(CalibrationGrid2.CalibrationGridModule.WriteCdfFile(0, file, "ENGINE", "", "", 225, window.Calibration.Calibration_0based_Array.ToArray(), False, Nothing))
+            window.Calibration.Calibration_0based_Array = {&HB0, &H4, 50, 0, 225, 0}
+
+            ' As Import > CDFX reads it, by factory name.
+            Dim placed, inFile, byFactoryName, byDisplayName, byAsapName As Integer
+            Assert.True(window.Calibration.ReadCdfx(False, True, Nothing, "All", 0, window.Device, IO.File.ReadAllBytes(file), False, TalvaLor.Calibration.KeyFieldEnum.FactoryName, placed, inFile, byFactoryName, byDisplayName, byAsapName))
             Assert.Equal(New Byte() {&H84, &H3, 90, 0}, window.Calibration.Calibration_0based_Array.Take(4).ToArray())
         End Using
     End Sub
