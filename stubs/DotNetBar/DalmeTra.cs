@@ -10,6 +10,14 @@ using System.Windows.Forms;
 
 namespace DevComponents.DotNetBar
 {
+    public partial class Bar
+    {
+        // A bar's own enabled state, as the tools read it back to restore it: a form disabled while a dialog of its is
+        // open (Mono disables the owner form itself) does not count.
+        private bool? ownEnabled;
+        public new bool Enabled { get { return ownEnabled ?? base.Enabled; } set { ownEnabled = value; base.Enabled = value; } }
+    }
+
     public partial class ColorScheme
     {
         public Color BarCaptionInactiveBackground { get; set; }
