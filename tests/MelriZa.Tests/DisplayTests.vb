@@ -228,3 +228,26 @@ Public Class SavedDisplayTests
         Assert.True(CType(DisplayState.DisplayForms(back).ControlsByKey.Item(box.MyKeyInCollection), Control).Visible)
     End Sub
 End Class
+
+<Collection("Displays")>
+Public Class SnapshotTests
+
+    <Fact>
+    Public Sub InstantSnapshotWritesTheLiveValueToATextFile()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("SNAP", 3456UL, rpm)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x0D80", 15000))
+        Dim file = Path.Combine(DisplaySession.Data, "USER", "DEFAULT.USR", "SNAP.PRT")
+        ' the save dialog answered with the file's name
+        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "Save",
+                               Sub(c)
+                                   DialogDriver.AllControls(c.FindForm()).OfType(Of ComboBox).First(Function(x) x.Text.EndsWith(".PRT")).Text = file
+                                   ' the dialog asks whether to create the new file: yes
+                                   DialogDriver.WhenShown(Function(y) TypeOf y Is Button AndAlso y.Text.Replace("&", "") = "Yes" AndAlso y.FindForm().GetType().Name = "MessageBoxForm", Sub(y) CType(y, Button).PerformClick())
+                                   CType(c, Button).PerformClick()
+                               End Sub)
+        Global.My.MyProject.Forms.frmMDI.WriteReadablePageCommand.PerformClick()
+        Dim text = IO.File.ReadAllText(file)
+        Assert.Contains("3456", text)
+    End Sub
+End Class
