@@ -53,8 +53,9 @@ Public Class DisplaySession
         MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
         VallaLin.ECTCommunicationModule.GetAvailableLinesList(MdiController.RemoteAgent, StreamCopy.AppUtilities.RecentItems)
         MdiController.ChangeLanguage(1)
-        ' the user's profile, as the main menu leaves it in the registry
+        ' the user's profile, as the main menu leaves it in the registry (another test may have left another)
         Directory.CreateDirectory(Path.Combine(Data, "USER", "DEFAULT.USR"))
+        StreamCopy.AppUtilities.SetRegistryValue("UserName", "DEFAULT")
         StreamCopy.AppUtilities.LastStatusText = StreamCopy.AppUtilities.GetRegistryValue(False, "UserName", "DEFAULT")
         ' started by the main menu's button: " /ONLINE"
         DisplayState.PrintMode = DisplayState.ECT_OnlineMode.Online
