@@ -4,7 +4,7 @@ Imports VallaLin
 
 ''' <summary>
 ''' A calibration window as the editor opens one from a file: the objects of descriptor T read from the device file
-''' data/ENGINE.XML (IDLE_SPEED 500..1500 rpm, MAX_LOAD, a byte-sum checksum), the table's 6 bytes, the window with its
+''' data/ENGINE.XML (IDLE_SPEED 500..1500 rpm, MAX_LOAD, a byte-sum checksum, the map FUEL_MAP), the table's 17 bytes, the window with its
 ''' tree of groups and objects, the program's database manager and a data folder of its own (given back by Close).
 ''' </summary>
 Public Class EngineWindow
@@ -34,7 +34,13 @@ Public Class EngineWindow
         App.State.ApplicationState.Calibrations = {Calibration}
         ' English, as the editor runs with the installer's language 1033.
         App.State.ApplicationState.LanguageIndex = 1
+        App.State.ApplicationState.LanguageCode = "L1"
+        ' The editor's texts (the tree's object kinds, "Map" among them), as its start loads them.
+        App.Data.StartupModule.SettingsDataSet = New DataSet
+        GallaNor.EvneZa.CaricaFileMenu("DalmeTra", App.Data.StartupModule.SettingsDataSet)
         Assert.True(Calibration.Leggi_descrittore_dtb(False, True, Nothing, "All", Device, "T", 0, True))
+        ' A table of the single values alone ends in zeros for the map.
+        ReDim Preserve table(Math.Max(table.Length, Calibration.BasicCalibrationInfo.num_bytes_descrittore) - 1)
         Calibration.Calibration_0based_Array = table
         Calibration.BasicCalibrationInfo.num_bytes_tabella = table.Length
 

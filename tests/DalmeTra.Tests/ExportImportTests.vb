@@ -8,14 +8,14 @@ Public Class ExportImportTests
 
     <Fact>
     Public Sub EcsxExportImportsBackTheValues()
-        ' IDLE_SPEED 900, MAX_LOAD 90, the checksum.
+        ' IDLE_SPEED 900, MAX_LOAD 90, the checksum (the map FUEL_MAP after it: zeros, imported as the third object).
         Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
             Dim file = IO.Path.Combine(window.Data, "ENGINE.ECSX")
             Assert.True(CalibrationExport.CalibrationReportWriter.ExportCalibrationToXml(0, file))
             ' Changed after the export: IDLE_SPEED 1200, MAX_LOAD 50.
-            window.Calibration.Calibration_0based_Array = {&HB0, &H4, 50, 0, 225, 0}
+            Array.Copy(New Byte() {&HB0, &H4, 50, 0}, window.Calibration.Calibration_0based_Array, 4)
 
-            Assert.Equal(2, AppOptions.CalibrationManager.ApplyCalibrationValues(0, file, TalvaLor.Calibration.KeyFieldEnum.FactoryName))
+            Assert.Equal(3, AppOptions.CalibrationManager.ApplyCalibrationValues(0, file, TalvaLor.Calibration.KeyFieldEnum.FactoryName))
             Assert.Equal(New Byte() {&H84, &H3, 90, 0}, window.Calibration.Calibration_0based_Array.Take(4).ToArray())
         End Using
     End Sub
@@ -27,7 +27,7 @@ Public Class ExportImportTests
             ' Objects named by factory name (the CDFX key field), as Export > CDFX writes them: the table with its checksum.
             App.State.ApplicationState.PrimaryKeyField = TalvaLor.Calibration.KeyFieldEnum.FactoryName
             Assert.True(CalibrationGrid2.CalibrationGridModule.WriteCdfFile(0, file, "ENGINE", "", "", 225, window.Calibration.Calibration_0based_Array.ToArray(), False, Nothing))
-            window.Calibration.Calibration_0based_Array = {&HB0, &H4, 50, 0, 225, 0}
+            Array.Copy(New Byte() {&HB0, &H4, 50, 0}, window.Calibration.Calibration_0based_Array, 4)
 
             ' As Import > CDFX reads it, by factory name.
             Dim placed, inFile, byFactoryName, byDisplayName, byAsapName As Integer

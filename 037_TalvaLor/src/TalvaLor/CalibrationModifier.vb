@@ -259,18 +259,24 @@ Public Class CalibrationModifier
 
     ''' <summary>
     ''' Writes the table to the ECU: only the bytes that differ from what the ECU holds (the default
-    ''' values), or every byte when scritturaCompleta is set. The written values become the defaults.
+    ''' values), or every byte when scritturaCompleta is set; a file's table (TabelType 0) is not written. The
+    ''' written values become the defaults.
     ''' </summary>
     Public Function SCRIVI_IN_CENTRALINA_PARTI_ARRAY_MODIFICATE_CORE(ByVal owner As Form, ByVal scritturaCompleta As Boolean) As Boolean
-        If _comm Is Nothing OrElse _info Is Nothing OrElse _tabella.Length = 0 Then Return False
-        Dim inCentralina() As Byte = CType(_tabella.Clone, Byte())
+        If _info Is Nothing OrElse _tabella.Length = 0 Then Return False
         Dim celle As List(Of GridBPsIndexes) = CelleTabella(0, 0, _righe, _colonne)
-        For Each c As GridBPsIndexes In celle
-            ScriviValoreInTabella(inCentralina, c.Bp2Index_Base1, c.Bp1Index_Base1, RawDaIntero(_contenuto.Vettore_default(_finestra, c.Bp2Index_Base1, c.Bp1Index_Base1)))
-        Next
-        _comm.SCO_EnWren()
-        Dim esito As Boolean = ScriviParti(0, _tabella.Length, CType(_tabella.Clone, Byte()), inCentralina, 0, scritturaCompleta)
-        _comm.SCO_DisWren()
+        ' A table held whole (TabelType 0, a file's) has no device write: its bytes are already the table's.
+        Dim esito As Boolean = _info.TabelType = 0
+        If Not esito Then
+            If _comm Is Nothing Then Return False
+            Dim inCentralina() As Byte = CType(_tabella.Clone, Byte())
+            For Each c As GridBPsIndexes In celle
+                ScriviValoreInTabella(inCentralina, c.Bp2Index_Base1, c.Bp1Index_Base1, RawDaIntero(_contenuto.Vettore_default(_finestra, c.Bp2Index_Base1, c.Bp1Index_Base1)))
+            Next
+            _comm.SCO_EnWren()
+            esito = ScriviParti(0, _tabella.Length, CType(_tabella.Clone, Byte()), inCentralina, 0, scritturaCompleta)
+            _comm.SCO_DisWren()
+        End If
         If esito Then
             For Each c As GridBPsIndexes In celle
                 _contenuto.Vettore_default(_finestra, c.Bp2Index_Base1, c.Bp1Index_Base1) = _contenuto.Vettore_visualizzato(_finestra, c.Bp2Index_Base1, c.Bp1Index_Base1)
