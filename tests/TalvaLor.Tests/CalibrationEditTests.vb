@@ -46,7 +46,7 @@ Public Class CalibrationEditTests
     End Function
 
     Private Shared Function Load(modifier As CalibrationModifier, comm As SyneBex, content As ContenutoArray, table As Byte(), Optional stepSelector As Integer = 0, Optional acceleration As Integer = 1, Optional menu As DataSet = Nothing) As CalibrationInfoType
-        Dim info As New CalibrationInfoType With {.Devicename = Device, .DD_PageSize = 8}
+        Dim info As New CalibrationInfoType With {.Devicename = Device, .DD_PageSize = 8, .TabelType = 1}
         info.IndirizzoAssolutoInizioTabSelezionata.SetAddress(TableAddress)
         Dim changes As ModifiedByteInfo() = {}
         Dim modified As Boolean
