@@ -52,6 +52,9 @@ Public Class EngineWindow
         App.Data.StartupModule.DeviceXmlStore = New ECTDbClassLibrary.JalvaNo() With {.DisableSettingWriteProperty = True}
         App.Data.StartupModule.GpSettings = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "DalmeTra")
         Assert.True(ECTDbClassLibrary.ECTDatabaseServerCode.SearchForDatabaseServerAndSetALocalOneIfMissing(False, True, App.Data.StartupModule.DeviceManagementHost, App.Data.StartupModule.DeviceManagement))
+        ' The grids' content and the value editor, as the editor's start makes them.
+        App.Data.StartupModule.ContentArray = New TalvaLor.ContenutoArray(4)
+        App.Data.StartupModule.ActiveCalibrationModifier = New TalvaLor.CalibrationModifier(App.Data.StartupModule.DeviceManagement, Nothing, "DalmeTra", 2)
         App.State.ApplicationState.CalibrationEditors = {New DalmeTra.CalibC(0, Nothing)}
         App.State.ApplicationState.CalibrationEditors(0).ConfiguraBarra()
         Calibration.JalvaNoObj = App.Data.StartupModule.DeviceXmlStore

@@ -9,9 +9,6 @@ Public Class MapEditTests
     Public Sub MapCellEditedInTheGridIsSavedWithTheChecksum()
         ' IDLE_SPEED 900, MAX_LOAD 90, the checksum, then FUEL_MAP: rpm 10 20 30, load 40 80, the cells by load row.
         Using window As New EngineWindow({&H84, &H3, 90, 0, 0, 0, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6})
-            ' The grid's content and the value editor, as the editor's start makes them.
-            App.Data.StartupModule.ContentArray = New TalvaLor.ContenutoArray(4)
-            App.Data.StartupModule.ActiveCalibrationModifier = New TalvaLor.CalibrationModifier(App.Data.StartupModule.DeviceManagement, Nothing, "DalmeTra", 2)
             Dim tree = App.State.ApplicationState.CalibrationEditors(0).ElencoGruppiEOggettiTreeDEV
             tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary("FUEL_MAP"))
             CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
