@@ -7,8 +7,8 @@ Imports Microsoft.Win32
 ' What the displays' start (My.MyApplication's Startup handler) sets up, without its dialogs: the
 ' install folder, a data folder of its own holding the device ENGINE, the agent started from
 ' install/Bin, the database manager (in process, as 006 hosts it when no service answers), the
-' communication nodes, device store, scanner, calibration editor, alarm monitor and the language
-' tables; then the main window (frmMDI) as the application framework shows it.
+' communication nodes, device store, scanner, calibration editor and alarm monitor; then the main
+' window (frmMDI) as the application framework shows it (it loads the language tables).
 Public Class DisplaySession
     Implements IDisposable
 
@@ -29,6 +29,8 @@ Public Class DisplaySession
         Registry.SetValue(server, "WinName", "ECServer TCP/IP")
         Registry.SetValue(server, "FileName", Path.Combine(Install, "Bin", "ecucommserver"))
         Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        ' the suite's language, as the main menu keeps it (English); the main window loads its texts
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Default Language", 1)
         Data = Path.Combine(Path.GetTempPath(), "melriza" & Guid.NewGuid().ToString("N"))
         ' The code names these folders in either case (and upper-cases the paths it builds).
         For Each f In {"USER", "DEVICE", "WORKSPACE"}
@@ -52,7 +54,6 @@ Public Class DisplaySession
         MdiController.AlarmManager = New MelriZa.AlarmClass
         MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
         VallaLin.ECTCommunicationModule.GetAvailableLinesList(MdiController.RemoteAgent, StreamCopy.AppUtilities.RecentItems)
-        MdiController.ChangeLanguage(1)
         ' the user's profile, as the main menu leaves it in the registry
         Directory.CreateDirectory(Path.Combine(Data, "USER", "DEFAULT.USR"))
         StreamCopy.AppUtilities.LastStatusText = StreamCopy.AppUtilities.GetRegistryValue(False, "UserName", "DEFAULT")

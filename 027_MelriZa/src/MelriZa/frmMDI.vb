@@ -47,6 +47,12 @@ Partial Public Class frmMDI
             MdiController.ActiveChildForm = Me
         ' End With
 
+        ' The program's texts (messages, input boxes) in the suite's language, the registry's
+        ' "Default Language"; a later change arrives as WM_ECTDN_LANGUAGE.
+        Dim language As Integer
+        BRISATIXBaseClassLibrary.EvneZa.GetCurrentLanguageIndexCode(language)
+        MdiController.ChangeLanguage(language)
+
     End Sub
 
     Private Sub frmMDI_Load(sender As Object, e As System.EventArgs) Handles Me.Load
