@@ -14,7 +14,7 @@ Public Class ScalingEditTests
         ' as the Edit button hands it over, the device open and checked and the scalings bound
         device.TheDeviceDatabaseFileIsOpenAndChecked = True
         DeviceEditorControlRegistry.ControlRegistry.EditorFlag11 = True
-        CalibrationImporter.CurrentMode.DefaultScaleSeelcted = scaling
+        CalibrationImporter.CurrentMode.Row = scaling
         Using form As New IxdeLio.FrmScalingEdit
             form.Inizializza()
             DialogDriver.WhenShown(Function(c) c.Name = "_cmd_0",
@@ -23,8 +23,8 @@ Public Class ScalingEditTests
                                        CType(ok, Button).PerformClick()
                                    End Sub)
             form.ShowDialog()
-            Assert.True(CalibrationImporter.CurrentMode.ScalingEdited)
-            Assert.Equal(2.0, CDbl(CalibrationImporter.CurrentMode.DefaultScaleSeelcted("G1")))
+            Assert.True(CalibrationImporter.CurrentMode.Confirmed)
+            Assert.Equal(2.0, CDbl(CalibrationImporter.CurrentMode.Row("G1")))
             Dim points = AllControls(form).OfType(Of LightningChart)().Single().ViewXY.FreeformPointLineSeries(0).Points
             Assert.Equal(256, points.Length)
             Assert.Equal(510.0, points(255).Y)

@@ -360,51 +360,11 @@ Partial Module CalibrationImporter
 
         Public IsSelected As Boolean
 
-        ' The scaling dialog's state: the row it edits (Row, also handed over as the default scaling)
-        ' and its mode (Flags), the decimals it starts from, and whether the user confirmed it.
-        Public Property DefaultScaleSeelcted As DataRow
-            Get
-                Return Row
-            End Get
-            Set(value As DataRow)
-                Row = value
-            End Set
-        End Property
+        ' The scaling dialog's state: the row it edits (Row, also the default scaling handed over), its mode
+        ' (Flags), the decimals it starts from, and whether the user confirmed it.
         Public AttivaDecimaliScalatura As Integer
         Public Confirmed As Boolean
-        Public ReadOnly Property ScalingEdited As Boolean
-            Get
-                Return Confirmed
-            End Get
-        End Property
         Public extern_DialogIsActive As Boolean
-
-        Public Property EditedRow As DataRow
-            Get
-                Return Row
-            End Get
-            Set(value As DataRow)
-                Row = value
-            End Set
-        End Property
-
-        Public Property CurrentRow As DataRow
-            Get
-                Return Row
-            End Get
-            Set(value As DataRow)
-                Row = value
-            End Set
-        End Property
-
-        Public Property EditMode As Byte
-            Get
-                Return Flags
-            End Get
-            Set(value As Byte)
-                Flags = value
-            End Set
-        End Property
 
     End Structure
 

@@ -137,10 +137,10 @@ Partial Public Class FrmScalingEdit
         Dim MaxPreview As Double
 
         Dim scaler As GallaNor.ScaleConverter = New GallaNor.ScaleConverter(
-            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("G1")),
-            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("O1")),
-            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("G2")),
-            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("O2")),
+            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("G1")),
+            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("O1")),
+            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("G2")),
+            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("O2")),
             1.0, 0.0, 1, 0, 0, 0, 0)
 
         MinPreview = CDbl(Me.ScalingPreviewMin.Text)
@@ -316,10 +316,10 @@ Partial Public Class FrmScalingEdit
         Dim oldForceBreakPointBinFields As Boolean = False
 
         Dim scaler As GallaNor.ScaleConverter = New GallaNor.ScaleConverter(
-            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("G1")),
-            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("O1")),
-            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("G2")),
-            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("O2")),
+            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("G1")),
+            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("O1")),
+            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("G2")),
+            CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("O2")),
             1.0, 0.0, 1, 0, 0, 0, 0)
 
         MinMaxIngCalcolato(scaler,
@@ -369,10 +369,10 @@ Partial Public Class FrmScalingEdit
 
         Me.Enabled = False
 
-        Me.SCALING_G1_DI.Value = CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("G1"))
-        Me.SCALING_O1_DI.Value = CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("O1"))
-        Me.SCALING_G2_DI.Value = CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("G2"))
-        Me.SCALING_O2_DI.Value = CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow("O2"))
+        Me.SCALING_G1_DI.Value = CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("G1"))
+        Me.SCALING_O1_DI.Value = CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("O1"))
+        Me.SCALING_G2_DI.Value = CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("G2"))
+        Me.SCALING_O2_DI.Value = CDbl(DeviceCalibration.CalibrationImporter.CurrentMode.Row("O2"))
 
         Me.Enabled = True
 
@@ -545,16 +545,16 @@ Partial Public Class FrmScalingEdit
         Me.SCALING_O1_DI.Value = o1
         Me.SCALING_G2_DI.Value = g2
         Me.SCALING_O2_DI.Value = o2
-        DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow, SCALING_G1_DI, False, "", False, True)
-        DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow, SCALING_O1_DI, False, "", False, True)
-        DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow, SCALING_G2_DI, False, "", False, True)
-        DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow, SCALING_O2_DI, False, "", False, True)
+        DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.Row, SCALING_G1_DI, False, "", False, True)
+        DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.Row, SCALING_O1_DI, False, "", False, True)
+        DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.Row, SCALING_G2_DI, False, "", False, True)
+        DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.Row, SCALING_O2_DI, False, "", False, True)
 
         ' Enabled must be back on before RicalcolaPreviewScala below, because that method returns
         ' at once on a disabled form.
         Me.Enabled = True
 
-        With DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow
+        With DeviceCalibration.CalibrationImporter.CurrentMode.Row
             RicalcolaMinMaxAlVariareDiUnParametroDiScalatura(CStr(.Item("ID")))
             RicalcolaPreviewScala()
             DeviceCalibration.CalibrationImporter.MarkInvalidDoubleInputPairs(Me.SCALING_G1_DI,
@@ -650,10 +650,10 @@ Partial Public Class FrmScalingEdit
         Dim LastRowToCheck As New List(Of String)
         ' The row is recomputed only when the save reports success. The O1, G2 and O2 handlers
         ' follow the same sequence.
-        If DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow, SCALING_G1_DI, False, "", False, True) Then
+        If DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.Row, SCALING_G1_DI, False, "", False, True) Then
 
             'Controlla ed aggiorna linee scala formula in formCalibration
-            With DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow
+            With DeviceCalibration.CalibrationImporter.CurrentMode.Row
                 RicalcolaMinMaxAlVariareDiUnParametroDiScalatura(CStr(.Item("ID")))
                 RicalcolaPreviewScala()
                 DeviceCalibration.CalibrationImporter.MarkInvalidDoubleInputPairs(Me.SCALING_G1_DI,
@@ -674,10 +674,10 @@ Partial Public Class FrmScalingEdit
         If Me.FacendoAumenti Then Exit Sub
         FacendoAumenti = True
         Dim LastRowToCheck As New List(Of String)
-        If DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow, SCALING_O2_DI, False, "", False, True) Then
+        If DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.Row, SCALING_O2_DI, False, "", False, True) Then
 
             'Controlla ed aggiorna linee scala formula in formCalibration
-            With DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow
+            With DeviceCalibration.CalibrationImporter.CurrentMode.Row
                 RicalcolaMinMaxAlVariareDiUnParametroDiScalatura(CStr(.Item("ID")))
                 RicalcolaPreviewScala()
                 DeviceCalibration.CalibrationImporter.MarkInvalidDoubleInputPairs(Me.SCALING_G1_DI,
@@ -699,10 +699,10 @@ Partial Public Class FrmScalingEdit
         If Me.FacendoAumenti Then Exit Sub
         FacendoAumenti = True
         Dim LastRowToCheck As New List(Of String)
-        If DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow, SCALING_O1_DI, False, "", False, True) Then
+        If DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.Row, SCALING_O1_DI, False, "", False, True) Then
 
             'Controlla ed aggiorna linee scala formula in formCalibration
-            With DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow
+            With DeviceCalibration.CalibrationImporter.CurrentMode.Row
                 RicalcolaMinMaxAlVariareDiUnParametroDiScalatura(CStr(.Item("ID")))
                 RicalcolaPreviewScala()
                 DeviceCalibration.CalibrationImporter.MarkInvalidDoubleInputPairs(Me.SCALING_G1_DI,
@@ -723,10 +723,10 @@ Partial Public Class FrmScalingEdit
         If Me.FacendoAumenti Then Exit Sub
         FacendoAumenti = True
         Dim LastRowToCheck As New List(Of String)
-        If DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow, SCALING_G2_DI, False, "", False, True) Then
+        If DeviceCalibration.CalibrationImporter.SaveDoubleInputValue(DeviceCalibration.CalibrationImporter.CurrentMode.Row, SCALING_G2_DI, False, "", False, True) Then
 
             'Controlla ed aggiorna linee scala formula in formCalibration
-            With DeviceCalibration.CalibrationImporter.CurrentMode.CurrentRow
+            With DeviceCalibration.CalibrationImporter.CurrentMode.Row
                 RicalcolaMinMaxAlVariareDiUnParametroDiScalatura(CStr(.Item("ID")))
                 RicalcolaPreviewScala()
                 DeviceCalibration.CalibrationImporter.MarkInvalidDoubleInputPairs(Me.SCALING_G1_DI,

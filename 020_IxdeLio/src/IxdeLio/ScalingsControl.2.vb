@@ -276,8 +276,8 @@ Partial Public Class ScalingsControl
 
             ' The edit dialog works on the row handed over through CurrentMode. EditMode 1 is set
             ' before Inizializza runs.
-            CalibrationImporter.CurrentMode.EditedRow = Mynewrow
-            CalibrationImporter.CurrentMode.EditMode = 1
+            CalibrationImporter.CurrentMode.Row = Mynewrow
+            CalibrationImporter.CurrentMode.Flags = 1
             Call Miopannello.Inizializza()
 
             Dim Bloccato As Boolean
@@ -289,7 +289,7 @@ Partial Public Class ScalingsControl
             SharedVars.extern_DialogIsActive = Bloccato
 
             If CalibrationImporter.CurrentMode.Confirmed = True Then
-                idscala = ECTDbClassLibrary.ZenbeDor.GetNewScalingsID(ActiveDevice.CurrentDevice, 1, CDbl(CalibrationImporter.CurrentMode.EditedRow.Item("G1")), CDbl(CalibrationImporter.CurrentMode.EditedRow.Item("O1")), CDbl(CalibrationImporter.CurrentMode.EditedRow.Item("G2")), CDbl(CalibrationImporter.CurrentMode.EditedRow.Item("O2")), "", 0, 0, 0)
+                idscala = ECTDbClassLibrary.ZenbeDor.GetNewScalingsID(ActiveDevice.CurrentDevice, 1, CDbl(CalibrationImporter.CurrentMode.Row.Item("G1")), CDbl(CalibrationImporter.CurrentMode.Row.Item("O1")), CDbl(CalibrationImporter.CurrentMode.Row.Item("G2")), CDbl(CalibrationImporter.CurrentMode.Row.Item("O2")), "", 0, 0, 0)
                 Dim Outstring As String
                 Outstring = idscala
                 Dim testodelfiltered() As String
@@ -314,8 +314,8 @@ l1:
                     Filtered_Gestione_MsgBox(SharedVars.CurrentForm, SharedVars.extern_DialogIsActive, SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, MsgBoxStyle.OkOnly, 11, msgtext)
                     GoTo l1
                 Else
-                    CalibrationImporter.CurrentMode.EditedRow.Item("ID") = Outstring
-                    ActiveDevice.CurrentDevice.DeviceDataSet.Tables.Item(TableName).Rows.Add(CalibrationImporter.CurrentMode.EditedRow)
+                    CalibrationImporter.CurrentMode.Row.Item("ID") = Outstring
+                    ActiveDevice.CurrentDevice.DeviceDataSet.Tables.Item(TableName).Rows.Add(CalibrationImporter.CurrentMode.Row)
                     ' This selects the new row on the assumption that the binding source lists
                     ' rows in table order, so the last table row is the last position.
                     ControlRegistry.GetEditorForm().ScalingsNavigator.BindingSource.Position = ActiveDevice.CurrentDevice.DeviceDataSet.Tables.Item(TableName).Rows.Count - 1

@@ -317,7 +317,7 @@ Partial Public Class ScalingsControl
         ' APRO LA FINESTRA PER LA MODIFICA
 
 
-        CalibrationImporter.CurrentMode.DefaultScaleSeelcted = DefaultScaling
+        CalibrationImporter.CurrentMode.Row = DefaultScaling
         ' Reset before Inizializza runs for the dialog.
         CalibrationImporter.CurrentMode.AttivaDecimaliScalatura = 0
 
@@ -331,14 +331,14 @@ Partial Public Class ScalingsControl
 
 
         ' COSA E' SUCCESSO ?
-        If CalibrationImporter.CurrentMode.ScalingEdited Then
+        If CalibrationImporter.CurrentMode.Confirmed Then
             ' Only the gains and offsets are copied back; ID and Type of the bound row are left as
             ' they were. The current row cannot change while the modal dialog is open.
-            CType(ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current, DataRowView).Row("G1") = CalibrationImporter.CurrentMode.DefaultScaleSeelcted("G1")
-            CType(ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current, DataRowView).Row("O1") = CalibrationImporter.CurrentMode.DefaultScaleSeelcted("O1")
+            CType(ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current, DataRowView).Row("G1") = CalibrationImporter.CurrentMode.Row("G1")
+            CType(ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current, DataRowView).Row("O1") = CalibrationImporter.CurrentMode.Row("O1")
 
-            CType(ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current, DataRowView).Row("G2") = CalibrationImporter.CurrentMode.DefaultScaleSeelcted("G2")
-            CType(ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current, DataRowView).Row("O2") = CalibrationImporter.CurrentMode.DefaultScaleSeelcted("O2")
+            CType(ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current, DataRowView).Row("G2") = CalibrationImporter.CurrentMode.Row("G2")
+            CType(ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current, DataRowView).Row("O2") = CalibrationImporter.CurrentMode.Row("O2")
 
 
             ' Scaling data is reloaded before channel and calibration minima and maxima are
