@@ -53,11 +53,11 @@ if [ -z "${DISPLAY:-}" ]; then
   # Xvfb writes its display number once it answers; the main menu's first window needs it.
   ready=${TMPDIR:-/tmp}/ECTMainMenu.xvfb
   rm -f "$ready"
-  Xvfb :39 -screen 0 1280x800x24 -displayfd 3 3>"$ready" >/dev/null 2>&1 &
+  Xvfb -screen 0 1280x800x24 -displayfd 3 3>"$ready" >/dev/null 2>&1 &
   xvfb=$!
-  export DISPLAY=:39
   for i in $(seq 300); do [ -s "$ready" ] || ! kill -0 $xvfb 2>/dev/null && break; sleep 0.1; done
-  echo "main menu on Xvfb display :39 (screenshot: DISPLAY=:39 import -window root shot.png)"
+  export DISPLAY=:$(cat "$ready")
+  echo "main menu on Xvfb display $DISPLAY (screenshot: DISPLAY=$DISPLAY import -window root shot.png)"
   mono ECTMainMenu.exe "$@"
   kill $xvfb
 else
