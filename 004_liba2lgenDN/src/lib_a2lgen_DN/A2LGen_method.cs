@@ -37,7 +37,7 @@ namespace lib_a2lgen_DN
         private int LanguageCode = 0;
         private string DeviceFilename = "";
         private readonly DataSet DeviceData = new DataSet();
-        private string BasePath;
+        private string BasePath = "";
         private IniData IniConfig = null;
         private int errorCount = 0;
         private string ModParSource = "";
