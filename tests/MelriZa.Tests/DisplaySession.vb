@@ -51,8 +51,8 @@ Public Class DisplaySession
         MdiController.DeviceXmlStore = New ECTDbClassLibrary.JalvaNo
         MdiController.DeviceScanner = New TalvaLor.ECTScanForDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent)
         MdiController.CalibrationEditor = New TalvaLor.CalibrationModifier(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), 2)
-        MdiController.AlarmManager = New MelriZa.AlarmClass
         MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
+        MdiController.AlarmManager = New MelriZa.AlarmClass
         VallaLin.ECTCommunicationModule.GetAvailableLinesList(MdiController.RemoteAgent, StreamCopy.AppUtilities.RecentItems)
         ' the user's profile, as the main menu leaves it in the registry (another test may have left another)
         Directory.CreateDirectory(Path.Combine(Data, "USER", "DEFAULT.USR"))

@@ -251,3 +251,121 @@ Public Class SnapshotTests
         Assert.Contains("3456", text)
     End Sub
 End Class
+
+<Collection("Displays")>
+Public Class StripChartTests
+
+    <Fact>
+    Public Sub SendToChartTurnsTheWindowIntoAStripChartOfTheLiveValueAndBack()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("CHART", 1234UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x04D2", 15000), window.GetValueText(rpm))
+        ' the window's context menu (as a right click builds it): send to chart
+        window.PrepareContextMenu()
+        window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SEND_TO_CHART").PerformClick()
+        Assert.Equal(MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART, DisplayState.FormStates(w).Sottomodalita_comunicazione)
+        Dim chart = DialogDriver.AllControls(CType(window.ChildForm, Form)).OfType(Of Nevron.Chart.WinForm.NChartControl).Single()
+        Dim series = Function() CType(chart.Charts(0).Series(0), Nevron.Chart.NLineSeries)
+        DisplaySession.WriteEcu(&H20000UL, 4321UL, 2)
+        Assert.True(DisplaySession.PumpUntil(Function() series().Values.Count > 0 AndAlso series().Values.Last() = 4321.0, 15000), "points: " & String.Join(",", series().Values))
+        Assert.True(chart.Visible, "chart hidden")
+        Assert.False(CType(window.ControlsByKey.Item(rpm.MyKeyInCollection), Control).Visible)
+        ' again: back to the display with its measure box
+        window.PrepareContextMenu()
+        window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SEND_TO_CHART").PerformClick()
+        Assert.Equal(MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY, DisplayState.FormStates(w).Sottomodalita_comunicazione)
+        Assert.True(CType(window.ControlsByKey.Item(rpm.MyKeyInCollection), Control).Visible)
+    End Sub
+End Class
+
+<Collection("Displays")>
+Public Class AlarmTests
+
+    ''' <summary>A mail server of this machine for the test: takes every message and keeps its text.</summary>
+    Private Class SmtpListener
+        Public ReadOnly Messages As New Concurrent.ConcurrentQueue(Of String)
+        Public ReadOnly Port As Integer
+        Private ReadOnly listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+
+        Public Sub New()
+            listener.Start()
+            Port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+            Dim t As New Threading.Thread(Sub()
+                                              Try
+                                                  While True
+                                                      Serve(listener.AcceptTcpClient())
+                                                  End While
+                                              Catch ex As Exception
+                                              End Try
+                                          End Sub) With {.IsBackground = True}
+            t.Start()
+        End Sub
+
+        Private Sub Serve(client As Net.Sockets.TcpClient)
+            Using s = client.GetStream(), r As New StreamReader(s), w As New StreamWriter(s)
+                w.AutoFlush = True : w.NewLine = vbCrLf
+                w.WriteLine("220 localhost")
+                Dim line = r.ReadLine()
+                While line IsNot Nothing
+                    Dim verb = line.Split(" "c)(0).ToUpperInvariant()
+                    If verb = "DATA" Then
+                        w.WriteLine("354 go on")
+                        Dim text As New Text.StringBuilder
+                        line = r.ReadLine()
+                        While line <> "."
+                            text.AppendLine(line)
+                            line = r.ReadLine()
+                        End While
+                        Messages.Enqueue(text.ToString())
+                        w.WriteLine("250 ok")
+                    ElseIf verb = "QUIT" Then
+                        w.WriteLine("221 bye")
+                        Exit While
+                    Else
+                        w.WriteLine("250 ok")
+                    End If
+                    line = r.ReadLine()
+                End While
+            End Using
+        End Sub
+
+        Public Sub [Stop]()
+            listener.Stop()
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub AlarmConditionOverALiveChannelSendsItsMailToTheServerTheSettingsName()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("ALARM", 1234UL, rpm)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x04D2", 15000))
+        Dim smtp As New SmtpListener()
+        Dim main = Global.My.MyProject.Forms.frmMDI
+        Try
+            ' the alarm dialog: condition over the engine's rpm, the mail server of this machine
+            DialogDriver.WhenShown(Function(c) c.Name = "OK_Button" AndAlso c.FindForm().Name = "FrmAlarm",
+                                   Sub(c)
+                                       Dim f = c.FindForm()
+                                       Dim field = Function(name As String) f.Controls.Find(name, True)(0)
+                                       field("Formula").Text = "{ENGINE,rpm} > 1000"
+                                       field("MailSubject").Text = "engine"
+                                       field("MailServerHost").Text = "localhost"
+                                       CType(field("MailServerPort"), NumericUpDown).Value = smtp.Port
+                                       field("Recipients").Text = "bench@localhost"
+                                       CType(field("StatusCheckInterval"), NumericUpDown).Value = 1
+                                       Assert.True(c.Enabled)
+                                       CType(c, Button).PerformClick()
+                                   End Sub)
+            main.AlarmCommand.PerformClick()
+            Assert.True(MdiController.AlarmManager.AlarmCheckIsRunning)
+            ' (a check before the channel's first reading finds the condition false: "monitoring in progress")
+            Assert.True(DisplaySession.PumpUntil(Function() smtp.Messages.Any(Function(m) m.Contains("Subject: ALARM! engine")), 20000), String.Join("|", smtp.Messages))
+            Assert.Contains("1234 > 1000", smtp.Messages.First(Function(m) m.Contains("Subject: ALARM! engine")))
+        Finally
+            If MdiController.AlarmManager.AlarmCheckIsRunning Then main.AlarmCommand.PerformClick()
+            smtp.Stop()
+        End Try
+        Assert.False(MdiController.AlarmManager.AlarmCheckIsRunning)
+    End Sub
+End Class

@@ -99,11 +99,12 @@ Partial Friend Class MyApplication
         ''' </summary>
         ''' <remarks></remarks>
         MdiController.CalibrationEditor = New TalvaLor.CalibrationModifier(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, WindowMessageNotifier.DisplayMessageManagerName(), 2)
-        ' The alarm monitor (formula over live channels) the poll loop asks on every tick.
-        MdiController.AlarmManager = New AlarmClass
         ' The device list the channel dialogs and the windows' devices are looked up in (read again
         ' when the main menu reports a change of it).
         MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
+        ' The alarm monitor (formula over live channels) the poll loop asks on every tick (its saved
+        ' condition names channels of the devices in that list).
+        MdiController.AlarmManager = New AlarmClass
 
         ' These defaults are set before the switches are read, so a switch can change them.
         DisplayState.ToolTipText = My.Application.Info.DirectoryPath

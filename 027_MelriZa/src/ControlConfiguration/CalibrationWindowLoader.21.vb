@@ -16,9 +16,11 @@ Partial Module CalibrationWindowLoader
         Programmazione
         RealTimeCharts
         NoControls
-        MODALITA_COMUNICAZIONE_EMBEDDED
-        MODALITA_COMUNICAZIONE_DIRECT_MULTI
         VISUALIZZA_DATA
+        ' The window's child kind as its refresh reads it: a real child is embedded in its page
+        ' (FormStates.RealChild holds "embedded"), any other window places its controls directly.
+        MODALITA_COMUNICAZIONE_EMBEDDED = RealChild
+        MODALITA_COMUNICAZIONE_DIRECT_MULTI = None
     End Enum
 End Module
 End Namespace

@@ -24,9 +24,12 @@ Partial Module StripChartHost
             SetTrackLayout(redraw, multiple)
         End Sub
 
-        ''' <summary>The selected channels of the window go to the chart: its tracks are built again.</summary>
-        Public Sub SendSelectionToChart(ByVal redraw As Boolean, ByVal multiple As Boolean)
-            ReloadTracks(redraw, multiple)
+        ''' <summary>
+        ''' The window's "send to chart" menu item: a display window turns into its strip chart (messages
+        ''' shown when it cannot), a strip chart back into the display (the toggle CloseChart).
+        ''' </summary>
+        Public Sub SendSelectionToChart(ByVal SafetyExit As Boolean, ByVal multiple As Boolean)
+            CloseChart(SafetyExit, multiple)
         End Sub
 
         ''' <summary>The chart is paused: it shows the recorded (historized) values, not the live ones.</summary>

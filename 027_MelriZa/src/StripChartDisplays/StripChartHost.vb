@@ -303,12 +303,13 @@ Module StripChartHost
                 ' active.
                 AppState.DisplayState.FormStates(Me.WindowID).Sottomodalita_comunicazione = MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART
 
+                ' Channels are reloaded before the series are created (and before the timer's
+                ' restart pushes their values). The legend is detached before CreateGraphicSeries
+                ' and attached again afterwards.
+                Me.ReinitializeChannels()
                 Me.ApplySecondInterval()
                 StripChartUpdater.StripChartRefresher.RestartSingleChartTimer()
 
-                ' Channels are reloaded before the series are created. The legend is detached
-                ' before CreateGraphicSeries and attached again afterwards.
-                Me.ReinitializeChannels()
                 Me.MyStripChartControlContainerObject.RemoveLegendFromContainer()
                 Me.MyStripChartControlContainerObject.CreateGraphicSeries()
                 Me.MyStripChartControlContainerObject.AddLegendToContainer()
