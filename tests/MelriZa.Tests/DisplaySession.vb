@@ -178,10 +178,9 @@ Public Class DisplaySession
     Private Shared Sub WriteEngineDevice()
         Directory.CreateDirectory(Path.Combine(Data, "DEVICE", "ENGINE.DEV"))
         Dim ds As New DataSet("ENGINE")
+        ' (no colours of its own: the measure boxes take the program's defaults)
         ds.Tables.Add("TabCan").Columns.Add("Descrizione")
-        ' the measure boxes' colours: value in black on white
-        ds.Tables("TabCan").Columns.Add("ColoreTestoValori", GetType(Integer)) : ds.Tables("TabCan").Columns.Add("ColoreSfondoValori", GetType(Integer))
-        ds.Tables("TabCan").Rows.Add("Engine ECU", 0, &HFFFFFF)
+        ds.Tables("TabCan").Rows.Add("Engine ECU")
         With ds.Tables.Add("Microchip")
             .Columns.Add("MC_LSBMSB", GetType(Boolean))
             .Rows.Add(True)

@@ -29,6 +29,9 @@ Public Class MonitoringTests
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("LIVE", 1234UL, rpm)
         Assert.Equal("rpm", rpm.VarAddressAndSize.VarSource.FactoryName)
+        ' a device naming no colours: the value in the program's default black on white
+        Assert.Equal(0, rpm.CustomValueForecolor)
+        Assert.Equal(&HFFFFFF, rpm.CustomValueBackcolor)
         ' the channel has no format: its value shows in hex
         Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x04D2", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
         DisplaySession.WriteEcu(&H20000UL, 4321UL, 2)

@@ -403,9 +403,12 @@ Namespace AppState
         Public ShowGrid As Boolean
         Public TotalBytes As Long
         Public OffsetX As Integer
-        Public OffsetY As Integer
-        Public TimerInterval As Integer
-        Public RetryCount As Integer
+        ' The controls' default colours (a device's TabCan row may name its own, and a control whose
+        ' value colours are equal takes these): title background, value text and value background,
+        ' black on white.
+        Public OffsetY As Integer = &HFFFFFF
+        Public TimerInterval As Integer = 0
+        Public RetryCount As Integer = &HFFFFFF
         ''' <summary>
         ''' Created empty here, while WarningMessages and HistoryItems below stay Nothing until
         ''' assigned and InfoMessages is created empty.
