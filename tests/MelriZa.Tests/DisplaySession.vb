@@ -51,8 +51,8 @@ Public Class DisplaySession
         MdiController.DeviceXmlStore = New ECTDbClassLibrary.JalvaNo
         MdiController.DeviceScanner = New TalvaLor.ECTScanForDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent)
         MdiController.CalibrationEditor = New TalvaLor.CalibrationModifier(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), 2)
-        MdiController.AlarmManager = New MelriZa.AlarmClass
         MdiController.DeviceTable = MdiController.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, CalibrationNotifications.WindowMessageNotifier.DisplayMessageManagerName(), False, True, False)
+        MdiController.AlarmManager = New MelriZa.AlarmClass
         VallaLin.ECTCommunicationModule.GetAvailableLinesList(MdiController.RemoteAgent, StreamCopy.AppUtilities.RecentItems)
         ' the user's profile, as the main menu leaves it in the registry (another test may have left another)
         Directory.CreateDirectory(Path.Combine(Data, "USER", "DEFAULT.USR"))
@@ -178,10 +178,9 @@ Public Class DisplaySession
     Private Shared Sub WriteEngineDevice()
         Directory.CreateDirectory(Path.Combine(Data, "DEVICE", "ENGINE.DEV"))
         Dim ds As New DataSet("ENGINE")
+        ' (no colours of its own: the measure boxes take the program's defaults)
         ds.Tables.Add("TabCan").Columns.Add("Descrizione")
-        ' the measure boxes' colours: value in black on white
-        ds.Tables("TabCan").Columns.Add("ColoreTestoValori", GetType(Integer)) : ds.Tables("TabCan").Columns.Add("ColoreSfondoValori", GetType(Integer))
-        ds.Tables("TabCan").Rows.Add("Engine ECU", 0, &HFFFFFF)
+        ds.Tables("TabCan").Rows.Add("Engine ECU")
         With ds.Tables.Add("Microchip")
             .Columns.Add("MC_LSBMSB", GetType(Boolean))
             .Rows.Add(True)
