@@ -55,13 +55,15 @@ Public Enum GlobalRawDataTabelType
     BASICDATATABEL = 0
     RAWDATATABEL = 1
     ' The calibration editor's other names of the two.
-    taratura = BASICDATATABEL
     CalibrationTable = BASICDATATABEL
     Calibration = BASICDATATABEL
-    fcode = RAWDATATABEL
+    ' The comparison's names: a file's table (held whole) and the ECU's calibration, read whole before it is compared.
+    fcode = BASICDATATABEL
+    taratura = RAWDATATABEL
     adc = RAWDATATABEL
     PROGRESSIVO = RAWDATATABEL
-    BY_POINTS = RAWDATATABEL
+    ' (clone copies into a file's table byte by byte, and writes an ECU's progressive table to the ECU)
+    BY_POINTS = BASICDATATABEL
     CompleteTable = BASICDATATABEL
     VariableLength = RAWDATATABEL
     Array = RAWDATATABEL

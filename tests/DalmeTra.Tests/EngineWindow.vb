@@ -5,7 +5,7 @@ Imports VallaLin
 ''' <summary>
 ''' A calibration window as the editor opens one from a file: the objects of descriptor T read from the device file
 ''' data/ENGINE.XML (IDLE_SPEED 500..1500 rpm, MAX_LOAD, a byte-sum checksum, the map FUEL_MAP), the table's 17 bytes, the window with its
-''' tree of groups and objects, the program's database manager and a data folder of its own (given back by Close).
+''' tree of groups and objects (one window per table given), the program's database manager and a data folder of its own (given back by Close).
 ''' </summary>
 Public Class EngineWindow
     Implements IDisposable
@@ -15,7 +15,7 @@ Public Class EngineWindow
     Public ReadOnly Device As New DataSet
     Private ReadOnly dataBefore As String
 
-    Public Sub New(table As Byte())
+    Public Sub New(table As Byte(), ParamArray others As Byte()())
         Dim root = IO.Path.GetDirectoryName(GetType(EngineWindow).Assembly.Location)
         While Not IO.Directory.Exists(IO.Path.Combine(root, "install", "Templates"))
             root = IO.Path.GetDirectoryName(root.TrimEnd("/"c))
@@ -26,23 +26,18 @@ Public Class EngineWindow
         comm.DevIDVAR("ENGINE") = New DeviceMapClass With {.LSBMSB = True}
         Dim deviceFile = IO.Path.Combine(root, "tests", "DalmeTra.Tests", "data", "ENGINE.XML")
         Device.ReadXml(deviceFile)
-        Calibration = New TalvaLor.Calibration(1, comm, False, Nothing, Nothing, Nothing, LandaVik.LorneNex.AlterDeviceEnum.CanAlterDevice, New List(Of String))
-        Calibration.BasicCalibrationInfo.Devicename = "ENGINE"
-        Calibration.Notes = ""
-        Calibration.descriptorName = "T"
-        Calibration.memorySize = table.Length
-        App.State.ApplicationState.Calibrations = {Calibration}
+        ' The editor's four window slots; the ones without a table stay empty (not loaded).
+        Dim tables = {table}.Concat(others).ToArray()
+        App.State.ApplicationState.Calibrations = Enumerable.Range(0, 4).Select(Function(i) New TalvaLor.Calibration(i + 1, comm, False, Nothing, Nothing, Nothing, LandaVik.LorneNex.AlterDeviceEnum.CanAlterDevice, New List(Of String))).ToArray()
+        Calibration = App.State.ApplicationState.Calibrations(0)
         ' English, as the editor runs with the installer's language 1033.
         App.State.ApplicationState.LanguageIndex = 1
         App.State.ApplicationState.LanguageCode = "L1"
         ' The editor's texts (the tree's object kinds, "Map" among them), as its start loads them.
         App.Data.StartupModule.SettingsDataSet = New DataSet
         GallaNor.EvneZa.CaricaFileMenu("DalmeTra", App.Data.StartupModule.SettingsDataSet)
-        Assert.True(Calibration.Leggi_descrittore_dtb(False, True, Nothing, "All", Device, "T", 0, True))
-        ' A table of the single values alone ends in zeros for the map.
-        ReDim Preserve table(Math.Max(table.Length, Calibration.BasicCalibrationInfo.num_bytes_descrittore) - 1)
-        Calibration.Calibration_0based_Array = table
-        Calibration.BasicCalibrationInfo.num_bytes_tabella = table.Length
+        App.Data.StartupModule.ResourceDataSet = New DataSet
+        GallaNor.EvneZa.CaricaFileMenu("ECTCommon", App.Data.StartupModule.ResourceDataSet)
 
         Data = IO.Path.Combine(IO.Path.GetTempPath(), "dalmetra" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(IO.Path.Combine(Data, "DEVICE", "ENGINE.DEV"))
@@ -55,12 +50,32 @@ Public Class EngineWindow
         ' The grids' content and the value editor, as the editor's start makes them.
         App.Data.StartupModule.ContentArray = New TalvaLor.ContenutoArray(4)
         App.Data.StartupModule.ActiveCalibrationModifier = New TalvaLor.CalibrationModifier(App.Data.StartupModule.DeviceManagement, Nothing, "DalmeTra", 2)
-        App.State.ApplicationState.CalibrationEditors = {New DalmeTra.CalibC(0, Nothing)}
-        App.State.ApplicationState.CalibrationEditors(0).ConfiguraBarra()
-        Calibration.JalvaNoObj = App.Data.StartupModule.DeviceXmlStore
-        Calibration.Device_della_calibrazione_fullPathDeviceName = IO.Path.Combine(Data, "DEVICE", "ENGINE.DEV", "ENGINE.XML")
+        App.State.ApplicationState.CalibrationEditors = New DalmeTra.CalibC(3) {}
+        ' The compare button's three images (off, values, bytes).
+        App.Data.StartupModule.CompareImages = New ImageList
+        For i = 0 To 2
+            App.Data.StartupModule.CompareImages.Images.Add(New Drawing.Bitmap(16, 16))
+        Next
         App.State.ApplicationState.PixelColors = New Drawing.Color(4, 2, 2) {}
-        CalibrationTreeView.CalibrationTreeBuilder.RebuildGroupTree(0)
+        For slot = 0 To tables.Length - 1
+            Dim c = App.State.ApplicationState.Calibrations(slot)
+            c.BasicCalibrationInfo.Devicename = "ENGINE"
+            c.Notes = ""
+            c.descriptorName = "T"
+            c.memorySize = tables(slot).Length
+            Assert.True(c.Leggi_descrittore_dtb(False, True, Nothing, "All", Device, "T", slot, True))
+            ' A table of the single values alone ends in zeros for the map.
+            Dim bytes = tables(slot)
+            ReDim Preserve bytes(Math.Max(bytes.Length, c.BasicCalibrationInfo.num_bytes_descrittore) - 1)
+            c.Calibration_0based_Array = bytes
+            c.BasicCalibrationInfo.num_bytes_tabella = bytes.Length
+            App.State.ApplicationState.CalibrationEditors(slot) = New DalmeTra.CalibC(slot, Nothing)
+            App.State.ApplicationState.CalibrationEditors(slot).ConfiguraBarra()
+            c.JalvaNoObj = App.Data.StartupModule.DeviceXmlStore
+            c.Device_della_calibrazione_fullPathDeviceName = IO.Path.Combine(Data, "DEVICE", "ENGINE.DEV", "ENGINE.XML")
+            c.Device_selezionato_fullPathDeviceName = c.Device_della_calibrazione_fullPathDeviceName
+            CalibrationTreeView.CalibrationTreeBuilder.RebuildGroupTree(slot)
+        Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -18,9 +18,7 @@ Namespace CalibrationTreeView
 			RAGGRUPPAMENTO = 4
 			GruppoValori = 5
 			GruppoValoriReference = 6
-			variabile = 7
 			channel = 8
-			classe = 9
 			modOGGGroup = 10
 			TitoloGruppo = 11
 			TitoloGruppoUtente = 12
@@ -28,6 +26,10 @@ Namespace CalibrationTreeView
 			' The tree's leaves (objects) and branches (groups) under the names its search and pruning use.
 			CalibResultOk = OGGETTO
 			CalibResultPartial = GRUPPO
+			' and under the name the search by index/name and the comparison colouring use for the objects.
+			variabile = OGGETTO
+			' (the comparison colouring walks the groups under this name)
+			classe = GRUPPO
 			type_dir = 16
 			type_filedat = 17
 			type_array = 18
