@@ -384,6 +384,8 @@ Public  Module ProcessAndWindowModule
         Dim folder As String
         folder = ""
         If FileName.ToLower <> "explorer" Then
+            ' Mono takes a program's folder (where its libraries are looked for) from the path as written.
+            FileName = FileName.Replace("\"c, System.IO.Path.DirectorySeparatorChar)
             If System.IO.File.Exists(FileName) = False Then Return -1
             folder = System.IO.Path.GetDirectoryName(FileName)
         End If

@@ -217,16 +217,12 @@ namespace EvteLio
 
 
         /// <summary>
-        /// Start and single run are offered only with a device, a loaded configuration and 1 to
-        /// MaximumChannelCount enabled channels; the menus follow the chart's state.
+        /// The acquisition controls follow the device, its configuration and the channel count
+        /// (ApplyPropertiesToGraphMenu); the menus follow the chart's state.
         /// </summary>
         private void RefreshControlsState()
         {
-            bool channelsOk = ProjectLibrary.deviceIsSet && ProjectLibrary.oscilloscopeConfigurationIsLoaded
-                && ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0
-                && ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
-            connectButton.Enabled = channelsOk;
-            startStopButton.Enabled = channelsOk;
+            ApplyPropertiesToGraphMenu();
             UpdateChartStatus();
         }
 

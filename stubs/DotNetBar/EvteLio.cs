@@ -1,7 +1,8 @@
 // Stand-in for DevComponents DotNetBar (not served): the members the oscilloscope (044 EvteLio) adds: the
 // combo box item on a bar (its combo box standing in the item's place), the bar's circular progress item (a percentage
-// label) and the SuperGrid's cell double click.
+// label), a stretched text box item taking the bar's free width and the SuperGrid's cell double click.
 using System;
+using System.Linq;
 using System.Drawing;
 using System.Windows.Forms;
 
@@ -53,6 +54,18 @@ namespace DevComponents.DotNetBar
     public partial class Bar
     {
         public int DockLine { get; set; }
+
+        /// <summary>A stretched text box item takes the width the bar's other items leave.</summary>
+        protected override void OnLayout(LayoutEventArgs e)
+        {
+            foreach (TextBoxItem t in Items.OfType<TextBoxItem>().Where(i => i.Stretch))
+            {
+                int others = Items.Cast<ToolStripItem>().Where(i => i != t.Box && i.Available).Sum(i => i.Width + i.Margin.Horizontal);
+                int width = Math.Max(30, DisplayRectangle.Width - others - t.Box.Margin.Horizontal - 2);
+                if (t.Box.Width != width) t.Box.Width = width;
+            }
+            base.OnLayout(e);
+        }
     }
 
     public partial class TextBoxItem

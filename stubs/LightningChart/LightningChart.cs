@@ -212,9 +212,29 @@ namespace LightningChartLib.WinForms.Charting
             return true;
         }
 
-        /// <summary>Print preview of the chart as drawn now.</summary>
+        /// <summary>Print preview of the chart as drawn now. With no printer installed (none is here under Mono), the page
+        /// is printed to a file the user names: an A4 page at 100 dpi (PNG), the chart within one-inch margins.</summary>
         public void PrintPreview(string header, string footer, bool fitToPage)
         {
+            if (System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count == 0)
+            {
+                using (var dlg = new SaveFileDialog { Title = "Print to file", Filter = "PNG (*.png)|*.png", DefaultExt = "png" })
+                {
+                    if (dlg.ShowDialog(FindForm()) != DialogResult.OK) return;
+                    using (var page = new Bitmap(827, 1169))
+                    using (Graphics g = Graphics.FromImage(page))
+                    using (Bitmap bmp = CopyToBitmap(ClientSize.Width, ClientSize.Height))
+                    {
+                        g.Clear(Color.White);
+                        float scale = fitToPage ? Math.Min(627f / bmp.Width, 969f / bmp.Height) : 1f;
+                        g.DrawImage(bmp, 100, 100, bmp.Width * scale, bmp.Height * scale);
+                        g.DrawString(header, Font, Brushes.Black, 100, 70);
+                        g.DrawString(footer, Font, Brushes.Black, 100, 1079);
+                        page.Save(dlg.FileName, System.Drawing.Imaging.ImageFormat.Png);
+                    }
+                }
+                return;
+            }
             using (var doc = new System.Drawing.Printing.PrintDocument())
             using (var dlg = new PrintPreviewDialog { Document = doc })
             {

@@ -28,7 +28,7 @@ namespace EvteLio.Tests
         private readonly int[] agentsBefore;
         public readonly string Data;
 
-        public Bench()
+        public Bench(int maximumChannels = 4)
         {
             string install = Install();
             Registry.SetValue(@"HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", install);
@@ -43,7 +43,7 @@ namespace EvteLio.Tests
             string folder = Path.Combine(Data, "DEVICE", Device + ".DEV");
             Directory.CreateDirectory(folder);
             bool locked = false, encrypted = false, protectedDb = false;
-            Assert.True(server.Remotable_Write_DATABASE_MACRO(Path.Combine(folder, Device + ".XML"), (int)LorneNex.DatabaseTypeEnum.Device, DeviceDatabase(), Device, false, false, false, "", ref locked, ref encrypted, ref protectedDb));
+            Assert.True(server.Remotable_Write_DATABASE_MACRO(Path.Combine(folder, Device + ".XML"), (int)LorneNex.DatabaseTypeEnum.Device, DeviceDatabase(maximumChannels), Device, false, false, false, "", ref locked, ref encrypted, ref protectedDb));
             foreach (var entry in StaticEntries) StaticEntry(entry.Item1, entry.Item2, entry.Item3);
             Memory(0x2100, new byte[0x10]);
             Memory(0x3000, new byte[0x100]);
@@ -118,8 +118,8 @@ namespace EvteLio.Tests
         };
 
         /// <summary>Device OSC: registers *1..*15 (raw, unscaled), rpm *20 (2 bytes, 0.25 rpm a count, 0..10000)
-        /// and coolant *21 (1 byte signed, degrees) enabled for the oscilloscope; at most 4 channels.</summary>
-        private static DataSet DeviceDatabase()
+        /// and coolant *21 (1 byte signed, degrees) enabled for the oscilloscope; at most 4 channels unless told.</summary>
+        private static DataSet DeviceDatabase(int maximumChannels)
         {
             var ds = new DataSet(Device);
             ds.Tables.Add("TabCan").Columns.Add("Descrizione");
@@ -155,7 +155,7 @@ namespace EvteLio.Tests
             var osc = ds.Tables.Add("TabOscilloscope");
             osc.Columns.Add("Name"); osc.Columns.Add("value");
             for (int i = 0; i < Registers.Length; i++) osc.Rows.Add(Registers[i], "*" + (i + 1));
-            osc.Rows.Add("MaximumChannelCount", "4");
+            osc.Rows.Add("MaximumChannelCount", maximumChannels.ToString());
             bool changed = false;
             ZenbeDor.VerificaMemoryMap(ds, ref changed);
             return ds;
@@ -165,7 +165,7 @@ namespace EvteLio.Tests
         private static int[] RunningAgents() =>
             Process.GetProcesses().Where(p => CommandLine(p.Id).Contains("ECT32Agent.exe")).Select(p => p.Id).ToArray();
 
-        private static string CommandLine(int id)
+        public static string CommandLine(int id)
         {
             try { return File.ReadAllText($"/proc/{id}/cmdline"); } catch (Exception) { return ""; }
         }

@@ -33,14 +33,95 @@ namespace EvteLio.Tests
 
         // Four records of rpm (2 bytes, 0.25 rpm a count, in a 4-byte slot) and coolant (1 byte signed),
         // the trigger at record 1.
-        private static void PlaceCapture()
+        private static void PlaceCapture(int rpm0 = 400)
         {
             var data = new List<byte>();
-            foreach (var r in new[] { (400, -10), (800, 20), (1200, 30), (1600, 40) })
+            foreach (var r in new[] { (rpm0, -10), (rpm0 + 400, 20), (rpm0 + 800, 30), (rpm0 + 1200, 40) })
                 data.AddRange(BitConverter.GetBytes((ushort)r.Item1).Concat(new byte[] { 0, 0, (byte)(sbyte)r.Item2, 0, 0, 0 }));
             Bench.Memory(Bench.DataAddress, data.ToArray());
             Bench.Memory(0x3050, new byte[] { 4, 0 });   // record count
             Bench.Memory(0x304C, new byte[] { 1, 0 });   // trigger record
+        }
+
+        /// <summary>The window as the program starts it (rights granted, base period 100 us), both channels enabled.</summary>
+        private static FrmMDI Open()
+        {
+            Bench.Grant(0x05);
+            Bench.Memory(0x3014, BitConverter.GetBytes(100000u));
+            var form = new FrmMDI(out bool ok);
+            Assert.True(ok);
+            form.Show();
+            foreach (GridRow row in ((SuperGridControl)Field(form, "channelGrid")).PrimaryGrid.Rows) row.Cells["EnabledChannel"].Value = true;
+            return form;
+        }
+
+        private static void Close(FrmMDI form)
+        {
+            form.Close();
+            // The chart's value worker hands its last update to the window before it stops.
+            for (int i = 0; i < 50; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(20); }
+            form.Dispose();
+        }
+
+        /// <summary>Runs act while the button of that text in any modal window is pressed (the user's answer), with the
+        /// file name typed first in a file dialog.</summary>
+        private static void Pressing(string text, Action act, string fileName = null)
+        {
+            using (var driver = new Timer { Interval = 200 })
+            {
+                driver.Tick += (s, e) =>
+                {
+                    foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToArray())
+                    {
+                        var button = All(f).OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "").ToLower() == text);
+                        var name = All(f).OfType<ComboBox>().FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown);
+                        if (fileName != null && name != null) name.Text = fileName;
+                        button?.PerformClick();
+                    }
+                };
+                driver.Start();
+                act();
+            }
+        }
+
+        /// <summary>A single run whose capture (from 100 rpm) is in the history.</summary>
+        private static void RunOnce(FrmMDI form)
+        {
+            Call(form, "SingleRunButton_Click", null, EventArgs.Empty);
+            Until(() => Bench.Memory(0x3000, 1)[0] == 1);
+            PlaceCapture();
+            Bench.Memory(0x3048, new byte[] { 4 });   // recording done
+            Until(() => History(form).Count == 1 && !((Timer)Field(form, "refreshTimer")).Enabled);
+        }
+
+        /// <summary>Auto-restart until two captures are in the history (the second one from 500 rpm), then stop.</summary>
+        private static void RunTwice(FrmMDI form)
+        {
+            Call(form, "OnStartAcquisitionClicked", null, EventArgs.Empty);
+            Until(() => Bench.Memory(0x3000, 1)[0] == 1);
+            PlaceCapture();
+            Bench.Memory(0x3048, new byte[] { 4 });
+            Until(() => History(form).Count == 1);
+            // The next run clears the recording status as it starts the ECU again.
+            Until(() => Bench.Memory(0x3048, 1)[0] == 0);
+            PlaceCapture(2000);
+            Bench.Memory(0x3048, new byte[] { 4 });
+            Until(() => History(form).Count == 2);
+            Until(() => Bench.Memory(0x3048, 1)[0] == 0);
+            // Stop: the run waiting for its capture is cancelled, the ECU reset.
+            Call(form, "OnStartAcquisitionClicked", null, EventArgs.Empty);
+            Until(() => !((Timer)Field(form, "refreshTimer")).Enabled);
+        }
+
+        private static IList History(FrmMDI form) => (IList)Field(form, "captureHistory");
+
+        /// <summary>The Y values the chart's series of a channel shows.</summary>
+        private static double[] Shown(FrmMDI form, string channel)
+        {
+            var chart = Field(form, "chart");
+            var guids = ProjectLibrary.MyOscilloscope.chartChannelsGUIDFormFactoryNameDictionary;
+            var view = ((LightningChartLib.WinForms.Charting.LightningChart)Field(chart, "mainChart")).ViewXY;
+            return view.PointLineSeries.Single(s => Equals(s.Tag, guids[channel])).Points.Select(p => p.Y).Distinct().ToArray();
         }
 
         [Fact]
@@ -48,29 +129,20 @@ namespace EvteLio.Tests
         {
             using (var bench = new Bench())
             {
-                Bench.Grant(0x05);
-                Bench.Memory(0x3014, BitConverter.GetBytes(100000u));   // base period 100 us
-                var form = new FrmMDI(out bool ok);
-                Assert.True(ok);
+                var form = Open();
                 try
                 {
-                    form.Show();
                     // The window's texts come from the language file (English, as the bench sets it).
                     Assert.Equal("Single run", ((DevComponents.DotNetBar.ButtonItem)Field(form, "connectButton")).Text);
                     var grid = (SuperGridControl)Field(form, "channelGrid");
                     Assert.Equal(new[] { "*20", "*21" }, grid.PrimaryGrid.Rows.Cast<GridRow>().Select(r => (string)r.Cells["ChannelName"].Value).ToArray());
-                    foreach (GridRow row in grid.PrimaryGrid.Rows) row.Cells["EnabledChannel"].Value = true;
                     Assert.Equal(new[] { "*20", "*21" }, ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList);
 
-                    Call(form, "SingleRunButton_Click", null, EventArgs.Empty);
-                    // The run started: the ECU was told to record, the channel list is in its memory.
-                    Until(() => Bench.Memory(0x3000, 1)[0] == 1);
+                    RunOnce(form);
+                    // The run told the ECU to record with the channel list in its memory, and reset it at the end.
                     Assert.Equal(new byte[] { 0x00, 0x21, 0, 0, 0x04, 0x21, 0, 0 }, Bench.Memory(Bench.ChannelListAddress, 8));
-                    PlaceCapture();
-                    Bench.Memory(0x3048, new byte[] { 4 });   // recording done
-                    var history = (IList)Field(form, "captureHistory");
-                    Until(() => history.Count == 1 && !((Timer)Field(form, "refreshTimer")).Enabled);
-                    Assert.Equal(2, Bench.Memory(0x3000, 1)[0]);   // reset sent at the end of the single run
+                    Assert.Equal(2, Bench.Memory(0x3000, 1)[0]);
+                    var history = History(form);
 
                     var buffers = (Array)Field(history[0], "Buffers");
                     Assert.Equal(new[] { 0, 1e-4, 2e-4, 3e-4 }, (double[])Field(buffers.GetValue(0), "Values"), new Tolerance());
@@ -106,10 +178,160 @@ namespace EvteLio.Tests
                 }
                 finally
                 {
-                    form.Close();
-                    // The chart's value worker hands its last update to the window before it stops.
-                    for (int i = 0; i < 50; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(20); }
-                    form.Dispose();
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void StartRecordsAgainAfterEachCaptureUntilStopped()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    RunTwice(form);
+                    Assert.Equal(2, Bench.Memory(0x3000, 1)[0]);
+                    Assert.Equal(2, History(form).Count);
+                    Assert.Equal(new[] { 600d, 700, 800, 500 }, (double[])Field(((Array)Field(History(form)[1], "Buffers")).GetValue(0), "Times"));
+                    Assert.Equal(new[] { 600d, 700, 800, 500 }, Shown(form, "*20"));
+
+                    // The history lists both captures; choosing the first one in the grid shows it.
+                    var grid = (SuperGridControl)Field(form, "fileGrid");
+                    Assert.Equal(new object[] { 1UL, 2UL }, grid.PrimaryGrid.Rows.Cast<GridRow>().Select(r => r.Cells["Index"].Value).ToArray());
+                    var view = (DataGridView)Field(grid, "View");
+                    view.CurrentCell = view.Rows[0].Cells[0];
+                    Assert.Equal(new[] { 200d, 300, 400, 100 }, Shown(form, "*20"));
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void EveryCaptureIsExportedUnderTheFilePrefixToTheChosenFolder()
+        {
+            using (var bench = new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    RunTwice(form);
+                    // A prefix typed with a character no file name can hold loses it.
+                    ((DevComponents.DotNetBar.TextBoxItem)Field(form, "filePrefixItem")).Text = "bench/A_";
+                    string dir = Path.Combine(bench.Data, "mdf");
+                    Directory.CreateDirectory(dir);
+                    ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("MDFDirectory", new LandaVik.AppLevelECTSetting(dir));
+                    Pressing("ok", () => Call(form, "OnBrowseMdfClick", null, EventArgs.Empty));
+                    string[] files = Directory.GetFiles(dir).Select(Path.GetFileName).OrderBy(f => f).ToArray();
+                    Assert.Equal(2, files.Length);
+                    Assert.All(files, f => Assert.Matches(@"^benchA_\d{4}_\d\d_\d\d \d\d_\d\d_\d\d_\d{3}\.MDF$", f));
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void TheCaptureShownIsSavedAsAnImageAndPrintedToAFile()
+        {
+            using (var bench = new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    RunOnce(form);
+                    string image = Path.Combine(bench.Data, "capture.png"), page = Path.Combine(bench.Data, "page.png");
+                    Pressing("save", () => Call(form, "OnExportImageClick", null, EventArgs.Empty), image);
+                    var chart = (Control)Field(Field(form, "chart"), "mainChart");
+                    using (var bmp = new System.Drawing.Bitmap(image)) Assert.Equal(chart.ClientSize, bmp.Size);
+                    // No printer is installed here: printing writes the A4 page to the file named.
+                    Pressing("save", () => Call(form, "OnPrintMenuClick", null, EventArgs.Empty), page);
+                    using (var bmp = new System.Drawing.Bitmap(page)) Assert.Equal(new System.Drawing.Size(827, 1169), bmp.Size);
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void ADoubleClickedCaptureIsHandedToTheChartingTool()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    RunOnce(form);
+                    var grid = (SuperGridControl)Field(form, "fileGrid");
+                    var view = (DataGridView)Field(grid, "View");
+                    view.CurrentCell = view.Rows[0].Cells[0];
+                    string file = Path.Combine(Path.GetTempPath(), ((string)((GridRow)grid.PrimaryGrid.Rows[0]).Cells["DateAndTime"].Value).Replace("/", "_").Replace(".", "_").Replace(":", "_") + ".MDF");
+                    Call(form, "OnHistoryDoubleClick", null, null);
+                    Assert.True(File.Exists(file));
+                    // The tool is started from its program folder as written here (where Mono looks for its libraries).
+                    string program = Path.Combine(Bench.Install(), "Bin", "ECTChartingTool.exe");
+                    Process tool = null;
+                    Until(() => (tool = Process.GetProcesses().FirstOrDefault(p => Bench.CommandLine(p.Id).Contains(program + "\0" + file))) != null);
+                    tool.Kill();
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void AnAutoScaledChannelFitsItsCaptureTheOthersKeepTheirRange()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    ((GridRow)((SuperGridControl)Field(form, "channelGrid")).PrimaryGrid.Rows[0]).Cells["AutoScale"].Value = true;
+                    RunOnce(form);
+                    var chart = (ZentaRio.ELVENOChart)Field(form, "chart");
+                    var guids = ProjectLibrary.MyOscilloscope.chartChannelsGUIDFormFactoryNameDictionary;
+                    Assert.Equal(new[] { 100d, 400 }, new[] { chart.SeriesData.GetMinimum(guids["*20"]), chart.SeriesData.GetMaximum(guids["*20"]) });
+                    Assert.Equal(new[] { -40d, 127 }, new[] { chart.SeriesData.GetMinimum(guids["*21"]), chart.SeriesData.GetMaximum(guids["*21"]) });
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void MoreChannelsThanTheDeviceRecordsKeepTheRunsOff()
+        {
+            using (new Bench(1))
+            {
+                var form = Open();
+                try
+                {
+                    var label = (DevComponents.DotNetBar.LabelItem)Field(form, "progressLabel");
+                    var start = (DevComponents.DotNetBar.ButtonItem)Field(form, "startStopButton");
+                    var single = (DevComponents.DotNetBar.ButtonItem)Field(form, "connectButton");
+                    Assert.False(start.Enabled || single.Enabled);
+                    Assert.True(label.Visible);
+                    Assert.Equal("2 channels selected: at most 1.", label.Text);
+                    ((GridRow)((SuperGridControl)Field(form, "channelGrid")).PrimaryGrid.Rows[1]).Cells["EnabledChannel"].Value = false;
+                    Assert.True(start.Enabled && single.Enabled);
+                    Assert.False(label.Visible);
+                }
+                finally
+                {
+                    Close(form);
                 }
             }
         }
