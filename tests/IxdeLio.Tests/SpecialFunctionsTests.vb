@@ -6,6 +6,8 @@ Public Class SpecialFunctionsTests
     <Fact>
     Public Sub LoggerAndOscilloscopeTablesComeFromTheInstalledTemplates()
         Dim device = EditorSession.OpenEngine()
+        ' open and checked: the oscilloscope tab writes its grid back to the table while it fills it
+        device.TheDeviceDatabaseFileIsOpenAndChecked = True
         Dim click = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         ' the editor whose tabs the functions add
         Dim editor As New CanIdEditor.DeviceEditorForm

@@ -340,7 +340,7 @@ Partial Friend Class ChannelLinksForm
             Case "TabDownloadAddresses"
                 Return "Memory area download"
 
-            Case "TabDataLogger"
+            Case "TabDatalogger"
                 Return "Data logger"
             Case Else
                 ' Replace removes every occurrence of "Calibration", not only the prefix.

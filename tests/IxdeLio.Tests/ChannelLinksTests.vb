@@ -1,0 +1,43 @@
+' The channel links map (Channels tab, Links): every channel the device's tables refer to, where it
+' is referred to, and a new channel chosen for it written back on OK.
+<Collection("Device editor")>
+Public Class ChannelLinksTests
+
+    <Fact>
+    Public Sub ReferencesAreListedWithTheirPlacesAndMovedToTheChosenChannel()
+        Dim device = EditorSession.OpenEngine()
+        Dim ds = device.DeviceDataSet
+        With ds.Tables.Add("TabDatalogger")
+            .Columns.Add("XA_LoggerRunAddress") : .Columns.Add("XA_DataBeginAddress")
+            .Rows.Add("*1", "0x100")
+        End With
+        Dim curve = ds.Tables("CalibrationCurves").NewRow()
+        For Each c As DataColumn In curve.Table.Columns
+            If c.DataType Is GetType(String) Then curve(c) = ""
+        Next
+        curve("FactoryName") = "IDLE_CURVE" : curve("Var_ReferenceChannel") = "7"
+        ds.Tables("CalibrationCurves").Rows.Add(curve)
+        ' the editor's window, whose state the map takes and whose tabs OK refreshes
+        Dim editor As New CanIdEditor.DeviceEditorForm
+        IxdeLio.Generico.SharedVars.CurrentForm = editor
+        DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
+        Using form As New ChannelLinksUi.ChannelLinksForm
+            DialogDriver.WhenShown(Function(c) TypeOf c Is DataGridView,
+                                   Sub(c)
+                                       Dim grid = CType(c, DataGridView)
+                                       Dim rows = grid.Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CStr(r.Cells(0).Value))
+                                       Assert.Equal({"*1", "*7"}, rows.Keys.OrderBy(Function(k) k).ToArray())
+                                       Assert.Equal("Data logger", rows("*1").Cells(0).ToolTipText)
+                                       Assert.Equal("Curves, IDLE_CURVE", rows("*7").Cells(0).ToolTipText)
+                                       ' a channel the device does not define is marked
+                                       Assert.Equal(Drawing.Color.Orange, rows("*7").Cells(0).Style.BackColor)
+                                       rows("*7").Cells(1).Value = "*0"
+                                       CType(DialogDriver.AllControls(grid.FindForm()).First(Function(b) b.Name = "ok"), Button).PerformClick()
+                                   End Sub)
+            form.ShowDialog()
+        End Using
+        Assert.Equal("0", curve("Var_ReferenceChannel"))
+        Assert.Equal("*1", ds.Tables("TabDatalogger").Rows(0)("XA_LoggerRunAddress"))
+        Assert.True(device.LogicallyDeclaredChangeFlag)
+    End Sub
+End Class
