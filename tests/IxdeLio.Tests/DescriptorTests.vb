@@ -1,0 +1,79 @@
+Imports CalibrationTypeEditor
+
+' Descriptors (Calibrations tab, Descriptors): a new descriptor by name and category, a name already
+' used refused with its message, a descriptor's data deleted from every calibration table.
+<Collection("Device editor")>
+Public Class DescriptorTests
+
+    Private Shared Function OpenEditor() As ECTDbClassLibrary.ECTDevice
+        Dim device = EditorSession.OpenEngine()
+        ' the editor whose views the descriptor commands refresh
+        Dim editor As New CanIdEditor.DeviceEditorForm
+        IxdeLio.Generico.SharedVars.CurrentForm = editor
+        DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
+        Return device
+    End Function
+
+    ''' <summary>Types the name into the input box once shown, then takes the first category listed.</summary>
+    Private Shared Sub AnswerNameAndCategory(name As String)
+        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                               Sub(c)
+                                   c.Text = name
+                                   DialogDriver.Press("ok")
+                                   DialogDriver.Press("_comandi_0")
+                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NewDescriptorIsAddedUnderItsNameAndCategory()
+        Dim device = OpenEditor()
+        AnswerNameAndCategory("MAIN")
+        CalibrationTypeTools.SelectAndImportCalibrationType()
+        Dim row = device.DeviceDataSet.Tables("CalibrationTypes").Select("ID = 'MAIN'").Single()
+        Assert.Equal(LandaVik.LorneNex.SoftwareCategory.DES, CType(CInt(row("Category")), LandaVik.LorneNex.SoftwareCategory))
+        Assert.True(device.LogicallyDeclaredChangeFlag)
+    End Sub
+
+    <Fact>
+    Public Sub NameAlreadyUsedIsRefusedAndAskedAgain()
+        Dim device = OpenEditor()
+        AnswerNameAndCategory("MAIN")
+        CalibrationTypeTools.SelectAndImportCalibrationType()
+        Dim refused As Boolean
+        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                               Sub(c)
+                                   c.Text = "MAIN"
+                                   DialogDriver.Press("_comandi_0")
+                                   ' message 26 (the name exists), then the name is asked again: cancelled
+                                   DialogDriver.WhenShown(Function(b) TypeOf b Is Button AndAlso b.FindForm().GetType().Name = "MessageBoxForm",
+                                                          Sub(b)
+                                                              refused = True
+                                                              DialogDriver.WhenShown(Function(t) TypeOf t Is TextBox AndAlso t.Name = "Testo", Sub(t) DialogDriver.Press("_comandi_1"))
+                                                              CType(b, Button).PerformClick()
+                                                          End Sub)
+                               End Sub)
+        Assert.False(CalibrationTypeTools.SelectAndImportCalibrationType())
+        Assert.True(refused)
+        Assert.Single(device.DeviceDataSet.Tables("CalibrationTypes").Select("ID = 'MAIN'"))
+    End Sub
+
+    <Fact>
+    Public Sub DeletedDescriptorLeavesNoRowInAnyCalibrationTable()
+        Dim device = OpenEditor()
+        Dim ds = device.DeviceDataSet
+        For Each id In {"MAIN", "LEARN"}
+            Dim value = ds.Tables("CalibrationValues").NewRow()
+            value("FactoryName") = "IDLE_" & id : value("CalibrationTypeID") = id
+            ds.Tables("CalibrationValues").Rows.Add(value)
+        Next
+        Dim formula = ds.Tables("CalibrationFormulas").NewRow()
+        formula("ID") = "F1" : formula("CalibrationTypeID") = "Main"
+        ds.Tables("CalibrationFormulas").Rows.Add(formula)
+        device.LogicallyDeclaredChangeFlag = False
+        ' the type's name is matched whatever its case
+        CalibrationTypeTools.DeleteCalibrationTypeData("MAIN")
+        Assert.Equal({"IDLE_LEARN"}, ds.Tables("CalibrationValues").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("FactoryName"))).ToArray())
+        Assert.Empty(ds.Tables("CalibrationFormulas").Rows)
+        Assert.True(device.LogicallyDeclaredChangeFlag)
+    End Sub
+End Class
