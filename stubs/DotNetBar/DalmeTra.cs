@@ -244,7 +244,21 @@ namespace DevComponents.AdvTree
             bool selected = (e.State & TreeNodeStates.Selected) != 0;
             var bounds = new Rectangle(e.Bounds.X, e.Bounds.Y, Math.Max(e.Bounds.Width, TextRenderer.MeasureText(text ?? "", Font).Width + 4), e.Bounds.Height);
             if (selected) e.Graphics.FillRectangle(SystemBrushes.Highlight, bounds);
-            TextRenderer.DrawText(e.Graphics, text, Font, bounds, selected ? SystemColors.HighlightText : ForeColor, TextFormatFlags.VerticalCenter | TextFormatFlags.Left);
+            if (!selected && e.Node is Node cn && text == cn.CellsText)
+            {
+                // Each cell drawn on its own back colour (as the comparison marks the cells that differ).
+                int x = bounds.X;
+                foreach (var c in cn.Cells.FindAll(c => !string.IsNullOrEmpty(c.Text)))
+                {
+                    var cb = new Rectangle(x, bounds.Y, TextRenderer.MeasureText(c.Text + "   ", Font).Width, bounds.Height);
+                    if (c.StyleNormal != null && !c.StyleNormal.BackColor.IsEmpty)
+                        using (var b = new SolidBrush(c.StyleNormal.BackColor)) e.Graphics.FillRectangle(b, cb);
+                    TextRenderer.DrawText(e.Graphics, c.Text, Font, cb, ForeColor, TextFormatFlags.VerticalCenter | TextFormatFlags.Left);
+                    x = cb.Right;
+                }
+            }
+            else
+                TextRenderer.DrawText(e.Graphics, text, Font, bounds, selected ? SystemColors.HighlightText : ForeColor, TextFormatFlags.VerticalCenter | TextFormatFlags.Left);
             base.OnDrawNode(e);
         }
         public void BeginInit() { }
