@@ -1,0 +1,34 @@
+''' <summary>
+''' The window's File > Print (CalibrationReportWriter.ShowPrintDialog): the print window writes the text report of the
+''' calibration (output "data", the .PRT file) and the XML report turned into HTML by the installed XSLT.
+''' </summary>
+Public Class PrintTests
+
+    <Fact>
+    Public Sub TextReportAndXmlReportHoldTheValues()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            Dim prt = IO.Path.Combine(window.Data, "REPORT.PRT")
+            Dim xml = IO.Path.Combine(window.Data, "DEFAULT.XML")
+            ' The print window keeps its folders and files in the profile's settings (here in the window's data folder).
+            App.Data.StartupModule.DeviceXmlStore.DisableSettingWriteProperty = False
+            For Each output In {"_Option1_1", "_Option1_2"}
+                DialogDriver.WhenShown(Function(c) c.Name = "PrintData",
+                                       Sub(c)
+                                           Dim form = c.FindForm()
+                                           CType(DialogDriver.AllControls(form).First(Function(o) o.Name = output), RadioButton).Checked = True
+                                           DialogDriver.AllControls(form).First(Function(o) o.Name = "nome_file_testo").Text = prt
+                                           ' The XML report asks whether to open the page it made.
+                                           DialogDriver.WhenShown(Function(b) TypeOf b Is Button AndAlso b.Text = "No", Sub(b) CType(b, Button).PerformClick())
+                                           CType(c, Button).PerformClick()
+                                           form.Close()
+                                       End Sub)
+                CalibrationExport.CalibrationReportWriter.ShowPrintDialog(0, "")
+            Next
+            Assert.Matches("_ +900\r?\n_+ +90\r?\n", IO.File.ReadAllText(prt))
+            Assert.Contains("<Var_Value>900</Var_Value>", IO.File.ReadAllText(xml))
+            ' The page the XSLT made of it (the newest in the temporary folder).
+            Dim page = New IO.DirectoryInfo(IO.Path.GetTempPath()).GetFiles("*.HTML").OrderBy(Function(f) f.LastWriteTimeUtc).Last()
+            Assert.Matches("<td>500</td>\s*<td>900</td>\s*<td>1500</td>", IO.File.ReadAllText(page.FullName))
+        End Using
+    End Sub
+End Class
