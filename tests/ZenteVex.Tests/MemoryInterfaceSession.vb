@@ -47,6 +47,9 @@ Public Class MemoryInterfaceSession
         Session.DeviceListTable = Session.DevicesXml.LoadDeviceListDataTableFromFileAndAddMultiDevice(Session.RemoteDevice, Session.Remotable32Agent, Session.AlterDevice, "ZenteVex.Tests", False, False, False)
         Constants.DeviceHelpers.SettingsSection = "DEFAULT"
         MenuData.MenuItems.CreateDataSets()
+        ' the menus and messages, as the main form's start loads them
+        EvneZa.CaricaFileMenu("ZenteVex", MenuData.MenuItems.MainMenuData)
+        EvneZa.CaricaFileMenu("ECTCommon", MenuData.MenuItems.ContextMenuData)
         EcuInterfaceControl.MainFormHelper.LoadLanguageSetting()
         ECTCommunicationModule.GetAvailableLinesList(Session.Remotable32Agent, Constants.DeviceHelpers.ErrorMessages)
         Constants.DeviceHelpers.ProgrammingContext = New TalvaLor.Programming(MenuData.MenuItems.MainMenuData, MenuData.MenuItems.ContextMenuData, Session.LanguageCode, Session.ServerNodes(0).ECTCommObj, Session.DevicesXml, Session.RemoteDevice, Session.Remotable32Agent)
@@ -70,11 +73,13 @@ Public Class MemoryInterfaceSession
             .Rows.Add("0x600", "0x680", "0x601", "0x681")
         End With
         ds.Tables.Add("CalibrationTypes").Columns.Add("Category", GetType(Integer))
-        ' the calibration descriptor LRNCS: a checksum (byte sum, 2 bytes) in the last two bytes of the learn map
+        ' the calibration descriptors LRNCS and MAPCS: a checksum (byte sum, 2 bytes) in the last two bytes of the map
         With ds.Tables.Add("CalibrationValues")
             .Columns.Add("Type", GetType(Integer)) : .Columns.Add("CalibrationTypeID") : .Columns.Add("OffsetByte", GetType(Integer)) : .Columns.Add("NByte", GetType(Integer)) : .Columns.Add("SubType", GetType(Integer))
             .Rows.Add(10, "LRNCS", 254, 2, 1)
             .Rows.Add(10, "MAPCS", 254, 2, 1)
+            ' and the main map's name field: its first 32 bytes
+            .Rows.Add(50, "MAPCS", 0, 32, 0)
         End With
         Dim changed As Boolean
         ZenbeDor.VerificaMemoryMap(ds, changed)

@@ -109,3 +109,40 @@ Public Class MemoryTests
         Assert.Equal(programmed, back)
     End Sub
 End Class
+
+''' <summary>The memory upload saved to a .bin and compared with a reference file the user picks.</summary>
+<Collection("memory interface")>
+Public Class MemoryCompareTests
+
+    Private ReadOnly session As MemoryInterfaceSession
+
+    Public Sub New(fixture As MemoryInterfaceSession)
+        session = fixture
+    End Sub
+
+    <Fact>
+    Public Sub UploadComparedWithAChangedReferenceReportsTheDifference()
+        Dim image(255) As Byte
+        Call New Random(61).NextBytes(image)
+        Dim changedId, newId As Boolean
+        Assert.Equal(0, DeviceGridSelection.RunOmniProgram(Nothing, True, "", "", 0, "", 0, New HybridData(image), "MAP.LRN", LorneNex.SoftwareCategory.Lrn, 0, session.DeviceFile, "",
+                                                           New TalvaLor.Programming.Instruction() {}, New CommonModuleAC.KeyValue() {}, 0, "", "", changedId, newId))
+        Dim folder = Path.Combine(session.DataFolder, "upload")
+        Directory.CreateDirectory(folder)
+        Dim reference = CType(image.Clone(), Byte())
+        reference(10) = CByte(reference(10) Xor &HFF)
+        File.WriteAllBytes(Path.Combine(folder, "REF.CMP"), reference)
+
+        ' the save dialog takes the upload's file, then the open dialog the reference
+        FileChooser.Choose("Save", Path.Combine(folder, "UP.bin"), Sub() FileChooser.Choose("Open", Path.Combine(folder, "REF.CMP")))
+        Dim back() As Byte = {}
+        AppSession.DeviceSetupModule.IsOfflineMode = True
+        Try
+            Assert.True(MemoryDownloadModule.DownloadMemoryWithProgress(0, MemoryInterfaceSession.Device, &H5000UL, 256, True, False, "UP", 0, 256, False, back, True))
+        Finally
+            AppSession.DeviceSetupModule.IsOfflineMode = False
+        End Try
+        Assert.Equal(image, File.ReadAllBytes(Path.Combine(folder, "UP.bin")))
+        Assert.Contains("Differences:  1", File.ReadAllText(Path.Combine(folder, "DIFFERENCES.TXT")))
+    End Sub
+End Class

@@ -236,7 +236,7 @@ Namespace CalibrationTransfer
 
                     ' The header is written into the buffer before the first save, so every later
                     ' save includes it.
-                    CheckSumInsertedFlag = UpdateNameAndDateInBuffer(CInt(software_category), devicefile_array_buffer, data_address_type_intero_OggettoDescrittoreClass, data_in_byte_size, golden_boot_found_from_breakpoints, devicefile_array_buffer_CheckSum_file_name)
+                    CheckSumInsertedFlag = UpdateNameAndDateInBuffer(CInt(software_category), devicefile_array_buffer, BreakPoint_address_type_intero, data_in_byte_size, golden_boot_found_from_breakpoints, devicefile_array_buffer_CheckSum_file_name)
 
                     Dim textToInsert As String = ""
 
