@@ -1,6 +1,7 @@
 // Stand-in for DevComponents DotNetBar (not served): the members the oscilloscope (044 EvteLio) adds: the
 // combo box item on a bar (its combo box standing in the item's place), the bar's circular progress item (a percentage
-// label), a stretched text box item taking the bar's free width and the SuperGrid's cell double click.
+// label), the width of a text box item on a bar (a stretched one takes the bar's free width) and the SuperGrid's
+// cell double click.
 using System;
 using System.Linq;
 using System.Drawing;
@@ -55,14 +56,18 @@ namespace DevComponents.DotNetBar
     {
         public int DockLine { get; set; }
 
-        /// <summary>A stretched text box item takes the width the bar's other items leave.</summary>
+        /// <summary>A text box item keeps its width (Mono sizes a text box on a tool strip by its control, to no width
+        /// unless the control's size is bounded); a stretched one takes the width the bar's other items leave.</summary>
         protected override void OnLayout(LayoutEventArgs e)
         {
-            foreach (TextBoxItem t in Items.OfType<TextBoxItem>().Where(i => i.Stretch))
+            foreach (TextBoxItem t in Items.OfType<TextBoxItem>())
             {
-                int others = Items.Cast<ToolStripItem>().Where(i => i != t.Box && i.Available).Sum(i => i.Width + i.Margin.Horizontal);
-                int width = Math.Max(30, DisplayRectangle.Width - others - t.Box.Margin.Horizontal - 2);
-                if (t.Box.Width != width) t.Box.Width = width;
+                Control box = t.Box.Control;
+                int width = box.MinimumSize.Width > 0 ? box.MinimumSize.Width : t.Box.Width;
+                if (t.Stretch)
+                    width = Math.Max(30, DisplayRectangle.Width - t.Box.Margin.Horizontal - 2
+                        - Items.Cast<ToolStripItem>().Where(i => i != t.Box && i.Available).Sum(i => i.Width + i.Margin.Horizontal));
+                if (box.MinimumSize.Width != width) box.MinimumSize = box.MaximumSize = new Size(width, 0);
             }
             base.OnLayout(e);
         }

@@ -50,6 +50,7 @@ namespace EvteLio.Tests
             Bench.Memory(0x3014, BitConverter.GetBytes(100000u));
             var form = new FrmMDI(out bool ok);
             Assert.True(ok);
+            form.Bounds = Screen.PrimaryScreen.Bounds;   // as the program shows it
             form.Show();
             foreach (GridRow row in ((SuperGridControl)Field(form, "channelGrid")).PrimaryGrid.Rows) row.Cells["EnabledChannel"].Value = true;
             return form;
@@ -57,7 +58,7 @@ namespace EvteLio.Tests
 
         private static void Close(FrmMDI form)
         {
-            form.Close();
+            if (!form.IsDisposed) form.Close();
             // The chart's value worker hands its last update to the window before it stops.
             for (int i = 0; i < 50; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(20); }
             form.Dispose();
@@ -65,7 +66,7 @@ namespace EvteLio.Tests
 
         /// <summary>Runs act while the button of that text in any modal window is pressed (the user's answer), with the
         /// file name typed first in a file dialog.</summary>
-        private static void Pressing(string text, Action act, string fileName = null)
+        private static void Pressing(string text, Action act, string fileName = null, Action<Form> seen = null)
         {
             using (var driver = new Timer { Interval = 200 })
             {
@@ -76,6 +77,7 @@ namespace EvteLio.Tests
                         var button = All(f).OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "").ToLower() == text);
                         var name = All(f).OfType<ComboBox>().FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown);
                         if (fileName != null && name != null) name.Text = fileName;
+                        if (button != null) seen?.Invoke(f);
                         button?.PerformClick();
                     }
                 };
@@ -331,6 +333,87 @@ namespace EvteLio.Tests
                 }
                 finally
                 {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void ChartOptionsChosenInTheMenusAreAppliedAndKeptForTheNextStart()
+        {
+            using (new Bench())
+            {
+                Func<FrmMDI, ToolStripMenuItem> dark = f => (ToolStripMenuItem)Field(f, "BlackBackgroundMenu"), white = f => (ToolStripMenuItem)Field(f, "WhiteBackgroundMenu"), xGrid = f => (ToolStripMenuItem)Field(f, "timeoutMenuItem");
+                Func<FrmMDI, ZentaRio.ELVENOChart> chart = f => (ZentaRio.ELVENOChart)Field(f, "chart");
+                Func<FrmMDI, System.Drawing.Color> background = f => ((LightningChartLib.WinForms.Charting.LightningChart)Field(chart(f), "mainChart")).Background.Color;
+                var form = Open();
+                try
+                {
+                    dark(form).PerformClick();
+                    xGrid(form).PerformClick();
+                    Assert.NotEqual(System.Drawing.Color.White, background(form));
+                    Assert.False(chart(form).ShowXAxisGridLines);
+                }
+                finally
+                {
+                    Close(form);
+                }
+                form = Open();
+                try
+                {
+                    Assert.True(dark(form).Checked && !white(form).Checked && !xGrid(form).Checked);
+                    Assert.NotEqual(System.Drawing.Color.White, background(form));
+                    Assert.False(chart(form).ShowXAxisGridLines);
+                    white(form).PerformClick();
+                    xGrid(form).PerformClick();
+                    Assert.Equal(System.Drawing.Color.White, background(form));
+                    Assert.True(chart(form).ShowXAxisGridLines);
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void TheAboutBoxNamesTheProgramAndItsVersion()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    string[] shown = null;
+                    Pressing("ok", () => Call(form, "OnAboutClick", null, EventArgs.Empty), seen: f => shown = new[] { f.Text, All(f).Single(c => c.Name == "LabelVersion").Text });
+                    Assert.Equal(new[] { "About ECT Oscilloscope", "Version " + typeof(FrmMDI).Assembly.GetName().Version }, shown);
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void TheMainMenusMessagesReloadTheDeviceAndCloseTheWindow()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    Action<uint> send = id => form.GetType().GetMethod("WndProc", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { Message.Create(form.Handle, (int)id, IntPtr.Zero, IntPtr.Zero) });
+                    var before = ProjectLibrary.MyOscilloscope;
+                    send(StaticWindowsMessageClass.WM_ECTDN_RELOAD_DEVICE());
+                    Until(() => ProjectLibrary.MyOscilloscope != before && !ProjectLibrary.extern_Pending_reload_DEVICE);
+                    Assert.Equal(new[] { "*20", "*21" }, ProjectLibrary.MyOscilloscope.OscilloscopeChannels.Select(c => c.name).ToArray());
+                    send(StaticWindowsMessageClass.WM_ECTDN_CLOSE());
+                    Until(() => form.IsDisposed);
+                }
+                finally
+                {
+                    ProjectLibrary.extern_pending_quit = false;
                     Close(form);
                 }
             }
