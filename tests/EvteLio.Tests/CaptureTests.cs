@@ -419,6 +419,54 @@ namespace EvteLio.Tests
             }
         }
 
+        [Fact]
+        public void ACaptureWhoseTriggerRecordIsPastItsRecordsIsDropped()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    Call(form, "SingleRunButton_Click", null, EventArgs.Empty);
+                    Until(() => Bench.Memory(0x3000, 1)[0] == 1);
+                    PlaceCapture();
+                    Bench.Memory(0x304C, new byte[] { 4, 0 });   // trigger record 4 of 4 records
+                    Bench.Memory(0x3048, new byte[] { 4 });
+                    Until(() => !((Timer)Field(form, "refreshTimer")).Enabled);
+                    Assert.Empty(History(form));
+                    Assert.Equal(2, Bench.Memory(0x3000, 1)[0]);
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
+        public void TheWindowDoesNotCloseWhileRecording()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    Call(form, "OnStartAcquisitionClicked", null, EventArgs.Empty);
+                    Until(() => Bench.Memory(0x3000, 1)[0] == 1);
+                    form.Close();
+                    Assert.False(form.IsDisposed);
+                    Call(form, "OnStartAcquisitionClicked", null, EventArgs.Empty);
+                    Until(() => !((Timer)Field(form, "refreshTimer")).Enabled);
+                    form.Close();
+                    Assert.True(form.IsDisposed);
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
         private class Tolerance : IEqualityComparer<double>
         {
             public bool Equals(double a, double b) => Math.Abs(a - b) < 1e-9;
