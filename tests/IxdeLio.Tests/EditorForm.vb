@@ -34,13 +34,8 @@ Friend Module EditorForm
         Assert.True(device.SimpleDeviceDatabaseSave(False, False))
     End Sub
 
-    ''' <summary>The form, its device opened by its index as /EDIT n opens it, the panels filled
-    ''' (HandleFormLoad from the start on, without the ELF validation of an ELF-bound device).</summary>
-    Public Function Open() As DeviceEditorForm
-        CompleteEngine()
-        Dim sv = IxdeLio.Generico.SharedVars
-        Dim index = sv.JalvaNoObj.GetDevice_DeviceIndex_FromDeviceIDInAnyForm("ENGINE")
-        ' the panels and state flags of a form an earlier test opened (one form per process in the program)
+    ''' <summary>The panels and state flags of a form an earlier test opened (one form per process in the program).</summary>
+    Public Sub ClearEarlierForm()
         For Each flag In GetType(ControlRegistry).GetFields().Where(Function(f) f.Name.StartsWith("EditorFlag"))
             flag.SetValue(Nothing, False)
         Next
@@ -48,6 +43,15 @@ Friend Module EditorForm
         For Each panel In {"Channels", "VirtualChannels", "Types", "Values", "Memory", "CurvesMain", "MapsMain", "CuboidsMain", "SharedAxesMain"}
             GetType(ControlRegistry).GetMethod("Set" & panel).Invoke(Nothing, {Nothing})
         Next
+    End Sub
+
+    ''' <summary>The form, its device opened by its index as /EDIT n opens it, the panels filled
+    ''' (HandleFormLoad from the start on, without the ELF validation of an ELF-bound device).</summary>
+    Public Function Open() As DeviceEditorForm
+        CompleteEngine()
+        Dim sv = IxdeLio.Generico.SharedVars
+        Dim index = sv.JalvaNoObj.GetDevice_DeviceIndex_FromDeviceIDInAnyForm("ENGINE")
+        ClearEarlierForm()
         Dim form As New DeviceEditorForm
         DeviceEditorHost.EditorStartup.CurrentDescriptor = form
         [Call](form, "UpdateCanIsoHandledFlag")

@@ -10,6 +10,7 @@ Public Class SpecialFunctionsTests
         device.TheDeviceDatabaseFileIsOpenAndChecked = True
         Dim click = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         ' the editor whose tabs the functions add
+        EditorForm.ClearEarlierForm()
         Dim editor As New CanIdEditor.DeviceEditorForm
         DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
         Using form As New IxdeLio.FrmSpecialFunctions
