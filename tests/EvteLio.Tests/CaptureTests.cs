@@ -115,6 +115,20 @@ namespace EvteLio.Tests
             Until(() => !((Timer)Field(form, "refreshTimer")).Enabled);
         }
 
+        /// <summary>The engine speed of an exported file as ElneTix reads it back.</summary>
+        private static double[] Rpm(FrmMDI form, string file)
+        {
+            var sessions = new List<SessionClass>();
+            // ElneTix asks which CSV column is the time: its first one (selected) is.
+            Pressing("ok", () => Assert.True(SessionAndPartStaticClass.LoadSessionsAndParts(form, new ProgressBar(), false, 0, true, new List<int>(), ref file, ref sessions, out int code, out string message), file + " " + code + " " + message));
+            PartClass part = sessions[0].parti[0];
+            var rpm = part.Channels.Rows.Cast<System.Data.DataRow>().ToList().FindIndex(r => ((string)r["Name"]).Contains("20") || ((string)r["DisplayName"]).Contains("Engine"));
+            Assert.True(rpm >= 0, file);
+            double[] values = new double[0];
+            part.CoordinatePuntiCanale[rpm].GetValues(ref values);
+            return values;
+        }
+
         private static IList History(FrmMDI form) => (IList)Field(form, "captureHistory");
 
         /// <summary>The Y values the chart's series of a channel shows.</summary>
@@ -156,27 +170,7 @@ namespace EvteLio.Tests
                     Call(form, "ExportAllRows", "CSV", dir);
                     Call(form, "ExportAllRows", "MDF", dir);
                     foreach (string ext in new[] { "*.CSV", "*.MDF" })
-                    {
-                        string file = Directory.GetFiles(dir, ext).Single();
-                        var sessions = new List<SessionClass>();
-                        // ElneTix asks which CSV column is the time: its first one (selected) is.
-                        using (var driver = new Timer { Interval = 200 })
-                        {
-                            driver.Tick += (s, e) =>
-                            {
-                                foreach (Form f in Application.OpenForms.Cast<Form>().ToArray())
-                                    if (f.Modal) All(f).OfType<Button>().FirstOrDefault(b => b.Text.ToLower() == "ok")?.PerformClick();
-                            };
-                            driver.Start();
-                            Assert.True(SessionAndPartStaticClass.LoadSessionsAndParts(form, new ProgressBar(), false, 0, true, new List<int>(), ref file, ref sessions, out int code, out string message), ext + " " + code + " " + message);
-                        }
-                        PartClass part = sessions[0].parti[0];
-                        var rpm = part.Channels.Rows.Cast<System.Data.DataRow>().ToList().FindIndex(r => ((string)r["Name"]).Contains("20") || ((string)r["DisplayName"]).Contains("Engine"));
-                        Assert.True(rpm >= 0, ext);
-                        double[] values = new double[0];
-                        part.CoordinatePuntiCanale[rpm].GetValues(ref values);
-                        Assert.Equal(new[] { 200d, 300, 400, 100 }, values);
-                    }
+                        Assert.Equal(new[] { 200d, 300, 400, 100 }, Rpm(form, Directory.GetFiles(dir, ext).Single()));
                 }
                 finally
                 {
@@ -228,9 +222,11 @@ namespace EvteLio.Tests
                     Directory.CreateDirectory(dir);
                     ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("MDFDirectory", new LandaVik.AppLevelECTSetting(dir));
                     Pressing("ok", () => Call(form, "OnBrowseMdfClick", null, EventArgs.Empty));
-                    string[] files = Directory.GetFiles(dir).Select(Path.GetFileName).OrderBy(f => f).ToArray();
+                    string[] files = Directory.GetFiles(dir).OrderBy(f => f).ToArray();
                     Assert.Equal(2, files.Length);
-                    Assert.All(files, f => Assert.Matches(@"^benchA_\d{4}_\d\d_\d\d \d\d_\d\d_\d\d_\d{3}\.MDF$", f));
+                    Assert.All(files, f => Assert.Matches(@"^benchA_\d{4}_\d\d_\d\d \d\d_\d\d_\d\d_\d{3}\.MDF$", Path.GetFileName(f)));
+                    Assert.Equal(new[] { 200d, 300, 400, 100 }, Rpm(form, files[0]));
+                    Assert.Equal(new[] { 600d, 700, 800, 500 }, Rpm(form, files[1]));
                 }
                 finally
                 {
