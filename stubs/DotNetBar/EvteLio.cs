@@ -40,7 +40,10 @@ namespace DevComponents.DotNetBar
             {
                 host = new ToolStripControlHost(ComboBoxEx);
                 base.Visible = false;
-                Owner.Items.Insert(Owner.Items.IndexOf(this) + 1, host);
+                // Mono gives an item its owner before it joins the owner's items: the host then goes last, where
+                // the (hidden) item follows it.
+                int at = Owner.Items.IndexOf(this);
+                Owner.Items.Insert(at < 0 ? Owner.Items.Count : at + 1, host);
             }
         }
     }
