@@ -18,7 +18,7 @@ Public Class ChannelLinksTests
         curve("FactoryName") = "IDLE_CURVE" : curve("Var_ReferenceChannel") = "7"
         ds.Tables("CalibrationCurves").Rows.Add(curve)
         ' the editor's window, whose state the map takes and whose tabs OK refreshes
-        Dim editor As New CanIdEditor.DeviceEditorForm
+        Using editor As New CanIdEditor.DeviceEditorForm
         IxdeLio.Generico.SharedVars.CurrentForm = editor
         DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
         Using form As New ChannelLinksUi.ChannelLinksForm
@@ -39,5 +39,6 @@ Public Class ChannelLinksTests
         Assert.Equal("0", curve("Var_ReferenceChannel"))
         Assert.Equal("*1", ds.Tables("TabDatalogger").Rows(0)("XA_LoggerRunAddress"))
         Assert.True(device.LogicallyDeclaredChangeFlag)
+        End Using
     End Sub
 End Class

@@ -4,15 +4,21 @@ Imports CalibrationTypeEditor
 ' used refused with its message, a descriptor's data deleted from every calibration table.
 <Collection("Device editor")>
 Public Class DescriptorTests
+    Implements IDisposable
 
-    Private Shared Function OpenEditor() As ECTDbClassLibrary.ECTDevice
+    ' the editor whose views the descriptor commands refresh
+    Private ReadOnly editor As New CanIdEditor.DeviceEditorForm
+
+    Private Function OpenEditor() As ECTDbClassLibrary.ECTDevice
         Dim device = EditorSession.OpenEngine()
-        ' the editor whose views the descriptor commands refresh
-        Dim editor As New CanIdEditor.DeviceEditorForm
         IxdeLio.Generico.SharedVars.CurrentForm = editor
         DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
         Return device
     End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        editor.Dispose()
+    End Sub
 
     ''' <summary>Types the name into the input box once shown, then takes the first category listed.</summary>
     Private Shared Sub AnswerNameAndCategory(name As String)

@@ -10,7 +10,7 @@ Public Class SpecialFunctionsTests
         device.TheDeviceDatabaseFileIsOpenAndChecked = True
         Dim click = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         ' the editor whose tabs the functions add
-        Dim editor As New CanIdEditor.DeviceEditorForm
+        Using editor As New CanIdEditor.DeviceEditorForm
         DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
         Using form As New IxdeLio.FrmSpecialFunctions
             IxdeLio.Generico.SharedVars.CurrentForm = form
@@ -34,5 +34,6 @@ Public Class SpecialFunctionsTests
         Assert.Equal(scope.Rows.Count, grid.Rows.Count)
         Assert.Equal("XA_StartStopAddress", grid.Rows(0).Cells("ValueName").Value)
         Assert.True(device.LogicallyDeclaredChangeFlag)
+        End Using
     End Sub
 End Class

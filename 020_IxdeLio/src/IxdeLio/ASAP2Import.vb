@@ -616,6 +616,11 @@ Partial Public Module ASAP2Import
     End Function
 
     Private Sub Reset_Tracking_Lists()
+        FactoryNameOfChannels.Clear()
+        FactoryNameOfCalibrationValues.Clear()
+        FactoryNameOfCalibrationCurves.Clear()
+        FactoryNameOfCalibrationSharedAxes.Clear()
+        FactoryNameOfCalibrationMaps.Clear()
         For Each row As DataRow In ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels").Rows
             FactoryNameOfChannels.Add(CStr(row("FactoryName")))
         Next

@@ -1,0 +1,70 @@
+' Import A2L (Descriptors, Import A2L): the measurements of an A2L file become channels, its values
+' calibration objects of the active descriptor.
+<Collection("Device editor")>
+Public Class A2lImportTests
+
+    Private Const A2l As String = "ASAP2_VERSION 1 61
+/begin PROJECT P """"
+ /begin MODULE M """"
+  /begin COMPU_METHOD CM_SPEED """" RAT_FUNC ""%6.1"" ""rpm"" COEFFS 0 1 0 0 0 1 /end COMPU_METHOD
+  /begin RECORD_LAYOUT RL_UWORD FNC_VALUES 1 UWORD COLUMN_DIR DIRECT /end RECORD_LAYOUT
+  /begin MEASUREMENT oil_temp ""Oil temperature"" UBYTE CM_SPEED 0 0 0 255 ECU_ADDRESS 0x10004 /end MEASUREMENT
+  /begin CHARACTERISTIC IDLE_SPEED ""Idle speed"" VALUE 0x20000 RL_UWORD 0 CM_SPEED 0 2000 /end CHARACTERISTIC
+ /end MODULE
+/end PROJECT
+"
+
+    ''' <summary>A new descriptor (its name, the first category), made the active one.</summary>
+    Private Shared Sub NewDescriptor(device As ECTDbClassLibrary.ECTDevice, descriptor As String)
+        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                               Sub(c)
+                                   c.Text = descriptor
+                                   DialogDriver.Press("ok")
+                                   DialogDriver.Press("_comandi_0")
+                               End Sub)
+        DeviceCalibration.CalibrationImporter.ImportDescriptor(False)
+        device.NomeDesAttivo = descriptor
+    End Sub
+
+    Private Shared Function Import() As DeviceCalibration.CalibrationImporter.ImportCounter
+        Dim file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.A2L")
+        IO.File.WriteAllText(file, A2l)
+        Dim counter As New DeviceCalibration.CalibrationImporter.ImportCounter()
+        IxdeLio.ASAP2Import.ImportA2lToDatabase(New Text.StringBuilder, file, True, True, False, counter)
+        Return counter
+    End Function
+
+    <Fact>
+    Public Sub MeasurementsAndValuesBecomeChannelsAndCalibrationValues()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = FullDevice.LoadEditor(device)
+        NewDescriptor(device, "MAIN")
+        Dim counter = Import()
+        Dim channel = device.DeviceDataSet.Tables("Channels").Select("FactoryName = 'oil_temp'").Single()
+        ' the address comes from the ELF (validation), the A2L gives the size, unit and texts
+        Assert.Equal(1, CInt(channel("NByte")))
+        Assert.Equal("rpm", channel("Unit"))
+        Assert.Equal("Oil temperature", channel("DescL0"))
+        Dim value = device.DeviceDataSet.Tables("CalibrationValues").Select("FactoryName = 'IDLE_SPEED'").Single()
+        Assert.Equal("MAIN", value("CalibrationTypeID"))
+        Assert.Equal(2, CInt(value("NByte")))
+        Assert.Equal(1, counter.ChannelCount)
+        FullDevice.CloseEditor(editor)
+    End Sub
+
+    <Fact>
+    Public Sub ValuesADescriptorHoldsAreRefusedOnlyForIt()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = FullDevice.LoadEditor(device)
+        NewDescriptor(device, "MAIN")
+        Import()
+        ' again into the same descriptor: the value it holds is refused
+        Import()
+        Assert.Single(device.DeviceDataSet.Tables("CalibrationValues").Select("FactoryName = 'IDLE_SPEED'"))
+        ' into another descriptor: the channel is the device's, the value that descriptor's own
+        NewDescriptor(device, "LEARN")
+        Assert.Equal(0, Import().ChannelCount)
+        Assert.Equal({"LEARN", "MAIN"}, device.DeviceDataSet.Tables("CalibrationValues").Select("FactoryName = 'IDLE_SPEED'").Select(Function(r) CStr(r("CalibrationTypeID"))).OrderBy(Function(t) t).ToArray())
+        FullDevice.CloseEditor(editor)
+    End Sub
+End Class
