@@ -11,7 +11,7 @@ Public Class SpecialFunctionsTests
         Dim click = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         ' the editor whose tabs the functions add
         EditorForm.ClearEarlierForm()
-        Dim editor As New CanIdEditor.DeviceEditorForm
+        Using editor As New CanIdEditor.DeviceEditorForm
         DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
         Using form As New IxdeLio.FrmSpecialFunctions
             IxdeLio.Generico.SharedVars.CurrentForm = form
@@ -35,5 +35,6 @@ Public Class SpecialFunctionsTests
         Assert.Equal(scope.Rows.Count, grid.Rows.Count)
         Assert.Equal("XA_StartStopAddress", grid.Rows(0).Cells("ValueName").Value)
         Assert.True(device.LogicallyDeclaredChangeFlag)
+        End Using
     End Sub
 End Class
