@@ -1400,12 +1400,13 @@ Public Module LorneNex
         PreloadedButNotLoadedAndNotRead = 1
         PreloadedAndLoadedButNotRead = 2
         PreloadedAndLoadedAndRead = 3
-        ' The displays' (027) names for the same stages of a table's data: none yet, the first
-        ' data awaited, data arriving (not yet stable), all data read and stable.
+        ' The displays' (027) names for the same stages of a table's data: none yet (the first data
+        ' awaited: a table starts and is reset here), its start reached, data arriving (not yet
+        ' stable), all data read and stable.
         NotDefined = NotPreloaded
         Unspecified = NotPreloaded
         Not_Available = NotPreloaded
-        Waiting_First_Data = PreloadedButNotLoadedAndNotRead
+        Waiting_First_Data = NotPreloaded
         Arrivato_inizio_Tabella = PreloadedButNotLoadedAndNotRead
         In_Stabilization = PreloadedAndLoadedButNotRead
         Unstable = PreloadedAndLoadedButNotRead

@@ -203,7 +203,7 @@ namespace Nevron.Chart
         public int AxisId { get; internal set; }
         public AxisOrientation Orientation { get; internal set; }
         public bool Visible { get; set; } = true;
-        public NAxisView View { get; set; }
+        public NAxisView View { get; set; } = new NContentAxisView();
         public NScaleConfigurator ScaleConfigurator { get; set; } = new NLinearScaleConfigurator();
         public NDockAxisAnchor Anchor { get; set; }
         public NAxisConstLineCollection ConstLines { get; } = new NAxisConstLineCollection();

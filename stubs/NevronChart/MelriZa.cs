@@ -149,6 +149,12 @@ namespace Nevron.Chart
     /// <summary>The view (shown range) of an axis.</summary>
     public abstract class NAxisView { public abstract NRange1DD GetViewRange(NRange1DD dataRange, bool inflate); }
 
+    /// <summary>An axis's view until one is set: the range of its data.</summary>
+    public class NContentAxisView : NAxisView
+    {
+        public override NRange1DD GetViewRange(NRange1DD dataRange, bool inflate) => dataRange;
+    }
+
     public partial class NRangeAxisView
     {
         public override NRange1DD GetViewRange(NRange1DD dataRange, bool inflate) => Range;

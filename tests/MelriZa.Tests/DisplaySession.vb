@@ -213,6 +213,22 @@ Public Class DisplaySession
             Next
             .Rows.Add("", "", "", "", "0", "")
         End With
+        ' its calibrations: those of the calibration editor's test device (descriptor T at 0x4000: the
+        ' values IDLE_SPEED and MAX_LOAD, the map FUEL_MAP of 3 rpm by 2 load breakpoints, 1-byte cells)
+        Dim calibrations As New DataSet
+        calibrations.ReadXml(Path.Combine(Install, "..", "tests", "DalmeTra.Tests", "data", "ENGINE.XML"))
+        For Each t In {"Groups", "CalibrationTypes", "MemoryMap", "CalibrationScalings", "CalibrationValues", "CalibrationMaps"}
+            ds.Merge(calibrations.Tables(t))
+        Next
+        ' the calibrations' and their objects' names in the two languages
+        ds.Tables("MemoryMap").Columns.Add("DescL0", GetType(String), "'Mappa ' + Counter")
+        ds.Tables("MemoryMap").Columns.Add("DescL1", GetType(String), "'Map ' + Counter")
+        For Each t In {"CalibrationValues", "CalibrationMaps"}
+            For Each c In {"VarNameL0", "VarNameL1", "DescL0", "DescL1"}
+                ds.Tables(t).Columns.Add(c, GetType(String), "FactoryName")
+            Next
+            ds.Tables(t).Columns.Add("ELFVarType", GetType(Byte), "0")
+        Next
         Dim changed, locked, encrypted, protectedDb As Boolean
         ECTDbClassLibrary.ZenbeDor.VerificaMemoryMap(ds, changed)
         Assert.True(MdiController.RemoteDeviceManager.Remotable_Write_DATABASE_MACRO(Path.Combine(Data, "DEVICE", "ENGINE.DEV", "ENGINE.XML"), LorneNex.DatabaseTypeEnum.Device, ds, "ENGINE", False, False, False, "", locked, encrypted, protectedDb))

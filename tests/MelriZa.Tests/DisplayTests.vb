@@ -372,3 +372,28 @@ Public Class AlarmTests
         Assert.False(MdiController.AlarmManager.AlarmCheckIsRunning)
     End Sub
 End Class
+
+<Collection("Displays")>
+Public Class CalibrationTableTests
+
+    <Fact>
+    Public Sub CalibrationMapPickedInTheChannelDialogShowsTheEcusTable()
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        ' the ECU's map (calibration T from 4000, FUEL_MAP from its byte 6): rpm 10, 20, 30; load 40, 50; cells 1 to 6
+        Dim bytes As Byte() = {10, 20, 30, 40, 50, 1, 2, 3, 4, 5, 6}
+        For i = 0 To bytes.Length - 1
+            DisplaySession.WriteEcu(4006UL + CULng(i), bytes(i), 1)
+        Next
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("MAP"))
+        ' the map chosen in the channel dialog (calibration mode: descriptor T of the device ENGINE)
+        DisplaySession.PickChannel("FUEL_MAP")
+        DisplayState.DisplayForms(w).BuildChannelControls(MelriZa.CtrlTypeEnum._CALIBMAP)
+        Dim map = DisplayState.ControlCache(w).Values.Single()
+        Assert.Equal(CShort(MelriZa.CtrlTypeEnum._CALIBMAP), map.tipo)
+        ' its grid: 2 load rows by 3 rpm columns of the ECU's cells
+        Dim table = CType(DisplayState.DisplayForms(w).ControlsByKey.Item(map.MyKeyInCollection), Control)
+        Dim grid = DialogDriver.AllControls(table).OfType(Of DataGridView).Single(Function(g) g.Name = "Grid_New")
+        Dim cells = Function() String.Join(" | ", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.FormattedValue)))))
+        Assert.True(DisplaySession.PumpUntil(Function() cells() = "1,2,3 | 4,5,6", 15000), cells())
+    End Sub
+End Class

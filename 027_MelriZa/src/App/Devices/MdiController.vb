@@ -125,6 +125,8 @@ Module MdiController
     Public Sub ChangeLanguage(ByVal language As Integer)
         DisplayState.LanguageIndex = language
         DisplayState.TitleText = "L" & Trim(Str(language))
+        ' the device tables' name column in that language (the channel dialog's group tree)
+        DisplayState.FooterText = "VarNameL" & Trim(Str(language))
         LanguageDataSet = New DataSet
         MenuDataSet = New DataSet
         GallaNor.EvneZa.CaricaFileMenu("ECTDisplays", LanguageDataSet)
