@@ -397,3 +397,25 @@ Public Class CalibrationTableTests
         Assert.True(DisplaySession.PumpUntil(Function() cells() = "1,2,3 | 4,5,6", 15000), cells())
     End Sub
 End Class
+
+<Collection("Displays")>
+Public Class SearchTests
+
+    <Fact>
+    Public Sub SearchBoxSelectsTheControlOfTheVariableItNames()
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("FIND"))
+        DisplaySession.PickChannel("coolant")
+        DisplayState.DisplayForms(w).BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
+        Dim coolant = DisplayState.ControlCache(w).Values.Single()
+        DisplayState.DisplayForms(w).ClearSelection()
+        ' the main window's search box: a pattern and Enter
+        Dim found As Boolean
+        ZenmeRix.MainModule.SearchVariableOnEnter("cool*", New KeyEventArgs(Keys.Enter), found)
+        Assert.True(found)
+        Assert.True(coolant.Selected)
+        ' a name no control has: nothing found
+        ZenmeRix.MainModule.SearchVariableOnEnter("no such variable", New KeyEventArgs(Keys.Enter), found)
+        Assert.False(found)
+    End Sub
+End Class

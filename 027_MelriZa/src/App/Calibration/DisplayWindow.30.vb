@@ -137,7 +137,10 @@ Partial Friend Class DisplayWindow
 
     ''' <summary>Selects or deselects one control of the window.</summary>
     Public Sub SelectControl(ByVal ctrl As VallaLin.CtrlWinClass, ByVal selected As Boolean)
-        ctrl.Selected = selected
+        ' The window's own control of that key (the search hands a copy of it).
+        For Each own As VallaLin.CtrlWinClass In DisplayState.ControlCache(WindowIndex).Values
+            If own.MyKeyInCollection = ctrl.MyKeyInCollection Then own.Selected = selected
+        Next
         RefreshSelection(1, False)
     End Sub
 
