@@ -264,9 +264,11 @@ Public Class StripChartTests
         Dim w = DisplaySession.OpenRpmDisplay("CHART", 1234UL, rpm)
         Dim window = DisplayState.DisplayForms(w)
         Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x04D2", 15000), window.GetValueText(rpm))
-        ' the window's context menu (as a right click builds it): send to chart
+        ' the window's context menu (as a right click builds it, in the suite's language): send to chart
         window.PrepareContextMenu()
+        Assert.Equal("Strip chart", window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SEND_TO_CHART").Text)
         window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SEND_TO_CHART").PerformClick()
+        Assert.Equal("Exit", window.ContentPanel.ROLLTOOLBAR_R_ESCI_BUTTON.Text)
         Assert.Equal(MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART, DisplayState.FormStates(w).Sottomodalita_comunicazione)
         Dim chart = DialogDriver.AllControls(CType(window.ChildForm, Form)).OfType(Of Nevron.Chart.WinForm.NChartControl).Single()
         Dim series = Function() CType(chart.Charts(0).Series(0), Nevron.Chart.NLineSeries)
