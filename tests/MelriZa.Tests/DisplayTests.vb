@@ -264,9 +264,11 @@ Public Class StripChartTests
         Dim w = DisplaySession.OpenRpmDisplay("CHART", 1234UL, rpm)
         Dim window = DisplayState.DisplayForms(w)
         Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x04D2", 15000), window.GetValueText(rpm))
-        ' the window's context menu (as a right click builds it): send to chart
+        ' the window's context menu (as a right click builds it, in the suite's language): send to chart
         window.PrepareContextMenu()
+        Assert.Equal("Strip chart", window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SEND_TO_CHART").Text)
         window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SEND_TO_CHART").PerformClick()
+        Assert.Equal("Exit", window.ContentPanel.ROLLTOOLBAR_R_ESCI_BUTTON.Text)
         Assert.Equal(MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY_STRIPCHART, DisplayState.FormStates(w).Sottomodalita_comunicazione)
         Dim chart = DialogDriver.AllControls(CType(window.ChildForm, Form)).OfType(Of Nevron.Chart.WinForm.NChartControl).Single()
         Dim series = Function() CType(chart.Charts(0).Series(0), Nevron.Chart.NLineSeries)
@@ -370,5 +372,52 @@ Public Class AlarmTests
             smtp.Stop()
         End Try
         Assert.False(MdiController.AlarmManager.AlarmCheckIsRunning)
+    End Sub
+End Class
+
+<Collection("Displays")>
+Public Class CalibrationTableTests
+
+    <Fact>
+    Public Sub CalibrationMapPickedInTheChannelDialogShowsTheEcusTable()
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        ' the ECU's map (calibration T from 4000, FUEL_MAP from its byte 6): rpm 10, 20, 30; load 40, 50; cells 1 to 6
+        Dim bytes As Byte() = {10, 20, 30, 40, 50, 1, 2, 3, 4, 5, 6}
+        For i = 0 To bytes.Length - 1
+            DisplaySession.WriteEcu(4006UL + CULng(i), bytes(i), 1)
+        Next
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("MAP"))
+        ' the map chosen in the channel dialog (calibration mode: descriptor T of the device ENGINE)
+        DisplaySession.PickChannel("FUEL_MAP")
+        DisplayState.DisplayForms(w).BuildChannelControls(MelriZa.CtrlTypeEnum._CALIBMAP)
+        Dim map = DisplayState.ControlCache(w).Values.Single()
+        Assert.Equal(CShort(MelriZa.CtrlTypeEnum._CALIBMAP), map.tipo)
+        ' its grid: 2 load rows by 3 rpm columns of the ECU's cells
+        Dim table = CType(DisplayState.DisplayForms(w).ControlsByKey.Item(map.MyKeyInCollection), Control)
+        Dim grid = DialogDriver.AllControls(table).OfType(Of DataGridView).Single(Function(g) g.Name = "Grid_New")
+        Dim cells = Function() String.Join(" | ", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.FormattedValue)))))
+        Assert.True(DisplaySession.PumpUntil(Function() cells() = "1,2,3 | 4,5,6", 15000), cells())
+    End Sub
+End Class
+
+<Collection("Displays")>
+Public Class SearchTests
+
+    <Fact>
+    Public Sub SearchBoxSelectsTheControlOfTheVariableItNames()
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("FIND"))
+        DisplaySession.PickChannel("coolant")
+        DisplayState.DisplayForms(w).BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
+        Dim coolant = DisplayState.ControlCache(w).Values.Single()
+        DisplayState.DisplayForms(w).ClearSelection()
+        ' the main window's search box: a pattern and Enter
+        Dim found As Boolean
+        ZenmeRix.MainModule.SearchVariableOnEnter("cool*", New KeyEventArgs(Keys.Enter), found)
+        Assert.True(found)
+        Assert.True(coolant.Selected)
+        ' a name no control has: nothing found
+        ZenmeRix.MainModule.SearchVariableOnEnter("no such variable", New KeyEventArgs(Keys.Enter), found)
+        Assert.False(found)
     End Sub
 End Class
