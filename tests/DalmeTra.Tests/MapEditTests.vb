@@ -32,7 +32,7 @@ Public Class MapEditTests
             Dim saved As New DataSet
             saved.ReadXml(file)
             Dim data = Convert.FromBase64String(CStr(saved.Tables("CDFA").Rows(0)("Data")))
-            Assert.Equal(New Byte() {10, 20, 30, 40, 80, 1, 2, 3, 4, 77, 6}, data.Skip(6).ToArray())
+            Assert.Equal(New Byte() {10, 20, 30, 40, 80, 1, 2, 3, 4, 77, 6}, data.Skip(6).Take(11).ToArray())
             ' The checksum is the sum of the bytes before it (the map stands after it): 0x84 + 0x03 + 90.
             Assert.Equal(New Byte() {225, 0}, data.Skip(4).Take(2).ToArray())
         End Using

@@ -1,0 +1,27 @@
+''' <summary>
+''' A curve of data/ENGINE.XML (IDLE_CURVE: 1-byte cells over 3 rpm breakpoints, edit limits 0..200) chosen in the
+''' window's tree opens in the grid; a double-click on a cell asks for its value and the table holds it.
+''' </summary>
+Public Class CurveEditTests
+
+    <Fact>
+    Public Sub CurveCellEditedInTheGridGoesIntoTheTable()
+        ' The single values, FUEL_MAP, then IDLE_CURVE: rpm 10 20 30, the cells 7 8 9.
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, 10, 20, 30, 7, 8, 9})
+            Dim editor = App.State.ApplicationState.CalibrationEditors(0)
+            Dim tree = editor.ElencoGruppiEOggettiTreeDEV
+            tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary("IDLE_CURVE"))
+            CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
+            Dim grid = editor.Grid_New
+            ' The cell at rpm 20.
+            editor.Grid_Filter.SetCurrentCellByBPs(1, 2)
+            DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                                   Sub(c)
+                                       c.Text = "150"
+                                       DialogDriver.Press("_comandi_0")
+                                   End Sub)
+            GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellEventArgs(grid.CurrentCell.ColumnIndex, grid.CurrentCell.RowIndex)})
+            Assert.Equal(New Byte() {10, 20, 30, 7, 150, 9}, window.Calibration.Calibration_0based_Array.Skip(17).ToArray())
+        End Using
+    End Sub
+End Class
