@@ -194,7 +194,8 @@ namespace Nevron.Chart
 
     public class NAxisConstLineCollection : List<NAxisConstLine>
     {
-        public NAxisConstLine Add() { var line = new NAxisConstLine(); Add(line); return line; }
+        // A const line is the axis marker the charts cast it to.
+        public NAxisConstLine Add() { var line = new NAxisMarker(); Add(line); return line; }
     }
 
     public partial class NAxis

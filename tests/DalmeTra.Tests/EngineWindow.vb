@@ -74,6 +74,7 @@ Public Class EngineWindow
             c.JalvaNoObj = App.Data.StartupModule.DeviceXmlStore
             c.Device_della_calibrazione_fullPathDeviceName = IO.Path.Combine(Data, "DEVICE", "ENGINE.DEV", "ENGINE.XML")
             c.Device_selezionato_fullPathDeviceName = c.Device_della_calibrazione_fullPathDeviceName
+            c.FLAG_FRMWINEDITOR_CARICATA_COMPLETAMENTE = True
             CalibrationTreeView.CalibrationTreeBuilder.RebuildGroupTree(slot)
         Next
     End Sub
