@@ -232,7 +232,7 @@ namespace DevComponents.AdvTree
             if (e.Node is Node n && (string.IsNullOrEmpty(text) || text == n.CellsText))
             {
                 string shown = text;
-                text = string.Join("   ", n.Cells.FindAll(c => !string.IsNullOrEmpty(c.Text)).ConvertAll(c => c.Text));
+                text = string.Join("   ", Shown(n).ConvertAll(c => c.Text));
                 // Taken as the node's text, so the node can be clicked where it is shown; a cell changed later shows
                 // when the node is drawn again.
                 if (text.Length > 0 && text != shown)
@@ -248,7 +248,7 @@ namespace DevComponents.AdvTree
             {
                 // Each cell drawn on its own back colour (as the comparison marks the cells that differ).
                 int x = bounds.X;
-                foreach (var c in cn.Cells.FindAll(c => !string.IsNullOrEmpty(c.Text)))
+                foreach (var c in Shown(cn))
                 {
                     var cb = new Rectangle(x, bounds.Y, TextRenderer.MeasureText(c.Text + "   ", Font).Width, bounds.Height);
                     if (c.StyleNormal != null && !c.StyleNormal.BackColor.IsEmpty)
@@ -260,6 +260,12 @@ namespace DevComponents.AdvTree
             else
                 TextRenderer.DrawText(e.Graphics, text, Font, bounds, selected ? SystemColors.HighlightText : ForeColor, TextFormatFlags.VerticalCenter | TextFormatFlags.Left);
             base.OnDrawNode(e);
+        }
+        // The cells with text whose column (the parent's column of the same place) is not hidden.
+        private static List<Cell> Shown(Node n)
+        {
+            var columns = (n.Parent as Node)?.NodesColumns;
+            return n.Cells.FindAll(c => !string.IsNullOrEmpty(c.Text) && (columns == null || columns.Count <= n.Cells.IndexOf(c) || columns[n.Cells.IndexOf(c)].Visible));
         }
         public void BeginInit() { }
         public void EndInit() { }
