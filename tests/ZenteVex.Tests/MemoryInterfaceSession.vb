@@ -59,7 +59,9 @@ Public Class MemoryInterfaceSession
     Private Function WriteDevice(name As String, firmware As Boolean) As String
         Dim ds As New DataSet(name)
         ds.Tables.Add("TabCan").Columns.Add("Descrizione")
-        ds.Tables("TabCan").Rows.Add("Programmed ECU")
+        ' the answer the ECU gives to a learn reset (its two bytes, high first)
+        ds.Tables("TabCan").Columns.Add("AnswerToLearnReset")
+        ds.Tables("TabCan").Rows.Add("Programmed ECU", "SR")
         With ds.Tables.Add("Microchip")
             .Columns.Add("MC_LSBMSB", GetType(Boolean))
             .Rows.Add(True)
@@ -81,6 +83,11 @@ Public Class MemoryInterfaceSession
             ' and the main map's name field: its first 32 bytes
             .Rows.Add(50, "MAPCS", 0, 32, 0)
         End With
+        ' the diagnostic memory (default mode): two items of 48 bytes from &H5000, in the learn map's area
+        With ds.Tables.Add("TabDiagReset")
+            .Columns.Add("Mode") : .Columns.Add("XA_Address") : .Columns.Add("ItemCount")
+            .Rows.Add("", "0x5000", "2")
+        End With
         Dim changed As Boolean
         ZenbeDor.VerificaMemoryMap(ds, changed)
         Dim area = ds.Tables("MemoryMap").NewRow()
@@ -90,6 +97,11 @@ Public Class MemoryInterfaceSession
         area("Counter") = 1 : area("ID") = "LRN" : area("ToDeviceVia") = LorneNex.ToDeviceVia.l5_fram
         area("CalibrationType") = LorneNex.SoftwareCategory.Lrn : area("Editable") = False
         area("XA_AMMStartAddress_PermanentWrite") = "e(0x5000)" : area("XAV_SizeValue_PermanentWrite") = "e(256)" : area("XAV_PageSizeValue") = "16" : area("ByteUpdateDelay") = 0
+        ' the learn map is learn-enabled: its reset word is the static table's entry 5
+        For Each c In {"LearnEnable", "XA_ResetAddress"}
+            If Not area.Table.Columns.Contains(c) Then area.Table.Columns.Add(c)
+        Next
+        area("LearnEnable") = True : area("XA_ResetAddress") = "*5"
         ' read back from the same place
         area("XA_AMMStartAddress") = "e(0x5000)" : area("XAV_SizeValue") = "e(256)"
         ds.Tables("MemoryMap").Rows.Add(area)

@@ -1,7 +1,12 @@
 Imports PackageArchive
 
 ''' <summary>HDP packages: the files of the package list built into one package and extracted again.</summary>
+<Collection("memory interface")>
 Public Class PackageTests
+
+    ' the session loads the messages the refusals show (without them no box shows and a driver is left waiting)
+    Public Sub New(fixture As MemoryInterfaceSession)
+    End Sub
 
     Private Shared Function TempFile(name As String, content() As Byte) As String
         Dim dir = Path.Combine(Path.GetTempPath(), "hdp" & Guid.NewGuid().ToString("N"))
@@ -44,12 +49,18 @@ Public Class PackageTests
         ' one image byte changed: the checksum no longer matches (message 172)
         bytes(bytes.Length - 10) = CByte(bytes(bytes.Length - 10) Xor &HFF)
         File.WriteAllBytes(package, bytes)
-        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm", Sub(c) CType(c, Button).PerformClick())
+        Dim shown = ReceiveTests.NextMessage()
         Assert.False(PackageBuilder.ExtractPackage(Nothing, package, titles, files, Path.GetTempPath()))
+        Assert.Equal(Message(172), shown())
 
         ' one byte short: the length the index gives is not the file's (message 171)
         File.WriteAllBytes(package, bytes.Take(bytes.Length - 1).ToArray())
-        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm", Sub(c) CType(c, Button).PerformClick())
+        shown = ReceiveTests.NextMessage()
         Assert.False(PackageBuilder.ExtractPackage(Nothing, package, titles, files, Path.GetTempPath()))
+        Assert.Equal(Message(171), shown())
     End Sub
+
+    Private Shared Function Message(id As Integer) As String
+        Return CStr(MenuData.MenuItems.MainMenuData.Tables("MsgBox").Select("ID='MSG" & id & "'")(0)(AppSession.DeviceSetupModule.LanguageCode))
+    End Function
 End Class

@@ -28,7 +28,7 @@ Public Class ReceiveTests
     End Function
 
     ' Presses OK on the next message box and hands back its text.
-    Private Shared Function NextMessage() As Func(Of String)
+    Friend Shared Function NextMessage() As Func(Of String)
         Dim shown As String = Nothing
         DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
                                Sub(c)

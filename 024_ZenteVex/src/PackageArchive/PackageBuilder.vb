@@ -252,6 +252,7 @@ Module PackageBuilder
                 numFileImage = contImagePosBytes(maxElementi) + contLenElementBytes(maxElementi) + 2
                 If sizeByte <> numFileImage Then
                     UiHelpers.AppUtilities.ShowDataMessageBox(My.Forms.frmMDI, MenuData.MenuItems.MainMenuData, MenuData.MenuItems.ContextMenuData, AppSession.DeviceSetupModule.LanguageCode, MsgBoxStyle.OkOnly, 171, Nothing)
+                    resultFromReadHDP = False
                     GoTo exit_from_sub
                 End If
 
@@ -274,6 +275,7 @@ Module PackageBuilder
                 calculatedCheckSum16 = System.BitConverter.ToUInt16(CheckSumBytes, 0)
                 If readedCheckSumFile <> calculatedCheckSum16 Then
                     UiHelpers.AppUtilities.ShowDataMessageBox(My.Forms.frmMDI, MenuData.MenuItems.MainMenuData, MenuData.MenuItems.ContextMenuData, AppSession.DeviceSetupModule.LanguageCode, MsgBoxStyle.OkOnly, 172, Nothing)
+                    resultFromReadHDP = False
                     GoTo exit_from_sub
                 End If
 

@@ -1,0 +1,93 @@
+Imports GallaNor
+Imports LandaVik
+Imports DeviceTools
+Imports MemoryDownloadTools
+
+''' <summary>The ECU jobs of the diagnosis pages, against the simulated ECU.</summary>
+<Collection("memory interface")>
+Public Class DiagnosticTests
+
+    Private ReadOnly session As MemoryInterfaceSession
+
+    Public Sub New(fixture As MemoryInterfaceSession)
+        session = fixture
+    End Sub
+
+    Private Function Fill(value As Byte) As Byte()
+        Dim image = Enumerable.Repeat(value, 256).ToArray()
+        Dim changedId, newId As Boolean
+        Assert.Equal(0, DeviceGridSelection.RunOmniProgram(Nothing, True, "", "", 0, "", 0, New HybridData(image), "MAP.LRN", LorneNex.SoftwareCategory.Lrn, 0, session.DeviceFile, "",
+                                                           New TalvaLor.Programming.Instruction() {}, New CommonModuleAC.KeyValue() {}, 0, "", "", changedId, newId))
+        Return image
+    End Function
+
+    Private Shared Function Upload() As Byte()
+        Dim back() As Byte = {}
+        Assert.True(MemoryDownloadModule.DownloadMemoryWithProgress(0, MemoryInterfaceSession.Device, &H5000UL, 256, False, False, "", 1, 256, False, back, True))
+        Return back
+    End Function
+
+    Private Shared Sub AnswerYes()
+        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "Yes" AndAlso c.FindForm().GetType().Name = "MessageBoxForm", Sub(c) CType(c, Button).PerformClick())
+    End Sub
+
+    <Fact>
+    Public Sub ResetClearsTheDiagnosticItemsOfTheEcu()
+        Dim expected = Fill(&HFF)
+        ' each item: its state byte and the 16 words from its eighth byte
+        For item = 0 To 1
+            expected(48 * item) = 0
+            For b = 8 To 39
+                expected(48 * item + b) = 0
+            Next
+        Next
+        AnswerYes()
+        Using page As New ZenteVex.FrmResetDiagnostica
+            page.ResetDiag_Main(session.DeviceFile)
+        End Using
+        Assert.Equal(expected, Upload())
+    End Sub
+End Class
+
+''' <summary>The learn functions page (learn reset) as the menu opens it, against the simulated ECU.</summary>
+<Collection("memory interface")>
+Public Class LearnTests
+
+    Public Sub New(fixture As MemoryInterfaceSession)
+    End Sub
+
+    <Fact>
+    Public Sub LearnResetWordIsWrittenAndTheEcuAnswerConfirmsIt()
+        Dim form = Global.My.MyProject.Forms.frmMDI
+        MenuNavigation.MenuController.ClearMainPanel()
+        Assert.True(MenuNavigation.MenuController.LoadMenuPage("learnfunctionsmenu"))
+        Dim page = form.MainPanel.Controls.OfType(Of ZenteVex.FrmLearn).Single()
+        Try
+            page.ListaDevice.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("ValueColumn").Value) = MemoryInterfaceSession.Device).Selected = True
+            ' the device's learn reset is offered, and the fuel learn reset, which without its own address uses it
+            Dim names = MenuData.MenuItems.MainMenuData.Tables("frmLearn")
+            Assert.Equal({"Reset", "ResetFuelLearn"}.Select(Function(id) names.Select("ID='" & id & "'")(0)(AppSession.DeviceSetupModule.LanguageCode)).ToArray(), page.TipoDiReset.Items.Cast(Of Object).ToArray())
+            ' static-table entry 5 (address, size): the 2-byte reset word at &H5100
+            Dim comm = AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj
+            comm.WriteCAN_numero_versioni(MemoryInterfaceSession.Device, &H10000UL + 5 * 6, &H5100UL, 4, True)
+            comm.WriteCAN_numero_versioni(MemoryInterfaceSession.Device, &H10000UL + 5 * 6 + 4, 2UL, 1, True)
+            comm.WriteCAN_numero_versioni(MemoryInterfaceSession.Device, &H5100UL, 0UL, 2, True)
+
+            Dim shown As String = Nothing
+            DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
+                                   Sub(c)
+                                       Dim box = c.FindForm()
+                                       shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                       CType(c, Button).PerformClick()
+                                   End Sub)
+            page.Reset_Learn("XA_ResetAddress")
+            ' the word "SR" is written, low byte first; read back as the ECU's answer it confirms the reset (message 26)
+            Dim back() As Byte = {}
+            Assert.True(MemoryDownloadModule.DownloadMemoryWithProgress(0, MemoryInterfaceSession.Device, &H5100UL, 2, False, False, "", 1, 2, False, back, True))
+            Assert.Equal({CByte(AscW("R"c)), CByte(AscW("S"c))}, back)
+            Assert.Equal(CStr(MenuData.MenuItems.MainMenuData.Tables("MsgBox").Select("ID='MSG26'")(0)(AppSession.DeviceSetupModule.LanguageCode)).Replace("%s", ""), shown)
+        Finally
+            MenuNavigation.MenuController.ClearMainPanel()
+        End Try
+    End Sub
+End Class
