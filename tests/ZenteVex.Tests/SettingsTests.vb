@@ -1,0 +1,48 @@
+''' <summary>The settings page as the menu opens it: a box toggled is kept in the profile, read back at the next start and shows its menu.</summary>
+<Collection("memory interface")>
+Public Class SettingsTests
+
+    Public Sub New(fixture As MemoryInterfaceSession)
+    End Sub
+
+    <Fact>
+    Public Sub ToggledOptionIsKeptInTheProfileAndShowsItsMenu()
+        Dim form = Global.My.MyProject.Forms.frmMDI
+        Dim settings = AppSession.DeviceSetupModule.DevicesXml
+        MenuNavigation.MenuController.ClearMainPanel()
+        Assert.True(MenuNavigation.MenuController.LoadMenuPage("settingsmenu"))
+        Dim page = form.MainPanel.Controls.OfType(Of ZenteVex.FrmSetCom).Single()
+        Try
+            Dim was = page._ResetDiagEnable_0.Checked
+            page._ResetDiagEnable_0.Checked = Not was
+            Dim stored = settings.Carica_SingoloSettaggio(AppSession.DeviceSetupModule.RemoteDevice, AppSession.DeviceSetupModule.AlterDevice, Constants.DeviceHelpers.SettingsSection, "ResetDiag", "Enabled", False)
+            Assert.Equal(If(was, "0", "1"), stored)
+            Assert.Equal(Not was, form.resetdiagnosticdatamenu2.Available)
+
+            ' the start reads it back
+            AppSession.DeviceSetupModule.ResetDiagEnabled = -1
+            AppSession.DeviceSetupModule.SaveDeviceSettings()
+            Assert.Equal(If(was, 0, 1), CInt(AppSession.DeviceSetupModule.ResetDiagEnabled))
+        Finally
+            MenuNavigation.MenuController.ClearMainPanel()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KeyButtonTogglesTheCrpOutputAndTheOpenSettingsPageFollows()
+        Dim form = Global.My.MyProject.Forms.frmMDI
+        MenuNavigation.MenuController.ClearMainPanel()
+        Assert.True(MenuNavigation.MenuController.LoadMenuPage("settingsmenu"))
+        Dim page = form.MainPanel.Controls.OfType(Of ZenteVex.FrmSetCom).Single()
+        Try
+            Dim was = AppSession.DeviceSetupModule.CrpOutputEnabled
+            form.Ekey.PerformClick()
+            Dim now = If(was = 0, 1, 0)
+            Assert.Equal(now, CInt(AppSession.DeviceSetupModule.CrpOutputEnabled))
+            Assert.Equal(CStr(now), AppSession.DeviceSetupModule.DevicesXml.Carica_SingoloSettaggio(AppSession.DeviceSetupModule.RemoteDevice, AppSession.DeviceSetupModule.AlterDevice, Constants.DeviceHelpers.SettingsSection, "CRPOutput", "Enabled", False))
+            Assert.Equal(now = 1, page._CRPenable_0.Checked)
+        Finally
+            MenuNavigation.MenuController.ClearMainPanel()
+        End Try
+    End Sub
+End Class
