@@ -11,8 +11,9 @@ Friend Module EditorForm
 
     ''' <summary>The columns a device of the device list holds and OpenEngine's hand-made one lacks:
     ''' the channels' default and graph range, the interface colours.</summary>
-    Public Sub CompleteEngine()
+    Public Sub CompleteEngine(Optional more As Action(Of DataSet) = Nothing)
         Dim device = EditorSession.OpenEngine()
+        more?.Invoke(device.DeviceDataSet)
         With device.DeviceDataSet.Tables("Channels")
             For Each c In {"Default", "MinGraph", "MaxGraph"}
                 .Columns.Add(c, GetType(Single)).DefaultValue = 0.0F
@@ -36,8 +37,8 @@ Friend Module EditorForm
 
     ''' <summary>The form, its device opened by its index as /EDIT n opens it, the panels filled
     ''' (HandleFormLoad from the start on, without the ELF validation of an ELF-bound device).</summary>
-    Public Function Open() As DeviceEditorForm
-        CompleteEngine()
+    Public Function Open(Optional more As Action(Of DataSet) = Nothing) As DeviceEditorForm
+        CompleteEngine(more)
         Dim sv = IxdeLio.Generico.SharedVars
         Dim index = sv.JalvaNoObj.GetDevice_DeviceIndex_FromDeviceIDInAnyForm("ENGINE")
         ' the panels and state flags of a form an earlier test opened (one form per process in the program)
@@ -78,6 +79,7 @@ Friend Module EditorForm
         form.RefreshElfState()
         CalibrationImporter.UpdateAsap2MenuEnabled()
         CalibrationImporter.UpdateChangeFlagAndRefresh()
+        [Call](form, "SetBusy", True)
         Return form
     End Function
 
@@ -89,6 +91,23 @@ Friend Module EditorForm
             Throw ex.InnerException
         End Try
     End Function
+
+    ''' <summary>Answers the next input boxes the program shows with the texts, one after the other.</summary>
+    Public Sub AnswerInputBoxes(ParamArray texts() As String)
+        AnswerInputBoxes(New HashSet(Of Form), texts)
+    End Sub
+
+    ' (a box of a form that is not shown is not shown either: the boxes answered are told apart by their form)
+    Private Sub AnswerInputBoxes(answered As HashSet(Of Form), texts() As String)
+        If texts.Length = 0 Then Return
+        WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo" AndAlso Not answered.Contains(c.FindForm()),
+                  Sub(c)
+                      answered.Add(c.FindForm())
+                      c.Text = texts(0)
+                      AnswerInputBoxes(answered, texts.Skip(1).ToArray())
+                      AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Name = "_comandi_0").PerformClick()
+                  End Sub)
+    End Sub
 
     ''' <summary>The device as saved, read back from its file.</summary>
     Public Function Saved() As DataSet
