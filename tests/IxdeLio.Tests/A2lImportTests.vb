@@ -14,18 +14,6 @@ Public Class A2lImportTests
 /end PROJECT
 "
 
-    ''' <summary>A new descriptor (its name, the first category), made the active one.</summary>
-    Private Shared Sub NewDescriptor(device As ECTDbClassLibrary.ECTDevice, descriptor As String)
-        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
-                               Sub(c)
-                                   c.Text = descriptor
-                                   DialogDriver.Press("ok")
-                                   DialogDriver.Press("_comandi_0")
-                               End Sub)
-        DeviceCalibration.CalibrationImporter.ImportDescriptor(False)
-        device.NomeDesAttivo = descriptor
-    End Sub
-
     Private Shared Function Import() As DeviceCalibration.CalibrationImporter.ImportCounter
         Dim file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.A2L")
         IO.File.WriteAllText(file, A2l)
@@ -38,7 +26,7 @@ Public Class A2lImportTests
     Public Sub MeasurementsAndValuesBecomeChannelsAndCalibrationValues()
         Dim device = FullDevice.OpenFullEngine()
         Dim editor = FullDevice.LoadEditor(device)
-        NewDescriptor(device, "MAIN")
+        FullDevice.NewDescriptor(device, "MAIN")
         Dim counter = Import()
         Dim channel = device.DeviceDataSet.Tables("Channels").Select("FactoryName = 'oil_temp'").Single()
         ' the address comes from the ELF (validation), the A2L gives the size, unit and texts
@@ -56,13 +44,13 @@ Public Class A2lImportTests
     Public Sub ValuesADescriptorHoldsAreRefusedOnlyForIt()
         Dim device = FullDevice.OpenFullEngine()
         Dim editor = FullDevice.LoadEditor(device)
-        NewDescriptor(device, "MAIN")
+        FullDevice.NewDescriptor(device, "MAIN")
         Import()
         ' again into the same descriptor: the value it holds is refused
         Import()
         Assert.Single(device.DeviceDataSet.Tables("CalibrationValues").Select("FactoryName = 'IDLE_SPEED'"))
         ' into another descriptor: the channel is the device's, the value that descriptor's own
-        NewDescriptor(device, "LEARN")
+        FullDevice.NewDescriptor(device, "LEARN")
         Assert.Equal(0, Import().ChannelCount)
         Assert.Equal({"LEARN", "MAIN"}, device.DeviceDataSet.Tables("CalibrationValues").Select("FactoryName = 'IDLE_SPEED'").Select(Function(r) CStr(r("CalibrationTypeID"))).OrderBy(Function(t) t).ToArray())
         FullDevice.CloseEditor(editor)

@@ -76,4 +76,16 @@ Public Module FullDevice
         Next
         editor.Dispose()
     End Sub
+
+    ''' <summary>A new descriptor (its name, the first category), made the active one.</summary>
+    Public Sub NewDescriptor(device As ECTDevice, descriptor As String)
+        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                               Sub(c)
+                                   c.Text = descriptor
+                                   DialogDriver.Press("ok")
+                                   DialogDriver.Press("_comandi_0")
+                               End Sub)
+        DeviceCalibration.CalibrationImporter.ImportDescriptor(False)
+        device.NomeDesAttivo = descriptor
+    End Sub
 End Module
