@@ -421,3 +421,47 @@ Public Class SearchTests
         Assert.False(found)
     End Sub
 End Class
+
+<Collection("Displays")>
+Public Class EditorTests
+
+    <Fact>
+    Public Sub MeasureBoxMovedInTheEditorKeepsItsPlaceWhenTheSavedDisplayOpensAgain()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("MOVED", 1234UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        Dim moved As Drawing.Point
+        Try
+            ' the editor needs the interface's manager right: without it "Edit" does nothing
+            DisplaySession.SetInterfaceRights(0)
+            window.PrepareContextMenu()
+            window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_ENABLE").PerformClick()
+            Assert.False(DisplayState.FormStates(w).Modifica_Abilitata)
+            ' granted by the test
+            DisplaySession.SetInterfaceRights(&HFF)
+            ' "Edit" from the window's context menu, the measure box selected, "Move", then a click on the
+            ' window at (120, 80)
+            window.PrepareContextMenu()
+            window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_ENABLE").PerformClick()
+            window.ClearSelection()
+            rpm.Selected = True
+            window.PrepareContextMenu()
+            window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_MOVE").PerformClick()
+            Assert.True(DisplayState.FormStates(w).Modifica_Abilitata)
+            Dim before As New Drawing.Point(rpm.ControlUnzoomedXPosition, rpm.ControlUnzoomedYPosition)
+            window.PlaceControlsAt(120, 80)
+            moved = New Drawing.Point(rpm.ControlUnzoomedXPosition, rpm.ControlUnzoomedYPosition)
+            Assert.NotEqual(before, moved)
+            ' saved from the context menu, closed and opened again from its file
+            window.PrepareContextMenu()
+            window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SAVE").PerformClick()
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+        CType(window.ChildForm, Form).Close()
+        DisplaySession.Pump(500)
+        Dim back = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(Path.Combine(DisplaySession.Data, "USER", "MOVED.WDBX"))
+        Dim box = DisplayState.ControlCache(back).Values.Single()
+        Assert.Equal(moved, New Drawing.Point(box.ControlUnzoomedXPosition, box.ControlUnzoomedYPosition))
+    End Sub
+End Class
