@@ -469,7 +469,9 @@ Public Module CommonModuleAC
     ''' is a fraction from 0 to 1, hence the factor 100.
     ''' </summary>
     Public Sub ValutoSeInibireStandBy()
-        Dim status As PowerStatus = SystemInformation.PowerStatus
+        Dim status As PowerStatus
+        ' Mono has no power status (it throws): the system is then left as it is.
+        Try : status = SystemInformation.PowerStatus : Catch ex As NotImplementedException : Return : End Try
         ' The flags include ES_CONTINUOUS, so the request stays in force for this thread until
         ' another call clears it. Nothing in this module clears it.
         If (status.PowerLineStatus = PowerLineStatus.Online) Or (status.BatteryLifePercent * 100 > 10) Then
