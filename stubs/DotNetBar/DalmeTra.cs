@@ -471,6 +471,21 @@ namespace DevComponents.DotNetBar.Controls
         public DevComponents.AdvTree.ColumnHeaderCollection Columns { get; } = new DevComponents.AdvTree.ColumnHeaderCollection();
         public bool ColumnsVisible { get; set; }
     }
+
+    public partial class DataGridViewX
+    {
+        // A double-click on a column or row header raises its header double-click event (the grid's breakpoint edit), as
+        // the Windows grid does; Mono's grid raises none.
+        protected override void OnMouseDoubleClick(MouseEventArgs e)
+        {
+            base.OnMouseDoubleClick(e);
+            HitTestInfo hit = HitTest(e.X, e.Y);
+            if (hit.Type == DataGridViewHitTestType.ColumnHeader)
+                OnColumnHeaderMouseDoubleClick(new DataGridViewCellMouseEventArgs(hit.ColumnIndex, -1, e.X, e.Y, e));
+            else if (hit.Type == DataGridViewHitTestType.RowHeader)
+                OnRowHeaderMouseDoubleClick(new DataGridViewCellMouseEventArgs(-1, hit.RowIndex, e.X, e.Y, e));
+        }
+    }
 }
 
 namespace DevComponents.Editors

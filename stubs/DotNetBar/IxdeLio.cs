@@ -191,7 +191,7 @@ namespace DevComponents.DotNetBar.Controls
     }
 
     /// <summary>A data grid view.</summary>
-    public class DataGridViewX : DataGridView
+    public partial class DataGridViewX : DataGridView
     {
         public bool PaintEnhancedSelection { get; set; }
         public bool SelectAllSignVisible { get; set; }
