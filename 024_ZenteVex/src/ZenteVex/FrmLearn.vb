@@ -802,7 +802,8 @@ Public Class FrmLearn
 
         ' FirstDisplayedScrollingRowIndex is -1 when no row is shown; in that case no current cell
         ' is set.
-        If ListaDevice.FirstDisplayedScrollingRowIndex >= 0 Then
+        ' Under Mono the index can still name a row the removal above took away.
+        If ListaDevice.FirstDisplayedScrollingRowIndex >= 0 AndAlso ListaDevice.FirstDisplayedScrollingRowIndex < ListaDevice.Rows.Count Then
             ListaDevice.CurrentCell = ListaDevice.Rows(ListaDevice.FirstDisplayedScrollingRowIndex).Cells("ValueColumn")
         End If
 
