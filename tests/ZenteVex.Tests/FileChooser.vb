@@ -11,3 +11,25 @@ Public Module FileChooser
                                End Sub)
     End Sub
 End Module
+
+''' <summary>While it lives, presses OK on any message box that shows and keeps its text (none shown: Nothing).</summary>
+Public Class MessageCatcher
+    Implements IDisposable
+
+    Private ReadOnly t As New Timer With {.Interval = 150}
+    Public Shown As String
+
+    Public Sub New()
+        AddHandler t.Tick, Sub()
+                               For Each f In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "MessageBoxForm").ToArray()
+                                   Shown = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                   DialogDriver.AllControls(f).OfType(Of Button).First().PerformClick()
+                               Next
+                           End Sub
+        t.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        t.Dispose()
+    End Sub
+End Class

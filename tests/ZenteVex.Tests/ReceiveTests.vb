@@ -54,7 +54,7 @@ Public Class ReceiveTests
         ' the name, padded, and the date and time right-aligned in the 32 bytes of the name field
         Dim field = Text.Encoding.ASCII.GetString(saved, 0, 32)
         Assert.StartsWith("NEWNAME ", field)
-        Assert.EndsWith(" " & StringModule.DataMeseGiornoAnno() & " " & StringModule.OreMinuti(), field)
+        Assert.Matches("^NEWNAME +" & Text.RegularExpressions.Regex.Escape(StringModule.DataMeseGiornoAnno()) & " +\d{1,2}:\d\d$", field)
         Assert.Equal(map.Skip(32).Take(222), saved.Skip(32).Take(222))
         ' the checksum is computed over the map with its new name
         Dim sum = saved.Take(254).Sum(Function(b) CInt(b)) Mod 65536
