@@ -7,17 +7,18 @@ Public Class DescriptorTests
     Implements IDisposable
 
     ' the editor whose views the descriptor commands refresh
-    Private ReadOnly editor As New CanIdEditor.DeviceEditorForm
+    Private editor As CanIdEditor.DeviceEditorForm
 
     Private Function OpenEditor() As ECTDbClassLibrary.ECTDevice
         Dim device = EditorSession.OpenEngine()
+        editor = New CanIdEditor.DeviceEditorForm
         IxdeLio.Generico.SharedVars.CurrentForm = editor
         DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
         Return device
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        editor.Dispose()
+        editor?.Dispose()
     End Sub
 
     ''' <summary>Types the name into the input box once shown, then takes the first category listed.</summary>

@@ -52,7 +52,6 @@ Friend Module EditorForm
         CompleteEngine(more)
         Dim sv = IxdeLio.Generico.SharedVars
         Dim index = sv.JalvaNoObj.GetDevice_DeviceIndex_FromDeviceIDInAnyForm("ENGINE")
-        ClearEarlierForm()
         Dim form As New DeviceEditorForm
         DeviceEditorHost.EditorStartup.CurrentDescriptor = form
         [Call](form, "UpdateCanIsoHandledFlag")

@@ -54,6 +54,7 @@ Public Class EditorSession
     ''' <summary>A new data folder holding the device ENGINE (channels rpm and coolant), opened as the
     ''' editor opens the device it is started on.</summary>
     Public Shared Function OpenEngine() As ECTDevice
+        EditorForm.ClearEarlierForm()
         Dim sv = IxdeLio.Generico.SharedVars
         Dim data = Path.Combine(Path.GetTempPath(), "ixdelio" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(data, "DEVICE", "ENGINE.DEV"))

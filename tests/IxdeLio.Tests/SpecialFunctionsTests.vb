@@ -10,7 +10,6 @@ Public Class SpecialFunctionsTests
         device.TheDeviceDatabaseFileIsOpenAndChecked = True
         Dim click = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         ' the editor whose tabs the functions add
-        EditorForm.ClearEarlierForm()
         Using editor As New CanIdEditor.DeviceEditorForm
         DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
         Using form As New IxdeLio.FrmSpecialFunctions
