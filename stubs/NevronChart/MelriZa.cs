@@ -211,7 +211,7 @@ namespace Nevron.Chart.WinForm
     public partial class NChartControl
     {
         public Nevron.Chart.NLabelCollection Labels { get; } = new Nevron.Chart.NLabelCollection();
-        public List<Nevron.Chart.NWatermark> Watermarks { get; } = new List<Nevron.Chart.NWatermark>();
+        public Nevron.Chart.NWatermarkCollection Watermarks => new Nevron.Chart.NWatermarkCollection(Panels);
         public List<Nevron.Chart.NLegend> Legends { get; } = new List<Nevron.Chart.NLegend>();
         public NState State { get; set; }
         public bool AutoRefresh { get; set; }

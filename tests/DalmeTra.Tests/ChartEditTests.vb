@@ -23,7 +23,7 @@ Public Class ChartEditTests
             GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chart, {click})
             GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chart, {click})
             GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chart, {New KeyEventArgs(Keys.Add)})
-            Assert.Equal(New Byte() {7, 8, 10}, window.Calibration.Calibration_0based_Array.Skip(20).ToArray())
+            Assert.Equal(New Byte() {7, 8, 10}, window.Calibration.Calibration_0based_Array.Skip(20).Take(3).ToArray())
         End Using
     End Sub
 End Class

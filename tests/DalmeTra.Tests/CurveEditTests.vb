@@ -21,7 +21,7 @@ Public Class CurveEditTests
                                        DialogDriver.Press("_comandi_0")
                                    End Sub)
             GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellEventArgs(grid.CurrentCell.ColumnIndex, grid.CurrentCell.RowIndex)})
-            Assert.Equal(New Byte() {10, 20, 30, 7, 150, 9}, window.Calibration.Calibration_0based_Array.Skip(17).ToArray())
+            Assert.Equal(New Byte() {10, 20, 30, 7, 150, 9}, window.Calibration.Calibration_0based_Array.Skip(17).Take(6).ToArray())
         End Using
     End Sub
 End Class

@@ -8,14 +8,14 @@ Public Class ExportImportTests
 
     <Fact>
     Public Sub EcsxExportImportsBackTheValues()
-        ' IDLE_SPEED 900, MAX_LOAD 90, the checksum (the map FUEL_MAP and the curve IDLE_CURVE after it: zeros, imported too).
+        ' IDLE_SPEED 900, MAX_LOAD 90, the checksum (the maps and the curve after it: zeros, imported too).
         Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
             Dim file = IO.Path.Combine(window.Data, "ENGINE.ECSX")
             Assert.True(CalibrationExport.CalibrationReportWriter.ExportCalibrationToXml(0, file))
             ' Changed after the export: IDLE_SPEED 1200, MAX_LOAD 50.
             Array.Copy(New Byte() {&HB0, &H4, 50, 0}, window.Calibration.Calibration_0based_Array, 4)
 
-            Assert.Equal(4, AppOptions.CalibrationManager.ApplyCalibrationValues(0, file, TalvaLor.Calibration.KeyFieldEnum.FactoryName))
+            Assert.Equal(5, AppOptions.CalibrationManager.ApplyCalibrationValues(0, file, TalvaLor.Calibration.KeyFieldEnum.FactoryName))
             Assert.Equal(New Byte() {&H84, &H3, 90, 0}, window.Calibration.Calibration_0based_Array.Take(4).ToArray())
         End Using
     End Sub
