@@ -48,8 +48,8 @@ Public Enum TipologiaParametro
 End Enum
 
 ''' <summary>
-''' How a calibration's table is held (CalibrationInfoClass.TabelType): 0 the whole table read at once (the calibration
-''' table, the basic data), 1 read object by object as it is shown (progressive, by points, the raw data).
+''' How a calibration's table is held (CalibrationInfoClass.TabelType): 0 a file's table, held whole (the basic data),
+''' 1 the ECU's memory table, read object by object as it is shown (progressive, the raw data).
 ''' </summary>
 Public Enum GlobalRawDataTabelType
     BASICDATATABEL = 0
