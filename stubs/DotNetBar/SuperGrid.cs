@@ -261,7 +261,8 @@ namespace DevComponents.DotNetBar.SuperGrid
             View.SelectionChanged += (s, e) =>
             {
                 if (syncing) return;
-                PrimaryGrid.TakeSelection(View.SelectedCells.Cast<DataGridViewCell>().Select(c => CellAt(c.RowIndex, c.ColumnIndex)));
+                // (a bound view selects the rows added to its list before the grid's rows follow them)
+                PrimaryGrid.TakeSelection(View.SelectedCells.Cast<DataGridViewCell>().Where(c => c.RowIndex < PrimaryGrid.Rows.Count).Select(c => CellAt(c.RowIndex, c.ColumnIndex)));
                 if (View.SelectionMode == DataGridViewSelectionMode.FullRowSelect) PrimaryGrid.TakeRowSelection();
                 SelectionChanged?.Invoke(this, new GridEventArgs(PrimaryGrid));
             };
