@@ -68,6 +68,7 @@ Friend Module EditorForm
         CalibrationImporter.AddDeviceInfoTab()
         CalibrationImporter.LoadCanIdList()
         CalibrationImporter.LoadTranslationsCollapsedState()
+        AddHandler form.TranslationDisabled.CheckedChanged, CType([Delegate].CreateDelegate(GetType(EventHandler), form, "OnTranslationDisabledCheckedChanged"), EventHandler)
         form.RefreshElfState()
         ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked = True
         If ActiveDevice.CurrentDevice.DeviceDataSet.HasChanges() Or ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag Then

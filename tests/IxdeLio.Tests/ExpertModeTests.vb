@@ -22,4 +22,29 @@ Public Class ExpertModeTests
             Assert.Equal(0.0F, form.ContenitorePrimaPagina.RowStyles(3).Height)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub EmptyNamesOfOneLanguageAreAskedForAndCopiedWhenTranslationsAreCollapsed()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            Dim rpm = DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels").Rows(0)
+            ' a channel whose English name was left empty
+            rpm("VarNameL1") = ""
+            ' the master language (the first, Italian), then message 190 (the English names are empty: copy?)
+            Dim asked As String = Nothing ' (the question's title)
+            DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Name = "ok",
+                                   Sub(ok)
+                                       DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text = "Yes" AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
+                                                              Sub(yes)
+                                                                  asked = yes.FindForm().Text
+                                                                  CType(yes, Button).PerformClick()
+                                                              End Sub)
+                                       CType(ok, Button).PerformClick()
+                                   End Sub)
+            form.TranslationDisabled.Checked = True
+            Assert.NotNull(asked)
+            Assert.Equal("Engine speed", CStr(rpm("VarNameL1")))
+            Assert.True(CBool(DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("TabCan").Rows(0)("CollapseTranslations")))
+        End Using
+    End Sub
 End Class
