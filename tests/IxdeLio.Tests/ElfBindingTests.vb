@@ -1,0 +1,47 @@
+Imports DeviceContext
+
+' The ELF tab: an ELF loaded for the device binds it (its name, date and identification symbol).
+<Collection("Device editor")>
+Public Class ElfBindingTests
+
+    ''' <summary>Compiles data/ecu.c (gcc, DWARF 3) into the device's ELF folder as name.ELF.</summary>
+    Private Shared Function CompileElf(name As String) As String
+        Dim folder = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.DEV", "ELF")
+        Directory.CreateDirectory(folder)
+        Dim elf = Path.Combine(folder, name & ".ELF")
+        Dim source = Path.Combine(Path.GetDirectoryName(GetType(ElfBindingTests).Assembly.Location), "data", "ecu.c")
+        Using p = Process.Start(New ProcessStartInfo("gcc", $"-g -gdwarf-3 -O0 -no-pie -o ""{elf}"" ""{source}""") With {.UseShellExecute = False})
+            p.WaitForExit()
+            Assert.Equal(0, p.ExitCode)
+        End Using
+        Return elf
+    End Function
+
+    <Fact>
+    Public Sub LoadedElfBindsTheDeviceToItsIdentificationSymbol()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            Dim elf = CompileElf("ENGINE_FW")
+            ' the ELF chosen in the file dialog, then the identification symbol from its symbols (the first, ecu_id[0])
+            DialogDriver.WhenShown(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "" AndAlso c.FindForm() IsNot form AndAlso c.FindForm().GetType().Name.Contains("Dialog"),
+                                   Sub(c)
+                                       c.Text = elf
+                                       DialogDriver.WhenShown(Function(g) TypeOf g Is DataGridView AndAlso g.FindForm().Name = "frmListaStringhePlain",
+                                                              Sub(g)
+                                                                  AllControls(g.FindForm()).OfType(Of Button).First(Function(b) b.Name = "ok").PerformClick()
+                                                              End Sub)
+                                       AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                                   End Sub)
+            Assert.True(form.SelectAndValidateElf(True))
+            Assert.True(ActiveDevice.CurrentDevice.ElfOriented)
+            Assert.Equal("ECU-1.0", form.DescrizioneDiTabCan.Text)
+        End Using
+        ' the device is written under its name and its ELF's
+        Dim saved As New DataSet
+        saved.ReadXml(Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.DEV", "ENGINE.ENGINE_FW.XML"))
+        Dim elfData = saved.Tables("ELFData").Rows(0)
+        Assert.Equal("ENGINE_FW", elfData("ELFName"))
+        Assert.Equal("ecu_id[0]", elfData("ELFIDStringName"))
+        Assert.Equal("ECU-1.0", elfData("ELFIDStringValue"))
+    End Sub
+End Class
