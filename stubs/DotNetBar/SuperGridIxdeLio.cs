@@ -264,7 +264,9 @@ namespace DevComponents.DotNetBar.SuperGrid
                 if (now == active) return;
                 GridCell old = active;
                 active = now;
-                if (now != null) PrimaryGrid.SetActiveCell(now);
+                // a cell is activated; the view's current cell going away (rows cleared on a rebind) activates none
+                if (now == null) return;
+                PrimaryGrid.SetActiveCell(now);
                 CellActivated?.Invoke(this, new GridCellActivatedEventArgs(PrimaryGrid, old, now));
             };
             View.ColumnHeaderMouseClick += (s, e) =>
