@@ -142,6 +142,8 @@ Public Class FrmCustomTools
         Dim DeviceIndex As Integer = ListaDevice.Rows(IndListControl).Cells("DeviceIndexColumn").Value 'device index
         Dim DeviceColumnValue As String = ListaDevice.Rows(IndListControl).Cells("ValueColumn").Value ' Value contain device ID
         Dim Newnamedevice As String = DeviceSetupModule.DevicesXml.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(DeviceColumnValue)
+        ' The path is written with \; Path.GetDirectoryName splits it at the system's separator only.
+        Newnamedevice = Newnamedevice.Replace("\"c, Path.DirectorySeparatorChar)
 
         ' While scanning, this variable holds the device's folder, not the Tools folder. The
         ' launch path later appends "\Tools\" itself. Example: device file C:\P\Dev1\dev.xml gives
@@ -209,7 +211,8 @@ Public Class FrmCustomTools
                     Else
                         FILENAMEWITHOUTEXT = Path.GetFileNameWithoutExtension(FILENAME)
                     End If
-                    ExecProcess(STR_ToolsFullPath & "\Tools\" & FILENAMEWITHOUTEXT & "\" & FILENAME, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(newnamedev), True)
+                    ' A program is started by its path in the system's form (a \ path names no file to start under Mono).
+                    ExecProcess((STR_ToolsFullPath & "\Tools\" & FILENAMEWITHOUTEXT & "\" & FILENAME).Replace("\"c, Path.DirectorySeparatorChar), LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(newnamedev), True)
 
                 Catch ex As Exception
                 End Try
@@ -306,8 +309,9 @@ Public Class FrmCustomTools
     End Sub
     Private Sub AggiornaSettaggiDeviceButton(sender As Object, e As EventArgs) Handles ListaDevice.SelectionChanged
         ' This is false while the grid is being filled or refreshed, so selection changes made by
-        ' code do not refresh it again.
-        If ListaDevice.Enabled = True Then
+        ' code do not refresh it again. Mono's grid clears its selection while the page is
+        ' disposed, which raises this event too.
+        If ListaDevice.Enabled = True And Not Disposing Then
             AggiornaSettaggiDevicefrmCustomTools()
             ClientHelpers.ForceFocusDataGridView(ListaDevice)
         End If
