@@ -45,4 +45,20 @@ Public Class SettingsTests
             MenuNavigation.MenuController.ClearMainPanel()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub LanguageSwitchRelabelsTheMenu()
+        Dim form = Global.My.MyProject.Forms.frmMDI
+        Dim was = AppSession.DeviceSetupModule.DefaultLanguage
+        Try
+            MenuNavigation.MenuController.ChangeLanguage(0)
+            Assert.Equal("L0", AppSession.DeviceSetupModule.LanguageCode)
+            Assert.Equal("Trasmetti/Ricevi", form.trasrecmenu2.Text)
+            MenuNavigation.MenuController.ChangeLanguage(1)
+            Assert.Equal("Transmit/Receive", form.trasrecmenu2.Text)
+            Assert.Equal("Learn functions", form.learnfunctionsmenu2.Text)
+        Finally
+            MenuNavigation.MenuController.ChangeLanguage(was)
+        End Try
+    End Sub
 End Class
