@@ -1,0 +1,46 @@
+Imports AppState
+Imports ZenmeRix
+
+<Collection("Displays")>
+Public Class PageTests
+
+    <Fact>
+    Public Sub PageAddedRenamedAndClosedTakesItsWindowsAlong()
+        ' "New page": named in the input box, selected
+        DisplaySession.AnswerInputBox("PAGE2")
+        MainModule.OpenNewPage(Nothing, EventArgs.Empty)
+        Dim page = MainModule.PageTabStrip.Tabs("PAGE2")
+        Assert.Same(page, MainModule.PageTabStrip.SelectedTab)
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("ONPAGE2"))
+        Assert.Equal("PAGE2", DisplayState.DisplayForms(w).Subtitle)
+        ' a double click on the tab renames it, and its windows go with it
+        DisplaySession.AnswerInputBox("RENAMED")
+        MainModule.OnTabDoubleClick(page, EventArgs.Empty)
+        Assert.Equal("RENAMED", page.Text)
+        Assert.Equal("RENAMED", DisplayState.DisplayForms(w).Subtitle)
+        ' the tab closed: its windows close
+        MainModule.PageTabStrip.Tabs.Remove(page)
+        Assert.False(MainModule.PageTabStrip.Tabs.Contains("RENAMED"))
+        Assert.False(DisplayState.FormStates(w).Loaded)
+    End Sub
+
+    <Fact>
+    Public Sub PageNameWithAForbiddenCharacterIsAskedAgain()
+        Dim before = MainModule.PageTabStrip.Tabs.Count
+        ' asked again after "A/B"; cancelled with an empty name
+        Dim asked = 0
+        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo" AndAlso c.Visible,
+                               Sub(c)
+                                   DialogDriver.WhenShown(Function(x) TypeOf x Is TextBox AndAlso x.Name = "Testo" AndAlso x.Visible AndAlso x.Text = "",
+                                                          Sub(x)
+                                                              asked += 1
+                                                              DisplaySession.AnswerInputBox("")
+                                                          End Sub)
+                                   c.Text = "A/B"
+                                   DialogDriver.AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Name = "_comandi_0").PerformClick()
+                               End Sub)
+        MainModule.OpenNewPage(Nothing, EventArgs.Empty)
+        Assert.Equal(1, asked)
+        Assert.Equal(before, MainModule.PageTabStrip.Tabs.Count)
+    End Sub
+End Class
