@@ -450,7 +450,7 @@ Namespace AppState
         Public InfoMessages As New List(Of String)
         Public DisplayMode As DisplayOpeningMode
         Public WarningMessages As List(Of String)
-        Public ViewMode As FixedAreaPosition
+        Public ViewMode As FixedAreaPosition = FixedAreaPosition.Bottom ' where the main window docks its fixed area (a splitter takes no None)
         Public HistoryItems As List(Of String)
 
         Public ItemsPerPage As Integer

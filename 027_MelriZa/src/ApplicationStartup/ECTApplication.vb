@@ -111,6 +111,8 @@ Partial Friend Class MyApplication
         DisplayState.IsLocalized = True
         ' The user's profile (the main menu's active one): USER\<name>.USR holds its settings and logs.
         AppUtilities.LastStatusText = AppUtilities.GetRegistryValue(False, "UserName", "DEFAULT")
+        ' and the options saved in it
+        CalibrationOptions.ActiveTabTracker.ApplyOptions(True)
 
         For Each s In E.CommandLine
             ' Trim and ToUpper make these switches case-insensitive, so "/online" matches. Unknown

@@ -192,7 +192,33 @@ Module ActiveTabTracker
     Public Sub UpdateTabs(ByVal force As Boolean)
     End Sub
 
+    ''' <summary>
+    ''' With force (at the start) the options the options dialog saves in the user's profile are
+    ''' first read back into the program's state; an option never saved keeps its default.
+    ''' </summary>
     Public Sub ApplyOptions(ByVal force As Boolean)
+        If Not force Then Exit Sub
+        Dim n = Function(v As String) CInt(Val(v))
+        Dim options As New List(Of Tuple(Of String, String, Action(Of String))) From {
+            Tuple.Create(Of String, String, Action(Of String))("Look", "DefaultFont", Sub(v) DisplayState.DisplayFont = LandaVik.AppLevelECTSetting.StringToFont(v)),
+            Tuple.Create(Of String, String, Action(Of String))("Learn", "Enabled", Sub(v) DisplayState.ZoomLevel = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("ValueSlider", "Enabled", Sub(v) DisplayState.BaseDelay = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("MouseOrSliderDrivenChangesToAValueInTheEditBoxAreAppliedImmediately", "Enabled", Sub(v) DisplayState.ItemsPerPage = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("SliderValueMaxChangeStep", "Value", Sub(v) DisplayState.ScrollOffset = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("RestoreSoftwarePotDefaultValueAfterStore", "Enabled", Sub(v) DisplayState.MinHeight = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("Display", "FixedAreaDisplays", Sub(v) DisplayState.ViewMode = CType(n(v), DisplayState.FixedAreaPosition)),
+            Tuple.Create(Of String, String, Action(Of String))("Display", "DefaultOpeningMethod", Sub(v) DisplayState.DisplayMode = CType(n(v), DisplayState.DisplayOpeningMode)),
+            Tuple.Create(Of String, String, Action(Of String))("Pot", "SideGridColumnCount", Sub(v) DisplayState.PotSideGridColumnCount = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("QuickPropertyAccess", "Enabled", Sub(v) DisplayState.CurrentPage = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("DefaultDatabaseSynchronizationMode", "Enabled", Sub(v) DisplayState.PageCount = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("DockedTabs", "Enabled", Sub(v) DisplayState.RefreshCounter = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("EditorShowAllBP", "Enabled", Sub(v) DisplayState.SelectedCount = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("Editor_Dynamic_Edit_Point", "Enabled", Sub(v) DisplayState.TickCount = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("ConfirmCalibrationArrayChange_Online", "Enabled", Sub(v) DisplayState.MinWidth = n(v))}
+        Dim saved = MdiController.DeviceXmlStore.Carica_NSettaggi(MdiController.RemoteDeviceManager, MdiController.CurrentAlterDeviceMode, AppUtilities.LastStatusText, options.Select(Function(o) Tuple.Create(o.Item1, o.Item2)).ToList())
+        For i = 0 To options.Count - 1
+            If saved(i).Item2 Then options(i).Item3.Invoke(saved(i).Item1)
+        Next
     End Sub
 
     Public Sub LockStripChartZoom(ByVal locked As Boolean)
