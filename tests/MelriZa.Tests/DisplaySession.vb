@@ -213,6 +213,11 @@ Public Class DisplaySession
             Next
             .Rows.Add("", "", "", "", "0", "")
         End With
+        ' engine on/off: its status and command through the ECU's static table entries 1 and 2
+        With ds.Tables.Add("TabEngineOnOff")
+            .Columns.Add("XA_StatusAddress") : .Columns.Add("XA_CommandAddress")
+            .Rows.Add("*1", "*2")
+        End With
         ' its calibrations: those of the calibration editor's test device (descriptor T at 0x4000: the
         ' values IDLE_SPEED and MAX_LOAD, the map FUEL_MAP of 3 rpm by 2 load breakpoints, 1-byte cells)
         Dim calibrations As New DataSet

@@ -43,4 +43,22 @@ Public Class PageTests
         Assert.Equal(1, asked)
         Assert.Equal(before, MainModule.PageTabStrip.Tabs.Count)
     End Sub
+
+    <Fact>
+    Public Sub WindowsAreArrangedFromTheWindowMenu()
+        MainModule.PageTabStrip.SelectedTab = MainModule.PageTabStrip.Tabs("PAGE1")
+        ' two displays the files place at the same spot
+        Dim wa = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("ARRANGE1"))
+        Dim wb = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("ARRANGE2"))
+        Dim a = CType(DisplayState.DisplayForms(wa).ChildForm, Form)
+        Dim b = CType(DisplayState.DisplayForms(wb).ChildForm, Form)
+        DisplaySession.Pump(500)
+        Assert.Equal(a.Location, b.Location)
+        ' "Tile vertically": side by side in the main window
+        Global.My.MyProject.Forms.frmMDI.VerticalToolStripMenuItem.PerformClick()
+        DisplaySession.Pump(500)
+        Assert.NotEqual(a.Left, b.Left)
+        a.Close()
+        b.Close()
+    End Sub
 End Class

@@ -55,7 +55,7 @@ Namespace App.Calibration
                 Me.UpdateStatusItems() 'gestisce lista sigle per INSPECTION
                 ControlConfiguration.CalibrationWindowLoader.UpdateActiveLearnDatabase()
                 ControlConfiguration.CalibrationWindowLoader.UpdateLearnCheckBox()
-                ControlConfiguration.CalibrationWindowLoader.UpdateLearnCheckBox()
+                ControlConfiguration.CalibrationWindowLoader.DetectEngineDatabase()
                 ControlConfiguration.CalibrationWindowLoader.UpdateEngineButton()
                 '----------------------------------------
                 Me.DataModified = True
@@ -368,7 +368,7 @@ Namespace App.Calibration
             '------------
             ControlConfiguration.CalibrationWindowLoader.UpdateActiveLearnDatabase()
             ControlConfiguration.CalibrationWindowLoader.UpdateLearnCheckBox()
-            ControlConfiguration.CalibrationWindowLoader.UpdateLearnCheckBox()
+            ControlConfiguration.CalibrationWindowLoader.DetectEngineDatabase()
             ControlConfiguration.CalibrationWindowLoader.UpdateEngineButton()
             '-----------------------------------------------------------------
             If Me.GetChildKind() <> 0 Then
