@@ -225,6 +225,12 @@ Public Class DisplaySession
         For Each t In {"Groups", "CalibrationTypes", "MemoryMap", "CalibrationScalings", "CalibrationValues", "CalibrationMaps"}
             ds.Merge(calibrations.Tables(t))
         Next
+        ' its first calibration can learn: the learn state through the ECU's static table entry 3
+        With ds.Tables("MemoryMap")
+            If Not .Columns.Contains("XA_DefaultStatusAddress") Then .Columns.Add("XA_DefaultStatusAddress")
+            Dim learn = .Select("CalibrationType=1", "Counter ASC")(0)
+            learn("LearnEnable") = True : learn("XA_EnableAddress") = "*3" : learn("XA_DefaultStatusAddress") = ""
+        End With
         ' the calibrations' and their objects' names in the two languages
         ds.Tables("MemoryMap").Columns.Add("DescL0", GetType(String), "'Mappa ' + Counter")
         ds.Tables("MemoryMap").Columns.Add("DescL1", GetType(String), "'Map ' + Counter")

@@ -4,8 +4,12 @@ Imports BitSequenceConversion
 
 Namespace ControlConfiguration
 Partial Module CalibrationWindowLoader
-    ''' <summary>The device the window being loaded reads from (its short name), "" for none.</summary>
-    Public DeviceName As String = ""
+    ''' <summary>The learn device (the displayed device with a learn table, UpdateActiveLearnDatabase), "" for none.</summary>
+    Public ReadOnly Property DeviceName As String
+        Get
+            Return If(LearnDbPath, "")
+        End Get
+    End Property
 
     ''' <summary>
     ''' Position of the log clock icon in a display's "info" status strip (set when the strip is
