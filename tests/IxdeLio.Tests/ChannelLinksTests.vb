@@ -19,26 +19,27 @@ Public Class ChannelLinksTests
         ds.Tables("CalibrationCurves").Rows.Add(curve)
         ' the editor's window, whose state the map takes and whose tabs OK refreshes
         Using editor As New CanIdEditor.DeviceEditorForm
-        IxdeLio.Generico.SharedVars.CurrentForm = editor
-        DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
-        Using form As New ChannelLinksUi.ChannelLinksForm
-            DialogDriver.WhenShown(Function(c) TypeOf c Is DataGridView,
-                                   Sub(c)
-                                       Dim grid = CType(c, DataGridView)
-                                       Dim rows = grid.Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CStr(r.Cells(0).Value))
-                                       Assert.Equal({"*1", "*7"}, rows.Keys.OrderBy(Function(k) k).ToArray())
-                                       Assert.Equal("Data logger", rows("*1").Cells(0).ToolTipText)
-                                       Assert.Equal("Curves, IDLE_CURVE", rows("*7").Cells(0).ToolTipText)
-                                       ' a channel the device does not define is marked
-                                       Assert.Equal(Drawing.Color.Orange, rows("*7").Cells(0).Style.BackColor)
-                                       rows("*7").Cells(1).Value = "*0"
-                                       CType(DialogDriver.AllControls(grid.FindForm()).First(Function(b) b.Name = "ok"), Button).PerformClick()
-                                   End Sub)
-            form.ShowDialog()
-        End Using
-        Assert.Equal("0", curve("Var_ReferenceChannel"))
-        Assert.Equal("*1", ds.Tables("TabDatalogger").Rows(0)("XA_LoggerRunAddress"))
-        Assert.True(device.LogicallyDeclaredChangeFlag)
+            IxdeLio.Generico.SharedVars.CurrentForm = editor
+            DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
+            Dim shown As Dictionary(Of String, DataGridViewCell) = Nothing
+            Using form As New ChannelLinksUi.ChannelLinksForm
+                DialogDriver.WhenShown(Function(c) TypeOf c Is DataGridView,
+                                       Sub(c)
+                                           Dim grid = CType(c, DataGridView)
+                                           shown = grid.Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CStr(r.Cells(0).Value), Function(r) r.Cells(0))
+                                           grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "*7").Cells(1).Value = "*0"
+                                           CType(DialogDriver.AllControls(grid.FindForm()).First(Function(b) b.Name = "ok"), Button).PerformClick()
+                                       End Sub)
+                form.ShowDialog()
+            End Using
+            Assert.Equal({"*1", "*7"}, shown.Keys.OrderBy(Function(k) k).ToArray())
+            Assert.Equal("Data logger", shown("*1").ToolTipText)
+            Assert.Equal("Curves, IDLE_CURVE", shown("*7").ToolTipText)
+            ' a channel the device does not define is marked
+            Assert.Equal(Drawing.Color.Orange, shown("*7").Style.BackColor)
+            Assert.Equal("0", curve("Var_ReferenceChannel"))
+            Assert.Equal("*1", ds.Tables("TabDatalogger").Rows(0)("XA_LoggerRunAddress"))
+            Assert.True(device.LogicallyDeclaredChangeFlag)
         End Using
     End Sub
 End Class
