@@ -1,7 +1,8 @@
 Imports CalibrationTypeEditor
 
 ' Descriptors (Calibrations tab, Descriptors): a new descriptor by name and category, a name already
-' used refused with its message, a descriptor's data deleted from every calibration table.
+' used refused with its message, a descriptor renamed with its objects, its data deleted from every
+' calibration table.
 <Collection("Device editor")>
 Public Class DescriptorTests
     Implements IDisposable
@@ -81,5 +82,28 @@ Public Class DescriptorTests
         Assert.Equal({"IDLE_LEARN"}, ds.Tables("CalibrationValues").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("FactoryName"))).ToArray())
         Assert.Empty(ds.Tables("CalibrationFormulas").Rows)
         Assert.True(device.LogicallyDeclaredChangeFlag)
+    End Sub
+
+    <Fact>
+    Public Sub RenamedDescriptorTakesItsObjectsAlong()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim loaded = FullDevice.LoadEditor(device)
+        FullDevice.NewDescriptor(device, "MAIN")
+        device.NomeDesAttivo = "MAIN"
+        Dim value = device.DeviceDataSet.Tables("CalibrationValues").NewRow()
+        value("FactoryName") = "IDLE_SPEED" : value("CalibrationTypeID") = "main"
+        device.DeviceDataSet.Tables("CalibrationValues").Rows.Add(value)
+        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                               Sub(c)
+                                   c.Text = "LEARN"
+                                   DialogDriver.Press("_comandi_0")
+                               End Sub)
+        ' the panel is not on screen: its button is clicked as the window would
+        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(DeviceEditorControlRegistry.ControlRegistry.GetTypes().RenameDescriptor, {EventArgs.Empty})
+        Assert.Equal("LEARN", device.DeviceDataSet.Tables("CalibrationTypes").Rows(0)("ID"))
+        ' the objects' descriptor is matched whatever its case
+        Assert.Equal("LEARN", value("CalibrationTypeID"))
+        Assert.True(device.LogicallyDeclaredChangeFlag)
+        FullDevice.CloseEditor(loaded)
     End Sub
 End Class
