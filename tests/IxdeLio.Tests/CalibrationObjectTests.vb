@@ -1,5 +1,6 @@
-' Calibration objects (Increments tab): the steps the calibration editors change values by, added
-' under a name not yet used (a used one is refused with its message and asked again).
+' Calibration objects: values of the active descriptor, added after its last object; increments (the
+' steps the calibration editors change values by), added under a name not yet used (a used one is
+' refused with its message and asked again).
 <Collection("Device editor")>
 Public Class CalibrationObjectTests
 
@@ -34,6 +35,29 @@ Public Class CalibrationObjectTests
         Assert.Equal(5.0, CDbl(fine("PercentageLargeIncrement")))
         Assert.Single(table.Select("ID = 'COARSE'"))
         Assert.True(device.LogicallyDeclaredChangeFlag)
+        FullDevice.CloseEditor(editor)
+    End Sub
+
+    <Fact>
+    Public Sub ValuesAreAddedAfterTheLastObjectOfTheDescriptor()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = FullDevice.LoadEditor(device)
+        FullDevice.NewDescriptor(device, "MAIN")
+        Dim proposed As New List(Of String)
+        For i = 1 To 2
+            ' the offset the input box proposes is taken
+            DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                                   Sub(c)
+                                       proposed.Add(c.Text)
+                                       DialogDriver.Press("_comandi_0")
+                                   End Sub)
+            DeviceCalibration.CalibrationImporter.AddCalibrationItem("CalibrationValues")
+        Next
+        Dim values = device.DeviceDataSet.Tables("CalibrationValues").Select("CalibrationTypeID = 'MAIN'")
+        ' the descriptor's first value is a float, the next ones bytes, each placed after the last object
+        Assert.Equal({32, 1}, values.Select(Function(r) CInt(r("NByte"))).ToArray())
+        Assert.Equal({"0", "32"}, proposed.ToArray())
+        Assert.Equal({0, 32}, values.Select(Function(r) CInt(r("OffsetByte"))).ToArray())
         FullDevice.CloseEditor(editor)
     End Sub
 End Class
