@@ -38,6 +38,10 @@ Public Class ChannelLinksTests
             ' a channel the device does not define is marked
             Assert.Equal(Drawing.Color.Orange, shown("*7").Style.BackColor)
             Assert.Equal("0", curve("Var_ReferenceChannel"))
+            ' numbers and expressions stay legal values, a channel written *n only when the device has it
+            Assert.True(device.IndirizzoLegale("e(4)", False, False, True))
+            Assert.True(device.IndirizzoLegale("0x100"))
+            Assert.False(device.IndirizzoLegale("*7"))
             Assert.Equal("*1", ds.Tables("TabDatalogger").Rows(0)("XA_LoggerRunAddress"))
             Assert.True(device.LogicallyDeclaredChangeFlag)
         End Using

@@ -267,10 +267,10 @@ Partial Public Class ECTDevice
         Dim testo As String = Trim(StringaNonNull(valore))
         descrizione = ""
         If testo = "" Then Return False
-        ' A number is binary, hex or decimal text (the converter gives 0 for any other text).
-        Dim numberError As Boolean = Not (ValidBinary(testo) OrElse ValidEsa0x(testo) OrElse ValidEsaFinalh(testo) OrElse
-            Double.TryParse(testo.Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing))
-        Dim number As Double = ValTollerante_BinEsaDecSeparatori(testo)
+        Dim numberError As Boolean
+        Dim number As Double = ValTollerante_BinEsaDecSeparatori(testo, numberError)
+        ' A channel written *n is no number (the converter gives 0 for it).
+        If testo.StartsWith("*") Then numberError = True
         If Not numberError Then Return number >= 0 And (Not valoreDimensione Or number = Math.Floor(number))
         If valoreDimensione And Not parametroInCalibrazione Then Return False
         Dim found As Boolean
