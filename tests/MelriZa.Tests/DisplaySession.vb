@@ -219,9 +219,16 @@ Public Class DisplaySession
             .Rows.Add("*1", "*2")
         End With
         ' its calibrations: those of the calibration editor's test device (descriptor T at 0x4000: the
-        ' values IDLE_SPEED and MAX_LOAD, the map FUEL_MAP of 3 rpm by 2 load breakpoints, 1-byte cells)
+        ' values IDLE_SPEED and MAX_LOAD, the maps FUEL_MAP of 3 rpm by 2 load breakpoints and SPARK_MAP,
+        ' 1-byte cells); their byte offsets are numbers (Int32) as in the devices the program builds, not
+        ' the file's text (the display finds a calibration by "OffsetByte=n")
         Dim calibrations As New DataSet
-        calibrations.ReadXml(Path.Combine(Install, "..", "tests", "DalmeTra.Tests", "data", "ENGINE.XML"))
+        Dim engineXml = Path.Combine(Install, "..", "tests", "DalmeTra.Tests", "data", "ENGINE.XML")
+        calibrations.ReadXmlSchema(engineXml)
+        For Each t In {"CalibrationValues", "CalibrationMaps"}
+            calibrations.Tables(t).Columns("OffsetByte").DataType = GetType(Integer)
+        Next
+        calibrations.ReadXml(engineXml, XmlReadMode.IgnoreSchema)
         For Each t In {"Groups", "CalibrationTypes", "MemoryMap", "CalibrationScalings", "CalibrationValues", "CalibrationMaps"}
             ds.Merge(calibrations.Tables(t))
         Next
