@@ -469,7 +469,13 @@ Public Module CommonModuleAC
     ''' is a fraction from 0 to 1, hence the factor 100.
     ''' </summary>
     Public Sub ValutoSeInibireStandBy()
-        Dim status As PowerStatus = SystemInformation.PowerStatus
+        Dim status As PowerStatus
+        ' Mono's X11 driver has no power status: no sleep there to hold off.
+        Try
+            status = SystemInformation.PowerStatus
+        Catch ex As NotImplementedException
+            Exit Sub
+        End Try
         ' The flags include ES_CONTINUOUS, so the request stays in force for this thread until
         ' another call clears it. Nothing in this module clears it.
         If (status.PowerLineStatus = PowerLineStatus.Online) Or (status.BatteryLifePercent * 100 > 10) Then

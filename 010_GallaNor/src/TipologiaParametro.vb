@@ -54,9 +54,9 @@ End Enum
 Public Enum GlobalRawDataTabelType
     BASICDATATABEL = 0
     RAWDATATABEL = 1
-    ' The calibration editor's other names of the two.
-    CalibrationTable = BASICDATATABEL
-    Calibration = BASICDATATABEL
+    ' The calibration editor's names of the ECU's calibration table (its online writes, its duplicate check).
+    CalibrationTable = RAWDATATABEL
+    Calibration = RAWDATATABEL
     ' The comparison's names: a file's table (held whole) and the ECU's calibration, read whole before it is compared.
     fcode = BASICDATATABEL
     taratura = RAWDATATABEL

@@ -492,7 +492,7 @@ Module WorkspaceState
         If IO.Directory.Exists(WorkSpaceFullPath) Then
 
             Dim InfoWorkspaceFileNameString As String
-            InfoWorkspaceFileNameString = WorkSpaceFullPath & "\~Import_" & WorkspaceToolName
+            InfoWorkspaceFileNameString = (WorkSpaceFullPath & "\~Import_" & WorkspaceToolName).Replace("\"c, IO.Path.DirectorySeparatorChar)
 
             If IO.File.Exists(InfoWorkspaceFileNameString) Then
 
@@ -913,12 +913,12 @@ Module WorkspaceState
 
             Dim InfoWorkspaceFileNameString As String
             Dim InfoWorkspaceFileNameStringALTERNATIVE As String
-            InfoWorkspaceFileNameString = WorkSpaceFullPath & "\~Export_" & WorkspaceToolName
+            InfoWorkspaceFileNameString = (WorkSpaceFullPath & "\~Export_" & WorkspaceToolName).Replace("\"c, IO.Path.DirectorySeparatorChar)
             If IO.File.Exists(InfoWorkspaceFileNameString) Then
                 IO.File.Delete(InfoWorkspaceFileNameString)
             End If
 
-            InfoWorkspaceFileNameStringALTERNATIVE = WorkSpaceFullPath & "\~Import_" & WorkspaceToolName
+            InfoWorkspaceFileNameStringALTERNATIVE = (WorkSpaceFullPath & "\~Import_" & WorkspaceToolName).Replace("\"c, IO.Path.DirectorySeparatorChar)
             If IO.File.Exists(InfoWorkspaceFileNameStringALTERNATIVE) Then
                 IO.File.Delete(InfoWorkspaceFileNameStringALTERNATIVE)
             End If

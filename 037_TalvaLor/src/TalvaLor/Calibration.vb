@@ -315,8 +315,8 @@ Partial Public Class Calibration
         ' into the language dataset and the common one into the dictionary dataset.
         _languageDataSet = New DataSet
         _dictionaryDataSet = New DataSet
-        CaricaFileMenu("DALMETRA", _languageDataSet)
-        CaricaFileMenu("BRISATIXCommon", _dictionaryDataSet)
+        CaricaFileMenu("DalmeTra", _languageDataSet)
+        CaricaFileMenu("ECTCommon", _dictionaryDataSet)
         ' Initialize runs last, after the language, communication and device references are in
         ' place.
         Initialize()
