@@ -1,0 +1,59 @@
+Imports LandaVik
+
+''' <summary>
+''' The main menu's window messages as the editor's message window (DalmeTra.ClsWindowMessaging) takes them (under Mono
+''' they reach nobody across processes, so the test hands them to the handler): the workspace save runs at once, the
+''' others leave a request the main timer acts on.
+''' </summary>
+Public Class WindowMessageTests
+
+    Private Class MessageWindow
+        Inherits DalmeTra.ClsWindowMessaging
+        Public Sub Receive(msg As Integer, wParam As Integer, Optional lParam As Integer = 0)
+            WndProc(Message.Create(Handle, msg, New IntPtr(wParam), New IntPtr(lParam)))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub SaveWorkspaceWritesTheOpenCalibrationAndTheWindow()
+        GallaNor.CommonModuleAC.Register_WM_ECTDN_x()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0}), w As New MessageWindow()
+            Dim c = window.Calibration
+            c.FormLoaded = True
+            c.file_tabella = IO.Path.Combine(window.Data, "ENGINE_A.TABX")
+            App.Data.StartupModule.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(App.Data.StartupModule.DeviceManagement, Nothing, App.Data.StartupModule.AlterDeviceMode, "DalmeTra", False, True, False)
+            Dim main = Global.My.MyProject.Forms.MainForm
+            main.SetBounds(100, 50, 700, 500)
+            IO.Directory.CreateDirectory(IO.Path.Combine(window.Data, "Workspace"))
+            ReportServices.WorkspaceState.ExportPending = True
+
+            w.Receive(LorneNex.WM_ECTDN_SAVE_WORKSPACE, 0)
+
+            Dim saved As New DataSet
+            saved.ReadXml(IO.Path.Combine(window.Data, "Workspace", "~Export_CalibrationEditor"))
+            Dim tool = saved.Tables("Tools").Rows(0)
+            Assert.Equal({100, 50, 800, 550}, {"Left", "Top", "Right", "Bottom"}.Select(Function(k) CInt(tool(k))))
+            Dim row = saved.Tables("CalibrationContents").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"ENGINE", "T", c.file_tabella, "0"}, {"DeviceName", "CalibrationType", "CalibrationName", "Mode"}.Select(Function(k) CStr(row(k))))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RequestsWaitForTheTimerAndTheWindowsOwnSuspendIsIgnored()
+        GallaNor.CommonModuleAC.Register_WM_ECTDN_x()
+        Using w As New MessageWindow()
+            CalibrationMessaging.CalibrationBridge.CalibrationFlagTwo = False
+            ' The editor's own broadcast (its window id in WParam) changes nothing, another program's suspends.
+            w.Receive(LorneNex.WM_ECTDN_SUSPENDCOMMUNICATION, SettingsIO.SettingsLoader.Get_UniqueWindowId(), 1)
+            Assert.False(CalibrationMessaging.CalibrationBridge.CalibrationFlagTwo)
+            w.Receive(LorneNex.WM_ECTDN_SUSPENDCOMMUNICATION, SettingsIO.SettingsLoader.Get_UniqueWindowId() + 1, 1)
+            Assert.True(CalibrationMessaging.CalibrationBridge.CalibrationFlagTwo)
+            w.Receive(LorneNex.WM_ECTDN_RESUMECOMMUNICATION, SettingsIO.SettingsLoader.Get_UniqueWindowId() + 1, 1)
+            Assert.False(CalibrationMessaging.CalibrationBridge.CalibrationFlagTwo)
+            ' A window-state request keeps its value for the timer.
+            w.Receive(LorneNex.WM_ECTDN_WINDOWSTATE, 1)
+            Assert.True(CalibrationMessaging.CalibrationBridge.CalibrationFlagEight)
+            Assert.Equal(1S, CalibrationMessaging.CalibrationBridge.CalibrationShortValue)
+        End Using
+    End Sub
+End Class
