@@ -784,7 +784,7 @@ Partial Friend Class MainForm
     Private Sub newmapsetupmenu2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles newmapsetupmenu2.Click
         CalibrationGridModule.RefreshReferenceCalibrations()
 
-        Dim ResPos As Integer = CalibrationWindowManager.OpenCalibrationWindow(400602, LorneNex.SoftwareCategory.Calibration, False) 'verify the program availibility in ini and xml!
+        Dim ResPos As Integer = CalibrationWindowManager.OpenCalibrationWindow(400602, LorneNex.SoftwareCategory.Setup, False) 'verify the program availibility in ini and xml!
         If ResPos > -1 Then
             Dim NEWFRM2 As New DalmeTra.Opener(ResPos)
             NEWFRM2.ShowDialog(Me)
