@@ -1,0 +1,26 @@
+''' <summary>
+''' A language change (MenuLocalizer.ChangeLanguage, as the timer runs it on the main menu's language message) gives the
+''' main form's menus and the open windows' menus the texts of the new language's column (L0 Italian, L1 English).
+''' </summary>
+Public Class LanguageTests
+
+    <Fact>
+    Public Sub MenusTakeTheTextsOfTheChosenLanguage()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            window.Calibration.FormLoaded = True
+            Dim main = Global.My.MyProject.Forms.MainForm
+            Dim editor = App.State.ApplicationState.CalibrationEditors(0)
+            App.MenuLocalization.MenuLocalizer.ChangeLanguage(0)
+            Assert.Equal("Nuova calibrazione principale", main.Newmapenginemenu2.Text)
+            Assert.Equal("Vista", main.viewmenu2.Text)
+            Assert.Equal("&Apri...", editor.loadfromfilemenu2.Text)
+            Assert.Equal(1, App.State.ApplicationState.DefaultLanguageFlag)
+            App.MenuLocalization.MenuLocalizer.ChangeLanguage(1)
+            Assert.Equal("New main calibration", main.Newmapenginemenu2.Text)
+            Assert.Equal("View", main.viewmenu2.Text)
+            Assert.Equal("&Open...", editor.loadfromfilemenu2.Text)
+            Assert.Equal("L1", App.State.ApplicationState.LanguageCode)
+            Assert.Equal(0, App.State.ApplicationState.DefaultLanguageFlag)
+        End Using
+    End Sub
+End Class
