@@ -19,6 +19,9 @@ Public Class OptionsTests
             App.State.ApplicationState.MaxIterations = 0
             App.Data.StartupModule.LoadSettings()
             Assert.Equal(1S, App.State.ApplicationState.MaxIterations)
+            ' Given back (the other tests' maps keep their axes).
+            App.Data.StartupModule.DeviceXmlStore.Salva_Settaggi(App.Data.StartupModule.DeviceManagement, App.Data.StartupModule.AlterDeviceMode, DeviceHelpers.DeviceUtilities.PModel, "SwapMapAxes", "Enabled", "0")
+            App.State.ApplicationState.MaxIterations = 0
         End Using
     End Sub
 End Class
