@@ -50,10 +50,15 @@ Public Class WindowMessageTests
             Assert.True(CalibrationMessaging.CalibrationBridge.CalibrationFlagTwo)
             w.Receive(LorneNex.WM_ECTDN_RESUMECOMMUNICATION, SettingsIO.SettingsLoader.Get_UniqueWindowId() + 1, 1)
             Assert.False(CalibrationMessaging.CalibrationBridge.CalibrationFlagTwo)
-            ' A window-state request keeps its value for the timer.
+            ' A window-state request keeps its value for the timer, whose next tick minimizes the main form.
             w.Receive(LorneNex.WM_ECTDN_WINDOWSTATE, 1)
             Assert.True(CalibrationMessaging.CalibrationBridge.CalibrationFlagEight)
-            Assert.Equal(1S, CalibrationMessaging.CalibrationBridge.CalibrationShortValue)
+            Dim main = Global.My.MyProject.Forms.MainForm
+            main.WindowState = FormWindowState.Normal
+            CalibrationEditorCore.CalibrationSession.RunPeriodicUpdate()
+            Assert.Equal(FormWindowState.Minimized, main.WindowState)
+            Assert.False(CalibrationMessaging.CalibrationBridge.CalibrationFlagEight)
+            main.WindowState = FormWindowState.Normal
         End Using
     End Sub
 End Class
