@@ -470,12 +470,8 @@ Public Module CommonModuleAC
     ''' </summary>
     Public Sub ValutoSeInibireStandBy()
         Dim status As PowerStatus
-        ' Mono's X11 driver has no power status: no sleep there to hold off.
-        Try
-            status = SystemInformation.PowerStatus
-        Catch ex As NotImplementedException
-            Exit Sub
-        End Try
+        ' Mono has no power status (it throws): the system is then left as it is.
+        Try : status = SystemInformation.PowerStatus : Catch ex As NotImplementedException : Return : End Try
         ' The flags include ES_CONTINUOUS, so the request stays in force for this thread until
         ' another call clears it. Nothing in this module clears it.
         If (status.PowerLineStatus = PowerLineStatus.Online) Or (status.BatteryLifePercent * 100 > 10) Then

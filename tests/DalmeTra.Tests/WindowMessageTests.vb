@@ -3,7 +3,8 @@ Imports LandaVik
 ''' <summary>
 ''' The main menu's window messages as the editor's message window (DalmeTra.ClsWindowMessaging) takes them (under Mono
 ''' they reach nobody across processes, so the test hands them to the handler): the workspace save runs at once, the
-''' others leave a request the main timer acts on.
+''' others leave a request the main timer acts on; the language message switches the texts at the editor's next periodic
+''' update (CalibrationSession.RunPeriodicUpdate).
 ''' </summary>
 Public Class WindowMessageTests
 
@@ -59,6 +60,22 @@ Public Class WindowMessageTests
             Assert.Equal(FormWindowState.Minimized, main.WindowState)
             Assert.False(CalibrationMessaging.CalibrationBridge.CalibrationFlagEight)
             main.WindowState = FormWindowState.Normal
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LanguageMessageSwitchesTheTexts()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            window.Calibration.FormLoaded = True
+            GallaNor.CommonModuleAC.Register_WM_ECTDN_x()
+            Assert.NotEqual(0, LorneNex.WM_ECTDN_LANGUAGE)
+            Using messages As New MessageWindow
+                ' Language 0 (Italian), as the main menu sends it.
+                messages.Receive(LorneNex.WM_ECTDN_LANGUAGE, 0)
+            End Using
+            CalibrationEditorCore.CalibrationSession.RunPeriodicUpdate()
+            Assert.Equal("L0", App.State.ApplicationState.LanguageCode)
+            Assert.Equal("&Importa", App.State.ApplicationState.CalibrationEditors(0).importmenu.Text)
         End Using
     End Sub
 End Class

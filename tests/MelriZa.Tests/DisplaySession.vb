@@ -213,6 +213,11 @@ Public Class DisplaySession
             Next
             .Rows.Add("", "", "", "", "0", "")
         End With
+        ' engine on/off: its status and command through the ECU's static table entries 1 and 2
+        With ds.Tables.Add("TabEngineOnOff")
+            .Columns.Add("XA_StatusAddress") : .Columns.Add("XA_CommandAddress")
+            .Rows.Add("*1", "*2")
+        End With
         ' its calibrations: those of the calibration editor's test device (descriptor T at 0x4000: the
         ' values IDLE_SPEED and MAX_LOAD, the map FUEL_MAP of 3 rpm by 2 load breakpoints, 1-byte cells)
         Dim calibrations As New DataSet
@@ -220,6 +225,12 @@ Public Class DisplaySession
         For Each t In {"Groups", "CalibrationTypes", "MemoryMap", "CalibrationScalings", "CalibrationValues", "CalibrationMaps"}
             ds.Merge(calibrations.Tables(t))
         Next
+        ' its first calibration can learn: the learn state through the ECU's static table entry 3
+        With ds.Tables("MemoryMap")
+            If Not .Columns.Contains("XA_DefaultStatusAddress") Then .Columns.Add("XA_DefaultStatusAddress")
+            Dim learn = .Select("CalibrationType=1", "Counter ASC")(0)
+            learn("LearnEnable") = True : learn("XA_EnableAddress") = "*3" : learn("XA_DefaultStatusAddress") = ""
+        End With
         ' the calibrations' and their objects' names in the two languages
         ds.Tables("MemoryMap").Columns.Add("DescL0", GetType(String), "'Mappa ' + Counter")
         ds.Tables("MemoryMap").Columns.Add("DescL1", GetType(String), "'Map ' + Counter")
