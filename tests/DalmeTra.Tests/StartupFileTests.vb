@@ -15,7 +15,7 @@ Public Class StartupFileTests
     Public Sub TwoFilesOfOneDeviceOpenSideBySide()
         Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
             App.Data.StartupModule.DeviceTable = App.Data.StartupModule.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(App.Data.StartupModule.DeviceManagement, Nothing, App.Data.StartupModule.AlterDeviceMode, "DalmeTra", False, True, False)
-            Dim rest As Byte() = {10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, 10, 20, 30, 7, 8, 9}
+            Dim rest As Byte() = {10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, 10, 20, 30, 7, 8, 9, 10, 20, 30, 40, 50, 60, 1, 2, 3, 4, 5, 6, 7, 8, 9}
             Dim first = Tabx(window.Data, "A.TABX", "ENGINE", New Byte() {&HE8, &H3, 90, 0, 69, 1}.Concat(rest).ToArray())
             Dim second = Tabx(window.Data, "B.TABX", "ENGINE", New Byte() {&HB0, &H4, 90, 0, 14, 1}.Concat(rest).ToArray())
             ReportServices.WorkspaceState.ImportDeviceDescriptor(Tabx(window.Data, "C.TABX", "NOSUCHDEVICE", rest))

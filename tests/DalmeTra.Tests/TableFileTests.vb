@@ -4,8 +4,8 @@
 ''' themselves.
 ''' </summary>
 Public Class TableFileTests
-    ' IDLE_SPEED 1000, MAX_LOAD 90, the checksum 325, then the map and the curve.
-    Private ReadOnly table As Byte() = {&HE8, &H3, 90, 0, 69, 1, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, 10, 20, 30, 7, 8, 9}
+    ' IDLE_SPEED 1000, MAX_LOAD 90, the checksum 325, then the maps and the curve.
+    Private ReadOnly table As Byte() = {&HE8, &H3, 90, 0, 69, 1, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, 10, 20, 30, 7, 8, 9, 10, 20, 30, 40, 50, 60, 1, 2, 3, 4, 5, 6, 7, 8, 9}
 
     <Fact>
     Public Sub TextAndBinaryTabFilesOpenIntoTheTable()
@@ -15,7 +15,7 @@ Public Class TableFileTests
             Dim text = IO.Path.Combine(window.Data, "ENGINE.TAB")
             IO.File.WriteAllText(text, String.Join(" ", table.Take(12)) & vbCrLf & String.Join("  ", table.Skip(12)) & vbCrLf)
             Assert.True(AppOptions.CalibrationManager.OpenCalibrationFile(0, "T", False, text))
-            Assert.Equal(table, c.Calibration_0based_Array.Take(23))
+            Assert.Equal(table, c.Calibration_0based_Array.Take(38))
             Assert.Equal(1000, CInt(c.Calibration_0based_Array(0)) + 256 * c.Calibration_0based_Array(1))
 
             Dim binary = IO.Path.Combine(window.Data, "BINARY.TAB")
@@ -23,7 +23,7 @@ Public Class TableFileTests
             other(0) = &HB0 : other(1) = &H4 : other(4) = &HE
             IO.File.WriteAllBytes(binary, other)
             Assert.True(AppOptions.CalibrationManager.OpenCalibrationFile(0, "T", False, binary))
-            Assert.Equal(other, c.Calibration_0based_Array.Take(23))
+            Assert.Equal(other, c.Calibration_0based_Array.Take(38))
         End Using
     End Sub
 

@@ -12,7 +12,7 @@ Public Class WorkspaceTests
         Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
             ' The file the window shows: IDLE_SPEED 1000, the checksum, the map and the curve.
             Dim file = IO.Path.Combine(window.Data, "ENGINE_B.TABX")
-            Dim bytes As Byte() = {&HE8, &H3, 90, 0, 69, 1, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, 10, 20, 30, 7, 8, 9}
+            Dim bytes As Byte() = {&HE8, &H3, 90, 0, 69, 1, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, 10, 20, 30, 7, 8, 9, 10, 20, 30, 40, 50, 60, 1, 2, 3, 4, 5, 6, 7, 8, 9}
             IO.File.WriteAllText(file, "<MAP><CDFA><DeviceName>ENGINE</DeviceName><Descriptor>T</Descriptor><Notes /><Data>" & Convert.ToBase64String(bytes) & "</Data></CDFA></MAP>")
             Dim c = window.Calibration
             c.FormLoaded = True
@@ -28,7 +28,7 @@ Public Class WorkspaceTests
 
             ' The window closed and moved; the main menu hands the workspace back.
             c.FormLoaded = False
-            c.Calibration_0based_Array = New Byte(22) {}
+            c.Calibration_0based_Array = New Byte(37) {}
             main.SetBounds(0, 0, 300, 200)
             IO.File.Copy(IO.Path.Combine(folder, "~Export_CalibrationEditor"), IO.Path.Combine(folder, "~Import_CalibrationEditor"))
             CalibrationEditorCore.CalibrationSession.IsOnline = True
