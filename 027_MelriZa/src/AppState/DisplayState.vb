@@ -132,29 +132,13 @@ Namespace AppState
             Public CalibrationNumber As Integer
             Public CalibrationSelectionEnabled As Boolean
             Public CalibrationType As SoftwareInfo
-            ' The calibration descriptor (name and category) the picker starts from and gives back; the
-            ' windows name it Descriptor or ChannelDescriptor.
-            Public Property ChannelDescriptor As SoftwareInfo
-                Get
-                    Return CalibrationType
-                End Get
-                Set(value As SoftwareInfo)
-                    CalibrationType = value
-                End Set
-            End Property
+            Public ChannelDescriptor As SoftwareInfo
             Public ChannelName As String
             Public ChannelSelectionEnabled As Boolean
             Public CommParameters As Integer
             Public Counter As Integer
             Public DefFullNameS As String
-            Public Property Descriptor As SoftwareInfo
-                Get
-                    Return CalibrationType
-                End Get
-                Set(value As SoftwareInfo)
-                    CalibrationType = value
-                End Set
-            End Property
+            Public Descriptor As SoftwareInfo
             Public DeviceChannelIndex As Integer
             Public DeviceDbName As String
             Public DeviceFileName As String

@@ -279,7 +279,7 @@ Namespace ControlConfiguration
                                 DisplayState.Settings.DeviceLoaded = False
                                 DisplayState.Settings.DeviceOkFlag = True
                                 DisplayState.Settings.CalibrationNumber = Dev_CalibrationNumber
-                                DisplayState.Settings.ChannelDescriptor = New DisplayState.SoftwareInfo(Dev_DescriptorName, Dev_Category)
+                                DisplayState.Settings.CalibrationType = New DisplayState.SoftwareInfo(Dev_DescriptorName, Dev_Category)
                                 DisplayState.Settings.ListTypeWording = stringaTableDaCaricare
                                 DisplayState.Settings.IsDrawingBehaviour = False
 

@@ -387,7 +387,7 @@ Partial Friend Class DisplayWindow
                 ' The base stores a 1-based calibration index and the dialog works 0-based. A
                 ' stored 3 is passed as 2, and a returned 2 is stored back as 3 further down.
                 AppState.DisplayState.Settings.CalibrationIndex = AppState.DisplayState.FormStates(WindowIndex).Base.ProgressiveMemoryMapCalibration1BasedIndex - 1
-                AppState.DisplayState.Settings.Descriptor = New AppState.DisplayState.SoftwareInfo(AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationDescriptorName, AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationCategory)
+                AppState.DisplayState.Settings.CalibrationType = New AppState.DisplayState.SoftwareInfo(AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationDescriptorName, AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationCategory)
                 Select Case b
                     Case 103
                         AppState.DisplayState.Settings.TableName = "CalibrationValues"
@@ -452,9 +452,9 @@ Partial Friend Class DisplayWindow
                             ' on the base. This is the reverse of the -1 applied before the
                             ' dialog.
                             AppState.DisplayState.FormStates(WindowIndex).Base.ProgressiveMemoryMapCalibration1BasedIndex = AppState.DisplayState.Settings.CalibrationIndex + 1
-                            AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationDescriptorName = AppState.DisplayState.Settings.Descriptor.GetName()
-                            TalvaLor.CalibrationModule.GetCustomExtensionBasedOnDescriptorName(AppState.DisplayState.FormStates(WindowIndex).Redraw_control_from_variable_DbDeviceDiverso.Dataset, AppState.DisplayState.Settings.Descriptor.GetName(), AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationExtensionWithoutStartingDot)
-                            AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationCategory = AppState.DisplayState.Settings.Descriptor.GetCategory()
+                            AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationDescriptorName = AppState.DisplayState.Settings.CalibrationType.GetName()
+                            TalvaLor.CalibrationModule.GetCustomExtensionBasedOnDescriptorName(AppState.DisplayState.FormStates(WindowIndex).Redraw_control_from_variable_DbDeviceDiverso.Dataset, AppState.DisplayState.Settings.CalibrationType.GetName(), AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationExtensionWithoutStartingDot)
+                            AppState.DisplayState.FormStates(WindowIndex).Base.CalibrationCategory = AppState.DisplayState.Settings.CalibrationType.GetCategory()
 
                             Dim k As Int32 = 0
                             For jghguh As Integer = 0 To UBound(AppState.DisplayState.PageRecords)
