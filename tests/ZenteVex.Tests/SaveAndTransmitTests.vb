@@ -1,0 +1,179 @@
+Imports ECTDbClassLibrary
+Imports LandaVik
+Imports Setup = AppSession.DeviceSetupModule
+
+''' <summary>
+''' The programming and transmit pages with a device that holds what they list: a binary (BIN) exportable as S-records,
+''' a setup map (ECF) and a custom map (CST), each in its own area of the simulated ECU; its files sit in a folder of
+''' their own, named by the memory map's IDs (*.BIN, *.ECF, *.CST), the folder and device chosen as the pages keep them.
+''' </summary>
+<Collection("memory interface")>
+Public Class SaveAndTransmitTests
+
+    Public Const Device As String = "S19ECU"
+    Private ReadOnly session As MemoryInterfaceSession
+    Private ReadOnly folder As String
+
+    Public Sub New(fixture As MemoryInterfaceSession)
+        session = fixture
+        folder = Path.Combine(session.DataFolder, "files")
+        Directory.CreateDirectory(folder)
+        If Not File.Exists(DeviceFile(session, Device)) Then
+            WriteDevice(session, Device)
+            RebuildDeviceList()
+        End If
+    End Sub
+
+    Public Shared Function DeviceFile(session As MemoryInterfaceSession, name As String) As String
+        Return Path.Combine(session.DataFolder, "DEVICE", name & ".DEV", name & ".XML")
+    End Function
+
+    ' The areas, written through memory requests: BIN 512 bytes at &H6000 (S-records from &H6000, 512 bytes, fill &HFF),
+    ' ECF 256 bytes at &H8000, CST 256 bytes at &H9000.
+    Public Shared Sub WriteDevice(session As MemoryInterfaceSession, name As String)
+        Dim ds As New DataSet(name)
+        ds.Tables.Add("TabCan").Columns.Add("Descrizione")
+        ds.Tables("TabCan").Rows.Add("Programmed ECU")
+        With ds.Tables.Add("Microchip")
+            .Columns.Add("MC_LSBMSB", GetType(Boolean))
+            .Rows.Add(True)
+        End With
+        With ds.Tables.Add("CommunicationLineSettings")
+            .Columns.Add("Line") : .Columns.Add("BitRate", GetType(Integer)) : .Columns.Add("Line_Kernel") : .Columns.Add("BitRate_Kernel", GetType(Integer))
+            .Rows.Add("CAN", 500, "CAN", 500)
+        End With
+        With ds.Tables.Add("CAN_Id")
+            .Columns.Add("ToEcu_App_CAN_Id") : .Columns.Add("App_CAN_Id") : .Columns.Add("ToEcu_Kernel_CAN_Id") : .Columns.Add("Kernel_CAN_Id")
+            .Rows.Add("0x600", "0x680", "0x601", "0x681")
+        End With
+        ds.Tables.Add("CalibrationTypes").Columns.Add("Category", GetType(Integer))
+        Dim changed As Boolean
+        ZenbeDor.VerificaMemoryMap(ds, changed)
+        Dim map = ds.Tables("MemoryMap")
+        For Each c In {"SRecordStartAddress", "SRecordMaxSize", "SRecordFill", "SRecordAutoGen"}
+            If Not map.Columns.Contains(c) Then map.Columns.Add(c)
+        Next
+        Dim counter = 0
+        For Each area In {("BIN", LorneNex.SoftwareCategory.NotACalibration, LorneNex.ToDeviceVia.L5_flash, &H6000, 512),
+                          ("ECF", LorneNex.SoftwareCategory.Setup, LorneNex.ToDeviceVia.l5_fram, &H8000, 256),
+                          ("CST", LorneNex.SoftwareCategory.Custom, LorneNex.ToDeviceVia.l5_fram, &H9000, 256)}
+            Dim row = map.NewRow()
+            For Each c As DataColumn In map.Columns
+                If c.DataType Is GetType(String) Then row(c) = ""
+            Next
+            counter += 1
+            row("Counter") = counter : row("ID") = area.Item1 : row("CalibrationType") = area.Item2 : row("ToDeviceVia") = area.Item3 : row("Editable") = False
+            row("XA_AMMStartAddress_PermanentWrite") = $"e(0x{area.Item4:X})" : row("XAV_SizeValue_PermanentWrite") = $"e({area.Item5})"
+            row("XA_AMMStartAddress") = row("XA_AMMStartAddress_PermanentWrite") : row("XAV_SizeValue") = row("XAV_SizeValue_PermanentWrite")
+            row("XAV_PageSizeValue") = "16" : row("ByteUpdateDelay") = 0
+            If area.Item1 = "BIN" Then
+                row("SRecordStartAddress") = "e(0x6000)" : row("SRecordMaxSize") = "512" : row("SRecordFill") = "0xFF" : row("SRecordAutoGen") = "False"
+            End If
+            map.Rows.Add(row)
+        Next
+        Dim file = DeviceFile(session, name)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Dim locked, encrypted, protectedDb As Boolean
+        Assert.True(Setup.RemoteDevice.Remotable_Write_DATABASE_MACRO(file, LorneNex.DatabaseTypeEnum.Device, ds, name, False, False, False, "", locked, encrypted, protectedDb))
+    End Sub
+
+    ' Opens a page on the folder it keeps in the settings, the device chosen.
+    Private Function OpenPage(menu As String) As ZenteVex.frmTrasTable
+        Dim page = UiHelpers.AppUtilities.ConvertMenuNameToPage(menu)
+        Setup.DevicesXml.Salva_Settaggi(Setup.RemoteDevice, Setup.AlterDevice, Constants.DeviceHelpers.SettingsSection, page, "Directory", folder, False, False)
+        ' the main window shown and enabled, as the start leaves it
+        Global.My.MyProject.Forms.frmMDI.Show()
+        Global.My.MyProject.Forms.frmMDI.Enabled = True
+        MenuNavigation.MenuController.ClearMainPanel()
+        Assert.True(MenuNavigation.MenuController.LoadMenuPage(menu))
+        Dim form = Global.My.MyProject.Forms.frmMDI.MainPanel.Controls.OfType(Of ZenteVex.frmTrasTable).Single()
+        ' the device clicked in the list
+        form.ListaDevice.ClearSelection()
+        form.ListaDevice.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("ValueColumn").Value) = Device).Selected = True
+        Return form
+    End Function
+
+    ' The device list as the device editor leaves it after a change: the devices' folder scanned again into the list file.
+    Public Shared Sub RebuildDeviceList()
+        Using editor As New JalvaNo
+            editor.LoadDeviceListDataTableFromFileAndAddMultiDevice(Setup.RemoteDevice, Setup.Remotable32Agent, Setup.AlterDevice, "ZenteVex.Tests", False, False, False)
+        End Using
+    End Sub
+
+    Private Shared Function ListedDevices(page As ZenteVex.frmTrasTable) As String()
+        Return page.ListaDevice.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("ValueColumn").Value)).ToArray()
+    End Function
+
+    Private Class MessageWindow
+        Inherits ZenteVex.ClsWindowMessaging
+        Public Sub Receive(msg As Integer)
+            WndProc(Message.Create(Handle, msg, New IntPtr(4), New IntPtr(1)))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub DeviceListIsReadAgainWhenTheMainMenuAsks()
+        Dim page = OpenPage("programmenu")
+        Dim w As New MessageWindow()
+        Try
+            Assert.DoesNotContain("NEWECU", ListedDevices(page))
+            WriteDevice(session, "NEWECU")
+            RebuildDeviceList()
+            GallaNor.CommonModuleAC.Register_WM_ECTDN_x()
+            w.Receive(LorneNex.WM_ECTDN_RESET_DEVICE_LIST)
+            ' the timer acts on the request
+            EcuInterfaceControl.MainFormHelper.OnTimerTick()
+            page = Global.My.MyProject.Forms.frmMDI.MainPanel.Controls.OfType(Of ZenteVex.frmTrasTable).Single()
+            Assert.Contains("NEWECU", ListedDevices(page))
+        Finally
+            w.Dispose()
+            MenuNavigation.MenuController.ClearMainPanel()
+        End Try
+    End Sub
+
+    ' The S-records of a file: each record's checksum as the format defines it (the complement of the low byte of the
+    ' sum of its count, address and data bytes) checked, and the data records' bytes by address.
+    Private Shared Function ReadSRecords(file As String) As SortedDictionary(Of Long, Byte)
+        Dim data As New SortedDictionary(Of Long, Byte)
+        For Each line In IO.File.ReadAllLines(file).Where(Function(l) l <> "")
+            Assert.Equal("S"c, line(0))
+            Dim bytes = Enumerable.Range(0, (line.Length - 2) \ 2).Select(Function(i) Convert.ToByte(line.Substring(2 + 2 * i, 2), 16)).ToArray()
+            Assert.Equal(bytes.Length - 1, CInt(bytes(0)))
+            Assert.Equal(CByte(&HFF - (bytes.Take(bytes.Length - 1).Sum(Function(b) CInt(b)) And &HFF)), bytes.Last())
+            Dim addressBytes = {2, 2, 3, 4, 0, 2, 3, 4, 3, 2}(AscW(line(1)) - AscW("0"c))
+            If "123".Contains(line(1)) Then
+                Dim address = bytes.Skip(1).Take(addressBytes).Aggregate(0L, Function(a, b) a * 256 + b)
+                For i = 1 + addressBytes To bytes.Length - 2
+                    data(address + i - 1 - addressBytes) = bytes(i)
+                Next
+            End If
+        Next
+        Return data
+    End Function
+
+    <Fact>
+    Public Sub BinarySavedAsSRecordsReadsBackWithValidChecksums()
+        Dim image(511) As Byte
+        Call New Random(201).NextBytes(image)
+        File.WriteAllBytes(Path.Combine(folder, "APP.BIN"), image)
+        Dim output = Path.Combine(folder, "APP.S19")
+        Dim page = OpenPage("programmenu")
+        Try
+            ' the binary is listed; chosen, its save is enabled (its memory-map row has the S-record range)
+            Assert.Equal("APP.BIN", CStr(page.ListaBin.Rows.Cast(Of DataGridViewRow).Single().Cells(1).Value))
+            page.ListaBin.Rows(0).Selected = True
+            Assert.True(page.SalvaSRecord_B.Enabled)
+            ' the save dialog takes the file, the address-space dialog its default (2 address bytes)
+            FileChooser.Choose("Save", output)
+            DialogDriver.Press("_comandi_0")
+            page.SalvaSRecord_B.PerformClick()
+
+            Dim back = ReadSRecords(output)
+            Assert.Equal(Enumerable.Range(&H6000, 512).Select(Function(a) CLng(a)), back.Keys)
+            Assert.Equal(image, back.Values.ToArray())
+            Assert.StartsWith("S1", File.ReadAllLines(output)(1))
+        Finally
+            MenuNavigation.MenuController.ClearMainPanel()
+        End Try
+    End Sub
+End Class
