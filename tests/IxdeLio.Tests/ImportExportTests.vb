@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports DeviceCalibration
 
 ' Import of calibration data from another device (Values, Import), descriptors imported from
-' .DES/.LDS/.CDS files and exported to CSV.
+' .DES/.LDS/.CDS files and exported to CSV, the HTML export's stylesheet checks.
 <Collection("Device editor")>
 Public Class ImportExportTests
 
@@ -32,8 +32,8 @@ Public Class ImportExportTests
                                End Sub)
     End Sub
 
-    ''' <summary>The editor on the device, its window as on screen after its Load ran at the start (the
-    ''' import hides and shows it again: shown here, Mono would run the Load, that is the start, once more).</summary>
+    ''' <summary>The editor on the device, its Load taken as run at the start: the import hides the window and
+    ''' shows it again, and a window never shown would run its Load (the whole start) there.</summary>
     Private Shared Function LoadEditor(device As ECTDbClassLibrary.ECTDevice) As CanIdEditor.DeviceEditorForm
         Dim editor = FullDevice.LoadEditor(device)
         Dim events = CType(GetType(System.ComponentModel.Component).GetProperty("Events", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(editor), System.ComponentModel.EventHandlerList)
@@ -118,5 +118,118 @@ Public Class ImportExportTests
         FullDevice.CloseEditor(editor)
         Assert.Equal({message}, shown)
         Assert.Equal(before, device.DeviceDataSet.Tables("CalibrationValues").Rows.Count)
+    End Sub
+
+    ''' <summary>A descriptor file: the group Engine, the value IDLE_SPEED (two bytes, rpm, 500..1500; its
+    ''' description in both languages), written into the device's folder as name.ext.</summary>
+    Private Shared Function DescriptorFile(name As String, Optional firstLine As String = "[GROUP] ""Engine""") As String
+        Dim file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), name)
+        IO.File.WriteAllLines(file, {firstLine,
+                                     " 1 Regime minimo [rpm]",
+                                     " 1 Idle speed [rpm]",
+                                     "@ IDLE                0 0 0 0 0",
+                                     "@ IDLE_SPEED          2 1 0 0 1",
+                                     "@ IDLE_LIMITS         0 500 1500 0 0",
+                                     "@ NONE                0 0 0 0 0"})
+        Return file
+    End Function
+
+    ''' <summary>Imports the descriptor file (Descriptors, Import), the names without prefix.</summary>
+    Private Shared Sub ImportDescriptor(file As String)
+        PickFile(file, Sub() EditorForm.AnswerInputBoxes(""))
+        DeviceEditorControlRegistry.ControlRegistry.GetTypes().ImportDescriptor.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub DescriptorIsImportedFromItsFile()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = LoadEditor(device)
+        Dim file = DescriptorFile("LEARN.LDS")
+        ImportDescriptor(file)
+        FullDevice.CloseEditor(editor)
+        Dim ds = device.DeviceDataSet
+        Dim type = ds.Tables("CalibrationTypes").Select("ID = 'LEARN'").Single()
+        Assert.Equal(LandaVik.LorneNex.SoftwareCategory.LDS, CType(CInt(type("Category")), LandaVik.LorneNex.SoftwareCategory))
+        Dim value = ds.Tables("CalibrationValues").Select("CalibrationTypeID = 'LEARN'").Single()
+        Assert.Equal("IDLE_SPEED", value("FactoryName"))
+        Assert.Equal("Regime minimo", value("DescL0"))
+        Assert.Equal("Idle speed", value("DescL1"))
+        Assert.Equal(2, CInt(value("NByte")))
+        Assert.Equal("rpm", value("Var_Unit"))
+        Assert.Equal("ENGINE", value("GroupID"))
+        Assert.Single(ds.Tables("Groups").Select("ID = 'ENGINE'"))
+    End Sub
+
+    <Fact>
+    Public Sub DescriptorIsExportedToCsv()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = LoadEditor(device)
+        Dim file = DescriptorFile("LEARN.LDS")
+        ImportDescriptor(file)
+        device.NomeDesAttivo = "LEARN"
+        ' the CSV file, then the descriptor file its descriptions are read from
+        Dim csv = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "LEARN.CSV")
+        Dim shown As New List(Of String)
+        PickFile(csv, Sub() PickFile(file, Sub() AnswerMessages(shown, "OK")))
+        CalibrationImporter.ExportDescriptorToCsv()
+        FullDevice.CloseEditor(editor)
+        Assert.Equal({"Descriptor exported successfully."}, shown)
+        ' offset, size, name, the descriptions (with the unit) in both languages, the names in both
+        Assert.Equal({"0.0;2.0;IDLE_SPEED;Regime minimo [rpm];Idle speed [rpm];IDLE_SPEED;IDLE_SPEED"}, IO.File.ReadAllLines(csv))
+    End Sub
+
+    <Fact>
+    Public Sub DescriptorNameInUseIsNotImportedAgain()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = LoadEditor(device)
+        Dim file = DescriptorFile("LEARN.LDS")
+        ImportDescriptor(file)
+        Dim shown As New List(Of String)
+        PickFile(file, Sub() AnswerMessages(shown, "OK"))
+        DeviceEditorControlRegistry.ControlRegistry.GetTypes().ImportDescriptor.PerformClick()
+        FullDevice.CloseEditor(editor)
+        Assert.Equal({"The descriptor " & vbCrLf & "LEARN -> LEARN already exists."}, shown)
+        Assert.Single(device.DeviceDataSet.Tables("CalibrationTypes").Select("ID = 'LEARN'"))
+        Assert.Single(device.DeviceDataSet.Tables("CalibrationValues").Select("CalibrationTypeID = 'LEARN'"))
+    End Sub
+
+    ' the CSV export refuses a file of several descriptors, and variables without a group (the file is not written)
+    <Theory>
+    <InlineData("[DESCRIPTOR] LEARN", "Descriptor is too complex.")>
+    <InlineData("", "Variables without a description or a group:" & vbCrLf & "IDLE_SPEED" & vbCrLf, "Error during export.")>
+    Public Sub RefusedCsvExportGetsItsMessage(firstLine As String, ParamArray messages() As String)
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = LoadEditor(device)
+        ImportDescriptor(DescriptorFile("LEARN.LDS", If(firstLine.StartsWith("["), "[GROUP] ""Engine""", firstLine)))
+        device.NomeDesAttivo = "LEARN"
+        Dim csv = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "LEARN.CSV")
+        Dim shown As New List(Of String)
+        PickFile(csv, Sub() PickFile(DescriptorFile("OTHER.LDS", firstLine), Sub() AnswerMessages(shown, messages.Select(Function(m) "OK").ToArray())))
+        CalibrationImporter.ExportDescriptorToCsv()
+        FullDevice.CloseEditor(editor)
+        Assert.Equal(messages, shown)
+        Assert.False(IO.File.Exists(csv))
+    End Sub
+
+    ' the HTML export: a stylesheet that is not there leaves Export disabled, one that cannot be read gets message 76
+    <Fact>
+    Public Sub StylesheetMissingOrUnreadableIsNotUsed()
+        EditorSession.OpenEngine()
+        Dim folder = LandaVik.Folders.GET_Directory_Data_ECT("DEVICE")
+        Dim output = Path.Combine(folder, "ENGINE.HTML")
+        Using dialog As New Asap2ExportForms.ExportForm(DeviceEditorControlRegistry.ControlRegistry.DialogKind.HTML)
+            IxdeLio.Generico.SharedVars.CurrentForm = dialog
+            dialog.LABEL_OUTPPUTNAME.Text = output
+            dialog.LABEL_SETTINGSFILE_NAME.Text = Path.Combine(folder, "missing.XSLT")
+            Assert.False(dialog.COMMAND_Export.Enabled)
+            Dim stylesheet = Path.Combine(folder, "device.XSLT")
+            IO.File.WriteAllText(stylesheet, "<html/>")
+            dialog.LABEL_SETTINGSFILE_NAME.Text = stylesheet
+            Dim shown As New List(Of String)
+            AnswerMessages(shown, "OK")
+            dialog.ExportHtml()
+            Assert.StartsWith("Error: ", Assert.Single(shown))
+        End Using
+        Assert.False(IO.File.Exists(output))
     End Sub
 End Class
