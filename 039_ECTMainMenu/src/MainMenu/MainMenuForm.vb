@@ -122,7 +122,7 @@ Friend Class MainMenuForm
                 ' The shared "~" + TempFileSuffix workspace file is copied to a separate
                 ' "~Import_..." name for each tool before that tool starts with /LOADWORKSPACE.
                 Dim nomefileorigine As String = sPATH + "\~" + WorkspaceManager.TempFileSuffix
-                Dim nomefiledestinazione As String = sPATH + "\~" + "Import_Display"
+                Dim nomefiledestinazione As String = IO.Path.Combine(sPATH, "~" + "Import_Display")
                 FileCopy(nomefileorigine, nomefiledestinazione)
                 ToolLauncher.StartDisplays(" /LOADWORKSPACE" + MainMenuStartup.FreezeRayName)
                 Exit Sub
@@ -134,7 +134,7 @@ Friend Class MainMenuForm
             Dim sPATH As String = LandaVik.Folders.GetWorkspaceDirectory("")
             If System.IO.Directory.Exists(sPATH) = True Then
                 Dim nomefileorigine As String = sPATH + "\~" + WorkspaceManager.TempFileSuffix
-                Dim nomefiledestinazione As String = sPATH + "\~" + "Import_Calibrationeditor"
+                Dim nomefiledestinazione As String = IO.Path.Combine(sPATH, "~" + "Import_CalibrationEditor")
                 FileCopy(nomefileorigine, nomefiledestinazione)
                 ToolLauncher.StartCalibrationEditor(" /LOADWORKSPACE" + MainMenuStartup.FreezeRayName)
                 Exit Sub
