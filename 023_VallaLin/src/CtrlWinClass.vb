@@ -38,8 +38,11 @@ Public Class CtrlWinClass : Implements ICloneable, IDisposable
     Public Enum Types As Int16
         MisuratorePotenziometro = 6
     End Enum
-    ''' <summary>Which address and size set of VarSource the conversions use: on-line (True) or off-line.</summary>
-    Public ComLanguage As Boolean
+    ''' <summary>
+    ''' Which address and size set of VarSource the conversions use: on-line (True) or off-line; one
+    ''' for every control, set by the displays with their connection (as their own on-line flag).
+    ''' </summary>
+    Public Shared ComLanguage As Boolean
     Public Enum GaugeTypeEnum
         Circular
         Linear

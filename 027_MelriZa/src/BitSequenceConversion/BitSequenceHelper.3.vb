@@ -333,7 +333,7 @@ Namespace BitSequenceConversion
                                                                         ' conversions, because each reference read
                                                                         ' overwrites buf.
                                                                         If c.tipo = 6 Then
-                                                                            Dim key3 As Integer
+                                                                            Dim key3 As String
                                                                             key3 = c.MyKeyInCollection
                                                                             ' potenziometro is only used when Reading_value
                                                                             ' comes back True. Otherwise the reference channels
@@ -642,7 +642,7 @@ Namespace BitSequenceConversion
 
 
                             If c.tipo = 6 Then
-                                Dim key As Integer
+                                Dim key As String
 
                                 key = c.MyKeyInCollection
                                 potenziometro = DisplayState.DisplayForms(c.windowindex).GetPotentiometerControl(key, Reading_value_lastfail)
@@ -681,7 +681,7 @@ Namespace BitSequenceConversion
                             End If
                         Else
                             If c.tipo = 6 Then
-                                Dim key As Integer
+                                Dim key As String
                                 key = c.MyKeyInCollection
 
                                 potenziometro = DisplayState.DisplayForms(c.windowindex).GetPotentiometerControl(key, Reading_value_lastok)

@@ -108,6 +108,7 @@ Partial Module BitSequenceHelper
 
         MdiController.MdiForm.AlarmCommand.Enabled = False
         DisplayState.IsTooltipShown = False
+        VallaLin.CtrlWinClass.ComLanguage = False
         MdiController.ServerNodes(0).CloseCommunicationWithTheNode()
         ' Resetting the stored start addresses means the first successful check after reconnecting
         ' sees a changed address and reactivates the device on every loaded form.

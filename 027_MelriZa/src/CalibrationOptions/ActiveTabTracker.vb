@@ -194,7 +194,8 @@ Module ActiveTabTracker
 
     ''' <summary>
     ''' With force (at the start) the options the options dialog saves in the user's profile are
-    ''' first read back into the program's state; an option never saved keeps its default.
+    ''' first read back into the program's state; an option never saved keeps its default (the
+    ''' external knob box is used once its type has been chosen).
     ''' </summary>
     Public Sub ApplyOptions(ByVal force As Boolean)
         If Not force Then Exit Sub
@@ -214,7 +215,13 @@ Module ActiveTabTracker
             Tuple.Create(Of String, String, Action(Of String))("DockedTabs", "Enabled", Sub(v) DisplayState.RefreshCounter = n(v)),
             Tuple.Create(Of String, String, Action(Of String))("EditorShowAllBP", "Enabled", Sub(v) DisplayState.SelectedCount = n(v)),
             Tuple.Create(Of String, String, Action(Of String))("Editor_Dynamic_Edit_Point", "Enabled", Sub(v) DisplayState.TickCount = n(v)),
-            Tuple.Create(Of String, String, Action(Of String))("ConfirmCalibrationArrayChange_Online", "Enabled", Sub(v) DisplayState.MinWidth = n(v))}
+            Tuple.Create(Of String, String, Action(Of String))("ConfirmCalibrationArrayChange_Online", "Enabled", Sub(v) DisplayState.MinWidth = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("ExternalKnobs", "Port", Sub(v) DeviceLink.DeviceLinkModule.TcpPort = n(v)),
+            Tuple.Create(Of String, String, Action(Of String))("ExternalKnobs", "Type", Sub(v)
+                                                                                             ' a knob box type chosen: the box is the knobs' source
+                                                                                             DeviceLink.DeviceLinkModule.ConnectionMode = n(v)
+                                                                                             DeviceLink.DeviceLinkModule.InterfaceActive = True
+                                                                                         End Sub)}
         Dim saved = MdiController.DeviceXmlStore.Carica_NSettaggi(MdiController.RemoteDeviceManager, MdiController.CurrentAlterDeviceMode, AppUtilities.LastStatusText, options.Select(Function(o) Tuple.Create(o.Item1, o.Item2)).ToList())
         For i = 0 To options.Count - 1
             If saved(i).Item2 Then options(i).Item3.Invoke(saved(i).Item1)

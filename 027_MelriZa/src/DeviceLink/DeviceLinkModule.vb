@@ -20,8 +20,8 @@ Module DeviceLinkModule
     ''' <summary>
     ''' Knob values for sliders 1 to 6 are kept at indices 1 to 6.
     ''' </summary>
-    Public ParameterWords() As UInt32
-    Public ExtendedValues() As UInt32
+    Public ParameterWords(6) As UInt32
+    Public ExtendedValues(6) As UInt32
     Private receivedFrame() As Byte
 
     Private frameReceived As Boolean

@@ -728,6 +728,7 @@ Public Class Options
                 Else
                     DeviceLinkModule.ConnectionMode = 1
                 End If
+                DeviceLinkModule.InterfaceActive = True
                 Call MdiController.DeviceXmlStore.Salva_Settaggi(MdiController.RemoteDeviceManager, MdiController.CurrentAlterDeviceMode, AppUtilities.LastStatusText, "ExternalKnobs", "Type", DeviceLinkModule.ConnectionMode, False, False)
 
             Case "COMPortName"

@@ -456,6 +456,7 @@ Module MainModule
                         ' or DisconnectPause in ToggleCommunicationState, and decides whether
                         ' DisposeResources closes communication.
                         DisplayState.IsTooltipShown = True
+                        VallaLin.CtrlWinClass.ComLanguage = True
                         hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(False)
                         MdiController.ElapsedTicks = Environment.TickCount
                         CalibrationWindowLoader.RefreshDevices()
@@ -488,6 +489,7 @@ Module MainModule
                     CalibrationWindowLoader.UpdateConnectionState()
                     If MdiController.ServerNodes(0).Connected Then
                         DisplayState.IsTooltipShown = True
+                        VallaLin.CtrlWinClass.ComLanguage = True
                         hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(False)
                         MdiController.ElapsedTicks = Environment.TickCount
                         CalibrationWindowLoader.RefreshDevices()
@@ -509,6 +511,7 @@ Module MainModule
                     BitSequenceHelper.RunCommunicationTasks(True)
                     BitSequenceHelper.ForceRefresh = False
                     DisplayState.IsTooltipShown = False
+                    VallaLin.CtrlWinClass.ComLanguage = False
                     If MdiController.ServerNodes(0).ECTCommObj.log_is_enabled Then MdiController.ServerNodes(0).ECTCommObj.OperationBackground.AddOperation("Closing communication")
                     MdiController.UpdateCommunicationStatus(4)
                     If MdiController.ServerNodes(0).ECTCommObj.log_is_enabled Then MdiController.ServerNodes(0).ECTCommObj.OperationBackground.RemoveLastOperation()
@@ -532,6 +535,7 @@ Module MainModule
                     BitSequenceHelper.ForceRefresh = True
                     BitSequenceHelper.ForceRefresh = False
                     DisplayState.IsTooltipShown = False
+                    VallaLin.CtrlWinClass.ComLanguage = False
                 End If
                 If Not MdiController.ServerNodes(0).Connected Then
                     For sleepalittle = 1 To 30
@@ -544,6 +548,7 @@ Module MainModule
                     CalibrationWindowLoader.UpdateConnectionState()
                     If MdiController.ServerNodes(0).Connected Then
                         DisplayState.IsTooltipShown = True
+                        VallaLin.CtrlWinClass.ComLanguage = True
                         hMt90rerO9e4DGddxWvK.ManageAuthorizations.LoadPermissions(False)
                         MdiController.ElapsedTicks = Environment.TickCount
                     End If

@@ -517,7 +517,7 @@ Partial Friend Class DisplayWindow
 
     Public Function GetMinLimit(ByVal c As VallaLin.CtrlWinClass) As Double 'andrebbe settinviso nell indiazione
         ' nbytes is taken from the first server node only.
-        Dim nbytes As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(c, (MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CInt(c.DbMisBasePuro_get)).ElfOriented))
+        Dim nbytes As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(c, (MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(c.DbMisBasePuro_get).ElfOriented))
         Dim bg As Double = c.PotLimMinCustom_NOT_scaled
         If c.DtbELFVarType <> ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.StringType Then
             ' For signed representations the raw limit is passed to CONV_COMP2_Limite_con_segno
@@ -528,7 +528,7 @@ Partial Friend Class DisplayWindow
     End Function
 
     Public Function GetMaxLimit(ByVal c As VallaLin.CtrlWinClass) As Double 'andrebbe settinviso nell indiazione
-        Dim nbytes As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(c, (MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CInt(c.DbMisBasePuro_get)).ElfOriented))
+        Dim nbytes As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(c, (MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(c.DbMisBasePuro_get).ElfOriented))
         Dim bg As Double = c.PotLimMaxCustom_NOT_scaled
         ' The same conversion as for the minimum, applied whenever the representation is signed.
         If IsSigned(c.RepresentationAndControlType) Then CONV_COMP2_Limite_con_segno(bg, nbytes)
