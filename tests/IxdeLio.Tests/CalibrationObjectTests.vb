@@ -1,6 +1,7 @@
-' Calibration objects: values of the active descriptor, added after its last object; increments (the
-' steps the calibration editors change values by), added under a name not yet used (a used one is
-' refused with its message and asked again).
+' Calibration objects: values, curves, maps and cuboids of the active descriptor, each added after its
+' last object (an object the descriptor cannot lay out, such as one without its scaling, refuses the
+' next with message 35); increments (the steps the calibration editors change values by), added under
+' a name not yet used (a used one is refused with its message and asked again).
 <Collection("Device editor")>
 Public Class CalibrationObjectTests
 
@@ -58,6 +59,66 @@ Public Class CalibrationObjectTests
         Assert.Equal({32, 1}, values.Select(Function(r) CInt(r("NByte"))).ToArray())
         Assert.Equal({"0", "32"}, proposed.ToArray())
         Assert.Equal({0, 32}, values.Select(Function(r) CInt(r("OffsetByte"))).ToArray())
+        FullDevice.CloseEditor(editor)
+    End Sub
+
+    ''' <summary>Adds an object of the table to the active descriptor at the offset the input box
+    ''' proposes (returned); a message shown instead is answered and its text returned in message.</summary>
+    Private Shared Function AddAtProposedOffset(table As String, Optional ByRef message As String = Nothing) As String
+        Dim proposed As String = Nothing, shown As String = Nothing
+        DialogDriver.WhenShown(Function(c) (TypeOf c Is TextBox AndAlso c.Name = "Testo") OrElse (TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm"),
+                               Sub(c)
+                                   Dim box = c.FindForm()
+                                   If TypeOf c Is TextBox Then
+                                       proposed = c.Text
+                                       DialogDriver.Press("_comandi_0")
+                                   Else
+                                       shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                       CType(c, Button).PerformClick()
+                                   End If
+                               End Sub)
+        DeviceCalibration.CalibrationImporter.AddCalibrationItem(table)
+        message = shown
+        Return proposed
+    End Function
+
+    <Fact>
+    Public Sub CurvesMapsAndCuboidsAreAddedAfterTheLastObjectWithTheirScaling()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = FullDevice.LoadEditor(device)
+        FullDevice.NewDescriptor(device, "MAIN")
+        ' a scaling (Scalings tab: the scaling editor's OK, then its name)
+        DialogDriver.Press("_cmd_0")
+        EditorForm.AnswerInputBoxes("linear")
+        DeviceEditorControlRegistry.ControlRegistry.GetScalings().Scalings_Navigator_Aggiungi.PerformClick()
+        Dim proposed As New List(Of String)
+        For Each table In {"CalibrationCurves", "CalibrationMaps", "CalibrationCuboids"}
+            proposed.Add(AddAtProposedOffset(table))
+            ' the new object's values and axes given the scaling, as its grid sets them
+            Dim added = device.DeviceDataSet.Tables(table).Select("CalibrationTypeID = 'MAIN'").Single()
+            For Each c In added.Table.Columns.Cast(Of DataColumn).Where(Function(x) x.ColumnName.EndsWith("_ScalingID"))
+                added(c) = "LINEAR"
+            Next
+        Next
+        ' a word curve (2 bytes), a word map (3), a cuboid (4), each after the one before
+        Assert.Equal({"0", "2", "5"}, proposed.ToArray())
+        Assert.Equal(5, CInt(device.DeviceDataSet.Tables("CalibrationCuboids").Rows(0)("OffsetByte")))
+        Assert.Equal("9", AddAtProposedOffset("CalibrationCurves"))
+        Assert.True(device.LogicallyDeclaredChangeFlag)
+        FullDevice.CloseEditor(editor)
+    End Sub
+
+    <Fact>
+    Public Sub AnObjectWithoutItsScalingRefusesTheNextAndIsNamed()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = FullDevice.LoadEditor(device)
+        FullDevice.NewDescriptor(device, "MAIN")
+        AddAtProposedOffset("CalibrationCurves")
+        device.DeviceDataSet.Tables("CalibrationCurves").Rows(0)("FactoryName") = "IDLE_CURVE"
+        Dim message As String = Nothing
+        Assert.Null(AddAtProposedOffset("CalibrationMaps", message))
+        Assert.Contains("IDLE_CURVE", message)
+        Assert.Empty(device.DeviceDataSet.Tables("CalibrationMaps").Rows)
         FullDevice.CloseEditor(editor)
     End Sub
 End Class
