@@ -426,7 +426,6 @@ Partial Public Class frmMDI
         '
         'MainToolStrip
         '
-        Me.MainToolStrip.Enabled = False
         Me.MainToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
         Me.MainToolStrip.ImageScalingSize = New System.Drawing.Size(28, 28)
         Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripSeparator1, Me.DisplayList, Me.WindowListMenu, Me.FirstSeparator, Me.AlarmCommand, Me.AlarmSeparator, Me.LogF3Command, Me.LogManMainCommand, Me.WriteReadablePageCommand, Me.WriteReadableXLSPageCommand, Me.StoreCommand, Me.LogSeparator, Me.PotCommand, Me.PotSeparator, Me.Immaginericerca2, Me.Testoricerca, Me.debugbutton})
@@ -692,7 +691,6 @@ Partial Public Class frmMDI
         Me.Controls.Add(Me.PagesTabStrip)
         Me.Controls.Add(Me.MainBarLayout)
         Me.Controls.Add(Me.MainStatusStrip)
-        Me.Enabled = False
         Me.ForeColor = System.Drawing.Color.Black
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.IsMdiContainer = True

@@ -147,6 +147,10 @@ Partial Public Class frmMDI
 
         ' Logging is switched on only once the window has been shown for the first time.
         MdiController.IsLoggingEnabled = True
+        ' The window and its tool bar stay disabled until the start completes (CompleteStartup),
+        ' from here: under Mono a window shown disabled stays disabled for input when it is enabled.
+        Me.Enabled = False
+        MainToolStrip.Enabled = False
 
     End Sub
 
