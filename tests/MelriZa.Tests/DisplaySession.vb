@@ -237,6 +237,10 @@ Public Class DisplaySession
             If Not .Columns.Contains("XA_DefaultStatusAddress") Then .Columns.Add("XA_DefaultStatusAddress")
             Dim learn = .Select("CalibrationType=1", "Counter ASC")(0)
             learn("LearnEnable") = True : learn("XA_EnableAddress") = "*3" : learn("XA_DefaultStatusAddress") = ""
+            ' the calibration T holds its maps (SPARK_MAP ends at byte 38): its length is stop - start - 1
+            For Each t In .Select("CalibrationType=1")
+                t("XA_AMMStopAddress") = "4040"
+            Next
         End With
         ' the calibrations' and their objects' names in the two languages
         ds.Tables("MemoryMap").Columns.Add("DescL0", GetType(String), "'Mappa ' + Counter")

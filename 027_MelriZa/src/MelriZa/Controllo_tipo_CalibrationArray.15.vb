@@ -64,7 +64,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
             Dim modificato As Boolean = DataModified
 
 
-            MdiController.CalibrationEditor.InizializzaDati(finestra, _
+            MdiController.CalibrationEditor.InizializzaDati(0, _
                             DisplayState.FormStates(finestra).Base, _
                             Modifiche, _
                             MdiController.ServerNodes(0).ECTCommObj, MdiController.DeviceXmlStore, Me, _

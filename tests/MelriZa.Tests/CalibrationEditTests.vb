@@ -1,0 +1,128 @@
+Imports App.Devices
+Imports AppState
+Imports MelriZa
+
+''' <summary>
+''' The calibration map FUEL_MAP (3 rpm by 2 load breakpoints, 1-byte cells, edit limits 0..200) in a display window:
+''' its cells edited through the table's own boxes and keys reach the simulated ECU's memory.
+''' </summary>
+<Collection("Displays")>
+Public Class CalibrationEditTests
+
+    ''' <summary>The map's first cell in the ECU: calibration T from 4000, FUEL_MAP from its byte 6, axes 5 bytes.</summary>
+    Private Const FirstCell As ULong = 4011UL
+
+    Private Shared Function OpenMap(name As String, ByRef grid As DataGridView) As Controllo_tipo_CalibrationArray
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        Dim bytes As Byte() = {10, 20, 30, 40, 50, 1, 2, 3, 4, 5, 6}
+        For i = 0 To bytes.Length - 1
+            DisplaySession.WriteEcu(4006UL + CULng(i), bytes(i), 1)
+        Next
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay(name))
+        DisplaySession.PickChannel("FUEL_MAP")
+        DisplayState.DisplayForms(w).BuildChannelControls(CtrlTypeEnum._CALIBMAP)
+        Dim map = DisplayState.ControlCache(w).Values.Single()
+        Dim table = CType(DisplayState.DisplayForms(w).ControlsByKey.Item(map.MyKeyInCollection), Controllo_tipo_CalibrationArray)
+        Dim g = DialogDriver.AllControls(table).OfType(Of DataGridView).Single(Function(x) x.Name = "Grid_New")
+        Assert.True(DisplaySession.PumpUntil(Function() Cells(g) = "1,2,3 | 4,5,6", 15000), Cells(g))
+        grid = g
+        Return table
+    End Function
+
+    Private Shared Function Cells(grid As DataGridView) As String
+        Return String.Join(" | ", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.FormattedValue)))))
+    End Function
+
+    ''' <summary>Types text into one of the table's tool bar boxes and presses Return in it.</summary>
+    Private Shared Sub TypeAndReturn(box As ToolStripTextBox, text As String)
+        box.Text = text
+        GetType(ToolStripControlHost).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {New KeyPressEventArgs(ChrW(13))})
+    End Sub
+
+    ''' <summary>Answers the next value box the table asks with text (the input box's Testo and its OK button).</summary>
+    Private Shared Sub AnswerValueBox(text As String)
+        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo" AndAlso c.Visible,
+                               Sub(c)
+                                   c.Text = text
+                                   DialogDriver.Press("_comandi_0")
+                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CellEditsOfEveryKindReachTheEcu()
+        Dim grid As DataGridView = Nothing
+        Dim table = OpenMap("MAPEDIT", grid)
+        ' the cell at load 50, rpm 20 (5), its byte the 5th of the cells
+        grid.CurrentCell = grid.Rows(1).Cells(1)
+        Dim ecu = Function() DisplaySession.ReadEcu(FirstCell + 4UL, 1)
+        ' the value box of the tool bar: the value itself
+        TypeAndReturn(table.Valore_input_diretto, "77")
+        Assert.Equal(77UL, ecu())
+        ' the "+-" box: added to the cell
+        TypeAndReturn(table.correzione_assoluta_valore, "3")
+        Assert.Equal(80UL, ecu())
+        ' the "%" box: the cell changed by that percentage
+        TypeAndReturn(table.correzione_percentuale_valore, "50")
+        Assert.Equal(120UL, ecu())
+        ' "+" and "-": one step (the table's smallest, 1) up and down
+        table.Form_Editor_KeyDown(New KeyEventArgs(Keys.Add), Keys.Add, 0)
+        Assert.Equal(121UL, ecu())
+        table.Form_Editor_KeyDown(New KeyEventArgs(Keys.Subtract), Keys.Subtract, 0)
+        table.Form_Editor_KeyDown(New KeyEventArgs(Keys.Subtract), Keys.Subtract, 0)
+        Assert.Equal(119UL, ecu())
+        ' Return in the grid asks for the value
+        AnswerValueBox("42")
+        table.Grid_KeyPress_codice(Keys.Return)
+        Assert.Equal(42UL, ecu())
+        Assert.True(DisplaySession.PumpUntil(Function() Cells(grid) = "1,2,3 | 4,42,6", 5000), Cells(grid))
+        ' the other cells stay as they were
+        Assert.Equal(4UL, DisplaySession.ReadEcu(FirstCell + 3UL, 1))
+        Assert.Equal(6UL, DisplaySession.ReadEcu(FirstCell + 5UL, 1))
+        ' "L": the cells selected between the first and the last interpolated (row load 40: 1, 2, 9 gives 1, 5, 9)
+        grid.CurrentCell = grid.Rows(0).Cells(2)
+        TypeAndReturn(table.Valore_input_diretto, "9")
+        grid.CurrentCell = grid.Rows(0).Cells(0)
+        For Each c In grid.Rows(0).Cells.Cast(Of DataGridViewCell)
+            c.Selected = True
+        Next
+        table.Form_Editor_KeyDown(New KeyEventArgs(Keys.L), Keys.L, 0)
+        Assert.Equal(5UL, DisplaySession.ReadEcu(FirstCell + 1UL, 1))
+    End Sub
+
+    <Fact>
+    Public Sub ValuePastTheEditLimitIsSetToTheLimit()
+        Dim grid As DataGridView = Nothing
+        Dim table = OpenMap("MAPLIMIT", grid)
+        grid.CurrentCell = grid.Rows(0).Cells(0)
+        ' FUEL_MAP's cells go from 0 to 200
+        AnswerValueBox("250")
+        table.Grid_KeyPress_codice(Keys.Return)
+        Assert.Equal(200UL, DisplaySession.ReadEcu(FirstCell, 1))
+        TypeAndReturn(table.correzione_assoluta_valore, "-300")
+        Assert.Equal(0UL, DisplaySession.ReadEcu(FirstCell, 1))
+    End Sub
+
+    <Fact>
+    Public Sub WithConfirmationOnEditsWaitForF8AndF11UndoesThem()
+        Dim grid As DataGridView = Nothing
+        Dim table = OpenMap("MAPCONFIRM", grid)
+        ' the option "confirm calibration changes with F8"
+        DisplayState.MinWidth = 1
+        Try
+            grid.CurrentCell = grid.Rows(0).Cells(1)
+            TypeAndReturn(table.Valore_input_diretto, "55")
+            Assert.Equal("1,55,3 | 4,5,6", Cells(grid))
+            Assert.Equal(2UL, DisplaySession.ReadEcu(FirstCell + 1UL, 1))
+            ' F11 puts the table back as the ECU holds it
+            table.Form_Editor_KeyDown(New KeyEventArgs(Keys.F11), Keys.F11, 0)
+            Assert.True(DisplaySession.PumpUntil(Function() Cells(grid) = "1,2,3 | 4,5,6", 5000), Cells(grid))
+            ' F8 writes the changes
+            TypeAndReturn(table.Valore_input_diretto, "66")
+            Assert.Equal(2UL, DisplaySession.ReadEcu(FirstCell + 1UL, 1))
+            table.Form_Editor_KeyDown(New KeyEventArgs(Keys.F8), Keys.F8, 0)
+            Assert.Equal(66UL, DisplaySession.ReadEcu(FirstCell + 1UL, 1))
+        Finally
+            DisplayState.MinWidth = 0
+        End Try
+    End Sub
+End Class
