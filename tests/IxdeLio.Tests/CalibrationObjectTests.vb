@@ -1,5 +1,5 @@
-' Calibration objects: values, curves, maps and cuboids of the active descriptor, each added after its
-' last object (an object the descriptor cannot lay out, such as one without its scaling, refuses the
+' Calibration objects: values, curves, maps and cuboids of the active descriptor (and, on an ELF device,
+' its shared axes and formulas), each added after its last object (an object the descriptor cannot lay out, such as one without its scaling, refuses the
 ' next with message 35); increments (the steps the calibration editors change values by), added under
 ' a name not yet used (a used one is refused with its message and asked again).
 <Collection("Device editor")>
@@ -120,5 +120,28 @@ Public Class CalibrationObjectTests
         Assert.Contains("IDLE_CURVE", message)
         Assert.Empty(device.DeviceDataSet.Tables("CalibrationMaps").Rows)
         FullDevice.CloseEditor(editor)
+    End Sub
+
+    <Fact>
+    Public Sub SharedAxesAndFormulasOfAnElfDeviceLayOutTheDescriptor()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ElfBindingTests.BindElf(form)
+            Dim device = DeviceContext.ActiveDevice.CurrentDevice
+            FullDevice.NewDescriptor(device, "MAIN")
+            ' an ELF device's descriptor stands at a symbol of its ELF; chosen, the calibration tabs are loaded
+            device.DeviceDataSet.Tables("CalibrationTypes").Select("ID = 'MAIN'").Single()("Address") = "table"
+            DeviceCalibration.CalibrationImporter.InitializeDeviceEditor()
+            ' a formula of the descriptor (Formulas tab: its ID asked)
+            EditorForm.AnswerInputBoxes("ftwice")
+            DeviceEditorControlRegistry.ControlRegistry.GetFormulas().Formulas_Navigator_Aggiungi.PerformClick()
+            Assert.Equal("MAIN", device.DeviceDataSet.Tables("CalibrationFormulas").Select("ID = 'FTWICE'").Single()("CalibrationTypeID"))
+            ' a shared axis (a word axis, 2 bytes) computed by the formula, then a curve after it
+            Assert.Equal("0", AddAtProposedOffset("CalibrationSharedAxes"))
+            Dim axis = device.DeviceDataSet.Tables("CalibrationSharedAxes").Rows.Cast(Of DataRow).Single()
+            Assert.Equal(61, CInt(axis("Type")))
+            axis("BreakPoint1_FormulaID") = "FTWICE"
+            Assert.Equal("2", AddAtProposedOffset("CalibrationCurves"))
+        End Using
     End Sub
 End Class

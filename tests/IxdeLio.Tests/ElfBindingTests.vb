@@ -5,7 +5,7 @@ Imports DeviceContext
 Public Class ElfBindingTests
 
     ''' <summary>Compiles data/ecu.c (gcc, DWARF 3) into the device's ELF folder as name.ELF.</summary>
-    Private Shared Function CompileElf(name As String) As String
+    Friend Shared Function CompileElf(name As String) As String
         Dim folder = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.DEV", "ELF")
         Directory.CreateDirectory(folder)
         Dim elf = Path.Combine(folder, name & ".ELF")
@@ -17,22 +17,28 @@ Public Class ElfBindingTests
         Return elf
     End Function
 
+    ''' <summary>The ELF of data/ecu.c chosen in the ELF tab for the open device (its identification
+    ''' symbol the first of its symbols, ecu_id[0]).</summary>
+    Friend Shared Sub BindElf(form As CanIdEditor.DeviceEditorForm)
+        Dim elf = CompileElf("ENGINE_FW")
+        ' the ELF chosen in the file dialog, then the identification symbol from its symbols (the first, ecu_id[0])
+        DialogDriver.WhenShown(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "" AndAlso c.FindForm() IsNot form AndAlso c.FindForm().GetType().Name.Contains("Dialog"),
+                               Sub(c)
+                                   c.Text = elf
+                                   DialogDriver.WhenShown(Function(g) TypeOf g Is DataGridView AndAlso g.FindForm().Name = "frmListaStringhePlain",
+                                                          Sub(g)
+                                                              AllControls(g.FindForm()).OfType(Of Button).First(Function(b) b.Name = "ok").PerformClick()
+                                                          End Sub)
+                                   AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                               End Sub)
+        Assert.True(form.SelectAndValidateElf(True))
+    End Sub
+
     <Fact>
     Public Sub LoadedElfBindsTheDeviceToItsIdentificationSymbol()
         Using form = EditorForm.Open()
             form.ExpertMode.PerformClick()
-            Dim elf = CompileElf("ENGINE_FW")
-            ' the ELF chosen in the file dialog, then the identification symbol from its symbols (the first, ecu_id[0])
-            DialogDriver.WhenShown(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "" AndAlso c.FindForm() IsNot form AndAlso c.FindForm().GetType().Name.Contains("Dialog"),
-                                   Sub(c)
-                                       c.Text = elf
-                                       DialogDriver.WhenShown(Function(g) TypeOf g Is DataGridView AndAlso g.FindForm().Name = "frmListaStringhePlain",
-                                                              Sub(g)
-                                                                  AllControls(g.FindForm()).OfType(Of Button).First(Function(b) b.Name = "ok").PerformClick()
-                                                              End Sub)
-                                       AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                                   End Sub)
-            Assert.True(form.SelectAndValidateElf(True))
+            BindElf(form)
             Assert.True(ActiveDevice.CurrentDevice.ElfOriented)
             Assert.Equal("ECU-1.0", form.DescrizioneDiTabCan.Text)
         End Using

@@ -174,11 +174,11 @@ Partial Module CalibrationImporter
                 Dim newRow As DataRow = DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables(tableName).NewRow
                 Dim existingRows() As DataRow = DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables(tableName).Select("CalibrationTypeID = '" + Replace(DeviceContext.ActiveDevice.CurrentDevice.NomeDesAttivo, "'", "''") + "'")
 
-                ' A new shared axis defaults to FLOAT_16, 2 bytes, not equispaced, with one
-                ' breakpoint.
+                ' A new shared axis defaults to FLOAT_16, 2 bytes, with one breakpoint (not
+                ' equispaced where its table has the flag: the shared axes' table has none).
                 newRow.Item("Type") = LandaVik.LorneNex.CALIBRATION_VARIABLE_ECT_TYPE.FLOAT_16
                 newRow.Item("NByte") = 2
-                newRow.Item("Equispaced") = False
+                If newRow.Table.Columns.Contains("Equispaced") Then newRow.Item("Equispaced") = False
                 newRow.Item("NByteSingleValue") = 1
                 newRow.Item("BreakPoint1_Count") = 1
                 newRow.Item("CalibrationTypeID") = DeviceContext.ActiveDevice.CurrentDevice.NomeDesAttivo
