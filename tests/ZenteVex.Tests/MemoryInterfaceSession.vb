@@ -88,6 +88,20 @@ Public Class MemoryInterfaceSession
             .Columns.Add("Mode") : .Columns.Add("XA_Address") : .Columns.Add("ItemCount")
             .Rows.Add("", "0x5000", "2")
         End With
+        If Not firmware Then
+            ' the output diagnosis (static-table entries 10-14: repeats, off time, on time, command, status) and a counter reset
+            With ds.Tables.Add("TabDiagOUT")
+                For Each c In {"ID", "Output", "Command", "CommandOffset", "CommandST", "DiagONTimeBits", "DiagONTimeBitsST", "DiagONTimeMult", "DiagONTimeRes", "DiagOFFTimeBits", "DiagOFFTimeBitsST", "DiagOFFTimeMult", "DiagOFFTimeRes", "DiagTimes", "DiagTimesST", "DiagStatusST"}
+                    .Columns.Add(c, If(c.EndsWith("Res"), GetType(String), GetType(Integer)))
+                Next
+                .Rows.Add(1, 1, 3, 16, 13, 10, 12, 1, "ms", 20, 11, 1, "ms", 2, 10, 14)
+            End With
+            ' its address as a plain static-table reference: the code takes only addresses protected with its own key
+            With ds.Tables.Add("TabCounterReset")
+                .Columns.Add("ID") : .Columns.Add("XA_Address")
+                .Rows.Add("Hours", "*6")
+            End With
+        End If
         Dim changed As Boolean
         ZenbeDor.VerificaMemoryMap(ds, changed)
         Dim area = ds.Tables("MemoryMap").NewRow()

@@ -312,11 +312,11 @@ Module DeviceSetupModule
                 ' next load reads a valid entry.
                 If ResetDiagEnabled <> 0 And ResetDiagEnabled <> 1 Then
                     ResetDiagEnabled = 0
-                    .Salva_Settaggi(RemoteDevice, AlterDevice, Constants.DeviceHelpers.SettingsSection, "Resetdiag", "Enabled", CStr(ResetDiagEnabled))
+                    .Salva_Settaggi(RemoteDevice, AlterDevice, Constants.DeviceHelpers.SettingsSection, "ResetDiag", "Enabled", CStr(ResetDiagEnabled))
                 End If
             Else
                 ResetDiagEnabled = 0
-                .Salva_Settaggi(RemoteDevice, AlterDevice, Constants.DeviceHelpers.SettingsSection, "Resetdiag", "Enabled", CStr(ResetDiagEnabled))
+                .Salva_Settaggi(RemoteDevice, AlterDevice, Constants.DeviceHelpers.SettingsSection, "ResetDiag", "Enabled", CStr(ResetDiagEnabled))
             End If
 
             If .Carica_SingoloSettaggio(RemoteDevice, AlterDevice, Constants.DeviceHelpers.SettingsSection, "OutputDiagnosis", "Enabled") <> "" Then

@@ -913,8 +913,8 @@ Public Class FrmDiagSelection
             End If
         Next
         ' FirstDisplayedScrollingRowIndex is -1 when no row is displayed, so the current cell is
-        ' set only otherwise.
-        If ListaDevice.FirstDisplayedScrollingRowIndex >= 0 Then
+        ' set only otherwise. Under Mono the index can name a row the list no longer holds.
+        If ListaDevice.FirstDisplayedScrollingRowIndex >= 0 AndAlso ListaDevice.FirstDisplayedScrollingRowIndex < ListaDevice.Rows.Count Then
             ListaDevice.CurrentCell = ListaDevice.Rows(ListaDevice.FirstDisplayedScrollingRowIndex).Cells("ValueColumn")
         End If
 
