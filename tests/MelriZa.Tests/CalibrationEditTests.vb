@@ -14,6 +14,9 @@ Public Class CalibrationEditTests
 
     Private Shared Function OpenMap(name As String, ByRef grid As DataGridView) As Controllo_tipo_CalibrationArray
         Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        ' ENGINE's addresses are known once a window shows one of its channels
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        DisplaySession.OpenRpmDisplay(name & "RPM", 0UL, rpm)
         Dim bytes As Byte() = {10, 20, 30, 40, 50, 1, 2, 3, 4, 5, 6}
         For i = 0 To bytes.Length - 1
             DisplaySession.WriteEcu(4006UL + CULng(i), bytes(i), 1)
