@@ -18,11 +18,12 @@ Public Class LiveReadTests
             comm.DevIDVAR(key) = New GallaNor.DeviceMapClass With {.BitRate_Application = 500, .LineString_Application = "CAN", .LSBMSB = True}
             comm.SCO_WriteCAN_ArrayBytes_Versioni(key, &H10000UL, {&H0, &H20, &H0, &H0, 2, 0}, 0, 6)
             comm.SCO_WriteCAN_ArrayBytes_Versioni(key, &H2000UL, {&HF4, &H1}, 0, 2)
+            ' entry 1 (coolant) left empty, whatever an earlier test wrote there
+            comm.SCO_WriteCAN_ArrayBytes_Versioni(key, &H10006UL, {0, 0, 0, 0, 0, 0}, 0, 6)
             comm.LiberaClientEChiudiServer()
             Dim info = ControlRegistry.GetInfo()
             info.Report.Text = "rpm=%.0f,v(0),v(1)"
             Assert.Equal("rpm=500", info.Preview.Text.Trim())
-            ' channel 1 (coolant): its entry is empty
             Assert.Equal({"0: device channel", "1: channel not found"}, info.OperationsList.Items.Cast(Of String)().ToArray())
         End Using
     End Sub
