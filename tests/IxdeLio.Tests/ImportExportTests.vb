@@ -72,7 +72,8 @@ Public Class ImportExportTests
         Dim own = device.DeviceDataSet.Tables("CalibrationValues").NewRow()
         own("FactoryName") = "MAX_SPEED" : own("CalibrationTypeID") = "MAIN" : own("NByte") = 4
         device.DeviceDataSet.Tables("CalibrationValues").Rows.Add(own)
-        ' message 65 answered No: only the values are imported
+        ' message 65 answered No: only the values are imported (the button shows on ELF devices; the import itself
+        ' asks about the ELF only there)
         Dim shown As New List(Of String)
         PickFile(file, Sub() AnswerMessages(shown, "No"))
         DeviceEditorControlRegistry.ControlRegistry.GetValues().Values_Pulsante_CompleteWithDevice.PerformClick()
