@@ -4,7 +4,7 @@ Imports MelriZa
 
 ''' <summary>
 ''' The calibration map FUEL_MAP (3 rpm by 2 load breakpoints, 1-byte cells, edit limits 0..200) in a display window:
-''' its cells edited through the table's own boxes and keys reach the simulated ECU's memory.
+''' its cells edited through the table's own boxes and keys reach the simulated ECU's memory; its 2D and 3D charts show the cells.
 ''' </summary>
 <Collection("Displays")>
 Public Class CalibrationEditTests
@@ -12,7 +12,7 @@ Public Class CalibrationEditTests
     ''' <summary>The map's first cell in the ECU: calibration T from 4000, FUEL_MAP from its byte 6, axes 5 bytes.</summary>
     Private Const FirstCell As ULong = 4011UL
 
-    Private Shared Function OpenMap(name As String, ByRef grid As DataGridView) As Controllo_tipo_CalibrationArray
+    Private Shared Function OpenMap(name As String, ByRef grid As DataGridView, Optional ByRef window As Integer = 0) As Controllo_tipo_CalibrationArray
         Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
         Dim bytes As Byte() = {10, 20, 30, 40, 50, 1, 2, 3, 4, 5, 6}
         For i = 0 To bytes.Length - 1
@@ -26,6 +26,7 @@ Public Class CalibrationEditTests
         Dim g = DialogDriver.AllControls(table).OfType(Of DataGridView).Single(Function(x) x.Name = "Grid_New")
         Assert.True(DisplaySession.PumpUntil(Function() Cells(g) = "1,2,3 | 4,5,6", 15000), Cells(g))
         grid = g
+        window = w
         Return table
     End Function
 
@@ -46,6 +47,11 @@ Public Class CalibrationEditTests
                                    c.Text = text
                                    DialogDriver.Press("_comandi_0")
                                End Sub)
+    End Sub
+
+    ''' <summary>A click on a tool bar button, as the tool bar reports it (Mono's PerformClick raises no ItemClicked).</summary>
+    Private Shared Sub Click(bar As ToolStrip, name As String)
+        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar, {New ToolStripItemClickedEventArgs(bar.Items(name))})
     End Sub
 
     <Fact>
@@ -124,5 +130,36 @@ Public Class CalibrationEditTests
         Finally
             DisplayState.MinWidth = 0
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub ChartsShowTheTablesCells()
+        Dim grid As DataGridView = Nothing
+        Dim table = OpenMap("MAPCHART", grid)
+        Dim bar = DialogDriver.AllControls(table).OfType(Of ToolStrip).Single(Function(t) t.Name = "ToolStripVettore")
+        Dim charts = DialogDriver.AllControls(table).OfType(Of Nevron.Chart.WinForm.NChartControl).ToList()
+        Dim strip = charts.Single(Function(c) c.Name = "StripGrafico")
+        Dim chart3d = charts.Single(Function(c) c.Name = "Chart3d")
+        grid.CurrentCell = grid.Rows(1).Cells(0)
+        ' the 2D chart: the current row's curve over the rpm breakpoints, its values as the ECU holds them, the other row
+        Click(bar, "BUTTON12")
+        Dim curve = Function(k As Integer)
+                        Dim l = CType(strip.Charts(0).Series(k), Nevron.Chart.NLineSeries)
+                        Return String.Join(",", Enumerable.Range(0, l.GetDataPointCount()).Select(Function(n) $"{l.XValues(n)}:{l.Values(n)}"))
+                    End Function
+        Assert.Equal("10:4,20:5,30:6", curve(0))
+        Assert.Equal("10:4,20:5,30:6", curve(1))
+        Assert.Equal("10:1,20:2,30:3", curve(2))
+        ' the 3D chart: the surface of the cells over rpm (X) and load (Z)
+        Click(bar, "BUTTON14")
+        Assert.True(chart3d.Visible)
+        Dim surface = CType(chart3d.Charts(0).Series(0), Nevron.Chart.NGridSurfaceSeries)
+        Assert.Equal({10.0, 20.0, 30.0}, surface.XValues.ToArray())
+        Assert.Equal({40.0, 50.0}, surface.ZValues.ToArray())
+        Assert.Equal(5.0, surface.Data.GetValue(1, 1))
+        ' an edited cell shows in the surface
+        grid.CurrentCell = grid.Rows(0).Cells(2)
+        TypeAndReturn(table.Valore_input_diretto, "9")
+        Assert.Equal(9.0, surface.Data.GetValue(2, 0))
     End Sub
 End Class

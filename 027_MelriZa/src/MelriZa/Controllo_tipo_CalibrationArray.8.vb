@@ -214,8 +214,8 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
             Dim chart As NChart
             Dim p2 As NPointF
-            Dim p1 As NVector3DF
-            Dim p As NVector3DF
+            Dim p1 As New NVector3DF
+            Dim p As New NVector3DF
             ' Get the active chart of the control
             chart = .Charts(0)
 
