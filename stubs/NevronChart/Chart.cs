@@ -218,7 +218,7 @@ namespace Nevron.Chart
                 foreach (NSeries s in Chart.Series)
                 {
                     if (!s.AxisIds.Contains(AxisId)) continue;
-                    var values = Orientation == AxisOrientation.Horizontal && s is NXYScatterSeries xy ? xy.XValues : s.Values;
+                    IEnumerable<double> values = s is NGridSurfaceSeries surface ? surface.AxisValues(AxisId) : Orientation == AxisOrientation.Horizontal && s is NXYScatterSeries xy ? xy.XValues : s.Values;
                     foreach (double v in values) { min = Math.Min(min, v); max = Math.Max(max, v); }
                 }
                 if (min > max) { min = 0; max = 1; }
@@ -231,6 +231,7 @@ namespace Nevron.Chart
         /// <summary>The pixel span of this axis in the plot: left to right, or bottom to top of its anchor's band.</summary>
         internal void Span(out float from, out float to)
         {
+            if (SurfaceSpan(out from, out to)) return;
             RectangleF plot = Chart.PlotBounds;
             if (Orientation == AxisOrientation.Horizontal) { from = plot.Left; to = plot.Right; return; }
             float begin = Anchor?.BeginPercent ?? 0, end = Anchor?.EndPercent ?? 100;

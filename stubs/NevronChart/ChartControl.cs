@@ -138,6 +138,7 @@ namespace Nevron.Chart.WinForm
                     points[i] = new PointF(x.TransformScaleToModel(false, xy.XValues[i]), y.TransformScaleToModel(false, xy.Values[i]));
                 using (var pen = new Pen(s.BorderStyle.Color, Math.Max(1, s.BorderStyle.Width.Value))) g.DrawLines(pen, points);
             }
+            if (chart.Surface != null) DrawSurface(g, chart, chart.Surface);
             foreach (NAxisConstLine line in x.ConstLines)
             {
                 float at = x.TransformScaleToModel(false, line.Value);
@@ -168,6 +169,7 @@ namespace Nevron.Chart.WinForm
             List<NChart> charts = Charts;
             if (charts.Count == 0) return result;
             NChart chart = charts[0];
+            if (chart.Surface != null) return HitSurface(chart, chart.Surface, x, y);
             if (chart.PlotBounds.Contains(x, y)) result.ChartElement = ChartElement.Plot;
             if (chart.Series.Count > 0 && chart.Series[0] is NXYScatterSeries xy)
             {

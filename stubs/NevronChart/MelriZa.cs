@@ -70,7 +70,7 @@ namespace Nevron.Chart
         private readonly NChart chart;
         public NModel3DToViewTransformation(object context, NProjection projection) { }
         public NModel3DToViewTransformation(object context, NProjection projection, NChart chart) { this.chart = chart; }
-        public bool Transform(NVector3DF model, ref NPointF view) { view.X = model.X; view.Y = model.Y; return true; }
+        public bool Transform(NVector3DF model, ref NPointF view) { view.X = model.X + model.Z; view.Y = model.Y - model.Z; return true; }
     }
 }
 

@@ -11,6 +11,8 @@ Public Class EngineWindow
     Implements IDisposable
 
     Public ReadOnly Calibration As TalvaLor.Calibration
+    ' The descriptor the windows' tables are read with (T, or the setup descriptor S).
+    Public Shared Descriptor As String = "T"
     Public ReadOnly Data As String
     Public ReadOnly Device As New DataSet
     Private ReadOnly dataBefore As String
@@ -61,9 +63,9 @@ Public Class EngineWindow
             Dim c = App.State.ApplicationState.Calibrations(slot)
             c.BasicCalibrationInfo.Devicename = "ENGINE"
             c.Notes = ""
-            c.descriptorName = "T"
+            c.descriptorName = Descriptor
             c.memorySize = tables(slot).Length
-            Assert.True(c.Leggi_descrittore_dtb(False, True, Nothing, "All", Device, "T", slot, True))
+            Assert.True(c.Leggi_descrittore_dtb(False, True, Nothing, "All", Device, Descriptor, slot, True))
             ' A table of the single values alone ends in zeros for the map.
             Dim bytes = tables(slot)
             ReDim Preserve bytes(Math.Max(bytes.Length, c.BasicCalibrationInfo.num_bytes_descrittore) - 1)

@@ -561,7 +561,7 @@ Partial Friend Module CalibrationGridModule
 #End Region
 
             ' Only element 0 is written for a bool; the rest of the array keeps whatever it held.
-            LocalArrayUsedForConversionFrom(0) = GallaNor.MathModule.Valore_dei_bit_integer(byteToAdd, byteToAddOptional, CType(OggettoMaxLocal.byte_inizio.QBit, Byte), CType(OggettoMaxLocal.byte_inizio.QBit + (OggettoMaxLocal.lunghezza_in_bytes.QBit - 1), Byte), ApplicationState.Calibrations(numero).ECTCommObj.DevIDVAR(ApplicationState.Calibrations(numero).BasicCalibrationInfo.Devicename).LSBMSB)
+            LocalArrayUsedForConversionFrom(0) = GallaNor.MathModule.Valore_dei_bit_integer(byteToAdd, byteToAddOptional, CType(OggettoMaxLocal.byte_inizio.QBit, Byte), CType(OggettoMaxLocal.byte_inizio.QBit + (OggettoMaxLocal.lunghezza_in_bytes.QBit - 1), Byte), Not ApplicationState.Calibrations(numero).ECTCommObj.DevIDVAR(ApplicationState.Calibrations(numero).BasicCalibrationInfo.Devicename).LSBMSB)
 
         Else                                                                                                        'not a bool
 

@@ -147,7 +147,7 @@ Partial Public Class CalibC
 #Region "azioni del 3d chart"
 
     ' events of the 3d chart
-    Public Sub On3dChartPreviewkeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs)
+    Public Sub On3dChartPreviewkeyDown(ByVal sender As Object, ByVal e As PreviewKeyDownEventArgs) Handles Chart3d.PreviewKeyDown
         Me.ProcessChartPreviewkeyDownEvent(sender, e)
     End Sub
 
@@ -184,7 +184,7 @@ Partial Public Class CalibC
         End Select
     End Sub
 
-    Public Sub On3dChartMouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Public Sub On3dChartMouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Chart3d.MouseWheel
         Me.ProcessMouseWheelEvent(sender, e)
     End Sub
 
@@ -204,7 +204,7 @@ Partial Public Class CalibC
         End If
     End Sub
 
-    Public Sub On3dChartMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Public Sub On3dChartMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Chart3d.MouseDown
         Me.ProcessMouseDownEventIn3dChartNevron(sender, e)
     End Sub
 

@@ -504,7 +504,8 @@ label_8000:
                 combinedDataBitFrom8to16 = 0
             End If
 
-            byteArrayRetrievedBasedOnDeviceEndianness(0) = Valore_dei_bit_integer(combinedDataBitFrom0to8, combinedDataBitFrom8to16, oggetto.byte_inizio.QBit, oggetto.byte_inizio.QBit + (oggetto.lunghezza_in_bytes.QBit - 1), _communication.DevIDVAR.Item(DeviceName).LSBMSB)
+            ' With LSBMSB the bits count from the least significant one, as the editors write them; mirrored otherwise.
+            byteArrayRetrievedBasedOnDeviceEndianness(0) = Valore_dei_bit_integer(combinedDataBitFrom0to8, combinedDataBitFrom8to16, oggetto.byte_inizio.QBit, oggetto.byte_inizio.QBit + (oggetto.lunghezza_in_bytes.QBit - 1), Not _communication.DevIDVAR.Item(DeviceName).LSBMSB)
         Else
             assegnazione4 = LimitaIntegerA(4, CInt(oggetto.BytesSingolaVar))
             If assegnazione4 = 1 Then
