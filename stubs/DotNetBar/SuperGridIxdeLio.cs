@@ -261,7 +261,7 @@ namespace DevComponents.DotNetBar.SuperGrid
             View.CurrentCellChanged += (s, e) =>
             {
                 GridCell now = View.CurrentCell == null ? null : ViewCell(View.CurrentCell.RowIndex, View.CurrentCell.ColumnIndex);
-                if (now == active) return;
+                if (now == active || Rebinding) return;
                 GridCell old = active;
                 active = now;
                 // a cell is activated; the view's current cell going away (rows cleared on a rebind) activates none

@@ -126,5 +126,15 @@ namespace DevComponents.DotNetBar.SuperGrid
             BeforeExpand?.Invoke(this, e);
             return !e.Cancel;
         }
+
+        /// <summary>While the view binds anew (its window made): the current cell it then makes activates no cell.</summary>
+        internal bool Rebinding { get; private set; }
+
+        protected override void OnBindingContextChanged(EventArgs e)
+        {
+            Rebinding = true;
+            try { base.OnBindingContextChanged(e); }
+            finally { Rebinding = false; }
+        }
     }
 }

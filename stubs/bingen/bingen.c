@@ -1,7 +1,8 @@
 /*
  * Stands in for bingen.dll, the vendor's binary generator that wraps a firmware or map image into
  * a programming file for the ECU, as TalvaLor's Programming.RunBinaryGenerator calls it. Plain:
- * no dongle is connected here (dongleIsConnected and dongleContainKeys answer 0), so nothing is
+ * no dongle is connected here (dongleIsConnected and dongleContainKeys answer 0) and the interface
+ * carries no key (isGoodInterface, the memory interface's key check, answers 0), so nothing is
  * encrypted and the output is always the unprotected HDR form (flagCrypt 0):
  *   bytes 0-3    "HDR" and a zero byte
  *   bytes 4-59   the first 14 generator parameters (application id, protocol, kernel id, kernel
@@ -39,6 +40,7 @@ static void put32(unsigned char *p, int32_t v)
 
 short dongleIsConnected(void) { return 0; }
 short dongleContainKeys(void) { return 0; }
+short isGoodInterface(void) { return 0; }
 
 short binaryGeneratorBufferV4(int parIniSize, const int32_t *parIni, char *ecuInfo, const unsigned char *bufferIn,
                               int lenBufferIn, unsigned char **bufferOut, int *lenBufferOut, unsigned char *flagCrypt)

@@ -3,9 +3,9 @@ Imports LandaVik
 Imports Setup = AppSession.DeviceSetupModule
 
 ''' <summary>
-''' The programming and transmit pages with a device that holds what they list: a binary (BIN) exportable as S-records,
+''' The programming and transmit pages with a device that holds what they list: a binary (IMG) exportable as S-records,
 ''' a setup map (ECF) and a custom map (CST), each in its own area of the simulated ECU; its files sit in a folder of
-''' their own, named by the memory map's IDs (*.BIN, *.ECF, *.CST), the folder and device chosen as the pages keep them.
+''' their own, named by the memory map's IDs (*.IMG, *.ECF, *.CST), the folder and device chosen as the pages keep them.
 ''' </summary>
 <Collection("memory interface")>
 Public Class SaveAndTransmitTests
@@ -28,7 +28,7 @@ Public Class SaveAndTransmitTests
         Return Path.Combine(session.DataFolder, "DEVICE", name & ".DEV", name & ".XML")
     End Function
 
-    ' The areas, written through memory requests: BIN 512 bytes at &H6000 (S-records from &H6000, 512 bytes, fill &HFF),
+    ' The areas, written through memory requests: IMG 512 bytes at &H6000 (S-records from &H6000, 512 bytes, fill &HFF),
     ' ECF 256 bytes at &H8000, CST 256 bytes at &H9000.
     Public Shared Sub WriteDevice(session As MemoryInterfaceSession, name As String)
         Dim ds As New DataSet(name)
@@ -46,7 +46,11 @@ Public Class SaveAndTransmitTests
             .Columns.Add("ToEcu_App_CAN_Id") : .Columns.Add("App_CAN_Id") : .Columns.Add("ToEcu_Kernel_CAN_Id") : .Columns.Add("Kernel_CAN_Id")
             .Rows.Add("0x600", "0x680", "0x601", "0x681")
         End With
-        ds.Tables.Add("CalibrationTypes").Columns.Add("Category", GetType(Integer))
+        ' the custom descriptor, whose calibrations take its extension
+        With ds.Tables.Add("CalibrationTypes")
+            .Columns.Add("Category", GetType(Integer)) : .Columns.Add("CustomDescriptorCalibrationExtension")
+            .Rows.Add(LorneNex.SoftwareCategory.Custom, "CST")
+        End With
         Dim changed As Boolean
         ZenbeDor.VerificaMemoryMap(ds, changed)
         Dim map = ds.Tables("MemoryMap")
@@ -54,7 +58,7 @@ Public Class SaveAndTransmitTests
             If Not map.Columns.Contains(c) Then map.Columns.Add(c)
         Next
         Dim counter = 0
-        For Each area In {("BIN", LorneNex.SoftwareCategory.NotACalibration, LorneNex.ToDeviceVia.L5_flash, &H6000, 512),
+        For Each area In {("IMG", LorneNex.SoftwareCategory.NotACalibration, LorneNex.ToDeviceVia.L5_flash, &H6000, 512),
                           ("ECF", LorneNex.SoftwareCategory.Setup, LorneNex.ToDeviceVia.l5_fram, &H8000, 256),
                           ("CST", LorneNex.SoftwareCategory.Custom, LorneNex.ToDeviceVia.l5_fram, &H9000, 256)}
             Dim row = map.NewRow()
@@ -66,7 +70,7 @@ Public Class SaveAndTransmitTests
             row("XA_AMMStartAddress_PermanentWrite") = $"e(0x{area.Item4:X})" : row("XAV_SizeValue_PermanentWrite") = $"e({area.Item5})"
             row("XA_AMMStartAddress") = row("XA_AMMStartAddress_PermanentWrite") : row("XAV_SizeValue") = row("XAV_SizeValue_PermanentWrite")
             row("XAV_PageSizeValue") = "16" : row("ByteUpdateDelay") = 0
-            If area.Item1 = "BIN" Then
+            If area.Item1 = "IMG" Then
                 row("SRecordStartAddress") = "e(0x6000)" : row("SRecordMaxSize") = "512" : row("SRecordFill") = "0xFF" : row("SRecordAutoGen") = "False"
             End If
             map.Rows.Add(row)
@@ -84,7 +88,6 @@ Public Class SaveAndTransmitTests
         ' the main window shown and enabled, as the start leaves it
         Global.My.MyProject.Forms.frmMDI.Show()
         Global.My.MyProject.Forms.frmMDI.Enabled = True
-        MenuNavigation.MenuController.ClearMainPanel()
         Assert.True(MenuNavigation.MenuController.LoadMenuPage(menu))
         Dim form = Global.My.MyProject.Forms.frmMDI.MainPanel.Controls.OfType(Of ZenteVex.frmTrasTable).Single()
         ' the device clicked in the list
@@ -92,6 +95,13 @@ Public Class SaveAndTransmitTests
         form.ListaDevice.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("ValueColumn").Value) = Device).Selected = True
         Return form
     End Function
+
+    ' Closes the open page as the menu does before it opens another (its settings kept, its timer stopped).
+    Private Shared Sub ClosePage()
+        Dim closed As Boolean
+        MenuNavigation.MenuController.CloseOpenPages(closed)
+        MenuNavigation.MenuController.ClearMainPanel()
+    End Sub
 
     ' The device list as the device editor leaves it after a change: the devices' folder scanned again into the list file.
     Public Shared Sub RebuildDeviceList()
@@ -127,7 +137,7 @@ Public Class SaveAndTransmitTests
             Assert.Contains("NEWECU", ListedDevices(page))
         Finally
             w.Dispose()
-            MenuNavigation.MenuController.ClearMainPanel()
+            ClosePage()
         End Try
     End Sub
 
@@ -155,12 +165,12 @@ Public Class SaveAndTransmitTests
     Public Sub BinarySavedAsSRecordsReadsBackWithValidChecksums()
         Dim image(511) As Byte
         Call New Random(201).NextBytes(image)
-        File.WriteAllBytes(Path.Combine(folder, "APP.BIN"), image)
+        File.WriteAllBytes(Path.Combine(folder, "APP.IMG"), image)
         Dim output = Path.Combine(folder, "APP.S19")
         Dim page = OpenPage("programmenu")
         Try
             ' the binary is listed; chosen, its save is enabled (its memory-map row has the S-record range)
-            Assert.Equal("APP.BIN", CStr(page.ListaBin.Rows.Cast(Of DataGridViewRow).Single().Cells(1).Value))
+            Assert.Equal("APP.IMG", CStr(page.ListaBin.Rows.Cast(Of DataGridViewRow).Single().Cells(1).Value))
             page.ListaBin.Rows(0).Selected = True
             Assert.True(page.SalvaSRecord_B.Enabled)
             ' the save dialog takes the file, the address-space dialog its default (2 address bytes)
@@ -173,7 +183,80 @@ Public Class SaveAndTransmitTests
             Assert.Equal(image, back.Values.ToArray())
             Assert.StartsWith("S1", File.ReadAllLines(output)(1))
         Finally
-            MenuNavigation.MenuController.ClearMainPanel()
+            ClosePage()
+        End Try
+    End Sub
+
+    ' The simulated interface's permission key (its state file, $TMPDIR/EcbClientDLL-server.bin, from byte 8): the
+    ' feature bits of its sixth byte, as the test grants them.
+    Private Shared Sub GrantFeatures(bits As Byte)
+        Using state As New FileStream(Path.Combine(Path.GetTempPath(), "EcbClientDLL-server.bin"), FileMode.Open, FileAccess.Write, FileShare.ReadWrite)
+            state.Position = 8 + 5
+            state.WriteByte(bits)
+        End Using
+    End Sub
+
+    ' A map file as the program writes one: its byte values as text.
+    Private Function WriteMap(name As String, seed As Integer) As Byte()
+        Dim map(255) As Byte
+        Call New Random(seed).NextBytes(map)
+        Assert.True(TalvaLor.CalibrationModule.ScriviFileTabellaDaBuffer(Path.Combine(folder, name), map))
+        Return map
+    End Function
+
+    Private Shared Function Upload(address As ULong) As Byte()
+        Dim back() As Byte = {}
+        Assert.True(MemoryDownloadTools.MemoryDownloadModule.DownloadMemoryWithProgress(0, Device, address, 256, False, False, "", 1, 256, False, back, True))
+        Return back
+    End Function
+
+    Private Shared Sub EnablePage(section As String)
+        Setup.DevicesXml.Salva_Settaggi(Setup.RemoteDevice, Setup.AlterDevice, Constants.DeviceHelpers.SettingsSection, section, "Enabled", "1", False, False)
+        Setup.SaveDeviceSettings()
+    End Sub
+
+    <Fact>
+    Public Sub SetupMapSentFromItsPageArrivesInTheEcu()
+        Dim map = WriteMap("SET.ECF", 301)
+        EnablePage("SetupMap")
+        ' the interface's bits that enable the send button (export) and let the send go (import)
+        GrantFeatures(&B11)
+        Try
+            Using New MessageCatcher()
+                Dim page = OpenPage("transmitsetupmapmenu")
+                Assert.Equal("SET.ECF", CStr(page.SetupCalibrationList.Rows.Cast(Of DataGridViewRow).Single().Cells(1).Value))
+                page.SetupCalibrationList.Rows(0).Selected = True
+                page.SendSetupCalibration.PerformClick()
+            End Using
+            Assert.Equal(map, Upload(&H8000UL))
+        Finally
+            GrantFeatures(0)
+            ClosePage()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CustomMapIsListedButTheProgrammingEngineRefusesItsCategory()
+        Dim map = WriteMap("CUS.CST", 302)
+        EnablePage("CustomMap")
+        ' the bits that enable the send button (export) and let it go (reports)
+        GrantFeatures(&B101)
+        Try
+            Using New MessageCatcher()
+                ' the device's custom maps are the files of its custom descriptor's extension
+                Dim page = OpenPage("transmitcustommapmenu")
+                Assert.Equal("CUS.CST", CStr(page.GeneralCalibrationList.Rows.Cast(Of DataGridViewRow).Single().Cells(1).Value))
+                page.GeneralCalibrationList.Rows(0).Selected = True
+                page.SendGeneralCalibration.PerformClick()
+                ' OmniCalibration sends main, learn and setup maps only: a custom one is refused (10016), nothing is written
+                Assert.NotEqual(map, Upload(&H9000UL))
+                Dim changedId, newId As Boolean
+                Assert.Equal(10016, DeviceTools.DeviceGridSelection.RunOmniProgram(Nothing, True, "", "", 0, "", 0, New GallaNor.HybridData(map), Path.Combine(folder, "CUS.CST"), LorneNex.SoftwareCategory.Custom, 0, DeviceFile(session, Device), "",
+                                                                                  New TalvaLor.Programming.Instruction() {}, New GallaNor.CommonModuleAC.KeyValue() {}, 0, "", "", changedId, newId))
+            End Using
+        Finally
+            GrantFeatures(0)
+            ClosePage()
         End Try
     End Sub
 End Class

@@ -519,6 +519,8 @@ con1:
             ElseIf (DeviceGridUtilities.StoredIndex = 1) Then
                 BinariETabelleSplitContainer.Panel1Collapsed = Not _isBinaryDevice
             ElseIf (DeviceGridUtilities.StoredIndex = 2) Then
+                ' Collapsing one panel shows the other (Mono's SplitContainer leaves it collapsed).
+                BinariETabelleSplitContainer.Panel2Collapsed = False
                 BinariETabelleSplitContainer.Panel1Collapsed = True
 
                 If (DeviceGridUtilities.ActiveCategory = SoftwareCategory.Calibration) Or (DeviceGridUtilities.ActiveCategory = SoftwareCategory.LEARN) Or (DeviceGridUtilities.ActiveCategory = SoftwareCategory.CustomCalibration) Then

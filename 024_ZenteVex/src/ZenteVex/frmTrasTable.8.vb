@@ -247,17 +247,17 @@ Partial Public Class frmTrasTable
             _calibrationDescriptions.Clear()
             _calibrationIds.Clear()
 
-            Call RefreshTransferControls(True)
-            Call RefreshCalibrationLists(AppUtilities.FindActiveRowTag(TreeDirectoryControl))
-            Call RefreshTransferControls(True)
-
             ' Destination calibrations are refilled only when the cached data set holds a
-            ' MemoryMap table.
+            ' MemoryMap table, before the lists: the custom maps' extension is the chosen one's.
             If DeviceGridSelection.CachedDataSet.Tables.Contains("MemoryMap") Then
                 Dim myrow(-1) As DataRow
                 Call DeviceSetupModule.DevicesXml.RicavaInsiemi_download_upload_editable_exportable(DeviceGridSelection.CachedDataSet.Tables("MemoryMap"), DeviceGridUtilities.ActiveCategory, "", myrow, Nothing)
                 Call PopulateTargetCalibrations(myrow)
             End If
+
+            Call RefreshTransferControls(True)
+            Call RefreshCalibrationLists(AppUtilities.FindActiveRowTag(TreeDirectoryControl))
+            Call RefreshTransferControls(True)
 
             Call ClientHelpers.ForceFocusTreeGridView(ListaDevice)
             Call DeviceGridUtilities.AttachDeviceGrid(ListaDevice)
