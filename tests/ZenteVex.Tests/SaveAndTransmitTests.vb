@@ -57,10 +57,19 @@ Public Class SaveAndTransmitTests
         For Each c In {"SRecordStartAddress", "SRecordMaxSize", "SRecordFill", "SRecordAutoGen"}
             If Not map.Columns.Contains(c) Then map.Columns.Add(c)
         Next
+        For Each c In {"FlashCodeStart", "FlashCodeSize"}
+            If Not map.Columns.Contains(c) Then map.Columns.Add(c, GetType(Long))
+        Next
+        ' the programmer's header: a firmware (FW, flash code area of 512 bytes at &H20000) is saved as an HDR
+        With ds.Tables.Add("PrgProgrammerHeader")
+            .Columns.Add("KernelID") : .Columns.Add("PhysicalLayer") : .Columns.Add("FrameDelay", GetType(Integer)) : .Columns.Add("EcuInfo")
+            .Rows.Add("3", "1", 10, "ECU")
+        End With
         Dim counter = 0
         For Each area In {("IMG", LorneNex.SoftwareCategory.NotACalibration, LorneNex.ToDeviceVia.L5_flash, &H6000, 512),
                           ("ECF", LorneNex.SoftwareCategory.Setup, LorneNex.ToDeviceVia.l5_fram, &H8000, 256),
-                          ("CST", LorneNex.SoftwareCategory.Custom, LorneNex.ToDeviceVia.l5_fram, &H9000, 256)}
+                          ("CST", LorneNex.SoftwareCategory.Custom, LorneNex.ToDeviceVia.l5_fram, &H9000, 256),
+                          ("FW", LorneNex.SoftwareCategory.NotACalibration, LorneNex.ToDeviceVia.Bootloader, &H20000, 512)}
             Dim row = map.NewRow()
             For Each c As DataColumn In map.Columns
                 If c.DataType Is GetType(String) Then row(c) = ""
@@ -72,6 +81,10 @@ Public Class SaveAndTransmitTests
             row("XAV_PageSizeValue") = "16" : row("ByteUpdateDelay") = 0
             If area.Item1 = "IMG" Then
                 row("SRecordStartAddress") = "e(0x6000)" : row("SRecordMaxSize") = "512" : row("SRecordFill") = "0xFF" : row("SRecordAutoGen") = "False"
+            ElseIf area.Item1 = "FW" Then
+                ' its HDR is also written as S-records of the image (SRecordAutoGen)
+                row("FlashCodeStart") = area.Item4 : row("FlashCodeSize") = area.Item5
+                row("SRecordStartAddress") = "e(0x20000)" : row("SRecordMaxSize") = "512" : row("SRecordFill") = "0xFF" : row("SRecordAutoGen") = "True"
             End If
             map.Rows.Add(row)
         Next
@@ -82,9 +95,9 @@ Public Class SaveAndTransmitTests
     End Sub
 
     ' Opens a page on the folder it keeps in the settings, the device chosen.
-    Private Function OpenPage(menu As String) As ZenteVex.frmTrasTable
+    Private Function OpenPage(menu As String, Optional files As String = Nothing) As ZenteVex.frmTrasTable
         Dim page = UiHelpers.AppUtilities.ConvertMenuNameToPage(menu)
-        Setup.DevicesXml.Salva_Settaggi(Setup.RemoteDevice, Setup.AlterDevice, Constants.DeviceHelpers.SettingsSection, page, "Directory", folder, False, False)
+        Setup.DevicesXml.Salva_Settaggi(Setup.RemoteDevice, Setup.AlterDevice, Constants.DeviceHelpers.SettingsSection, page, "Directory", If(files, folder), False, False)
         ' the main window shown and enabled, as the start leaves it
         Global.My.MyProject.Forms.frmMDI.Show()
         Global.My.MyProject.Forms.frmMDI.Enabled = True
@@ -256,6 +269,48 @@ Public Class SaveAndTransmitTests
             End Using
         Finally
             GrantFeatures(0)
+            ClosePage()
+        End Try
+    End Sub
+    ' Presses the dialogs' OK buttons (_comandi_0) as they show, one after the other.
+    Private Shared Sub PressInTurn(count As Integer)
+        If count = 0 Then Return
+        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Name = "_comandi_0" AndAlso c.FindForm().Visible,
+                               Sub(c)
+                                   CType(c, Button).PerformClick()
+                                   PressInTurn(count - 1)
+                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FirmwareSavedAsHdrIsAlsoWrittenAsSRecordsOfItsImage()
+        Dim firmware = Path.Combine(folder, "firmware")
+        Directory.CreateDirectory(firmware)
+        Dim image(299) As Byte
+        Call New Random(401).NextBytes(image)
+        File.WriteAllBytes(Path.Combine(firmware, "APP.FW"), image)
+        ' the communication server installed, as the installer registers it and the start finds it
+        Dim install = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", ""))
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommServer", "FileName", Path.Combine(install, "Bin", "ecucommserver"))
+        Setup.CheckDongleAvailability()
+        Dim page = OpenPage("programmenu", firmware)
+        Try
+            Assert.Equal("APP.FW", CStr(page.ListaBin.Rows.Cast(Of DataGridViewRow).Single().Cells(1).Value))
+            page.ListaBin.Rows(0).Selected = True
+            ' the save dialog takes the HDR, the serial-number boxes (first and last) their default, the address-width dialog its
+            ' default (3 address bytes: the image ends past 64 KiB)
+            FileChooser.Choose("Save", Path.Combine(firmware, "APPNK"))
+            PressInTurn(3)
+            page.SalvaBinNk.PerformClick()
+
+            Dim hdr = Directory.GetFiles(firmware, "APPNK.*").Single()
+            Assert.Equal(image, File.ReadAllBytes(hdr).Skip(64).ToArray())
+            Dim records = Path.Combine(firmware, "APPNK_hdr.S19")
+            Dim back = ReadSRecords(records)
+            Assert.Equal(Enumerable.Range(&H20000, 300).Select(Function(a) CLng(a)), back.Keys)
+            Assert.Equal(image, back.Values.ToArray())
+            Assert.StartsWith("S2", File.ReadAllLines(records)(1))
+        Finally
             ClosePage()
         End Try
     End Sub
