@@ -25,6 +25,22 @@ Public Class PageTests
     End Sub
 
     <Fact>
+    Public Sub DisplayOpenedWithNoPageAsksForTheFirstPage()
+        ' as at a fresh start: no page selected; the display list's file asks for a page first
+        Dim selected = MainModule.PageTabStrip.SelectedTab
+        MainModule.PageTabStrip.SelectedTab = Nothing
+        DisplaySession.AnswerInputBox("FIRST")
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("FIRSTPAGE"))
+        Assert.Equal("FIRST", DisplayState.DisplayForms(w).Subtitle)
+        ' no page named: nothing opens
+        MainModule.PageTabStrip.SelectedTab = Nothing
+        DisplaySession.AnswerInputBox("")
+        Assert.Equal(-1, CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("NOPAGE")))
+        MainModule.PageTabStrip.Tabs.Remove(MainModule.PageTabStrip.Tabs("FIRST"))
+        MainModule.PageTabStrip.SelectedTab = selected
+    End Sub
+
+    <Fact>
     Public Sub PageNameWithAForbiddenCharacterIsAskedAgain()
         Dim before = MainModule.PageTabStrip.Tabs.Count
         ' asked again after "A/B"; cancelled with an empty name

@@ -145,6 +145,9 @@ Module ActiveTabTracker
 
     ''' <summary>Opens a display file as a window of the selected page; -1 when it could not be opened.</summary>
     Public Function OpenDisplayFile(ByVal fileName As String) As Integer
+        ' with no page yet the user names one first (OpenNewPage); none named, nothing opens
+        If GetSelectedPageKey() = "" Then ZenmeRix.MainModule.OpenNewPage(Nothing, EventArgs.Empty)
+        If GetSelectedPageKey() = "" Then Return -1
         Return CalibrationWindowLoader.OpenDatabaseWindow(fileName, True, MelriZa.DisplayFormStateClass.CONTAINER_TYPE.CHANNELITEMS, GetSelectedPageKey())
     End Function
 

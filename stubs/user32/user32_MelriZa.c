@@ -1,0 +1,8 @@
+/*
+ * Stands in for the user32.dll caret calls the displays (027 MelriZa) make when a measure box's or
+ * LED's read-only text takes the focus. There are no Windows windows here (the text boxes are
+ * Mono's own), so there is no system caret to hide or show: both fail, as on a window that is not
+ * the caret's owner.
+ */
+int HideCaret(void *hwnd) { return 0; }
+int ShowCaret(void *hwnd) { return 0; }
