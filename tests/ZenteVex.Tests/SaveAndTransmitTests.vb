@@ -314,4 +314,36 @@ Public Class SaveAndTransmitTests
             ClosePage()
         End Try
     End Sub
+    <Fact>
+    Public Sub BinaryLargerThanItsSRecordAreaIsNotSavedUnlessConfirmed()
+        Dim large = Path.Combine(folder, "large")
+        Directory.CreateDirectory(large)
+        File.WriteAllBytes(Path.Combine(large, "BIG.IMG"), New Byte(999) {})
+        Dim page = OpenPage("programmenu", large)
+        Try
+            page.ListaBin.Rows(0).Selected = True
+            ' the range list offers the row's area (to &H61FF) and the file's length: the area is chosen; 1000 bytes do not
+            ' fit its 512, the warning (228, No by default) is answered No
+            FileChooser.Choose("Save", Path.Combine(large, "BIG.S19"))
+            DialogDriver.WhenShown(Function(c) c.Name = "valori_discreti",
+                                   Sub(c)
+                                       Dim ranges = CType(c, DataGridView)
+                                       ranges.ClearSelection()
+                                       ranges.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(v) CStr(v.Value) = "0x61FF")).Selected = True
+                                       CType(DialogDriver.AllControls(c.FindForm()).Single(Function(o) o.Name = "ok"), Button).PerformClick()
+                                   End Sub)
+            Dim warning As String = Nothing
+            DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "No" AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
+                                   Sub(c)
+                                       Dim box = c.FindForm()
+                                       warning = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                       CType(c, Button).PerformClick()
+                                   End Sub)
+            page.SalvaSRecord_B.PerformClick()
+            Assert.Equal("The area holds  512 bytes, the data  1000: save anyway?", warning)
+            Assert.False(File.Exists(Path.Combine(large, "BIG.S19")))
+        Finally
+            ClosePage()
+        End Try
+    End Sub
 End Class
