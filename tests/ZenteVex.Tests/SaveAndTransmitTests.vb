@@ -4,8 +4,9 @@ Imports Setup = AppSession.DeviceSetupModule
 
 ''' <summary>
 ''' The programming and transmit pages with a device that holds what they list: a binary (IMG) exportable as S-records,
-''' a setup map (ECF) and a custom map (CST), each in its own area of the simulated ECU; its files sit in a folder of
-''' their own, named by the memory map's IDs (*.IMG, *.ECF, *.CST), the folder and device chosen as the pages keep them.
+''' a setup map (ECF), a custom map (CST) and a firmware (FW) saved as an HDR, each in its own area of the simulated ECU;
+''' its files sit in a folder of their own, named by the memory map's IDs (*.IMG, *.ECF, *.CST, *.FW), the folder kept as
+''' the pages keep it and the device chosen in the list.
 ''' </summary>
 <Collection("memory interface")>
 Public Class SaveAndTransmitTests
