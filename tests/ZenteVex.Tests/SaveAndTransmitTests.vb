@@ -4,8 +4,9 @@ Imports Setup = AppSession.DeviceSetupModule
 
 ''' <summary>
 ''' The programming and transmit pages with a device that holds what they list: a binary (IMG) exportable as S-records,
-''' a setup map (ECF) and a custom map (CST), each in its own area of the simulated ECU; its files sit in a folder of
-''' their own, named by the memory map's IDs (*.IMG, *.ECF, *.CST), the folder and device chosen as the pages keep them.
+''' a setup map (ECF), a custom map (CST) and a firmware (FW) saved as an HDR, each in its own area of the simulated ECU;
+''' its files sit in a folder of their own, named by the memory map's IDs (*.IMG, *.ECF, *.CST, *.FW), the folder kept as
+''' the pages keep it and the device chosen in the list.
 ''' </summary>
 <Collection("memory interface")>
 Public Class SaveAndTransmitTests
@@ -310,6 +311,38 @@ Public Class SaveAndTransmitTests
             Assert.Equal(Enumerable.Range(&H20000, 300).Select(Function(a) CLng(a)), back.Keys)
             Assert.Equal(image, back.Values.ToArray())
             Assert.StartsWith("S2", File.ReadAllLines(records)(1))
+        Finally
+            ClosePage()
+        End Try
+    End Sub
+    <Fact>
+    Public Sub BinaryLargerThanItsSRecordAreaIsNotSavedUnlessConfirmed()
+        Dim large = Path.Combine(folder, "large")
+        Directory.CreateDirectory(large)
+        File.WriteAllBytes(Path.Combine(large, "BIG.IMG"), New Byte(999) {})
+        Dim page = OpenPage("programmenu", large)
+        Try
+            page.ListaBin.Rows(0).Selected = True
+            ' the range list offers the row's area (to &H61FF) and the file's length: the area is chosen; 1000 bytes do not
+            ' fit its 512, the warning (228, No by default) is answered No
+            FileChooser.Choose("Save", Path.Combine(large, "BIG.S19"))
+            DialogDriver.WhenShown(Function(c) c.Name = "valori_discreti",
+                                   Sub(c)
+                                       Dim ranges = CType(c, DataGridView)
+                                       ranges.ClearSelection()
+                                       ranges.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(v) CStr(v.Value) = "0x61FF")).Selected = True
+                                       CType(DialogDriver.AllControls(c.FindForm()).Single(Function(o) o.Name = "ok"), Button).PerformClick()
+                                   End Sub)
+            Dim warning As String = Nothing
+            DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "No" AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
+                                   Sub(c)
+                                       Dim box = c.FindForm()
+                                       warning = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                       CType(c, Button).PerformClick()
+                                   End Sub)
+            page.SalvaSRecord_B.PerformClick()
+            Assert.Equal("The area holds  512 bytes, the data  1000: save anyway?", warning)
+            Assert.False(File.Exists(Path.Combine(large, "BIG.S19")))
         Finally
             ClosePage()
         End Try
