@@ -34,4 +34,28 @@ Public Class StartupFileTests
             Assert.All(open, Sub(x) Assert.Equal(LandaVik.LorneNex.SoftwareCategory.MainCalibration, x.Requested_Calibration_Category))
         End Using
     End Sub
+    <Fact>
+    Public Sub AFileNamedFromItsOwnFolderOpens()
+        ' A start from the file's folder (a file association, the main menu's pass-through) names it relative to the current folder.
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            App.Data.StartupModule.DeviceTable = App.Data.StartupModule.DeviceXmlStore.LoadDeviceListDataTableFromFileAndAddMultiDevice(App.Data.StartupModule.DeviceManagement, Nothing, App.Data.StartupModule.AlterDeviceMode, "DalmeTra", False, True, False)
+            Tabx(window.Data, "SPARK.TABX", "ENGINE", New Byte() {&HE8, &H3, 90, 0, 69, 1})
+            For Each x In App.State.ApplicationState.Calibrations
+                x.JalvaNoObj = App.Data.StartupModule.DeviceXmlStore
+            Next
+            Dim folder = Environment.CurrentDirectory
+            ' The editor's quiet mode answers its messages itself (a failed load's message would wait for a person).
+            App.Data.StartupModule.DeviceAlterFlag = True
+            Try
+                Environment.CurrentDirectory = window.Data
+                ReportServices.WorkspaceState.ImportDeviceDescriptor("SPARK.TABX")
+            Finally
+                Environment.CurrentDirectory = folder
+                App.Data.StartupModule.DeviceAlterFlag = False
+            End Try
+            Dim open = App.State.ApplicationState.Calibrations.Single(Function(x) x.FormLoaded AndAlso x.CalibrazioneCaricata)
+            Assert.Equal(1000, CInt(open.Calibration_0based_Array(0)) + 256 * open.Calibration_0based_Array(1))
+            Assert.Equal(IO.Path.Combine(window.Data, "SPARK.TABX"), open.file_tabella.Replace("\"c, IO.Path.DirectorySeparatorChar))
+        End Using
+    End Sub
 End Class

@@ -425,8 +425,9 @@ Module WorkspaceState
                             End Select
                             ' Mode 0 sends AssignCalibrationCore down the file branch, so FullPath
                             ' itself is loaded as the calibration. Index 0 and object 0 are used
-                            ' because the descriptor file carries neither.
-                            AssignCalibrationSilently(windowIndex, FullPath, DeviceKey, DeviceDescription, Category, 0, Descriptor, 0, 0)
+                            ' because the descriptor file carries neither. A name relative to the
+                            ' current folder is made full: the load joins the file's folder to its name.
+                            AssignCalibrationSilently(windowIndex, IO.Path.GetFullPath(FullPath), DeviceKey, DeviceDescription, Category, 0, Descriptor, 0, 0)
                         End If
                     End If
                 End If
