@@ -404,7 +404,6 @@ Partial Public Class FrmELFSymbolsCheck
             ' Must be off before DataSource is set, otherwise the grid would generate a column for
             ' every table column next to the ones added below.
             .AutoGenerateColumns = False
-            .DataSource = CurrentListaBSObject
             .Columns.Clear()
 
             ' Only displayed columns take the next DisplayIndex. Hidden columns stay bound so
@@ -538,6 +537,7 @@ Partial Public Class FrmELFSymbolsCheck
                 CurrIndex += 1
             End If
 
+            .DataSource = CurrentListaBSObject
             .Refresh()
             .Enabled = True
 
