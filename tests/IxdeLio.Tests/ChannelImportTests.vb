@@ -1,3 +1,4 @@
+Imports ECTDbClassLibrary
 Imports DeviceContext
 Imports DeviceEditorControlRegistry
 
@@ -42,6 +43,36 @@ Public Class ChannelImportTests
                 Assert.Equal(CInt(symbol("Size")), CInt(channel("NByte")))
             Next
             Assert.Equal(2, CInt(channels.Select("FactoryName = 'engine.rpm'").Single()("NByte")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChannelsAreCompletedFromAnotherDevice()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ' another device: ENGINE's channels with rpm and a new one, oil
+            Dim other = ActiveDevice.CurrentDevice.DeviceDataSet.Copy()
+            With other.Tables("Channels")
+                While .Rows.Count > 1
+                    .Rows.RemoveAt(1)
+                End While
+                Dim oil = .NewRow()
+                oil.ItemArray = .Rows(0).ItemArray
+                oil("FactoryName") = "oil" : oil("VarNameL1") = "Oil temperature" : oil("Address") = "0x10004" : oil("TabAdr") = 1
+                .Rows.Add(oil)
+            End With
+            Dim file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "OTHER.DEV", "OTHER.XML")
+            Directory.CreateDirectory(Path.GetDirectoryName(file))
+            Dim locked, encrypted, protectedDb As Boolean
+            Assert.True(IxdeLio.Generico.SharedVars.MyRemotableDatabaseManagementInterfaceObj.Remotable_Write_DATABASE_MACRO(file, LandaVik.LorneNex.DatabaseTypeEnum.Device, other, "OTHER", False, False, False, "", locked, encrypted, protectedDb))
+            ' the editor is hidden and shown again: shown here for the first time, its Load (the start) is not run again
+            RemoveHandler form.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), form, "HandleFormLoad"), EventHandler)
+            ChannelSourceTests.ChooseFile(file)
+            ControlRegistry.GetChannels().ChannelsNavigator_CompleteWithDevice.PerformClick()
+            Dim channels = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels")
+            Assert.Equal({"rpm", "coolant", "oil"}, channels.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("FactoryName"))))
+            Assert.Equal("0x10004", channels.Rows(2)("Address"))
+            Assert.True(form.Visible AndAlso form.Enabled)
         End Using
     End Sub
 End Class

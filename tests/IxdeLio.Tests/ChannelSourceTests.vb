@@ -7,7 +7,7 @@ Imports DeviceEditorControlRegistry
 Public Class ChannelSourceTests
 
     ''' <summary>Chooses the file in the next open dialog.</summary>
-    Private Shared Sub ChooseFile(file As String)
+    Friend Shared Sub ChooseFile(file As String)
         DialogDriver.WhenShown(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "" AndAlso c.FindForm().GetType().Name.Contains("Dialog"),
                                Sub(c)
                                    c.Text = file
