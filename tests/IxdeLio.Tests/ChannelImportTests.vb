@@ -1,0 +1,78 @@
+Imports ECTDbClassLibrary
+Imports DeviceContext
+Imports DeviceEditorControlRegistry
+
+' Channels of an ELF device taken from its ELF's symbols: the symbol check the Channels tab opens
+' after an add, its "Add the selection" listing the ELF's symbols.
+<Collection("Device editor")>
+Public Class ChannelImportTests
+
+    <Fact>
+    Public Sub ElfSymbolsPickedBecomeChannelsWithTheirAddressesAndSizes()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ElfBindingTests.BindElf(form)
+            IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
+            ' one channel added; in the check the ELF's symbols listed, engine.rpm and engine.temp picked
+            Dim picked As New Dictionary(Of String, DataRow)
+            EditorForm.AnswerInputBoxes("1")
+            DialogDriver.WhenShown(Function(c) c.Name = "aggiungi_selezione_variabili_elf" AndAlso c.Visible,
+                Sub(add)
+                    DialogDriver.WhenShown(Function(g) TypeOf g Is DataGridView AndAlso g.FindForm().Name = "FrmListaOggettiELF",
+                        Sub(g)
+                            Dim grid = CType(g, DataGridView)
+                            grid.ClearSelection()
+                            For Each r As DataGridViewRow In grid.Rows
+                                Dim symbol = CType(r.DataBoundItem, DataRowView).Row
+                                If {"engine.rpm", "engine.temp"}.Contains(CStr(symbol("FullName"))) Then
+                                    r.Selected = True
+                                    picked(CStr(symbol("FullName"))) = symbol
+                                End If
+                            Next
+                            AllControls(g.FindForm()).OfType(Of Button).First(Function(b) b.Name = "_cmd_0").PerformClick()
+                        End Sub)
+                    CType(add, Button).PerformClick()
+                    add.FindForm().Close()
+                End Sub)
+            ControlRegistry.GetChannels().ChannelsNavigator_AddNewItem.PerformClick()
+            Assert.Equal(2, picked.Count)
+            Dim channels = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels")
+            For Each symbol In picked.Values
+                Dim channel = channels.Select($"FactoryName = '{symbol("FullName")}'").Single()
+                Assert.Equal(CStr(symbol("Address")), CStr(channel("Address")))
+                Assert.Equal(CInt(symbol("Size")), CInt(channel("NByte")))
+            Next
+            Assert.Equal(2, CInt(channels.Select("FactoryName = 'engine.rpm'").Single()("NByte")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChannelsAreCompletedFromAnotherDevice()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ' another device: ENGINE's channels with rpm and a new one, oil
+            Dim other = ActiveDevice.CurrentDevice.DeviceDataSet.Copy()
+            With other.Tables("Channels")
+                While .Rows.Count > 1
+                    .Rows.RemoveAt(1)
+                End While
+                Dim oil = .NewRow()
+                oil.ItemArray = .Rows(0).ItemArray
+                oil("FactoryName") = "oil" : oil("VarNameL1") = "Oil temperature" : oil("Address") = "0x10004" : oil("TabAdr") = 1
+                .Rows.Add(oil)
+            End With
+            Dim file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "OTHER.DEV", "OTHER.XML")
+            Directory.CreateDirectory(Path.GetDirectoryName(file))
+            Dim locked, encrypted, protectedDb As Boolean
+            Assert.True(IxdeLio.Generico.SharedVars.MyRemotableDatabaseManagementInterfaceObj.Remotable_Write_DATABASE_MACRO(file, LandaVik.LorneNex.DatabaseTypeEnum.Device, other, "OTHER", False, False, False, "", locked, encrypted, protectedDb))
+            ' the editor is hidden and shown again: shown here for the first time, its Load (the start) is not run again
+            RemoveHandler form.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), form, "HandleFormLoad"), EventHandler)
+            ChannelSourceTests.ChooseFile(file)
+            ControlRegistry.GetChannels().ChannelsNavigator_CompleteWithDevice.PerformClick()
+            Dim channels = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels")
+            Assert.Equal({"rpm", "coolant", "oil"}, channels.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("FactoryName"))))
+            Assert.Equal("0x10004", channels.Rows(2)("Address"))
+            Assert.True(form.Visible AndAlso form.Enabled)
+        End Using
+    End Sub
+End Class
