@@ -1147,7 +1147,7 @@ Public Module LorneNex
         FirmwareAddressMode = Direct
         ECTAddressTable = StaticTable
         StaticDescribedVariable = StaticTable
-        StringDescribedVariable = StaticTable
+        StringDescribedVariable = FactoryNameInDb
         AddrSolverIndexedVar = StaticTable
         StaticAddressMode = StaticTable
         FactoryName = FactoryNameInDb

@@ -220,16 +220,66 @@ Public Class SavedDisplayTests
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("SAVED", 2345UL, rpm)
         Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x0929", 15000))
-        ' saved, closed and opened again from its file
-        ControlConfiguration.CalibrationWindowLoader.RelocateDatabase(CShort(w))
-        CType(DisplayState.DisplayForms(w).ChildForm, Form).Close()
-        DisplaySession.Pump(500)
-        Dim back = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(Path.Combine(DisplaySession.Data, "USER", "SAVED.WDBX"))
-        Assert.True(back >= 0)
+        Dim back = SaveAndReopen(w, "SAVED")
         Dim box = DisplayState.ControlCache(back).Values.Single()
         Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(back).GetValueText(box) = "0x0929", 15000), DisplayState.DisplayForms(back).GetValueText(box))
         Assert.True(CType(DisplayState.DisplayForms(back).ControlsByKey.Item(box.MyKeyInCollection), Control).Visible)
     End Sub
+
+    <Fact>
+    Public Sub SavedStaticTableChannelReopensAsAStaticTableChannel()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("STATIC", 55UL, rpm)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x0037", 15000))
+        Dim back = SaveAndReopen(w, "STATIC")
+        ' saved by its table index, not by an address and a factory name
+        Dim saved As New DataSet
+        saved.ReadXml(Path.Combine(DisplaySession.Data, "USER", "STATIC.WDBX"))
+        Assert.Equal("*0", CStr(saved.Tables("Value").Rows(0)("Address")))
+        Assert.Equal("", CStr(saved.Tables("Value").Rows(0)("FactoryName")))
+        Dim box = DisplayState.ControlCache(back).Values.Single()
+        Assert.Equal(LorneNex.AddressType.StaticTable, box.VarAddressAndSize.VarSource.Type)
+        ' the table's entry moves the variable: the box follows it and shows the live value
+        DisplaySession.WriteStaticTableEntry(0, &H20010UL, 2)
+        DisplaySession.WriteEcu(&H20010UL, 66UL, 2)
+        DisplayState.DisplayForms(back).ReactivateDevice("ENGINE", False)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(back).GetValueText(box) = "0x0042", 15000), DisplayState.DisplayForms(back).GetValueText(box))
+        DisplaySession.WriteStaticTableEntry(0, &H20000UL, 2)
+    End Sub
+
+    <Fact>
+    Public Sub ValueTypedIntoAReopenedDisplaysBoxReachesTheEcu()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("REOPENED", 100UL, rpm)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x0064", 15000))
+        Dim back = SaveAndReopen(w, "REOPENED")
+        Dim window = DisplayState.DisplayForms(back)
+        Dim box = DisplayState.ControlCache(back).Values.Single()
+        ' the box loaded from the file takes the channel's limits from the device
+        Assert.Equal(65535.0, box.DtbLimMaximum_ING_scaled)
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(box) = "0x0064", 15000), window.GetValueText(box))
+        Try
+            DisplaySession.SetInterfaceRights(&HFF)
+            window.EditMeasureValue(box)
+            Dim editor = window.ValueWriters(box.MyKeyInCollection).EditFreedomTextBox
+            editor.Text = "888"
+            window.KeyAction_FormulaEditor(CStr(editor.Tag), 13, False)
+            Assert.Equal(888UL, DisplaySession.ReadEcu(&H20000UL, 2))
+            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(box) = "0x0378", 15000), window.GetValueText(box))
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
+
+    ' The window saved (as its own file in USER), closed and opened again from that file.
+    Private Shared Function SaveAndReopen(w As Integer, name As String) As Integer
+        ControlConfiguration.CalibrationWindowLoader.RelocateDatabase(CShort(w))
+        CType(DisplayState.DisplayForms(w).ChildForm, Form).Close()
+        DisplaySession.Pump(500)
+        Dim back = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(Path.Combine(DisplaySession.Data, "USER", name & ".WDBX"))
+        Assert.True(back >= 0)
+        Return back
+    End Function
 End Class
 
 <Collection("Displays")>

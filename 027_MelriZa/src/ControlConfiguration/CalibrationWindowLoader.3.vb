@@ -431,7 +431,9 @@ Closure:
 
 
         For Each FnzCtrlWin As CtrlWinClass In DisplayState.ControlCache(winIndex).Values
-            ' each control laid out and shown, one progress step each, as the other loader places them
+            ' each control takes its channel's database values (limits, scaling, format) and is checked
+            ' against them, as a channel picked in the dialog does, then is laid out and shown
+            DisplayState.DisplayForms(winIndex).CheckControlAgainstDatabase(FnzCtrlWin)
             DisplayState.DisplayForms(winIndex).PlaceControl(True, FnzCtrlWin, -1, False, True, True, False)
 
             Select Case FnzCtrlWin.tipo
