@@ -12,6 +12,8 @@ Imports Setup = AppSession.DeviceSetupModule
 Public Class SaveAndTransmitTests
 
     Public Const Device As String = "S19ECU"
+    ' its setup map (ECF) sent through the bootloader
+    Private Const NkDevice As String = "NKECU"
     Private ReadOnly session As MemoryInterfaceSession
     Private ReadOnly folder As String
 
@@ -21,6 +23,7 @@ Public Class SaveAndTransmitTests
         Directory.CreateDirectory(folder)
         If Not File.Exists(DeviceFile(session, Device)) Then
             WriteDevice(session, Device)
+            WriteDevice(session, NkDevice, LorneNex.ToDeviceVia.Bootloader)
             RebuildDeviceList()
         End If
     End Sub
@@ -30,8 +33,8 @@ Public Class SaveAndTransmitTests
     End Function
 
     ' The areas, written through memory requests: IMG 512 bytes at &H6000 (S-records from &H6000, 512 bytes, fill &HFF),
-    ' ECF 256 bytes at &H8000, CST 256 bytes at &H9000.
-    Public Shared Sub WriteDevice(session As MemoryInterfaceSession, name As String)
+    ' ECF 256 bytes at &H8000 (through the bootloader when setupVia says so, with a main map TAB at &HA000), CST 256 bytes at &H9000.
+    Public Shared Sub WriteDevice(session As MemoryInterfaceSession, name As String, Optional setupVia As LorneNex.ToDeviceVia = LorneNex.ToDeviceVia.l5_fram)
         Dim ds As New DataSet(name)
         ds.Tables.Add("TabCan").Columns.Add("Descrizione")
         ds.Tables("TabCan").Rows.Add("Programmed ECU")
@@ -67,10 +70,13 @@ Public Class SaveAndTransmitTests
             .Rows.Add("3", "1", 10, "ECU")
         End With
         Dim counter = 0
-        For Each area In {("IMG", LorneNex.SoftwareCategory.NotACalibration, LorneNex.ToDeviceVia.L5_flash, &H6000, 512),
-                          ("ECF", LorneNex.SoftwareCategory.Setup, LorneNex.ToDeviceVia.l5_fram, &H8000, 256),
+        ' a setup map sent through the bootloader is never a target (not uploadable): the save takes its target from the main
+        ' maps' list, so such a device holds a main map (TAB) too
+        Dim main = If(setupVia = LorneNex.ToDeviceVia.Bootloader, {("TAB", LorneNex.SoftwareCategory.MainCalibration, LorneNex.ToDeviceVia.L5_flash, &HA000, 256)}, {})
+        For Each area In main.Concat({("IMG", LorneNex.SoftwareCategory.NotACalibration, LorneNex.ToDeviceVia.L5_flash, &H6000, 512),
+                          ("ECF", LorneNex.SoftwareCategory.Setup, setupVia, &H8000, 256),
                           ("CST", LorneNex.SoftwareCategory.Custom, LorneNex.ToDeviceVia.l5_fram, &H9000, 256),
-                          ("FW", LorneNex.SoftwareCategory.NotACalibration, LorneNex.ToDeviceVia.Bootloader, &H20000, 512)}
+                          ("FW", LorneNex.SoftwareCategory.NotACalibration, LorneNex.ToDeviceVia.Bootloader, &H20000, 512)})
             Dim row = map.NewRow()
             For Each c As DataColumn In map.Columns
                 If c.DataType Is GetType(String) Then row(c) = ""
@@ -80,11 +86,11 @@ Public Class SaveAndTransmitTests
             row("XA_AMMStartAddress_PermanentWrite") = $"e(0x{area.Item4:X})" : row("XAV_SizeValue_PermanentWrite") = $"e({area.Item5})"
             row("XA_AMMStartAddress") = row("XA_AMMStartAddress_PermanentWrite") : row("XAV_SizeValue") = row("XAV_SizeValue_PermanentWrite")
             row("XAV_PageSizeValue") = "16" : row("ByteUpdateDelay") = 0
+            If area.Item3 = LorneNex.ToDeviceVia.Bootloader Then row("FlashCodeStart") = area.Item4 : row("FlashCodeSize") = area.Item5
             If area.Item1 = "IMG" Then
                 row("SRecordStartAddress") = "e(0x6000)" : row("SRecordMaxSize") = "512" : row("SRecordFill") = "0xFF" : row("SRecordAutoGen") = "False"
             ElseIf area.Item1 = "FW" Then
                 ' its HDR is also written as S-records of the image (SRecordAutoGen)
-                row("FlashCodeStart") = area.Item4 : row("FlashCodeSize") = area.Item5
                 row("SRecordStartAddress") = "e(0x20000)" : row("SRecordMaxSize") = "512" : row("SRecordFill") = "0xFF" : row("SRecordAutoGen") = "True"
             End If
             map.Rows.Add(row)
@@ -96,7 +102,7 @@ Public Class SaveAndTransmitTests
     End Sub
 
     ' Opens a page on the folder it keeps in the settings, the device chosen.
-    Private Function OpenPage(menu As String, Optional files As String = Nothing) As ZenteVex.frmTrasTable
+    Private Function OpenPage(menu As String, Optional files As String = Nothing, Optional name As String = Device) As ZenteVex.frmTrasTable
         Dim page = UiHelpers.AppUtilities.ConvertMenuNameToPage(menu)
         Setup.DevicesXml.Salva_Settaggi(Setup.RemoteDevice, Setup.AlterDevice, Constants.DeviceHelpers.SettingsSection, page, "Directory", If(files, folder), False, False)
         ' the main window shown and enabled, as the start leaves it
@@ -106,7 +112,7 @@ Public Class SaveAndTransmitTests
         Dim form = Global.My.MyProject.Forms.frmMDI.MainPanel.Controls.OfType(Of ZenteVex.frmTrasTable).Single()
         ' the device clicked in the list
         form.ListaDevice.ClearSelection()
-        form.ListaDevice.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("ValueColumn").Value) = Device).Selected = True
+        form.ListaDevice.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("ValueColumn").Value) = name).Selected = True
         Return form
     End Function
 
@@ -311,6 +317,32 @@ Public Class SaveAndTransmitTests
             Assert.Equal(Enumerable.Range(&H20000, 300).Select(Function(a) CLng(a)), back.Keys)
             Assert.Equal(image, back.Values.ToArray())
             Assert.StartsWith("S2", File.ReadAllLines(records)(1))
+        Finally
+            ClosePage()
+        End Try
+    End Sub
+    ' An NK copy of a setup map: its memory-map row sent through the bootloader (ToDeviceVia 2, device NkDevice), the map made
+    ' into an HDR by the binary generator over the row's flash code area, as a firmware is.
+    <Fact>
+    Public Sub SetupMapSavedAsNkCopyIsAnHdrOfItsBytes()
+        Dim nk = Path.Combine(folder, "nk")
+        Directory.CreateDirectory(nk)
+        Dim map(255) As Byte
+        Call New Random(501).NextBytes(map)
+        Assert.True(TalvaLor.CalibrationModule.ScriviFileTabellaDaBuffer(Path.Combine(nk, "SET.ECF"), map))
+        EnablePage("SetupMap")
+        Dim install = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", ""))
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommServer", "FileName", Path.Combine(install, "Bin", "ecucommserver"))
+        Setup.CheckDongleAvailability()
+        Dim page = OpenPage("programmenu", nk, NkDevice)
+        Try
+            page.SetupCalibrationList.Rows(0).Selected = True
+            Assert.True(page.SaveSetupCalibrationNK.Enabled)
+            FileChooser.Choose("Save", Path.Combine(nk, "SETNK"))
+            PressInTurn(2)
+            page.SaveSetupCalibrationNK.PerformClick()
+            Dim hdr = Directory.GetFiles(nk, "SETNK.*").Single()
+            Assert.Equal(map, File.ReadAllBytes(hdr).Skip(64).ToArray())
         Finally
             ClosePage()
         End Try
