@@ -28,6 +28,9 @@ Public Class WindowMessageTests
             w.Receive(&H7FFF, 0)
             Assert.False(MainMenuMessaging.MainMenuMessenger.IsHidden)
         Finally
+            ' the requests are left unserved: the timer would act on them during a later test
+            MainMenuMessaging.MainMenuMessenger.IsTopAlignRequested = False
+            MainMenuMessaging.MainMenuMessenger.IsReadOnlyMode = False
             w.Dispose()
         End Try
     End Sub
