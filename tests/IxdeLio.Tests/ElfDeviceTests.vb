@@ -1,5 +1,3 @@
-Imports DeviceContext
-
 ' An ELF-bound device opened again from the device list.
 <Collection("Device editor")>
 Public Class ElfDeviceTests
