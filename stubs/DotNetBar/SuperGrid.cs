@@ -237,7 +237,7 @@ namespace DevComponents.DotNetBar.SuperGrid
     /// <summary>The grid control: its PrimaryGrid holds the data, a DataGridView inside shows and edits it.</summary>
     public partial class SuperGridControl : Control
     {
-        internal readonly DataGridView View = new DataGridView
+        internal readonly DataGridView View = new GridView
         {
             Dock = DockStyle.Fill, AllowUserToAddRows = false, AllowUserToDeleteRows = false, AllowUserToResizeRows = false,
             SelectionMode = DataGridViewSelectionMode.CellSelect,

@@ -296,5 +296,22 @@ namespace DevComponents.DotNetBar.SuperGrid
         }
 
         protected override void OnCreateControl() { base.OnCreateControl(); Hook(); }
+
+        /// <summary>The view. A render event's handler may change the data shown (020 makes the bound table
+        /// case-sensitive, which resets its views): the view then takes the rows anew while it paints them, and Mono
+        /// goes on with the cells of a row it has let go. That pass is dropped and the new rows painted.</summary>
+        private class GridView : DataGridView
+        {
+            private int removals;
+
+            protected override void OnRowsRemoved(DataGridViewRowsRemovedEventArgs e) { removals++; base.OnRowsRemoved(e); }
+
+            protected override void OnPaint(PaintEventArgs e)
+            {
+                int before = removals;
+                try { base.OnPaint(e); }
+                catch (InvalidOperationException) when (removals != before) { Invalidate(); }
+            }
+        }
     }
 }

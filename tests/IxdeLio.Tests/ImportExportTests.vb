@@ -36,11 +36,15 @@ Public Class ImportExportTests
     ''' shows it again, and a window never shown would run its Load (the whole start) there.</summary>
     Private Shared Function LoadEditor(device As ECTDbClassLibrary.ECTDevice) As CanIdEditor.DeviceEditorForm
         Dim editor = FullDevice.LoadEditor(device)
+        TakeOffLoad(editor)
+        Return editor
+    End Function
+
+    Private Shared Sub TakeOffLoad(editor As Form)
         Dim events = CType(GetType(System.ComponentModel.Component).GetProperty("Events", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(editor), System.ComponentModel.EventHandlerList)
         Dim load = GetType(Form).GetField("LoadEvent", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
         events.RemoveHandler(load, events(load))
-        Return editor
-    End Function
+    End Sub
 
     ''' <summary>The device ENGINE's layout written as another device's file (its ELF named), holding
     ''' values of the descriptor MAIN; the open device holds MAIN too.</summary>
@@ -82,6 +86,41 @@ Public Class ImportExportTests
         Dim values = device.DeviceDataSet.Tables("CalibrationValues").Select("CalibrationTypeID = 'MAIN'")
         Assert.Equal({"IDLE_SPEED", "MAX_SPEED"}, values.Select(Function(r) CStr(r("FactoryName"))).OrderBy(Function(n) n).ToArray())
         Assert.Equal(4, CInt(values.Single(Function(r) CStr(r("FactoryName")) = "MAX_SPEED")("NByte")))
+    End Sub
+
+    ' imported into an ELF-bound device, shown on its Values tab, then saved (the ELF's question answered No: it is
+    ' not loaded again); the grid paints the new rows while their table turns case-sensitive (the render's check)
+    <Fact>
+    Public Sub ValuesImportedIntoAnElfDeviceAreSaved()
+        Dim faults As New List(Of Exception)
+        Dim onFault As Threading.ThreadExceptionEventHandler = Sub(o, e) faults.Add(e.Exception)
+        AddHandler Application.ThreadException, onFault
+        Try
+            Using form = EditorForm.Open()
+                form.ExpertMode.PerformClick()
+                ElfBindingTests.BindElf(form)
+                Dim device = DeviceContext.ActiveDevice.CurrentDevice
+                FullDevice.NewDescriptor(device, "MAIN")
+                device.CategoriaDesAttivo = LandaVik.LorneNex.SoftwareCategory.DES
+                ' the descriptor at the ELF's table, as the symbol picked for it in the Descriptors tab
+                Dim main = device.DeviceDataSet.Tables("CalibrationTypes").Select("ID = 'MAIN'").Single()
+                main("Address") = "0x0040401C" : main("FactoryName") = "table[0]"
+                CalibrationImporter.InitializeDeviceEditor()
+                TakeOffLoad(form)
+                form.MainTabs.SelectedTab = form.TabPageCalibrations
+                form.TabCalibrationsObjects.SelectedTab = form.TabPageCalibrationValues
+                PickFile(OtherDevice(device), Sub() AnswerMessages(New List(Of String), "No", "No"))
+                DeviceEditorControlRegistry.ControlRegistry.GetValues().Values_Pulsante_CompleteWithDevice.PerformClick()
+                Application.DoEvents()
+                form.salvaToolStripMenuItem.PerformClick()
+            End Using
+        Finally
+            RemoveHandler Application.ThreadException, onFault
+        End Try
+        Assert.Empty(faults)
+        Dim saved As New DataSet
+        saved.ReadXml(Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.DEV", "ENGINE.ENGINE_FW.XML"))
+        Assert.Equal({"IDLE_SPEED", "MAX_SPEED"}, saved.Tables("CalibrationValues").Select("CalibrationTypeID = 'MAIN'").Select(Function(r) CStr(r("FactoryName"))).OrderBy(Function(n) n).ToArray())
     End Sub
 
     ''' <summary>Cancels the next file dialog.</summary>
