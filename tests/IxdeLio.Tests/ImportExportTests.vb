@@ -7,7 +7,7 @@ Imports DeviceCalibration
 Public Class ImportExportTests
 
     ''' <summary>Answers the next message boxes in turn with the buttons named, noting their texts.</summary>
-    Private Shared Sub AnswerMessages(shown As List(Of String), ParamArray buttons() As String)
+    Friend Shared Sub AnswerMessages(shown As List(Of String), ParamArray buttons() As String)
         If buttons.Length = 0 Then Return
         DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm" AndAlso Not "answered".Equals(c.FindForm().Tag),
                                Sub(c)
@@ -20,7 +20,7 @@ Public Class ImportExportTests
     End Sub
 
     ''' <summary>Types the file into the next file dialog and opens (or saves) it; then does next.</summary>
-    Private Shared Sub PickFile(file As String, Optional [next] As Action = Nothing)
+    Friend Shared Sub PickFile(file As String, Optional [next] As Action = Nothing)
         DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso (c.Text = "Open" OrElse c.Text = "Save") AndAlso c.FindForm().GetType().Name.Contains("Dialog") AndAlso Not "answered".Equals(c.FindForm().Tag),
                                Sub(button)
                                    Dim dialog = button.FindForm()
@@ -34,7 +34,7 @@ Public Class ImportExportTests
 
     ''' <summary>The editor on the device, its Load taken as run at the start: the import hides the window and
     ''' shows it again, and a window never shown would run its Load (the whole start) there.</summary>
-    Private Shared Function LoadEditor(device As ECTDbClassLibrary.ECTDevice) As CanIdEditor.DeviceEditorForm
+    Friend Shared Function LoadEditor(device As ECTDbClassLibrary.ECTDevice) As CanIdEditor.DeviceEditorForm
         Dim editor = FullDevice.LoadEditor(device)
         Dim events = CType(GetType(System.ComponentModel.Component).GetProperty("Events", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(editor), System.ComponentModel.EventHandlerList)
         Dim load = GetType(Form).GetField("LoadEvent", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
@@ -85,7 +85,7 @@ Public Class ImportExportTests
     End Sub
 
     ''' <summary>Cancels the next file dialog.</summary>
-    Private Shared Sub CancelFileDialog()
+    Friend Shared Sub CancelFileDialog()
         DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text = "Cancel" AndAlso c.FindForm().GetType().Name.Contains("Dialog") AndAlso Not "answered".Equals(c.FindForm().Tag),
                                Sub(c) CType(c, Button).PerformClick())
     End Sub
