@@ -42,7 +42,7 @@ Partial Module BitSequenceHelper
                         End If
                         ' Every entry must be an integer; a blank entry, such as one left by a
                         ' trailing comma, makes CInt throw.
-                        inipos = 1 + CInt(bitposition(i))
+                        inipos = CInt(bitposition(i))
                         If Bit_on(Ctrl.Valore_ULONG_DaDevice, inipos) Then
                             CtrlBits = "1" & CtrlBits
                             CtrlValue = "1"
@@ -95,7 +95,7 @@ Partial Module BitSequenceHelper
                                 CtrlBits = "." & CtrlBits
                                 offs = 0
                             End If
-                            inipos = 1 + CInt(bitposition(i))
+                            inipos = CInt(bitposition(i))
                             If Bit_on(TarVal8, inipos) Then
                                 CtrlBits = "1" & CtrlBits
                             Else

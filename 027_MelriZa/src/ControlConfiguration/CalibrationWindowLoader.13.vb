@@ -618,6 +618,11 @@ Partial Module CalibrationWindowLoader
                                             myRow("GaugeDivider") = myControl.GaugeRequestedDivider
                                             myRow("GaugeDelay") = myControl.GaugeDelay
                                             myRow("GaugeMajor") = myControl.GaugeMajor
+                                            If ExtendedGaugeEnabled Then
+                                                myRow("GaugeAllowUserChange") = myControl.Gauge_AllowUserChange
+                                                myRow("GaugeType") = myControl.GaugeType
+                                                myRow("GaugeOrientation") = myControl.GaugeOrientation
+                                            End If
 
                                             myDataSet.Tables(tablename).Rows.Add(myRow)
                                         Case 6

@@ -1,0 +1,139 @@
+Imports AppState
+Imports App.Devices
+
+' The display controls besides the measure box: LED, gauge, memory address and dump, text,
+' picture button and bit flags, each control's sampling.
+<Collection("Displays")>
+Public Class ControlKindTests
+
+    ''' <summary>Confirms, in the channel dialog the program shows next, the device selected at its start.</summary>
+    Private Shared Sub PickDevice()
+        DialogDriver.WhenShown(Function(x) x.Name = "ListaDevice" AndAlso x.Visible AndAlso CType(x, DataGridView).SelectedRows.Count > 0,
+                  Sub(x) DialogDriver.AllControls(x.FindForm()).OfType(Of Button).First(Function(b) b.Name = "SelectB").PerformClick())
+    End Sub
+
+    Private Shared Function Shown(w As Integer, c As VallaLin.CtrlWinClass) As Control
+        Dim found As Boolean, ctl As New Control
+        DisplayState.DisplayForms(w).TryGetControl(c.MyKeyInCollection, found, ctl)
+        Return ctl
+    End Function
+
+    <Fact>
+    Public Sub LedGaugeMemoryAndTextAddedInTheEditorShowTheEcuWhenTheDisplayOpensAgain()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("KINDS", 1234UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        ' the memory address needs the interface's mail right, the dump its export right (granted by the test)
+        DisplaySession.SetInterfaceRights(&HFF)
+        Try
+            ' from the context menu: a LED and a gauge of rpm, a memory address and a dump of ENGINE, a text
+            DisplaySession.PickChannel("rpm")
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_LED")
+            DisplaySession.PickChannel("rpm")
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_GAUGE")
+            PickDevice()
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_MEMORYADDRESS")
+            PickDevice()
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_MEMORYDUMP")
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_TEXT")
+            ' as set in their properties: the LED lights above 1000, the memory controls read 2 bytes at 0x20000
+            For Each c In DisplayState.ControlCache(w).Values
+                If c.tipo = MelriZa.CtrlTypeEnum._LED Then c.LedLimMinIng = 0 : c.LedLimMaxIng = 1000
+                If c.tipo = MelriZa.CtrlTypeEnum._MEMRD OrElse c.tipo = MelriZa.CtrlTypeEnum._DUMPMEM Then
+                    c.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).SetAddress(&H20000)
+                    c.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown) = 2
+                End If
+            Next
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_SAVE")
+            CType(window.ChildForm, Form).Close()
+            DisplaySession.Pump(500)
+            ' opened again from its file (the gauge's row holds every column its reader reads)
+            Dim back = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(Path.Combine(DisplaySession.Data, "USER", "KINDS.WDBX"))
+            Dim controls = DisplayState.ControlCache(back).Values
+            Dim one = Function(kind As Short) controls.Single(Function(c) c.tipo = kind)
+            Dim led = one(MelriZa.CtrlTypeEnum._LED), gauge = one(MelriZa.CtrlTypeEnum._GAUGE)
+            Dim memory = one(MelriZa.CtrlTypeEnum._MEMRD), dump = one(MelriZa.CtrlTypeEnum._DUMPMEM)
+            Assert.Equal("TEXT", one(MelriZa.CtrlTypeEnum._TEXT).CustomTitle)
+            Assert.Equal("0x20000", memory.CustomTitle)
+            Dim gaugeText = Function() CType(Shown(back, gauge), ControlTypes.IGaugeControl).MyGauge_ValueText
+            Dim dumpText = Function() CStr(CType(Shown(back, dump), MelriZa.Controllo_tipo_memorydump).MyDump.Rows(0).Cells(0).Value)
+            Dim live = Function(text As String, lit As Boolean) led.LedCondition = lit AndAlso gaugeText() = text AndAlso DisplayState.DisplayForms(back).GetValueText(memory) = "0x" & CInt(text).ToString("X4")
+            Assert.True(DisplaySession.PumpUntil(Function() live("1234", True), 15000), $"{led.LedCondition} {gaugeText()} {DisplayState.DisplayForms(back).GetValueText(memory)}")
+            ' the dump shows the bytes as the ECU holds them (LSB first)
+            Assert.StartsWith("D204", dumpText().Replace(" ", ""))
+            DisplaySession.WriteEcu(&H20000UL, 500UL, 2)
+            Assert.True(DisplaySession.PumpUntil(Function() live("500", False), 15000), $"{led.LedCondition} {gaugeText()} {DisplayState.DisplayForms(back).GetValueText(memory)}")
+            Assert.StartsWith("F401", dumpText().Replace(" ", ""))
+            ' without the interface's rights the memory address shows no value
+            DisplaySession.SetInterfaceRights(0)
+            Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(back).GetValueText(memory) = "#", 15000), DisplayState.DisplayForms(back).GetValueText(memory))
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PictureButtonAndBitFlagsWriteTheEcuAndFollowIt()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("COMMANDS", 0UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        ' sending a command needs the interface's mail right (granted by the test)
+        DisplaySession.SetInterfaceRights(&HFF)
+        Try
+            ' as set in its properties: rpm's box is a button writing 5 (on) and 0 (off)
+            rpm.CommandValue_ON = "5" : rpm.CommandValue_OFF = "0" : rpm.CommandEnabled = True
+            Dim state = Function() CType(rpm.LastAssignedSwitchStatus, MelriZa.BitOperation)
+            Dim seen = Function() $"{state()} {window.GetValueText(rpm)} {rpm.DatoHex_Originale}"
+            ' the box shows its picture, in the off state the ECU's value gives
+            Assert.True(DisplaySession.PumpUntil(Function() Shown(w, rpm).Controls.OfType(Of MelriZa.Controllo_Command).Any() AndAlso state() = MelriZa.BitOperation.VOCE_OFF, 15000), seen())
+            ' its picture clicked in the middle
+            Dim press = Sub()
+                            Dim picture = Shown(w, rpm).Controls.OfType(Of MelriZa.Controllo_Command).Single()
+                            window.OnCommandImageMouseDown(picture, New MouseEventArgs(MouseButtons.Left, 1, picture.Width \ 2, picture.Height \ 2, 0))
+                        End Sub
+            press()
+            Assert.Equal(5UL, DisplaySession.ReadEcu(&H20000UL, 2))
+            Assert.True(DisplaySession.PumpUntil(Function() state() = MelriZa.BitOperation.VOCE_ON, 15000), seen())
+            press()
+            Assert.Equal(0UL, DisplaySession.ReadEcu(&H20000UL, 2))
+            ' bit flags 0 and 3: set together, cleared together, the other bits kept
+            rpm.BitSequence = "0,3"
+            DisplaySession.WriteEcu(&H20000UL, &H110UL, 2)
+            Assert.True(DisplaySession.PumpUntil(Function() rpm.DatoHex_Originale = "0110" AndAlso state() = MelriZa.BitOperation.VOCE_OFF, 15000), seen())
+            press()
+            Assert.Equal(&H119UL, DisplaySession.ReadEcu(&H20000UL, 2))
+            ' the box shows the two flags (bit 0 first)
+            Assert.True(DisplaySession.PumpUntil(Function() state() = MelriZa.BitOperation.VOCE_ON AndAlso window.GetValueText(rpm) = "0x0003", 15000), seen())
+            press()
+            Assert.Equal(&H110UL, DisplaySession.ReadEcu(&H20000UL, 2))
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SamplingSetToDisabledStopsTheControlsReadingUntilItIsSetAgain()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("SAMPLED", 100UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x0064", 15000), window.GetValueText(rpm))
+        ' the selected box's sampling, chosen in the dialog of the context menu's sampling item
+        Dim choose = Sub(kind As String)
+                         DialogDriver.WhenShown(Function(c) c.Name = kind AndAlso c.Visible,
+                                                Sub(c)
+                                                    CType(c, RadioButton).Checked = True
+                                                    DialogDriver.AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Name = "OK_Button").PerformClick()
+                                                End Sub)
+                         window.ExecuteMenuCommand("WINEDITOR_POPUP_SAMPLINGHANDLING")
+                     End Sub
+        window.SelectControl(rpm, True)
+        choose("disabled")
+        Assert.Equal(LandaVik.LorneNex.SamplingTypes.Disabled, rpm.SamplingType)
+        DisplaySession.WriteEcu(&H20000UL, 200UL, 2)
+        DisplaySession.Pump(3000)
+        Assert.Equal("0x0064", window.GetValueText(rpm))
+        choose("maxspeed")
+        Assert.Equal(LandaVik.LorneNex.SamplingTypes.MaxSpeed, rpm.SamplingType)
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x00C8", 15000), window.GetValueText(rpm))
+    End Sub
+End Class
