@@ -55,15 +55,23 @@ Public Class ControlKindTests
             Dim memory = one(MelriZa.CtrlTypeEnum._MEMRD), dump = one(MelriZa.CtrlTypeEnum._DUMPMEM)
             Assert.Equal("TEXT", one(MelriZa.CtrlTypeEnum._TEXT).CustomTitle)
             Assert.Equal("0x20000", memory.CustomTitle)
-            Dim gaugeText = Function() CType(Shown(back, gauge), ControlTypes.IGaugeControl).MyGauge_ValueText
+            ' the gauge's text and needle
+            Dim gaugeText = Function() CType(Shown(back, gauge), ControlTypes.IGaugeControl).MyGauge_ValueText &
+                                "/" & DialogDriver.AllControls(Shown(back, gauge)).OfType(Of DevComponents.Instrumentation.GaugeControl).Single().GetPointerValue("MyValuePointer")
             Dim dumpText = Function() CStr(CType(Shown(back, dump), MelriZa.Controllo_tipo_memorydump).MyDump.Rows(0).Cells(0).Value)
-            Dim live = Function(text As String, lit As Boolean) led.LedCondition = lit AndAlso gaugeText() = text AndAlso DisplayState.DisplayForms(back).GetValueText(memory) = "0x" & CInt(text).ToString("X4")
+            Dim live = Function(text As String, lit As Boolean) led.LedCondition = lit AndAlso gaugeText() = text & "/" & text AndAlso DisplayState.DisplayForms(back).GetValueText(memory) = "0x" & CInt(text).ToString("X4")
             Assert.True(DisplaySession.PumpUntil(Function() live("1234", True), 15000), $"{led.LedCondition} {gaugeText()} {DisplayState.DisplayForms(back).GetValueText(memory)}")
             ' the dump shows the bytes as the ECU holds them (LSB first)
             Assert.StartsWith("D204", dumpText().Replace(" ", ""))
             DisplaySession.WriteEcu(&H20000UL, 500UL, 2)
             Assert.True(DisplaySession.PumpUntil(Function() live("500", False), 15000), $"{led.LedCondition} {gaugeText()} {DisplayState.DisplayForms(back).GetValueText(memory)}")
             Assert.StartsWith("F401", dumpText().Replace(" ", ""))
+            ' a value typed into the memory address's editor is written at its address
+            DisplayState.DisplayForms(back).EditMeasureValue(memory)
+            Dim editor = DisplayState.DisplayForms(back).ValueWriters(memory.MyKeyInCollection).EditFreedomTextBox
+            editor.Text = "777"
+            DisplayState.DisplayForms(back).KeyAction_FormulaEditor(CStr(editor.Tag), 13, False)
+            Assert.Equal(777UL, DisplaySession.ReadEcu(&H20000UL, 2))
             ' without the interface's rights the memory address shows no value
             DisplaySession.SetInterfaceRights(0)
             Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(back).GetValueText(memory) = "#", 15000), DisplayState.DisplayForms(back).GetValueText(memory))
