@@ -144,4 +144,54 @@ Public Class ControlKindTests
         Assert.Equal(LandaVik.LorneNex.SamplingTypes.MaxSpeed, rpm.SamplingType)
         Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x00C8", 15000), window.GetValueText(rpm))
     End Sub
+
+    <Fact>
+    Public Sub CalibrationValueShowsTheEcusValueAndWritesOneTypedIntoIt()
+        ' ENGINE's addresses are known once a window shows one of its channels
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        DisplaySession.OpenRpmDisplay("CALRPM", 0UL, rpm)
+        ' IDLE_SPEED: 2 bytes from the start of calibration T (4000)
+        DisplaySession.WriteEcu(4000UL, 800UL, 2)
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("CALVALUE"))
+        Dim window = DisplayState.DisplayForms(w)
+        DisplaySession.PickChannel("IDLE_SPEED")
+        window.ExecuteMenuCommand("WINEDITOR_POPUP_CALIBRATIONVALUE")
+        Dim idle = DisplayState.ControlCache(w).Values.Single()
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(idle) = "0x0320", 15000), window.GetValueText(idle))
+        DisplaySession.SetInterfaceRights(&HFF)
+        Try
+            window.EditMeasureValue(idle)
+            Dim editor = window.ValueWriters(idle.MyKeyInCollection).EditFreedomTextBox
+            editor.Text = "900"
+            window.KeyAction_FormulaEditor(CStr(editor.Tag), 13, False)
+            Assert.Equal(900UL, DisplaySession.ReadEcu(4000UL, 2))
+            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(idle) = "0x0384", 15000), window.GetValueText(idle))
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SliderMovedOnScreenWhileF4IsOnWritesTheEcu()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("SLIDER", 800UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        DisplaySession.PickChannel("rpm")
+        window.ExecuteMenuCommand("WINEDITOR_POPUP_POT")
+        Dim slider = DisplayState.ControlCache(w).Values.Single(Function(c) c.tipo = MelriZa.CtrlTypeEnum._POT)
+        Dim pointer = CType(Shown(w, slider), MelriZa.Controllo_tipo_potenziometro).MyCursor.LinearScales(0).Pointers(Access.PotentiometerCalibrationModule.DisplayMode)
+        ' F4 off: the slider follows the ECU and can't be moved
+        Assert.True(DisplaySession.PumpUntil(Function() pointer.Value = 800, 15000), pointer.Value.ToString())
+        Assert.False(pointer.AllowUserChange)
+        Try
+            ' F4 on: moved to 2000, the value is written
+            BitSequenceConversion.BitSequenceHelper.RunPeriodicUpdate()
+            Assert.True(DisplaySession.PumpUntil(Function() pointer.AllowUserChange, 5000))
+            pointer.Value = 2000
+            Assert.True(DisplaySession.PumpUntil(Function() DisplaySession.ReadEcu(&H20000UL, 2) = 2000UL, 15000))
+            Assert.True(DisplaySession.PumpUntil(Function() rpm.Valore_ULONG_DaDevice = 2000UL, 15000))
+        Finally
+            If DeviceLink.DeviceLinkModule.LinkEnabled Then BitSequenceConversion.BitSequenceHelper.RunPeriodicUpdate()
+        End Try
+    End Sub
 End Class
