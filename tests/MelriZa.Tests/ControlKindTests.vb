@@ -60,6 +60,9 @@ Public Class ControlKindTests
                                 "/" & DialogDriver.AllControls(Shown(back, gauge)).OfType(Of DevComponents.Instrumentation.GaugeControl).Single().GetPointerValue("MyValuePointer")
             Dim dumpText = Function() CStr(CType(Shown(back, dump), MelriZa.Controllo_tipo_memorydump).MyDump.Rows(0).Cells(0).Value)
             Dim live = Function(text As String, lit As Boolean) led.LedCondition = lit AndAlso gaugeText() = text & "/" & text AndAlso DisplayState.DisplayForms(back).GetValueText(memory) = "0x" & CInt(text).ToString("X4")
+            ' the gauge's scale spans the channel's limits
+            Dim scale = DialogDriver.AllControls(Shown(back, gauge)).OfType(Of DevComponents.Instrumentation.GaugeControl).Single().CircularScales(0)
+            Assert.Equal({0.0, 65535.0}, {scale.MinValue, scale.MaxValue})
             Assert.True(DisplaySession.PumpUntil(Function() live("1234", True), 15000), $"{led.LedCondition} {gaugeText()} {DisplayState.DisplayForms(back).GetValueText(memory)}")
             ' the dump shows the bytes as the ECU holds them (LSB first)
             Assert.StartsWith("D204", dumpText().Replace(" ", ""))

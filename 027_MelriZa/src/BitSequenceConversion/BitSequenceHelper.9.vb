@@ -22,11 +22,10 @@ Partial Module BitSequenceHelper
     Public Sub ComputeGaugeTicks(ByVal windowIndex As Integer, ByVal ctrl As VallaLin.CtrlWinClass)
         If ctrl.tipo <> MelriZa.CtrlTypeEnum._GAUGE Then Exit Sub
         Dim win As App.Calibration.DisplayWindow = DisplayState.DisplayForms(windowIndex)
-        Dim bits As Integer = ctrl.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown)
-        Dim signed As Boolean = GallaNor.EvneZa.IsSigned(ctrl.RepresentationAndControlType)
         Dim divider As Integer = Math.Max(1, ctrl.GaugeRequestedDivider)
-        Dim low As Double = ctrl.CustomScaling.BintoingDouble_X(win.GetMinLimit(ctrl), bits, signed) / divider
-        Dim high As Double = ctrl.CustomScaling.BintoingDouble_X(win.GetMaxLimit(ctrl), bits, signed) / divider
+        ' the control's display limits (its channel's MinGraph/MaxGraph, or its own), as the gauge rests at the minimum offline
+        Dim low As Double = ctrl.Custom_TEXTCONTROL_LimMinimum_ING_scaled / divider
+        Dim high As Double = ctrl.Custom_TEXTCONTROL_LimMaximum_ING_scaled / divider
         If high <= low Then high = low + 1
         win.SetGaugeRangeAndTicks(ctrl, low, high, divider, (high - low) / 10, (high - low) / 50, 0)
     End Sub
