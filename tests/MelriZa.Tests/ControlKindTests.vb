@@ -129,9 +129,11 @@ Public Class ControlKindTests
         Dim window = DisplayState.DisplayForms(w)
         Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x0064", 15000), window.GetValueText(rpm))
         ' the selected box's sampling, chosen in the dialog of the context menu's sampling item
+        Dim label As String = Nothing
         Dim choose = Sub(kind As String)
                          DialogDriver.WhenShown(Function(c) c.Name = kind AndAlso c.Visible,
                                                 Sub(c)
+                                                    label = c.Text
                                                     CType(c, RadioButton).Checked = True
                                                     DialogDriver.AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Name = "OK_Button").PerformClick()
                                                 End Sub)
@@ -139,6 +141,7 @@ Public Class ControlKindTests
                      End Sub
         window.SelectControl(rpm, True)
         choose("disabled")
+        Assert.Equal("Disabled", label)
         Assert.Equal(LandaVik.LorneNex.SamplingTypes.Disabled, rpm.SamplingType)
         DisplaySession.WriteEcu(&H20000UL, 200UL, 2)
         DisplaySession.Pump(3000)
