@@ -129,6 +129,26 @@ Public Class MyVarAddressAndSize
         RicalcolaIndirizzoASize(comm, DeviceName, online)
         Return AddressIsOk(online)
     End Function
+    ''' <summary>
+    ''' The address a memory control's properties name (027 FrmProperties passes the text of its address row):
+    ''' "0x..." the address itself, "*n" the ECU's static table entry n, else a variable's factory name.
+    ''' </summary>
+    Public Function CalcolaIndirizzoASize(ByVal comm As SyneBex, ByVal DeviceName As String, ByVal online As Boolean, ByVal address As String, ByVal extra As Integer) As Boolean
+        address = Trim(address)
+        If address.StartsWith("0x", StringComparison.OrdinalIgnoreCase) Then
+            VarSource.Type = AddressType.Direct
+            VarSource.FullAddressProperty(online).SetAddress(LandaVik.StringModule.ValEsa(address))
+            Return AddressIsOk(online)
+        ElseIf address.StartsWith("*") Then
+            VarSource.Type = AddressType.StaticTable
+            VarSource.StaticTableIndex = CInt(Val(address.Substring(1)))
+        Else
+            VarSource.Type = AddressType.FactoryNameInDb
+            VarSource.FactoryName = address
+        End If
+        RicalcolaIndirizzoASize(comm, DeviceName, online)
+        Return AddressIsOk(online)
+    End Function
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim copy As MyVarAddressAndSize = DirectCast(MemberwiseClone(), MyVarAddressAndSize)
         copy.VarSource = DirectCast(VarSource.Clone, VariableSource)

@@ -200,4 +200,40 @@ Public Class ControlKindTests
             If DeviceLink.DeviceLinkModule.LinkEnabled Then BitSequenceConversion.BitSequenceHelper.RunPeriodicUpdate()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub PropertiesOfAMemoryAddressOpenWithItsAddressAndApplyIt()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("PROPS", 1234UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        ' editing needs the manager right, the memory address the mail right (granted by the test)
+        DisplaySession.SetInterfaceRights(&HFF)
+        Try
+            PickDevice()
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_MEMORYADDRESS")
+            Dim memory = DisplayState.ControlCache(w).Values.Single(Function(c) c.tipo = MelriZa.CtrlTypeEnum._MEMRD)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            window.HandleControlClick(memory)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_PROPERTIES")
+            Dim properties = Application.OpenForms.OfType(Of MelriZa.FrmProperties)().Single()
+            Dim grid = DialogDriver.AllControls(properties).OfType(Of DataGridView).First(Function(g) g.Name = "MainSettingsGrid")
+            ' the address and the size typed into their rows
+            Assert.Equal("0x0", CStr(grid.Rows(3).Cells(0).Value))
+            Dim type = Sub(row As Integer, text As String)
+                           grid.CurrentCell = grid.Rows(row).Cells(0)
+                           grid.BeginEdit(True)
+                           grid.EditingControl.Text = text
+                           grid.EndEdit()
+                       End Sub
+            type(3, "0x20000")
+            type(4, "2")
+            grid.CurrentCell = grid.Rows(0).Cells(0)
+            DialogDriver.AllControls(properties).OfType(Of MenuStrip).Single().Items.Cast(Of ToolStripItem).Single(Function(i) i.Name = "apply_command").PerformClick()
+            Assert.Equal(&H20000UL, memory.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).ReadOnlyAddressValue)
+            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(memory) = "0x04D2", 15000), window.GetValueText(memory))
+            properties.Close()
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
 End Class

@@ -148,15 +148,18 @@ End Enum
 End Namespace
 
 Namespace MelriZa
-''' <summary>Kinds of display structure a control shows.</summary>
+''' <summary>
+''' The kinds of control the properties dialog edits, as their control type (CtrlWinClass.tipo): text,
+''' measure box, LED, gauge, slider, memory address, memory dump.
+''' </summary>
 Public Enum DISPLAY_STRUCT_ID
-    Scalar_NUM = 0
-    Bool = 1
-    led = 2
-    litestringa = 3
-    campo_dump_eeprom = 4
-    Histo1D = 5
-    STRIP_CHART = 6
+    litestringa = 1
+    Scalar_NUM = 2
+    led = 4
+    STRIP_CHART = 5
+    Histo1D = 6
+    Bool = 11
+    campo_dump_eeprom = 13
 End Enum
 
 ''' <summary>The sliders of the external knob box.</summary>

@@ -72,7 +72,6 @@ Partial Public Class FrmProperties
         Grid.AllowUserToResizeColumns = True
         Grid.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Grid.RowHeadersWidthSizeMode = DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders
-        Grid.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
         Grid.ColumnHeadersHeight = CInt(FontModule.GetCustomFontSize(AppState.DisplayState.ScaleFactor) * 2) + 3
         Grid.Columns(ButtonColumnIndex).AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
         Grid.Columns(_valueColumnIndex).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill

@@ -276,7 +276,7 @@ Partial Public Class FrmProperties
     End Sub
     Friend WithEvents TableLayoutPanel2 As TableLayoutPanel
     Friend WithEvents Panel1 As Panel
-    Friend WithEvents Prop As TabControl
+    Friend WithEvents Prop As System.Windows.Forms.TabControl
     Friend WithEvents MainSettings As TabPage
     Friend WithEvents Scaling As TabPage
     Friend WithEvents Look As TabPage
