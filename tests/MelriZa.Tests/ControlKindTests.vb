@@ -91,12 +91,34 @@ Public Class ControlKindTests
         ' sending a command needs the interface's mail right (granted by the test)
         DisplaySession.SetInterfaceRights(&HFF)
         Try
-            ' as set in its properties: rpm's box is a button writing 5 (on) and 0 (off)
-            rpm.CommandValue_ON = "5" : rpm.CommandValue_OFF = "0" : rpm.CommandEnabled = True
+            ' in its properties (edit mode, the box clicked, "Properties"): a button writing 5 (on) and 0 (off)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            window.HandleControlClick(rpm)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_PROPERTIES")
+            Dim properties = Application.OpenForms.OfType(Of MelriZa.FrmProperties)().Single()
+            Dim grid = DialogDriver.AllControls(properties).OfType(Of DataGridView).First(Function(g) g.Name = "CommandGrid")
+            Dim type = Sub(row As Integer, text As String)
+                           grid.CurrentCell = grid.Rows(row).Cells(0)
+                           grid.BeginEdit(True)
+                           grid.EditingControl.Text = text
+                           grid.EndEdit()
+                       End Sub
+            ' the check box ticked
+            grid.CurrentCell = grid.Rows(0).Cells(0)
+            grid.Rows(0).Cells(0).Value = True
+            type(1, "5")
+            type(2, "0")
+            grid.CurrentCell = grid.Rows(3).Cells(0)
+            DialogDriver.AllControls(properties).OfType(Of MenuStrip).Single().Items.Cast(Of ToolStripItem).Single(Function(i) i.Name = "apply_command").PerformClick()
+            properties.Close()
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            Assert.True(rpm.CommandEnabled)
+            ' (the box is read again once its properties are applied)
+            DisplaySession.Pump(1000)
             Dim state = Function() CType(rpm.LastAssignedSwitchStatus, MelriZa.BitOperation)
             Dim seen = Function() $"{state()} {window.GetValueText(rpm)} {rpm.DatoHex_Originale}"
             ' the box shows its picture, in the off state the ECU's value gives
-            Assert.True(DisplaySession.PumpUntil(Function() Shown(w, rpm).Controls.OfType(Of MelriZa.Controllo_Command).Any() AndAlso state() = MelriZa.BitOperation.VOCE_OFF, 15000), seen())
+            Assert.True(DisplaySession.PumpUntil(Function() Shown(w, rpm).Controls.OfType(Of MelriZa.Controllo_Command).Any() AndAlso rpm.RisultatoUltimaLettura AndAlso state() = MelriZa.BitOperation.VOCE_OFF, 15000), seen())
             ' its picture clicked in the middle
             Dim press = Sub()
                             Dim picture = Shown(w, rpm).Controls.OfType(Of MelriZa.Controllo_Command).Single()
