@@ -36,7 +36,7 @@ Public Class LimitsTests
         ControlRegistry.GetLimits().DeleteLimitsButton_Code()
         FullDevice.CloseEditor(editor)
         ' maximum 2 x 256 + 10, minimum 10
-        Assert.Equal({"Limit values:" & vbCrLf & "SPEED_MAX =  522" & vbCrLf & "SPEED_MIN =  10Continue?"}, shown)
+        Assert.Equal({"Limit values:" & vbCrLf & "SPEED_MAX =  522" & vbCrLf & "SPEED_MIN =  10" & vbLf & "Continue?"}, shown)
         Assert.True(device.SimpleDeviceDatabaseSave(False, False))
         Dim saved = EditorForm.Saved()
         Assert.Empty(saved.Tables("CalibrationLimits").Select("CalibrationTypeID = 'MAIN'"))
@@ -57,5 +57,19 @@ Public Class LimitsTests
         Assert.Single(shown)
         Assert.Equal(2, device.DeviceDataSet.Tables("CalibrationLimits").Select("CalibrationTypeID = 'MAIN'").Length)
         Assert.Empty(device.DeviceDataSet.Tables("CalibrationValues").Select("CalibrationTypeID = 'MAIN'"))
+    End Sub
+
+    <Fact>
+    Public Sub TheLimitsListShowsTheLimitsText()
+        Dim tab As String = Nothing
+        Dim editor = DeviceWithLimits(tab)
+        DeviceCalibration.CalibrationImporter.BindCalibrationLimits(True)
+        Dim grid = ControlRegistry.GetLimits().LIMITS_ALL
+        Dim names = grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("FactoryName").FormattedValue)).ToArray()
+        ' a row lower than its text is drawn empty under Mono
+        Dim tooLow = grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Height < r.GetPreferredHeight(r.Index, DataGridViewAutoSizeRowMode.AllCells, True)).Count()
+        FullDevice.CloseEditor(editor)
+        Assert.Equal({"SPEED_MAX", "SPEED_MIN"}, names)
+        Assert.Equal(0, tooLow)
     End Sub
 End Class

@@ -470,6 +470,10 @@ Namespace DeviceCalibration
 
             End If
 
+            ' Mono does not apply the grid's AutoSizeRowsMode to the rows the binding adds: they keep the
+            ' template's 17 pixels, too low for their text, and are drawn empty.
+            grid.AutoResizeRows()
+
             ' This runs last, after all visibility and width changes.
             Call CorreggiRappresentazioneVerticalScrollBarDataGridView(grid)
 
