@@ -129,8 +129,17 @@ Public Class ControlKindTests
             Assert.True(DisplaySession.PumpUntil(Function() state() = MelriZa.BitOperation.VOCE_ON, 15000), seen())
             press()
             Assert.Equal(0UL, DisplaySession.ReadEcu(&H20000UL, 2))
-            ' bit flags 0 and 3: set together, cleared together, the other bits kept
-            rpm.BitSequence = "0,3"
+            ' bit flags 0 and 3 (the box's bit sequence in its properties): set together, cleared together, the other bits kept
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            window.HandleControlClick(rpm)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_PROPERTIES")
+            properties = MdiController.PropertiesForm
+            grid = DialogDriver.AllControls(properties).OfType(Of DataGridView).First(Function(g) g.Name = "ScalingGrid")
+            type(0, "0,3")
+            DialogDriver.AllControls(properties).OfType(Of MenuStrip).Single().Items.Cast(Of ToolStripItem).Single(Function(i) i.Name = "apply_command").PerformClick()
+            properties.Close()
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            Assert.Equal("0,3", rpm.BitSequence)
             DisplaySession.WriteEcu(&H20000UL, &H110UL, 2)
             Assert.True(DisplaySession.PumpUntil(Function() rpm.DatoHex_Originale = "0110" AndAlso state() = MelriZa.BitOperation.VOCE_OFF, 15000), seen())
             press()
@@ -254,6 +263,47 @@ Public Class ControlKindTests
             Assert.Equal(&H20000UL, memory.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).ReadOnlyAddressValue)
             Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(memory) = "0x04D2", 15000), window.GetValueText(memory))
             properties.Close()
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LedLimitsSetInItsPropertiesLightItOutsideThem()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("LEDPROPS", 1234UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        ' editing needs the interface's manager right (granted by the test)
+        DisplaySession.SetInterfaceRights(&HFF)
+        Try
+            DisplaySession.PickChannel("rpm")
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_LED")
+            Dim led = DisplayState.ControlCache(w).Values.Single(Function(c) c.tipo = MelriZa.CtrlTypeEnum._LED)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            window.HandleControlClick(led)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_PROPERTIES")
+            ' (the dialog the program opened: an applied one is hidden and may stay among the open forms)
+            Dim properties = MdiController.PropertiesForm
+            Dim grid = DialogDriver.AllControls(properties).OfType(Of DataGridView).First(Function(g) g.Name = "LedGrid")
+            Dim type = Sub(row As Integer, text As String)
+                           grid.CurrentCell = grid.Rows(row).Cells(0)
+                           grid.BeginEdit(True)
+                           grid.EditingControl.Text = text
+                           grid.EndEdit()
+                       End Sub
+            ' lit outside 0 .. 1000 (the rows read as the language file names them)
+            Assert.Equal("Lit", CStr(grid.Rows(1).HeaderCell.Value))
+            type(1, "outside minimum and maximum")
+            type(3, "0")
+            type(5, "1000")
+            grid.CurrentCell = grid.Rows(2).Cells(0)
+            DialogDriver.AllControls(properties).OfType(Of MenuStrip).Single().Items.Cast(Of ToolStripItem).Single(Function(i) i.Name = "apply_command").PerformClick()
+            properties.Close()
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            Assert.Equal({0.0, 1000.0}, {led.LedLimMinIng, led.LedLimMaxIng})
+            Assert.True(DisplaySession.PumpUntil(Function() led.LedCondition, 15000))
+            DisplaySession.WriteEcu(&H20000UL, 500UL, 2)
+            Assert.True(DisplaySession.PumpUntil(Function() Not led.LedCondition, 15000))
         Finally
             DisplaySession.SetInterfaceRights(0)
         End Try

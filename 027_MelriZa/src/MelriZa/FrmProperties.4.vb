@@ -365,7 +365,7 @@ Partial Public Class FrmProperties
 
           ' The normalised integer is written back only when it differs from the cell text. For
           ' example, "3.7" becomes "4", because CInt rounds.
-          If CStr(BitIndex).Trim() <> CStr(BitGrid.Rows(7).Cells(_valueColumnIndex).Value).Trim() Then BitGrid.Rows(7).Cells(_valueColumnIndex).Value = CStr(BitIndex).Trim()
+          If CStr(BitIndex).Trim() <> Trim(CStr(BitGrid.Rows(7).Cells(_valueColumnIndex).Value)) Then BitGrid.Rows(7).Cells(_valueColumnIndex).Value = CStr(BitIndex).Trim()
 
           Dim UpperCase As String = CStr(BitGrid.Rows(2).Cells(_valueColumnIndex).Value)
           Dim LowerCase As String = CStr(BitGrid.Rows(1).Cells(_valueColumnIndex).Value)
