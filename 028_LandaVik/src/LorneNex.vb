@@ -1416,7 +1416,9 @@ Public Module LorneNex
         Stable = PreloadedAndLoadedAndRead
         ValidStable = PreloadedAndLoadedAndRead
         IsOK_and_Not_Updating_the_DSP_values = PreloadedAndLoadedAndRead
-        Has_all_data_is_OK_sent_by_remote = PreloadedAndLoadedAndRead
+        ' A state of its own past the stages (the displays' poll reloads a table in it): the remote
+        ' side reports all its data sent.
+        Has_all_data_is_OK_sent_by_remote = 4
     End Enum
 
 

@@ -165,4 +165,76 @@ Public Class CalibrationEditTests
         TypeAndReturn(table.Valore_input_diretto, "9")
         Assert.Equal(9.0, surface.Data.GetValue(2, 0))
     End Sub
+
+    ''' <summary>
+    ''' A calibration window (USER\WPMAP.CWD\WPMAP.WDBX) holding FUEL_MAP: its working point (animation on from the table's load) follows the
+    ''' axes' reference channels map_rpm and map_load as the ECU holds them.
+    ''' </summary>
+    <Fact>
+    Public Sub WorkingPointFollowsTheAxesChannels()
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        DisplaySession.OpenRpmDisplay("WPRPM", 0UL, rpm)
+        Dim bytes As Byte() = {10, 20, 30, 40, 50, 1, 2, 3, 4, 5, 6}
+        For i = 0 To bytes.Length - 1
+            DisplaySession.WriteEcu(4006UL + CULng(i), bytes(i), 1)
+        Next
+        ' the axes' channels (rpm 20, load 50)
+        DisplaySession.WriteEcu(&H20030UL, 20, 1)
+        DisplaySession.WriteEcu(&H20031UL, 50, 1)
+        Dim folder = Path.Combine(DisplaySession.Data, "USER", "WPMAP.CWD")
+        Directory.CreateDirectory(folder)
+        Dim ds As New DataSet("DataWindow")
+        With ds.Tables.Add("Main")
+            For Each c In {"Top", "Left", "Width", "Height", "SmoothingLevel"}
+                .Columns.Add(c, GetType(Integer))
+            Next
+            .Columns.Add("Loggable", GetType(Boolean))
+            .Rows.Add(10, 20, 400, 300, 0, False)
+        End With
+        For Each t In {"CalibrationValue", "CalibrationCurve", "CalibrationMap"}
+            With ds.Tables.Add(t)
+                For Each c In {"Order", "LocationX", "LocationY", "MemorySize", "SourceVarType", "EFIID", "SamplingType", "CalibrationNumber", "Category", "OffsetFromCalibrationStartAddress", "TwoDChartType"}
+                    .Columns.Add(c, GetType(Integer))
+                Next
+                For Each c In {"DeviceName", "FactoryName", "Address", "Descriptor"}
+                    .Columns.Add(c)
+                Next
+                For Each c In {"MinimumSamplingInterval", "ThreeDChartRotation", "ThreeDChartElevation"}
+                    .Columns.Add(c, GetType(Double))
+                Next
+                For Each c In {"GridIsVisible", "TwoDChartSingleCurve", "ThreeDChartIsVisible"}
+                    .Columns.Add(c, GetType(Boolean))
+                Next
+            End With
+        Next
+        ' FUEL_MAP from byte 6 of calibration T, read again every second
+        ds.Tables("CalibrationMap").Rows.Add(1, 0, 0, 11, 0, 0, 0, 0, 1, 6, 0, "ENGINE", "FUEL_MAP", "0", "T", 1.0, 0.0, 0.0, True, False, False)
+        ds.WriteXml(Path.Combine(folder, "WPMAP.WDBX"), XmlWriteMode.WriteSchema)
+        ' the loader upper-cases the path it is given: named from the data folder, as the program's folders are
+        Dim before = Environment.CurrentDirectory
+        Environment.CurrentDirectory = DisplaySession.Data
+        Dim w As Integer
+        Try
+            w = ControlConfiguration.CalibrationWindowLoader.OpenCalibrationWindow("USER\WPMAP.CWD\WPMAP.CDB", True, DisplayFormStateClass.CONTAINER_TYPE.CALIBRATIONITEMS, ZenmeRix.MainModule.PageTabStrip.SelectedTab.Name)
+        Finally
+            Environment.CurrentDirectory = before
+        End Try
+        Assert.True(w >= 0)
+        ' closed again: its relative name would not reopen from a saved workspace
+        Try
+            Dim map = DisplayState.ControlCache(w).Values.Single()
+            Dim table = CType(DisplayState.DisplayForms(w).ControlsByKey.Item(map.MyKeyInCollection), Controllo_tipo_CalibrationArray)
+            Dim g = DialogDriver.AllControls(table).OfType(Of DataGridView).Single(Function(x) x.Name = "Grid_New")
+            Assert.True(DisplaySession.PumpUntil(Function() Cells(g) = "1,2,3 | 4,5,6", 15000), Cells(g))
+            ' the working point (animation is on from the window's load): row of load 50, column of rpm 20
+            Dim point = Function() $"{DisplayState.FormStates(w).Lastr_trovato},{DisplayState.FormStates(w).Lastc_trovato}"
+            Assert.True(DisplaySession.PumpUntil(Function() point() = "2,2", 5000), point())
+            DisplaySession.WriteEcu(&H20030UL, 30, 1)
+            DisplaySession.WriteEcu(&H20031UL, 40, 1)
+            Assert.True(DisplaySession.PumpUntil(Function() point() = "1,3", 5000), point())
+        Finally
+            CType(DisplayState.DisplayForms(w).ChildForm, Form).Close()
+        End Try
+    End Sub
 End Class

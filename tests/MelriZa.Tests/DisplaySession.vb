@@ -141,6 +141,9 @@ Public Class DisplaySession
         ' the device's addresses again as after a change of the table
         WriteStaticTableEntry(0, &H20000UL, 2)
         WriteEcu(&H20000UL, value, 2)
+        ' FUEL_MAP's axes' channels map_rpm and map_load: entries 4 and 5, 1 byte each at 0x20030 and 0x20031
+        WriteStaticTableEntry(4, &H20030UL, 1)
+        WriteStaticTableEntry(5, &H20031UL, 1)
         DisplayState.DisplayForms(w).ReactivateDevice("ENGINE", False)
         Return w
     End Function
@@ -206,6 +209,9 @@ Public Class DisplaySession
             Next
             .Rows.Add("rpm", "Giri motore", "Engine speed", "", "", "0x10000", "", "", "rpm", 2, 0, 0, False, 0, 65535, 0, 0, 1, 0, 0, 1)
             .Rows.Add("coolant", "Temperatura", "Coolant temperature", "", "", "0x10002", "", "", "degC", 1, 256, 1, False, -40, 215, 0, 0, 1, -40, 0, 1)
+            ' FUEL_MAP's axes' reference channels (static table entries 4 and 5; the editor's data names 1 and 2, here the engine's)
+            .Rows.Add("map_rpm", "Giri mappa", "Map rpm", "", "", "0x10018", "", "", "rpm", 1, 0, 4, False, 0, 255, 0, 0, 1, 0, 0, 1)
+            .Rows.Add("map_load", "Carico mappa", "Map load", "", "", "0x1001E", "", "", "%", 1, 0, 5, False, 0, 255, 0, 0, 1, 0, 0, 1)
         End With
         With ds.Tables.Add("ELFData")
             For Each c In {"ELFName", "ELFDate", "ELFIDStringName", "ELFIDStringAddress", "ELFIDStringSize", "ELFIDStringValue"}
@@ -231,6 +237,9 @@ Public Class DisplaySession
         calibrations.ReadXml(engineXml, XmlReadMode.IgnoreSchema)
         For Each t In {"Groups", "CalibrationTypes", "MemoryMap", "CalibrationScalings", "CalibrationValues", "CalibrationMaps"}
             ds.Merge(calibrations.Tables(t))
+        Next
+        For Each m In ds.Tables("CalibrationMaps").Select("FactoryName='FUEL_MAP'")
+            m("BreakPoint1_ReferenceChannel") = "4" : m("BreakPoint2_ReferenceChannel") = "5"
         Next
         ' its first calibration can learn: the learn state through the ECU's static table entry 3
         With ds.Tables("MemoryMap")

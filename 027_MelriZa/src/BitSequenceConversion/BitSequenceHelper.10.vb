@@ -27,11 +27,14 @@ Partial Module BitSequenceHelper
     ''' The start address of a calibration (its memory-map row, by category and 1-based index) in a
     ''' device, read from the device's database through the device scanner and kept in the cache of
     ''' its category under device, descriptor and extension. AddressFound is False when the device
-    ''' database cannot be read or holds no downloadable calibration of that category.
+    ''' database cannot be read or holds no downloadable calibration of that category. The device is
+    ''' asked on line while connected: off line the scanner clears the device's static-table start,
+    ''' which the poll then misses. fromDialog (True from the channel dialog, False from the poll)
+    ''' does not change the lookup.
     ''' </summary>
     Public Function ReadDeviceAddress(ByVal windowIndex As Integer, ByVal deviceFullPath As String, ByVal category As LorneNex.SoftwareCategory,
                                       ByVal descriptorName As String, ByVal extension As String, ByVal memoryMapIndex As Integer,
-                                      ByVal deviceName As String, ByVal onLine As Boolean, ByVal windowTitle As String, ByRef AddressFound As Boolean) As AddressS
+                                      ByVal deviceName As String, ByVal fromDialog As Boolean, ByVal windowTitle As String, ByRef AddressFound As Boolean) As AddressS
         Dim key As String = UCase(deviceName & "|" & descriptorName & "|" & extension & "|" & memoryMapIndex)
         Dim cache() As AddressCacheEntry
         Select Case category
@@ -54,7 +57,7 @@ Partial Module BitSequenceHelper
         Dim devFound, puroSB, fullSB, puroSBOnOff, fullSBOnOff As Boolean
         Dim formName As String = ""
         If MdiController.DeviceXmlStore.MyRead_DEVICE_MACRO(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, ds, ECTDeviceFunctions.CleanMultiDeviceSuffix(deviceFullPath), devFound, puroSB, fullSB, formName, False, puroSBOnOff, fullSBOnOff, False, True) Then
-            result = MdiController.DeviceScanner.IndirizzoAssolutoCalibrazioneSelezionataPerIndagineDescrittoreDiCalibrazioneScaricabile(onLine, MdiController.ServerNodes(0).ECTCommObj, MdiController.DeviceXmlStore, deviceName, ds, category, memoryMapIndex)
+            result = MdiController.DeviceScanner.IndirizzoAssolutoCalibrazioneSelezionataPerIndagineDescrittoreDiCalibrazioneScaricabile(DisplayState.IsTooltipShown, MdiController.ServerNodes(0).ECTCommObj, MdiController.DeviceXmlStore, deviceName, ds, category, memoryMapIndex)
             AddressFound = result.IsOK()
         End If
         If AddressFound Then

@@ -51,6 +51,9 @@ Partial Public Class Controllo_tipo_CalibrationArray
         Dim PM2 As Double
 
         If StripGrafico Is Nothing Then Exit Sub
+        ' A closed window's state is cleared (no scaling): Mono still moves the grid's current cell
+        ' when it takes the window off the MDI client.
+        If AppState.DisplayState.FormStates(ArrayIndex).CalibrationArrayElementScalingVObject Is Nothing Then Exit Sub
         Dim Dr, Dr5, Dr6 As DataRow
         Dim Cw As CtrlWinClass
         Dim ChartTemp As NCartesianChart

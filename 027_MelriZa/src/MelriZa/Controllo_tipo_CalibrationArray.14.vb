@@ -45,7 +45,7 @@ Partial Class Controllo_tipo_CalibrationArray
         End Select
     End Sub
 
-    Private Sub OnAnimationStart(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnAnimationStart(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         AnimationGraphics = System.Drawing.Graphics.FromHwnd(Me.Handle)
         animation_is_active = True
         ' Animation ticks every 500 ms.

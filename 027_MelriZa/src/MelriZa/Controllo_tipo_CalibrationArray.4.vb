@@ -177,6 +177,8 @@ Partial Public Class Controllo_tipo_CalibrationArray
         ' target or a missing current cell is logged and the scroll position is kept.
         If riga >= 0 Then
             Try
+                ' Mono's grid takes an index past the last row, which .NET refuses: refused here too.
+                If riga > Grid_New.RowCount Then Throw New ArgumentOutOfRangeException(NameOf(riga))
                 Grid_New.FirstDisplayedScrollingRowIndex = riga - 1
             Catch ex As Exception
                 SuperDebugPrint(ex.Message)

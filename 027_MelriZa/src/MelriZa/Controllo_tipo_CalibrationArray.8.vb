@@ -126,6 +126,8 @@ Partial Public Class Controllo_tipo_CalibrationArray
         If Not b < 0 Then
 
             Try
+                ' Mono's grid takes an index past the last column, which .NET refuses: refused here too.
+                If b > Grid_New.ColumnCount Then Throw New ArgumentOutOfRangeException(NameOf(b))
                 Grid_New.FirstDisplayedScrollingColumnIndex = b - 1
             Catch ex As Exception
                 Call CommonModuleAC.SuperDebugPrint(ex.Message)
