@@ -211,17 +211,10 @@ Public Class CalibrationEditTests
         ' FUEL_MAP from byte 6 of calibration T, read again every second
         ds.Tables("CalibrationMap").Rows.Add(1, 0, 0, 11, 0, 0, 0, 0, 1, 6, 0, "ENGINE", "FUEL_MAP", "0", "T", 1.0, 0.0, 0.0, True, False, False)
         ds.WriteXml(Path.Combine(folder, "WPMAP.WDBX"), XmlWriteMode.WriteSchema)
-        ' the loader upper-cases the path it is given: named from the data folder, as the program's folders are
-        Dim before = Environment.CurrentDirectory
-        Environment.CurrentDirectory = DisplaySession.Data
-        Dim w As Integer
-        Try
-            w = ControlConfiguration.CalibrationWindowLoader.OpenCalibrationWindow("USER\WPMAP.CWD\WPMAP.CDB", True, DisplayFormStateClass.CONTAINER_TYPE.CALIBRATIONITEMS, ZenmeRix.MainModule.PageTabStrip.SelectedTab.Name)
-        Finally
-            Environment.CurrentDirectory = before
-        End Try
+        ' by its full path, as a workspace names it (the loader upper-cases it below the data folder)
+        Dim w = ControlConfiguration.CalibrationWindowLoader.OpenCalibrationWindow(Path.Combine(folder, "WPMAP.CDB"), True, DisplayFormStateClass.CONTAINER_TYPE.CALIBRATIONITEMS, ZenmeRix.MainModule.PageTabStrip.SelectedTab.Name)
         Assert.True(w >= 0)
-        ' closed again: its relative name would not reopen from a saved workspace
+        ' closed again
         Try
             Dim map = DisplayState.ControlCache(w).Values.Single()
             Dim table = CType(DisplayState.DisplayForms(w).ControlsByKey.Item(map.MyKeyInCollection), Controllo_tipo_CalibrationArray)

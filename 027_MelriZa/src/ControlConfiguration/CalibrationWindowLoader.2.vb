@@ -51,7 +51,8 @@ Namespace ControlConfiguration
             End If
 
             'gestione del nuovo modo di vedere i database e quindi anche verifica del path corrente 
-            percorso = UCase(percorso)
+            Dim dataFolder As String = LandaVik.Folders.GET_Directory_Data_ECT("")
+            If dataFolder <> "" AndAlso percorso.StartsWith(dataFolder, StringComparison.OrdinalIgnoreCase) Then percorso = dataFolder & UCase(percorso.Substring(dataFolder.Length)) Else percorso = UCase(percorso)
 
             LandaVik.FileModule.Split_FileName_Into_Parts(percorso, pathofDB, nameofDB, privateextension)
 
