@@ -217,6 +217,8 @@ Partial Module CalibrationImporter
 
         SetGroupColumnHeaders(WhichDataGridView)
 
+        ' Under Mono the bound rows keep the template's 17 pixels (see ConfigureColumns) and are drawn empty.
+        WhichDataGridView.AutoResizeRows()
         CorreggiRappresentazioneVerticalScrollBarDataGridView(WhichDataGridView)
     End Sub
 

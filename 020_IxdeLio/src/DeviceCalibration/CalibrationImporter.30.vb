@@ -70,6 +70,8 @@ Partial Module CalibrationImporter
                 grid.Enabled = True
             End If
         End If
+        ' Under Mono the added rows keep the template's 17 pixels (see ConfigureColumns) and are drawn empty.
+        grid.AutoResizeRows()
         CorreggiRappresentazioneVerticalScrollBarDataGridView(grid)
     End Sub
 
