@@ -64,6 +64,11 @@ Public Class LimitsTests
         Dim tab As String = Nothing
         Dim editor = DeviceWithLimits(tab)
         DeviceCalibration.CalibrationImporter.BindCalibrationLimits(True)
+        ' the tab shown: a bound grid makes its rows again when first shown
+        editor.Show()
+        editor.MainTabs.SelectedTab = editor.MainTabs.TabPages("TabPageCalibrations")
+        Dim page = CType(editor.Controls.Find("TabPageCalibrationLimits", True)(0), TabPage)
+        CType(page.Parent, TabControl).SelectedTab = page
         Dim limits = ControlRegistry.GetLimits()
         Dim grid = limits.LIMITS_ALL
         Dim names = grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("FactoryName").FormattedValue)).ToArray()

@@ -217,8 +217,6 @@ Partial Module CalibrationImporter
 
         SetGroupColumnHeaders(WhichDataGridView)
 
-        ' Under Mono the bound rows keep the template's 17 pixels (see ConfigureColumns) and are drawn empty.
-        WhichDataGridView.AutoResizeRows()
         CorreggiRappresentazioneVerticalScrollBarDataGridView(WhichDataGridView)
     End Sub
 
@@ -253,6 +251,9 @@ Partial Module CalibrationImporter
         For Each currcolumn In WhichDataGridView.Columns
             currcolumn.Visible = (currcolumn.Name = "VarNameL" & Trim(Str(IxdeLio.Generico.SharedVars.extern_Selected_Language)) Or currcolumn.Name = "ID")
         Next
+        ' Under Mono the bound rows (made again when the grid is first shown) keep the template's 17 pixels
+        ' (see ConfigureColumns) and are drawn empty.
+        WhichDataGridView.AutoResizeRows()
     End Sub
 
     Public Sub EnableAutomaticValidation()

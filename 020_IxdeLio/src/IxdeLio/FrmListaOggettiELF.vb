@@ -191,6 +191,8 @@ Public Class FrmListaOggettiELF
         MOQ.Text = Str(VariabiliELFTotali)
         AOQ.Text = Str(VariabiliELFStrutturate)
         valori_discreti.Visible = True
+        ' Under Mono the bound rows keep the template's 17 pixels, too low for their text, and are drawn empty.
+        valori_discreti.AutoResizeRows()
         Me.Enabled = True
 
         TimerNext = My.Computer.Clock.TickCount
@@ -351,6 +353,8 @@ Public Class FrmListaOggettiELF
             ' Events are enabled only once the form is shown. Options set by the caller before
             ' ShowDialog therefore do not trigger reloads.
             EventsAreAllowed = True
+            ' the bound rows, made again once shown, sized to their text (see CaricaValoriElfici)
+            valori_discreti.AutoResizeRows()
         End If
 
     End Sub
