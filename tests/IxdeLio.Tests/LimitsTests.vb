@@ -74,10 +74,11 @@ Public Class LimitsTests
         Dim names = grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("FactoryName").FormattedValue)).ToArray()
         Dim groups = {CStr(limits.Limits_Groups.Rows(0).Cells("ID").Value), CStr(limits.Limits_AvailableGroups.Rows(0).Cells("ID").Value)}
         ' a row lower than its text is drawn empty under Mono; the limit's group and the groups to pick from too
-        Dim tooLow = {grid, limits.Limits_Groups, limits.Limits_AvailableGroups}.Select(Function(g) g.Name & " " & g.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Height < r.GetPreferredHeight(r.Index, DataGridViewAutoSizeRowMode.AllCells, True)).Count()).ToArray()
+        editor.MainTabs.SelectedTab = editor.MainTabs.TabPages("TabPageChannels")
+        Dim tooLow = {grid, limits.Limits_Groups, limits.Limits_AvailableGroups, ControlRegistry.GetChannels().CHANNELS_AvailableGroups}.Select(Function(g) g.Name & " " & g.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Height < r.GetPreferredHeight(r.Index, DataGridViewAutoSizeRowMode.AllCells, True)).Count()).ToArray()
         FullDevice.CloseEditor(editor)
         Assert.Equal({"SPEED_MAX", "SPEED_MIN"}, names)
         Assert.Equal({"ENGINE", "ENGINE"}, groups)
-        Assert.Equal({"LIMITS_ALL 0", "Limits_Groups 0", "Limits_AvailableGroups 0"}, tooLow)
+        Assert.Equal({"LIMITS_ALL 0", "Limits_Groups 0", "Limits_AvailableGroups 0", "CHANNELS_AvailableGroups 0"}, tooLow)
     End Sub
 End Class

@@ -631,6 +631,8 @@ Partial Public Class ChannelsControl
                     CalibrationImporter.IsRefreshPending = False
                 End If
                 CalibrationImporter.LoadChannelDetails()
+                ' as the Limits and Values tabs do: under Mono the bound grid makes its columns and rows again when first shown
+                CalibrationImporter.SetGroupColumnHeaders(CHANNELS_AvailableGroups)
             End If
         End If
     End Sub
