@@ -323,6 +323,8 @@ Public Class IncrementsControl
         End If
         IncrementRelatedObjectsList.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
         IncrementRelatedObjectsList.Visible = True
+        ' Under Mono the added rows keep the template's 17 pixels, too low for their text, and are drawn empty.
+        IncrementRelatedObjectsList.AutoResizeRows()
     End Sub
 
     ''' <summary>
