@@ -280,11 +280,15 @@ Public Class ControlKindTests
             window.ExecuteMenuCommand("WINEDITOR_POPUP_LED")
             Dim led = DisplayState.ControlCache(w).Values.Single(Function(c) c.tipo = MelriZa.CtrlTypeEnum._LED)
             window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            led.LedLimMinIng = 100
+            led.LedLimMaxIng = 900
             window.HandleControlClick(led)
             window.ExecuteMenuCommand("WINEDITOR_POPUP_PROPERTIES")
             ' (the dialog the program opened: an applied one is hidden and may stay among the open forms)
             Dim properties = MdiController.PropertiesForm
             Dim grid = DialogDriver.AllControls(properties).OfType(Of DataGridView).First(Function(g) g.Name = "LedGrid")
+            ' the dialog shows the limits the LED has
+            Assert.Equal({"100", "900"}, {CStr(grid.Rows(3).Cells(0).Value), CStr(grid.Rows(5).Cells(0).Value)})
             Dim type = Sub(row As Integer, text As String)
                            grid.CurrentCell = grid.Rows(row).Cells(0)
                            grid.BeginEdit(True)

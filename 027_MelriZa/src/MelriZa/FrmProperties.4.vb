@@ -28,6 +28,8 @@ Partial Public Class FrmProperties
   Public Sub Aggiorna_ControdaModificare_Da_Interfaccia_Properties(ByVal finestra As Integer)
     ' With no current element nothing is read, and the guard is left unset.
     If DisplayWindowManager.CurrentWindow Is Nothing Then Exit Sub
+    ' Nor while the page is being filled (a grid's events then fire on the half-filled page).
+    If DisplayWindowManager.DisplayBusy Then Exit Sub
     ' Returns at once while a pass is already running, so cell writes made further down that
     ' re-enter this method do nothing. Every path after this line must reach the reset at the end
     ' of the method, or later edits are ignored.
