@@ -463,7 +463,10 @@ namespace EvteLio
             elapsedTimer.Start();
 
             // trying to send the Acquisition command to the ECU
+            ulong captures = lastSampleTicks;
             RunDataTransfer();
+            // The capture read again is drawn, as a run's capture is at the timer's next pass.
+            if (lastSampleTicks != captures) RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
         }
 
         private void OnStartClick(object m, EventArgs o)

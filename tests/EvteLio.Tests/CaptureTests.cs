@@ -208,6 +208,27 @@ namespace EvteLio.Tests
         }
 
         [Fact]
+        public void ReloadDataReadsTheCaptureAgainAndDrawsIt()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    RunOnce(form);
+                    PlaceCapture(2000);
+                    Call(form, "OnStartClick", null, EventArgs.Empty);
+                    Assert.Equal(2, History(form).Count);
+                    Assert.Equal(new[] { 600d, 700, 800, 500 }, Shown(form, "*20"));
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
         public void EveryCaptureIsExportedUnderTheFilePrefixToTheChosenFolder()
         {
             using (var bench = new Bench())
