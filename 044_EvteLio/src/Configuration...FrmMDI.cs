@@ -128,7 +128,7 @@ namespace EvteLio
 
         /// <summary>
         /// Restores the saved configuration parameters when the saved device base name
-        /// matches the current one: data percentages, trigger configuration and
+        /// matches the current one: base period multiplier, data percentages, trigger configuration and
         /// the enabled channel / autoscale list.
         /// </summary>
         private void LoadSettings()
@@ -145,6 +145,9 @@ namespace EvteLio
 
                 settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "DataPercentageAfterTrigger", "").settingValue;
                 this.dataPercentageAfterTriggerItem.Text = String.IsNullOrEmpty(settingValue) ? this.dataPercentageAfterTriggerItem.Text : settingValue;
+
+                settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "BasePeriodMultiplier", "").settingValue;
+                this.basePeriodItem.Text = String.IsNullOrEmpty(settingValue) ? this.basePeriodItem.Text : settingValue;
 
                 settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "TriggerType", "").settingValue;
                 if (!String.IsNullOrEmpty(settingValue))

@@ -1202,6 +1202,7 @@ namespace EvteLio
             // 
             // contextMenuItem
             // 
+            this.contextMenuItem.CheckOnClick = true;
             this.contextMenuItem.Name = "YValuesAreInterpolated";
             this.contextMenuItem.Size = new System.Drawing.Size(389, 34);
             this.contextMenuItem.Text = "YValuesAreInterpolated";

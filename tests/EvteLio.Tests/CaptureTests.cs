@@ -363,13 +363,18 @@ namespace EvteLio.Tests
                 Func<FrmMDI, ToolStripMenuItem> dark = f => (ToolStripMenuItem)Field(f, "BlackBackgroundMenu"), white = f => (ToolStripMenuItem)Field(f, "WhiteBackgroundMenu"), xGrid = f => (ToolStripMenuItem)Field(f, "timeoutMenuItem");
                 Func<FrmMDI, ZentaRio.ELVENOChart> chart = f => (ZentaRio.ELVENOChart)Field(f, "chart");
                 Func<FrmMDI, System.Drawing.Color> background = f => ((LightningChartLib.WinForms.Charting.LightningChart)Field(chart(f), "mainChart")).Background.Color;
+                Func<FrmMDI, ToolStripMenuItem> interpolated = f => (ToolStripMenuItem)Field(f, "contextMenuItem");
+                Func<FrmMDI, DevComponents.DotNetBar.ComboBoxItem> multiplier = f => (DevComponents.DotNetBar.ComboBoxItem)Field(f, "basePeriodItem");
                 var form = Open();
                 try
                 {
                     dark(form).PerformClick();
                     xGrid(form).PerformClick();
+                    interpolated(form).PerformClick();
+                    multiplier(form).SelectedIndex = 2;
                     Assert.NotEqual(System.Drawing.Color.White, background(form));
                     Assert.False(chart(form).ShowXAxisGridLines);
+                    Assert.False(interpolated(form).Checked);
                 }
                 finally
                 {
@@ -378,11 +383,15 @@ namespace EvteLio.Tests
                 form = Open();
                 try
                 {
-                    Assert.True(dark(form).Checked && !white(form).Checked && !xGrid(form).Checked);
+                    Assert.True(dark(form).Checked && !white(form).Checked && !xGrid(form).Checked && !interpolated(form).Checked);
+                    Assert.Equal("3", multiplier(form).Text);
                     Assert.NotEqual(System.Drawing.Color.White, background(form));
                     Assert.False(chart(form).ShowXAxisGridLines);
                     white(form).PerformClick();
                     xGrid(form).PerformClick();
+                    interpolated(form).PerformClick();
+                    multiplier(form).SelectedIndex = 0;
+                    Assert.True(interpolated(form).Checked);
                     Assert.Equal(System.Drawing.Color.White, background(form));
                     Assert.True(chart(form).ShowXAxisGridLines);
                 }
