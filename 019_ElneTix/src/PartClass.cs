@@ -1408,14 +1408,10 @@ namespace ElneTix
             Stopwatch stopwatch = new Stopwatch();
             stopwatch.Restart();
 
-#if TDMS
             TDMSClass tDMS34Local = new TDMSClass();
             bool okay = tDMS34Local.Read(filename, maxSegmentCount, ref Duration, ref CoordinatePuntiCanale, ref CanaleTempi, ref Channels,
                 ref acquisitionStartDate, ref this.m_intestazioneParte, ref mainProperties, ref groupProperties,
                 ref errorCode, ref errorString);
-#else
-            bool okay = false; // the TDMS reader is left out of the build until its object classes are written (README)
-#endif
             stopwatch.Stop();
             if (!okay)
             {

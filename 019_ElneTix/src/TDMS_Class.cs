@@ -129,7 +129,7 @@ namespace ElneTix
               
        
         
-        internal bool ReadSegment(out long segmentPosition, ref TDMS_HighLevelObject_Class R_Group,
+        internal bool ReadMetaData(out long segmentPosition, ref TDMS_HighLevelObject_Class R_Group,
             ref Dictionary<string, TDMS_HighLevelObject_Class> groupList,
             ref Dictionary<string, TDMS_Object_Class> objectList, ref string activeObjectName)
         { 
@@ -197,16 +197,16 @@ namespace ElneTix
                         ((TDMS_Object_Class)(objectList[newObject.objPath()])).NumberOfRawDataValueInObjectSet(newObject.NumberOfRawDataValueInObject());
                         ((TDMS_Object_Class)(objectList[newObject.objPath()])).TotOBjectRawDataSizeSet(newObject.TotOBjectRawDataSize());
 
-                        foreach (var item in newObject.Properties())
+                        foreach (var item in newObject.Properties)
                         {
                             
-                            if (((TDMS_Object_Class)(objectList[newObject.objPath()])).Properties().ContainsKey(item.Key))
+                            if (((TDMS_Object_Class)(objectList[newObject.objPath()])).Properties.ContainsKey(item.Key))
                             {
-                                ((TDMS_Object_Class)(objectList[newObject.objPath()])).Properties()[item.Key] = item.Value;
+                                ((TDMS_Object_Class)(objectList[newObject.objPath()])).Properties[item.Key] = item.Value;
                             }
                             else
                             {
-                                ((TDMS_Object_Class)(objectList[newObject.objPath()])).Properties().Add(item.Key, item.Value);
+                                ((TDMS_Object_Class)(objectList[newObject.objPath()])).Properties.Add(item.Key, item.Value);
                             }
                         }
                     } //' if contains key
@@ -230,13 +230,13 @@ namespace ElneTix
                         {
                             // ' if this segment carries a CHANNEL GROUP
                             R_Group = new TDMS_HighLevelObject_Class(newObject.objPath(),
-                                newObject.NumberOfRawDataValueInObject(), newObject.Properties());
+                                newObject.CleanName, newObject.Properties);
                         }
                         else if ((uint)newObject.objType() == 1)
                         {
                             // ' if this segment carries a CHANNEL aggiungo un canale alla lista
                             groupList.Add(newObject.objPath(), new TDMS_HighLevelObject_Class(newObject.objPath(),
-                                newObject.NumberOfRawDataValueInObject(), newObject.Properties()));
+                                newObject.CleanName, newObject.Properties));
                         } //' if this segment carries a CHANNEL
 
                         // ' in ogni caso lo si aggiunge alla lista degli oggetti
@@ -247,10 +247,10 @@ namespace ElneTix
           
             } //'for
             return R;
-        } // function ReadSegment
+        } // function ReadMetaData
    
    
-        internal bool ReadRawData2007(Stream reader, Dictionary<string, 
+        internal bool ReadTimeInformation(Stream reader, Dictionary<string, 
             TDMS_Object_Class> objectList,
             int numberOfChannelToBeRead,
             DateTime GTT,
@@ -372,7 +372,7 @@ namespace ElneTix
             }
 
             return R;
-        } // ReadRawData2007
+        } // ReadTimeInformation
 
 
       /// <summary>
@@ -631,7 +631,7 @@ namespace ElneTix
         /// Returns 0 for every type it does not decode, including strings, timestamps and unit or
         /// complex types, so callers cannot tell a zero value from an unsupported one.
         /// </summary>
-        internal static double ReadNumber(tdsDataType dataType, bool chgVersion, Stream BR)
+        internal static double ReadValue(tdsDataType dataType, bool chgVersion, Stream BR)
         {
 
             double RawValue = 0.0;

@@ -135,6 +135,24 @@ namespace ElneTix.Tests
         }
 
         [Fact]
+        public void TdmsFileLoadsItsChannelsWithTheirValues()
+        {
+            // data/engine.tdms: group Engine, Speed (float64, rpm) and Temp (int16, degC), 5 values each,
+            // waveform timing of 0.1 s from 2024-03-15 10:00:00.
+            string file = Path.Combine(dir, "engine.tdms");
+            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(SessionTests).Assembly.Location), "data", "engine.tdms"), file);
+            SessionClass session = Assert.Single(Load(file, false));
+            PartClass part = Assert.Single(session.parti);
+            Assert.Equal(new[] { 800, 1000, 1500, 2000, 2500.5 }, Values(part, "Engine.Speed"));
+            Assert.Equal(new double[] { 20, 25, 31, -4, 40 }, Values(part, "Engine.Temp"));
+            Assert.Equal("degC", part.Channels.Rows.Cast<DataRow>().Single(r => (string)r["Name"] == "Engine.Temp")["Unit"]);
+            double[] times = new double[0];
+            part.CanaleTempi[1].GetValues(ref times);
+            Assert.Equal(new[] { 0, 0.1, 0.2, 0.3, 0.4 }, times.Select(t => Math.Round(t, 6)).ToArray());
+            Assert.Equal(new DateTime(2024, 3, 15, 10, 0, 0), session.dataInizioSessione);
+        }
+
+        [Fact]
         public void TheChartingToolsMenusTakeTheirTextsFromItsLanguageFile()
         {
             // FrmMDI.TranslateMenus: the export, play and option menus and the export tool tips.
