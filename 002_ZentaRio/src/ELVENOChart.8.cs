@@ -1012,6 +1012,8 @@ namespace ZentaRio
             DetailsCompactButton.BackColor = default(Color);
             ListaDettagliCompattata = false;
             RefreshGridRowVisibility();
+            // The statistics between the cursors are computed only while their columns show.
+            UpdateCursorDisplay(-1);
             // Mi salvo lo stato per l'utente
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CompactChannelDetails_Enabled", new AppLevelECTSetting(System.Convert.ToString(false)));
         }

@@ -160,6 +160,8 @@ namespace ElneTix.Tests
             Assert.Equal("Riproduci", LanguageAndUIStaticClass.Tr("Play"));
             Assert.Equal("Applica proprietà dei canali salvati nello storico", LanguageAndUIStaticClass.Tr("ApplySavedChannelProperties"));
             Assert.Equal("I tempi di campionamento sono definiti", LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined"));
+            // The chart grid's header of the average between the cursors (ZentaRio ApplyLocalizedTexts).
+            Assert.Equal("Media tra i cursori", LanguageAndUIStaticClass.Tr("Average_C1V_C2V"));
         }
 
         [Fact]

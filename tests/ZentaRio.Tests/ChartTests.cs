@@ -111,6 +111,26 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void ExpandingTheDetailsShowsTheStatisticsBetweenTheCursorsAlreadyPlaced()
+        {
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n1.5;900;21.5\n2;1000;22\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.ResetFullView(false);
+            // Cursors placed while the details are compacted (the statistics columns hidden), then the
+            // tool's "Expand details".
+            chart.CompattaDettagli();
+            chart.SetCursorsCount(2);
+            chart.AdjustCursorPositionOnActuallyUsedX(0, 0.5, false);
+            chart.AdjustCursorPositionOnActuallyUsedX(1, 1.5, false);
+            chart.EspandiDettagli();
+            string speed = SeriesKey("Speed");
+            Assert.Equal(1083.5, chart.SeriesData.GetAverageBetweenCursors(speed), 6);
+            Assert.Equal(900, chart.SeriesData.GetMinimumBetweenCursors(speed));
+            Assert.True(((DataGridView)chart.Controls.Find("SeriesDataGrid", true).Single()).Columns["AverageBetweenCursorsC"].Visible);
+        }
+
+        [Fact]
         public void ChannelsExportedAsCsvLoadBackWithTheirValues()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
