@@ -98,6 +98,8 @@ namespace ZentaRio
             RisistemazioneAssiY();
             RicalcoloLimitiX(side);
             RisistemazioneCursoriAlCentroDellAsseX(side);
+            // The first cursor shows with the first part on the chart (the second follows the cursor count).
+            primaryCursor.Visible = OverviewCursorA.Visible = true;
             FixYAxesPositionMainChart_WithoutMainChartUpdate();
             SuperPostSeriesChange();
             RegenChartSeriesAndAxesVisibility_WithChartUpdate();

@@ -268,6 +268,32 @@ namespace LightningChartLib.WinForms.Charting
             e.Graphics.Clear(Background.Color);
             ViewXY.Draw(e.Graphics, ClientRectangle);
         }
+
+        // A left press on a cursor line takes the cursor (its MouseDown); it follows the mouse (its PositionChanged)
+        // until the button is let go (its MouseUp, then MouseClick).
+        private LineSeriesCursor draggedCursor;
+
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            draggedCursor = e.Button == MouseButtons.Left ? ViewXY.CursorAt(e.Location) : null;
+            draggedCursor?.RaiseMouse(e, 0);
+        }
+
+        protected override void OnMouseMove(MouseEventArgs e)
+        {
+            base.OnMouseMove(e);
+            if (draggedCursor != null) ViewXY.DragCursor(draggedCursor, e.X);
+        }
+
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e);
+            LineSeriesCursor cursor = draggedCursor;
+            draggedCursor = null;
+            cursor?.RaiseMouse(e, 1);
+            cursor?.RaiseMouse(e, 2);
+        }
     }
 
     public enum ChartActiveView { ViewXY, View3D, ViewPolar, ViewSmith, ViewPie3D }

@@ -220,6 +220,32 @@ namespace LightningChartLib.WinForms.Charting.Views.ViewXY
 
         internal void RaiseZoomed() => Zoomed?.Invoke(this, new ZoomedXYEventArgs());
 
+        /// <summary>The cursor the mouse can take at this point: a visible, interactive one within 4 pixels of it.</summary>
+        internal LineSeriesCursor CursorAt(Point p)
+        {
+            Rectangle r = GraphRectangle;
+            if (XAxes.Count == 0 || p.Y < r.Top || p.Y > r.Bottom) return null;
+            float distance(LineSeriesCursor c) => Math.Abs(XAxes[0].ValueToCoord(c.ValueAtXAxis) - p.X);
+            return LineSeriesCursors.Where(c => c.Visible && c.AllowUserInteraction && distance(c) <= 4).OrderBy(distance).FirstOrDefault();
+        }
+
+        /// <summary>Moves a cursor to the X value under the mouse, within the X axis; with SnapToPoints, onto the
+        /// nearest point of a visible series.</summary>
+        internal void DragCursor(LineSeriesCursor c, int coord)
+        {
+            AxisX x = XAxes[0];
+            double v = Math.Max(Math.Min(x.Minimum, x.Maximum), Math.Min(Math.Max(x.Minimum, x.Maximum), x.CoordToValue(coord)));
+            if (c.SnapToPoints)
+            {
+                double best = double.NaN;
+                foreach (PointLineSeriesBase s in PointLineSeries.Cast<PointLineSeriesBase>().Concat(FreeformPointLineSeries).Concat(LiteLineSeries).Where(s => s.Visible))
+                    foreach (SeriesPoint pt in s.Points)
+                        if (double.IsNaN(best) || Math.Abs(pt.X - v) < Math.Abs(best - v)) best = pt.X;
+                if (!double.IsNaN(best)) v = best;
+            }
+            c.ValueAtXAxis = v;
+        }
+
         internal void Draw(Graphics g, Rectangle client)
         {
             if (Chart != null && !Chart.RaiseBeforeRendering()) return;
