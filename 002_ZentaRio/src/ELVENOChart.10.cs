@@ -660,7 +660,7 @@ namespace ZentaRio
                 //Genera nome file di partenza
                 string FileNameWithoutExtension = LandaVik.FileModule.GetFileNameWithoutExtension_WithEmptyStringCheck(ChartName[0].ToUpper());
 
-                string DirectoryPath = LandaVik.FileModule.GetPath(ChartName[0].ToUpper());
+                string DirectoryPath = LandaVik.FileModule.GetPath(ChartName[0]);
                 if (DirectoryPath == "")
                 {
                     DirectoryPath = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("MDFDirectory", "").settingValue;

@@ -54,7 +54,7 @@ namespace ZentaRio
             if (Out_CSV == "")
             {
                 Out_CSV = LandaVik.FileModule.GetFileNameWithoutExtension_WithEmptyStringCheck(ChartName[0]).ToUpper();
-                var esP = LandaVik.FileModule.GetPath(ChartName[0].ToUpper());
+                var esP = LandaVik.FileModule.GetPath(ChartName[0]);
                 if (esP == "")
                 {
                     esP = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CSVDirectory", "").settingValue;

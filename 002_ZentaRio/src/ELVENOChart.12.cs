@@ -208,7 +208,7 @@ namespace ZentaRio
             dlg.RestoreDirectory = true;
             dlg.Title = LanguageAndUIStaticClass.Determina_titolo_filedialog("EXPORT_IMAGE_TITLE", "");
             dlg.DefaultExt = SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("PictureExtension", "PNG").settingValue;
-            string sDirectory = FileModule.GetPath(ChartName[0].ToUpper());
+            string sDirectory = FileModule.GetPath(ChartName[0]);
             // If no path is stored for this chart, the last directory used for image export is
             // used instead.
             if (sDirectory == "")
