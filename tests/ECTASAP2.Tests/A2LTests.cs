@@ -39,4 +39,20 @@ public class A2LTests
         Assert.Equal(0x1010u, again.CharDict["WarmupCurve"].Address);
         Assert.Equal(new[] { "IdleTemp", "WarmupCurve", "CoolantTemp" }, again.enumChildNodes<A2LGROUP>().Single().ReferencedNodes.Select(n => n.Name));
     }
+
+    [Fact]
+    public void Link_Check_Messages_Name_Their_Values()
+    {
+        // engine.a2l without its MOD_PAR and with the measurement's COMPU_METHOD misspelt
+        var text = File.ReadAllText(DataFile("engine.a2l")).Replace("UWORD Temp 0 0", "UWORD Tmp 0 0");
+        text = text.Remove(text.IndexOf("    /begin MOD_PAR"), text.IndexOf("    /begin MOD_COMMON") - text.IndexOf("    /begin MOD_PAR"));
+        var file = Path.GetTempFileName();
+        File.WriteAllText(file, text);
+        var parser = new A2LParser();
+        var messages = new System.Collections.Generic.List<string>();
+        parser.ParserMessage += (s, e) => messages.Add(e.Message);
+        parser.parse(file);
+        Assert.Contains("Missing COMPU_METHOD 'Tmp'", messages);
+        Assert.Contains(messages, m => m.StartsWith("Project is missing Modulepart(s) 'MOD_PAR'. The program " + bravelia.Helpers.Extensions.AppName + " may"));
+    }
 }

@@ -343,7 +343,7 @@ namespace bravelia.ASAP2
                 }
                 if (string.IsNullOrEmpty(formula.Formula))
                 {
-                    parser.onParserMessage(new ParserEventArgs(compu, MessageType.Error, Resources.strUndefinedFormula));
+                    parser.onParserMessage(new ParserEventArgs(compu, MessageType.Error, string.Format(Resources.strUndefinedFormula, compu.Name)));
                     continue;
                 }
                 // A constant is picked when its name occurs anywhere in the formula text as a
