@@ -66,9 +66,9 @@ Partial Public NotInheritable Class AboutBox
 
         Dim Screen1 As Screen
         Screen1 = Screen.FromPoint(Cursor.Position)
-        ' Picks the screen under the mouse. MaximumSize caps the form at 900x538, so this mostly
-        ' moves it onto that screen's top-left corner.
-        Me.Bounds = Screen1.Bounds
+        ' Picks the screen under the mouse and moves the form onto its top-left corner at its own
+        ' size (Mono holds no form to its MaximumSize, so the screen's whole bounds filled it).
+        Me.Location = Screen1.Bounds.Location
 
         Me.TextBoxLicense.Text = My.Resources.disclaimer
 
@@ -98,7 +98,7 @@ Partial Public NotInheritable Class AboutBox
 
         Dim Screen1 As Screen
         Screen1 = Screen.FromPoint(Cursor.Position)
-        Me.Bounds = Screen1.Bounds
+        Me.Location = Screen1.Bounds.Location
 
         Me.TextBoxLicense.Text = My.Resources.disclaimer
         Me.LicenseAgreementGroupBox.Text = String.Concat(CompanyName, " ", Me.LicenseAgreementGroupBox.Text)
