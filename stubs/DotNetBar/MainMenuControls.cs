@@ -59,7 +59,10 @@ namespace DevComponents.DotNetBar
             toast.Show(parent != null && parent.TopLevelControl is Form owner ? owner : null);
             Rectangle area = parent != null ? parent.RectangleToScreen(parent.ClientRectangle) : Screen.PrimaryScreen.WorkingArea;
             int col = (int)position % 3, row = (int)position / 3;
-            toast.Location = new Point(area.Left + (area.Width - toast.Width) * col / 2, area.Top + (area.Height - toast.Height) * row / 2);
+            // At its place in the parent, kept inside the screen (a parent lower than the toast, as the main menu's bar, would put it above).
+            Rectangle screen = Screen.FromRectangle(area).WorkingArea;
+            toast.Location = new Point(Math.Max(screen.Left, Math.Min(screen.Right - toast.Width, area.Left + (area.Width - toast.Width) * col / 2)),
+                                       Math.Max(screen.Top, Math.Min(screen.Bottom - toast.Height, area.Top + (area.Height - toast.Height) * row / 2)));
             var timer = new Timer { Interval = Math.Max(1, timeoutInterval) };
             timer.Tick += (s, e) => { timer.Dispose(); toast.Close(); };
             timer.Start();
