@@ -74,4 +74,54 @@ Public Class ReceiveTests
         ' message 187: the digests differ
         Assert.Equal(MenuData.MenuItems.MainMenuData.Tables("MsgBox").Select("ID='MSG187'")(0)(AppSession.DeviceSetupModule.LanguageCode), message())
     End Sub
+
+    ' The notes editor (install/Bin/ECTRTFEditor.exe, its stand-in) as a person uses it: once its window shows, the text is
+    ' typed into it (xdotool) and the window closed (the close request a window manager sends, WM_DELETE_WINDOW).
+    Private Shared Sub TypeIntoEditorAndClose(typed As String)
+        Threading.Tasks.Task.Run(
+            Sub()
+                Dim window = XDoTool("search --sync --name ECTRTFEditor").Split({vbLf(0)}, StringSplitOptions.RemoveEmptyEntries).First()
+                Threading.Thread.Sleep(1000)
+                XDoTool("windowfocus " & window)
+                XDoTool($"type --delay 20 ""{typed}""")
+                Dim display = XOpenDisplay(IntPtr.Zero)
+                Dim message(23) As Long
+                message(0) = 33 : message(2) = 1 : message(3) = display.ToInt64() : message(4) = CLng(window) : message(6) = 32
+                message(5) = XInternAtom(display, "WM_PROTOCOLS", False).ToInt64() : message(7) = XInternAtom(display, "WM_DELETE_WINDOW", False).ToInt64()
+                XSendEvent(display, New IntPtr(CLng(window)), False, IntPtr.Zero, message)
+                XCloseDisplay(display)
+            End Sub)
+    End Sub
+
+    Private Shared Function XDoTool(arguments As String) As String
+        Using p = Process.Start(New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim output = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output
+        End Using
+    End Function
+
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (name As IntPtr) As IntPtr
+    Private Declare Ansi Function XInternAtom Lib "libX11.so.6" (display As IntPtr, name As String, onlyIfExists As Boolean) As IntPtr
+    Private Declare Function XSendEvent Lib "libX11.so.6" (display As IntPtr, window As IntPtr, propagate As Boolean, mask As IntPtr, message As Long()) As Integer
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (display As IntPtr) As Integer
+
+    <Fact>
+    Public Sub NotesTypedAfterAReceiveAreSavedIntoTheReceivedFile()
+        ProgramMain(75)
+        Dim target = Folder("notes")
+        FileChooser.Choose("Save", Path.Combine(target, "NOTED.TABX"))
+        ' the notes question (message 230, No by default) answered Yes; the notes editor then typed into and closed
+        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "Yes" AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
+                               Sub(c)
+                                   TypeIntoEditorAndClose("Run-in map, 2 laps")
+                                   CType(c, Button).PerformClick()
+                               End Sub)
+        Assert.Equal(0, CalibrationTransferModule.DownloadCalibration("", False, 1, LorneNex.SoftwareCategory.Main, 1, "", "", session.DeviceFile, Nothing, target, ""))
+
+        ' the notes are kept in the file as Base64 of their UTF-8 text
+        Dim saved As New DataSet
+        saved.ReadXml(Path.Combine(target, "NOTED.TABX"))
+        Assert.Equal("Run-in map, 2 laps", Text.Encoding.UTF8.GetString(Convert.FromBase64String(CStr(saved.Tables("CDFA").Rows(0)("Notes")))))
+    End Sub
 End Class
