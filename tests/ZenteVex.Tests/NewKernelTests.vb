@@ -32,8 +32,8 @@ Public Class NewKernelTests
         Dim result As New ProgrammingScripts.ScriptRunner.OperationResult
         ProgrammingScripts.ScriptRunner.RunScript(Nothing, script, "", False, result)
         Assert.Equal(0, result.ReturnCode)
-        ' the generator names it .hdr; the page lists upper-case extensions
-        File.Move(Path.Combine(session.DataFolder, "NK.hdr"), hdr)
+        ' written under the name given (the page lists upper-case extensions)
+        Assert.Contains("NK.HDR", Directory.GetFiles(session.DataFolder).Select(AddressOf Path.GetFileName))
         Return hdr
     End Function
 

@@ -306,11 +306,13 @@ Public Class SaveAndTransmitTests
             page.ListaBin.Rows(0).Selected = True
             ' the save dialog takes the HDR, the serial-number boxes (first and last) their default, the address-width dialog its
             ' default (3 address bytes: the image ends past 64 KiB)
-            FileChooser.Choose("Save", Path.Combine(firmware, "APPNK"))
+            FileChooser.Choose("Save", Path.Combine(firmware, "APPNK.HDR"))
             PressInTurn(3)
             page.SalvaBinNk.PerformClick()
 
+            ' saved with the extension typed
             Dim hdr = Directory.GetFiles(firmware, "APPNK.*").Single()
+            Assert.Equal("APPNK.HDR", Path.GetFileName(hdr))
             Assert.Equal(image, File.ReadAllBytes(hdr).Skip(64).ToArray())
             Dim records = Path.Combine(firmware, "APPNK_hdr.S19")
             Dim back = ReadSRecords(records)

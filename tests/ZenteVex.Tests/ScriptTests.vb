@@ -99,13 +99,12 @@ Public Class ScriptTests
         Dim firmware = Path.Combine(session.DataFolder, "APP.FW")
         Dim hdr = Path.Combine(session.DataFolder, "APP.HDR")
         Dim script = {New String() {"setFile", firmware}, New String() {"setTargetDeviceName", session.FirmwareDeviceFile}, New String() {"setOutputFileName", hdr}}
-        ' 300 bytes fit the device's 512-byte flash code area: the HDR is generated and written (named .hdr by the
-        ' generator's report), in the folder given
+        ' 300 bytes fit the device's 512-byte flash code area: the HDR is generated and written, in the folder given
         Dim image(299) As Byte
         Call New Random(3).NextBytes(image)
         File.WriteAllBytes(firmware, image)
         Assert.Equal(0, Run(WriteScript(script), "").ReturnCode)
-        Dim written = File.ReadAllBytes(Path.Combine(session.DataFolder, "APP.hdr"))
+        Dim written = File.ReadAllBytes(hdr)
         Assert.Equal("HDR", Text.Encoding.ASCII.GetString(written, 0, 3))
         Assert.Equal(image, written.Skip(64).ToArray())
         ' 1000 bytes do not: the binary generator refuses the image

@@ -229,12 +229,13 @@ Partial Public Class Programming
 
                             If ChiamaBinGen(_remoteAgent, ownerform, serial_string, AppID, ProtocolType, KernelID, BitRate_Kernel, BitRate_App, FrameDelay, EcuInfo, FlashCodeStart, FlashCodeSize, GenericHybridData, startSerialNumber, finalSerialNumber, Protetto, errorList, CRP_output_is_ignored, CptHdrOutputBuffer, "", silent) Then
                                 ' The final extension follows what the generator reports (cpt or
-                                ' hdr), not FileType from the dialog. NomeFinaleImposto returns
-                                ' the full final name.
+                                ' hdr), not FileType from the dialog; a name that already has that
+                                ' extension keeps it as it was given (.HDR stays .HDR).
+                                ' NomeFinaleImposto returns the full final name.
                                 If Protetto Then
-                                    NomeFile_senzaEstensione = System.IO.Path.ChangeExtension(NomeFile_senzaEstensione, "cpt")
+                                    If UCase(System.IO.Path.GetExtension(NomeFile_senzaEstensione)) <> ".CPT" Then NomeFile_senzaEstensione = System.IO.Path.ChangeExtension(NomeFile_senzaEstensione, "cpt")
                                 Else
-                                    NomeFile_senzaEstensione = System.IO.Path.ChangeExtension(NomeFile_senzaEstensione, "hdr")
+                                    If UCase(System.IO.Path.GetExtension(NomeFile_senzaEstensione)) <> ".HDR" Then NomeFile_senzaEstensione = System.IO.Path.ChangeExtension(NomeFile_senzaEstensione, "hdr")
                                 End If
                                 NomeFinaleImposto = NomeFile_senzaEstensione
                                 Risultato = MEMORYINTERFACEERRORS_enum.NoError
