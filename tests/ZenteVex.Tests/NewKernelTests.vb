@@ -37,6 +37,34 @@ Public Class NewKernelTests
         Return hdr
     End Function
 
+    ' The page's own send: the HDR chosen in the folder the page keeps, its transmit button pressed.
+    <Fact>
+    Public Sub HdrSentFromItsPageIsFlashedAtTheFlashCodeStart()
+        Dim image(199) As Byte
+        Call New Random(103).NextBytes(image)
+        Dim folder = Path.Combine(session.DataFolder, "nkpage")
+        Directory.CreateDirectory(folder)
+        File.Move(ExportHdr(image), Path.Combine(folder, "NK.HDR"))
+        Dim setup = AppSession.DeviceSetupModule.DevicesXml
+        setup.Salva_Settaggi(AppSession.DeviceSetupModule.RemoteDevice, AppSession.DeviceSetupModule.AlterDevice, Constants.DeviceHelpers.SettingsSection,
+                             UiHelpers.AppUtilities.ConvertMenuNameToPage("newkernelfilesflashingmenu"), "Directory", folder, False, False)
+        Global.My.MyProject.Forms.frmMDI.Show()
+        Global.My.MyProject.Forms.frmMDI.Enabled = True
+        Assert.True(MenuNavigation.MenuController.LoadMenuPage("newkernelfilesflashingmenu"))
+        Try
+            Dim page = Global.My.MyProject.Forms.frmMDI.MainPanel.Controls.OfType(Of ZenteVex.frmTrasTable).Single()
+            page.ListaBin.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(1).Value) = "NK.HDR").Selected = True
+            Using New MessageCatcher()
+                page.TrasmettiBinario.PerformClick()
+            End Using
+            Dim back() As Byte = {}
+            Assert.True(MemoryDownloadTools.MemoryDownloadModule.DownloadMemoryWithProgress(0, "FWECU", &H20000UL, 200, False, False, "", 1, 200, False, back, True))
+            Assert.Equal(image, back)
+        Finally
+            SaveAndTransmitTests.ClosePage()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub HdrIsFlashedAtTheFlashCodeStart()
         Dim image(199) As Byte

@@ -117,7 +117,7 @@ Public Class SaveAndTransmitTests
     End Function
 
     ' Closes the open page as the menu does before it opens another (its settings kept, its timer stopped).
-    Private Shared Sub ClosePage()
+    Friend Shared Sub ClosePage()
         Dim closed As Boolean
         MenuNavigation.MenuController.CloseOpenPages(closed)
         MenuNavigation.MenuController.ClearMainPanel()

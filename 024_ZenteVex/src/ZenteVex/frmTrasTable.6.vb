@@ -47,7 +47,7 @@ Partial Public Class frmTrasTable
 
         ' verifichiamo che il file di trasferimento non sia in uso
         Dim binName As String = GetSelectedBinName()
-        Dim binFilePath As String = AppUtilities.UnescapeBackslashes(AppUtilities.FindActiveRowTag(TreeDirectoryControl) & "\" & binName)
+        Dim binFilePath As String = AppUtilities.UnescapeBackslashes(AppUtilities.FindActiveRowTag(TreeDirectoryControl) & System.IO.Path.DirectorySeparatorChar & binName)
         ' When the bin file does not exist the whole transfer is skipped with no message.
         If DeviceGridUtilities.CheckFileExists(binFilePath) Then
             Dim waitTimer As New Stopwatch
@@ -71,7 +71,7 @@ Partial Public Class frmTrasTable
                 ' Both operands are always evaluated. A calibration is used only when a file is
                 ' selected and the caller asked for it.
                 If Nom_Cal_sel <> "" And useSelectedCalibration Then
-                    calibrationFilePath = AppUtilities.UnescapeBackslashes(AppUtilities.FindActiveRowTag(TreeDirectoryControl) & "\" & Nom_Cal_sel)
+                    calibrationFilePath = AppUtilities.UnescapeBackslashes(AppUtilities.FindActiveRowTag(TreeDirectoryControl) & System.IO.Path.DirectorySeparatorChar & Nom_Cal_sel)
                 Else
                     calibrationFilePath = ""
                 End If
