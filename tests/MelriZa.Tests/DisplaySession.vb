@@ -177,7 +177,7 @@ Public Class DisplaySession
         Return cond()
     End Function
 
-    ''' <summary>The device ENGINE: rpm (2 bytes, 0 to 65535) and coolant (1 byte, -40 to 215).</summary>
+    ''' <summary>The device ENGINE: rpm (2 bytes, 0 to 65535), coolant (1 byte, -40 to 215) and torque (2 bytes, signed).</summary>
     Private Shared Sub WriteEngineDevice()
         Directory.CreateDirectory(Path.Combine(Data, "DEVICE", "ENGINE.DEV"))
         Dim ds As New DataSet("ENGINE")
@@ -209,6 +209,8 @@ Public Class DisplaySession
             Next
             .Rows.Add("rpm", "Giri motore", "Engine speed", "", "", "0x10000", "", "", "rpm", 2, 0, 0, False, 0, 65535, 0, 0, 1, 0, 0, 1)
             .Rows.Add("coolant", "Temperatura", "Coolant temperature", "", "", "0x10002", "", "", "degC", 1, 256, 1, False, -40, 215, 0, 0, 1, -40, 0, 1)
+            ' a signed 2-byte channel (static table entry 6)
+            .Rows.Add("torque", "Coppia", "Engine torque", "", "", "0x10024", "", "", "Nm", 2, 256, 6, False, -32768, 32767, 0, 0, 1, 0, 0, 1)
             ' FUEL_MAP's axes' reference channels (static table entries 4 and 5; the editor's data names 1 and 2, here the engine's)
             .Rows.Add("map_rpm", "Giri mappa", "Map rpm", "", "", "0x10018", "", "", "rpm", 1, 0, 4, False, 0, 255, 0, 0, 1, 0, 0, 1)
             .Rows.Add("map_load", "Carico mappa", "Map load", "", "", "0x1001E", "", "", "%", 1, 0, 5, False, 0, 255, 0, 0, 1, 0, 0, 1)

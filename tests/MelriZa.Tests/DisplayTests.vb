@@ -39,6 +39,30 @@ Public Class MonitoringTests
         ' the window with its channel stays on screen
         Assert.True(CType(DisplayState.DisplayForms(w).ChildForm, Form).Visible)
     End Sub
+
+    <Fact>
+    Public Sub SignedChannelsOfOneAndTwoBytesShowTheirNegativeValues()
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("SIGNED"))
+        Dim window = DisplayState.DisplayForms(w)
+        DisplaySession.PickChannel("coolant")
+        window.BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
+        DisplaySession.PickChannel("torque")
+        window.BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
+        Dim box = Function(name As String) DisplayState.ControlCache(w).Values.Single(Function(c) c.VarAddressAndSize.VarSource.FactoryName = name)
+        ' coolant (1 byte, x - 40) at static table entry 1, torque (2 bytes) at entry 6
+        DisplaySession.WriteStaticTableEntry(1, &H20040UL, 1)
+        DisplaySession.WriteStaticTableEntry(6, &H20042UL, 2)
+        DisplaySession.WriteEcu(&H20040UL, 130UL, 1)
+        DisplaySession.WriteEcu(&H20042UL, &HFF38UL, 2)
+        window.ReactivateDevice("ENGINE", False)
+        Dim shown = Function() window.GetValueText(box("coolant")) & " " & window.GetValueText(box("torque"))
+        ' 130 is -126, less 40; 0xFF38 is -200
+        Assert.True(DisplaySession.PumpUntil(Function() shown() = "-166 -200", 15000), shown())
+        DisplaySession.WriteEcu(&H20040UL, 45UL, 1)
+        DisplaySession.WriteEcu(&H20042UL, 300UL, 2)
+        Assert.True(DisplaySession.PumpUntil(Function() shown() = "5 300", 15000), shown())
+    End Sub
 End Class
 
 <Collection("Displays")>

@@ -5,8 +5,9 @@ Partial Module BitSequenceHelper
     ''' <summary>Channels of the same device, address and scaling are logged once (option).</summary>
     Public bRemoveDuplicateChannelsFromRecording As Boolean
 
-    ''' <summary>A raw value of sizeInBits bits read as two's complement.</summary>
-    Public Function ToSignedValue(ByVal value As ULong, ByVal sizeInBits As UShort) As Long
+    ''' <summary>A raw value of sizeInBytes bytes (the variable's CustomSize, as the callers pass it) read as two's complement.</summary>
+    Public Function ToSignedValue(ByVal value As ULong, ByVal sizeInBytes As UShort) As Long
+        Dim sizeInBits As Integer = sizeInBytes * 8
         If sizeInBits = 0 OrElse sizeInBits >= 64 Then Return BitConverter.ToInt64(BitConverter.GetBytes(value), 0)
         Dim topBit As ULong = 1UL << (sizeInBits - 1)
         Dim mask As ULong = (topBit << 1) - 1UL

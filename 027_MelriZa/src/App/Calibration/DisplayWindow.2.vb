@@ -60,7 +60,7 @@ Namespace App.Calibration
 						Dim value_expanded As Long
 
 						' Signedness comes from the representation type. The raw unsigned reading
-						' is sign-extended using CustomSize as the bit width.
+						' is sign-extended using CustomSize (bytes) as the width.
 						If GallaNor.EvneZa.IsSigned(bClassObj.RepresentationAndControlType) Then
 							'se è un numero negativo va considerato negativo e va convertito in category più grande
 							'Rileggo il dato senza segno e poi lo metto nella variabile come intero
