@@ -447,6 +447,29 @@ Public Class AlarmTests
         End Try
         Assert.False(MdiController.AlarmManager.AlarmCheckIsRunning)
     End Sub
+
+    <Fact>
+    Public Sub ToolBarButtonEndsThePropertiesEditorAndLeavesTheWindowsShown()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("TOOLBAR", 100UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        ' editing needs the interface's manager right (granted by the test)
+        DisplaySession.SetInterfaceRights(&HFF)
+        Try
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            window.HandleControlClick(rpm)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_PROPERTIES")
+            Assert.True(MdiController.PropertiesForm.Visible)
+            ' the alarm button, its dialog cancelled
+            DialogDriver.WhenShown(Function(c) c.Name = "Cancel_Button" AndAlso c.FindForm().Name = "FrmAlarm", Sub(c) CType(c, Button).PerformClick())
+            Global.My.MyProject.Forms.frmMDI.AlarmCommand.PerformClick()
+            Assert.False(MdiController.PropertiesForm.Visible)
+            Assert.True(CType(window.ChildForm, Form).Visible)
+        Finally
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
 End Class
 
 <Collection("Displays")>

@@ -167,8 +167,12 @@ Partial Friend Class DisplayWindow
 #End Region
 
 #Region "Window"
+    ''' <summary>
+    ''' Before a tool bar command or another window's activation: an open properties editor is
+    ''' ended (the window stays shown; the log's split numbering is kept).
+    ''' </summary>
     Public Sub HideDisplay()
-        SetVisible(False)
+        DisplayControl.DisplayWindowManager.HideDisplay(False)
     End Sub
 
     ''' <summary>After saving: the layout's order and write order are built again.</summary>
