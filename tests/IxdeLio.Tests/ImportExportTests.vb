@@ -200,6 +200,35 @@ Public Class ImportExportTests
         Assert.Single(ds.Tables("Groups").Select("ID = 'ENGINE'"))
     End Sub
 
+    ' a device made by hand holds no curves, maps or cuboids: the editor's first opening makes their tables, which a
+    ' descriptor imported then fills and the Curves, Maps and Cuboids tabs show
+    <Fact>
+    Public Sub CurvesMapsAndCuboidsAreImportedOnTheDevicesFirstOpening()
+        Using form = EditorForm.Open(Sub(ds)
+                                         For Each t In {"CalibrationCurves", "CalibrationMaps", "CalibrationCuboids"}
+                                             ds.Tables.Remove(t)
+                                         Next
+                                     End Sub)
+            Dim file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "CALIB.DES")
+            ' a curve of 4 breakpoints, a map of 3 x 3, a cuboid (a map with a third axis) of 2 x 2
+            IO.File.WriteAllLines(file, {"[GROUP] ""Engine""",
+                                         " 2 Curva minimo [rpm]", " 2 Idle curve [rpm]",
+                                         "@ IDLE_CURVE          0 0 0 0 0", "@ IDLE_VAL            0 1 0 0 1", "@ IDLE_BP             4 1 0 0 1", "@ NONE                0 0 0 0 0",
+                                         " 3 Mappa anticipo [deg]", " 3 Spark map [deg]",
+                                         "@ SPARK_MAP           0 0 0 0 0", "@ SPARK_VAL           0 1 0 0 1", "@ SPARK_X             3 1 0 0 1", "@ SPARK_Y             3 1 0 0 1",
+                                         " 3 Cuboide iniezione [ms]", " 3 Injection cuboid [ms]",
+                                         "@ INJ_CUBE            1 1 0 0 1", "@ INJ_VAL             0 1 0 0 1", "@ INJ_X               2 1 0 0 1", "@ INJ_Y               2 1 0 0 1"})
+            ImportDescriptor(file)
+            Dim device = DeviceContext.ActiveDevice.CurrentDevice
+            For Each t In {"CalibrationCurves", "CalibrationMaps", "CalibrationCuboids"}
+                Assert.Single(device.DeviceDataSet.Tables(t).Select("CalibrationTypeID = 'CALIB'"))
+            Next
+            ' each tab on its object (a cuboid imported has no name)
+            Dim shown = {DeviceEditorControlRegistry.ControlRegistry.GetCurvesMain(), DeviceEditorControlRegistry.ControlRegistry.GetMapsMain(), DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain()}.Select(Function(c) CStr(CType(c.MyNavigator.BindingSource.Current, DataRowView)("FactoryName")))
+            Assert.Equal({"IDLE_CURVE", "SPARK_MAP", ""}, shown.ToArray())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DescriptorIsExportedToCsv()
         Dim device = FullDevice.OpenFullEngine()

@@ -662,6 +662,7 @@ Partial Public Class ReadVersionAndCheckDevice
             TmpDataTable.Columns.Add(AggiungiCampo("NByteSingleValue", 3))
             TmpDataTable.Columns.Add(AggiungiCampo("EquiSpaced", 1))  'si,no
             TmpDataTable.Columns.Add(AggiungiCampo("Signed", 1))  'si,no
+            TmpDataTable.Columns.Add(AggiungiCampo("ELFVarType", 2, 0))  'Enumerativo
             TmpDataTable.Columns.Add(AggiungiCampo("Exportable", 1, True))   'si,no
             TmpDataTable.Columns.Add(AggiungiCampo("Open", 1, False))   'si,no
             TmpDataTable.Columns.Add(AggiungiCampo("VarNameL0", 10))
@@ -851,6 +852,7 @@ Partial Public Class ReadVersionAndCheckDevice
             TmpDataTable.Columns.Add(AggiungiCampo("NByteSingleValue", 3))
             TmpDataTable.Columns.Add(AggiungiCampo("EquiSpaced", 1))  'si,no
             TmpDataTable.Columns.Add(AggiungiCampo("Signed", 1))  'si,no
+            TmpDataTable.Columns.Add(AggiungiCampo("ELFVarType", 2, 0))  'Enumerativo
             TmpDataTable.Columns.Add(AggiungiCampo("Exportable", 1, True))   'si,no
             TmpDataTable.Columns.Add(AggiungiCampo("Open", 1, False))   'si,no
             TmpDataTable.Columns.Add(AggiungiCampo("VarNameL0", 10))
@@ -1090,6 +1092,7 @@ Partial Public Class ReadVersionAndCheckDevice
             TmpDataTable.Columns.Add(AggiungiCampo("NByte", 4))  'numerico intero senza segno a 4 byte
             TmpDataTable.Columns.Add(AggiungiCampo("NByteSingleValue", 3))
             TmpDataTable.Columns.Add(AggiungiCampo("Signed", 1))  'si,no
+            TmpDataTable.Columns.Add(AggiungiCampo("ELFVarType", 2, 0))  'Enumerativo
             TmpDataTable.Columns.Add(AggiungiCampo("Exportable", 1, True))   'si,no
             TmpDataTable.Columns.Add(AggiungiCampo("Open", 1, False))   'si,no
             TmpDataTable.Columns.Add(AggiungiCampo("VarNameL0", 10))
