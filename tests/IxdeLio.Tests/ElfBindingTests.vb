@@ -50,4 +50,25 @@ Public Class ElfBindingTests
         Assert.Equal("ecu_id[0]", elfData("ELFIDStringName"))
         Assert.Equal("ECU-1.0", elfData("ELFIDStringValue"))
     End Sub
+
+    ' a later session that does not validate (message 20 answered No) does not read the ELF: saving keeps the
+    ' identification symbol's value and address
+    <Fact>
+    Public Sub SavingWithoutReadingTheElfKeepsTheIdentification()
+        Dim file As String
+        Dim bound As New DataSet
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            BindElf(form)
+            file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.DEV", "ENGINE.ENGINE_FW.XML")
+            bound.ReadXml(file)
+            IxdeLio.Generico.elfo = Nothing
+            IxdeLio.Generico.SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag = False
+            DeviceCalibration.CalibrationImporter.SaveDeviceDatabase()
+        End Using
+        Dim saved As New DataSet
+        saved.ReadXml(file)
+        Assert.Equal("ECU-1.0", saved.Tables("ELFData").Rows(0)("ELFIDStringValue"))
+        Assert.Equal(bound.Tables("ELFData").Rows(0)("ELFIDStringAddress"), saved.Tables("ELFData").Rows(0)("ELFIDStringAddress"))
+    End Sub
 End Class

@@ -347,15 +347,19 @@ Partial Public Class ECTDevice
 
     ''' <summary>
     ''' Records in ELFData the ELF the device was validated against: its name, date, the value and
-    ''' address of the identification symbol. ELFFileOnlyNameString returns the ELF name.
+    ''' address of the identification symbol. The callers record whenever the ELF file exists, also
+    ''' when this session did not read it (automatic validation off): the symbol then comes back
+    ''' empty and the stored one stays. ELFFileOnlyNameString returns the ELF name.
     ''' </summary>
     Public Sub RecordELFDataToDatabase(ByVal sharedvarsIn As IxdeLioSharedVariablesClass, ByVal NomeCompletoELF As String, ByVal VarDaIndividuare As String, ByVal AddressOfVarDaIndividuare As Long, ByVal DataElf As Date, ByRef ELFFileOnlyNameString As String)
         ELFFileOnlyNameString = UCase(System.IO.Path.GetFileNameWithoutExtension(NomeCompletoELF))
         Dim row As DataRow = DeviceDataSet.Tables("ELFData").Rows(0)
         SetIfDifferent(row, JalvaNo.ElfEstNameIndevices, ELFFileOnlyNameString, "ELFData")
         SetIfDifferent(row, "ELFDate", TimeModule.DataFormattata(DataElf), "ELFData")
-        SetIfDifferent(row, "ELFIDStringValue", VarDaIndividuare, "ELFData")
-        SetIfDifferent(row, "ELFIDStringAddress", "0x" & Hex(AddressOfVarDaIndividuare), "ELFData")
+        If VarDaIndividuare <> "" Then
+            SetIfDifferent(row, "ELFIDStringValue", VarDaIndividuare, "ELFData")
+            SetIfDifferent(row, "ELFIDStringAddress", "0x" & Hex(AddressOfVarDaIndividuare), "ELFData")
+        End If
         sharedvarsIn.JalvaNoObj.SetDtbElfEstName(sharedvarsIn.MyRemotableDatabaseManagementInterfaceObj, IndiceDevice, ELFFileOnlyNameString)
     End Sub
 
