@@ -24,4 +24,32 @@ Public Class MemoryMapTests
         Assert.True(device.LogicallyDeclaredChangeFlag)
         FullDevice.CloseEditor(editor)
     End Sub
+
+    ' the area added is the one shown: what is typed goes into it, and it stays the one picked in the grid when
+    ' the box is left (which binds the grid again)
+    <Fact>
+    Public Sub TheAreaAddedIsEdited()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = ImportExportTests.LoadEditor(device)
+        editor.Show()
+        editor.MainTabs.SelectedTab = editor.TabPageMemoryMap
+        editor.ExpertMode.PerformClick()
+        Dim memory = DeviceEditorControlRegistry.ControlRegistry.GetMemory()
+        Dim type = Sub(text As String)
+                       memory.MemoryItemDescription.Text = text
+                       GetType(Control).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(memory.MemoryItemDescription, {EventArgs.Empty})
+                   End Sub
+        memory.AddMemoryArea.PerformClick()
+        type("first")
+        memory.AddMemoryArea.PerformClick()
+        Dim shown = memory.MemoryItemDescription.Text
+        type("second")
+        Dim column = CStr(memory.MemoryItemDescription.Tag)
+        Dim descriptions = device.DeviceDataSet.Tables("MemoryMap").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(column))).ToArray()
+        Dim picked = memory.MemoryMapDataGrid.SelectedRows.Cast(Of DataGridViewRow).Single().Index
+        FullDevice.CloseEditor(editor)
+        Assert.Equal("", shown)
+        Assert.Equal({"first", "second"}, descriptions)
+        Assert.Equal(1, picked)
+    End Sub
 End Class

@@ -68,6 +68,9 @@ Partial Public Class Memory_Control
         ' ---------------------------------------
         MemoryMapDataGrid.DataSource = LMemoryDataView
         ' ---------------------------------------
+        ' Mono moves the grid to its list's first row after DataBindingComplete, whose handler has
+        ' placed the selection: it is placed again.
+        RestoreGridPosition()
 
         If MemoryMapDataGrid.SelectedRows.Count > 0 Then
             ' Only the first selected row is passed on, even when more than one is selected.
