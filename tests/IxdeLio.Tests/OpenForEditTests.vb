@@ -1,13 +1,13 @@
 Imports ECTDbClassLibrary
 Imports LandaVik
 
-' IxdeLio.exe /EDIT n as the main menu starts it: the device n is checked before the editor opens,
+' IxdeLio2.exe /EDIT n as the device list starts it: the device n is checked before the editor opens,
 ' and a device that cannot be edited ends the program with its code.
 <Collection("Device editor")>
 Public Class OpenForEditTests
 
     Private Shared Function Run(args As String) As Integer
-        Dim exe = Path.Combine(EditorSession.Install(), "Bin", "IxdeLio.exe")
+        Dim exe = Path.Combine(EditorSession.Install(), "Bin", "IxdeLio2.exe")
         Using p = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {args}") With {.UseShellExecute = False})
             Assert.True(p.WaitForExit(90000))
             Return p.ExitCode

@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 
-' The editor's start as the main menu launches it (IxdeLio.exe /EDIT n or /EXPORT1252 n).
+' The editor's start as the device list launches it (IxdeLio2.exe /EDIT n or /EXPORT1252 n).
 Public Class StartupTests
 
     <Fact>
@@ -10,7 +10,7 @@ Public Class StartupTests
             key.SetValue("Class", "ECServer")
             key.Flush()
         End Using
-        Dim exe = Path.Combine(EditorSession.Install(), "Bin", "IxdeLio.exe")
+        Dim exe = Path.Combine(EditorSession.Install(), "Bin", "IxdeLio2.exe")
         For Each args In {"", "/EDIT", "/EDIT x"}
             Using p = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" {args}") With {.UseShellExecute = False})
                 Assert.True(p.WaitForExit(60000))
