@@ -36,4 +36,15 @@ Public Class MaintenanceTests
         Assert.DoesNotContain(unused, left)
     End Sub
 
+    <Fact>
+    Public Sub IdentityScalingLeavesTheValueAsItIs()
+        Dim sv = DeviceDatabaseTests.NewSession()
+        DeviceDatabaseTests.WriteDevice(sv, "ENGINE", DeviceDatabaseTests.OldLayoutDevice())
+        Dim device = DeviceDatabaseTests.OpenDevice(sv, "ENGINE")
+        device.CheckDeviceDatabaseStructure(sv.MyRemotable32AgentInterfaceObj, 1)
+        Dim id = device.GetIdentityScaling()
+        Dim scaling = device.DeviceDataSet.Tables("CalibrationScalings").Select("ID = '" & id & "'").Single()
+        Assert.Equal(77.0, New GallaNor.ScaleConverter(scaling).BintoingDouble_X(77, 1, False))
+    End Sub
+
 End Class

@@ -325,7 +325,7 @@ Partial Public Class ECTDevice
     ''' ID of the scaling that leaves values unchanged, added when missing.
     ''' </summary>
     Public Function GetIdentityScaling() As String
-        Return ECTDeviceItemsManagement.ReturnExistingScalingIdOrCreateNewOne(Me, "", "", 0, 0, 0, 1, 1, 0, 1, 0)
+        Return ECTDeviceItemsManagement.ReturnExistingScalingIdOrCreateNewOne(Me, "", "", 0, 0, 0, 1, 1, 0, 0, 1)
     End Function
 
     ''' <summary>
