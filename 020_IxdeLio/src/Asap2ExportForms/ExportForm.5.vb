@@ -19,11 +19,6 @@ Namespace Asap2ExportForms
 		Public ExportOpenOnly As Boolean
 #End Region
 
-#Region "Variabili riservate"
-
-		Private SharedAxisNameFormat As IxdeLio.CheckNameFormat
-#End Region
-
 #Region "Funzioni riservate"
 		''' <summary>
 		''' Builds the report: reads the active device, filters its tables, writes them to a
@@ -365,26 +360,27 @@ Namespace Asap2ExportForms
 #Region "Funzioni pubbliche"
 		''' <summary>
 		''' The six name lists are pushed before the save and popped after it, in the same order. A
-		''' new list needs both a push and a matching pop.
+		''' new list needs both a push and a matching pop. Only the channels' page is always built:
+		''' a device without one of the calibration tables has no page (and no list) for it.
 		''' </summary>
 		Private Sub LoadSymbolNames(ByVal sender As Object, ByVal e As EventArgs) Handles COMMAND_save.Click
 			CalibrationImporter.PushGridState(ChannelNameFormat.SymbolNames)
-			CalibrationImporter.PushGridState(SymbolFormatSecondary.SymbolNames)
-			CalibrationImporter.PushGridState(CurveNameFormat.SymbolNames)
-			CalibrationImporter.PushGridState(MapNameFormat.SymbolNames)
-			CalibrationImporter.PushGridState(CuboidNameFormat.SymbolNames)
-			CalibrationImporter.PushGridState(SharedAxisNameFormat.SymbolNames)
+			CalibrationImporter.PushGridState(SymbolFormatSecondary?.SymbolNames)
+			CalibrationImporter.PushGridState(CurveNameFormat?.SymbolNames)
+			CalibrationImporter.PushGridState(MapNameFormat?.SymbolNames)
+			CalibrationImporter.PushGridState(CuboidNameFormat?.SymbolNames)
+			CalibrationImporter.PushGridState(SharedAxesNameFormat?.SymbolNames)
 
 			CalibrationImporter.UpdateChangeFlagAndRefresh()
 			CalibrationImporter.SaveDeviceDatabase()
 			UpdateExportState()
 
 			CalibrationImporter.ApplyAndPopGridState(ChannelNameFormat.SymbolNames)
-			CalibrationImporter.ApplyAndPopGridState(SymbolFormatSecondary.SymbolNames)
-			CalibrationImporter.ApplyAndPopGridState(CurveNameFormat.SymbolNames)
-			CalibrationImporter.ApplyAndPopGridState(MapNameFormat.SymbolNames)
-			CalibrationImporter.ApplyAndPopGridState(CuboidNameFormat.SymbolNames)
-			CalibrationImporter.ApplyAndPopGridState(SharedAxisNameFormat.SymbolNames)
+			CalibrationImporter.ApplyAndPopGridState(SymbolFormatSecondary?.SymbolNames)
+			CalibrationImporter.ApplyAndPopGridState(CurveNameFormat?.SymbolNames)
+			CalibrationImporter.ApplyAndPopGridState(MapNameFormat?.SymbolNames)
+			CalibrationImporter.ApplyAndPopGridState(CuboidNameFormat?.SymbolNames)
+			CalibrationImporter.ApplyAndPopGridState(SharedAxesNameFormat?.SymbolNames)
 		End Sub
 #End Region
 	End Class
