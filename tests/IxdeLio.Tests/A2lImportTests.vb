@@ -55,4 +55,29 @@ Public Class A2lImportTests
         Assert.Equal({"LEARN", "MAIN"}, device.DeviceDataSet.Tables("CalibrationValues").Select("FactoryName = 'IDLE_SPEED'").Select(Function(r) CStr(r("CalibrationTypeID"))).OrderBy(Function(t) t).ToArray())
         FullDevice.CloseEditor(editor)
     End Sub
+
+    <Fact>
+    Public Sub ElfChosenElsewhereIsBoundFromTheDeviceAndTheDescriptorsImportTakesItsValues()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ' the ELF chosen outside the device's folder is the one the device reads from then on
+            ElfBindingTests.BindElf(form, Path.Combine(Path.GetTempPath(), "elf" & Guid.NewGuid().ToString("N")))
+            Dim devices = LandaVik.Folders.GET_Directory_Data_ECT("DEVICE")
+            Assert.True(IO.File.Exists(Path.Combine(devices, "ENGINE.DEV", "ELF", "ENGINE_FW.ELF")))
+            FullDevice.NewDescriptor(DeviceContext.ActiveDevice.CurrentDevice, "MAIN")
+            Dim a2lFile = Path.Combine(devices, "ENGINE.A2L")
+            IO.File.WriteAllText(a2lFile, A2l.Replace("oil_temp", "engine.temp").Replace("IDLE_SPEED", "engine.rpm"))
+            ' Import from A2L: the file chosen, then message 57 answered Yes (the names looked up in the ELF)
+            DialogDriver.WhenShown(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "" AndAlso c.FindForm() IsNot form AndAlso c.FindForm().GetType().Name.Contains("Dialog"),
+                                   Sub(c)
+                                       c.Text = a2lFile
+                                       DialogDriver.WhenShown(Function(b) TypeOf b Is Button AndAlso b.Text = "Yes" AndAlso b.FindForm().GetType().Name = "MessageBoxForm", Sub(b) CType(b, Button).PerformClick())
+                                       AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                                   End Sub)
+            Assert.True(DeviceEditorControlRegistry.ControlRegistry.GetTypes().ImportaA2L.Available)
+            DeviceEditorControlRegistry.ControlRegistry.GetTypes().ImportaA2L.PerformClick()
+            Dim value = DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationValues").Select("FactoryName = 'engine.rpm'").Single()
+            Assert.Equal("MAIN", value("CalibrationTypeID"))
+        End Using
+    End Sub
 End Class

@@ -4,9 +4,9 @@ Imports DeviceContext
 <Collection("Device editor")>
 Public Class ElfBindingTests
 
-    ''' <summary>Compiles data/ecu.c (gcc, DWARF 3) into the device's ELF folder as name.ELF.</summary>
-    Friend Shared Function CompileElf(name As String) As String
-        Dim folder = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.DEV", "ELF")
+    ''' <summary>Compiles data/ecu.c (gcc, DWARF 3) into the device's ELF folder (or the folder given) as name.ELF.</summary>
+    Friend Shared Function CompileElf(name As String, Optional folder As String = Nothing) As String
+        folder = If(folder, Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.DEV", "ELF"))
         Directory.CreateDirectory(folder)
         Dim elf = Path.Combine(folder, name & ".ELF")
         Dim source = Path.Combine(Path.GetDirectoryName(GetType(ElfBindingTests).Assembly.Location), "data", "ecu.c")
@@ -18,9 +18,9 @@ Public Class ElfBindingTests
     End Function
 
     ''' <summary>The ELF of data/ecu.c chosen in the ELF tab for the open device (its identification
-    ''' symbol the first of its symbols, ecu_id[0]).</summary>
-    Friend Shared Sub BindElf(form As CanIdEditor.DeviceEditorForm)
-        Dim elf = CompileElf("ENGINE_FW")
+    ''' symbol the first of its symbols, ecu_id[0]), built in the device's ELF folder or the folder given.</summary>
+    Friend Shared Sub BindElf(form As CanIdEditor.DeviceEditorForm, Optional folder As String = Nothing)
+        Dim elf = CompileElf("ENGINE_FW", folder)
         ' the ELF chosen in the file dialog, then the identification symbol from its symbols (the first, ecu_id[0])
         DialogDriver.WhenShown(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "" AndAlso c.FindForm() IsNot form AndAlso c.FindForm().GetType().Name.Contains("Dialog"),
                                Sub(c)

@@ -79,6 +79,14 @@ Partial Friend Class DeviceEditorForm
             Exit Function
         End If
 eldev_skipcheck:
+        ' The device reads its ELF from its own ELF folder (GetNomeCompletoELF): an ELF chosen
+        ' elsewhere is copied there and bound from there.
+        Dim deviceElf As String = ActiveDevice.CurrentDevice.GetNomeCompletoELF(NewELFName).Replace("\"c, IO.Path.DirectorySeparatorChar)
+        If Not String.Equals(IO.Path.GetFullPath(FileName), IO.Path.GetFullPath(deviceElf), StringComparison.OrdinalIgnoreCase) Then
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(deviceElf))
+            IO.File.Copy(FileName, deviceElf, True)
+            FileName = deviceElf
+        End If
         ' The form and the ELF-related controls are locked while loading. They are re-enabled
         ' below whether or not the load succeeded.
         Me.Enabled = False
@@ -185,6 +193,8 @@ eldev_skipcheck:
                 End If
 
                 RefreshElfState()
+                ' the Descriptors tab's commands follow the ELF now bound (Import from A2L, Add)
+                CalibrationImporter.UpdateDescriptorButtons()
                 CalibrationImporter.UpdateChangeFlagAndRefresh()
             End If
 
