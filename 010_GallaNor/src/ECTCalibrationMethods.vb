@@ -993,11 +993,12 @@ Partial Public Module ECTCalibrationMethods
 
             ' Positions are compared as byte plus bit/8, so byte 10 bit 4 reads as 10.5. A
             ' previous item there with a length of 1 byte and 0 bits ends at 11.5, so an item
-            ' starting at byte 11 bit 0 (11.0) counts as overlapping and goes to OggettiErrati.
+            ' starting at byte 11 bit 0 (11.0) counts as overlapping and goes to OggettiErrati. An item
+            ' with bits (a bit field, NByte the byte holding them) ends after its bits, as the readers count it.
             ' Given the offset sort, every kept item starts at or after the end of the last kept
             ' one, so comparing neighbours is enough.
             If Oggetti(Index).byte_inizio.QByte + Oggetti(Index).byte_inizio.QBit / 8 <
-                (Oggetti(Index - 1).byte_inizio.QByte + Oggetti(Index - 1).byte_inizio.QBit / 8 + (Oggetti(Index - 1).lunghezza_in_bytes.QByte + Oggetti(Index - 1).lunghezza_in_bytes.QBit / 8)) Then       'caso in cui due oggetti sono messi sugli stessi byte
+                (Oggetti(Index - 1).byte_inizio.QByte + Oggetti(Index - 1).byte_inizio.QBit / 8 + If(Oggetti(Index - 1).lunghezza_in_bytes.QBit <> 0, Oggetti(Index - 1).lunghezza_in_bytes.QBit / 8, Oggetti(Index - 1).lunghezza_in_bytes.QByte)) Then       'caso in cui due oggetti sono messi sugli stessi byte
                 'item error
 
                 SpostaInOggettiErrati(OggettiErrati, Oggetti, Index, IndexErr)
@@ -1104,7 +1105,7 @@ Partial Public Module ECTCalibrationMethods
             ' QBit is not carried into QByte. An item at byte 5 bit 6 with 4 bits of length leaves
             ' Destinazione at byte 5 bit 10, and the gap formula still reads that as 6.25 because
             ' it divides QBit by 8. CByte throws if the sum exceeds 255.
-            Destinazione.QByte = Oggetti(Index).byte_inizio.QByte + Oggetti(Index).lunghezza_in_bytes.QByte
+            Destinazione.QByte = Oggetti(Index).byte_inizio.QByte + If(Oggetti(Index).lunghezza_in_bytes.QBit <> 0, 0, Oggetti(Index).lunghezza_in_bytes.QByte)
             Destinazione.QBit = CByte(Oggetti(Index).byte_inizio.QBit + Oggetti(Index).lunghezza_in_bytes.QBit)
 
         Next

@@ -56,6 +56,10 @@ Public Class SurfaceAndBitTests
             Using window As New EngineWindow({&H84, &H3, 90, 0, &H83})
                 Dim tree = App.State.ApplicationState.CalibrationEditors(0).ElencoGruppiEOggettiTreeDEV
                 Dim index = window.Calibration.FactoryNameDictionary("FAN_MODE")
+                ' A toast an earlier test left open (they close after a while) is not this edit's.
+                For Each t In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Msg157"))).ToArray()
+                    t.Close()
+                Next
                 tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), index)
                 DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
                                        Sub(c)
@@ -87,6 +91,19 @@ Public Class SurfaceAndBitTests
         Assert.Equal(&H8F, EditBits("3", readBack, refused))
         Assert.Equal(3.0, readBack)
         Assert.False(refused)
+    End Sub
+
+    <Fact>
+    Public Sub ObjectInTheByteAfterABitFieldIsKept()
+        EngineWindow.Descriptor = "S"
+        Try
+            ' FAN_DELAY (byte 5) follows FAN_MODE's 3 bits of byte 4: the descriptor keeps it, its tree cell shows its byte.
+            Using window As New EngineWindow({&H84, &H3, 90, 0, &H83, 42})
+                Assert.Equal("42", CalibrationGrid2.CalibrationGridModule.GetObjectTypeLabel(0, window.Calibration.FactoryNameDictionary("FAN_DELAY")))
+            End Using
+        Finally
+            EngineWindow.Descriptor = "T"
+        End Try
     End Sub
 
     <Fact>
