@@ -2,8 +2,9 @@
 ''' The older parameter type codes (OggettoDescrittoreClass.tipo) that the calibration editor's value text and byte
 ''' writers (034 CalibrationGridModule.12) select on. The single-value codes are the ones its type label hands to the value
 ''' text: the text object 6, the bit field 9 and the plain value 1, as the value editor (CalibrationGridModule.17) edits
-''' those types, then 12-20, 22-30 in order; the multi-value writer codes belong to no current descriptor type and follow
-''' above them.
+''' those types, then 12-20, 22-30 in order. The map of 1-byte cells (descriptor type 3: the BP1 axis, the BP2 axis, then the
+''' cells row by row) is the first multi-value code, whose writer lays those bytes out so (an ECSX import of a map writes its
+''' cells through it); the other multi-value writer codes belong to no current descriptor type and follow above them.
 ''' </summary>
 Public Enum TipologiaParametro
     CALDIR_EEP_ASSSOLUTO_SINGOLO_VALORE_SCALED = 6
@@ -27,7 +28,7 @@ Public Enum TipologiaParametro
     DELTA_X_BPm2_Bp1 = 28
     DELTA_X_BPm3_Bp2 = 29
     ECHO_SOGLIA_RICHIESTO = 30
-    CALDIR_EEP_ASS_MULTIPLO_VALORE_VAR = 200
+    CALDIR_EEP_ASS_MULTIPLO_VALORE_VAR = 3
     CALDIR_EEP_ASSSOLUTO_MULTIPLO_LEGGI1_VALORE_SCALED_WORDINV_Stack96 = 201
     CALDIR_EEP_ASSOLUTO_MULTIPLO_LEGGI1_VALORE_VAR = 202
     CALDIR_EEP_ASSSOLUTO_MULTIPLO_VALORE_ARPW18 = 203

@@ -21,6 +21,19 @@ Public Class ExportImportTests
     End Sub
 
     <Fact>
+    Public Sub EcsxImportBringsBackAMapCell()
+        ' FUEL_MAP (bytes 6-16: rpm 10 20 30, load 40 80, then the cells by load row): the cell at load 80 / rpm 20 is byte 15.
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6})
+            Dim file = IO.Path.Combine(window.Data, "ENGINE.ECSX")
+            Assert.True(CalibrationExport.CalibrationReportWriter.ExportCalibrationToXml(0, file))
+            window.Calibration.Calibration_0based_Array(15) = 77
+
+            AppOptions.CalibrationManager.ApplyCalibrationValues(0, file, TalvaLor.Calibration.KeyFieldEnum.FactoryName)
+            Assert.Equal(New Byte() {10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6}, window.Calibration.Calibration_0based_Array.Skip(6).Take(11).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CdfxExportImportsBackTheValues()
         Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
             Dim file = IO.Path.Combine(window.Data, "ENGINE.CDFX")
