@@ -31,4 +31,28 @@ Public Class PrintTests
             Assert.Matches("<td>500</td>\s*<td>900</td>\s*<td>1500</td>", IO.File.ReadAllText(page.FullName))
         End Using
     End Sub
+    <Fact>
+    Public Sub TextReportPrintsABitFieldOnItsOwnLine()
+        EngineWindow.Descriptor = "S"
+        Try
+            ' FAN_MODE of the setup descriptor: 3 in bits 2..4 of byte 4, printed after MAX_LOAD 90.
+            Using window As New EngineWindow({&H84, &H3, 90, 0, &H8F, 0})
+                Dim prt = IO.Path.Combine(window.Data, "REPORT.PRT")
+                App.Data.StartupModule.DeviceXmlStore.DisableSettingWriteProperty = False
+                DialogDriver.WhenShown(Function(c) c.Name = "PrintData",
+                                       Sub(c)
+                                           Dim form = c.FindForm()
+                                           CType(DialogDriver.AllControls(form).First(Function(o) o.Name = "_Option1_1"), RadioButton).Checked = True
+                                           DialogDriver.AllControls(form).First(Function(o) o.Name = "nome_file_testo").Text = prt
+                                           DialogDriver.WhenShown(Function(b) TypeOf b Is Button AndAlso b.Text = "No", Sub(b) CType(b, Button).PerformClick())
+                                           CType(c, Button).PerformClick()
+                                           form.Close()
+                                       End Sub)
+                CalibrationExport.CalibrationReportWriter.ShowPrintDialog(0, "")
+                Assert.Matches("_ +90\r?\n[^\r\n]*_ +3\r?\n", IO.File.ReadAllText(prt))
+            End Using
+        Finally
+            EngineWindow.Descriptor = "T"
+        End Try
+    End Sub
 End Class

@@ -75,6 +75,7 @@ Partial Module CalibrationReportWriter
                     End If
                 Case 9 'variabile singola
                     If ColonneValore Then
+                        ValoreOutAscii = Left(strDISPLAY_IDENTIFIER_OGGETTO_COMPOSITO & New String("_"c, l_productname), l_productname) & TestoIntestazione & " "
                         Call ApplicationState.Calibrations(j).Leggi_1_valore_per_oggetto(CalibrationEditorCore.CalibrationSession.IsOnline, ApplicationState.Calibrations(j).OGGETTI_ARRAY(i), DP_B, ApplicationState.Calibrations(j).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(j).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, ExpText)
                         ' Only the first byte read is converted, at bit level using QBit.
                         ValoreNumLetto = cal_obj.riga(2).Scaling.Bintoing_edit_bit(DP_B(0), cal_obj.lunghezza_in_bytes.QBit, cal_obj.Signed)
