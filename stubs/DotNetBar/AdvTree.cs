@@ -24,14 +24,17 @@ namespace DevComponents.AdvTree
     public partial class Cell
     {
         public string Name { get; set; }
-        public string Text { get; set; }
+        private string text;
+        // A changed text shows at once: the tree of the node that holds the cell is drawn anew.
+        public string Text { get { return text; } set { if (text == value) return; text = value; Owner?.TreeView?.Invalidate(); } }
+        internal Node Owner;
         public DevComponents.DotNetBar.ElementStyle StyleNormal { get; set; }
     }
 
     /// <summary>A tree node: its cells (the first one always there) and its style.</summary>
     public partial class Node
     {
-        public Node() { Cells = new CellCollection { new Cell() }; }
+        public Node() { Cells = new CellCollection(this) { new Cell() }; }
         public CellCollection Cells { get; }
         public DevComponents.DotNetBar.ElementStyle Style { get; set; }
         public override string ToString() => string.Join(" ", Cells.ConvertAll(c => c.Text));

@@ -54,8 +54,34 @@ namespace DevComponents.DotNetBar
         public Point MenuLocation { get; set; }
         public int Diameter { get; set; }
         private bool expanded;
-        public bool Expanded { get { return expanded; } set { bool was = expanded; expanded = value; if (was && !value) Closed?.Invoke(this, EventArgs.Empty); } }
+        private ContextMenuStrip menu;
+        public bool Expanded
+        {
+            get { return expanded; }
+            set
+            {
+                bool was = expanded;
+                expanded = value;
+                if (value && !was) ShowMenu();
+                if (was && !value) { menu?.Close(); Closed?.Invoke(this, EventArgs.Empty); }
+            }
+        }
         public event EventHandler Closed;
+        // Shown as a pop-up menu at MenuLocation (on the screen): each item with its image and tooltip (the spacers, with
+        // neither, left out); a click on one runs its Click; the menu closing (an item chosen, a click elsewhere, Esc)
+        // closes the container.
+        private void ShowMenu()
+        {
+            menu = new ContextMenuStrip { ImageScalingSize = new Size(24, 24) };
+            foreach (BaseItem item in SubItems)
+            {
+                if (item.Image == null && string.IsNullOrEmpty(item.Tooltip)) continue;
+                BaseItem it = item;
+                menu.Items.Add(new ToolStripMenuItem(it.Tooltip, it.Image, (s, a) => it.PerformClick()) { Enabled = it.Enabled });
+            }
+            menu.Closed += (s, a) => { if (expanded) Expanded = false; };
+            menu.Show(MenuLocation);
+        }
     }
 
     public partial class ButtonItem
@@ -149,6 +175,9 @@ namespace DevComponents.AdvTree
     /// <summary>A node's cells, also found by their name (as the editor's tree reads its value and notes cells).</summary>
     public class CellCollection : List<Cell>
     {
+        private readonly Node owner;
+        public CellCollection(Node owner) { this.owner = owner; }
+        public new void Add(Cell cell) { cell.Owner = owner; base.Add(cell); }
         public Cell this[string name] => Find(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase));
     }
 
