@@ -332,6 +332,8 @@ Public Class GridFilter
         'aumenta la lunghezza @parametro Bp2count
 
         If Bp2count > 0 Then Grid.Rows.Add(Bp2count)
+        ' Under Mono rows lower than their text are drawn empty: they take the text's height.
+        Grid.AutoResizeRows()
 
     End Sub
 
