@@ -106,7 +106,7 @@ Partial Friend Class PrinterSetupForm
         CalibrationEditor.CalibrationHelpers.IsFileDialogOpen = True
         If My.Forms.MainForm.FiledialogSave.ShowDialog(My.Forms.MainForm) = System.Windows.Forms.DialogResult.OK Then
             nome_file_testo.Text = My.Forms.MainForm.FiledialogSave.FileName
-            ' The folder and the file name are kept apart; OnFormLoad joins them again with "\".
+            ' The folder and the file name are kept apart; OnFormLoad joins them again.
             _fontNameText = System.IO.Path.GetDirectoryName(My.Forms.MainForm.FiledialogSave.FileName)
             _printFile = System.IO.Path.GetFileName(My.Forms.MainForm.FiledialogSave.FileName)
             ' Both parts are stored in the device settings under "Printer Setup" as PRTDirectory
@@ -155,6 +155,15 @@ Partial Friend Class PrinterSetupForm
 
         ' Needed so Escape reaches OnFormKeyDown even when a child control has focus.
         Me.KeyPreview = True
+        ' The window is laid out at 144 dpi; Mono scales it to the screen's but not its layout's absolute rows, which
+        ' then no longer fit (the output choices lay below the window): they take the screen's scale.
+        If MainParametersLayout.RowStyles.Cast(Of RowStyle)().Sum(Function(r) If(r.SizeType = SizeType.Absolute, r.Height, 0)) > ClientSize.Height Then
+            Using g = CreateGraphics()
+                For Each row As RowStyle In MainParametersLayout.RowStyles
+                    If row.SizeType = SizeType.Absolute Then row.Height *= g.DpiY / 144
+                Next
+            End Using
+        End If
 
         ' With no printer installed, the printer option is disabled and the printer and font
         ' pickers are hidden.
@@ -176,10 +185,10 @@ Partial Friend Class PrinterSetupForm
         LoadPrinterSettings()
         LoadGroups(App.State.ApplicationState.ColumnCount)
 
-        ' If the folder is empty the field shows "\" followed by the file name.
-        nome_file_testo.Text = _fontNameText & "\" & _printFile
-        nome_file_XML.Text = _xmlDirectory & "\" & _lastFileName
-        nome_file_XSLT.Text = _xsltDirectory & "\" & _separatorText
+        ' If the folder is empty the field shows the file name alone.
+        nome_file_testo.Text = IO.Path.Combine(_fontNameText, _printFile)
+        nome_file_XML.Text = IO.Path.Combine(_xmlDirectory, _lastFileName)
+        nome_file_XSLT.Text = IO.Path.Combine(_xsltDirectory, _separatorText)
 
         ' A non-blank LastMessage replaces the letters fields and turns off both export options.
         If Trim(CalibrationExport.CalibrationReportWriter.LastMessage) <> "" Then

@@ -97,8 +97,8 @@ Partial Friend Class PrinterSetupForm
         ' A missing XSLT folder resets the file name too, so a name saved for the old folder is
         ' not carried over.
         If My.Computer.FileSystem.DirectoryExists(_xsltDirectory) = False Then
-            _xsltDirectory = Folders.GET_Directory_Installation_ECT("") & "\templates"
-            If File.Exists(Folders.GET_Directory_Installation_ECT("") & "\templates\CalibrationTemplate.XSLT") Then
+            _xsltDirectory = IO.Path.Combine(Folders.GET_Directory_Installation_ECT(""), "templates")
+            If File.Exists(IO.Path.Combine(Folders.GET_Directory_Installation_ECT(""), "templates", "CalibrationTemplate.XSLT")) Then
                 _separatorText = "CalibrationTemplate.XSLT"
             Else
                 _separatorText = "DEFAULT.XSLT"
@@ -107,8 +107,8 @@ Partial Friend Class PrinterSetupForm
         ' This also runs when the folder was valid, so a saved XSLT name that is blank or no
         ' longer in that folder is replaced. CalibrationTemplate.XSLT is preferred if the
         ' installation templates folder has it.
-        If _separatorText = "" Or Not File.Exists(_xsltDirectory & "\" & _separatorText) Then
-            If File.Exists(Folders.GET_Directory_Installation_ECT("") & "\templates\CalibrationTemplate.XSLT") Then
+        If _separatorText = "" Or Not File.Exists(IO.Path.Combine(_xsltDirectory, _separatorText)) Then
+            If File.Exists(IO.Path.Combine(Folders.GET_Directory_Installation_ECT(""), "templates", "CalibrationTemplate.XSLT")) Then
                 _separatorText = "CalibrationTemplate.XSLT"
             Else
                 _separatorText = "DEFAULT.XSLT"

@@ -141,7 +141,7 @@ Partial Friend Class PrinterSetupForm
             If xsltfileexists Then
                 Dim s As Boolean = False
                 ' The export paths come from the stored settings, not from the text boxes.
-                ' Directory and file name are joined with "\".
+                ' Directory and file name are joined as paths.
                 Dim tmpxmlpath As String = StartupModule.DeviceXmlStore.Carica_SingoloSettaggio(StartupModule.DeviceManagement, StartupModule.AlterDeviceMode, DeviceUtilities.DeviceSection, "Printer Setup", "XMLDirectory", s)
                 s = False
                 Dim tmpxmlfile As String = StartupModule.DeviceXmlStore.Carica_SingoloSettaggio(StartupModule.DeviceManagement, StartupModule.AlterDeviceMode, DeviceUtilities.DeviceSection, "Printer Setup", "XMLFile", s)
@@ -160,7 +160,7 @@ Partial Friend Class PrinterSetupForm
                     idgruppo = CType(gruppi.Items(gruppi.SelectedIndex), CalibrationReportWriter.ExportState).ItemData
                 End If
 
-                CalibrationReportWriter.ExportCalibrationToXml(ApplicationState.ColumnCount, tmpxmlpath & "\" & tmpxmlfile, tmpxsltpath & "\" & tmpxsltfile, id_description.Checked, id_displayid.Checked, id_factoryname.Checked, Export_Limits.CheckState = System.Windows.Forms.CheckState.Checked, Export_Values.CheckState = System.Windows.Forms.CheckState.Checked, Export_Curves.CheckState = System.Windows.Forms.CheckState.Checked, Export_Maps.CheckState = System.Windows.Forms.CheckState.Checked, DataAreSortedByVariable.CheckState = System.Windows.Forms.CheckState.Checked, {Me._lettere_incluse_0.Text, Me._lettere_incluse_1.Text, Me._lettere_incluse_2.Text}, idgruppo, Nothing, False, False)
+                CalibrationReportWriter.ExportCalibrationToXml(ApplicationState.ColumnCount, IO.Path.Combine(tmpxmlpath, tmpxmlfile), IO.Path.Combine(tmpxsltpath, tmpxsltfile), id_description.Checked, id_displayid.Checked, id_factoryname.Checked, Export_Limits.CheckState = System.Windows.Forms.CheckState.Checked, Export_Values.CheckState = System.Windows.Forms.CheckState.Checked, Export_Curves.CheckState = System.Windows.Forms.CheckState.Checked, Export_Maps.CheckState = System.Windows.Forms.CheckState.Checked, DataAreSortedByVariable.CheckState = System.Windows.Forms.CheckState.Checked, {Me._lettere_incluse_0.Text, Me._lettere_incluse_1.Text, Me._lettere_incluse_2.Text}, idgruppo, Nothing, False, False)
 
             Else
                 GeneralUtilities.ShowMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.OkOnly, 73, New String() {nome_file_XSLT.Text})
