@@ -40,9 +40,11 @@ Namespace My
             Dim o As String
             Dim s As String = ""
             For Each o In e.CommandLine
-                ' Arguments are trimmed and uppercased, so switches match in any case and file
-                ' paths are stored uppercase.
-                o = Trim(o.ToUpper())
+                ' Arguments are trimmed and uppercased, so switches match in any case; of a file
+                ' path only the name is uppercased (the folders keep their case, as file names
+                ' are case-sensitive on some systems).
+                o = Trim(o)
+                If o <> "" Then o = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(o), System.IO.Path.GetFileName(o).ToUpper())
                 Select Case o
                     Case "/ONLINE"
                         CalibrationBridge.CalibrationCounterThree = 1
@@ -55,12 +57,10 @@ Namespace My
                         ' The first existing .TABX path becomes the startup file and the second
                         ' the secondary one; missing files and any later ones are ignored.
                         If StartupModule.StartupFilePath = "" Then
-                            o = o.ToUpper()
                             If o.EndsWith(".TABX") Then
                                 If System.IO.File.Exists(o) Then StartupModule.StartupFilePath = o
                             End If
                         ElseIf StartupModule.SecondaryStartupFile = "" Then
-                            o = o.ToUpper()
                             If o.EndsWith(".TABX") Then
                                 If System.IO.File.Exists(o) Then StartupModule.SecondaryStartupFile = o
                             End If
