@@ -692,6 +692,9 @@ Partial Module StartupModule
         CalibrationSession.IconBlinkTimer.Start()
         CalibrationSession.ServerCheckTimer.Start()
         CalibrationSession.ChartingCheckTimer.Start()
+        ' The main timer runs the periodic work these stopwatches pace (online state, static tables, window messages);
+        ' nothing else starts it.
+        My.Forms.MainForm.MainTime.Enabled = True
 
         ' The main menu is enabled separately from the form, as the final step.
         My.Forms.MainForm.MainToolStripDev.Enabled = True
