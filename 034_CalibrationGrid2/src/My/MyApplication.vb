@@ -39,12 +39,10 @@ Namespace My
             CalibrationBridge.CalibrationFlagTen = True
             Dim o As String
             Dim s As String = ""
-            For Each o In e.CommandLine
-                ' Arguments are trimmed and uppercased, so switches match in any case; of a file
-                ' path only the name is uppercased (the folders keep their case, as file names
-                ' are case-sensitive on some systems).
-                o = Trim(o)
-                If o <> "" Then o = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(o), System.IO.Path.GetFileName(o).ToUpper())
+            For Each argument As String In e.CommandLine
+                ' Arguments are trimmed and uppercased, so switches match in any case and file
+                ' names are stored uppercase; a file path keeps its folders' case (below).
+                o = Trim(argument.ToUpper())
                 Select Case o
                     Case "/ONLINE"
                         CalibrationBridge.CalibrationCounterThree = 1
@@ -56,6 +54,8 @@ Namespace My
                     Case Else
                         ' The first existing .TABX path becomes the startup file and the second
                         ' the secondary one; missing files and any later ones are ignored.
+                        ' Folder names are case-sensitive on some systems: only the file name is uppercased.
+                        If o.EndsWith(".TABX") Then o = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Trim(argument)), System.IO.Path.GetFileName(o))
                         If StartupModule.StartupFilePath = "" Then
                             If o.EndsWith(".TABX") Then
                                 If System.IO.File.Exists(o) Then StartupModule.StartupFilePath = o
