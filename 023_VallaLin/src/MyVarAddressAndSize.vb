@@ -109,8 +109,9 @@ Public Class MyVarAddressAndSize
         Dim nbyte As Integer
         If comm.SCO_get_indirizzo_reale_da_Riferimento(online, DeviceName, riferimento, found, nbyte) AndAlso found.IsOK Then
             VarSource.FullAddressProperty(online).SetAddress(found.ReadOnlyAddressValue)
+            ' (a size found before, as the ECU's table said then, is not one the control chose)
+            If VarSource.CustomSize(online) <= 0 OrElse VarSource.CustomSize(online) = VarSource.VariableDesignedSize(online) Then VarSource.CustomSize(online) = nbyte
             VarSource.VariableDesignedSize(online) = nbyte
-            If VarSource.CustomSize(online) <= 0 Then VarSource.CustomSize(online) = nbyte
         Else
             VarSource.FullAddressProperty(online).Initialize()
         End If

@@ -47,6 +47,8 @@ Public Class MonitoringTests
         Dim window = DisplayState.DisplayForms(w)
         DisplaySession.PickChannel("coolant")
         window.BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
+        ' entry 6 still says 4 bytes when the box is built: the box follows the table read again below
+        DisplaySession.WriteEcu(&H10028UL, 4UL, 1)
         DisplaySession.PickChannel("torque")
         window.BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
         Dim box = Function(name As String) DisplayState.ControlCache(w).Values.Single(Function(c) c.VarAddressAndSize.VarSource.FactoryName = name)
