@@ -62,6 +62,11 @@ Partial Module DeviceUtilities
             Return user_name
         End Get
     End Property
+    Public ReadOnly Property SettingsSection As String
+        Get
+            Return user_name
+        End Get
+    End Property
     Public ReadOnly Property ChartBaseFile As String
         Get
             Return user_name

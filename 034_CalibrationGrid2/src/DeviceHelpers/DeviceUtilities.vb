@@ -17,7 +17,6 @@ Partial Module DeviceUtilities
 
 
     Public PendingDeviceNames As List(Of String)
-    Public SettingsSection As String
     ''' <summary>
     ''' Returns the list position for the paired device stored under pair_name_checked. The device
     ''' name is read from "&lt;name_string&gt;Name" and returned through pair_name. If that name
