@@ -3,7 +3,8 @@ Imports GallaNor
 
 ''' <summary>
 ''' Checks, before an online step, that the calibration window's table is reachable: the line to the server is up, the
-''' window's device is known to the communication object and the selected table has an absolute address. The editor
+''' window's device is known to the communication object and, for a table with a password word (Parola_richiesta), its
+''' working page has an address (the load sets it for such tables alone). The editor
 ''' calls the check under several names (before committing a vector, before writing, before opening the port of a
 ''' window, before programming a progressive table). On success the page counts as opened (pageOpened True); on
 ''' failure notReached tells whether the line itself was down.
@@ -19,7 +20,7 @@ Module AddressRangeChecker
             Return False
         End If
         If Not comm.DevIDVAR.ContainsKey(deviceName) Then Return False
-        If tableAddress Is Nothing OrElse tableAddress.ReadOnlyAddressValue = 0UL Then Return False
+        If ApplicationState.Calibrations(windowIndex).Parola_richiesta AndAlso (tableAddress Is Nothing OrElse tableAddress.ReadOnlyAddressValue = 0UL) Then Return False
         pageOpened = True
         Return True
     End Function
