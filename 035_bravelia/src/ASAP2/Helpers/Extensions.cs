@@ -120,7 +120,7 @@ namespace bravelia.ASAP2.Helpers {
 		}
 
 		/// <summary>
-		/// Compiles formula source in memory against system.dll and asap2if.dll from this
+		/// Compiles formula source in memory against System.dll and ASAP2If.dll from this
 		/// assembly's folder. On errors the source is written to a temp .cs file so the messages
 		/// can point at real line and column positions, and null is returned.
 		/// </summary>
@@ -137,7 +137,7 @@ namespace bravelia.ASAP2.Helpers {
 					IncludeDebugInformation = false,
 					GenerateInMemory = true
 				};
-				compilerparams.ReferencedAssemblies.AddRange(new[] { "system.dll", Path.Combine(exePath, "asap2if.dll") });
+				compilerparams.ReferencedAssemblies.AddRange(new[] { "System.dll", Path.Combine(exePath, "ASAP2If.dll") });
 				CompilerResults results = provider.CompileAssemblyFromSource(compilerparams, source);
 
 				if (results.Errors?.Count > 0) {
