@@ -55,4 +55,21 @@ public class A2LTests
         Assert.Contains("Missing COMPU_METHOD 'Tmp'", messages);
         Assert.Contains(messages, m => m.StartsWith("Project is missing Modulepart(s) 'MOD_PAR'. The program " + bravelia.Helpers.Extensions.AppName + " may"));
     }
+
+    [Fact]
+    public void Form_Conversions_Compile_And_An_Unbalanced_Formula_Is_Reported()
+    {
+        // engine.a2l with a FORM conversion and one whose formula misses its closing bracket
+        var form = "    /begin COMPU_METHOD Half \"\" FORM \"%6.1\" \"-\"\n      /begin FORMULA \"X1/2+1\"\n      /end FORMULA\n    /end COMPU_METHOD\n";
+        var file = Path.GetTempFileName();
+        File.WriteAllText(file, File.ReadAllText(DataFile("engine.a2l")).Replace("    /begin RECORD_LAYOUT RL_UW", form + form.Replace("Half", "Broken").Replace("X1/2", "(X1/2") + "    /begin RECORD_LAYOUT RL_UW"));
+        var parser = new A2LParser();
+        var messages = new System.Collections.Generic.List<string>();
+        parser.ParserMessage += (s, e) => messages.Add(e.Message);
+        Assert.True(parser.parse(file, false, null, false));
+        Assert.Contains("Unexpected number of opening and closing brackets in formula", messages);
+        Assert.Contains(messages, m => m.StartsWith("Compile Formula -> "));
+        Assert.Equal(6, ((A2LCOMPU_METHOD)parser.Project.CompDict["Half"]).toPhysical(10));
+        Assert.Equal(0x2000u, parser.Project.MeasDict["CoolantTemp"].Address);
+    }
 }
