@@ -117,7 +117,7 @@ namespace ElneTix
                     do
                     {
                         ms.Position = readPosition;
-                        TDMS_Segment_Class currentSegment = new TDMS_Segment_Class(ms);
+                        TDMS_Segment_Class currentSegment = new TDMS_Segment_Class(ms, segmentList.LastOrDefault());
 
                         if (currentSegment.ReadMetaData(out readPosition, ref this.rootObject, ref this.groupDictionary, ref this.channelDictionary, ref description_temp) && currentSegment.ChannelNameList.Count > 0)
                         {

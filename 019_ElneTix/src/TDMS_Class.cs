@@ -86,10 +86,12 @@ namespace ElneTix
         private ulong RawDataAbsoluteAddressValue;
         private UInt32 numberOfObjectValue;
         private Stream InStream;
+        private TDMS_Segment_Class PreviousSegment;
 
-        internal TDMS_Segment_Class(Stream IN_stream)
+        internal TDMS_Segment_Class(Stream IN_stream, TDMS_Segment_Class previousSegment = null)
         {
             InStream = IN_stream;
+            PreviousSegment = previousSegment;
             segmentLength = InStream.Length;
 
             ChannelNameValue = new List<string>();
@@ -151,14 +153,14 @@ namespace ElneTix
             // ' riguarderà
                      
             int leadIn = ReadInt32(InStream, false);
-            // Each ToC flag is a single bit of the lead-in: bit 1 new object list, 2 metadata, 3
+            // Each ToC flag is a single bit of the lead-in: bit 1 metadata, 2 new object list, 3
             // raw data, 5 interleaved, 6 big-endian, 7 DAQmx raw data.
-            KToCHasNewObjectList = TDMS_Static_class.BitMaskSelection(leadIn, 1, 1) == 1;
+            KToCHasNewObjectList = TDMS_Static_class.BitMaskSelection(leadIn, 1, 2) == 1;
             KToCHasRawData = TDMS_Static_class.BitMaskSelection(leadIn, 1, 3) == 1;
             KTocDAQmxRawDataValue = TDMS_Static_class.BitMaskSelection(leadIn, 1, 7) == 1;
             KTocInterleavedDataValue = TDMS_Static_class.BitMaskSelection(leadIn, 1, 5) == 1;
             KTocBigEndainValue = TDMS_Static_class.BitMaskSelection(leadIn, 1, 6) == 1;
-            KTocMetaDataValue = TDMS_Static_class.BitMaskSelection(leadIn, 1, 2) == 1;
+            KTocMetaDataValue = TDMS_Static_class.BitMaskSelection(leadIn, 1, 1) == 1;
             
             //  Versione 2.0 = 4713
             TDMSVersionValue = ReadInt32(InStream, KTocBigEndainValue);
@@ -171,7 +173,10 @@ namespace ElneTix
             // Absolute address of this segment's raw data: lead-in end plus the raw data offset,
             // e.g. lead-in ending at 28 with offset 100 gives 128.
             RawDataAbsoluteAddressValue = (ulong)InStream.Position + RawDataOffsetValue;
-            numberOfObjectValue = ReadUInt32(InStream, KTocBigEndainValue);
+            // Without a new object list the segment keeps the previous segment's channels; without
+            // metadata (raw data appended) it lists no objects of its own.
+            if (!KToCHasNewObjectList && PreviousSegment != null) ChannelNameValue.AddRange(PreviousSegment.ChannelNameValue);
+            numberOfObjectValue = KTocMetaDataValue ? ReadUInt32(InStream, KTocBigEndainValue) : 0;
             for (int i = 0; i < (long)numberOfObjectValue; i++)
             {
                 
@@ -181,7 +186,7 @@ namespace ElneTix
                 // objectList or the channel list.
                 if (newObject.SolveObjectDataType(objectList, activeObjectName, out newObj))
                 { 
-                    if (newObject.objType() == TDMS_Static_class.TDMSStaticConstant.TDSM_OBJECT_HAS_CHANNEL_PATH)
+                    if (newObject.objType() == TDMS_Static_class.TDMSStaticConstant.TDSM_OBJECT_HAS_CHANNEL_PATH && !ChannelNameValue.Contains(newObject.objPath()))
                     {
                         // ' L'oggetto è un canale
                         // ' devo aggiungere il suo nome alla lista di quelli di cui posso leggere il raw

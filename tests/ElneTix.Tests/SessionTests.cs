@@ -152,6 +152,26 @@ namespace ElneTix.Tests
             Assert.Equal(new DateTime(2024, 3, 15, 10, 0, 0), session.dataInizioSessione);
         }
 
+        /// <summary>The values and times of a TDMS file's one channel Engine.Speed (float64, 3 values a segment, 0.25 s apart).</summary>
+        private double[][] TdmsSpeed(string name)
+        {
+            string file = Path.Combine(dir, name);
+            File.Copy(Path.Combine(Path.GetDirectoryName(typeof(SessionTests).Assembly.Location), "data", name), file);
+            PartClass part = Assert.Single(Assert.Single(Load(file, false)).parti);
+            double[] times = new double[0];
+            part.CanaleTempi[0].GetValues(ref times);
+            return new[] { Values(part, "Engine.Speed"), times.Select(t => Math.Round(t, 6)).ToArray() };
+        }
+
+        [Fact]
+        public void TdmsSegmentOfRawDataOnlyKeepsThePreviousSegmentsChannel()
+        {
+            // data/appended.tdms: the second segment holds raw data only (no metadata), as data appended to a file.
+            double[][] speed = TdmsSpeed("appended.tdms");
+            Assert.Equal(new[] { 800, 1000, 1500, 2000, 2500.5, 3000 }, speed[0]);
+            Assert.Equal(new[] { 0, 0.25, 0.5, 0.75, 1, 1.25 }, speed[1]);
+        }
+
         [Fact]
         public void TheChartingToolsMenusTakeTheirTextsFromItsLanguageFile()
         {
