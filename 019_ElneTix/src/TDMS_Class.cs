@@ -332,10 +332,12 @@ namespace ElneTix
                             } //' if ch_t = NULL
               
                             // Keeps the longest waveform span among the channels, increment times
-                            // samples minus one, e.g. 0.001 s times 1000 samples gives 0.999 s.
-                            if (channel.MediaticValue("wf_increment") * (channel.DoubleValueValue("wf_samples") - 1.0) > clockValue)
+                            // samples minus one, e.g. 0.001 s times 1000 samples gives 0.999 s; without the
+                            // optional wf_samples the samples are the values the segment's index holds.
+                            double samples = channel.Properties.ContainsKey("wf_samples") ? channel.DoubleValueValue("wf_samples") : channel.objDataIndexLength();
+                            if (channel.MediaticValue("wf_increment") * (samples - 1.0) > clockValue)
                             {
-                                clockValue = channel.MediaticValue("wf_increment") * (channel.DoubleValueValue("wf_samples") - 1.0);
+                                clockValue = channel.MediaticValue("wf_increment") * (samples - 1.0);
                             } //'if
                         }
                     } //' if channel

@@ -173,6 +173,15 @@ namespace ElneTix.Tests
         }
 
         [Fact]
+        public void TdmsWaveformWithoutSampleCountContinuesItsTimesInTheNextSegment()
+        {
+            // data/nosamples.tdms: two segments with metadata, the channel without the optional wf_samples.
+            double[][] speed = TdmsSpeed("nosamples.tdms");
+            Assert.Equal(new[] { 800, 1000, 1500, 2000, 2500.5, 3000 }, speed[0]);
+            Assert.Equal(new[] { 0, 0.25, 0.5, 0.75, 1, 1.25 }, speed[1]);
+        }
+
+        [Fact]
         public void TheChartingToolsMenusTakeTheirTextsFromItsLanguageFile()
         {
             // FrmMDI.TranslateMenus: the export, play and option menus and the export tool tips.
