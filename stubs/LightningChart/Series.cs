@@ -94,10 +94,12 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
 
         public LineSeriesValueSolveResult SolveYValueAtXValue(double xValue) => LineSolver.SolveAt(GetXValues(), GetYValues(), xValue);
 
-        /// <summary>Nearest point by X within maxRange of xValue.</summary>
-        public bool SolveNearestDataPointByValue(double xValue, double maxRange, out double nearestX, out double yValue, out int pointIndex)
+        /// <summary>The point nearest to (xValue, yValue) as drawn, in the pixels of the series' axes.</summary>
+        public bool SolveNearestDataPointByValue(double xValue, double yValue, out double nearestX, out double nearestY, out int pointIndex)
         {
-            return LineSolver.Nearest(GetXValues(), GetYValues(), xValue, maxRange, out nearestX, out yValue, out pointIndex);
+            AxisX ax = AxisXOf; AxisY ay = AxisYOf;
+            float px = ax.ValueToCoord(xValue), py = ay.ValueToCoord(yValue);
+            return LineSolver.Nearest(GetXValues(), GetYValues(), (x, y) => Math.Pow(ax.ValueToCoord(x) - px, 2) + Math.Pow(ay.ValueToCoord(y) - py, 2), out nearestX, out nearestY, out pointIndex);
         }
     }
 
@@ -232,16 +234,16 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
             return r;
         }
 
-        internal static bool Nearest(double[] x, double[] y, double xValue, double maxRange, out double nearestX, out double yValue, out int index)
+        internal static bool Nearest(double[] x, double[] y, Func<double, double, double> distance, out double nearestX, out double yValue, out int index)
         {
             nearestX = 0; yValue = 0; index = -1;
             double best = double.MaxValue;
             for (int k = 0; k < x.Length; k++)
             {
-                double d = Math.Abs(x[k] - xValue);
+                double d = distance(x[k], y[k]);
                 if (d < best) { best = d; index = k; }
             }
-            if (index < 0 || best > maxRange) { index = -1; return false; }
+            if (index < 0) return false;
             nearestX = x[index]; yValue = y[index];
             return true;
         }
