@@ -636,11 +636,11 @@ namespace ZentaRio
                 }
             }
 
-            if (((secondaryCursor != null) && (secondaryCursor != null)))
+            if (((OverviewCursorB != null) && (secondaryCursor != null)))
             {
-                if ((secondaryCursor.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
+                if ((OverviewCursorB.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
                 {
-                    secondaryCursor.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
+                    OverviewCursorB.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
                 }
             }
 
@@ -705,11 +705,11 @@ namespace ZentaRio
                 // Aggiorna Cursore in caso di moviementi del grafico : master A
                 if ((type == 1 || type == -1))
                 {
-                    if (((secondaryCursor != null) && (secondaryCursor != null)))
+                    if (((OverviewCursorB != null) && (secondaryCursor != null)))
                     {
-                        if ((secondaryCursor.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
+                        if ((OverviewCursorB.ValueAtXAxis != secondaryCursor.ValueAtXAxis))
                         {
-                            secondaryCursor.ValueAtXAxis = secondaryCursor.ValueAtXAxis;
+                            secondaryCursor.ValueAtXAxis = OverviewCursorB.ValueAtXAxis;
                         }
                     }
                 }
