@@ -35,6 +35,7 @@ namespace ZentaRio
                 SetLastUsedCursorIndex(0);
 
                 //Aggiorna il posizionamento dei cursori
+                ApplyColumnVisibility();
                 BeginChartUpdate();
                 UpdateCursorDisplay(-1);
 
@@ -79,13 +80,13 @@ namespace ZentaRio
 
 
                 //Aggiorna il posizionamento dei cursori
+                ApplyColumnVisibility();
                 BeginChartUpdate();
                 UpdateCursorDisplay(-1);
             }
 
             // Both branches open a chart update, so it is closed once here.
             EndChartUpdate();
-            ApplyColumnVisibility();
         }
 
 
