@@ -131,6 +131,61 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void CursorsOnNegativeSamplesGiveTheirValuesAndTheStatistics()
+        {
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;-12\n0.5;1100;-8\n1.25;1250.5;-3\n2;1000;5\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.ResetFullView(false);
+            chart.EspandiDettagli();
+            chart.SetCursorsCount(2);
+            chart.AdjustCursorPositionOnActuallyUsedX(0, 0, false);
+            chart.AdjustCursorPositionOnActuallyUsedX(1, 1.25, false);
+            string temp = SeriesKey("Temp");
+            Assert.Equal(new[] { -12d, -3 }, new[] { chart.SeriesData.GetCurrentValues1(temp), chart.SeriesData.GetCurrentValues2(temp) });
+            Assert.Equal(-23 / 3d, chart.SeriesData.GetAverageBetweenCursors(temp), 6);
+            Assert.Equal(new[] { -12d, -3, 9 }, new[] { chart.SeriesData.GetMinimumBetweenCursors(temp), chart.SeriesData.GetMaximumBetweenCursors(temp), chart.SeriesData.GetDifferenceBetweenCursors(temp) });
+        }
+
+        [Fact]
+        public void DetailsExpandedFirstThenTwoCursorsShowTheStatisticsAtOnce()
+        {
+            SessionClass session = LoadCsv("Time;Speed\n0;1000\n1;1000\n2;1000\n3;1100\n4;900\n5;1000\n6;1000\n7;1000\n8;1000\n9;1000\n10;1000\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.ResetFullView(false);
+            chart.AdjustCursorPositionOnActuallyUsedX(0, 3, false);
+            // As the tool's "Expand details", then two cursors: the second one a tenth of the view (1 s) past the first.
+            chart.EspandiDettagli();
+            chart.SetCursorsCount(2);
+            string speed = SeriesKey("Speed");
+            Assert.Equal(new[] { 1000d, 900, 1100, -200 }, new[] { chart.SeriesData.GetAverageBetweenCursors(speed), chart.SeriesData.GetMinimumBetweenCursors(speed), chart.SeriesData.GetMaximumBetweenCursors(speed), chart.SeriesData.GetDifferenceBetweenCursors(speed) });
+        }
+
+        [Fact]
+        public void TheOverviewsSecondCursorFollowsCursorTwoAndBack()
+        {
+            SessionClass session = LoadCsv("Time;Speed\n0;1000\n0.5;1100\n1;1250.5\n1.5;900\n2;1000\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.SetCursorsCount(2);
+            var charts = Descendants(chart).OfType<LightningChartLib.WinForms.Charting.LightningChart>().ToList();
+            var main = charts.Single(c => c.Name == "Main").ViewXY.LineSeriesCursors;
+            var overview = charts.Single(c => c.Name != "Main").ViewXY.LineSeriesCursors;
+            // Cursor 2 dragged in the main chart: the overview's cursor B follows.
+            main[1].ValueAtXAxis = 1.5;
+            Assert.Equal(1.5, overview[1].ValueAtXAxis);
+            // The overview's cursor B dragged: cursor 2 follows.
+            overview[1].ValueAtXAxis = 0.5;
+            Assert.Equal(0.5, main[1].ValueAtXAxis);
+        }
+
+        private static IEnumerable<Control> Descendants(Control c)
+        {
+            return c.Controls.Cast<Control>().SelectMany(d => new[] { d }.Concat(Descendants(d)));
+        }
+
+        [Fact]
         public void ChannelsExportedAsCsvLoadBackWithTheirValues()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
