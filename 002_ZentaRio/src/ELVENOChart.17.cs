@@ -256,7 +256,7 @@ namespace ZentaRio
             // 
             // PropertiesButton
             // 
-            this.HelpButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
+            this.HelpButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText;
             this.HelpButton.Image = ((System.Drawing.Image)(resources.GetObject("PropertiesButton.Image")));
             this.HelpButton.ImageTransparentColor = System.Drawing.Color.Magenta;
             this.HelpButton.Name = "PropertiesButton";

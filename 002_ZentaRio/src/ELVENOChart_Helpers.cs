@@ -253,6 +253,8 @@ namespace ZentaRio
             // Item 0 of the selector must already exist; assigning it on an empty list throws.
             FileSelectorComboBox.Items[0] = ElneTix.LanguageAndUIStaticClass.Tr("DefaultChannelList");
             HelpButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("Properties");
+            // Its image is a blank placeholder here: the button shows its name.
+            HelpButton.Text = HelpButton.ToolTipText;
             deviceInfoButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("DeviceInfo");
             channelGroupBox.Text = ElneTix.LanguageAndUIStaticClass.Tr("LayoutGroup");
             OpenButton.Text = ElneTix.LanguageAndUIStaticClass.Tr("Hide_all");
