@@ -62,6 +62,19 @@ Public Class ReceiveTests
     End Sub
 
     <Fact>
+    Public Sub ReceivePageOpenedFromTheMenuShowsItsTitle()
+        Dim form = Global.My.MyProject.Forms.frmMDI
+        MenuNavigation.MenuController.ClearMainPanel()
+        Try
+            Assert.True(MenuNavigation.MenuController.LoadMenuPage("receivemainmapmenu"))
+            Assert.Equal(MenuData.MenuItems.MainMenuData.Tables("frmMainMenu").Select("ID='receivemainmapmenu'")(0)(AppSession.DeviceSetupModule.LanguageCode), form.Title.Text)
+        Finally
+            MenuNavigation.MenuController.CloseOpenPages(False)
+            MenuNavigation.MenuController.ClearMainPanel()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Md5CheckOfAChangedFileFails()
         Dim map = ProgramMain(73)
         map(100) = CByte(map(100) Xor 1)

@@ -188,7 +188,7 @@ Public Class FrmReceive
     Public Sub Load2(ByVal id_menu As String, SelectedDescriptorCategory As SoftwareCategory)
 
         ' ID_Menu is the key under which every setting of this panel is saved and loaded.
-        ID_Menu = AppUtilities.ConvertMenuNameToPage(id_menu)
+        Me.ID_Menu = AppUtilities.ConvertMenuNameToPage(id_menu)
 
         Carico_lingua_form(MenuItems.MainMenuData, DeviceSetupModule.LanguageCode, Me, Me.Name, False)
 
