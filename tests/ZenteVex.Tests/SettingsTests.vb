@@ -57,6 +57,8 @@ Public Class SettingsTests
             MenuNavigation.MenuController.ChangeLanguage(1)
             Assert.Equal("Transmit/Receive", form.trasrecmenu2.Text)
             Assert.Equal("Learn functions", form.learnfunctionsmenu2.Text)
+            ' and the status bar names the profile under its own label
+            Assert.StartsWith(" User: ", form.StatusBar.Items(0).Text)
         Finally
             MenuNavigation.MenuController.ChangeLanguage(was)
         End Try
