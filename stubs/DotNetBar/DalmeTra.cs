@@ -68,17 +68,18 @@ namespace DevComponents.DotNetBar
         }
         public event EventHandler Closed;
         // Shown as a pop-up menu at MenuLocation (on the screen): each item with its image and tooltip (the spacers, with
-        // neither, left out); a click on one runs its Click; the menu closing (an item chosen, a click elsewhere, Esc)
-        // closes the container.
+        // neither, left out); a click on one runs its Click before the menu closes (Mono closes a menu before it raises
+        // its item's click, and the container's closing is where its owner lets go of the items); the menu closing (an
+        // item chosen, a click elsewhere, Esc) closes the container.
         private void ShowMenu()
         {
             menu = new ContextMenuStrip { ImageScalingSize = new Size(24, 24) };
             foreach (BaseItem item in SubItems)
             {
                 if (item.Image == null && string.IsNullOrEmpty(item.Tooltip)) continue;
-                BaseItem it = item;
-                menu.Items.Add(new ToolStripMenuItem(it.Tooltip, it.Image, (s, a) => it.PerformClick()) { Enabled = it.Enabled });
+                menu.Items.Add(new ToolStripMenuItem(item.Tooltip, item.Image) { Enabled = item.Enabled, Tag = item });
             }
+            menu.ItemClicked += (s, a) => ((BaseItem)a.ClickedItem.Tag).PerformClick();
             menu.Closed += (s, a) => { if (expanded) Expanded = false; };
             menu.Show(MenuLocation);
         }
