@@ -131,6 +131,27 @@ namespace DevComponents.DotNetBar
         private bool expanded = true;
         public bool Expanded { get { return expanded; } set { if (expanded == value) return; expanded = value; ExpandedChanged?.Invoke(this, new ExpandedChangeEventArgs(eEventSource.Code, value)); } }
         public event ExpandChangeEventHandler ExpandedChanged;
+
+        // The navigation bar at the pane's foot: one button per item, one above the other; a click checks its item (the
+        // others unchecked) and the checked item's panel (the one whose ParentItem it is) comes to the front.
+        protected override void OnCreateControl()
+        {
+            base.OnCreateControl();
+            var bar = new ToolStrip { Dock = DockStyle.Bottom, GripStyle = ToolStripGripStyle.Hidden, LayoutStyle = ToolStripLayoutStyle.VerticalStackWithOverflow };
+            foreach (BaseItem item in Items)
+            {
+                bar.Items.Add(item);
+                item.Click += (s, e) => { foreach (BaseItem i in Items) i.Checked = i == s; };
+                item.CheckedChanged += (s, e) => ShowPanel((BaseItem)s);
+                ShowPanel(item);
+            }
+            Controls.Add(bar);
+        }
+
+        private void ShowPanel(BaseItem item)
+        {
+            if (item.Checked) Controls.OfType<NavigationPanePanel>().FirstOrDefault(p => p.ParentItem == item)?.BringToFront();
+        }
     }
 
     public class SuperTabControlPanel : TabPage
