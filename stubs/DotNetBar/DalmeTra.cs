@@ -68,17 +68,18 @@ namespace DevComponents.DotNetBar
         }
         public event EventHandler Closed;
         // Shown as a pop-up menu at MenuLocation (on the screen): each item with its image and tooltip (the spacers, with
-        // neither, left out); a click on one runs its Click; the menu closing (an item chosen, a click elsewhere, Esc)
-        // closes the container.
+        // neither, left out); a click on one runs its Click before the menu closes (Mono closes a menu before it raises
+        // its item's click, and the container's closing is where its owner lets go of the items); the menu closing (an
+        // item chosen, a click elsewhere, Esc) closes the container.
         private void ShowMenu()
         {
             menu = new ContextMenuStrip { ImageScalingSize = new Size(24, 24) };
             foreach (BaseItem item in SubItems)
             {
                 if (item.Image == null && string.IsNullOrEmpty(item.Tooltip)) continue;
-                BaseItem it = item;
-                menu.Items.Add(new ToolStripMenuItem(it.Tooltip, it.Image, (s, a) => it.PerformClick()) { Enabled = it.Enabled });
+                menu.Items.Add(new ToolStripMenuItem(item.Tooltip, item.Image) { Enabled = item.Enabled, Tag = item });
             }
+            menu.ItemClicked += (s, a) => ((BaseItem)a.ClickedItem.Tag).PerformClick();
             menu.Closed += (s, a) => { if (expanded) Expanded = false; };
             menu.Show(MenuLocation);
         }
@@ -130,6 +131,27 @@ namespace DevComponents.DotNetBar
         private bool expanded = true;
         public bool Expanded { get { return expanded; } set { if (expanded == value) return; expanded = value; ExpandedChanged?.Invoke(this, new ExpandedChangeEventArgs(eEventSource.Code, value)); } }
         public event ExpandChangeEventHandler ExpandedChanged;
+
+        // The navigation bar at the pane's foot: one button per item, one above the other; a click checks its item (the
+        // others unchecked) and the checked item's panel (the one whose ParentItem it is) comes to the front.
+        protected override void OnCreateControl()
+        {
+            base.OnCreateControl();
+            var bar = new ToolStrip { Dock = DockStyle.Bottom, GripStyle = ToolStripGripStyle.Hidden, LayoutStyle = ToolStripLayoutStyle.VerticalStackWithOverflow };
+            foreach (BaseItem item in Items)
+            {
+                bar.Items.Add(item);
+                item.Click += (s, e) => { foreach (BaseItem i in Items) i.Checked = i == s; };
+                item.CheckedChanged += (s, e) => ShowPanel((BaseItem)s);
+                ShowPanel(item);
+            }
+            Controls.Add(bar);
+        }
+
+        private void ShowPanel(BaseItem item)
+        {
+            if (item.Checked) Controls.OfType<NavigationPanePanel>().FirstOrDefault(p => p.ParentItem == item)?.BringToFront();
+        }
     }
 
     public class SuperTabControlPanel : TabPage
