@@ -59,7 +59,7 @@ Public Class ControlKindTests
             Dim gaugeText = Function() CType(Shown(back, gauge), ControlTypes.IGaugeControl).MyGauge_ValueText &
                                 "/" & DialogDriver.AllControls(Shown(back, gauge)).OfType(Of DevComponents.Instrumentation.GaugeControl).Single().GetPointerValue("MyValuePointer")
             Dim dumpText = Function() CStr(CType(Shown(back, dump), MelriZa.Controllo_tipo_memorydump).MyDump.Rows(0).Cells(0).Value)
-            Dim live = Function(text As String, lit As Boolean) led.LedCondition = lit AndAlso gaugeText() = text & "/" & text AndAlso DisplayState.DisplayForms(back).GetValueText(memory) = "0x" & CInt(text).ToString("X4")
+            Dim live = Function(text As String, lit As Boolean) led.LedCondition = lit AndAlso gaugeText() = text & "/" & text AndAlso DisplayState.DisplayForms(back).GetValueText(memory) = text
             ' the gauge's scale spans the channel's limits
             Dim scale = DialogDriver.AllControls(Shown(back, gauge)).OfType(Of DevComponents.Instrumentation.GaugeControl).Single().CircularScales(0)
             Assert.Equal({0.0, 65535.0}, {scale.MinValue, scale.MaxValue})
@@ -145,7 +145,7 @@ Public Class ControlKindTests
             press()
             Assert.Equal(&H119UL, DisplaySession.ReadEcu(&H20000UL, 2))
             ' the box shows the two flags (bit 0 first)
-            Assert.True(DisplaySession.PumpUntil(Function() state() = MelriZa.BitOperation.VOCE_ON AndAlso window.GetValueText(rpm) = "0x0003", 15000), seen())
+            Assert.True(DisplaySession.PumpUntil(Function() state() = MelriZa.BitOperation.VOCE_ON AndAlso window.GetValueText(rpm) = "3", 15000), seen())
             press()
             Assert.Equal(&H110UL, DisplaySession.ReadEcu(&H20000UL, 2))
         Finally
@@ -158,7 +158,7 @@ Public Class ControlKindTests
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("SAMPLED", 100UL, rpm)
         Dim window = DisplayState.DisplayForms(w)
-        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x0064", 15000), window.GetValueText(rpm))
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "100", 15000), window.GetValueText(rpm))
         ' the selected box's sampling, chosen in the dialog of the context menu's sampling item
         Dim label As String = Nothing
         Dim choose = Sub(kind As String)
@@ -176,10 +176,10 @@ Public Class ControlKindTests
         Assert.Equal(LandaVik.LorneNex.SamplingTypes.Disabled, rpm.SamplingType)
         DisplaySession.WriteEcu(&H20000UL, 200UL, 2)
         DisplaySession.Pump(3000)
-        Assert.Equal("0x0064", window.GetValueText(rpm))
+        Assert.Equal("100", window.GetValueText(rpm))
         choose("maxspeed")
         Assert.Equal(LandaVik.LorneNex.SamplingTypes.MaxSpeed, rpm.SamplingType)
-        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x00C8", 15000), window.GetValueText(rpm))
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "200", 15000), window.GetValueText(rpm))
     End Sub
 
     <Fact>
@@ -194,7 +194,7 @@ Public Class ControlKindTests
         DisplaySession.PickChannel("IDLE_SPEED")
         window.ExecuteMenuCommand("WINEDITOR_POPUP_CALIBRATIONVALUE")
         Dim idle = DisplayState.ControlCache(w).Values.Single()
-        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(idle) = "0x0320", 15000), window.GetValueText(idle))
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(idle) = "800", 15000), window.GetValueText(idle))
         DisplaySession.SetInterfaceRights(&HFF)
         Try
             window.EditMeasureValue(idle)
@@ -202,7 +202,7 @@ Public Class ControlKindTests
             editor.Text = "900"
             window.KeyAction_FormulaEditor(CStr(editor.Tag), 13, False)
             Assert.Equal(900UL, DisplaySession.ReadEcu(4000UL, 2))
-            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(idle) = "0x0384", 15000), window.GetValueText(idle))
+            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(idle) = "900", 15000), window.GetValueText(idle))
         Finally
             DisplaySession.SetInterfaceRights(0)
         End Try
@@ -261,7 +261,7 @@ Public Class ControlKindTests
             grid.CurrentCell = grid.Rows(0).Cells(0)
             DialogDriver.AllControls(properties).OfType(Of MenuStrip).Single().Items.Cast(Of ToolStripItem).Single(Function(i) i.Name = "apply_command").PerformClick()
             Assert.Equal(&H20000UL, memory.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).ReadOnlyAddressValue)
-            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(memory) = "0x04D2", 15000), window.GetValueText(memory))
+            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(memory) = "1234", 15000), window.GetValueText(memory))
             properties.Close()
         Finally
             DisplaySession.SetInterfaceRights(0)

@@ -177,7 +177,7 @@ Public Class DisplaySession
         Return cond()
     End Function
 
-    ''' <summary>The device ENGINE: rpm (2 bytes, 0 to 65535), coolant (1 byte, -40 to 215) and torque (2 bytes, signed).</summary>
+    ''' <summary>The device ENGINE: rpm (2 bytes, 0 to 65535), coolant (1 byte, -40 to 215), torque (2 bytes, signed), gear (hex) and flags (binary).</summary>
     Private Shared Sub WriteEngineDevice()
         Directory.CreateDirectory(Path.Combine(Data, "DEVICE", "ENGINE.DEV"))
         Dim ds As New DataSet("ENGINE")
@@ -211,6 +211,9 @@ Public Class DisplaySession
             .Rows.Add("coolant", "Temperatura", "Coolant temperature", "", "", "0x10002", "", "", "degC", 1, 256, 1, False, -40, 215, 0, 0, 1, -40, 0, 1)
             ' a signed 2-byte channel (static table entry 6)
             .Rows.Add("torque", "Coppia", "Engine torque", "", "", "0x10024", "", "", "Nm", 2, 256, 6, False, -32768, 32767, 0, 0, 1, 0, 0, 1)
+            ' a hexadecimal and a binary 1-byte channel (static table entries 7 and 8)
+            .Rows.Add("gear", "Marcia", "Gear", "", "", "0x1002A", "", "", "", 1, 512, 7, False, 0, 255, 0, 0, 1, 0, 0, 1)
+            .Rows.Add("flags", "Stati", "Flags", "", "", "0x10030", "", "", "", 1, 768, 8, False, 0, 255, 0, 0, 1, 0, 0, 1)
             ' FUEL_MAP's axes' reference channels (static table entries 4 and 5; the editor's data names 1 and 2, here the engine's)
             .Rows.Add("map_rpm", "Giri mappa", "Map rpm", "", "", "0x10018", "", "", "rpm", 1, 0, 4, False, 0, 255, 0, 0, 1, 0, 0, 1)
             .Rows.Add("map_load", "Carico mappa", "Map load", "", "", "0x1001E", "", "", "%", 1, 0, 5, False, 0, 255, 0, 0, 1, 0, 0, 1)

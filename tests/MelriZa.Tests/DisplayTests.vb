@@ -32,10 +32,10 @@ Public Class MonitoringTests
         ' a device naming no colours: the value in the program's default black on white
         Assert.Equal(0, rpm.CustomValueForecolor)
         Assert.Equal(&HFFFFFF, rpm.CustomValueBackcolor)
-        ' the channel has no format: its value shows in hex
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x04D2", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
+        ' the channel has no format and no representation bits: its value shows in decimal
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "1234", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
         DisplaySession.WriteEcu(&H20000UL, 4321UL, 2)
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x10E1", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "4321", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
         ' the window with its channel stays on screen
         Assert.True(CType(DisplayState.DisplayForms(w).ChildForm, Form).Visible)
     End Sub
@@ -65,6 +65,29 @@ Public Class MonitoringTests
         DisplaySession.WriteEcu(&H20042UL, 300UL, 2)
         Assert.True(DisplaySession.PumpUntil(Function() shown() = "5 300", 15000), shown())
     End Sub
+
+    <Fact>
+    Public Sub EachBoxShowsTheEcusValueInItsChannelsRepresentation()
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("FORMATS"))
+        Dim window = DisplayState.DisplayForms(w)
+        For Each name In {"rpm", "torque", "gear", "flags"}
+            DisplaySession.PickChannel(name)
+            window.BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
+        Next
+        ' rpm unsigned (entry 0), torque signed (6), gear hexadecimal (7), flags binary (8)
+        DisplaySession.WriteStaticTableEntry(0, &H20000UL, 2)
+        DisplaySession.WriteStaticTableEntry(6, &H20042UL, 2)
+        DisplaySession.WriteStaticTableEntry(7, &H20050UL, 1)
+        DisplaySession.WriteStaticTableEntry(8, &H20051UL, 1)
+        DisplaySession.WriteEcu(&H20000UL, 40000UL, 2)
+        DisplaySession.WriteEcu(&H20042UL, &HFF38UL, 2)
+        DisplaySession.WriteEcu(&H20050UL, &H5AUL, 1)
+        DisplaySession.WriteEcu(&H20051UL, &HA5UL, 1)
+        window.ReactivateDevice("ENGINE", False)
+        Dim shown = Function() String.Join(" ", {"rpm", "torque", "gear", "flags"}.Select(Function(n) window.GetValueText(DisplayState.ControlCache(w).Values.Single(Function(c) c.VarAddressAndSize.VarSource.FactoryName = n))))
+        Assert.True(DisplaySession.PumpUntil(Function() shown() = "40000 -200 0x5A 1010.0101b", 15000), shown())
+    End Sub
 End Class
 
 <Collection("Displays")>
@@ -75,7 +98,7 @@ Public Class WritingTests
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("WRITE", 100UL, rpm)
         Dim window = DisplayState.DisplayForms(w)
-        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x0064", 15000), window.GetValueText(rpm))
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "100", 15000), window.GetValueText(rpm))
         Try
             ' the simulated interface grants nothing: no value editor opens
             DisplaySession.SetInterfaceRights(0)
@@ -99,7 +122,7 @@ Public Class ValueWriteTests
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("TYPED", 100UL, rpm)
         Dim window = DisplayState.DisplayForms(w)
-        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x0064", 15000), window.GetValueText(rpm))
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "100", 15000), window.GetValueText(rpm))
         Try
             DisplaySession.SetInterfaceRights(&HFF)
             window.EditMeasureValue(rpm)
@@ -109,7 +132,7 @@ Public Class ValueWriteTests
             window.KeyAction_FormulaEditor(CStr(editor.Tag), 13, False)
             Assert.Equal(777UL, DisplaySession.ReadEcu(&H20000UL, 2))
             ' the measure box reads the written value back
-            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x0309", 15000), window.GetValueText(rpm))
+            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "777", 15000), window.GetValueText(rpm))
         Finally
             DisplaySession.SetInterfaceRights(0)
         End Try
@@ -123,7 +146,7 @@ Public Class LoggingTests
     Public Sub GeneralLogWritesTheLiveValuesToFilesTheChartingToolReads()
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("LOGGED", 1234UL, rpm)
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x04D2", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "1234", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
         ' this window alone is logged (the others' logging switched off)
         For i = 0 To UBound(DisplayState.FormStates)
             If i <> w AndAlso DisplayState.FormStates(i).Loaded Then DisplayState.DisplayForms(i).DisableLogging()
@@ -141,7 +164,7 @@ Public Class LoggingTests
         Assert.True(DisplayLogging.LogManager.GeneralLogActive)
         DisplaySession.Pump(1000)
         DisplaySession.WriteEcu(&H20000UL, 4321UL, 2)
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x10E1", 15000))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "4321", 15000))
         DisplaySession.Pump(1000)
         ' F3 again ends the log and saves its files
         main.LogF3Command.PerformClick()
@@ -245,10 +268,10 @@ Public Class SavedDisplayTests
     Public Sub SavedDisplayOpensAgainWithItsMeasureBoxShowingTheLiveValue()
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("SAVED", 2345UL, rpm)
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x0929", 15000))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "2345", 15000))
         Dim back = SaveAndReopen(w, "SAVED")
         Dim box = DisplayState.ControlCache(back).Values.Single()
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(back).GetValueText(box) = "0x0929", 15000), DisplayState.DisplayForms(back).GetValueText(box))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(back).GetValueText(box) = "2345", 15000), DisplayState.DisplayForms(back).GetValueText(box))
         Assert.True(CType(DisplayState.DisplayForms(back).ControlsByKey.Item(box.MyKeyInCollection), Control).Visible)
     End Sub
 
@@ -256,7 +279,7 @@ Public Class SavedDisplayTests
     Public Sub SavedStaticTableChannelReopensAsAStaticTableChannel()
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("STATIC", 55UL, rpm)
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x0037", 15000))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "55", 15000))
         Dim back = SaveAndReopen(w, "STATIC")
         ' saved by its table index, not by an address and a factory name
         Dim saved As New DataSet
@@ -269,7 +292,7 @@ Public Class SavedDisplayTests
         DisplaySession.WriteStaticTableEntry(0, &H20010UL, 2)
         DisplaySession.WriteEcu(&H20010UL, 66UL, 2)
         DisplayState.DisplayForms(back).ReactivateDevice("ENGINE", False)
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(back).GetValueText(box) = "0x0042", 15000), DisplayState.DisplayForms(back).GetValueText(box))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(back).GetValueText(box) = "66", 15000), DisplayState.DisplayForms(back).GetValueText(box))
         DisplaySession.WriteStaticTableEntry(0, &H20000UL, 2)
     End Sub
 
@@ -277,13 +300,13 @@ Public Class SavedDisplayTests
     Public Sub ValueTypedIntoAReopenedDisplaysBoxReachesTheEcu()
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("REOPENED", 100UL, rpm)
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x0064", 15000))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "100", 15000))
         Dim back = SaveAndReopen(w, "REOPENED")
         Dim window = DisplayState.DisplayForms(back)
         Dim box = DisplayState.ControlCache(back).Values.Single()
         ' the box loaded from the file takes the channel's limits from the device
         Assert.Equal(65535.0, box.DtbLimMaximum_ING_scaled)
-        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(box) = "0x0064", 15000), window.GetValueText(box))
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(box) = "100", 15000), window.GetValueText(box))
         Try
             DisplaySession.SetInterfaceRights(&HFF)
             window.EditMeasureValue(box)
@@ -291,7 +314,7 @@ Public Class SavedDisplayTests
             editor.Text = "888"
             window.KeyAction_FormulaEditor(CStr(editor.Tag), 13, False)
             Assert.Equal(888UL, DisplaySession.ReadEcu(&H20000UL, 2))
-            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(box) = "0x0378", 15000), window.GetValueText(box))
+            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(box) = "888", 15000), window.GetValueText(box))
         Finally
             DisplaySession.SetInterfaceRights(0)
         End Try
@@ -315,7 +338,7 @@ Public Class SnapshotTests
     Public Sub InstantSnapshotWritesTheLiveValueToATextFile()
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("SNAP", 3456UL, rpm)
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x0D80", 15000))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "3456", 15000))
         Dim file = Path.Combine(DisplaySession.Data, "USER", "DEFAULT.USR", "SNAP.PRT")
         ' the save dialog answered with the file's name
         DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "Save",
@@ -339,7 +362,7 @@ Public Class StripChartTests
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("CHART", 1234UL, rpm)
         Dim window = DisplayState.DisplayForms(w)
-        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0x04D2", 15000), window.GetValueText(rpm))
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "1234", 15000), window.GetValueText(rpm))
         ' the window's context menu (as a right click builds it, in the suite's language): send to chart
         window.PrepareContextMenu()
         Assert.Equal("Strip chart", window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SEND_TO_CHART").Text)
@@ -420,7 +443,7 @@ Public Class AlarmTests
     Public Sub AlarmConditionOverALiveChannelSendsItsMailToTheServerTheSettingsName()
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("ALARM", 1234UL, rpm)
-        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "0x04D2", 15000))
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "1234", 15000))
         Dim smtp As New SmtpListener()
         Dim main = Global.My.MyProject.Forms.frmMDI
         Try

@@ -109,15 +109,17 @@ Public Enum CtrlTypeEnum As Short
     RadioButtonAC = 14
 End Enum
 
-''' <summary>How a control's value is shown (CtrlWinClass.RepresentationAndControlType).</summary>
+''' <summary>How a control's value is shown (CtrlWinClass.RepresentationAndControlType), as the displays store it
+''' (LorneNex.REPRESENTATION_TYPE_HEX_DBNUMBERS): 0 unsigned, 256 signed, 512 hex, 768 binary, 1024 text, 1280 hex in
+''' the device's byte order.</summary>
 Public Enum ECTBlockClass
     DATA_INTEGER = 0
-    DATA_ANALOG = 1
-    DATA_HEX = 2
-    ENUM_HEX = 3
-    STRING_BIN = 4
-    STRING_ASCII = 5
-    RAPPRESENTAZIONE_SDECIMALE = DATA_INTEGER
+    DATA_ANALOG = 256
+    DATA_HEX = 512
+    ENUM_HEX = 1280
+    STRING_BIN = 768
+    STRING_ASCII = 1024
+    RAPPRESENTAZIONE_SDECIMALE = ENUM_HEX
     RAPPRESENTAZIONE_AUTOMATICA = DATA_ANALOG
     RAPPRESENTAZIONE_ESADECIMALE = DATA_HEX
     RAPPRESENTAZIONE_ESADECIMALE_DISC = ENUM_HEX
