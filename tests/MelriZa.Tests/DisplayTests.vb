@@ -198,6 +198,43 @@ Public Class LoggingTests
 End Class
 
 <Collection("Displays")>
+Public Class ManualLogTests
+
+    <Fact>
+    Public Sub ManualLogStartedFromItsDialogWritesItsFile()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("MANUAL", 2468UL, rpm)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "2468", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
+        For i = 0 To UBound(DisplayState.FormStates)
+            If i <> w AndAlso DisplayState.FormStates(i).Loaded Then DisplayState.DisplayForms(i).DisableLogging()
+        Next
+        ' the tool bar's manual log button: its dialog's OK lies on the dialog, and starts the log
+        Dim okOnDialog As String = Nothing
+        DialogDriver.WhenShown(Function(c) c.Name = "OK_Button" AndAlso c.FindForm().Name = "frmLog_manuale",
+                               Sub(c)
+                                   Dim f = c.FindForm()
+                                   CType(f.Controls.Find("ETL", True)(0), CheckBox).Checked = True
+                                   Dim ok = f.RectangleToClient(c.RectangleToScreen(c.ClientRectangle))
+                                   okOnDialog = f.ClientRectangle.Contains(ok) & " " & ok.ToString() & " in " & f.ClientSize.ToString()
+                                   CType(c, Button).PerformClick()
+                               End Sub)
+        Dim main = Global.My.MyProject.Forms.frmMDI
+        main.LogManMainCommand.PerformClick()
+        Assert.StartsWith("True", okOnDialog)
+        Assert.True(DisplayLogging.LogManager.ManualLogActive)
+        ' the status bar's record label stores a row
+        Assert.True(DisplaySession.PumpUntil(Function() main.SBL_LogManRec.Enabled, 5000))
+        main.SBL_LogManRec.PerformClick()
+        DisplaySession.Pump(1000)
+        ' the button again ends the log and saves its file
+        main.LogManMainCommand.PerformClick()
+        Assert.False(DisplayLogging.LogManager.ManualLogActive)
+        Dim rows = File.ReadAllLines(Directory.GetFiles(Path.Combine(DisplaySession.Data, "USER", "DEFAULT.USR"), "STORE*.ETL").Single())
+        Assert.Contains(rows, Function(r) r.Contains("; 2468 ;"))
+    End Sub
+End Class
+
+<Collection("Displays")>
 Public Class WorkspaceTests
 
     ''' <summary>

@@ -18,14 +18,15 @@ End Enum
 
 ''' <summary>
 ''' The kind of a log: general (F3), manual, fixed area, the single row written at once, and the
-''' strip chart's snapshot.
+''' strip chart's snapshot; the values are the log kinds LogManager counts and indexes by
+''' (CountLogDisplays 0 general, 1 fixed area, 4 manual; BuildLogEntryIndex takes every display for 3).
 ''' </summary>
 Public Enum LogModeEnum
     GENERAL = 0
-    MANUAL = 1
-    FIXEDAREA = 2
-    ONE = 3
-    STRIPCHARTSNAPSHOT = 4
+    MANUAL = 4
+    FIXEDAREA = 1
+    ONE = 2
+    STRIPCHARTSNAPSHOT = 3
 End Enum
 End Namespace
 
