@@ -90,10 +90,15 @@ Namespace MelriZa
                     MainLayout.RowStyles(4).Height = 0
                     DirectoryVisibile = "ManualLog"
                     Icon = My.Resources.fotogrammi
-                    ' The layout loses the hidden groups' heights with the form (Mono gives a layout's
-                    ' spare height to its last AutoSize row, the buttons' one, and they sank below the form).
-                    MainLayout.Height -= MarkerGroup.Height + ActivationGroup.Height + WriteSpeedGroup.Height
                     _elapsedCount = MainLayout.Height + 50
+                    ' The hidden groups may still count in MainLayout.Height, so their heights are
+                    ' subtracted. For example, a 400 px layout with groups of 60, 80 and 50 px
+                    ' gives 450 - 190 = 260 px.
+                    _elapsedCount -= MarkerGroup.Height
+                    _elapsedCount -= ActivationGroup.Height
+                    _elapsedCount -= WriteSpeedGroup.Height
+                    ' The layout loses them too (else Mono gives its spare height to the buttons' row, below the form).
+                    MainLayout.Height = _elapsedCount - 50
                     Me.Height = _elapsedCount
 
             End Select
