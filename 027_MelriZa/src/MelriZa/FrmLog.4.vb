@@ -97,6 +97,8 @@ Namespace MelriZa
                     _elapsedCount -= MarkerGroup.Height
                     _elapsedCount -= ActivationGroup.Height
                     _elapsedCount -= WriteSpeedGroup.Height
+                    ' The layout loses them too (else Mono gives its spare height to the buttons' row, below the form).
+                    MainLayout.Height = _elapsedCount - 50
                     Me.Height = _elapsedCount
 
             End Select
