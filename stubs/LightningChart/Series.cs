@@ -94,12 +94,12 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
 
         public LineSeriesValueSolveResult SolveYValueAtXValue(double xValue) => LineSolver.SolveAt(GetXValues(), GetYValues(), xValue);
 
-        /// <summary>The point nearest to (xValue, yValue) as drawn, in the pixels of the series' axes.</summary>
+        /// <summary>The point nearest to xValue in X; of points equally near, the one nearest to yValue.</summary>
         public bool SolveNearestDataPointByValue(double xValue, double yValue, out double nearestX, out double nearestY, out int pointIndex)
         {
-            AxisX ax = AxisXOf; AxisY ay = AxisYOf;
-            float px = ax.ValueToCoord(xValue), py = ay.ValueToCoord(yValue);
-            return LineSolver.Nearest(GetXValues(), GetYValues(), (x, y) => Math.Pow(ax.ValueToCoord(x) - px, 2) + Math.Pow(ay.ValueToCoord(y) - py, 2), out nearestX, out nearestY, out pointIndex);
+            double[] xs = GetXValues();
+            double dx = xs.Length > 0 ? xs.Min(x => Math.Abs(x - xValue)) : 0;
+            return LineSolver.Nearest(xs, GetYValues(), (x, y) => Math.Abs(x - xValue) > dx ? double.MaxValue : Math.Abs(y - yValue), out nearestX, out nearestY, out pointIndex);
         }
     }
 

@@ -148,6 +148,26 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void OnANarrowChartCursorTwoReadsTheSampleNearestInTime()
+        {
+            SessionClass session = LoadCsv("Time;Temp\n0;5\n0.4;-4\n1;3\n1.5;8\n1.6;-10\n2.5;26\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.ResetFullView(false);
+            chart.EspandiDettagli();
+            // The channel list widened: the chart is left narrow.
+            chart.Controls.Find("lefttoppanel", true).Single().Width = owner.ClientSize.Width - 100;
+            chart.SetCursorsCount(2);
+            var cursors = Descendants(chart).OfType<LightningChartLib.WinForms.Charting.LightningChart>().Single(c => c.Name == "Main").ViewXY.LineSeriesCursors;
+            cursors[0].ValueAtXAxis = 1;
+            // Nearest sample 1.6 s; the line there passes -4, the 0.4 s sample's value.
+            cursors[1].ValueAtXAxis = 1.75;
+            string temp = SeriesKey("Temp");
+            Assert.Equal(new[] { 3d, -10 }, new[] { chart.SeriesData.GetCurrentValues1(temp), chart.SeriesData.GetCurrentValues2(temp) });
+            Assert.Equal(new[] { 1 / 3d, -10, 8, -13 }, new[] { chart.SeriesData.GetAverageBetweenCursors(temp), chart.SeriesData.GetMinimumBetweenCursors(temp), chart.SeriesData.GetMaximumBetweenCursors(temp), chart.SeriesData.GetDifferenceBetweenCursors(temp) });
+        }
+
+        [Fact]
         public void DetailsExpandedFirstThenTwoCursorsShowTheStatisticsAtOnce()
         {
             SessionClass session = LoadCsv("Time;Speed\n0;1000\n1;1000\n2;1000\n3;1100\n4;900\n5;1000\n6;1000\n7;1000\n8;1000\n9;1000\n10;1000\n");
