@@ -57,7 +57,7 @@ Public Class SurfaceAndBitTests
                 Dim tree = App.State.ApplicationState.CalibrationEditors(0).ElencoGruppiEOggettiTreeDEV
                 Dim index = window.Calibration.FactoryNameDictionary("FAN_MODE")
                 ' A toast an earlier test left open (they close after a while) is not this edit's.
-                For Each t In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Msg157"))).ToArray()
+                For Each t In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Controls.OfType(Of Label)().Any(Function(l) l.Text.Contains("is outside the range"))).ToArray()
                     t.Close()
                 Next
                 tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), index)
@@ -68,7 +68,7 @@ Public Class SurfaceAndBitTests
                                        End Sub)
                 CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
                 ' The editor's message (157, out of the limits) shows as a toast.
-                Dim toasts = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Msg157"))).ToArray()
+                Dim toasts = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Controls.OfType(Of Label)().Any(Function(l) l.Text.Contains("is outside the range"))).ToArray()
                 refused = toasts.Length > 0
                 For Each t In toasts
                     t.Close()
