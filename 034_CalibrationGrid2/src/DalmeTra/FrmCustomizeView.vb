@@ -79,8 +79,7 @@ Public Class FrmCustomizeView
     End Sub
 
     Private Sub FrmCustomizeView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' The language file keeps this window's texts under its controls' tags in the frmMainMenu table.
-        Carico_lingua_form(StartupModule.SettingsDataSet, ApplicationState.LanguageCode, Me, "frmMainMenu", False)
+        Carico_lingua_form(StartupModule.SettingsDataSet, ApplicationState.LanguageCode, Me, Me.Name, False)
         ' Lets the form see Escape before the focused control does.
         Me.KeyPreview = True
 

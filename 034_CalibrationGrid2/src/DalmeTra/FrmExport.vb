@@ -45,8 +45,7 @@ Public Class FrmExport
 
     Private Sub FrmExport_Load(sender As Object, e As EventArgs) Handles Me.Load
 
-        ' The language file keeps this window's texts under its controls' tags in the frmMainMenu table.
-        Call Carico_lingua_form(StartupModule.SettingsDataSet, ApplicationState.LanguageCode, Me, "frmMainMenu", False)
+        Call Carico_lingua_form(StartupModule.SettingsDataSet, ApplicationState.LanguageCode, Me, Me.Name, False)
 
         Export_BP1.Text = Export_BP1.Text & "  (" & CalibrationGridModule.SelectedNodeKey & ")"
         Export_BP2.Text = Export_BP2.Text & "  (" & CalibrationGridModule.LastFilterText & ")"

@@ -151,8 +151,7 @@ Partial Friend Class PrinterSetupForm
         ' loading finishes.
         _hasChanges = False
         My.Forms.MainForm.MainToolStripDev.Enabled = False
-        ' The language file keeps this window's texts under its controls' tags in the frmMainMenu table.
-        IxneLor.FormAndControlModule.Carico_lingua_form(App.Data.StartupModule.SettingsDataSet, App.State.ApplicationState.LanguageCode, Me, "frmMainMenu", True)
+        IxneLor.FormAndControlModule.Carico_lingua_form(App.Data.StartupModule.SettingsDataSet, App.State.ApplicationState.LanguageCode, Me, Me.Name, True)
 
         ' Needed so Escape reaches OnFormKeyDown even when a child control has focus.
         Me.KeyPreview = True
