@@ -35,4 +35,31 @@ Public Class ChannelSourceTests
             Assert.Equal(1, CInt(oil("NByte")))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub MessageFiftyNineCountsTheChannelsAdded()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            Dim file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.A2L")
+            IO.File.WriteAllText(file, "ASAP2_VERSION 1 61
+/begin PROJECT P """"
+ /begin MODULE M """"
+  /begin COMPU_METHOD CM """" RAT_FUNC ""%5.1"" """" COEFFS 0 1 0 0 0 1 /end COMPU_METHOD
+  /begin MEASUREMENT oil_temp """" UBYTE CM 0 0 0 255 ECU_ADDRESS 0x10004 /end MEASUREMENT
+  /begin MEASUREMENT gear """" UBYTE CM 0 0 0 255 ECU_ADDRESS 0x10005 /end MEASUREMENT
+ /end MODULE
+/end PROJECT
+")
+            ChooseFile(file)
+            Dim shown As New List(Of String)
+            ImportExportTests.AnswerMessages(shown, "OK")
+            IxdeLio.Generico.SharedVars.SlaveMode = False
+            Try
+                ControlRegistry.GetChannels().ChannelsNavigator_ImportFromA2l.PerformClick()
+            Finally
+                IxdeLio.Generico.SharedVars.SlaveMode = True
+            End Try
+            Assert.EndsWith(" 2", shown.Single())
+        End Using
+    End Sub
 End Class

@@ -302,7 +302,7 @@ Partial Module CalibrationImporter
 
         Public Property WarningCount As Integer = 0
         ''' <summary>
-        ''' Channels an A2L import added.
+        ''' Channels an import added (from an A2L or another device), the count message 59 shows.
         ''' </summary>
         Public ChannelCount As Integer
 
@@ -322,10 +322,10 @@ Partial Module CalibrationImporter
             WarningCount = value
         End Sub
         Public Function GetNumberOfErrorEvents() As Integer
-            Return ErrorCount
+            Return ChannelCount
         End Function
         Public Sub SetNumberOfErrorEvents(ByVal value As Integer)
-            ErrorCount = value
+            ChannelCount = value
         End Sub
         Public Function NewVariablesCount() As Integer
             Return InsertedCount
