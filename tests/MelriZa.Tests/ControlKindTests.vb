@@ -312,4 +312,34 @@ Public Class ControlKindTests
             DisplaySession.SetInterfaceRights(0)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub RepresentationChosenOnTheScalingTabIsAppliedByOk()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("REPR", &HA5UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        ' editing needs the interface's manager right (granted by the test)
+        DisplaySession.SetInterfaceRights(&HFF)
+        Try
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            window.HandleControlClick(rpm)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_PROPERTIES")
+            Dim properties = MdiController.PropertiesForm
+            ' the Scaling tab shown, Hexadecimal picked in the representation's list, ok pressed there
+            DialogDriver.AllControls(properties).OfType(Of TabControl).Single().SelectedIndex = 1
+            Dim grid = DialogDriver.AllControls(properties).OfType(Of DataGridView).First(Function(g) g.Name = "ScalingGrid")
+            grid.Select()
+            grid.CurrentCell = grid.Rows(10).Cells(0)
+            grid.BeginEdit(True)
+            CType(grid.EditingControl, ComboBox).SelectedIndex = 2
+            DialogDriver.AllControls(properties).OfType(Of MenuStrip).Single().Items.Cast(Of ToolStripItem).Single(Function(i) i.Name = "apply_command").PerformClick()
+            properties.Close()
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            ' (the 2-byte box shows its bytes as they lie)
+            Assert.Equal(512, rpm.RepresentationAndControlType)
+            Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "0xA500", 15000), window.GetValueText(rpm))
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
 End Class

@@ -27,7 +27,10 @@ Partial Public Class FrmProperties
     ''' </summary>
     Public Sub Apply_gen(ByVal closethewindow As Boolean)
         ' The edited properties must be pushed into the control and the window updated before the
-        ' selected controls are re-placed.
+        ' selected controls are re-placed. The grids give up the focus first: under Mono a choice in
+        ' a list cell stays in its editor until the grid is left, and a page rebuilt below must not
+        ' hold the focus.
+        Prop.Select()
         Aggiorna_ControdaModificare_Da_Interfaccia_Properties(CalibrationWindowLoader.GetActiveWindowIndex())
         Verifica_Se_Controdamodificare_is_cambiato_e_Aggiorna_finestra(CalibrationWindowLoader.GetActiveWindowIndex())
         Dim oCtrlCmc As CtrlWinClass
