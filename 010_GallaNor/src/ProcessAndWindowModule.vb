@@ -208,7 +208,15 @@ Public  Module ProcessAndWindowModule
         ApplicationPath = ""
         Dim ps As New System.Diagnostics.Process
         For Each proc As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses
-            If proc.ProcessName.ToUpper.StartsWith(ProcessName) Then
+            ' Under Mono the name is read when asked: a process that has exited since it was
+            ' listed throws, and is passed over.
+            Dim name = ""
+            Try
+                name = proc.ProcessName
+            Catch ex As InvalidOperationException
+
+            End Try
+            If name.ToUpper.StartsWith(ProcessName) Then
                 Try
                     ' Modules(0) is the main executable. Reading it can throw for protected
                     ' processes, which leaves the path empty.
