@@ -193,6 +193,10 @@ namespace EvteLio
             switch (acquisitionMode)
             {
                 case AcquisitionMode.Idle:
+                    // The last capture is drawn before the worker starts: drawing reads the ECU
+                    // (RefreshStartButton), and ECT's requests must not overlap (one channel slot).
+                    if (captureHistory.Count > 0)
+                        RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
                     // With autoRestart set, only the first pass (elapsedTicks == 0) starts a run,
                     // and any later pass ends the acquisition. Without autoRestart, every Idle
                     // pass starts another run.
@@ -208,8 +212,6 @@ namespace EvteLio
                     {
                         acquisitionMode = AcquisitionMode.GracefulEnding;
                     }
-                    if (captureHistory.Count > 0)
-                        RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
                     break;
                 case AcquisitionMode.GracefulEnding:
                     EndAcquisitionUi();
