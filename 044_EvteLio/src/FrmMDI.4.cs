@@ -206,6 +206,8 @@ namespace EvteLio
                         acquisitionMode = AcquisitionMode.Running;
                         // Mode is set to Running before the worker starts, so
                         // OnAcquisitionCompleted sees Running when the run ends normally.
+                        // Reload stays off while the run goes on (the drawing enabled it on the capture's status).
+                        cancelButton.Enabled = false;
                         acquisitionWorker.RunWorkerAsync();
                     }
                     else

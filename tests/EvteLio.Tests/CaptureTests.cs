@@ -229,6 +229,33 @@ namespace EvteLio.Tests
         }
 
         [Fact]
+        public void ReloadDataIsOffWhileStartRecordsAgain()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    var reload = (DevComponents.DotNetBar.ButtonItem)Field(form, "cancelButton");
+                    Call(form, "OnStartAcquisitionClicked", null, EventArgs.Empty);
+                    Until(() => Bench.Memory(0x3000, 1)[0] == 1);
+                    PlaceCapture();
+                    Bench.Memory(0x3048, new byte[] { 4 });
+                    Until(() => History(form).Count == 1);
+                    // The next run started the ECU again after drawing the capture.
+                    Until(() => Bench.Memory(0x3048, 1)[0] == 0);
+                    Assert.False(reload.Enabled);
+                    Call(form, "OnStartAcquisitionClicked", null, EventArgs.Empty);
+                    Until(() => !((Timer)Field(form, "refreshTimer")).Enabled);
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
         public void EveryCaptureIsExportedUnderTheFilePrefixToTheChosenFolder()
         {
             using (var bench = new Bench())
