@@ -93,7 +93,7 @@ namespace ZentaRio
         /// </summary>
         /// <param name="GUIDs">La curva del grafico considerata</param>
         /// <param name="XValue">Il valore in ingresso</param>
-        /// <param name="MaxRange">Il valore Y della curva in XValue: tra punti ugualmente vicini a XValue vale il più vicino a MaxRange</param>
+        /// <param name="MaxRange">Il valore Y della curva in XValue: tra punti allo stesso istante più vicino a XValue vale il più vicino a MaxRange</param>
         /// <param name="NearestX">Il valore nel grafico trovato</param>
         /// <param name="YValue">Il valore Y trovato</param>
         /// <param name="PointIndex">L'indice del punto trovato</param>
@@ -112,8 +112,8 @@ namespace ZentaRio
                 case ((int)LineType.BarChart):
                     int cpIndex = GetSeriesIndex(mainChart, GUIDs);
                     if (cpIndex < 0) return;
-                    // For point-line curves the point nearest to XValue in X is taken; of points equally
-                    // near, the one nearer to MaxRange (callers pass the Y value solved at XValue).
+                    // For point-line curves the point nearest to XValue in X is taken (of two times equally near,
+                    // the earlier); of points at that time, the one nearer to MaxRange (the Y value solved at XValue).
                     mainChart.ViewXY.PointLineSeries[cpIndex].SolveNearestDataPointByValue(XValue, MaxRange, out NearestX, out YValue, out PointIndex);
                     break;
                 case ((int)LineType.FilledLine):

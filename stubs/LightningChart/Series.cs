@@ -94,12 +94,12 @@ namespace LightningChartLib.WinForms.Charting.SeriesXY
 
         public LineSeriesValueSolveResult SolveYValueAtXValue(double xValue) => LineSolver.SolveAt(GetXValues(), GetYValues(), xValue);
 
-        /// <summary>The point nearest to xValue in X; of points equally near, the one nearest to yValue.</summary>
+        /// <summary>The point nearest to xValue in X (of two times equally near, the earlier); of points at that X, the one nearest to yValue.</summary>
         public bool SolveNearestDataPointByValue(double xValue, double yValue, out double nearestX, out double nearestY, out int pointIndex)
         {
             double[] xs = GetXValues();
-            double dx = xs.Length > 0 ? xs.Min(x => Math.Abs(x - xValue)) : 0;
-            return LineSolver.Nearest(xs, GetYValues(), (x, y) => Math.Abs(x - xValue) > dx ? double.MaxValue : Math.Abs(y - yValue), out nearestX, out nearestY, out pointIndex);
+            double nx = xs.Length > 0 ? xs.OrderBy(x => Math.Abs(x - xValue)).ThenBy(x => x).First() : 0;
+            return LineSolver.Nearest(xs, GetYValues(), (x, y) => x != nx ? double.MaxValue : Math.Abs(y - yValue), out nearestX, out nearestY, out pointIndex);
         }
     }
 

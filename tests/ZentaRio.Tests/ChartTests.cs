@@ -168,6 +168,23 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void ACursorMidwayBetweenTwoSamplesReadsTheSameTimeInEveryChannel()
+        {
+            SessionClass session = LoadCsv("Time;Flow;Level\n0;2;0.3\n3.5;1.1;0.1\n4.5;2.7;0.7\n6;3;0.2\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.ResetFullView(false);
+            chart.EspandiDettagli();
+            chart.SetCursorsCount(2);
+            var cursors = Descendants(chart).OfType<LightningChartLib.WinForms.Charting.LightningChart>().Single(c => c.Name == "Main").ViewXY.LineSeriesCursors;
+            cursors[0].ValueAtXAxis = 0;
+            cursors[1].ValueAtXAxis = 4;
+            string flow = SeriesKey("Flow"), level = SeriesKey("Level");
+            Assert.Equal(new[] { 1.1, 0.1 }, new[] { chart.SeriesData.GetCurrentValues2(flow), chart.SeriesData.GetCurrentValues2(level) });
+            Assert.Equal(new[] { 0.2, 0.3 }, new[] { chart.SeriesData.GetAverageBetweenCursors(level), chart.SeriesData.GetMaximumBetweenCursors(level) });
+        }
+
+        [Fact]
         public void DetailsExpandedFirstThenTwoCursorsShowTheStatisticsAtOnce()
         {
             SessionClass session = LoadCsv("Time;Speed\n0;1000\n1;1000\n2;1000\n3;1100\n4;900\n5;1000\n6;1000\n7;1000\n8;1000\n9;1000\n10;1000\n");
