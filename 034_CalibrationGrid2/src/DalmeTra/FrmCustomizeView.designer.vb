@@ -205,7 +205,7 @@ Partial Class FrmCustomizeView
         Me.AutoScaleDimensions = New System.Drawing.SizeF(144.0!, 144.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
         Me.AutoSize = True
-        Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
+        Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowOnly
         Me.CancelButton = Me.Cancel_Button
         Me.ClientSize = New System.Drawing.Size(842, 355)
         Me.Controls.Add(Me.Panel1)
