@@ -23,4 +23,15 @@ Public Class LanguageTests
             Assert.Equal(0, App.State.ApplicationState.DefaultLanguageFlag)
         End Using
     End Sub
+
+    ''' <summary>The window's Device panel labels and the map tool bar's captions and tooltips are read from frmWinEditor.</summary>
+    <Fact>
+    Public Sub DevicePanelAndMapToolBarTakeTheirTexts()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            Dim editor = App.State.ApplicationState.CalibrationEditors(0)
+            Assert.Equal("Device name", editor.DeviceNameLabel.Text)
+            Assert.Equal("Rows", editor.ToolStripVettore.Items("BUTTON12").Text)
+            Assert.Equal("Increase the values of the selected cells (+)", editor.ToolStripVettore.Items("BUTTON01").ToolTipText)
+        End Using
+    End Sub
 End Class
