@@ -23,4 +23,25 @@ Public Class LanguageTests
             Assert.Equal(0, App.State.ApplicationState.DefaultLanguageFlag)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub WindowsShowTheirTitlesAndTheOptionsTheirRowsInTheChosenLanguage()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            App.State.ApplicationState.LanguageCode = "L0"
+            ' Each window takes its title from its table's WINNAME as it loads.
+            Dim windows As Form() = {New PrintSetup.PrinterSetupForm, New DalmeTra.FrmExport, New DalmeTra.FrmCustomizeView, New GraphPropertiesUi.GraphPropertiesForm}
+            For Each w In windows
+                w.Show()
+                w.Close()
+            Next
+            Assert.Equal({"Stampa", "Esporta", "Opzioni di visualizzazione", "Proprietà del grafico"}, windows.Select(Function(w) w.Text))
+            ' Each row of the options window is named by its key's _OPTION text.
+            Using options As New DalmeTra.Options
+                options.Show()
+                Dim grid = options.Controls.OfType(Of DevComponents.DotNetBar.AdvPropertyGrid)().Single()
+                Assert.DoesNotContain(grid.PropertySettings, Function(r) r.DisplayName = "")
+                Assert.Equal("Campo chiave", grid.PropertySettings("CDFXKeyField").DisplayName)
+            End Using
+        End Using
+    End Sub
 End Class

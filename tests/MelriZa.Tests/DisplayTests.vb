@@ -19,6 +19,24 @@ Public Class DisplayTests
         Assert.True(form.Visible)
         Assert.Equal(New Drawing.Rectangle(20, 10, 400, 300), form.Bounds)
     End Sub
+
+    <Fact>
+    Public Sub ClosingAChangedDisplayAsksToSaveItNamingIt()
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("ASKED"))
+        DisplaySession.Pump(500)
+        DisplayState.DisplayForms(w).DataModified = True
+        Dim shown As String = Nothing
+        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "No" AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
+                               Sub(c)
+                                   Dim box = c.FindForm()
+                                   shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                   CType(c, Button).PerformClick()
+                               End Sub)
+        CType(DisplayState.DisplayForms(w).ChildForm, Form).Close()
+        DisplaySession.Pump(500)
+        Assert.Matches("^Save the changes to the display \(\S*ASKED\)\?$", shown)
+        Assert.False(DisplayState.FormStates(w).Loaded)
+    End Sub
 End Class
 
 <Collection("Displays")>
