@@ -62,4 +62,30 @@ Public Class ChannelSourceTests
             Assert.EndsWith(" 2", shown.Single())
         End Using
     End Sub
+
+    ' on an ELF device the channels added are numbered after the ones there (their address-table entries)
+    <Fact>
+    Public Sub ChannelsAddedToAnElfDeviceGetTheirAddressTableEntries()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ElfBindingTests.BindElf(form)
+            Dim file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.A2L")
+            IO.File.WriteAllText(file, "ASAP2_VERSION 1 61
+/begin PROJECT P """"
+ /begin MODULE M """"
+  /begin COMPU_METHOD CM """" RAT_FUNC ""%5.1"" """" COEFFS 0 1 0 0 0 1 /end COMPU_METHOD
+  /begin MEASUREMENT engine.temp """" SBYTE CM 0 0 -128 127 ECU_ADDRESS 0 /end MEASUREMENT
+ /end MODULE
+/end PROJECT
+")
+            ChooseFile(file)
+            ' message 57 (read the ELF again) answered No
+            ImportExportTests.AnswerMessages(New List(Of String), "No")
+            ControlRegistry.GetChannels().ChannelsNavigator_ImportFromA2l.PerformClick()
+            Dim channels = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels")
+            Dim temp = channels.Select("FactoryName = 'engine.temp'").Single()
+            Assert.Equal(channels.Rows.IndexOf(temp), CInt(temp("TabAdr")))
+            Assert.Equal("engine.temp", ActiveDevice.CurrentDevice.MappaITS(CInt(temp("TabAdr"))))
+        End Using
+    End Sub
 End Class

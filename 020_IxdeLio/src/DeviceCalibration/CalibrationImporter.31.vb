@@ -302,9 +302,16 @@ Partial Module CalibrationImporter
 
         Public Property WarningCount As Integer = 0
         ''' <summary>
-        ''' Channels an import added (from an A2L or another device), the count message 59 shows.
+        ''' InsertedCount under the name the A2L import counts the channels and values it adds by.
         ''' </summary>
-        Public ChannelCount As Integer
+        Public Property ChannelCount As Integer
+            Get
+                Return InsertedCount
+            End Get
+            Set(value As Integer)
+                InsertedCount = value
+            End Set
+        End Property
 
         Public Sub SetUpdatedCount(ByVal value As Integer)
             UpdatedCount = value
@@ -322,10 +329,10 @@ Partial Module CalibrationImporter
             WarningCount = value
         End Sub
         Public Function GetNumberOfErrorEvents() As Integer
-            Return ChannelCount
+            Return InsertedCount
         End Function
         Public Sub SetNumberOfErrorEvents(ByVal value As Integer)
-            ChannelCount = value
+            InsertedCount = value
         End Sub
         Public Function NewVariablesCount() As Integer
             Return InsertedCount
