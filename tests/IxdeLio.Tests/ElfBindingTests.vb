@@ -49,6 +49,8 @@ Public Class ElfBindingTests
         Assert.Equal("ENGINE_FW", elfData("ELFName"))
         Assert.Equal("ecu_id[0]", elfData("ELFIDStringName"))
         Assert.Equal("ECU-1.0", elfData("ELFIDStringValue"))
+        ' its address as the decimal text the firmware check reads with Val (JalvaNo.DefineSourceRelatedParameters)
+        Assert.NotEqual(0.0, Val(elfData("ELFIDStringAddress")))
     End Sub
 
     ' a later session that does not validate (message 20 answered No) does not read the ELF: saving keeps the

@@ -358,7 +358,7 @@ Partial Public Class ECTDevice
         SetIfDifferent(row, "ELFDate", TimeModule.DataFormattata(DataElf), "ELFData")
         If VarDaIndividuare <> "" Then
             SetIfDifferent(row, "ELFIDStringValue", VarDaIndividuare, "ELFData")
-            SetIfDifferent(row, "ELFIDStringAddress", "0x" & Hex(AddressOfVarDaIndividuare), "ELFData")
+            SetIfDifferent(row, "ELFIDStringAddress", CStr(AddressOfVarDaIndividuare), "ELFData")
         End If
         sharedvarsIn.JalvaNoObj.SetDtbElfEstName(sharedvarsIn.MyRemotableDatabaseManagementInterfaceObj, IndiceDevice, ELFFileOnlyNameString)
     End Sub
