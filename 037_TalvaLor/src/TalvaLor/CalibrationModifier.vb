@@ -265,6 +265,16 @@ Public Class CalibrationModifier
     Public Function SCRIVI_IN_CENTRALINA_PARTI_ARRAY_MODIFICATE_CORE(ByVal owner As Form, ByVal scritturaCompleta As Boolean) As Boolean
         If _info Is Nothing OrElse _tabella.Length = 0 Then Return False
         Dim celle As List(Of GridBPsIndexes) = CelleTabella(0, 0, _righe, _colonne)
+        ' Cells the grid changed directly (breakpoints added, the cells beside them) go into the table bytes; the
+        ' cells ImpostaCella set are there already, so only the bytes that still differ are recorded.
+        Dim prima() As Byte = CType(_tabella.Clone, Byte())
+        For Each c As GridBPsIndexes In celle
+            Dim visualizzato As Integer = _contenuto.Vettore_visualizzato(_finestra, c.Bp2Index_Base1, c.Bp1Index_Base1)
+            If visualizzato <> _contenuto.Vettore_default(_finestra, c.Bp2Index_Base1, c.Bp1Index_Base1) Then ScriviValoreInTabella(_tabella, c.Bp2Index_Base1, c.Bp1Index_Base1, RawDaIntero(visualizzato))
+        Next
+        For k As Integer = 0 To _tabella.Length - 1
+            If prima(k) <> _tabella(k) Then RegistraModifica(k, prima(k), _tabella(k))
+        Next
         ' A table held whole (TabelType 0, a file's) has no device write: its bytes are already the table's.
         Dim esito As Boolean = _info.TabelType = 0
         If Not esito Then
