@@ -23,6 +23,15 @@ Public Class StartupTests
     End Sub
 
     <Fact>
+    Public Sub EveryProgramTitlesItsMessageBoxes()
+        ' Message and input boxes take My.Application.Info.Title: the title of the program that runs (its entry assembly).
+        For Each program In {"ECTMainMenu", "DalmeTra", "MelriZa", "ZenteVex", "ECTASAP3", "IxdeLio2", "IxdeLio"}
+            Dim exe = Reflection.Assembly.LoadFrom(Path.Combine(MenuSession.Install, "Bin", program & ".exe"))
+            Assert.StartsWith("ECT ", New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(exe).Title)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SimulatedInterfaceGrantsNoFeature()
         Dim started = MainMenuStartup.InitializeCommunication()
         Try
