@@ -47,4 +47,28 @@ Public Class EditorTests
         ' (its value part is measured again on its saved format)
         Assert.Equal(titleWidth, rpm.LarghezzaTesto1)
     End Sub
+
+    <Fact>
+    Public Sub BoxBeingMovedIsPlacedByAClickWhereThePointerRests()
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("RESTED"))
+        Dim window = DisplayState.DisplayForms(w)
+        Dim raise = Sub(target As Control, name As String, e As MouseEventArgs) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {e})
+        Try
+            DisplaySession.SetInterfaceRights(&HFF)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            DisplaySession.PickChannel("rpm")
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_MEASURE")
+            Dim rpm = DisplayState.ControlCache(w).Values.Single()
+            window.HandleControlClick(rpm)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_MOVE")
+            ' the pointer taken over the panel to (160, 96) and left there; the left click goes to what lies under it
+            raise(window.ContentPanel, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 160, 96, 0))
+            Dim under = If(window.ContentPanel.GetChildAtPoint(New Drawing.Point(160, 96), GetChildAtPointSkip.Invisible), window.ContentPanel)
+            raise(under, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 160, 96, 0))
+            Assert.Equal(New Drawing.Point(160, 96), CType(window.ControlsByKey.Item(rpm.MyKeyInCollection), Control).Location)
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
 End Class

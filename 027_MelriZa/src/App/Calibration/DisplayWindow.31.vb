@@ -298,8 +298,8 @@ Partial Friend Class DisplayWindow
 
     ''' <summary>The insertion point follows the mouse: the move button marks it.</summary>
     Private Sub DrawPointerPosition(ByVal x As Integer, ByVal y As Integer)
-        MoveButton.Left = Math.Max(0, x)
-        MoveButton.Top = Math.Max(0, y)
+        MoveButton.Left = Math.Max(0, x - MoveButton.Width)
+        MoveButton.Top = Math.Max(0, y - MoveButton.Height)
         If Not MoveButton.Visible Then SetMoveButtonVisible(True)
     End Sub
 
