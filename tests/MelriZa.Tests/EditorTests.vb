@@ -62,10 +62,15 @@ Public Class EditorTests
             Dim rpm = DisplayState.ControlCache(w).Values.Single()
             window.HandleControlClick(rpm)
             window.ExecuteMenuCommand("WINEDITOR_POPUP_MOVE")
-            ' the pointer taken over the panel to (160, 96) and left there; the left click goes to what lies under it
-            raise(window.ContentPanel, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 160, 96, 0))
-            Dim under = If(window.ContentPanel.GetChildAtPoint(New Drawing.Point(160, 96), GetChildAtPointSkip.Invisible), window.ContentPanel)
-            raise(under, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 160, 96, 0))
+            ' the pointer brought up and left to (160, 96) and left there: each move and the left click go to what lies under it
+            Dim send = Sub(name As String, p As Drawing.Point, button As MouseButtons)
+                           Dim under As Control = If(window.ContentPanel.GetChildAtPoint(p, GetChildAtPointSkip.Invisible), window.ContentPanel)
+                           If under IsNot window.ContentPanel Then p -= CType(under.Location, Drawing.Size)
+                           raise(under, name, New MouseEventArgs(button, If(button = MouseButtons.None, 0, 1), p.X, p.Y, 0))
+                       End Sub
+            send("OnMouseMove", New Drawing.Point(168, 104), MouseButtons.None)
+            send("OnMouseMove", New Drawing.Point(160, 96), MouseButtons.None)
+            send("OnMouseDown", New Drawing.Point(160, 96), MouseButtons.Left)
             Assert.Equal(New Drawing.Point(160, 96), CType(window.ControlsByKey.Item(rpm.MyKeyInCollection), Control).Location)
         Finally
             DisplaySession.SetInterfaceRights(0)

@@ -44,6 +44,7 @@ Namespace App.Calibration
                 MoveButton.Width = 22
                 MoveButton.Height = 22
                 AddHandler MoveButton.MouseDown, AddressOf HandleLeftMouseDown
+                AddHandler MoveButton.MouseMove, Sub(s, e) HandleCanvasPointer(MoveButton.Left + e.X, MoveButton.Top + e.Y)
                 ContentPanel.Controls.Add(MoveButton)
 
                 ControlConfiguration.CalibrationWindowLoader.ScaleFactor = 1
