@@ -47,4 +47,33 @@ Public Class EditorTests
         ' (its value part is measured again on its saved format)
         Assert.Equal(titleWidth, rpm.LarghezzaTesto1)
     End Sub
+
+    <Fact>
+    Public Sub BoxBeingMovedIsPlacedByAClickWhereThePointerRests()
+        Assert.True(DisplaySession.PumpUntil(Function() MdiController.ServerNodes(0).Connected, 20000))
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("RESTED"))
+        Dim window = DisplayState.DisplayForms(w)
+        Dim raise = Sub(target As Control, name As String, e As MouseEventArgs) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {e})
+        Try
+            DisplaySession.SetInterfaceRights(&HFF)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_ENABLE")
+            DisplaySession.PickChannel("rpm")
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_MEASURE")
+            Dim rpm = DisplayState.ControlCache(w).Values.Single()
+            window.HandleControlClick(rpm)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_MOVE")
+            ' the pointer brought up and left to (160, 96) and left there: each move and the left click go to what lies under it
+            Dim send = Sub(name As String, p As Drawing.Point, button As MouseButtons)
+                           Dim under As Control = If(window.ContentPanel.GetChildAtPoint(p, GetChildAtPointSkip.Invisible), window.ContentPanel)
+                           If under IsNot window.ContentPanel Then p -= CType(under.Location, Drawing.Size)
+                           raise(under, name, New MouseEventArgs(button, If(button = MouseButtons.None, 0, 1), p.X, p.Y, 0))
+                       End Sub
+            send("OnMouseMove", New Drawing.Point(168, 104), MouseButtons.None)
+            send("OnMouseMove", New Drawing.Point(160, 96), MouseButtons.None)
+            send("OnMouseDown", New Drawing.Point(160, 96), MouseButtons.Left)
+            Assert.Equal(New Drawing.Point(160, 96), CType(window.ControlsByKey.Item(rpm.MyKeyInCollection), Control).Location)
+        Finally
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
 End Class
