@@ -55,4 +55,54 @@ Public Class LanguageTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Texts the editor looks up that its file lacked: the axis sort report at loading (FUEL_MAP's rpm axis 20, 80, 50: the
+    ''' axes to sort, whether to keep the calibration, the sort button), the input box's buttons (036 reads them from the
+    ''' editor's file), the file dialogs' and the opener's titles.
+    ''' </summary>
+    <Fact>
+    Public Sub SortReportInputBoxAndTitlesHaveTheirTexts()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0, 20, 80, 50, 40, 80, 1, 2, 3, 4, 5, 6})
+            App.State.ApplicationState.LanguageCode = "L0"
+            ' Each box of the report is read and answered Yes (keep the calibration).
+            Dim shown As New List(Of String)
+            Using answer As New Timer With {.Interval = 150}
+                AddHandler answer.Tick, Sub()
+                                            For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToArray()
+                                                shown.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                                box.DialogResult = DialogResult.Yes
+                                            Next
+                                        End Sub
+                answer.Start()
+                CalibrationGrid.GridCalibration.ReorderObjectsAndReport(0, True, True)
+            End Using
+            DialogDriver.WhenShown(Function(c) c.Name = "_comandi_1",
+                                   Sub(c)
+                                       shown.Add(c.Text)
+                                       CType(c, Button).PerformClick()
+                                   End Sub)
+            InputDialogs.InputBoxHelper.ShowInputBox("", "", "", "", False, False, False, False, 0)
+            Assert.Collection(shown, Sub(s) Assert.StartsWith("Gli assi di questi oggetti non sono ordinati:", s),
+                                     Sub(s) Assert.StartsWith("Gli assi di questi oggetti non sono monotoni", s),
+                                     Sub(s) Assert.StartsWith("Dispositivo ENGINE, descrittore T (38 byte)", s),
+                                     Sub(s) Assert.StartsWith("Il pulsante", s),
+                                     Sub(s) Assert.Equal("Annulla", s))
+            Dim titles = {"DELETE_MAP_TITLE", "OPEN_CDFX_TITLE", "OPEN_ECSX_TITLE", "OPEN_XCALIBRATION_TITLE", "OPEN_XSLT_TITLE", "SAVE_CDFX_TITLE", "SAVE_ECSX_TITLE", "SAVE_PRN_TITLE", "SAVE_XCALIBRATION_TITLE"}
+            Assert.DoesNotContain("", titles.Select(Function(id) App.Menus.MenuTextHelper.GetOpenFileCommandText(id, "")).Append(App.Menus.MenuTextHelper.GetMenuItemText("frmWinEditor", "WINNAME", Nothing)))
+        End Using
+    End Sub
+
+    ''' <summary>The main form's item that deletes a calibration file and the editor's options window are named after what they do.</summary>
+    <Fact>
+    Public Sub DeleteItemAndOptionsWindowAreNamedAfterWhatTheyDo()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            App.MenuLocalization.MenuLocalizer.ChangeLanguage(1)
+            Assert.Equal("Delete a calibration file...", Global.My.MyProject.Forms.MainForm.deletemapmenu2.Text)
+            Using options As New DalmeTra.Options
+                options.Show()
+                Assert.Equal("Editor options", options.Text)
+            End Using
+        End Using
+    End Sub
 End Class

@@ -31,6 +31,22 @@ Public Class PrintTests
             Assert.Matches("<td>500</td>\s*<td>900</td>\s*<td>1500</td>", IO.File.ReadAllText(page.FullName))
         End Using
     End Sub
+    ''' <summary>With an object chosen in the tree the print window offers the object's group (MAX_LOAD, object 2, is in group 1).</summary>
+    <Fact>
+    Public Sub PrintWindowOffersTheChosenObjectsGroup()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            Dim tree = App.State.ApplicationState.CalibrationEditors(0).ElencoGruppiEOggettiTreeDEV
+            tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary("MAX_LOAD"))
+            Dim offered = ""
+            DialogDriver.WhenShown(Function(c) c.Name = "gruppi",
+                                   Sub(c)
+                                       offered = CType(c, ComboBox).SelectedItem?.ToString()
+                                       c.FindForm().Close()
+                                   End Sub)
+            CalibrationExport.CalibrationReportWriter.ShowPrintDialog(0, "")
+            Assert.Equal("Engine", offered)
+        End Using
+    End Sub
     <Fact>
     Public Sub TextReportPrintsABitFieldOnItsOwnLine()
         EngineWindow.Descriptor = "S"

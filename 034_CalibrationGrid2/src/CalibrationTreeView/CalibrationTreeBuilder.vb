@@ -72,12 +72,13 @@ Namespace CalibrationTreeView
 					ChildIndex = value
 				End Set
 			End Property
+			' The selected node's group (GetSelectedNodeIndex), which object and group nodes both carry.
 			Public Property CalibrationIndex As Integer
 				Get
-					Return ChildIndex
+					Return GroupIndex
 				End Get
 				Set(value As Integer)
-					ChildIndex = value
+					GroupIndex = value
 				End Set
 			End Property
 			Public Property IndexNodeInGroup As Integer
