@@ -18,7 +18,7 @@ Public Class AboutTests
             ' the main window's "About" (shown again on the second press)
             title = Nothing
             ZenmeRix.MainModule.ShowMainDialog()
-            Assert.Equal("About MelriZa", title)
+            Assert.Equal("About ECT Displays", title)
             Assert.Equal("Version " & GetType(MelriZa.frmMDI).Assembly.GetName().Version.ToString(), version)
         Next
         Assert.False(MdiController.IsDialogOpen)
