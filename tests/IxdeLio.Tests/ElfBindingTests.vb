@@ -18,8 +18,9 @@ Public Class ElfBindingTests
     End Function
 
     ''' <summary>The ELF of data/ecu.c chosen in the ELF tab for the open device (its identification
-    ''' symbol the first of its symbols, ecu_id[0]), built in the device's ELF folder or the folder given.</summary>
-    Friend Shared Sub BindElf(form As CanIdEditor.DeviceEditorForm, Optional folder As String = Nothing)
+    ''' symbol the first of its symbols, ecu_id[0]), built in the device's ELF folder or the folder given;
+    ''' seen is handed the symbol list before its OK.</summary>
+    Friend Shared Sub BindElf(form As CanIdEditor.DeviceEditorForm, Optional folder As String = Nothing, Optional seen As Action(Of Form) = Nothing)
         Dim elf = CompileElf("ENGINE_FW", folder)
         ' the ELF chosen in the file dialog, then the identification symbol from its symbols (the first, ecu_id[0])
         DialogDriver.WhenShown(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "" AndAlso c.FindForm() IsNot form AndAlso c.FindForm().GetType().Name.Contains("Dialog"),
@@ -27,6 +28,7 @@ Public Class ElfBindingTests
                                    c.Text = elf
                                    DialogDriver.WhenShown(Function(g) TypeOf g Is DataGridView AndAlso g.FindForm().Name = "frmListaStringhePlain",
                                                           Sub(g)
+                                                              seen?.Invoke(g.FindForm())
                                                               AllControls(g.FindForm()).OfType(Of Button).First(Function(b) b.Name = "ok").PerformClick()
                                                           End Sub)
                                    AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
@@ -51,6 +53,19 @@ Public Class ElfBindingTests
         Assert.Equal("ECU-1.0", elfData("ELFIDStringValue"))
         ' its address as the decimal text the firmware check reads with Val (JalvaNo.DefineSourceRelatedParameters)
         Assert.NotEqual(0.0, Val(elfData("ELFIDStringAddress")))
+    End Sub
+
+    ' the identification-symbol list's buttons and the ELF tab's third row (the identification string's value) read what they do and show
+    <Fact>
+    Public Sub SymbolListButtonsAndIdentificationValueRowReadWhatTheyAre()
+        Dim buttons As String() = Nothing
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            BindElf(form, seen:=Sub(list) buttons = {"ok", "annulla"}.Select(Function(n) AllControls(list).First(Function(b) b.Name = n).Text).ToArray())
+            Assert.Equal({"OK", "Cancel"}, buttons)
+            Assert.Equal("ECU-1.0", form.ElfIdBox.Text)
+            Assert.Equal("ID string value", form.Label4.Text)
+        End Using
     End Sub
 
     ' a later session that does not validate (message 20 answered No) does not read the ELF: saving keeps the
