@@ -46,6 +46,37 @@ Public Class ChannelImportTests
         End Using
     End Sub
 
+    ' the Channels tab's "ELF variables": in the symbol check, the current channel (rpm) renamed after an ELF
+    ' symbol and "Update database" takes that symbol's address and size
+    <Fact>
+    Public Sub UpdateDatabaseTakesTheElfSymbolFound()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ElfBindingTests.BindElf(form)
+            IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
+            Dim failure As Exception = Nothing
+            DialogDriver.WhenShown(Function(c) c.Name = "UpdateDatabase" AndAlso c.FindForm().Visible,
+                Sub(update)
+                    Dim check = CType(update.FindForm(), IxdeLio.FrmELFSymbolsCheck)
+                    check.NewName.Text = "engine.rpm"
+                    GetType(IxdeLio.FrmELFSymbolsCheck).GetMethod("HandleNewNameKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(check, {check.NewName, New KeyEventArgs(Keys.Enter)})
+                    ImportExportTests.AnswerMessages(New List(Of String), "Yes")
+                    Try
+                        CType(update, Button).PerformClick()
+                    Catch ex As Exception
+                        failure = ex
+                    End Try
+                    check.Close()
+                End Sub)
+            ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
+            Assert.Null(failure)
+            Dim rpm = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels").Rows(0)
+            Assert.Equal("engine.rpm", rpm("FactoryName"))
+            Assert.StartsWith("0x004", CStr(rpm("Address")))
+            Assert.Equal(2, CInt(rpm("NByte")))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ChannelsAreCompletedFromAnotherDevice()
         Using form = EditorForm.Open()

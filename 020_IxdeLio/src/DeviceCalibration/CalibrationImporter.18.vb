@@ -56,6 +56,8 @@ Partial Module CalibrationImporter
                 End If
                 If dgv.Visible Then
                     If dgv.Rows.Count > 0 Then
+                        ' Mono leaves FirstDisplayedCell Nothing until it is set: it is the first displayed row's and column's cell.
+                        If dgv.FirstDisplayedCell Is Nothing Then dgv.FirstDisplayedCell = dgv.Rows(dgv.FirstDisplayedScrollingRowIndex).Cells(dgv.FirstDisplayedScrollingColumnIndex)
                         Elem.EndRow = dgv.FirstDisplayedCell.RowIndex
                         Elem.EndColumn = dgv.FirstDisplayedCell.ColumnIndex
                         Elem.Status = dgv.HorizontalScrollingOffset
