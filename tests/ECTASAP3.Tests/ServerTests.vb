@@ -152,4 +152,13 @@ Public Class ServerTests
             handler.Dispose()
         End Try
     End Sub
+
+    ''' <summary>The list window's title row, which Carico_lingua_form reads as the device and descriptor lists load, is in the server's file.</summary>
+    <Fact>
+    Public Sub ListWindowTakesItsTitleFromTheServersFile()
+        Using list As New IxneLor.FrmListaStringhePlain
+            IxneLor.FormAndControlModule.Carico_lingua_form(Asap3MainModule.MenuDataSet, Asap3MainModule.LanguageCode, list, "frmListaStringhePlain", False)
+            Assert.Equal("Selection", list.Text)
+        End Using
+    End Sub
 End Class

@@ -222,5 +222,39 @@ namespace ElneTix.Tests
             Assert.False(SessionAndPartStaticClass.LoadSessionsAndParts(owner, new ProgressBar(), true, 0, true, new List<int>(), ref file, ref sessions, out code, out message));
             Assert.StartsWith("Il file MDF non può essere letto: ", shown);
         }
+
+        [Fact]
+        public void TheLibrarysBoxesTakeTheirTextsFromTheChartingToolsFile()
+        {
+            // The part loader's memory message (PartClass, message 63) and the chart's prompt for the compared file's
+            // offset (ZentaRio OffsetComparedData, input box 0), called as they call them; the duplicate report's heading.
+            List<string> shown = new List<string>();
+            HashSet<Form> answered = new HashSet<Form>();
+            Timer t = new Timer { Interval = 150 };
+            t.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().Where(answered.Add).ToArray())
+                {
+                    var text = f.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                    Control[] prompt = f.Controls.Find("lbl0", true);
+                    if (text != null) { shown.Add((string)text.GetValue(f)); f.Close(); }
+                    else if (prompt.Length > 0) { shown.Add(prompt[0].Text); ((Button)f.Controls.Find("_comandi_1", true)[0]).PerformClick(); }
+                }
+            };
+            t.Start();
+            bool cancelled = false;
+            try
+            {
+                LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(owner, Microsoft.VisualBasic.MsgBoxStyle.OkOnly, 63, new string[0]);
+                LanguageAndUIStaticClass.Filtered_Gestione_InputBox(owner, 0, null, "0", "0123456789.-", ref cancelled, false);
+            }
+            finally
+            {
+                t.Dispose();
+            }
+            Assert.Equal(new[] { "Memoria o spazio su disco insufficiente per i valori dei canali.", "Spostamento nel tempo del file di confronto" }, shown);
+            Assert.True(cancelled);
+            Assert.StartsWith("Canali con lo stesso nome:", LanguageAndUIStaticClass.VoceDiDatabaseMenu("MsgBox", "MSG62", new string[0]));
+        }
     }
 }

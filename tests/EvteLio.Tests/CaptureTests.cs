@@ -449,6 +449,29 @@ namespace EvteLio.Tests
         }
 
         [Fact]
+        public void ClearingTheChannelHistoryAsksInTheOscilloscopesWords()
+        {
+            using (new Bench())
+            {
+                var form = Open();
+                try
+                {
+                    // The menu item as a click runs it: the chart library reads its question from EvteLio's file.
+                    string shown = null;
+                    Pressing("no", () => Call(form, "OnClearHistoryClicked", null, EventArgs.Empty), seen: f => shown = (string)Field(f, "msgbox_text"));
+                    Assert.Equal("Delete the channel history?", shown);
+                    // The part list's title and the EBL export dialog's, from the same file.
+                    Assert.Equal("Part selection", LanguageAndUIStaticClass.Tr("PartSelector_Title"));
+                    Assert.Equal("Export EBL", LanguageAndUIStaticClass.Determina_titolo_filedialog("EXPORT_EBL_TITLE", ""));
+                }
+                finally
+                {
+                    Close(form);
+                }
+            }
+        }
+
+        [Fact]
         public void TheMainMenusMessagesReloadTheDeviceAndCloseTheWindow()
         {
             using (new Bench())
