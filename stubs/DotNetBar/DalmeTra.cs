@@ -536,6 +536,17 @@ namespace DevComponents.DotNetBar.Controls
             else if (hit.Type == DataGridViewHitTestType.RowHeader)
                 OnRowHeaderMouseDoubleClick(new DataGridViewCellMouseEventArgs(-1, hit.RowIndex, e.X, e.Y, e));
         }
+
+        // Once its visible columns fit, the grid is scrolled back to its start, as the Windows grid is. Mono's grid keeps
+        // its horizontal scroll and paints from the column that scroll reached; a current cell set while the grid is
+        // narrow (a map's grid while the map loads) scrolls it by the widths of the hidden columns before that cell too,
+        // so a column shown again in front of it was not drawn, with no scroll bar to reach it.
+        protected override void OnResize(EventArgs e)
+        {
+            if (Columns.GetColumnsWidth(DataGridViewElementStates.Visible) + (RowHeadersVisible ? RowHeadersWidth : 0) <= Width)
+                HorizontalScrollBar.Value = 0;
+            base.OnResize(e);
+        }
     }
 }
 

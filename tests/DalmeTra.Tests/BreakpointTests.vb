@@ -2,7 +2,8 @@
 ''' Breakpoint editing of a map: the grid's BP button (BUTTON04) puts the axes in edit; a double-click on an axis header
 ''' asks for its value (CalibrationModifier.Grid_key_filter, as the grid calls it), a value above the edit limit (255) is
 ''' set to the limit, and the table holds the new axis, kept in order with its cells; a breakpoint added in place of a hidden
-''' duplicate (BUTTON05) and its interpolated cells reach the table on the confirmation (BUTTON08, F8).
+''' duplicate (BUTTON05) and its interpolated cells reach the table on the confirmation (BUTTON08, F8); right after the add
+''' the grid draws every shown column, the duplicate shown again among them.
 ''' </summary>
 Public Class BreakpointTests
 
@@ -59,6 +60,33 @@ Public Class BreakpointTests
             BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON08")
             CalibrationGrid2.CalibrationGridModule.ItemFlags(0) = False
             Assert.Equal(New Byte() {10, 12, 20, 40, 80, 100, 104, 120, 10, 14, 30}, window.Calibration.Calibration_0based_Array.Skip(6).Take(11).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ColumnShownAgainByTheAddIsDrawn()
+        ' FUEL_MAP: rpm 10 10 20 (the first a hidden duplicate); the editor fills a narrow window, as the program's panel
+        ' holds it, so the grid is narrow while the map chosen in the tree loads and wider once it is laid out.
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0, 10, 10, 20, 40, 80, 100, 100, 120, 10, 10, 30}), host As New Form With {.Width = 700, .Height = 600}
+            Dim editor = App.State.ApplicationState.CalibrationEditors(0)
+            editor.Dock = DockStyle.Fill
+            host.Controls.Add(editor)
+            host.Show()
+            Dim tree = editor.ElencoGruppiEOggettiTreeDEV
+            tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary("FUEL_MAP"))
+            BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON04")
+            ' The rpm header 10 picked, "Add a breakpoint" with 12: rpm 10 12 20, the first 10 shown again.
+            Dim header = New DataGridViewCellMouseEventArgs(1, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            GetType(DataGridView).GetMethod("OnColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor.Grid_New, {header})
+            DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                                   Sub(c)
+                                       c.Text = "12"
+                                       DialogDriver.Press("_comandi_0")
+                                   End Sub)
+            BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON05")
+            ' The columns the grid draws.
+            editor.Grid_New.Refresh()
+            Assert.Equal({"10", "12", "20"}, editor.Grid_New.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Displayed).Select(Function(c) CStr(c.HeaderCell.Value)))
         End Using
     End Sub
 End Class
