@@ -105,4 +105,41 @@ Public Class LanguageTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Texts the editor's file lacked (issue 55), each read where the program shows it: message 172 of 037's descriptor load
+    ''' (IDLE_SPEED's scaling relative to limit type 12, which descriptor T has no object of), the truncate button's tooltip (a
+    ''' 40-byte table over the 38-byte descriptor) and the S-record area list's title.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadMessageTruncateTooltipAndAreaListTitleHaveTheirTexts()
+        Using window As New EngineWindow(New Byte(39) {})
+            window.Calibration.CalibrazioneCaricata = True
+            AppOptions.CalibrationManager.UpdateSizeLabels(0)
+            Dim editor = App.State.ApplicationState.CalibrationEditors(0)
+            ' (036's Gestione_ToolTip fills the row's placeholders, then adds the first value on a line of its own.)
+            Assert.StartsWith("Truncate the table to the descriptor's 38 bytes (removes 2 bytes)", editor.EditorToolTip.GetToolTip(editor.truncal))
+            Assert.Equal("Start and end addresses of the S-record area", window.Calibration.VoceDiDatabaseMenu("frmListaIndirizziAreaSrecord", "SRECORDLIST_TITLE"))
+            Dim scalings = window.Device.Tables("CalibrationScalings")
+            scalings.Columns.Add("LimitType")
+            scalings.Columns.Add("LimitMode")
+            scalings.Rows.Add("S2", "2", "1", "0", "0", "1", "0", "12", "0")
+            Dim values = window.Device.Tables("CalibrationValues")
+            values.Columns.Add(New DataColumn("DescL0") With {.DefaultValue = ""})
+            values.Rows(0)("Var_ScalingID") = "S2"
+            values.Rows(0)("DescL0") = "Idle speed"
+            Dim shown As New List(Of String)
+            Using answer As New Timer With {.Interval = 150}
+                AddHandler answer.Tick, Sub()
+                                            For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToArray()
+                                                shown.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                                box.DialogResult = DialogResult.OK
+                                            Next
+                                        End Sub
+                answer.Start()
+                Assert.False(window.Calibration.Leggi_descrittore_dtb(False, False, Global.My.MyProject.Forms.MainForm, "All", window.Device, "T", 0, False))
+            End Using
+            Assert.Equal({"The limits of Idle speed cannot be computed: the limit object they refer to is not in the descriptor."}, shown)
+        End Using
+    End Sub
 End Class
