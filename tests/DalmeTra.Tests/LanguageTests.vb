@@ -117,8 +117,7 @@ Public Class LanguageTests
             window.Calibration.CalibrazioneCaricata = True
             AppOptions.CalibrationManager.UpdateSizeLabels(0)
             Dim editor = App.State.ApplicationState.CalibrationEditors(0)
-            ' (036's Gestione_ToolTip fills the row's placeholders, then adds the first value on a line of its own.)
-            Assert.StartsWith("Truncate the table to the descriptor's 38 bytes (removes 2 bytes)", editor.EditorToolTip.GetToolTip(editor.truncal))
+            Assert.Equal("Truncate the table to the descriptor's 38 bytes (removes 2 bytes)", editor.EditorToolTip.GetToolTip(editor.truncal))
             Assert.Equal("Start and end addresses of the S-record area", window.Calibration.VoceDiDatabaseMenu("frmListaIndirizziAreaSrecord", "SRECORDLIST_TITLE"))
             Dim scalings = window.Device.Tables("CalibrationScalings")
             scalings.Columns.Add("LimitType")

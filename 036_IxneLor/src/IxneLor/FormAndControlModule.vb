@@ -599,7 +599,7 @@ Public Module FormAndControlModule
         'Impongo che almeno la lingua L1 debba essere presente
         If LinguaSel = "" Then LinguaSel = "L1"
 
-        Gestione_ToolTip = GallaNor.EvneZa.GetMenuItem(ApplicationMenu, "ToolTip", LinguaSel, ID, "", Arg, False)
+        Gestione_ToolTip = GallaNor.EvneZa.GetMenuItem(ApplicationMenu, "ToolTip", LinguaSel, ID, "", Nothing, False)
 
         Dim ST1 As New GallaNor.Stringclass
         Dim WUB As String = ""
