@@ -77,6 +77,27 @@ Public Class ChannelImportTests
         End Using
     End Sub
 
+    ' the symbol check's current database: each row as high as its text needs (Mono draws no text in a lower one)
+    <Fact>
+    Public Sub ElfVariablesRowsAreHighEnoughForTheirText()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ElfBindingTests.BindElf(form)
+            IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
+            Dim rows As New List(Of String)
+            DialogDriver.WhenShown(Function(c) c.Name = "UpdateDatabase" AndAlso c.FindForm().Visible,
+                Sub(update)
+                    Dim check = CType(update.FindForm(), IxdeLio.FrmELFSymbolsCheck)
+                    For Each r As DataGridViewRow In check.CurrentTableGrid.Rows
+                        rows.Add($"{r.Cells("FactoryName").Value} {r.Height >= r.GetPreferredHeight(r.Index, DataGridViewAutoSizeRowMode.AllCells, True)}")
+                    Next
+                    check.Close()
+                End Sub)
+            ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
+            Assert.Equal({"rpm True", "coolant True"}, rows)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ChannelsAreCompletedFromAnotherDevice()
         Using form = EditorForm.Open()

@@ -537,6 +537,10 @@ Partial Public Class FrmELFSymbolsCheck
                 CurrIndex += 1
             End If
 
+            ' Mono's: its grid keeps the rows (made anew on every bind and sort) at the designer's RowTemplate.Height of
+            ' 17 px, where .NET's AutoSizeRowsMode grows them to their text, and its text cell draws nothing in a row
+            ' lower than a line of the font. The rows take at least a row's default height (the font's height + 9).
+            .RowTemplate.Height = Math.Max(.RowTemplate.Height, .Font.Height + 9)
             .DataSource = CurrentListaBSObject
             .Refresh()
             .Enabled = True
