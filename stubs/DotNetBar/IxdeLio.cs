@@ -195,6 +195,15 @@ namespace DevComponents.DotNetBar.Controls
     {
         public bool PaintEnhancedSelection { get; set; }
         public bool SelectAllSignVisible { get; set; }
+
+        /// <summary>Mono's grid throws in its paint (RefreshScrollBars) while it has no column and is narrower than its
+        /// row headers, and the exception ends the thread's message loops (Application.Exit closes every window): such a
+        /// grid paints its background alone.</summary>
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            if (ColumnCount == 0 && RowHeadersVisible && Width < RowHeadersWidth) e.Graphics.Clear(BackgroundColor);
+            else base.OnPaint(e);
+        }
     }
 
     /// <summary>A read-only text column of a data grid view.</summary>

@@ -83,5 +83,6 @@ Public Class EngineWindow
 
     Public Sub Dispose() Implements IDisposable.Dispose
         LandaVik.Folders.SET_Directory_Data_ECT(dataBefore)
+        DialogDriver.Disarm()
     End Sub
 End Class
