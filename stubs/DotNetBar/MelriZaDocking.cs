@@ -359,6 +359,15 @@ namespace DevComponents.DotNetBar
         public BaseItem GetItem(string name) => Tabs[name];
         public void RecalcLayout() { PerformLayout(); }
 
+        /// <summary>As high as the highest shown tab (the designer's height without one): Mono's horizontal tool strip
+        /// gives its current height, so a strip docked 10 px high squeezed its tabs to boxes without text.</summary>
+        public override Size GetPreferredSize(Size proposedSize)
+        {
+            Size size = base.GetPreferredSize(proposedSize);
+            int tab = Items.OfType<BaseItem>().Where(t => t.Available).Select(t => t.GetPreferredSize(Size.Empty).Height + t.Margin.Vertical).DefaultIfEmpty(0).Max();
+            return tab == 0 ? size : new Size(size.Width, tab + Padding.Vertical);
+        }
+
         public bool SelectNextTab()
         {
             List<BaseItem> visible = Tabs.Where(t => t.Available).ToList();
