@@ -14,9 +14,11 @@ passed=0; failed=0
 rm -rf tests/results
 mkdir -p tests/results/home
 # Forms tests need a display: the one given, else one private Xvfb for the whole run (it picks a free
-# display itself; a new server per test project could take the number of the one just ended).
+# display itself; a new server per test project could take the number of the one just ended). -noreset: by
+# default Xvfb resets when its last client leaves, and a program connecting during that reset (a test project's
+# agent as the last one ended) gets no display.
 if [ -z "${DISPLAY:-}" ] && command -v Xvfb >/dev/null; then
-  Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3>tests/results/display >/dev/null 2>&1 &
+  Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp -noreset 3>tests/results/display >/dev/null 2>&1 &
   xvfb=$!
   trap 'kill $xvfb' EXIT
   for i in $(seq 300); do [ -s tests/results/display ] && break; sleep 0.1; done
@@ -36,8 +38,8 @@ for p in "${projects[@]}"; do
   [ -f "$dll" ] || { echo "missing $dll"; failed=$((failed+1)); continue; }
   xml="tests/results/$p.xml"
   # A runner that does not end (a thread of the code left waiting on a window) is ended after 5 minutes;
-  # the results it wrote still count. Now and then Mono fails to open the display in a program it starts
-  # (XOpenDisplay gives nothing on a live server): such a project runs again, three times at most.
+  # the results it wrote still count. A project in which a program it starts could not open the display runs
+  # again, three times at most.
   for attempt in 1 2 3; do
     rm -f "$xml"
     HOME="$runhome" timeout -k 10 300 mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml" >"tests/results/$p.log" 2>&1
