@@ -49,14 +49,7 @@ Public Class BreakpointTests
             CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
             BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON04")
             ' The first shown rpm header (10) picked, "Add a breakpoint" with 12, then confirm.
-            Dim header = New DataGridViewCellMouseEventArgs(1, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
-            GetType(DataGridView).GetMethod("OnColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor.Grid_New, {header})
-            DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
-                                   Sub(c)
-                                       c.Text = "12"
-                                       DialogDriver.Press("_comandi_0")
-                                   End Sub)
-            BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON05")
+            AddBreakpointAtFirstHeader(editor.Grid_New, "12")
             BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON08")
             CalibrationGrid2.CalibrationGridModule.ItemFlags(0) = False
             Assert.Equal(New Byte() {10, 12, 20, 40, 80, 100, 104, 120, 10, 14, 30}, window.Calibration.Calibration_0based_Array.Skip(6).Take(11).ToArray())
@@ -76,17 +69,22 @@ Public Class BreakpointTests
             tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary("FUEL_MAP"))
             BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON04")
             ' The rpm header 10 picked, "Add a breakpoint" with 12: rpm 10 12 20, the first 10 shown again.
-            Dim header = New DataGridViewCellMouseEventArgs(1, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
-            GetType(DataGridView).GetMethod("OnColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(editor.Grid_New, {header})
-            DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
-                                   Sub(c)
-                                       c.Text = "12"
-                                       DialogDriver.Press("_comandi_0")
-                                   End Sub)
-            BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON05")
+            AddBreakpointAtFirstHeader(editor.Grid_New, "12")
             ' The columns the grid draws.
             editor.Grid_New.Refresh()
             Assert.Equal({"10", "12", "20"}, editor.Grid_New.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Displayed).Select(Function(c) CStr(c.HeaderCell.Value)))
         End Using
+    End Sub
+
+    ''' <summary>Picks the first shown axis header (column 1) and adds a breakpoint with the value typed (BUTTON05).</summary>
+    Private Shared Sub AddBreakpointAtFirstHeader(grid As DataGridView, typed As String)
+        Dim header = New DataGridViewCellMouseEventArgs(1, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        GetType(DataGridView).GetMethod("OnColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {header})
+        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                               Sub(c)
+                                   c.Text = typed
+                                   DialogDriver.Press("_comandi_0")
+                               End Sub)
+        BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON05")
     End Sub
 End Class

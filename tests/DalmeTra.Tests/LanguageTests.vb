@@ -70,7 +70,7 @@ Public Class LanguageTests
             Using answer As New Timer With {.Interval = 150}
                 AddHandler answer.Tick, Sub()
                                             For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToArray()
-                                                shown.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                                shown.Add(DialogDriver.MessageText(box))
                                                 box.DialogResult = DialogResult.Yes
                                             Next
                                         End Sub
@@ -131,7 +131,7 @@ Public Class LanguageTests
             Using answer As New Timer With {.Interval = 150}
                 AddHandler answer.Tick, Sub()
                                             For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToArray()
-                                                shown.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                                shown.Add(DialogDriver.MessageText(box))
                                                 box.DialogResult = DialogResult.OK
                                             Next
                                         End Sub

@@ -73,7 +73,7 @@ Public Class CalibrationObjectTests
                                        proposed = c.Text
                                        DialogDriver.Press("_comandi_0")
                                    Else
-                                       shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                       shown = DialogDriver.MessageText(box)
                                        CType(c, Button).PerformClick()
                                    End If
                                End Sub)

@@ -13,7 +13,7 @@ Public Class ImportExportTests
                                Sub(c)
                                    Dim box = c.FindForm()
                                    box.Tag = "answered"
-                                   shown.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
+                                   shown.Add(DialogDriver.MessageText(box))
                                    AnswerMessages(shown, buttons.Skip(1).ToArray())
                                    AllControls(box).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = buttons(0)).PerformClick()
                                End Sub)

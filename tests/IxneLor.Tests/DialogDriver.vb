@@ -34,6 +34,11 @@ Public Module DialogDriver
         WhenShown(Function(c) TypeOf c Is Button AndAlso c.Name = name, Sub(c) CType(c, Button).PerformClick())
     End Sub
 
+    ''' <summary>The text a message box shows (Mono's MessageBoxForm keeps it in a private field).</summary>
+    Public Function MessageText(box As Form) As String
+        Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+    End Function
+
     Public Function AllControls(parent As Control) As IEnumerable(Of Control)
         Return parent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function

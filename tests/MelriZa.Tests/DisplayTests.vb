@@ -29,7 +29,7 @@ Public Class DisplayTests
         DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "No" AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
                                Sub(c)
                                    Dim box = c.FindForm()
-                                   shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                   shown = DialogDriver.MessageText(box)
                                    CType(c, Button).PerformClick()
                                End Sub)
         CType(DisplayState.DisplayForms(w).ChildForm, Form).Close()
@@ -305,7 +305,7 @@ Public Class WorkspaceTests
         DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
                                Sub(c)
                                    Dim box = c.FindForm()
-                                   shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                   shown = DialogDriver.MessageText(box)
                                    CType(c, Button).PerformClick()
                                End Sub)
         DisplayWorkspace.DisplayWorkspaceModule.LoadWorkspaceAndStart()

@@ -31,7 +31,7 @@ Public Class LanguageTests
         DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "No" AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
                                Sub(c)
                                    Dim box = c.FindForm()
-                                   shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                   shown = DialogDriver.MessageText(box)
                                    CType(c, Button).PerformClick()
                                End Sub)
         Dialogs.CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.YesNo, 18, {"ENGINE2"})

@@ -77,7 +77,7 @@ Public Class LearnTests
             DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
                                    Sub(c)
                                        Dim box = c.FindForm()
-                                       shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                       shown = DialogDriver.MessageText(box)
                                        CType(c, Button).PerformClick()
                                    End Sub)
             page.Reset_Learn("XA_ResetAddress")

@@ -22,7 +22,7 @@ Public Class MessageCatcher
     Public Sub New()
         AddHandler t.Tick, Sub()
                                For Each f In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "MessageBoxForm").ToArray()
-                                   Shown = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                   Shown = DialogDriver.MessageText(f)
                                    DialogDriver.AllControls(f).OfType(Of Button).First().PerformClick()
                                Next
                            End Sub

@@ -33,7 +33,7 @@ Public Class ReceiveTests
         DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
                                Sub(c)
                                    Dim box = c.FindForm()
-                                   shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                   shown = DialogDriver.MessageText(box)
                                    CType(c, Button).PerformClick()
                                End Sub)
         Return Function() shown

@@ -371,7 +371,7 @@ Public Class SaveAndTransmitTests
             DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "No" AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
                                    Sub(c)
                                        Dim box = c.FindForm()
-                                       warning = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                       warning = DialogDriver.MessageText(box)
                                        CType(c, Button).PerformClick()
                                    End Sub)
             page.SalvaSRecord_B.PerformClick()
