@@ -375,6 +375,20 @@ Public Class SavedDisplayTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ZoomedDisplayReopensAtItsZoomWithTheZoomRatioShown()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("ZOOMED", 7UL, rpm)
+        ' "Zoom all" of the editor's context menu: the box stretched to the window
+        DisplayState.DisplayForms(w).ZoomToBoundary()
+        Dim ratio = DisplayState.FormStates(w).BackGroungControls_Ratio
+        Assert.NotEqual(1.0F, ratio)
+        Dim back = SaveAndReopen(w, "ZOOMED")
+        DisplaySession.Pump(500)
+        Assert.Equal(ratio, DisplayState.FormStates(back).BackGroungControls_Ratio)
+        Assert.True(CType(DisplayState.DisplayForms(back).ContentPanel.Controls("info"), StatusStrip).Items("ZOOMRATIOLABEL").Visible)
+    End Sub
+
     ' The window saved (as its own file in USER), closed and opened again from that file.
     Private Shared Function SaveAndReopen(w As Integer, name As String) As Integer
         ControlConfiguration.CalibrationWindowLoader.RelocateDatabase(CShort(w))

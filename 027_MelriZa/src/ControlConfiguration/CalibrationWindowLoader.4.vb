@@ -276,6 +276,11 @@ Partial Module CalibrationWindowLoader
         DisplayForm_Width = CInt(BaseDataSet.Tables("Main").Rows(0)("Width")) * MdiController.DefaultPageRows
         DisplayForm_Height = CInt(BaseDataSet.Tables("Main").Rows(0)("Height")) * MdiController.DefaultColumnCount
 
+        DisplayState.FormStates(DisplayFormIniSectionIndex).BackGroungControls_Ratio = 1
+        If BaseDataSet.Tables("Main").Columns.Contains("ZoomRatio") Then
+            DisplayState.FormStates(DisplayFormIniSectionIndex).BackGroungControls_Ratio = CSng(ValVirgoleDouble(BaseDataSet.Tables("Main").Rows(0)("ZoomRatio"), False))
+        End If
+
         ReadStripChartSettings(BaseDataSet, MousePointType, RelToForm, GetItemsYOffset, GetItemsXDistance)
 
         ' GetItemsYDistance is filled from the SmoothingLevel column after ReadStripChartSettings
