@@ -344,7 +344,7 @@ namespace DevComponents.DotNetBar
                 foreach (BaseItem t in Tabs)
                 {
                     t.Checked = t == value;
-                    if (t is SuperTabItem s && s.SelectedTabFont != null) t.Font = t == value ? s.SelectedTabFont : s.TabFont ?? Font;
+                    SetTabFont(t);
                 }
                 SelectedTabChanged?.Invoke(this, new SuperTabStripSelectedTabChangedEventArgs(old, value));
             }
@@ -377,9 +377,16 @@ namespace DevComponents.DotNetBar
             return true;
         }
 
+        /// <summary>A tab in its tab font, the selected one in its selected font (when it is added, too).</summary>
+        private void SetTabFont(BaseItem t)
+        {
+            if (t is SuperTabItem s && s.SelectedTabFont != null) t.Font = t == selected ? s.SelectedTabFont : s.TabFont ?? Font;
+        }
+
         internal void AddTab(BaseItem item)
         {
             Items.Add(item);
+            SetTabFont(item);
             item.Click += (s, e) => { SelectedTab = item; ItemClick?.Invoke(item, e); };
             item.MouseUp += (s, e) =>
             {
