@@ -107,8 +107,10 @@ namespace DevComponents.DotNetBar
             TabItem selected = SelectedTab;
             showing = true;
             var pages = Tabs.Where(t => t.Visible && t.AttachedControl is TabPage).Select(t => (TabPage)t.AttachedControl).ToList();
+            // A panel not yet tied to its tab stays: the designers add the tabs before they attach the panels, and the
+            // controls' texts are looked up by walking the control's children right after (the panels were left out).
             foreach (TabPage page in TabPages.Cast<TabPage>().ToList())
-                if (!pages.Contains(page) && page is TabControlPanel) TabPages.Remove(page);
+                if (!pages.Contains(page) && page is TabControlPanel panel && panel.TabItem != null) TabPages.Remove(page);
             for (int i = 0; i < pages.Count; i++)
             {
                 TabItem item = Tabs.First(t => t.AttachedControl == pages[i]);

@@ -52,4 +52,14 @@ Public Class MemoryMapTests
         Assert.Equal({"first", "second"}, descriptions)
         Assert.Equal(1, picked)
     End Sub
+
+    ' the tab's labels read their texts by their tags when it is made, and the grid's headings copy them
+    <Fact>
+    Public Sub LabelsAndGridHeadingsReadTheirTexts()
+        Using form = EditorForm.Open()
+            Dim memory = DeviceEditorControlRegistry.ControlRegistry.GetMemory()
+            Assert.Equal({"Area", "Start", "Page size", "Pause (ms)"}, {memory.MainTab_Main_GroupBox.Text, memory.Label6.Text, memory.Label10.Text, memory.Label_calibrationpause.Text})
+            Assert.Equal({"ID", "Mode"}, {memory.MemoryMapDataGrid.Columns("ID").HeaderText, memory.MemoryMapDataGrid.Columns("MemoryAreaType").HeaderText})
+        End Using
+    End Sub
 End Class
