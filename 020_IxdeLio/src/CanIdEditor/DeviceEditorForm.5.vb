@@ -129,8 +129,10 @@ Namespace CanIdEditor
 				' this cast.
 				textBox = DirectCast(sender, TextBox)
 				strings = GetToolTipComponent().GetToolTip(DirectCast(sender, Control))
-				' The field's own tooltip text is shown for 30000 ms, that is 30 seconds.
-				GetToolTipComponent().Show(strings, textBox, 30000)
+				' The field's own tooltip text is shown for 30000 ms, that is 30 seconds, below the box:
+				' Mono opens a tip shown without a place with its corner at the pointer, the box then
+				' gets MouseLeave and the tip was hidden at once.
+				GetToolTipComponent().Show(strings, textBox, 0, textBox.Height, 30000)
 			End If
 
 		End Sub

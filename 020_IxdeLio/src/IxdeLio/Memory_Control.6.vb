@@ -97,7 +97,9 @@ Partial Public Class Memory_Control
         Dim Testo As String = _toolTip.GetToolTip(TBox)
         ' The tooltip stays up for 30000 ms, that is 30 seconds, unless OnHideToolTip hides it
         ' sooner. Its text is whatever was set for this box on _toolTip.
-        _toolTip.Show(Testo, TBox, 30000)
+        ' It is shown below the box: Mono opens a tip shown without a place with its corner at the
+        ' pointer, the box then gets MouseLeave and the tip was hidden at once.
+        _toolTip.Show(Testo, TBox, 0, TBox.Height, 30000)
     End Sub
 
     Private Sub OnHideToolTip(e As Object, m As EventArgs)
