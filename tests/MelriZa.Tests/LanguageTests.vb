@@ -46,4 +46,20 @@ Public Class LanguageTests
             MdiController.ChangeLanguage(1)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ChannelPickerShowsTheColumnsItLeavesVisibleWithTheirHeaders()
+        ' the channel dialog of a display window's "Measure": its visible columns (the tick box, the
+        ' channel's index, source name, and its name and description in the window's language)
+        Dim headers As String() = Nothing
+        DialogDriver.WhenShown(Function(c) c.Name = "ListaCanali" AndAlso c.Visible,
+                               Sub(c)
+                                   headers = CType(c, DataGridView).Columns.Cast(Of DataGridViewColumn).Where(Function(x) x.Visible).Select(Function(x) x.HeaderText).OrderBy(Function(x) x).ToArray()
+                                   DialogDriver.AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Name = "CancelB").PerformClick()
+                               End Sub)
+        Dim w = CalibrationOptions.ActiveTabTracker.OpenDisplayFile(DisplaySession.WriteEmptyDisplay("PICKER"))
+        DisplayState.DisplayForms(w).ExecuteMenuCommand("WINEDITOR_POPUP_MEASURE")
+        CType(DisplayState.DisplayForms(w).ChildForm, Form).Close()
+        Assert.Equal({"", "Description", "Index", "Name", "Source name"}, headers)
+    End Sub
 End Class

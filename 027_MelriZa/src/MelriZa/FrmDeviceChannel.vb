@@ -112,6 +112,10 @@ Public Class FrmDeviceChannel
         ' The tooltip explains the pattern syntax used by RicercaSecca_DeviceChannel.
         ToolTip1.SetToolTip(TestoDaRicercare, Trim(MdiController.GetLocalizedText("ToolTip", "LIKEOPERATOR", Nothing)))
         ListaCanali.Visible = False
+        ' The hidden channel list gets its window here, before it is bound: Mono's DataGridView
+        ' rebinds as its handle is made, rebuilding the bound columns, and the list would otherwise
+        ' get it when AggiornaListaCanali first shows it, losing its headers and hidden columns.
+        Dim listHandle As IntPtr = ListaCanali.Handle
 
         InizializzazioneDevices()
 
