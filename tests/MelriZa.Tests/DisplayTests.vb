@@ -450,6 +450,41 @@ Public Class StripChartTests
         Assert.Equal(MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY, DisplayState.FormStates(w).Sottomodalita_comunicazione)
         Assert.True(CType(window.ControlsByKey.Item(rpm.MyKeyInCollection), Control).Visible)
     End Sub
+
+    <Fact>
+    Public Sub ASecondChannelAddedFromThePropertiesIsPlottedBesideTheFirst()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("CHART2", 1234UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        Assert.True(DisplaySession.PumpUntil(Function() window.GetValueText(rpm) = "1234", 15000), window.GetValueText(rpm))
+        window.PrepareContextMenu()
+        window.ContentPanel.ContextMS.Items("WINEDITOR_POPUP_SEND_TO_CHART").PerformClick()
+        ' the properties dialog: "Measure box", coolant picked, then ok once its list shows both
+        Dim props = Global.My.MyProject.Forms.FrmStripChartProp2
+        DialogDriver.WhenShown(Function(c) c.Name = "ElementiGrid" AndAlso c.Visible,
+                               Sub(c)
+                                   DisplaySession.PickChannel("coolant")
+                                   props.AddMeasure.PerformClick()
+                                   DialogDriver.WhenShown(Function(g) g Is c AndAlso CType(g, DataGridView).Rows.Count = 2 AndAlso props.Enabled, Sub(g) props.Ok_button.PerformClick())
+                               End Sub)
+        ' what a repaint of the chart behind the dialog throws (the program ended on it); a window an
+        ' earlier test left can throw a NullReferenceException on its own repaint, not counted here
+        Dim thrown As Exception = Nothing
+        Dim onThrown As Threading.ThreadExceptionEventHandler = Sub(s, e) If TypeOf e.Exception Is ArgumentOutOfRangeException Then thrown = If(thrown, e.Exception)
+        AddHandler Application.ThreadException, onThrown
+        Try
+            window.ContentPanel.ROLLTOOLBAR_R_PROP_BUTTON.RaiseClick()
+        Finally
+            RemoveHandler Application.ThreadException, onThrown
+        End Try
+        Assert.Null(thrown)
+        ' coolant: entry 1 of the ECU's static table, 1 byte at 0x20002 (raw 100: 60 degC)
+        DisplaySession.WriteStaticTableEntry(1, &H20002UL, 1)
+        DisplaySession.WriteEcu(&H20002UL, 100UL, 1)
+        window.ReactivateDevice("ENGINE", False)
+        Dim chart = DialogDriver.AllControls(CType(window.ChildForm, Form)).OfType(Of Nevron.Chart.WinForm.NChartControl).Single()
+        Assert.True(DisplaySession.PumpUntil(Function() chart.Charts(0).Series.Count = 2 AndAlso CType(chart.Charts(0).Series(1), Nevron.Chart.NLineSeries).Values.LastOrDefault() = 60.0, 15000), "series: " & chart.Charts(0).Series.Count)
+    End Sub
 End Class
 
 <Collection("Displays")>

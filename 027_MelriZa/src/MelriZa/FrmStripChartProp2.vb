@@ -274,7 +274,7 @@ Public Class FrmStripChartProp2
                 ' With no active window the form is enabled again without reloading its rows.
                 If [iDB] >= 0 Then
                     CalibrationWindowLoader.RenumberControlOrder(iDB)
-                    DisplayState.DisplayForms(iDB).RealTimeStripChartObject.LoadChannels()
+                    DisplayState.DisplayForms(iDB).RealTimeStripChartObject.ReloadTracks(True, DisplayState.FormStates(iDB).Multiple_Track)
                     LoadRows()
                 End If
                 Me.Enabled = True

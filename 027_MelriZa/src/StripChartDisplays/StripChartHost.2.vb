@@ -21,6 +21,8 @@ Partial Module StripChartHost
         ''' <summary>The tracks are built again from the window's channels after a change of them.</summary>
         Public Sub ReloadTracks(ByVal redraw As Boolean, ByVal multiple As Boolean)
             Me.ReinitializeChannels()
+            Me.MyStripChartControlContainerObject.RemoveLegendFromContainer()
+            Me.MyStripChartControlContainerObject.AddLegendToContainer()
             SetTrackLayout(redraw, multiple)
         End Sub
 
