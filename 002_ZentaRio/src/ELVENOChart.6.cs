@@ -525,7 +525,7 @@ namespace ZentaRio
                         // tells the user nothing.
                         if (LoadedFileCount == 2)
                         {
-                            s += LanguageAndUIStaticClass.Tr("FileIndex") + ": " + SeriesData.GetSide(u).ToString().Trim() + "\r\n\r\n";
+                            s += LanguageAndUIStaticClass.Tr("FileIndex") + ": " + CommonEnums.SideName(SeriesData.GetSide(u)) + "\r\n\r\n";
                         }
 
                         s += LanguageAndUIStaticClass.Tr("Sample_Count") + ": " + Count + "\r\n";

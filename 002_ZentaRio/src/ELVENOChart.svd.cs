@@ -358,7 +358,7 @@ namespace ZentaRio
                         sb_r.DefaultCellStyle.Font = new System.Drawing.Font(seriesDataGrid.Font.FontFamily, (float)((float)seriesDataGrid.Font.Size / fontScale));
 
                         sb_r.Cells["GUIDC"].Value = item_GUID;
-                        sb_r.Cells["SideC"].Value = sb_Side.ToString().Trim();
+                        sb_r.Cells["SideC"].Value = CommonEnums.SideName(sb_Side);
                         sb_r.Cells["ChannelNameC"].Value = SeriesData.GetChannelFactoryName(item_GUID);
 
 

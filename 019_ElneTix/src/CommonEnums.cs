@@ -22,5 +22,8 @@ namespace ElneTix
             SIDE_MULTIPLE = NONE
         };
 
+        /// <summary>A side's own name: ToString may give any of its aliases.</summary>
+        public static string SideName(SIDE side) { return new[] { "MAIN", "COMPARED", "NONE" }[(int)side]; }
+
     }
 }

@@ -295,6 +295,19 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void TheFileColumnNamesTheMainAndTheComparedFile()
+        {
+            SessionClass main = LoadCsv("Time;Speed\n0;1000\n1;1100\n");
+            Assert.True(chart.LoadPartData(owner, main, 0, main.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            SessionClass compared = LoadCsv("Time;Temp\n0;20\n1;21\n");
+            Assert.True(chart.LoadPartData(owner, compared, 0, compared.parti[0], 0, CommonEnums.SIDE.SIDE1, false));
+            chart.SetSideCount(2);
+            DataGridView grid = (DataGridView)chart.Controls.Find("SeriesDataGrid", true).Single();
+            Assert.Equal("MAIN", grid.Rows[chart.GetDataGridRowIndexFromGUID(SeriesKey("Speed"))].Cells["SideC"].Value);
+            Assert.Equal("COMPARED", grid.Rows[chart.GetDataGridRowIndexFromGUID(SeriesKey("Temp"))].Cells["SideC"].Value);
+        }
+
+        [Fact]
         public void ChannelPropertiesSavedAsTheToolClosesAreAppliedAtTheNextLoad()
         {
             // As the tool opens a main file: the part loaded, then its layouts, then the default list shown.

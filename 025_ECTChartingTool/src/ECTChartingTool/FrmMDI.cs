@@ -750,7 +750,7 @@ namespace ECTChartingTool
             string channelFileId = chart.ChannelFileId;
             if (chart.GetSideCount() == 2)
             {
-                if (channelFileId == ElneTix.CommonEnums.SIDE.SIDE0.ToString())
+                if (channelFileId == ElneTix.CommonEnums.SideName(ElneTix.CommonEnums.SIDE.SIDE0))
                 {
                     if (Text != text + " [" + chart.ChartName[0] + "]")
                     {
