@@ -53,6 +53,27 @@ Public Class MemoryMapTests
         Assert.Equal(1, picked)
     End Sub
 
+    ' the grid's columns fit their cells (AllCells) once the areas are bound: the areas' texts read whole
+    <Fact>
+    Public Sub ColumnsFitTheAreasTexts()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = ImportExportTests.LoadEditor(device)
+        editor.Show()
+        editor.MainTabs.SelectedTab = editor.TabPageMemoryMap
+        editor.ExpertMode.PerformClick()
+        Dim memory = DeviceEditorControlRegistry.ControlRegistry.GetMemory()
+        memory.AddMemoryArea.PerformClick()
+        memory.MemoryItemDescription.Text = "Servizi dell'applicazione"
+        GetType(Control).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(memory.MemoryItemDescription, {EventArgs.Empty})
+        memory.AddMemoryArea.PerformClick()
+        Dim grid = memory.MemoryMapDataGrid
+        Dim cut = (From c In grid.Columns.Cast(Of DataGridViewColumn) Where c.Visible
+                   From r In grid.Rows.Cast(Of DataGridViewRow) Where c.Width < r.Cells(c.Index).PreferredSize.Width
+                   Select c.Name & " " & CStr(r.Cells(c.Index).FormattedValue)).ToArray()
+        FullDevice.CloseEditor(editor)
+        Assert.Empty(cut)
+    End Sub
+
     ' the tab's labels read their texts by their tags when it is made, and the grid's headings copy them
     <Fact>
     Public Sub LabelsAndGridHeadingsReadTheirTexts()

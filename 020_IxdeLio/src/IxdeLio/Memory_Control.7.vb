@@ -289,6 +289,9 @@ Namespace IxdeLio
             Next
 
             UpdateValidatedColumn()
+            ' Mono sizes AllCells columns as they are added (before the binding adds the rows) or
+            ' as the grid lays out, not as rows, cell texts or headings come: they are sized here.
+            MemoryMapDataGrid.AutoResizeColumns()
 
             AddHandler MemoryMapDataGrid.CellValueChanged, AddressOf OnMemoryMapCellValueChanged
             AddHandler MemoryMapDataGrid.DataBindingComplete, AddressOf OnMemoryMapDataBindingComplete
