@@ -887,7 +887,7 @@ Partial Class Memory_Control
         page_layout.ColumnCount = 2
         page_layout.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50F))
         page_layout.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50F))
-        page_layout.Controls.Add(XAV_PageSizeValue, 0, 0)
+        page_layout.Controls.Add(XAV_PageSizeValue, 1, 0)
         page_layout.Controls.Add(Label10, 0, 0)
         page_layout.Dock = DockStyle.Fill
         page_layout.Location = New Point(309, 0)
@@ -923,7 +923,7 @@ Partial Class Memory_Control
         Pause_Layout.ColumnCount = 2
         Pause_Layout.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50F))
         Pause_Layout.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50F))
-        Pause_Layout.Controls.Add(ByteUpdateDelay, 0, 0)
+        Pause_Layout.Controls.Add(ByteUpdateDelay, 1, 0)
         Pause_Layout.Controls.Add(Label_calibrationpause, 0, 0)
         Pause_Layout.Dock = DockStyle.Fill
         Pause_Layout.Location = New Point(0, 0)
@@ -1283,7 +1283,7 @@ Partial Class Memory_Control
         ResetLayout.ColumnCount = 2
         ResetLayout.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 84F))
         ResetLayout.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 16F))
-        ResetLayout.Controls.Add(XA_ResetECUAddress, 0, 0)
+        ResetLayout.Controls.Add(XA_ResetECUAddress, 1, 0)
         ResetLayout.Controls.Add(LabelReset, 0, 0)
         ResetLayout.Dock = DockStyle.Fill
         ResetLayout.Location = New Point(0, 80)
@@ -1443,7 +1443,7 @@ Partial Class Memory_Control
         TableLayoutPanel10.ColumnCount = 2
         TableLayoutPanel10.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50F))
         TableLayoutPanel10.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50F))
-        TableLayoutPanel10.Controls.Add(XAV_PageSizeValue_PermanentWrite, 0, 0)
+        TableLayoutPanel10.Controls.Add(XAV_PageSizeValue_PermanentWrite, 1, 0)
         TableLayoutPanel10.Controls.Add(Label27, 0, 0)
         TableLayoutPanel10.Dock = DockStyle.Fill
         TableLayoutPanel10.Location = New Point(307, 0)
@@ -1479,7 +1479,7 @@ Partial Class Memory_Control
         TableLayoutPanel11.ColumnCount = 2
         TableLayoutPanel11.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50F))
         TableLayoutPanel11.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 50F))
-        TableLayoutPanel11.Controls.Add(ByteUpdateDelay_PermanentWrite, 0, 0)
+        TableLayoutPanel11.Controls.Add(ByteUpdateDelay_PermanentWrite, 1, 0)
         TableLayoutPanel11.Controls.Add(ByteUpdateDelayLabel, 0, 0)
         TableLayoutPanel11.Dock = DockStyle.Fill
         TableLayoutPanel11.Location = New Point(0, 0)
