@@ -14,6 +14,7 @@ Public Class LanguageTests
             Assert.Equal("Nuova calibrazione principale", main.Newmapenginemenu2.Text)
             Assert.Equal("Vista", main.viewmenu2.Text)
             Assert.Equal("&Apri...", editor.loadfromfilemenu2.Text)
+            Assert.Equal("Nome dispositivo", editor.DeviceNameLabel.Text)
             Assert.Equal(1, App.State.ApplicationState.DefaultLanguageFlag)
             App.MenuLocalization.MenuLocalizer.ChangeLanguage(1)
             Assert.Equal("New main calibration", main.Newmapenginemenu2.Text)

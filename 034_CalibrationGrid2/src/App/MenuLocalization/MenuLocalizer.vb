@@ -291,8 +291,9 @@ Module MenuLocalizer
                     Call LocalizeCalibrationMenus(Indice)
 
                     ' Editors are translated before UpdateCalibrationMenus runs below, which then
-                    ' sets visibility on the translated items.
-                    Call FormAndControlModule.Carico_lingua_form(SettingsDataSet, LanguageCode, CalibrationEditors(Indice), CalibrationEditors(Indice).Name, False)
+                    ' sets visibility on the translated items. Their rows are in frmWinEditor, as
+                    ' when an editor is made (CalibC.8.vb).
+                    Call FormAndControlModule.Carico_lingua_form(SettingsDataSet, LanguageCode, CalibrationEditors(Indice), "frmWinEditor", False)
 
 
                 End If
