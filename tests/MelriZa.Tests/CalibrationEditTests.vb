@@ -166,6 +166,20 @@ Public Class CalibrationEditTests
         Assert.Equal(9.0, surface.Data.GetValue(2, 0))
     End Sub
 
+    <Fact>
+    Public Sub TwoDChartKeepsItsButtonsWhenTheTableIsReadAgain()
+        Dim grid As DataGridView = Nothing
+        Dim table = OpenMap("MAPSTRIP", grid)
+        Dim bar = DialogDriver.AllControls(table).OfType(Of ToolStrip).Single(Function(t) t.Name = "ToolStripVettore")
+        Dim strip = DialogDriver.AllControls(table).OfType(Of MenuStrip).Single(Function(t) t.Name = "MenuStrip2d")
+        Click(bar, "BUTTON12")
+        ' the displays' poll reads the table again while the 2D chart is shown
+        table.Ricaricami()
+        For Each b In {"BUTTON15", "BUTTON16", "BUTTON17", "BUTTON18", "BUTTON19", "BUTTON32"}
+            Assert.True(strip.Items(b).Available, b)
+        Next
+    End Sub
+
     ''' <summary>
     ''' A calibration window (USER\WPMAP.CWD\WPMAP.WDBX) holding FUEL_MAP: its working point (animation on from the table's load) follows the
     ''' axes' reference channels map_rpm and map_load as the ECU holds them.

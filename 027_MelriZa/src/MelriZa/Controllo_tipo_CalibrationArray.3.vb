@@ -601,12 +601,15 @@ Partial Class Controllo_tipo_CalibrationArray
             End If
 
 
-            Me.MenuStrip2d.Items("BUTTON15").Visible = False
-            Me.MenuStrip2d.Items("BUTTON16").Visible = False
-            Me.MenuStrip2d.Items("BUTTON17").Visible = False
-            Me.MenuStrip2d.Items("BUTTON18").Visible = False
-            Me.MenuStrip2d.Items("BUTTON19").Visible = False
-            Me.MenuStrip2d.Items("BUTTON32").Visible = False
+            ' A reload keeps the 2D chart shown, and with it the buttons of its strip.
+            If Not Is2dVisible() Then
+                Me.MenuStrip2d.Items("BUTTON15").Visible = False
+                Me.MenuStrip2d.Items("BUTTON16").Visible = False
+                Me.MenuStrip2d.Items("BUTTON17").Visible = False
+                Me.MenuStrip2d.Items("BUTTON18").Visible = False
+                Me.MenuStrip2d.Items("BUTTON19").Visible = False
+                Me.MenuStrip2d.Items("BUTTON32").Visible = False
+            End If
 
             SetToolbarItemVisibility(ToolStripVettore.Items("BUTTON21"), False)
 
