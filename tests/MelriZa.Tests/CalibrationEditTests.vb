@@ -180,6 +180,24 @@ Public Class CalibrationEditTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub TwoDChartColoursButtonOpensTheChartProperties()
+        Dim grid As DataGridView = Nothing
+        Dim table = OpenMap("MAPCOLOURS", grid)
+        Dim bar = DialogDriver.AllControls(table).OfType(Of ToolStrip).Single(Function(t) t.Name = "ToolStripVettore")
+        Dim strip = DialogDriver.AllControls(table).OfType(Of MenuStrip).Single(Function(t) t.Name = "MenuStrip2d")
+        Click(bar, "BUTTON12")
+        Dim shown = False
+        DialogDriver.WhenShown(Function(c) c.Name = "_Command1_1" AndAlso c.FindForm().GetType().Name = "GraphPropertiesForm",
+                               Sub(c)
+                                   shown = True
+                                   CType(c, Button).PerformClick()
+                               End Sub)
+        Click(strip, "BUTTON32")
+        DialogDriver.Disarm()
+        Assert.True(shown)
+    End Sub
+
     ''' <summary>
     ''' A calibration window (USER\WPMAP.CWD\WPMAP.WDBX) holding FUEL_MAP: its working point (animation on from the table's load) follows the
     ''' axes' reference channels map_rpm and map_load as the ECU holds them.

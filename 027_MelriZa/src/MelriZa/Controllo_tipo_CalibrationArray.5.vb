@@ -439,7 +439,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
     ''' <summary>
     ''' Acts only on the menu buttons. BUTTON15 toggles its highlight, while the others are
-    ''' highlighted only while UncheckExcluding runs.
+    ''' highlighted only while HandleMenuStrip2dCommand runs.
     ''' </summary>
     Private Sub HandleMenuButtonCommand(Name As String)
 
@@ -470,7 +470,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
         End Select
 
 
-        UpdateMenuButtonSelection(Nothing, EventArgs.Empty)
+        HandleMenuStrip2dCommand(Name)
 
         Select Case Name
             Case "BUTTON16",
