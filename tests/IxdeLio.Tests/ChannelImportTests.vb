@@ -15,12 +15,14 @@ Public Class ChannelImportTests
             IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
             ' one channel added; in the check the ELF's symbols listed, engine.rpm and engine.temp picked
             Dim picked As New Dictionary(Of String, DataRow)
+            Dim headers As String() = Nothing
             EditorForm.AnswerInputBoxes("1")
             DialogDriver.WhenShown(Function(c) c.Name = "aggiungi_selezione_variabili_elf" AndAlso c.Visible,
                 Sub(add)
                     DialogDriver.WhenShown(Function(g) TypeOf g Is DataGridView AndAlso g.FindForm().Name = "FrmListaOggettiELF",
                         Sub(g)
                             Dim grid = CType(g, DataGridView)
+                            headers = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).Select(Function(c) c.HeaderText).ToArray()
                             grid.ClearSelection()
                             For Each r As DataGridViewRow In grid.Rows
                                 Dim symbol = CType(r.DataBoundItem, DataRowView).Row
@@ -35,6 +37,8 @@ Public Class ChannelImportTests
                     add.FindForm().Close()
                 End Sub)
             ControlRegistry.GetChannels().ChannelsNavigator_AddNewItem.PerformClick()
+            ' the list's first show: only the columns it leaves visible, worded
+            Assert.Equal({"Used", "Name", "Address", "Size"}, headers)
             Assert.Equal(2, picked.Count)
             Dim channels = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels")
             For Each symbol In picked.Values
@@ -95,6 +99,31 @@ Public Class ChannelImportTests
                 End Sub)
             ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
             Assert.Equal({"rpm True", "coolant True"}, rows)
+        End Using
+    End Sub
+
+    ' the symbol check's lists of the ELF's symbols found for the name typed (Structured, Complete): rows as high as their text needs
+    <Fact>
+    Public Sub FoundSymbolsRowsAreHighEnoughForTheirText()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ElfBindingTests.BindElf(form)
+            IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
+            Dim rows As New List(Of String)
+            DialogDriver.WhenShown(Function(c) c.Name = "UpdateDatabase" AndAlso c.FindForm().Visible,
+                Sub(update)
+                    Dim check = CType(update.FindForm(), IxdeLio.FrmELFSymbolsCheck)
+                    check.NewName.Text = "engine.rpm"
+                    GetType(IxdeLio.FrmELFSymbolsCheck).GetMethod("HandleNewNameKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(check, {check.NewName, New KeyEventArgs(Keys.Enter)})
+                    For Each list In AllControls(check).OfType(Of DataGridView).Where(Function(g) g.Name = "ListaElfa")
+                        For Each r As DataGridViewRow In list.Rows
+                            rows.Add($"{r.Cells("FactoryName").Value} {r.Height >= r.GetPreferredHeight(r.Index, DataGridViewAutoSizeRowMode.AllCells, True)}")
+                        Next
+                    Next
+                    check.Close()
+                End Sub)
+            ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
+            Assert.Equal({"engine.rpm True"}, rows)
         End Using
     End Sub
 

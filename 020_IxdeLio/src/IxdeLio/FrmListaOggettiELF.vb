@@ -493,6 +493,9 @@ Public Class FrmListaOggettiELF
         myBindingSource = New BindingSource
         myBindingSource.DataSource = dataview1
 
+        ' The list gets its window before it is bound: Mono's DataGridView binds again as its handle
+        ' is made, rebuilding the columns with their field names, all visible.
+        Dim listHandle As IntPtr = valori_discreti.Handle
         valori_discreti.DataSource = myBindingSource
 
         TimerNext = My.Computer.Clock.TickCount

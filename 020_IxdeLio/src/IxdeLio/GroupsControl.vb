@@ -16,6 +16,10 @@ Public Class GroupsControl
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
+        ' Under Mono the rows keep the template's 17 pixels and their text cells are drawn empty (see ListaVariabiliElfe).
+        For Each grid In {GROUP_DATAGRID, GroupRelatedObjectsList, GroupFreeObjectsList}
+            grid.RowTemplate.Height = Math.Max(grid.RowTemplate.Height, grid.Font.Height + 9)
+        Next
         AddHandler RICERCATO_Group.Control.PreviewKeyDown, AddressOf CalibrationImporter.AllowInputKeyOnPreview
         RICERCATO_Group.ToolTipText = CalibrationImporter.LanguageCode
         CalibrationImporter.ApplyTabOrderScheme(Me)

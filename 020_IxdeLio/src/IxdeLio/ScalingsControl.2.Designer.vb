@@ -320,10 +320,10 @@ Partial Class ScalingsControl
         Me.ScalingParametersLayout.Controls.Add(Me.Panel7, 0, 4)
         Me.ScalingParametersLayout.Controls.Add(Me.Panel6, 1, 3)
         Me.ScalingParametersLayout.Controls.Add(Me.Panel3, 0, 3)
-        Me.ScalingParametersLayout.Controls.Add(Me.Panel34, 0, 1)
+        Me.ScalingParametersLayout.Controls.Add(Me.Panel34, 1, 1)
         Me.ScalingParametersLayout.Controls.Add(Me.Panel32, 0, 1)
-        Me.ScalingParametersLayout.Controls.Add(Me.Panel30, 0, 1)
-        Me.ScalingParametersLayout.Controls.Add(Me.Panel28, 0, 1)
+        Me.ScalingParametersLayout.Controls.Add(Me.Panel30, 1, 2)
+        Me.ScalingParametersLayout.Controls.Add(Me.Panel28, 0, 2)
         Me.ScalingParametersLayout.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ScalingParametersLayout.Location = New System.Drawing.Point(0, 0)
         Me.ScalingParametersLayout.Margin = New System.Windows.Forms.Padding(0)

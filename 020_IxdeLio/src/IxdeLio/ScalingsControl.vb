@@ -35,6 +35,8 @@ Partial Public Class ScalingsControl
 
     Public Sub New()
         InitializeComponent()
+        ' Under Mono the rows keep the template's 17 pixels and their text cells are drawn empty (see ListaVariabiliElfe).
+        ScalingRelatedObjectsList.RowTemplate.Height = Math.Max(ScalingRelatedObjectsList.RowTemplate.Height, ScalingRelatedObjectsList.Font.Height + 9)
         AddHandler RICERCATO_Scaling.Control.PreviewKeyDown, AddressOf CalibrationImporter.AllowInputKeyOnPreview
         RICERCATO_Scaling.ToolTipText = CalibrationImporter.LanguageCode
         CalibrationImporter.ApplyTabOrderScheme(Me)
