@@ -102,6 +102,27 @@ Public Class ChannelImportTests
         End Using
     End Sub
 
+    ' the symbol check's lists of the ELF's symbols (Structured, Complete) at the window's first show: their headings worded
+    <Fact>
+    Public Sub FoundSymbolsListsShowWordedHeadings()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ElfBindingTests.BindElf(form)
+            IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
+            Dim headings As New List(Of String)
+            DialogDriver.WhenShown(Function(c) c.Name = "UpdateDatabase" AndAlso c.FindForm().Visible,
+                Sub(update)
+                    Dim check = update.FindForm()
+                    For Each list In AllControls(check).OfType(Of DataGridView).Where(Function(g) g.Name = "ListaElfa")
+                        headings.Add(String.Join(" ", list.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).Select(Function(c) c.HeaderText)))
+                    Next
+                    check.Close()
+                End Sub)
+            ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
+            Assert.Equal({"Used Name Address Size Elements Last element", ""}, headings)
+        End Using
+    End Sub
+
     ' the symbol check's lists of the ELF's symbols found for the name typed (Structured, Complete): rows as high as their text needs
     <Fact>
     Public Sub FoundSymbolsRowsAreHighEnoughForTheirText()
@@ -124,6 +145,35 @@ Public Class ChannelImportTests
                 End Sub)
             ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
             Assert.Equal({"engine.rpm True"}, rows)
+        End Using
+    End Sub
+
+    ' the same lists after their searches (Structured two, then Complete one): each column as wide as its cells' text
+    <Fact>
+    Public Sub FoundSymbolsColumnsFitTheirCells()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            ElfBindingTests.BindElf(form)
+            IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
+            Dim cut As New List(Of String)
+            DialogDriver.WhenShown(Function(c) c.Name = "UpdateDatabase" AndAlso c.FindForm().Visible,
+                Sub(update)
+                    Dim check = CType(update.FindForm(), IxdeLio.FrmELFSymbolsCheck)
+                    Dim search = GetType(IxdeLio.FrmELFSymbolsCheck).GetMethod("HandleNewNameKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    For Each name In {"engine", "table", "-", "table"}
+                        If name = "-" Then check.ListsTabControl.SelectedIndex = 1 : Continue For
+                        check.NewName.Text = name
+                        search.Invoke(check, {check.NewName, New KeyEventArgs(Keys.Enter)})
+                    Next
+                    For Each list In AllControls(check).OfType(Of DataGridView).Where(Function(g) g.Name = "ListaElfa")
+                        For Each c In list.Columns.Cast(Of DataGridViewColumn).Where(Function(x) x.Visible)
+                            If list.Rows.Cast(Of DataGridViewRow).Any(Function(r) TextRenderer.MeasureText(CStr(r.Cells(c.Index).FormattedValue), list.Font).Width > c.Width) Then cut.Add(c.Name)
+                        Next
+                    Next
+                    check.Close()
+                End Sub)
+            ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
+            Assert.Empty(cut)
         End Using
     End Sub
 

@@ -19,8 +19,8 @@ Public Class ElfBindingTests
 
     ''' <summary>The ELF of data/ecu.c chosen in the ELF tab for the open device (its identification
     ''' symbol the first of its symbols, ecu_id[0]), built in the device's ELF folder or the folder given;
-    ''' seen is handed the symbol list before its OK.</summary>
-    Friend Shared Sub BindElf(form As CanIdEditor.DeviceEditorForm, Optional folder As String = Nothing, Optional seen As Action(Of Form) = Nothing)
+    ''' seen is handed the symbol list before its OK; byButton: chosen from the tab's button, which builds the panels again.</summary>
+    Friend Shared Sub BindElf(form As CanIdEditor.DeviceEditorForm, Optional folder As String = Nothing, Optional seen As Action(Of Form) = Nothing, Optional byButton As Boolean = False)
         Dim elf = CompileElf("ENGINE_FW", folder)
         ' the ELF chosen in the file dialog, then the identification symbol from its symbols (the first, ecu_id[0])
         DialogDriver.WhenShown(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "" AndAlso c.FindForm() IsNot form AndAlso c.FindForm().GetType().Name.Contains("Dialog"),
@@ -33,7 +33,7 @@ Public Class ElfBindingTests
                                                           End Sub)
                                    AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
                                End Sub)
-        Assert.True(form.SelectAndValidateElf(True))
+        If byButton Then EditorForm.Call(form, "OnDeleteElfClick", form.ButtonElfOriented, EventArgs.Empty) Else Assert.True(form.SelectAndValidateElf(True))
     End Sub
 
     <Fact>
@@ -53,6 +53,19 @@ Public Class ElfBindingTests
         Assert.Equal("ECU-1.0", elfData("ELFIDStringValue"))
         ' its address as the decimal text the firmware check reads with Val (JalvaNo.DefineSourceRelatedParameters)
         Assert.NotEqual(0.0, Val(elfData("ELFIDStringAddress")))
+    End Sub
+
+    ' the bind builds the Groups tab again: a first group added after it is added, and its row reads
+    <Fact>
+    Public Sub GroupAddedAfterTheBindIsListed()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            BindElf(form, byButton:=True)
+            EditorForm.AnswerInputBoxes("GR65")
+            DeviceEditorControlRegistry.ControlRegistry.GetGroups().Groups_Navigator_Aggiungi.PerformClick()
+            Dim grid = DeviceEditorControlRegistry.ControlRegistry.GetGroups().GROUP_DATAGRID
+            Assert.Equal({"GR65"}, grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)).ToArray())
+        End Using
     End Sub
 
     ' the identification-symbol list's buttons and the ELF tab's third row (the identification string's value) read what they do and show

@@ -134,7 +134,6 @@ Partial Module CalibrationImporter
                 ' With automatic columns off, the grid shows only the columns added below.
                 ' Clearing them first keeps a rebind from stacking duplicates.
                 .AutoGenerateColumns = False
-                .DataSource = GroupsBindingSource
                 '
                 ' ClearColumns
                 '
@@ -168,6 +167,8 @@ Partial Module CalibrationImporter
                     .Columns(.Columns.Count - 1).ReadOnly = False
                 End With
             End If
+            ' Bound once its columns are there: Mono fills no column whose DataPropertyName is set after the bind.
+            ControlRegistry.GetGroups().GROUP_DATAGRID.DataSource = GroupsBindingSource
             FixVerticalScrollBar(ControlRegistry.GetGroups().GROUP_DATAGRID)
 
             ControlRegistry.GetGroups().SistemaAspettoTabellaGruppi()

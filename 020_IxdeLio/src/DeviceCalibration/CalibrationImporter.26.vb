@@ -193,6 +193,8 @@ Partial Friend Module CalibrationImporter
             ControlRegistry.GetIncrements().Dispose()
         End If
         If ControlRegistry.GetGroups() IsNot Nothing Then
+            ' Mono's navigator keeps its source's events once disposed: a new group would run this control's handlers.
+            ControlRegistry.GetGroups().GroupsNavigator.BindingSource = Nothing
             ControlRegistry.GetGroups().Dispose()
         End If
 
