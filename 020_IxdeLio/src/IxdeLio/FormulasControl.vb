@@ -23,6 +23,8 @@ Public Class FormulasControl
         InitializeComponent()
 
         ' Aggiungere le eventuali istruzioni di inizializzazione dopo la chiamata a InitializeComponent().
+        ' Under Mono the rows keep the template's 17 pixels and their text cells are drawn empty (see ListaVariabiliElfe).
+        FormulaRelatedObjectsList.RowTemplate.Height = Math.Max(FormulaRelatedObjectsList.RowTemplate.Height, FormulaRelatedObjectsList.Font.Height + 9)
 
         AddHandler RICERCATO_Formula.Control.PreviewKeyDown, AddressOf DeviceCalibration.CalibrationImporter.AllowInputKeyOnPreview
         RICERCATO_Formula.ToolTipText = DeviceCalibration.CalibrationImporter.LanguageCode

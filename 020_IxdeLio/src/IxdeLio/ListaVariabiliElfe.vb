@@ -103,9 +103,6 @@ Public Class ListaVariabiliElfe
     ' Under Mono the bound rows keep the template's 17 pixels (AutoSizeRowsMode does not grow them) and a
     ' text cell lower than a line of the font is drawn empty: they take at least a row's default height.
     ListaElfa.RowTemplate.Height = Math.Max(ListaElfa.RowTemplate.Height, ListaElfa.Font.Height + 9)
-    ' The list gets its window before its first bind: Mono's DataGridView binds again as its handle is made,
-    ' rebuilding the columns with their field names (as in FrmListaOggettiELF).
-    Dim listHandle As IntPtr = ListaElfa.Handle
 
     ' The baseline is the designer text "100", so confirming an unedited box raises no event.
     lastMaxResultCount = CInt(MaxResultCount.Text)

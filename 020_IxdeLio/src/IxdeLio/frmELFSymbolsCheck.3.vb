@@ -525,6 +525,9 @@ Partial Public Class FrmELFSymbolsCheck
             Next
             ' crea la lista di ordinamenti ordinati iniziali
             Dim ListaOrdinamentiOrdinati As New List(Of String)
+            ' The list gets its window before it is bound (the load's first search comes before the window is
+            ' shown): Mono's DataGridView binds again as its handle is made, rebuilding the columns with their field names.
+            Dim listHandle As IntPtr = _elfVariables.ListaElfa.Handle
             CollegaTabellaAGriglia_conOrdinamento(DSFiltrato.Tables!ListaCompleta, _elfVariables.ListaElfa, ListaOrdinamentiOrdinati)
             ' nasconde il campo type o logsize
             _elfVariables.ListaElfa.Columns(Brute_Colonna_VAR_ELFVarType).Visible = False
