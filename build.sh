@@ -37,13 +37,13 @@ for p in "${projects[@]}"; do
   dll="tests/$p/bin/$p.dll"
   [ -f "$dll" ] || { echo "missing $dll"; failed=$((failed+1)); continue; }
   xml="tests/results/$p.xml"
-  # A runner that does not end (a thread of the code left waiting on a window) is ended after 5 minutes;
+  # A runner that does not end (a thread of the code left waiting on a window) is ended after 10 minutes (the device editor's tests take close to 5);
   # the results it wrote still count. A project in which a program it starts could not open the display, or
   # whose runner Mono aborted before it wrote its results (a native crash: heap corruption found freeing a
   # font, in libgdiplus/fontconfig, seen in MelriZa.Tests about one run in twenty), runs again, three times at most.
   for attempt in 1 2 3; do
     rm -f "$xml"
-    HOME="$runhome" timeout -k 10 300 mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml" >"tests/results/$p.log" 2>&1
+    HOME="$runhome" timeout -k 10 600 mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml" >"tests/results/$p.log" 2>&1
     leftovers
     cat "tests/results/$p.log"
     grep -q "Could not open display" "tests/results/$p.log" ||

@@ -102,79 +102,76 @@ Public Class ChannelImportTests
         End Using
     End Sub
 
-    ' the symbol check's lists of the ELF's symbols (Structured, Complete) at the window's first show: their headings worded
-    <Fact>
-    Public Sub FoundSymbolsListsShowWordedHeadings()
+    ''' <summary>The symbol check the Channels tab's "ELF variables" opens on the ELF-bound device, handed to seen
+    ''' once shown, then closed.</summary>
+    Private Shared Sub InSymbolCheck(seen As Action(Of IxdeLio.FrmELFSymbolsCheck))
         Using form = EditorForm.Open()
             form.ExpertMode.PerformClick()
             ElfBindingTests.BindElf(form)
             IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
-            Dim headings As New List(Of String)
             DialogDriver.WhenShown(Function(c) c.Name = "UpdateDatabase" AndAlso c.FindForm().Visible,
                 Sub(update)
-                    Dim check = update.FindForm()
-                    For Each list In AllControls(check).OfType(Of DataGridView).Where(Function(g) g.Name = "ListaElfa")
-                        headings.Add(String.Join(" ", list.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).Select(Function(c) c.HeaderText)))
-                    Next
+                    Dim check = CType(update.FindForm(), IxdeLio.FrmELFSymbolsCheck)
+                    seen(check)
                     check.Close()
                 End Sub)
             ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
-            Assert.Equal({"Used Name Address Size Elements Last element", ""}, headings)
         End Using
+    End Sub
+
+    ''' <summary>The name typed in the check and Return pressed: the symbols found listed.</summary>
+    Private Shared Sub Search(check As IxdeLio.FrmELFSymbolsCheck, name As String)
+        check.NewName.Text = name
+        GetType(IxdeLio.FrmELFSymbolsCheck).GetMethod("HandleNewNameKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(check, {check.NewName, New KeyEventArgs(Keys.Enter)})
+    End Sub
+
+    Private Shared Function FoundLists(check As IxdeLio.FrmELFSymbolsCheck) As IEnumerable(Of DataGridView)
+        Return AllControls(check).OfType(Of DataGridView).Where(Function(g) g.Name = "ListaElfa")
+    End Function
+
+    ' the symbol check's lists of the ELF's symbols (Structured, Complete) at the window's first show: their headings worded
+    <Fact>
+    Public Sub FoundSymbolsListsShowWordedHeadings()
+        Dim headings As New List(Of String)
+        InSymbolCheck(Sub(check)
+                          For Each list In FoundLists(check)
+                              headings.Add(String.Join(" ", list.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).Select(Function(c) c.HeaderText)))
+                          Next
+                      End Sub)
+        Assert.Equal({"Used Name Address Size Elements Last element", ""}, headings)
     End Sub
 
     ' the symbol check's lists of the ELF's symbols found for the name typed (Structured, Complete): rows as high as their text needs
     <Fact>
     Public Sub FoundSymbolsRowsAreHighEnoughForTheirText()
-        Using form = EditorForm.Open()
-            form.ExpertMode.PerformClick()
-            ElfBindingTests.BindElf(form)
-            IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
-            Dim rows As New List(Of String)
-            DialogDriver.WhenShown(Function(c) c.Name = "UpdateDatabase" AndAlso c.FindForm().Visible,
-                Sub(update)
-                    Dim check = CType(update.FindForm(), IxdeLio.FrmELFSymbolsCheck)
-                    check.NewName.Text = "engine.rpm"
-                    GetType(IxdeLio.FrmELFSymbolsCheck).GetMethod("HandleNewNameKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(check, {check.NewName, New KeyEventArgs(Keys.Enter)})
-                    For Each list In AllControls(check).OfType(Of DataGridView).Where(Function(g) g.Name = "ListaElfa")
-                        For Each r As DataGridViewRow In list.Rows
-                            rows.Add($"{r.Cells("FactoryName").Value} {r.Height >= r.GetPreferredHeight(r.Index, DataGridViewAutoSizeRowMode.AllCells, True)}")
-                        Next
-                    Next
-                    check.Close()
-                End Sub)
-            ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
-            Assert.Equal({"engine.rpm True"}, rows)
-        End Using
+        Dim rows As New List(Of String)
+        InSymbolCheck(Sub(check)
+                          Search(check, "engine.rpm")
+                          For Each list In FoundLists(check)
+                              For Each r As DataGridViewRow In list.Rows
+                                  rows.Add($"{r.Cells("FactoryName").Value} {r.Height >= r.GetPreferredHeight(r.Index, DataGridViewAutoSizeRowMode.AllCells, True)}")
+                              Next
+                          Next
+                      End Sub)
+        Assert.Equal({"engine.rpm True"}, rows)
     End Sub
 
     ' the same lists after their searches (Structured two, then Complete one): each column as wide as its cells' text
     <Fact>
     Public Sub FoundSymbolsColumnsFitTheirCells()
-        Using form = EditorForm.Open()
-            form.ExpertMode.PerformClick()
-            ElfBindingTests.BindElf(form)
-            IxdeLio.Generico.ApplicationLevelSettingsObj = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "IxdeLio")
-            Dim cut As New List(Of String)
-            DialogDriver.WhenShown(Function(c) c.Name = "UpdateDatabase" AndAlso c.FindForm().Visible,
-                Sub(update)
-                    Dim check = CType(update.FindForm(), IxdeLio.FrmELFSymbolsCheck)
-                    Dim search = GetType(IxdeLio.FrmELFSymbolsCheck).GetMethod("HandleNewNameKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                    For Each name In {"engine", "table", "-", "table"}
-                        If name = "-" Then check.ListsTabControl.SelectedIndex = 1 : Continue For
-                        check.NewName.Text = name
-                        search.Invoke(check, {check.NewName, New KeyEventArgs(Keys.Enter)})
-                    Next
-                    For Each list In AllControls(check).OfType(Of DataGridView).Where(Function(g) g.Name = "ListaElfa")
-                        For Each c In list.Columns.Cast(Of DataGridViewColumn).Where(Function(x) x.Visible)
-                            If list.Rows.Cast(Of DataGridViewRow).Any(Function(r) TextRenderer.MeasureText(CStr(r.Cells(c.Index).FormattedValue), list.Font).Width > c.Width) Then cut.Add(c.Name)
-                        Next
-                    Next
-                    check.Close()
-                End Sub)
-            ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.PerformClick()
-            Assert.Empty(cut)
-        End Using
+        Dim cut As New List(Of String)
+        InSymbolCheck(Sub(check)
+                          Search(check, "engine")
+                          Search(check, "table")
+                          check.ListsTabControl.SelectedIndex = 1
+                          Search(check, "table")
+                          For Each list In FoundLists(check)
+                              For Each c In list.Columns.Cast(Of DataGridViewColumn).Where(Function(x) x.Visible)
+                                  If list.Rows.Cast(Of DataGridViewRow).Any(Function(r) TextRenderer.MeasureText(CStr(r.Cells(c.Index).FormattedValue), list.Font).Width > c.Width) Then cut.Add(c.Name)
+                              Next
+                          Next
+                      End Sub)
+        Assert.Empty(cut)
     End Sub
 
     <Fact>
