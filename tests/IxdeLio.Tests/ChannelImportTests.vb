@@ -156,7 +156,7 @@ Public Class ChannelImportTests
         Assert.Equal({"engine.rpm True"}, rows)
     End Sub
 
-    ' the same lists after their searches (Structured two, then Complete one): each column as wide as its cells' text
+    ' the same lists after their searches (Structured two, then Complete one): each column as wide as its heading and its cells' text
     <Fact>
     Public Sub FoundSymbolsColumnsFitTheirCells()
         Dim cut As New List(Of String)
@@ -168,6 +168,7 @@ Public Class ChannelImportTests
                           For Each list In FoundLists(check)
                               For Each c In list.Columns.Cast(Of DataGridViewColumn).Where(Function(x) x.Visible)
                                   If list.Rows.Cast(Of DataGridViewRow).Any(Function(r) TextRenderer.MeasureText(CStr(r.Cells(c.Index).FormattedValue), list.Font).Width > c.Width) Then cut.Add(c.Name)
+                                  If c.HeaderCell.PreferredSize.Width > c.Width Then cut.Add(c.HeaderText)
                               Next
                           Next
                       End Sub)

@@ -68,6 +68,30 @@ Public Class ElfBindingTests
         End Using
     End Sub
 
+    ' the bind builds the Formulas page again: greyed while its descriptor has no start symbol; with one, a
+    ' formula added from the page on screen is listed there and takes the text typed
+    <Fact>
+    Public Sub FormulasPageAfterTheBindFollowsItsDescriptor()
+        Using form = EditorForm.Open()
+            form.ExpertMode.PerformClick()
+            BindElf(form, byButton:=True)
+            Dim device = ActiveDevice.CurrentDevice
+            FullDevice.NewDescriptor(device, "DES65")
+            Assert.False(form.TabCalibrationsObjects.TabPages("TabPageCalibrationFormulas").Enabled)
+            device.DeviceDataSet.Tables("CalibrationTypes").Select("ID = 'DES65'").Single()("Address") = "table"
+            DeviceCalibration.CalibrationImporter.InitializeDeviceEditor()
+            Dim shown = form.Formulas_Sfondo.Controls.OfType(Of IxdeLio.FormulasControl)().First()
+            EditorForm.AnswerInputBoxes("F1")
+            shown.Formulas_Navigator_Aggiungi.PerformClick()
+            Assert.Equal(1, shown.Formulas_Navigator.BindingSource.Count)
+            ' its formula typed, the box emptied on the way
+            For Each typed In {"#B", "", "#B*2+1"}
+                shown.FORMULA_CONTENT.Text = typed
+            Next
+            Assert.Equal("#B*2+1", device.DeviceDataSet.Tables("CalibrationFormulas").Select("ID = 'F1'").Single()("Formula"))
+        End Using
+    End Sub
+
     ' the identification-symbol list's buttons and the ELF tab's third row (the identification string's value) read what they do and show
     <Fact>
     Public Sub SymbolListButtonsAndIdentificationValueRowReadWhatTheyAre()

@@ -82,7 +82,7 @@ Public Class ImportExportTests
         PickFile(file, Sub() AnswerMessages(shown, "No"))
         DeviceEditorControlRegistry.ControlRegistry.GetValues().Values_Pulsante_CompleteWithDevice.PerformClick()
         FullDevice.CloseEditor(editor)
-        Assert.Equal({"Import the linked items too (Yes) or only the chosen table (No)?"}, shown)
+        Assert.Equal({"Import all the calibration lists of the file (values, curves, maps, cuboids and shared axes) (Yes) or only the chosen one (No)?"}, shown)
         Dim values = device.DeviceDataSet.Tables("CalibrationValues").Select("CalibrationTypeID = 'MAIN'")
         Assert.Equal({"IDLE_SPEED", "MAX_SPEED"}, values.Select(Function(r) CStr(r("FactoryName"))).OrderBy(Function(n) n).ToArray())
         Assert.Equal(4, CInt(values.Single(Function(r) CStr(r("FactoryName")) = "MAX_SPEED")("NByte")))

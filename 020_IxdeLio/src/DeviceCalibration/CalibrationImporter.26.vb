@@ -192,6 +192,9 @@ Partial Friend Module CalibrationImporter
         If ControlRegistry.GetIncrements() IsNot Nothing Then
             ControlRegistry.GetIncrements().Dispose()
         End If
+        If ControlRegistry.GetFormulas() IsNot Nothing Then
+            ControlRegistry.GetFormulas().Dispose()
+        End If
         If ControlRegistry.GetGroups() IsNot Nothing Then
             ' Mono's navigator keeps its source's events once disposed: a new group would run this control's handlers.
             ControlRegistry.GetGroups().GroupsNavigator.BindingSource = Nothing

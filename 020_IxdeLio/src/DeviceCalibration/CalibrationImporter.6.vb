@@ -248,7 +248,8 @@ Partial Module CalibrationImporter
                 End If
             Next
             If Not trovato Then
-                EditorStartup.CurrentDescriptor.TabCalibrationsObjects.TabPages.Add("TabPageCalibrationFormulas", VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "TAB_FORMULAS", Nothing))
+                EditorStartup.CurrentDescriptor.TabCalibrationsObjects.TabPages.Add(EditorStartup.CurrentDescriptor.TabPageCalibrationFormulas)
+                EditorStartup.CurrentDescriptor.TabPageCalibrationFormulas.Text = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "TAB_FORMULAS", Nothing)
                 EditorStartup.CurrentDescriptor.TabCalibrationsObjects.TabPages("TabPageCalibrationFormulas").BackColor = Color.Transparent
                 EditorStartup.CurrentDescriptor.TabCalibrationsObjects.TabPages("TabPageCalibrationFormulas").UseVisualStyleBackColor = True
 

@@ -671,7 +671,8 @@ Public Class FormulasControl
         If Formulas_Navigator.BindingSource.Current Is Nothing Then Exit Sub
 
         Dim TheCurrentFormula As String = FORMULA_CONTENT.Text.Trim
-        TheCurrentFormula = Replace(TheCurrentFormula, "#B", "1")
+        ' (Replace of Visual Basic gives Nothing for an emptied box, which the check below cannot read)
+        TheCurrentFormula = TheCurrentFormula.Replace("#B", "1")
         Dim TheErrorList As New List(Of String)
 
         Dim startpos As Integer = 0

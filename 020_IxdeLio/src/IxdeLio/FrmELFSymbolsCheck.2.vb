@@ -233,6 +233,7 @@ Partial Public Class FrmELFSymbolsCheck
 
             ' ELFVarType stays in the data table but is not shown in the grid.
             _bruteSearchPanel.ListaElfa.Columns(Brute_Colonna_VAR_ELFVarType).Visible = False
+            _bruteSearchPanel.AdattaColonne()
 
             If IndiceVarTrovata >= 0 Then
                 _bruteSearchPanel.ListaElfa.CurrentCell = _bruteSearchPanel.ListaElfa.Rows(IndiceVarTrovata).Cells(Brute_Colonna_VAR_name)

@@ -108,9 +108,15 @@ Public Class ListaVariabiliElfe
     lastMaxResultCount = CInt(MaxResultCount.Text)
   End Sub
 
-  Private Sub ListaElfa_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles ListaElfa.DataBindingComplete
-    ' Mono sizes the columns (AllCells) before the rows are bound: they are sized again to the rows bound.
+  ''' <summary>
+  ''' Called once the list is bound and its headings are set. Mono sizes the AllCells columns before the rows are
+  ''' bound, not again when a heading is set, and measures a heading without its margins.
+  ''' </summary>
+  Public Sub AdattaColonne()
     ListaElfa.AutoResizeColumns()
+    For Each colonna As DataGridViewColumn In ListaElfa.Columns
+      colonna.Width = Math.Max(colonna.Width, colonna.HeaderCell.PreferredSize.Width)
+    Next
   End Sub
 
   Private Sub ListaElfa_KeyDown(sender As Object, e As KeyEventArgs) Handles ListaElfa.KeyDown

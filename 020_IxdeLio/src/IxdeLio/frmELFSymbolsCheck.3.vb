@@ -138,6 +138,7 @@ Partial Public Class FrmELFSymbolsCheck
             CollegaTabellaAGriglia_conOrdinamento(DSFiltrato.Tables!ListaBruta, _bruteSearchPanel.ListaElfa, ListaOrdinamentiOrdinati)
             ' nasconde il campo type o logsize
             _bruteSearchPanel.ListaElfa.Columns(Brute_Colonna_VAR_ELFVarType).Visible = False
+            _bruteSearchPanel.AdattaColonne()
             If RigaNomeEsattoTrovata >= 0 Then
                 _bruteSearchPanel.ListaElfa.CurrentCell = _bruteSearchPanel.ListaElfa.Rows(RigaNomeEsattoTrovata).Cells(Brute_Colonna_VAR_name)
             Else
@@ -531,6 +532,7 @@ Partial Public Class FrmELFSymbolsCheck
             CollegaTabellaAGriglia_conOrdinamento(DSFiltrato.Tables!ListaCompleta, _elfVariables.ListaElfa, ListaOrdinamentiOrdinati)
             ' nasconde il campo type o logsize
             _elfVariables.ListaElfa.Columns(Brute_Colonna_VAR_ELFVarType).Visible = False
+            _elfVariables.AdattaColonne()
 
             ' Selection priority is the exact name, then the offset match, then the row after the
             ' last used one, then the first row.
