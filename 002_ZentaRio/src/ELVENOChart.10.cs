@@ -190,6 +190,13 @@ namespace ZentaRio
             //Al massimo il tempo resta pari a quello attuale.
             this.PopulatePart(ref p, this.Duration[0]);
 
+            if (p.Channels.Rows.Count == 0)
+            {
+                string[] dummy1 = null;
+                ElneTix.LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(this.OwnerForm, MsgBoxStyle.OkOnly, 55, dummy1);
+                return;
+            }
+
 
             // Only the first managed, visible, left-side channel decides whether the 2D export
             // uses a variable sample rate.
@@ -209,8 +216,7 @@ namespace ZentaRio
 
 
             NumberOfChannels = p.Channels.Rows.Count;
-            // Every channel is assumed to have the same record count as the first row; reading row
-            // 0 fails when no channel was exported.
+            // Every channel is assumed to have the same record count as the first row.
             SamplesForChannel = System.Convert.ToInt32(p.Channels.Rows[0]["DataRecordCount"]);
             data = new double[NumberOfChannels, SamplesForChannel];
 
@@ -412,9 +418,13 @@ namespace ZentaRio
             double[] _rawtimearrayinsec = this.GetChartXValuesFromGUID(this.mainChart, firstgoodchannelGUID);
             ComputeSamplingRates(_rawtimearrayinsec, ref FirstIndex, ref LastIndex, ref rows, ref MinimumSamplingRate, ref MaximumSamplingRate);
 
+            if (FirstIndex < 0)
+            {
+                return;
+            }
 
-            // Both indices are still -1 here when no time sample of the first channel falls inside
-            // the visible X range, so this line relies on at least one sample being in view.
+            // At least one time sample of the first channel lies inside the visible X range here,
+            // so both indices are set.
             double tempfulltime = (_rawtimearrayinsec[LastIndex] - _rawtimearrayinsec[FirstIndex]);
 
             // Average rate is samples minus one over the visible span, e.g. 11 samples over 2 s
@@ -551,9 +561,8 @@ namespace ZentaRio
                 a.DataInizioParte = new DateTime((long)(_temparraysource[0] * 10000000 + this.PartStartDate[0].Ticks));
                 a.UTCTimeOffsetInMinutes = this.MainPart.UTCTimeOffsetInMinutes;
 
-                // The end date adds the visible span to the part start, not to the first visible
-                // sample, so it is not first sample plus span when the view starts after zero.
-                a.DataFineParte = new DateTime((long)(this.PartStartDate[0].Ticks + tempfulltime * 10000000));
+                // The end date adds the visible span to the first visible sample.
+                a.DataFineParte = new DateTime((long)(_temparraysource[0] * 10000000 + this.PartStartDate[0].Ticks + tempfulltime * 10000000));
             }
 
             a.AverageSamplingRate = passo2;
@@ -758,10 +767,11 @@ namespace ZentaRio
         private MsgBoxResult WriteEblFile(string file_name, List<ElneTix.SessionClass> currSession)
         {
             // Create the output file.
+            BinaryWriter bw = null;
 
             try
             {
-                BinaryWriter bw = new BinaryWriter(new FileStream(file_name, FileMode.Create, FileAccess.ReadWrite));
+                bw = new BinaryWriter(new FileStream(file_name, FileMode.Create, FileAccess.ReadWrite));
 
                 // The file starts with a format version of 2 and the session count, then each
                 // session in turn.
@@ -781,6 +791,10 @@ namespace ZentaRio
             }
             catch
             {
+                if (bw != null)
+                {
+                    bw.Close();
+                }
                 return MsgBoxResult.No;
             }
 
