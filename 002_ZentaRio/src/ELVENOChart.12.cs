@@ -744,6 +744,9 @@ namespace ZentaRio
                 seriesManager.AcceptedChangesEvent += new EventHandler(OnSeriesChangesAccepted);
                 seriesManager.DiscardedChangesEvent += new EventHandler(OnSeriesChangesDiscarded);
                 seriesManager.ShowDialog(this);
+                seriesManager.AcceptedChangesEvent -= new EventHandler(OnSeriesChangesAccepted);
+                seriesManager.DiscardedChangesEvent -= new EventHandler(OnSeriesChangesDiscarded);
+                seriesManager.Dispose();
                 OnDataRefreshed();
                 return;
             }
@@ -920,6 +923,10 @@ namespace ZentaRio
                 if (lastSelectedIndex == SelectedIndex)
                 {
                     SelectLayout(0, true, false, true);
+                }
+                else if (lastSelectedIndex > SelectedIndex)
+                {
+                    lastSelectedIndex--;
                 }
 
                 // The combo box items and snapshots are parallel lists and must be removed
