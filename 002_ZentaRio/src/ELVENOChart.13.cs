@@ -704,6 +704,7 @@ namespace ZentaRio
                 {
                     string[] messageArguments = null;
                     LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(OwnerForm, MsgBoxStyle.OkOnly, 51, messageArguments);
+                    overviewChart.ViewXY.YAxes.Remove(overviewChart.ViewXY.YAxes[overviewAxisIndex]);
                     RemoveSeriesFromChart(mainChart, GUIDs);
                     mainChart.ViewXY.YAxes.Remove(mainChart.ViewXY.YAxes[mainAxisIndex]);
                     SeriesData.Remove(GUIDs);
@@ -717,6 +718,7 @@ namespace ZentaRio
                 {
                     if (!SetFilteredPoints(GUIDs, values, times, lastCursorX, SeriesData.GetSide(GUIDs)))
                     {
+                        overviewChart.ViewXY.YAxes.Remove(overviewChart.ViewXY.YAxes[overviewAxisIndex]);
                         RemoveSeriesFromChart(mainChart, GUIDs);
                         mainChart.ViewXY.YAxes.Remove(mainChart.ViewXY.YAxes[mainAxisIndex]);
                         SeriesData.Remove(GUIDs);
