@@ -298,6 +298,7 @@ namespace ZentaRio
         {
             ConfigurationForm configurationForm = new ConfigurationForm(seriesDataGrid, ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj);
             configurationForm.ShowDialog(this);
+            configurationForm.Dispose();
             ApplyColumnVisibility();
         }
 
@@ -389,12 +390,13 @@ namespace ZentaRio
                         {
                             listedFiles = File.ReadAllLines(fileName);
                         }
-                        catch
+                        catch (Exception ex)
                         {
-                            // If the list file cannot be read, the method returns early and
-                            // SaveLayoutList is skipped, so layouts loaded from earlier files in
-                            // the same selection are not saved by this call.
-                            return;
+                            // If the list file cannot be read, the reason is shown and the
+                            // remaining files are still processed, so layouts already loaded are
+                            // saved at the end.
+                            MessageBox.Show(OwnerForm, ex.Message);
+                            continue;
                         }
                         foreach (string listedFile in listedFiles)
                         {
