@@ -261,9 +261,9 @@ namespace ZentaRio
         {
             // The border is taken as half the width difference. For example, a width of 816 with a
             // client width of 800 gives a border of 8. A height of 639 with a client height of 600
-            // then gives 639 - (600 - 16) = 55.
+            // then gives (639 - 600) - 16 = 23.
             int borderWidth = (frm.Width - frm.ClientSize.Width) / 2;
-            return frm.Height - (frm.ClientSize.Height - 2 * borderWidth);
+            return (frm.Height - frm.ClientSize.Height) - 2 * borderWidth;
         }
 
         public static IRemotableChartValueGetSetInterface MyRemotableInterfaceAC;
