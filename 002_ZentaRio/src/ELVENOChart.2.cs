@@ -417,7 +417,7 @@ namespace ZentaRio
                     if (this.SeriesData.GetSeriesVisible(axisName))
                     {
                         int axisIndex = this.GetAssignYAxisIndex(this.mainChart, axisName);
-                        if (this.SeriesData.GetAxisVisible(axisName) && this.mainChart.ViewXY.YAxes[axisIndex].Visible == false)
+                        if (axisIndex >= 0 && axisIndex < this.mainChart.ViewXY.YAxes.Count && this.SeriesData.GetAxisVisible(axisName) && this.mainChart.ViewXY.YAxes[axisIndex].Visible == false)
                         {
                             this.mainChart.ViewXY.YAxes[axisIndex].Visible = true;//Revert showing axis again
                         }
