@@ -36,7 +36,9 @@ namespace ZentaRio
                         series.Title.Fill.GradientColor = LightningChartLib.WinForms.Charting.ChartTools.CalcGradient(System.Drawing.Color.FromArgb(200, System.Drawing.Color.Black), System.Drawing.Color.FromArgb(200, series.LineStyle.Color), 50); //SetSeriesColor
 
                         series.Visible = visible;
+                        series.MouseOverOn -= OnLineMouseSelectRow;
                         series.MouseOverOn += OnLineMouseSelectRow;
+                        series.MouseOverOff -= OnLineMouseSelectRowSecondary;
                         series.MouseOverOff += OnLineMouseSelectRowSecondary;
                         break;
                     }
@@ -66,7 +68,9 @@ namespace ZentaRio
                             areaSeries.Title.Fill.Color = LightningChartLib.WinForms.Charting.ChartTools.CalcGradient(System.Drawing.Color.FromArgb(200, System.Drawing.Color.White), System.Drawing.Color.FromArgb(200, areaSeries.LineStyle.Color), 50); //SetSeriesColor
                             areaSeries.Title.Fill.GradientColor = LightningChartLib.WinForms.Charting.ChartTools.CalcGradient(System.Drawing.Color.FromArgb(200, System.Drawing.Color.Black), System.Drawing.Color.FromArgb(200, areaSeries.LineStyle.Color), 50); //SetSeriesColor
                             areaSeries.Visible = visible;
+                            areaSeries.MouseOverOn -= OnLineMouseSelectRow;
                             areaSeries.MouseOverOn += OnLineMouseSelectRow;
+                            areaSeries.MouseOverOff -= OnLineMouseSelectRowSecondary;
                             areaSeries.MouseOverOff += OnLineMouseSelectRowSecondary;
                         }
                         break;
