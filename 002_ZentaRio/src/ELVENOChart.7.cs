@@ -474,6 +474,12 @@ namespace ZentaRio
 				SegmentCount = SegmentCountNew;
 				SetSegmentCount_WithoutUpdate(false);
 			}
+			foreach (var line in mainChart.ViewXY.ConstantLines)
+			{
+				line.MouseUp -= OnConstantLineMouseUp;
+				line.MouseDown -= OnConstantLineMouseDown;
+			}
+			mainChart.ViewXY.ConstantLines.Clear();
 
 			for (int numberOfSegment = 0; numberOfSegment < mainChart.ViewXY.AxisLayout.Segments.Count - 1; numberOfSegment++)
 			{
