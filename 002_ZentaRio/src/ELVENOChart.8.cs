@@ -371,8 +371,8 @@ namespace ZentaRio
                 index = 0;
                 while (index < steps.Length)
                 {
-                    // A value above every candidate stops at index 0, which leaves index - 1 at
-                    // -1.
+                    // A value above every candidate stops at index 0, and the first (highest)
+                    // candidate is then returned.
                     if (System.Convert.ToDouble(steps.GetValue(index)) - value < 0)
                     {
                         break;
@@ -382,7 +382,7 @@ namespace ZentaRio
                 }
             }
 
-            return System.Convert.ToDouble(steps.GetValue(index - 1));
+            return System.Convert.ToDouble(steps.GetValue(System.Math.Max(index - 1, 0)));
         }
 
         #region Verifica che il tempo dei campioni nei nuovi file siano allineati partendo dal tempo zero
@@ -725,6 +725,7 @@ namespace ZentaRio
             seriesManager.AcceptedChangesEvent += new System.EventHandler(OnSeriesChangesAccepted);
             seriesManager.DiscardedChangesEvent += new System.EventHandler(OnSeriesChangesDiscarded);
             seriesManager.ShowDialog(this);
+            seriesManager.Dispose();
 
 
 
