@@ -275,7 +275,10 @@ namespace ZentaRio
             int[] queheight = new int[10];
             int dim = (int)FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier);
             Font localfont = new Font("Lucida console", rzfsize * (float)FontModule.GetCustomFontSize(ProjectLibrary.screenBasedMultiplier), FontStyle.Regular);
-            var stringsize = StringModule.DimensionestringaGenerico(this.CreateGraphics(), "Ag", localfont);
+            Graphics measureGraphics = this.CreateGraphics();
+            var stringsize = StringModule.DimensionestringaGenerico(measureGraphics, "Ag", localfont);
+            measureGraphics.Dispose();
+            localfont.Dispose();
             int altezzariga = (int)(stringsize.Height / fontScale);
             int labelY = 40 + dim;
             bool curfound = seriesDataGrid.Columns["AverageBetweenCursorsC"].Visible || seriesDataGrid.Columns["MinimumBetweenCursorsC"].Visible || seriesDataGrid.Columns["MaximumBetweenCursorsC"].Visible || seriesDataGrid.Columns["DifferenceC"].Visible;
@@ -424,13 +427,13 @@ namespace ZentaRio
                                                 if (vt < Min)
                                                 {
                                                     Min = vt;
-                                                    imin = i + index1;
+                                                    imin = i + System.Math.Min(index1, index2);
                                                 }
 
                                                 if (vt > Max)
                                                 {
                                                     Max = vt;
-                                                    imax = i + index1;
+                                                    imax = i + System.Math.Min(index1, index2);
                                                 }
 
                                                 localtotal += vt;
@@ -445,7 +448,8 @@ namespace ZentaRio
                                         try
                                         {
 
-                                            Av = ((localtotal) / (System.Math.Abs(index2 - index1) - invalidCount + 1));
+                                            int validCount = System.Math.Abs(index2 - index1) - invalidCount + 1;
+                                            Av = validCount > 0 ? ((localtotal) / validCount) : 0;
                                         }
                                         catch (Exception)
                                         {
