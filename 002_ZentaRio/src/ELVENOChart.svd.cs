@@ -505,11 +505,13 @@ namespace ZentaRio
                 System.Drawing.Brush brush = new System.Drawing.SolidBrush(((DataGridView)sender).DefaultCellStyle.ForeColor);
                 if (((DataGridView)sender).Rows[e.RowIndex].Selected == true)
                 {
+                    brush.Dispose();
                     brush = new System.Drawing.SolidBrush(((DataGridView)sender).DefaultCellStyle.SelectionForeColor);
                 }
 
                 e.PaintBackground(e.ClipBounds, true);
                 e.Graphics.DrawString(Convert.ToString(e.FormattedValue), e.CellStyle.Font, brush, e.CellBounds.X, e.CellBounds.Y, System.Drawing.StringFormat.GenericDefault);
+                brush.Dispose();
 
                 e.Handled = true;
             }
