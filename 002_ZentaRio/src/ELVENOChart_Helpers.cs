@@ -507,13 +507,13 @@ namespace ZentaRio
             }
 
             // The grid and chart visibility are refreshed even when resampling did not happen, and
-            // the method still returns true in that case.
+            // the method returns false in that case.
             UpdateSeriesDataGrid(true);
             RegenChartSeriesAndAxesVisibility_WithChartUpdate();
 
             // The shared X buffer is emptied after resampling to release its memory.
             Array.Resize(ref XValuesBuffer, 0);
-            return true;
+            return operationDone;
         }
         #endregion
 
