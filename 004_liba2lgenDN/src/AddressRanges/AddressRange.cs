@@ -15,7 +15,7 @@ namespace AddressRanges
             this.size = size;
             // A size of zero keeps end at start, so an empty range still matches its start
             // address. The sum is unsigned and can wrap past the top of the 32 bit range.
-            if (this.start + this.size > 0)
+            if (this.size > 0)
             {
                 end = this.start + this.size - 1;
             }
