@@ -253,15 +253,13 @@ namespace CalibrationMapping
                         {
                             errors.Append("   Empty Var_ScalingID, should not be empty").Append(StaticClass.NewLine);
                         }
-                        // This message looks only at the scaling id. A row rejected for a missing
-                        // breakpoint factory name alone gets no message here, and a row whose
-                        // factory name is set but whose scaling id is empty is reported here even
-                        // though it was never rejected for that.
-                        if (string.IsNullOrEmpty(entry.BreakPointLabel) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.ElementSize))
+                        // These messages follow the rejection rule: each is written only when both
+                        // the breakpoint factory name and its scaling id are empty.
+                        if (string.IsNullOrEmpty(entry.Description) && string.IsNullOrEmpty(entry.BreakPointLabel) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.ElementSize))
                         {
                             errors.Append("   Empty BreakPoint1_ScalingID, should not be empty if BreakPoint1_FactoryName is empty").Append(StaticClass.NewLine);
                         }
-                        if (string.IsNullOrEmpty(entry.BreakPointUnit) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.ElementSize))
+                        if (string.IsNullOrEmpty(entry.Notes) && string.IsNullOrEmpty(entry.BreakPointUnit) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.ElementSize))
                         {
                             errors.Append("   Empty BreakPoint2_ScalingID, should not be empty if BreakPoint2_FactoryName is empty").Append(StaticClass.NewLine);
                         }
