@@ -183,15 +183,24 @@ namespace CalibrationValuesImport
                             messages.Append("   Factory name is not compliant to ANSI C rule").Append(StaticClass.NewLine);
                         if (item.RowCount == 0)
                             messages.Append("   Size is 0.").Append(StaticClass.NewLine);
-                        // A type 1 row with an empty scaling id is rejected, yet none of the lines
+                        // A type 1 row with an empty scaling id is rejected, and the last line
                         // below names that reason.
                         if (item.Index != 1 && item.Index != 6 && item.Index != 10 && item.Index != 50)
                             messages.Append($"   Incorrect type, should be {1}, {6}, {10}, {50}.").Append(StaticClass.NewLine);
+                        if (item.Index == 1 && string.IsNullOrEmpty(item.Source))
+                            messages.Append("   Scaling id is empty.").Append(StaticClass.NewLine);
                         messages.Append(StaticClass.NewLine);
                         success = false;
                     }
                     else if (!validItems.ContainsKey(item.Name))
                         validItems.Add(item.Name, item);
+                    else
+                    {
+                        messages.Append("Sw Name: ").Append(item.Name).Append(StaticClass.NewLine);
+                        messages.Append("   Factory name is used more than once.").Append(StaticClass.NewLine);
+                        messages.Append(StaticClass.NewLine);
+                        success = false;
+                    }
                 }
             }
             // The names are re-sorted with the ordinal comparer and inserted in that order, so the
