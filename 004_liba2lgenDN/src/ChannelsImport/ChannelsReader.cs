@@ -210,6 +210,13 @@ namespace ChannelsImport
                     }
                     else if (!validItems.Keys.Contains(measurement.FactoryName))
                         validItems.Add(measurement.FactoryName, measurement);
+                    else
+                    {
+                        messages.Append("Sw Name: ").Append(measurement.FactoryName).Append(StaticClass.NewLine);
+                        messages.Append("   Factory name is used more than once.").Append(StaticClass.NewLine);
+                        messages.Append(StaticClass.NewLine);
+                        success = false;
+                    }
                 }
             }
             // Names are re-sorted with the ordinal comparer before insertion, so the dictionary is
