@@ -128,9 +128,9 @@ namespace lib_a2lgen_DN
                     // breakpoints, the step is 100 / 10 = 10, giving 0, 10, ..., 100.
                     z = f.jZRFh11cht7 - f.Gr9FhXp7TWg;
                     x = f.KneFhxWkBlj;
-                    // A breakpoint count of 1 makes the divisor zero, so z becomes infinite or
-                    // NaN, and every written value then falls to a clamp bound or stays NaN.
-                    z = z / (x - 1);
+                    // A breakpoint count of 1 leaves a zero step, so the single value written is
+                    // the lower extended limit.
+                    z = (x > 1) ? z / (x - 1) : 0;
                     for (i = 0; i < f.KneFhxWkBlj; i++)
                     {
                         v = f.Gr9FhXp7TWg + z * i;
@@ -280,13 +280,13 @@ namespace lib_a2lgen_DN
                 {
                     errors.Append("BreakPoint1_ScalingID >").Append(f.mkTFhka9uD6).Append("< not found!!! Variable name : ").Append(f.ChyFhG2X9MQ).Append(StaticClass.NewLine);
                     errorCount++;
-                    // Returning early leaves the COMPU_METHOD block without its coefficients and
-                    // /end line. r keeps the identity defaults and s is the format already
-                    // written.
-                    return;
+                    // r keeps the identity defaults, so identity coefficients are written and the
+                    // COMPU_METHOD block is still closed. s is the format already written.
                 }
-
-                r = scalingList.Scalings[t.Name];
+                else
+                {
+                    r = scalingList.Scalings[t.Name];
+                }
                 // Coefficient order is a b c d e f for (a*x^2 + b*x + c)/(d*x^2 + e*x + f). The
                 // leading 0 sets the square term on top, the next three give -Resolution*x +
                 // Maximum, the line after 0 gives Step*x, and the one after that gives -Minimum.
@@ -340,11 +340,13 @@ namespace lib_a2lgen_DN
                 {
                     errors.Append("Var_ScalingID >").Append(f.WBIFhcm9J82).Append("< not found!!! Variable name : ").Append(f.ChyFhG2X9MQ).Append(StaticClass.NewLine);
                     errorCount++;
-                    // As in the breakpoint method, the block stays open without coefficients or
-                    // /end COMPU_METHOD, and the error is counted.
-                    return;
+                    // As in the breakpoint method, identity coefficients are written and the block
+                    // is still closed, and the error is counted.
                 }
-                r = scalingList.Scalings[t.Name];
+                else
+                {
+                    r = scalingList.Scalings[t.Name];
+                }
                 output.Append(o).Append("	").Append(FormatDouble(-1 * r.Resolution)).Append(StaticClass.NewLine);
                 output.Append(o).Append("	").Append(FormatDouble(r.Maximum)).Append(StaticClass.NewLine);
                 output.Append(o).Append("	").Append("0").Append(StaticClass.NewLine);
