@@ -13,7 +13,7 @@ namespace lib_a2lgen_DN
         /// Writes an axis as a VAL_BLK characteristic together with its own COMPU_METHOD named
         /// FactoryName + ".val.CONV". The name written in the CHARACTERISTIC must match that
         /// COMPU_METHOD name exactly. When the scaling id is missing, the error is logged and
-        /// counted and nothing further is written for this axis.
+        /// counted and the identity conversion is written for this axis.
         /// </summary>
         private void WriteMeasurement(A2LGen.Axis axis)
         {
@@ -56,16 +56,18 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
 
                 aaa.Name = axis.VarScalingId;
-                // Checked before any coefficient is written, so a missing scaling never produces a
-                // partial COEFFS list.
+                // A missing scaling is logged and counted, and the identity coefficients are
+                // written, so the COEFFS list and the block are still complete.
+                A2LGen.ScalingEntry Linear_map = new A2LGen.ScalingEntry() { Resolution = 1, Maximum = 0, Step = 0, Minimum = 1 };
                 if (!scalingList.Scalings.ContainsKey(aaa.Name))
                 {
                     errors.Append("Var_ScalingID >").Append(axis.VarScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(StaticClass.NewLine);
                     errorCount++;
-                    return;
                 }
-
-                scalingList.Scalings.TryGetValue(aaa.Name, out A2LGen.ScalingEntry Linear_map);
+                else
+                {
+                    scalingList.Scalings.TryGetValue(aaa.Name, out Linear_map);
+                }
                 // The six coefficients follow COEFFS in this order: 0, -Resolution, Maximum, 0,
                 // Step, -Minimum. For example, Resolution 2, Maximum 10 and Step 1 give the lines
                 // 0, -2, 10, 0, 1, followed by the negated Minimum.
@@ -190,7 +192,7 @@ namespace lib_a2lgen_DN
         /// <summary>
         /// Writes the COMPU_METHOD named FactoryName + ".val.CONV" and then the CHARACTERISTIC that
         /// refers to it by that same name, so the two names must stay in step. When the scaling id
-        /// is missing, the error is logged and counted and the rest of the entry is skipped.
+        /// is missing, the error is logged and counted and the identity conversion is written.
         /// </summary>
         private void WriteCharacteristic(A2LGen.Characteristic characteristic)
         {
@@ -227,14 +229,16 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
 
                 aaa.Name = characteristic.VarScalingId;
+                A2LGen.ScalingEntry Linear_map = new A2LGen.ScalingEntry() { Resolution = 1, Maximum = 0, Step = 0, Minimum = 1 };
                 if (!scalingList.Scalings.ContainsKey(aaa.Name))
                 {
                     errors.Append("Var_ScalingID >").Append(characteristic.VarScalingId).Append("< not found!!! Variable name : ").Append(characteristic.FactoryName).Append(StaticClass.NewLine);
                     errorCount++;
-                    return;
                 }
-
-                scalingList.Scalings.TryGetValue(aaa.Name, out A2LGen.ScalingEntry Linear_map);
+                else
+                {
+                    scalingList.Scalings.TryGetValue(aaa.Name, out Linear_map);
+                }
                 this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Resolution)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Maximum)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
@@ -439,15 +443,17 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
 
                 compuScaling.Name = axisInfo.ScalingId;
-                // On a missing id the error is logged and counted, and the method returns with the
-                // default scaling while ConvRef is already set from the label.
+                // On a missing id the error is logged and counted, and the default scaling is
+                // written and returned while ConvRef is already set from the label.
                 if (!scalingList.Scalings.ContainsKey(compuScaling.Name))
                 {
                     errors.Append("BreakPoint1_ScalingID >").Append(axisInfo.ScalingId).Append("< not found!!! Variable name : ").Append(axisInfo.Name).Append(StaticClass.NewLine);
                     errorCount++;
-                    return;
                 }
-                scalingList.Scalings.TryGetValue(compuScaling.Name, out Linear_bkp);
+                else
+                {
+                    scalingList.Scalings.TryGetValue(compuScaling.Name, out Linear_bkp);
+                }
                 // The coefficient order matches the value conversions above: 0, -Resolution,
                 // Maximum, 0, Step, -Minimum.
                 this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_bkp.Resolution)).Append(StaticClass.NewLine);
