@@ -120,9 +120,9 @@ namespace lib_a2lgen_DN
                 GetIntegerBounds((int)axis.EndAddress, axis.IsSigned, out double lowerBound, out double upperBound);
                 // The axis points are evenly spaced from BreakPointMin to BreakPointMax. For
                 // example, min 0, max 100 and 5 points give a spacing of 25 and the points 0, 25,
-                // 50, 75, 100. With a count of 1, the division yields an infinite or NaN spacing
-                // in double arithmetic rather than an exception.
-                double distance = (axis.BreakPointMax - axis.BreakPointMin) / (axis.BreakPointCount - 1);
+                // 50, 75, 100. With a count of 1, the spacing is 0 and the single point is
+                // BreakPointMin.
+                double distance = (axis.BreakPointCount > 1) ? (axis.BreakPointMax - axis.BreakPointMin) / (axis.BreakPointCount - 1) : 0;
                 for (int i = 0; i < axis.BreakPointCount; i++)
                 {
                     double fy = axis.BreakPointMin + distance * i;
@@ -203,7 +203,7 @@ namespace lib_a2lgen_DN
                 GetIntegerBounds((int)axis.EndAddress, axis.IsSigned, out double lowerBound, out double upperBound);
                 // The spacing is computed as for X but over Resolution to Offset with Layout
                 // points. For example, 10 to 40 with 4 points gives 10, 20, 30, 40.
-                double distance = (axis.Offset - axis.Resolution) / (axis.Layout - 1);
+                double distance = (axis.Layout > 1) ? (axis.Offset - axis.Resolution) / (axis.Layout - 1) : 0;
                 for (int i = 0; i < axis.Layout; i++)
                 {
                     double fy = axis.Resolution + distance * i;
@@ -316,15 +316,17 @@ namespace lib_a2lgen_DN
                 output.Append(n).Append("\t").Append("0").Append(NewLine);
 
                 sc = new ScalingEntry { Name = axis.BreakPointUnit };
-                // A missing scaling is logged and counted. The method then returns before the
-                // coefficients and the end of the block are written.
+                // A missing scaling is logged and counted. The identity default is then written, so
+                // the block still gets its coefficients and its end.
                 if (!scalingList.Scalings.ContainsKey(sc.Name))
                 {
                     errors.Append("BreakPoint2_ScalingID >").Append(axis.BreakPointUnit).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
                     errorCount++;
-                    return;
                 }
-                valScal = scalingList.Scalings[sc.Name];
+                else
+                {
+                    valScal = scalingList.Scalings[sc.Name];
+                }
                 output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Resolution)).Append(NewLine);
                 output.Append(n).Append("\t").Append(FormatDouble(valScal.Maximum)).Append(NewLine);
                 output.Append(n).Append("\t").Append("0").Append(NewLine);
@@ -371,9 +373,11 @@ namespace lib_a2lgen_DN
                 {
                     errors.Append("BreakPoint1_ScalingID >").Append(axis.BreakPointLabel).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
                     errorCount++;
-                    return;
                 }
-                valScal = scalingList.Scalings[sc.Name];
+                else
+                {
+                    valScal = scalingList.Scalings[sc.Name];
+                }
                 output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Resolution)).Append(NewLine);
                 output.Append(n).Append("\t").Append(FormatDouble(valScal.Maximum)).Append(NewLine);
                 output.Append(n).Append("\t").Append("0").Append(NewLine);
@@ -425,9 +429,11 @@ namespace lib_a2lgen_DN
                 {
                     errors.Append("Var_ScalingID >").Append(axis.VarScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
                     errorCount++;
-                    return;
                 }
-                valScal = scalingList.Scalings[sVBw5.Name];
+                else
+                {
+                    valScal = scalingList.Scalings[sVBw5.Name];
+                }
 
 
                 output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Resolution)).Append(NewLine);
