@@ -604,11 +604,10 @@ namespace lib_a2lgen_DN
                                     uint RngOutAddr = 0;
                                     uint RngOutAddrSize = 0;
 
-                                    // This check guarantees 6 tokens but then reads index 6. A
-                                    // segment with exactly six tokens throws here. Convert also
+                                    // This check guarantees the 7 tokens read below. Convert also
                                     // throws on text that is not numeric or does not fit in 32
                                     // bits.
-                                    if (lineSplitted.Length >= 6)
+                                    if (lineSplitted.Length >= 7)
                                     {
 
                                         // A "0x" prefix selects base 16, which Convert.ToUInt32
