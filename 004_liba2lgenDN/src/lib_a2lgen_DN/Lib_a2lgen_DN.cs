@@ -51,6 +51,8 @@ namespace lib_a2lgen_DN
             {
                 iniFileDataParser = new FileIniDataParser();
                 string temp2 = Path.GetTempFileName();
+                try
+                {
                 string[] str1 = File.ReadAllLines(iniFilename);
                 StringBuilder strB1 = new StringBuilder();
                 foreach (var s in str1)
@@ -61,14 +63,13 @@ namespace lib_a2lgen_DN
                         strB1.AppendLine(s);
                 }
                 File.WriteAllText(temp2, strB1.ToString(), Encoding.UTF8);
-                try
-                {
                     iniData = iniFileDataParser.ReadFile(temp2);
                     // Both MOD_PAR and MOD_COMMON must have entries; otherwise the INI counts as
-                    // invalid, though iniData stays set and is still applied further down.
+                    // invalid and iniData is cleared so it is not applied further down.
                     if (iniFileDataParser == null || iniData["MOD_PAR"].Count == 0 || iniData["MOD_COMMON"].Count == 0)
                     {
                         iniFileDataParser = null;
+                        iniData = null;
                         errorCode = (int)A2lgenEECode.INIFileNotExist;
                     }
                 }
@@ -78,6 +79,7 @@ namespace lib_a2lgen_DN
 
                     //Set error code
                     iniFileDataParser = null;
+                    iniData = null;
                     errorCode = (int)A2lgenEECode.INIFileNotExist;
                 }
                 // The temporary copy is deleted whether parsing succeeded or not, because the
