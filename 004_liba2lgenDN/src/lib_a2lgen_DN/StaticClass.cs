@@ -40,7 +40,7 @@ namespace lib_a2lgen_DN
             // An unsupported byte size yields 0 and 0, so every ratio is then taken at raw value
             // 0.
             GetIntegerBounds(pLenBit, pSignedX, out min, out max);
-            double lBMin = (long)min, lBMax = (long)max;
+            double lBMin = min, lBMax = max;
             if (gs != 0)
             {
                 m1 = -n / gs;
