@@ -320,8 +320,17 @@ namespace TALDARIO.ELF {
 
             if ((this._debug_abbrev_section.SectionSize > 0L) && (this._debug_info_section.SectionSize > 0L)) {
                 var buffer = new MemoryStream();
-                using (var fileStream = File.Open(this._FileName, FileMode.Open, FileAccess.Read, FileShare.Read)) {
-                    fileStream.CopyTo(buffer);
+                try {
+                    using (var fileStream = File.Open(this._FileName, FileMode.Open, FileAccess.Read, FileShare.Read)) {
+                        fileStream.CopyTo(buffer);
+                    }
+                } catch {
+                    if (cpf != null) {
+                        cpf.Close();
+                        cpf.Dispose();
+                    }
+
+                    throw;
                 }
 
                 using (buffer) {
@@ -839,45 +848,14 @@ namespace TALDARIO.ELF {
 
                 return result;
             case 21: // DW_FORM_ref_udata
-                uint referenceSize = Unsigned_LEB128(o);
-                switch (referenceSize) {
-                case 1:
-                    try {
-                        result.Value = GetUnitInfo(o.Position).UnitOffset + Assignement_byte(o);
-                    } catch {
-                        result.IsValid = false;
-                    }
-
-                    return result;
-                case 2:
-                    try {
-                        result.Value = GetUnitInfo(o.Position).UnitOffset + EndianessAwareAssignement_UInt16(o);
-                    } catch {
-                        result.IsValid = false;
-                    }
-
-                    return result;
-                case 4:
-                    try {
-                        result.Value = GetUnitInfo(o.Position).UnitOffset + EndianessAwareAssignement_UInt32(o);
-                    } catch {
-                        result.IsValid = false;
-                    }
-
-                    return result;
-                case 8:
-                    try {
-                        result.Value = GetUnitInfo(o.Position).UnitOffset + (long)EndianessAwareAssignement_UInt64(o);
-                    } catch {
-                        result.IsValid = false;
-                    }
-
-                    return result;
-                default:
-                    o.Position += referenceSize;
+                uint referenceOffset = Unsigned_LEB128(o);
+                try {
+                    result.Value = GetUnitInfo(o.Position).UnitOffset + referenceOffset;
+                } catch {
                     result.IsValid = false;
-                    return result;
                 }
+
+                return result;
             case 1: // DW_FORM_addr
                 switch (_addressSize) {
                 case 2:
@@ -899,7 +877,7 @@ namespace TALDARIO.ELF {
                     return result;
                 }
             case 16: // DW_FORM_ref_addr
-                switch (_addressSize) {
+                switch (GetUnitInfo(o.Position).Version <= 2 ? _addressSize : 4u) {
                 case 2:
                     try {
                         result.Value = _debug_info_section.SectionOffset + EndianessAwareAssignement_UInt16(o);
@@ -955,14 +933,7 @@ namespace TALDARIO.ELF {
                 uint blockLength4 = EndianessAwareAssignement_UInt32(o);
                 return EvaluateExpression(o, blockLength4);
             case 23: // DW_FORM_sec_offset
-                switch (_addressSize) {
-                case 4:
-                    EndianessAwareAssignement_UInt32(o);
-                    break;
-                case 8:
-                    EndianessAwareAssignement_UInt64(o);
-                    break;
-                }
+                EndianessAwareAssignement_UInt32(o);
 
                 result.IsValid = false;
                 return result;
@@ -1088,7 +1059,7 @@ namespace TALDARIO.ELF {
                 result.Value = Assignement_byte(o);
                 return result;
             case 9: // DW_OP_const1s
-                result.Value = Assignement_byte(o);
+                result.Value = (sbyte)Assignement_byte(o);
                 return result;
             case 10: // DW_OP_const2u
                 result.Value = EndianessAwareAssignement_UInt16(o);
@@ -1219,7 +1190,7 @@ namespace TALDARIO.ELF {
                 result.Value = Assignement_byte(o);
                 break;
             case 9: // DW_OP_const1s
-                result.Value = Assignement_byte(o);
+                result.Value = (sbyte)Assignement_byte(o);
                 break;
             case 10: // DW_OP_const2u
                 result.Value = EndianessAwareAssignement_UInt16(o);
@@ -1335,7 +1306,7 @@ namespace TALDARIO.ELF {
                     Unsigned_LEB128(o);
                     break;
                 case 16: // DW_FORM_ref_addr
-                    o.Position += this._addressSize;
+                    o.Position += GetUnitInfo(o.Position).Version <= 2 ? this._addressSize : 4u;
                     break;
                 case 22: // DW_FORM_indirect
                     form = Unsigned_LEB128(o);
@@ -1348,15 +1319,7 @@ namespace TALDARIO.ELF {
                     o.Position += 4;
                     break;
                 case 23: // DW_FORM_sec_offset
-                    switch (this._addressSize) {
-                    case 4:
-                        o.Position += 4;
-                        break;
-                    case 8:
-                        o.Position += 8;
-                        break;
-                    }
-
+                    o.Position += 4;
                     break;
                 case 24: // DW_FORM_exprloc
                     uint expressionLength = Unsigned_LEB128(o);
@@ -2471,7 +2434,7 @@ namespace TALDARIO.ELF {
 
                     break;
                 case 16: // DW_FORM_ref_addr
-                    switch (_addressSize) {
+                    switch (GetUnitInfo(o.Position).Version <= 2 ? _addressSize : 4u) {
                     case 1:
                         try {
                             result.Value = _debug_info_section.SectionOffset + Assignement_byte(o);
@@ -2800,6 +2763,7 @@ namespace TALDARIO.ELF {
                 }
             } catch (Exception ex) {
                 TMPRINTLN("ERROR: " + ex.Message);
+                _DiesInfo.RemoveRange(firstDieIndex + 1, _DiesInfo.Count - firstDieIndex - 1);
             }
         }
     }
