@@ -191,8 +191,10 @@ namespace TelvaVik
             int dim = 64; // default
 
             // A fresh temp path per call, with ".png" appended; the file created by
-            // GetTempFileName itself is not recorded, so Dispose never deletes it.
-            DynamicallyCreatedMemberImagePath.Add(Path.GetTempFileName() + ".png");
+            // GetTempFileName itself is recorded first, so Dispose deletes both.
+            string tempFileName = Path.GetTempFileName();
+            DynamicallyCreatedMemberImagePath.Add(tempFileName);
+            DynamicallyCreatedMemberImagePath.Add(tempFileName + ".png");
 
 
 
