@@ -481,7 +481,7 @@ namespace ElneTix
                 {
                     // Visited pointers stop a looping channel chain. A repeated pointer ends the
                     // list instead of spinning forever.
-                    if (!visitedCNBlockPointers.Add(nextCNBlockPointer))
+                    if (nextCNBlockPointer == 0 || !visitedCNBlockPointers.Add(nextCNBlockPointer))
                     {
                         break;
                     }
@@ -889,9 +889,9 @@ namespace ElneTix
         /// BETA-version
         public static UInt64 UnsignedBitExtracted(byte[] buffer, int bitcount, int startbyteposition, int startbitposition)
         {
-            // A start bit on a byte boundary is read whole, so only widths of 8, 16, 32 and 64
-            // bits give a value here. Any other width returns 0.
-            if (startbitposition % 8 == 0)
+            // A start bit on a byte boundary with a width of 8, 16, 32 or 64 bits is read whole.
+            // Other widths are extracted bit by bit below.
+            if (startbitposition % 8 == 0 && (bitcount == 64 || bitcount == 32 || bitcount == 16 || bitcount == 8))
             {
                 if (bitcount == 64)
                 {
@@ -958,9 +958,9 @@ namespace ElneTix
         /// BETA-version
         public static Int64 SignedBitExtracted(byte[] buffer, int bitcount, int startbyteposition, int startbitposition)
         {
-            // The signed path reads only byte-aligned fields of 8, 16, 32 or 64 bits. Every other
-            // case returns 0.
-            if (startbitposition % 8 == 0)
+            // Byte-aligned fields of 8, 16, 32 or 64 bits are read whole. Other fields are
+            // extracted unsigned and then sign-extended.
+            if (startbitposition % 8 == 0 && (bitcount == 64 || bitcount == 32 || bitcount == 16 || bitcount == 8))
             {
                 if (bitcount == 64)
                 {
@@ -983,7 +983,9 @@ namespace ElneTix
                     return 0;
                 }
             }
-            return 0;
+            Int64 rawValue = (Int64)UnsignedBitExtracted(buffer, bitcount, startbyteposition, startbitposition);
+            int signShift = 64 - bitcount;
+            return (rawValue << signShift) >> signShift;
         }
 
         public static byte BitExtracted(byte number, int bitcount, int startbitposition)
