@@ -286,9 +286,9 @@ namespace ElneTix
             Lform.Text = VoceDiDatabaseMenu("Interface", "PartSelector_Title", null);
 
             //fill the list with the referring values
-            int sessionindex = 0;
-            // Only the parts of the first session are listed, so the selected SessionIndex is
-            // always 0.
+            // The parts of every session are listed, each row keeping its session index.
+            for (int sessionindex = 0; sessionindex < Sessioni_Apertura.Count; sessionindex++)
+            {
             SessionClass ss = Sessioni_Apertura[sessionindex];
             for (int j = 0; j < ss.parti.Count; j++)
             {
@@ -301,6 +301,7 @@ namespace ElneTix
                 dr["Endtime"] = partit.DataFineParte.ToString("dd:MM:yyyy") + " " + partit.DataFineParte.ToString("HH:mm:ss");
                 dr["ChannelCount"] = partit.Channels.Rows.Count;
                 Lform.My_List.Rows.Add(dr);
+            }
             }
 
             // Each row maps a table column (index 0) to its translated header (index 1); Session
@@ -652,6 +653,8 @@ namespace ElneTix
 
             if (objReader != null)
             {
+                try
+                {
                 objReader.SetPosition(0);
                 while (objReader.GetPosition() < objReader.BaseStream.Length)
                 {
@@ -701,7 +704,11 @@ namespace ElneTix
                         }
                     }
                 }
-                objReader.Close();
+                }
+                finally
+                {
+                    objReader.Close();
+                }
                 return true;
             }
             else
@@ -775,6 +782,8 @@ namespace ElneTix
                 //controllo apertura file EBL (formato binario)
 
                 System.IO.BinaryReader fileReader = new System.IO.BinaryReader(new System.IO.FileStream(nomefileEBL, System.IO.FileMode.Open, System.IO.FileAccess.Read));
+                try
+                {
                 int oldversionnumber = fileReader.ReadInt32();
                 int NumeroSessioni_letti = 0;
 
@@ -809,6 +818,11 @@ namespace ElneTix
                     fileReader.Close();
                     errorCode = 11;//version unknown
                     ret = false;
+                }
+                }
+                finally
+                {
+                    fileReader.Close();
                 }
             }
             return ret;
