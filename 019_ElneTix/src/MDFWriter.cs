@@ -103,7 +103,7 @@ namespace ElneTix
 
         /// <summary>
         /// Writes one data group with one channel group: a time channel followed by one channel per
-        /// table row. Names longer than 31 characters and units longer than 19 bytes are appended
+        /// table row. Names longer than 31 UTF-8 bytes and units longer than 19 bytes are appended
         /// in full to `ReducedNames` and `ReducedUnits`. The result is always true. Exceptions from
         /// the file operations propagate.
         /// </summary>
@@ -244,11 +244,29 @@ namespace ElneTix
             // output file is opened only after this has succeeded.
             dasalvare = TorriRix.FileSystem.GetBRISATIXTempFileName();
             fs_temp_data = new BinaryWriter(new FileStream(dasalvare, FileMode.Create, FileAccess.Write));
-            ExportMeasureData(MyTimes, AllMyValues, fs_temp_data);
+            try
+            {
+                ExportMeasureData(MyTimes, AllMyValues, fs_temp_data);
+            }
+            catch
+            {
+                fs_temp_data.Close();
+                try
+                {
+                    File.Delete(dasalvare);
+                }
+                catch (Exception cex)
+                {
+                    CommonModuleAC.SuperDebugPrint(cex.Message);
+                }
+                throw;
+            }
             fs_temp_data.Close();
 
             BinaryWriter fsize;
             fsize = new BinaryWriter(new FileStream(fileName, FileMode.Create, FileAccess.Write));
+            try
+            {
             int pointer_fsize = 0;
 
             fsize.Write(FileIdBlock);
@@ -308,12 +326,16 @@ namespace ElneTix
 
             BinaryReader fmemScan;
             fmemScan = new BinaryReader(new FileStream(dasalvare, FileMode.Open, FileAccess.Read));
+            try
+            {
+                CopyStream(fmemScan, fsize);
 
-            CopyStream(fmemScan, fsize);
-
-            pointer_fsize = (int)(pointer_fsize + fmemScan.BaseStream.Length);
-
-            fmemScan.Close();
+                pointer_fsize = (int)(pointer_fsize + fmemScan.BaseStream.Length);
+            }
+            finally
+            {
+                fmemScan.Close();
+            }
             // A failed delete of the temporary file is only logged, and the export still counts as
             // successful.
             try
@@ -325,7 +347,11 @@ namespace ElneTix
                 CommonModuleAC.SuperDebugPrint(cex.Message);
             }
 
-            fsize.Close();
+            }
+            finally
+            {
+                fsize.Close();
+            }
 
             return true;
         }
@@ -631,12 +657,12 @@ namespace ElneTix
 
             string modelordeviceinfo;
             modelordeviceinfo = ModelOfParameter(Position);
-            modelordeviceinfo = modelordeviceinfo.PadRight(80, '\0');
+            modelordeviceinfo = PadRightToBytes(modelordeviceinfo, 80);
             WriteString(modelordeviceinfo, ref rClass, ref nPos);
 
             string devicename;
             devicename = DeviceNameOfParameter(Position);
-            devicename = devicename.PadRight(32, '\0');
+            devicename = PadRightToBytes(devicename, 32);
             WriteString(devicename, ref rClass, ref nPos);
 
             uint int32param = 0;
@@ -703,18 +729,21 @@ namespace ElneTix
 
             //Short name channel
             string acName;
-            // The short name field is 32 bytes. Names over 31 characters are cut and reported
+            // The short name field is 32 bytes. Names over 31 UTF-8 bytes are cut and reported
             // through `LongReducedNames`, so that at least one zero byte normally follows the
             // name.
             if (Position >= 0)
             {
                 acName = NameOfParameter(Position);
-                if (acName.Length > 31)
+                if (Encoding.GetEncoding(65001).GetByteCount(acName) > 31)
                 {
                     LongReducedNames.Add(acName);
-                    acName = acName.Substring(0, 31);
+                    while (Encoding.GetEncoding(65001).GetByteCount(acName) > 31)
+                    {
+                        acName = acName.Substring(0, acName.Length - 1);
+                    }
                 }
-                acName = acName.Trim().PadRight(32, '\0');
+                acName = PadRightToBytes(acName.Trim(), 32);
             }
             else
             {
@@ -1026,7 +1055,7 @@ namespace ElneTix
                                     inner_val = YScale[j].IngToIng_Scaled_to_Orig_X_Single((float)inner_val, ref success);
                                     outwriter.Write((float)inner_val);
                                 }
-                                catch { } //Fixed for NAN MATH NUMBERS
+                                catch { outwriter.Write(float.NaN); } //Fixed for NAN MATH NUMBERS
                                 break;
                             case 8:
                                 try
@@ -1034,7 +1063,7 @@ namespace ElneTix
                                     inner_val = YScale[j].IngToIng_Scaled_to_Orig_X_Double((double)inner_val, ref success);
                                     outwriter.Write((double)inner_val);
                                 }
-                                catch { } //Fixed for NAN MATH NUMBERS
+                                catch { outwriter.Write(double.NaN); } //Fixed for NAN MATH NUMBERS
                                 break;
                         }
                     }
@@ -1243,6 +1272,12 @@ namespace ElneTix
             Array.Copy(textBytes, 0, rClass, nPos, textBytes.Length);
             nPos = nPos + textBytes.Length;
             currentPosition = Convert.ToUInt32(currentPosition + textBytes.Length);
+        }
+
+        private string PadRightToBytes(string text, int byteLength)
+        {
+            int extraBytes = Encoding.GetEncoding(65001).GetByteCount(text) - text.Length;
+            return text.PadRight(Math.Max(0, byteLength - extraBytes), '\0');
         }
 
         private void WriteByte(byte rbyte, ref byte[] rClass, ref int nPos)
