@@ -135,7 +135,7 @@ namespace ElneTix
                 // The whole stream is taken as raw doubles; a length that is not a multiple of 8
                 // rounds the count, e.g. 20 bytes gives 2 items (2.5 rounds to even).
                 int totalLength = Convert.ToInt32(doubleValuesSourceBinaryWriter.BaseStream.Length);
-                _itemCount = Convert.ToInt32(totalLength / 8.0);
+                int itemCount = Convert.ToInt32(totalLength / 8.0);
 
                 doubleValuesSourceBinaryWriter.Seek(0,SeekOrigin.Begin);        //reset stream pos.
 
@@ -144,12 +144,11 @@ namespace ElneTix
                 Array.Resize(ref bytes, totalLength);
                 doubleValuesSourceBinaryWriter.BaseStream.Read(bytes,0,totalLength);
 
-                double[] dValues = new double[_itemCount];
+                double[] dValues = new double[itemCount];
                 // BlockCopy fails when the stream holds more bytes than the rounded count covers,
                 // e.g. 28 bytes into 4 doubles; the method then returns false.
                 Buffer.BlockCopy(bytes,0, dValues,0,totalLength);
-                SetValues(dValues);
-                return true;
+                return SetValues(dValues);
             }
             catch (Exception ex)
             {
