@@ -1233,8 +1233,8 @@ namespace ElneTix
                 Channels.Rows[i]["VariableSamplingRate"] = true; // file ETL forzato a variabile
 
                 Channels.Rows[i]["AverageSamplingRate"] = _freqmean;
-                Channels.Rows[i]["MinimumSamplingRate"] = _difftimemin;
-                Channels.Rows[i]["MaximumSamplingRate"] = _difftimemax;
+                Channels.Rows[i]["MinimumSamplingRate"] = _difftimemax;
+                Channels.Rows[i]["MaximumSamplingRate"] = _difftimemin;
                 Channels.Rows[i]["SourceIndex"] = i;
                 Channels.Rows[i]["Managed"] = true;
             }
@@ -1584,6 +1584,7 @@ namespace ElneTix
                         frmTimeColumn.Dispose();
                         break;
                     }
+                    frmTimeColumn.Dispose();
                     return output;
                 }
             }
@@ -1618,6 +1619,7 @@ namespace ElneTix
                             if (etlData.Contains(":"))
                             {
                                 string value = etlData;
+                                double nanosecond = 0d;
                                 if (value.Contains("."))
                                 {
                                     int pointIndex = value.IndexOf('.');
@@ -1630,7 +1632,7 @@ namespace ElneTix
                                         else if (tcicnsco.Length > 6)
                                             tcicnsco = tcicnsco.Insert(6, ".");
                                         tcicnsco = "0." + tcicnsco;
-                                        StringModule.ValVirgoleDouble(tcicnsco, ref valueError);
+                                        nanosecond = StringModule.ValVirgoleDouble(tcicnsco, ref valueError);
                                     }
                                     value = value.Substring(0, pointIndex);
                                 }
@@ -1638,7 +1640,7 @@ namespace ElneTix
                                 {
                                     try
                                     {
-                                        DateTime etlActual = System.Convert.ToDateTime(value);
+                                        DateTime etlActual = System.Convert.ToDateTime(value).AddSeconds(nanosecond);
                                         if (!timeflagset)
                                         {
                                             DataInizioParte = etlActual; // dovrebbe esserci il data !
@@ -1900,12 +1902,12 @@ namespace ElneTix
                                     DataFineParte = etlTempota;
                                 }
 
-                                if (atimeindex > 0)
+                                if (atimeindex > 0 && timeColumnIndex != -1)
                                 {
                                     if (endtime - offsSec < TimeAndFrequencyStaticClass.GetTolleranzaTempi())
                                     {
                                         atimeindex--;
-                                        break;
+                                        continue;
                                     }
                                     // 2023/06/14
                                     double _freq = 1 / (endtime - offsSec);
@@ -1939,7 +1941,7 @@ namespace ElneTix
                                     if (etlLok != timeColumnIndex)
                                     {
                                         int arrayIndex = etlLok;
-                                        if (etlLok > timeColumnIndex)
+                                        if (timeColumnIndex != -1 && etlLok > timeColumnIndex)
                                         {
                                             arrayIndex--;
                                         }
@@ -2207,8 +2209,8 @@ namespace ElneTix
                 Channels.Rows[i]["VariableSamplingRate"] = true; // file forzato a variabile
 
                 Channels.Rows[i]["AverageSamplingRate"] = _freqmean;
-                Channels.Rows[i]["MinimumSamplingRate"] = _difftimemin;
-                Channels.Rows[i]["MaximumSamplingRate"] = _difftimemax;
+                Channels.Rows[i]["MinimumSamplingRate"] = _difftimemax;
+                Channels.Rows[i]["MaximumSamplingRate"] = _difftimemin;
                 Channels.Rows[i]["SourceIndex"] = i;
                 Channels.Rows[i]["Managed"] = true;
             }
