@@ -234,9 +234,9 @@ namespace ElneTix
                     {
                         if (lstr.ToUpper().StartsWith("Scaling:".ToUpper()))
                         {
-                            // When a "Scaling:" line ends the block, the stop is the position
-                            // saved before the previous read, not the start of the Scaling line.
-                            pointerStop = pointerPrevious;
+                            // When a "Scaling:" line ends the block, the stop is the start of the
+                            // Scaling line, so the last data row stays in the block.
+                            pointerStop = pointerBefore;
                         }
                         else
                         {
@@ -344,10 +344,10 @@ namespace ElneTix
 
             bool lEsito = true;
 
-            // The session dates end as the caller's values and overwrite whatever LoadFromETL
-            // wrote through ref. The INOUT arguments themselves are never assigned.
-            dataInizioSessione = datainiziosessioneINOUT;
-            dataFineSessione = datafinesessioneINOUT;
+            // The session dates, as updated by LoadFromETL through ref, are passed back to the
+            // caller through the INOUT arguments.
+            datainiziosessioneINOUT = dataInizioSessione;
+            datafinesessioneINOUT = dataFineSessione;
 
             return lEsito;
         }
