@@ -292,6 +292,11 @@ namespace ElneTix
             Int32 dataChosenChannel = -1;
             Array.Resize<MemoryBasedChannel>(ref ChannelsYValues, tdmssegment.GetChannelCount());
             Array.Resize<MemoryBasedChannel>(ref TimeChannels, tdmssegment.GetChannelCount());
+            for (int i = 0; i < ChannelsYValues.Length; i++)
+            {
+                ChannelsYValues[i] = new MemoryBasedChannel(0);
+                TimeChannels[i] = new MemoryBasedChannel(0);
+            }
 
 
 
@@ -655,13 +660,13 @@ namespace ElneTix
 
                             if (mindeltaT > 0)
                             {
-                                itemX["MinimumSamplingRate"] = 1 / mindeltaT;
+                                itemX["MaximumSamplingRate"] = 1 / mindeltaT;
                             }
 
 
                             if (maxdeltaT > 0)
                             {
-                                itemX["MaximumSamplingRate"] = 1 / maxdeltaT;
+                                itemX["MinimumSamplingRate"] = 1 / maxdeltaT;
                             }
                         }
 
