@@ -417,8 +417,8 @@ namespace ElneTix
                             ch_t = y0;
                         }
                         // Jumps to the last timestamp of the channel, one value size before the
-                        // end of its index length.
-                        reader.Position = (long)RawDataAbsoluteAddress + x * block + y + ((long)channel.objDataIndexLength() - 1) * lenCh;
+                        // end of its value array.
+                        reader.Position = (long)RawDataAbsoluteAddress + x * block + y + ((long)channel.NumberOfRawDataValueInObject() * channel.objDataIndexLength() - 1) * lenCh;
                         deltaC = (TDMS_Static_class.ReadRawReal64Timestamp_for_extreme_routine(KTocBigEndian, reader) - y0).TotalSeconds;
                     } // ' end of width timestamp
 
