@@ -363,6 +363,14 @@ namespace ElneTix
                             _dimension = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
                             _valueCount = TDMS_Static_class.l9VeBwZ86Zt(_stream, _bigEndian);
 
+                            _scalerCount = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            EnsureAvailable(_scalerCount, 20uL);
+                            for (int vIndexLength = 0; vIndexLength < _scalerCount; vIndexLength++)
+                            {
+                                WrPOfoeDAG7efkkMIHI1.rZ7pAeeDhsD7d7pICbra element = new WrPOfoeDAG7efkkMIHI1.rZ7pAeeDhsD7d7pICbra((TDMS_Static_class.tdsDataType)TDMS_Static_class.gAxeBAnjv0x(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian));
+                                _scalers.Add(element);
+                            }
+
                             _rawDataWidthCount = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
                             EnsureAvailable(_rawDataWidthCount, 4uL);
                             for (int raw = 0; raw < _rawDataWidthCount; raw++)
@@ -434,7 +442,11 @@ namespace ElneTix
                         string[] sP = _objectPath.Split('/');
                         // Unlike the path branch above, a renamed channel keeps only the channel
                         // part, with no group prefix. If the new path has fewer than two '/'
-                        // characters, sP[2] throws, and that is outside the try block.
+                        // characters, there is no channel part and false is returned.
+                        if (sP.Length < 3)
+                        {
+                            return reVal;
+                        }
                         _objectName = sP[2];
                         _objectName = _objectName.Replace("''", "<_apostrophe_>");
                         _objectName = _objectName.Replace("'", "");
