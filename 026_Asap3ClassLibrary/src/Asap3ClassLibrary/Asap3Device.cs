@@ -104,7 +104,7 @@ namespace Asap3ClassLibrary
                         channelFoundInAsapChannelsList = true;
                         Asap3Shared.AsapChannelType asapchannelModified = Asap3Shared.LoopReadingAsapChannels[i];
                         asapchannelModified.value = value;
-                        asapchannelModified.validValue = true;
+                        asapchannelModified.validValue = boolreturn;
                         asapchannelModified.readWriteTime = readTime;
                         Asap3Shared.LoopReadingAsapChannels[i] = asapchannelModified;
                         break;
@@ -116,7 +116,7 @@ namespace Asap3ClassLibrary
                     asapchannelNew.channelname = channelname;
                     asapchannelNew.value = value;
                     asapchannelNew.readWriteTime = readTime;
-                    asapchannelNew.validValue = true;
+                    asapchannelNew.validValue = boolreturn;
                     asapchannelNew.emulatorLUN = emulatorlunvalue;
                     Asap3Shared.LoopReadingAsapChannels.Add(asapchannelNew);
                 }
@@ -849,7 +849,7 @@ namespace Asap3ClassLibrary
                         {
                             for (int x = 0; x < ((GallaNor.OggettoDescrittoreClass)calibrationItem.DescriptorItem).Bp1Count; x++)
                             {
-                                zValuesXY[bpindex++] = (float)ingmatrix[x + 1, y + 1];
+                                zValuesXY[bpindex++] = (float)ingmatrix[y + 1, x + 1];
                             }
                         }
                         boolreturn = true;
@@ -942,7 +942,7 @@ namespace Asap3ClassLibrary
                         {
                             for (int ix = 0; ix < ((GallaNor.OggettoDescrittoreClass)calibrationItem.DescriptorItem).Bp1Count; ix++)
                             {
-                                ingmatrix[ix + 1, iy + 1] = zValuesXY[bpindex++];
+                                ingmatrix[iy + 1, ix + 1] = zValuesXY[bpindex++];
                             }
                         }
 
