@@ -901,7 +901,7 @@ namespace Asap3ClassLibrary
 
         public static bool IsValidLUN(Int16 givenLUN)
         {
-            return givenLUN == (Int16)(emulatorLuns.Count - 1);
+            return givenLUN >= 0 && givenLUN <= (Int16)(emulatorLuns.Count - 1);
         }
 
         //********************************************************//
