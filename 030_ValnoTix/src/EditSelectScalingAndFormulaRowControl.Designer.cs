@@ -162,6 +162,10 @@ namespace ValnoTix
             {
                 components.Dispose();
             }
+            if (disposing && (ObjectEditToolTip != null))
+            {
+                ObjectEditToolTip.Dispose();
+            }
             base.Dispose(disposing);
         }
 
