@@ -28,7 +28,7 @@ namespace ValnoTix
         {
             InitializeComponent();
 
-            ValueToolTip = new System.Windows.Forms.ToolTip();
+            ValueToolTip = new System.Windows.Forms.ToolTip(this.components);
             TranslatedString = IN_translatedstring;
 
             myContextMenuStrip.Opening += myContextMenuStrip_Opening;
@@ -163,6 +163,7 @@ namespace ValnoTix
             {
                 this.InnerTextBox.Text = dlg.EditorText;
             }
+            dlg.Dispose();
         }
 
         public void SetValue(object value)
