@@ -30,7 +30,8 @@ namespace ValnoTix
             }
             try
             {
-                v = (System.Windows.Forms.CheckState)value;
+                bool b;
+                v = bool.TryParse(value.ToString(), out b) ? (b ? System.Windows.Forms.CheckState.Checked : System.Windows.Forms.CheckState.Unchecked) : (System.Windows.Forms.CheckState)Convert.ToInt32(value);
             }
             catch (System.Exception ex)
             {
@@ -51,7 +52,7 @@ namespace ValnoTix
             }
             try
             {
-                v = (string)value;
+                v = Convert.ToString(value);
             }
             catch (System.Exception ex)
             {
