@@ -878,7 +878,7 @@ namespace ValnoTix {
                     if(backgroundcolor!=Color.Empty) {
                         datagridviewrow.Cells[1].Style.BackColor = backgroundcolor;
                     } else {
-                        datagridviewrow.Cells[1].Style.BackColor = this.pcControlDisabledBackColor;
+                        datagridviewrow.Cells[1].Style.BackColor = this.pcControlEnabledBackColor;
                     }
                 }
             } else {
@@ -1943,7 +1943,7 @@ namespace ValnoTix {
                                     out fItem)) {
                     //'
                     if(Convert.ToString(fItem.getValue())==Convert.ToString(txtboxcell.Value)) {
-                        ((DataGridViewRow)this.DataGridView.Rows[intRowIndex]).HeaderCell.Style.Font = new Font(DataGridView.DefaultCellStyle.Font, FontStyle.Regular);
+                        this.SetHeaderFontStyle(this.DataGridView.Rows[intRowIndex], FontStyle.Regular);
                         ((DataGridViewRow)this.DataGridView.Rows[intRowIndex]).HeaderCell.Style.ForeColor = this.DataGridView.DefaultCellStyle.ForeColor;
                     } else {
                         //'
@@ -1959,13 +1959,26 @@ namespace ValnoTix {
                             }
                         }
                         //'
-                        ((DataGridViewRow)this.DataGridView.Rows[intRowIndex]).HeaderCell.Style.Font = new Font(DataGridView.DefaultCellStyle.Font, FontStyle.Bold);
+                        this.SetHeaderFontStyle(this.DataGridView.Rows[intRowIndex], FontStyle.Bold);
                         ((DataGridViewRow)this.DataGridView.Rows[intRowIndex]).HeaderCell.Style.ForeColor = headercolor;
                         //'
                     }
                 }
                 break;
             }
+        }
+
+        /// <summary>
+        /// Gives the row header a font of the requested style, reusing the current one when it
+        /// already has that style and releasing the one it replaces.
+        /// </summary>
+        private void SetHeaderFontStyle(DataGridViewRow row, FontStyle style) {
+            Font? oldFont = row.HeaderCell.Style.Font;
+            if(oldFont!=null && oldFont.Style==style) {
+                return;
+            }
+            row.HeaderCell.Style.Font = new Font(this.DataGridView.DefaultCellStyle.Font, style);
+            oldFont?.Dispose();
         }
 
         /// <summary>
@@ -2031,8 +2044,7 @@ namespace ValnoTix {
                 foreach(KeyValuePair<int, propertyGroup> tmpgroup in this.Groups) {
                     foreach(KeyValuePair<int, propertyItem> tmpitem in tmpgroup.Value.ItemDictionary) {
                         if(tmpitem.Value.Getassignedrowindex()==intRowIndex) {
-                            this.DataGridView.Rows[intRowIndex].HeaderCell.Style.Font = new Font(
-                                            this.DataGridView.DefaultCellStyle.Font, FontStyle.Regular);
+                            this.SetHeaderFontStyle(this.DataGridView.Rows[intRowIndex], FontStyle.Regular);
                             this.DataGridView.Rows[intRowIndex].HeaderCell.Style.ForeColor = this.DataGridView.DefaultCellStyle.ForeColor;
                             //'
                             if(!Double.IsNaN(tmpitem.Value.Minimum) && !Double.IsNaN(tmpitem.Value.Maximum)) {
@@ -2293,10 +2305,11 @@ namespace ValnoTix {
                 e.DrawBackground();
                 //' The ComboBox is bound to a string array, so the item is a string
                 if(e.Index>=0) {
-                    StringFormat stringFormat = new StringFormat();
+                    using StringFormat stringFormat = new StringFormat();
                     stringFormat.LineAlignment = StringAlignment.Center;
                     stringFormat.Alignment = StringAlignment.Center;
-                    SolidBrush brush = new SolidBrush(comboBox.ForeColor);
+                    using SolidBrush foreBrush = new SolidBrush(comboBox.ForeColor);
+                    SolidBrush brush = foreBrush;
                     //'
                     if((e.State & DrawItemState.Selected)==DrawItemState.Selected) {
                         brush = (SolidBrush)SystemBrushes.HighlightText;
@@ -2462,6 +2475,7 @@ namespace ValnoTix {
                                         // throw.
                                         if(row.Index!=row.DataGridView.CurrentCell.RowIndex) {
                                             row.Visible = false;
+                                            break;
                                         }
                                     } catch(Exception ex) {
                                     }
@@ -2617,13 +2631,14 @@ namespace ValnoTix {
 
         /// <summary>
         /// Cancels the grid's menu when the pointer is not on a column-1 cell of a row with an int
-        /// Tag, or when AssignComboBoxContextMenu rejects the row type. A pointer outside the rows
-        /// returns without cancelling, so the menu opens with whatever items are currently visible.
+        /// Tag, when AssignComboBoxContextMenu rejects the row type, or when the pointer is outside
+        /// the rows.
         /// </summary>
         private void ctxCMenu_Opening(object? sender, System.ComponentModel.CancelEventArgs e) {
             this.GetMouseOverCell();
             int currentRowindex = this.innerMenuMouseOverRowIndex;
             if(currentRowindex<0 || currentRowindex>=this.DataGridView.Rows.Count) {
+                e.Cancel = true;
                 return;
             }
             int propertyControlIndex = -1;
@@ -2644,8 +2659,8 @@ namespace ValnoTix {
 
         /// <summary>
         /// Prepares the shared cut/copy/paste menus for a row and reports whether to show them.
-        /// Text and multi-line rows get the full menu when the item is enabled and copy only when
-        /// it is disabled. Type code 1 gets copy only. Every other type returns false.
+        /// Text and multi-line rows get the full menu when the item and its group are enabled and
+        /// copy only otherwise. Type code 1 gets copy only. Every other type returns false.
         /// </summary>
         private bool AssignComboBoxContextMenu(int intPropertyControlIndex,
                                                int introwindex) {
@@ -2662,7 +2677,7 @@ namespace ValnoTix {
                                         out grp,
                                         out intitemkey,
                                         out item)) {
-                        if(item.Enabled) {
+                        if(item.Enabled && grp.Enabled) {
                             this.SetIntrarowContextMenu(true);
                         } else {
                             this.SetIntrarowContextMenu(false);
@@ -2697,7 +2712,7 @@ namespace ValnoTix {
             if(intPropertyControlIndex==(int)PROPERTYCONTROL_ITEMTYPE.MULTILINETEXT) {
                 DataGridViewTextBoxCell currentcell = (DataGridViewTextBoxCell)this.DataGridView.Rows[intRowIndex].Cells[1];
                 if(currentcell.Style.WrapMode==DataGridViewTriState.True) {
-                    SimpleEditor ed = new SimpleEditor();
+                    using SimpleEditor ed = new SimpleEditor();
                     ed.TraslateButtonText("Ok", "Cancel");
                     ed.EditorText = ObjectUtilities.NotNullString(currentcell.Value);
                     if(ed.ShowDialog()==DialogResult.OK) {
@@ -2724,6 +2739,10 @@ namespace ValnoTix {
         protected override void Dispose(bool disposing) {
             if(disposing && (this.components!=null)) {
                 this.components.Dispose();
+            }
+            if(disposing && (this.timer!=null)) {
+                this.timer.Stop();
+                this.timer.Dispose();
             }
             base.Dispose(disposing);
         }
