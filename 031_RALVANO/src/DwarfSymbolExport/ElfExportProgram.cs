@@ -145,9 +145,9 @@ static class ElfExportProgram
                 dataSet.WriteXml(writer, System.Data.XmlWriteMode.WriteSchema);
                 string outputXml = writer.ToString();
                 byte[] outputBytes = Encoding.GetEncoding(65001).GetBytes(outputXml);
-                // Only the data bytes are compared here, while the 4-byte length prefix also sits
-                // inside the XML area.
-                if (outputBytes.Length > xmlAreaSize)
+                // The 4-byte length prefix also sits inside the XML area, so it is counted
+                // along with the data bytes.
+                if (outputBytes.Length > xmlAreaSize - 4)
                 {
                     resultCode = TALDARIO.ELF.Consts.DWARF_ANALYSIS_RESULTCODE.ERROR_OFFSET_INFO_sizex;
                 }
@@ -169,7 +169,7 @@ static class ElfExportProgram
                             // The list area is everything after the XML area, so it holds its
                             // 4-byte length prefix plus at most mapSize - xmlAreaSize - 4 bytes of
                             // data.
-                            if (initListBytes.Length > (mapSize - xmlAreaSize))
+                            if (initListBytes.Length > (mapSize - xmlAreaSize - 4))
                             {
                                 resultCode = TALDARIO.ELF.Consts.DWARF_ANALYSIS_RESULTCODE.ERROR_INIT_LST_sizex;
                             }
