@@ -65,7 +65,7 @@ namespace bravelia.Comm.CAN
 		public override void clear()
 		{
 			base.clear();
-			lock (this)
+			lock (mFrameDict)
 			{
 				mFrameDict.Clear();
 			}
