@@ -18,6 +18,7 @@ namespace bravelia.Comm.CAN
         protected CANConfiguration mConfig;
         private double mLastBusloadValueBit;
         private int mLastBusloadValueMsg;
+        private readonly object mBusloadLock = new object();
 
         // masks
         public const uint CAN_STD_ID_MASK = 0x7FF; //2047
@@ -90,10 +91,13 @@ namespace bravelia.Comm.CAN
             if (elapsed > 1)
             {
                 // Example: 500000 bits over 1.25 s gives 400000 bit/s.
-                mLastBusloadValueBit = mBitsTransferred / elapsed;
-                mLastBusloadValueMsg = (int)Math.Round(mMsgTransferred / elapsed);
-                // Counters restart with the new window so each rate covers only its own interval.
-                mMsgTransferred = mBitsTransferred = 0;
+                lock (mBusloadLock)
+                {
+                    mLastBusloadValueBit = mBitsTransferred / elapsed;
+                    mLastBusloadValueMsg = (int)Math.Round(mMsgTransferred / elapsed);
+                    // Counters restart with the new window so each rate covers only its own interval.
+                    mMsgTransferred = mBitsTransferred = 0;
+                }
                 mLastBusloadQuery = now;
             }
             bitsPerSec = mLastBusloadValueBit;
@@ -106,8 +110,11 @@ namespace bravelia.Comm.CAN
         /// </summary>
         protected int hasSent(CANFrame frame)
         {
-            ++mMsgTransferred;
-            mBitsTransferred += frame.getRawFrameLength();
+            lock (mBusloadLock)
+            {
+                ++mMsgTransferred;
+                mBitsTransferred += frame.getRawFrameLength();
+            }
             CANFrameQueue.Instance.enqueueFrame(frame, this);
             return frame.Data.Length;
         }
@@ -312,8 +319,11 @@ namespace bravelia.Comm.CAN
                     // frames are counted in hasSent.
                     if (!frame.IsMasterFrame)
                     {
-                        ++mMsgTransferred;
-                        mBitsTransferred += frame.getRawFrameLength();
+                        lock (mBusloadLock)
+                        {
+                            ++mMsgTransferred;
+                            mBitsTransferred += frame.getRawFrameLength();
+                        }
                     }
                 }
                 if (frames.Count == 0)
