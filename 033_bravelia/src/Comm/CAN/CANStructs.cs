@@ -220,7 +220,9 @@ namespace bravelia.Comm.CAN
                 if (BaudrateFD == CANFDBaudrate.NotUsed) return string.Format("{0}", Baudrate);
                 else return string.Format("{0} ({1} Arbitration)", BaudrateFD, Baudrate);
             }
-            return string.Format("{0} ({1} Arbitration)", FDBitRateConfig.Data.Brp, FDBitRateConfig.Nominal.Brp);
+            return string.Format("{0} ({1} Arbitration)",
+                (double)FDBitRateConfig.Clock / (FDBitRateConfig.Data.Brp * (1 + FDBitRateConfig.Data.TSeg1 + FDBitRateConfig.Data.TSeg2)),
+                (double)FDBitRateConfig.Clock / (FDBitRateConfig.Nominal.Brp * (1 + FDBitRateConfig.Nominal.TSeg1 + FDBitRateConfig.Nominal.TSeg2)));
         }
 
         public sealed class BitRateConfig
