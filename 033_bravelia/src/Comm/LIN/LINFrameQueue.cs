@@ -59,8 +59,8 @@ namespace bravelia.Comm.LIN
 		public override void clear()
 		{
 			base.clear();
-			// This lock is on the instance, while enqueueFrame and FrameDict lock mFrameDict.
-			lock (this)
+			// This lock is on mFrameDict, the same as in enqueueFrame and FrameDict.
+			lock (mFrameDict)
 			{
 				mFrameDict.Clear();
 			}
