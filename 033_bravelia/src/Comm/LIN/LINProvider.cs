@@ -151,15 +151,6 @@ namespace bravelia.Comm.LIN
 						}
 					}
 				}
-				// signal recevied events
-				foreach (LINFrame frame in frames)
-				{
-					// Frames notified here are queued and counted again, after being queued once
-					// in ReceiveThread.
-					LINFrameQueue.Instance.enqueueFrame(frame, this);
-					if (!frame.IsMasterFrame)
-						mMsgTransferred++;
-				}
 			}			
 		}
 		
