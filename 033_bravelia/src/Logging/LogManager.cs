@@ -33,11 +33,14 @@ namespace bravelia.Logging
         public static ILog GetLogger(Type type)
         {
             var key = type.ToString();
-            if (!mLogger.TryGetValue(key, out var logger))
+            lock (mLogger)
             {
-                mLogger[key] = logger = new LogManager(log4net.LogManager.GetLogger(type));
+                if (!mLogger.TryGetValue(key, out var logger))
+                {
+                    mLogger[key] = logger = new LogManager(log4net.LogManager.GetLogger(type));
+                }
+                return logger;
             }
-            return logger;
         }
 
         /// <summary>
@@ -54,7 +57,7 @@ namespace bravelia.Logging
             {
                 // manual setting of log file name has to be done obviously before, at least for first logging output
                 var logDir = Path.GetDirectoryName(logFileName);
-                if (!Directory.Exists(logDir))
+                if (!String.IsNullOrEmpty(logDir) && !Directory.Exists(logDir))
                     Directory.CreateDirectory(logDir);
                 // Stored in the log4net global context so the config file can read it as the
                 // LogFileName property.
