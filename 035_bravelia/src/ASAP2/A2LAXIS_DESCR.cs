@@ -144,7 +144,7 @@ namespace bravelia.ASAP2
         [XmlAttribute]
         [TypeConverter(typeof(TCByteOrderWithNotSet))]
         [Description("If not explicitly set, the value from A2LMOD_COMMON is taken.")]
-        public BYTEORDER_TYPE ByteOrder { get { if (_byteOrderNotSet_ == 0) _byteOrderNotSet_ = _byteOrder_ == 0 ? getParent<A2LMODULE>().RefModCommon.BYTE_ORDER : _byteOrder_; return _byteOrderNotSet_; }
+        public BYTEORDER_TYPE ByteOrder { get { if (_byteOrderNotSet_ == 0) _byteOrderNotSet_ = _byteOrder_ == 0 ? getParent<A2LMODULE>().RefModCommon?.BYTE_ORDER ?? default(BYTEORDER_TYPE) : _byteOrder_; return _byteOrderNotSet_; }
             // Setting any value makes it explicit, even one equal to the inherited value, and
             // drops the cached resolution.
             set { _byteOrder_ = value; _byteOrderNotSet_ = 0; }
