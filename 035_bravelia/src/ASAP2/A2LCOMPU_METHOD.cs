@@ -48,6 +48,7 @@ namespace bravelia.ASAP2
         public A2LCOMPU_METHOD(A2LCOMPU_METHOD node, A2LNODE parent) : base(node, parent) // copy
         {
             this.fUnit = node.fUnit;
+            this.fRefUnit = node.fRefUnit;
             this.Description = node.Description;
             this.Format = node.Format;
             this.ConversionType = node.ConversionType;
@@ -183,7 +184,7 @@ namespace bravelia.ASAP2
         /// <summary>
         /// Matches a precision part such as "%8.3" or "%.3" anywhere in the text.
         /// </summary>
-        public static readonly Regex FormatMatcher = new Regex(@"%(?:\d+.\d+|.\d+)", RegexOptions.CultureInvariant);
+        public static readonly Regex FormatMatcher = new Regex(@"%(?:\d+\.\d+|\.\d+)", RegexOptions.CultureInvariant);
         public static readonly A2LCOMPU_METHOD mDefaultCompuMethod = new A2LCOMPU_METHOD(-2) { Name = NoCompuMethod, Format = "%8.3" };
         internal static readonly A2LCOMPU_METHOD NotFound = new A2LCOMPU_METHOD(-1) { Format = "%8.3" };
 
