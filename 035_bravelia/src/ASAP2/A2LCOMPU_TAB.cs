@@ -157,7 +157,7 @@ namespace bravelia.ASAP2
         public double toRaw(string strValue)
         {
             // lookup
-            var physicalValue = strValue.parse2SingleVal();
+            var physicalValue = strValue.parse2DoubleVal(false);
             // Finds the first key, in ascending order, whose value matches exactly. With no match,
             // IndexOfValue gives -1 and the indexer throws ArgumentOutOfRangeException.
             return Values.Keys[Values.IndexOfValue(physicalValue)];
