@@ -24,6 +24,7 @@ namespace bravelia.ASAP2
         protected internal A2LCOMPU_TAB_BASE(A2LCOMPU_TAB_BASE node, A2LNODE parent) : base(node, parent) // copy
         {
             Description = node.Description;
+            ConversionType = node.ConversionType;
             DefaultValue = node.DefaultValue;
         }
 
