@@ -63,7 +63,7 @@ namespace bravelia.ASAP2
 				// The pair count goes first, then one key/verb pair per entry.
 				writeValue(wr, line, null, Verbs.Count.ToString());
 				foreach (var dic in Verbs)
-					write(wr, line, true, toDec((float)dic.Key), escapeStr(dic.Value));
+					write(wr, line, true, dic.Key.ToString(System.Globalization.CultureInfo.InvariantCulture), escapeStr(dic.Value));
 
 				if (!string.IsNullOrEmpty(DefaultValue))
 					write(wr, line, true, A2LC_DefaultValue, DefaultValue);
