@@ -407,7 +407,7 @@ namespace bravelia.ASAP2
                         var ifData = getNode<A2LIF_DATA>(false);
                         if (ifData == null)
                         {
-                            ifData = new A2LIF_DATA(-1) { Content = Name = A2LC_XCP };
+                            ifData = new A2LIF_DATA(-1) { Name = A2LC_XCP };
                             addChild(ifData, true);
                         }
                         ifData.addChild(xcpEvent, true);
