@@ -62,7 +62,7 @@ namespace bravelia.ASAP2
         {
             Offsets = (int[])DefaultIntArray.Clone();
             EndLine = startLine;
-            Type = A2LType.MEMORY_SEGMENT;
+            Type = A2LType.MEMORY_LAYOUT;
             PrgType = parameterList[offset++].parseEnum<PRG_TYPE>(parser, null, false);
             Address = (uint)parameterList[offset++].parse2IntVal();
             Size = (uint)parameterList[offset++].parse2IntVal();
@@ -119,14 +119,13 @@ namespace bravelia.ASAP2
         public override System.Collections.Generic.IEnumerable<A2LNODE> getRefNodes()
         {
             // The range is half-open. Address 0x1000 with Size 0x100 covers 0x1000 to 0x10FF.
-            uint end = this.Address + this.Size;
             var parentProject = this.getParent<A2LPROJECT>();
-            return parentProject.CharDict.Values.Where(x => x.Address >= this.Address && x.Address < end);
+            return parentProject.CharDict.Values.Where(x => x.Address >= this.Address && x.Address - this.Address < this.Size);
         }
 
         #region IMemory
         string IA2LMemory.toUserDescriptrion() => String.Format("Memory layout\n\tType\t{0}\n\tAddress\t0x{1:X8}\n\tSize\t0x{2:X8}", this.PrgType, this.Address, this.Size);
-        bool IA2LMemory.contains(uint address) { return address >= this.Address && address < (this.Address + this.Size); }
+        bool IA2LMemory.contains(uint address) { return address >= this.Address && address - this.Address < this.Size; }
         /// <summary>
         /// Every program type other than PRG_DATA counts as read-only.
         /// </summary>
