@@ -44,6 +44,7 @@ namespace bravelia.ASAP2
             // Each instance starts from its own clone, because parseNode writes into Offsets in
             // place and would otherwise alter the shared defaults.
             _Offsets = (int[])DefaultIntArray.Clone();
+            Description = node.Description;
             Address = node.Address;
             Size = node.Size;
             PrgType = node.PrgType;
@@ -229,8 +230,7 @@ namespace bravelia.ASAP2
             // The end is exclusive. For example, Address 0x1000 and Size 0x100 cover 0x1000 to
             // 0x10FF. Only CharDict values are checked, and the query runs lazily when it is
             // enumerated.
-            var endAddr = Address + Size;
-            return getParent<A2LPROJECT>().CharDict.Values.Where(x => x.Address >= Address && x.Address < endAddr);
+            return getParent<A2LPROJECT>().CharDict.Values.Where(x => x.Address >= Address && x.Address - Address < Size);
         }
 
 
@@ -246,7 +246,7 @@ namespace bravelia.ASAP2
         bool IA2LMemory.contains(uint address)
         {
             // This is the same half-open range as getRefNodes.
-            return address >= Address && address < Address + Size;
+            return address >= Address && address - Address < Size;
         }
 
         bool IA2LMemory.IsReadOnly
