@@ -239,7 +239,7 @@ namespace bravelia.ASAP2
                     memoryRanges.Add(new MemoryRange(recordRef.Address, (uint)(recordRef.Address + recordRef.getSize())));
                 }
 
-                var variantCodings = prj.getNode<A2LMODULE>(false).RefVariantCoding;
+                var variantCodings = RefVariantCoding;
                 if (variantCodings != null)
                 {
                     foreach (var criterion in variantCodings.enumChildNodes<A2LVAR_CHARACTERISTIC>())
