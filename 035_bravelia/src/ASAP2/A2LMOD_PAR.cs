@@ -32,9 +32,20 @@ namespace bravelia.ASAP2
         /// <summary>Copy constructor.</summary>
         public A2LMOD_PAR(A2LMOD_PAR node, A2LNODE parent) : base(node, parent)
         {
-            NoOfInterfaces = -1;
-            EPKAddress = uint.MaxValue;
-            mSysConstDict = new Dictionary<string, string>();
+            Description = node.Description;
+            Version = node.Version;
+            Supplier = node.Supplier;
+            Customer = node.Customer;
+            CustomerNo = node.CustomerNo;
+            User = node.User;
+            PhoneNo = node.PhoneNo;
+            ECU = node.ECU;
+            CPU = node.CPU;
+            NoOfInterfaces = node.NoOfInterfaces;
+            EPK = node.EPK;
+            EPKAddress = node.EPKAddress;
+            ECUCalibrationOffset = node.ECUCalibrationOffset;
+            mSysConstDict = new Dictionary<string, string>(node.mSysConstDict, node.mSysConstDict.Comparer);
         }
         internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
