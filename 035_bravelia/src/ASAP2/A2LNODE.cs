@@ -475,6 +475,9 @@ namespace bravelia.ASAP2
                 }
             }
 
+            if (j == 1)
+                return;
+
             if (line.Length > 0)
             {
                 // Only the last kept name decides the trim. If it closed a line, the trailing
@@ -1317,9 +1320,9 @@ namespace bravelia.ASAP2
             if (Childs == null)
                 return this;
 
-            // A container returns only a matching descendant. A line inside this node but outside
-            // every child, such as its own header line, gives null, and so does an empty non-null
-            // Childs list.
+            // A container returns a matching descendant. A line inside this node but outside
+            // every child, such as its own header line, gives this node, and so does an empty
+            // non-null Childs list.
             foreach (A2LNODE node in Childs)
             {
                 A2LNODE a = node.findNode(line);
@@ -1328,7 +1331,7 @@ namespace bravelia.ASAP2
                     return a;
             }
 
-            return null;
+            return this;
         }
 
         /// <summary>
@@ -1711,7 +1714,7 @@ namespace bravelia.ASAP2
         /// <summary>
         /// Gets the unique context for any ASAP2 object within ASAP2 hierarchy.
         /// </summary>
-        /// <returns>Returns '/' seperated slash string.</returns>
+        /// <returns>Returns a string seperated by the given delimiter.</returns>
         public string getContext(char delimiter)
         {
             // Root-first path of Name values. A node N whose parent is M, with the root P above M,
@@ -1720,7 +1723,7 @@ namespace bravelia.ASAP2
 
             // Create path for current object
             for (A2LNODE pn = this; pn != null; pn = pn.Parent)
-                sb.Insert(0, pn.Name + "/");
+                sb.Insert(0, pn.Name + delimiter);
 
             // Drops the separator appended after the last name.
             if (sb.Length > 0)
