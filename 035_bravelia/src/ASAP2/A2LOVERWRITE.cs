@@ -19,6 +19,7 @@ namespace bravelia.ASAP2
             // NaN marks limits as unset. writeNode writes a limits pair only when both values are
             // non-NaN.
             LowerLimit = UpperLimit = double.NaN;
+            LowerLimitEx = UpperLimitEx = double.NaN;
             Type = A2LType.OVERWRITE;
         }
 
@@ -62,6 +63,7 @@ namespace bravelia.ASAP2
         {
             // Does not chain to the public constructor, so it sets the NaN markers itself.
             LowerLimit = UpperLimit = double.NaN;
+            LowerLimitEx = UpperLimitEx = double.NaN;
         }
 
         [Category("Data")]
