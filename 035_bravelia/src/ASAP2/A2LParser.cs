@@ -229,8 +229,33 @@ namespace bravelia.ASAP2
 			}
 			set
 			{
+				bool changed = this.mStrictParsing != value;
 				this.mStrictParsing = value;
+				if (changed)
+				{
+					this.createDictionaries();
+				}
 			}
+		}
+
+		private void createDictionaries()
+		{
+			StringComparer stringComparer = this.StrictParsing ? StringComparer.Ordinal : StringComparer.OrdinalIgnoreCase;
+			this.mMeasDict = new Dictionary<string, A2LMEASUREMENT>(stringComparer);
+			this.mCharDict = new Dictionary<string, A2LRECORD_LAYOUT_REF>(stringComparer);
+			this.mFuncDict = new Dictionary<string, A2LREFBASE>(stringComparer);
+			this.mGroupDict = new Dictionary<string, A2LREFBASE>(stringComparer);
+			this.mCompDict = new Dictionary<string, A2LCOMPU_METHOD>(stringComparer);
+			this.mRecLayDict = new Dictionary<string, A2LRECORD_LAYOUT>(stringComparer);
+			this.mCompTabDict = new Dictionary<string, A2LCOMPU_TAB>(stringComparer);
+			this.mCompVTabDict = new Dictionary<string, A2LCOMPU_VTAB>(stringComparer);
+			this.mUnitDict = new Dictionary<string, A2LUNIT>(stringComparer);
+			this.mVirtualDict = new Dictionary<string, A2LVIRTUAL>(stringComparer);
+			this.mBlobDict = new Dictionary<string, A2LBLOB>(stringComparer);
+			this.mTypeDefDict = new Dictionary<string, A2LTYPEDEF>(stringComparer);
+			this.mInstanceDict = new Dictionary<string, A2LINSTANCE>(stringComparer);
+			this.mTransformerDict = new Dictionary<string, A2LTRANSFORMER>(stringComparer);
+			this.mCompVTabRangeDict = new Dictionary<string, A2LCOMPU_VTAB_RANGE>(stringComparer);
 		}
 
 		public bool KeepDuplicateNodes
@@ -260,7 +285,7 @@ namespace bravelia.ASAP2
 		static A2LParser()
 		{
 			System.Version v = bravelia.Helpers.Extensions.AppVersion;
-			Version=$"{v?.Major}.{v?.MajorRevision}.{v?.Build}";
+			Version=$"{v?.Major}.{v?.Minor}.{v?.Build}";
 		}
 
 		public A2LParser()
@@ -736,7 +761,7 @@ namespace bravelia.ASAP2
 			string currentDirectory = Environment.CurrentDirectory;
 			try
 			{
-				if (!Path.IsPathRooted(includeName))
+				if (!Path.IsPathRooted(includeName) && !string.IsNullOrEmpty(FileName))
 				{
 					Environment.CurrentDirectory = Path.GetDirectoryName(FileName);
 				}
@@ -924,9 +949,9 @@ namespace bravelia.ASAP2
 			mProject.FuncDict = new Dictionary<string, A2LREFBASE>(stringComparer);
 			mProject.GroupDict = new Dictionary<string, A2LREFBASE>(stringComparer);
 			mProject.CompDict = new Dictionary<string, A2LCOMPU_METHOD>(stringComparer);
-			mProject.CompTabDict = new Dictionary<string, A2LCOMPU_TAB>();
+			mProject.CompTabDict = new Dictionary<string, A2LCOMPU_TAB>(stringComparer);
 			mProject.CompVTabDict = new Dictionary<string, A2LCOMPU_VTAB>(stringComparer);
-			mProject.CompVTabRangeDict = new Dictionary<string, A2LCOMPU_VTAB_RANGE>();
+			mProject.CompVTabRangeDict = new Dictionary<string, A2LCOMPU_VTAB_RANGE>(stringComparer);
 			mProject.UnitDict = new Dictionary<string, A2LUNIT>(stringComparer);
 			mProject.VirtualDict = new Dictionary<string, A2LVIRTUAL>(stringComparer);
 			mProject.BlobDict = new Dictionary<string, A2LBLOB>(stringComparer);
@@ -1613,6 +1638,8 @@ namespace bravelia.ASAP2
 				{
 					case A2LType.MEASUREMENT:
 						mMeasDict.Add(node.Name, node as A2LMEASUREMENT);
+						if (node.getNode<A2LVIRTUAL>() is A2LVIRTUAL virt)
+							mVirtualDict.Add(node.Name, virt);
 						break;
 					case A2LType.AXIS_PTS:
 					case A2LType.CHARACTERISTIC:
