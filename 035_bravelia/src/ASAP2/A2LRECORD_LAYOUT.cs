@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Xml.Serialization;
 using A2LExtensions = bravelia.ASAP2.Helpers.Extensions;
 
@@ -46,6 +47,7 @@ namespace bravelia.ASAP2
             foreach (var r in node.Reserved)
                 Reserved.Add(new NoAxisPtsLayoutDesc(r));
             if (node.Identification != null) Identification = new NoAxisPtsLayoutDesc(node.Identification);
+            if (node.RipAddrW != null) RipAddrW = new NoAxisPtsLayoutDesc(node.RipAddrW);
             StaticRecordLayout = node.StaticRecordLayout;
             StaticAddressOffsets = node.StaticAddressOffsets;
         }
@@ -57,7 +59,7 @@ namespace bravelia.ASAP2
         private static void dup<T>(T[] target, T[] source) where T : ItemLayoutDesc, new()
         {
             for (int i = 0; i < source.Length; i++)
-                target[i] = source[i] != null ? (T)Activator.CreateInstance(source[i].GetType(), source[i]) : default(T);
+                target[i] = source[i] != null ? (T)Activator.CreateInstance(source[i].GetType(), BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic, null, new object[] { source[i] }, null) : default(T);
         }
 
         internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
@@ -88,7 +90,8 @@ namespace bravelia.ASAP2
                 // LayoutEntries is sorted by position, so items are written in memory order rather
                 // than in the order they were parsed.
                 foreach (ItemLayoutDesc nld in LayoutEntries)
-                    write(wr, prefix, false, null, nld.ToString());
+                    if (nld != Identification)
+                        write(wr, prefix, false, null, nld.ToString());
 
                 if (Identification != null)
                     write(wr, prefix, false, "IDENTIFICATION", string.Format("{0} {1}", Identification.Position, Identification.DataType));
@@ -104,14 +107,14 @@ namespace bravelia.ASAP2
         {
             if (StaticRecordLayout != other.StaticRecordLayout) return false;
             if ((FncValues == null && other.FncValues != null) || (FncValues != null && !FncValues.equals(other.FncValues))) return false;
-            if (AxisRescaleX != null && other.AxisRescaleX != null && !AxisRescaleX.equals(other.AxisRescaleX)) return false;
-            if (NoRescaleX != null && other.NoRescaleX != null && !NoRescaleX.equals(other.NoRescaleX)) return false;
+            if ((AxisRescaleX == null && other.AxisRescaleX != null) || (AxisRescaleX != null && !AxisRescaleX.equals(other.AxisRescaleX))) return false;
+            if ((NoRescaleX == null && other.NoRescaleX != null) || (NoRescaleX != null && !NoRescaleX.equals(other.NoRescaleX))) return false;
             if (Reserved != null && other.Reserved != null && !Reserved.SequenceEqual(other.Reserved)) return false;
-            if (Identification != null && other.Identification != null && !Identification.equals(other.Identification)) return false;
-            if (RipAddrW != null && other.RipAddrW != null && !RipAddrW.equals(other.RipAddrW)) return false;
+            if ((Identification == null && other.Identification != null) || (Identification != null && !Identification.equals(other.Identification))) return false;
+            if ((RipAddrW == null && other.RipAddrW != null) || (RipAddrW != null && !RipAddrW.equals(other.RipAddrW))) return false;
+            if (Alignments_ != null && other.Alignments_ != null && !Alignments_.SequenceEqual(other.Alignments_)) return false;
             for (int i = 0; i < 5; i++)
             {
-                if (Alignments_ != null && other.Alignments_ != null && Alignments_[i].CompareTo(other.Alignments_[i]) != 0) return false;
                 if (FixNoAxisPts[i].CompareTo(other.FixNoAxisPts[i]) != 0) return false;
                 if ((AxisPts[i] == null && other.AxisPts[i] != null) || (AxisPts[i] != null && !AxisPts[i].equals(other.AxisPts[i]))) return false;
                 if ((NoAxisPts[i] == null && other.NoAxisPts[i] != null) || (NoAxisPts[i] != null && !NoAxisPts[i].equals(other.NoAxisPts[i]))) return false;
@@ -308,7 +311,7 @@ namespace bravelia.ASAP2
                         // The first alignment keyword starts from a copy of the inherited
                         // alignments, so data types the layout does not name keep their inherited
                         // value.
-                        if (Alignments_ == null) Alignments_ = (int[])Alignments.Clone();
+                        if (Alignments_ == null) Alignments = (int[])Alignments.Clone();
                         switch (curToken)
                         {
                             case A2LC_AlByte: Alignments_[0] = (int)parameterList[index++].parse2IntVal(); break;
