@@ -68,8 +68,9 @@ namespace bravelia.ASAP2
 
         internal A2LSTRUCTURE_COMPONENT(int startLine) : base(startLine)
         {
-            // Keeps the same offset default as the public constructor.
+            // Keeps the same offset default and type as the public constructor.
             m_Offset = UInt32.MaxValue;
+            Type = A2LType.STRUCTURE_COMPONENT;
         }
 
 
