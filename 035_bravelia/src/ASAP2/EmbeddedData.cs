@@ -204,7 +204,7 @@ namespace bravelia.ASAP2
                 return true;
             if (!IsInitialized)
                 return false;
-            if (address + value.Length >= Address + Size)
+            if (address + value.Length > Address + Size)
                 return false;
 
             // An address before the segment makes getDataBytes throw, which counts as no match.
@@ -236,7 +236,7 @@ namespace bravelia.ASAP2
             // start or its exclusive end falls in the segment. With a segment at 0x1000 of size
             // 0x100, 0xFF0 with len 0x20 ends at 0x1010 and counts.
             var endAddress = address == 0xffffffff ? uint.MaxValue : (address + len);
-            return endAddress >= Address && endAddress <= lastAddress;
+            return endAddress > Address && endAddress <= lastAddress;
         }
 
         public double getUsageInPercent(MemoryRangeList ranges)
@@ -266,7 +266,7 @@ namespace bravelia.ASAP2
                 if (r.Start <= endAddrIncl && r.Next >= startAddr)
                 {
                     if (r.Start < startAddr)
-                        usage += (r.Next - startAddr);
+                        usage += (Math.Min(r.Next, endAddrIncl) - startAddr);
                     else if (r.Next > endAddrIncl)
                         usage += (endAddrIncl - r.Start);
                     else
