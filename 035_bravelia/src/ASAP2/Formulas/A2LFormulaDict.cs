@@ -129,6 +129,8 @@ namespace bravelia.ASAP2.Formulas
                         var param = getConstantOrVariable(ref formula);
                         if (param.Count == 1 && param[0] == formula)
                             continue;
+                        if (param.Distinct().Count() > 1)
+                            continue;
                         s.AppendFormat("public sealed class {0} : IEvaluator{{", string.Format("__cf_{0}", idx));
                         evaluators[f.f] = idx.ToString();
                         ++idx;
@@ -141,6 +143,8 @@ namespace bravelia.ASAP2.Formulas
                         {
                             formula = f.fInv;
                             param = getConstantOrVariable(ref formula);
+                            if (param.Distinct().Count() > 1)
+                                continue;
                             s.AppendFormat("public sealed class {0} : IEvaluator{{", string.Format("__cf_{0}", idx));
                             evaluators[f.fInv] = idx.ToString();
                             ++idx;
@@ -204,13 +208,15 @@ namespace bravelia.ASAP2.Formulas
             for (int i = 0; i < variables.Count; i++)
             {
                 string origVar = variables[i].Groups[1].Value;
-                bool isContained = tempConstConv.Contains(origVar);
+                bool isContained = tempConstConv.Contains(origVar)
+                    || (variables[i].Index > 0 && f[variables[i].Index - 1] == '.')
+                    || (origVar == "Constants" && variables[i].Index + origVar.Length < f.Length && f[variables[i].Index + origVar.Length] == '.');
                 if (!isContained)
                 {
                     var func = CToCSharpMath.getFunction(origVar);
                     if (!string.IsNullOrEmpty(func))
                     {
-                        formula.Replace(origVar, func);
+                        formula = new StringBuilder(Regex.Replace(formula.ToString(), @"(?<![A-Za-z0-9_.])" + Regex.Escape(origVar) + @"(?![A-Za-z0-9_])", func));
                         _ = tempConstConv.Add(origVar);
                     }
                     else if (!origVar.Equals("e", StringComparison.OrdinalIgnoreCase))
