@@ -129,7 +129,7 @@ namespace bravelia.ASAP2.Helpers {
 				// default.
 				case ChecksumType.ADD_11: {
 						byte nBuffer = 0;
-						for (int i = fromOffset; i < length; i++)
+						for (int i = fromOffset; i < fromOffset + length; i++)
 							nBuffer += data[i];
 						checksumLen = 1;
 						nResult = nBuffer;
@@ -137,7 +137,7 @@ namespace bravelia.ASAP2.Helpers {
 					}
 				case ChecksumType.ADD_12: {
 						ushort nBuffer = 0;
-						for (int i = fromOffset; i < length; i++)
+						for (int i = fromOffset; i < fromOffset + length; i++)
 							nBuffer += data[i];
 						checksumLen = 2;
 						nResult = nBuffer;
@@ -145,7 +145,7 @@ namespace bravelia.ASAP2.Helpers {
 					}
 				case ChecksumType.ADD_14: {
 						uint nBuffer = 0;
-						for (int i = fromOffset; i < length; i++)
+						for (int i = fromOffset; i < fromOffset + length; i++)
 							nBuffer += data[i];
 						nResult = nBuffer;
 						break;
@@ -154,7 +154,7 @@ namespace bravelia.ASAP2.Helpers {
 						ushort nBuffer = 0;
 						// BitConverter reads words in the host byte order
 						// (BitConverter.IsLittleEndian).
-						for (int i = fromOffset; i < length; i += sizeof(UInt16))
+						for (int i = fromOffset; i < fromOffset + length; i += sizeof(UInt16))
 							nBuffer += BitConverter.ToUInt16(data, i);
 						checksumLen = 2;
 						nResult = nBuffer;
@@ -162,14 +162,14 @@ namespace bravelia.ASAP2.Helpers {
 					}
 				case ChecksumType.ADD_24: {
 						uint nBuffer = 0;
-						for (int i = fromOffset; i < length; i += sizeof(UInt16))
+						for (int i = fromOffset; i < fromOffset + length; i += sizeof(UInt16))
 							nBuffer += BitConverter.ToUInt16(data, i);
 						nResult = nBuffer;
 						break;
 					}
 				case ChecksumType.ADD_44: {
 						uint nBuffer = 0;
-						for (int i = fromOffset; i < length; i += sizeof(UInt32))
+						for (int i = fromOffset; i < fromOffset + length; i += sizeof(UInt32))
 							nBuffer += BitConverter.ToUInt32(data, i);
 						nResult = nBuffer;
 						break;
