@@ -39,6 +39,7 @@ namespace bravelia.ASAP2.Helpers
             }
             set
             {
+                if (value == null) { mKVPs = new KeyAndValueComplex[0]; return; }
                 mKVPs = new KeyAndValueComplex[value.Length];
 
                 var i = 0;
