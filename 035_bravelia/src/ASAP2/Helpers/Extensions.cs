@@ -140,7 +140,7 @@ namespace bravelia.ASAP2.Helpers {
 				compilerparams.ReferencedAssemblies.AddRange(new[] { "System.dll", Path.Combine(exePath, "ASAP2If.dll") });
 				CompilerResults results = provider.CompileAssemblyFromSource(compilerparams, source);
 
-				if (results.Errors?.Count > 0) {
+				if (results.Errors?.HasErrors == true) {
 					File.WriteAllText(path, source);
 					if (parser != null) parser.MacroFileName = path;
 					foreach (CompilerError err in results.Errors)
