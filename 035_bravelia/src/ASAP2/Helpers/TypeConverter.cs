@@ -66,7 +66,8 @@ namespace bravelia.ASAP2.Helpers {
 					A2LCHARACTERISTIC characteristicRef = convRef as A2LCHARACTERISTIC;
 					if (characteristicRef != null) {
 						foreach (A2LAXIS_DESCR axisDescr in characteristicRef.enumChildNodes<A2LAXIS_DESCR>())
-							d[axisDescr.Unit] = null;
+							if (!string.IsNullOrEmpty(axisDescr.Unit))
+								d[axisDescr.Unit] = null;
 					}
 				}
 			}
