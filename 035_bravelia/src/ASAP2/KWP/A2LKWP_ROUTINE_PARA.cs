@@ -37,7 +37,6 @@ namespace bravelia.ASAP2.KWP
 				wr.WriteLine();
                 writeValue(wr, tab, null, Result.ToString());
                 writeValue(wr, tab, null, LocalRoutineNo.ToString());
-                writeValue(wr, tab, null, Result.ToString());
                 // RNC_RESULT is written under its A2LC_RNC_RESULT keyword, which parseParameters
                 // looks for to find where the bytes start.
                 writeArray(wr, tab, A2LC_RNC_RESULT, RNC_RESULT, true);
