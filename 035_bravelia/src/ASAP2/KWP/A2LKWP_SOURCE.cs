@@ -95,14 +95,10 @@ namespace bravelia.ASAP2.KWP
                 writeValue(wr, prefix, null, this.Rate.ToString());
 				if (this.QPBlob != null)
 				{
-					// Requires a TP_BLOB node under the parent whenever QPBlob is set. Without
-					// one, tp_blob is null and the write ends in a WriterException.
-					KWP.A2LKWP_TP_BLOB tp_blob = this.getParent<A2LNODE>().getNode<KWP.A2LKWP_TP_BLOB>();
                     writeValue(wr, prefix, null, A2LC_QP_BLOB);
-					// NotSet writes five values starting with NoOfSamplings; VDA_1996 writes seven
-					// starting with PhysicalLayer. Any other version writes only the QP_BLOB
-					// keyword. Each layout must mirror its branch in setNode.
-					switch (tp_blob.EVersion)
+					// As in parseParameterList, a physical layer above zero writes the seven values
+					// starting with PhysicalLayer; otherwise the five starting with NoOfSamplings.
+					switch (this.QPBlob.PhysicalLayer > 0 ? KWP_VERSION.VDA_1996 : KWP_VERSION.NotSet)
 					{
                         case KWP_VERSION.NotSet:
                             {
