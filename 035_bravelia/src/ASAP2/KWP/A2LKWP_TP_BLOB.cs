@@ -114,7 +114,7 @@ namespace bravelia.ASAP2.KWP
                             {
                                 // _WuP is written as its bare name, while 5-baud uses the keyword
                                 // constant that the reader's switch also matches. Any other mode
-                                // writes no token.
+                                // writes its enum name, which the reader consumes and ignores.
                                 case KWP_STIMULATION_MODE._WuP:
                                     writeValue(wr, wo, null, K_LINE.StimulationMode.ToString().Substring(1));
                                     break;
@@ -122,6 +122,7 @@ namespace bravelia.ASAP2.KWP
                                     writeValue(wr, wo, null, A2LC_STIMULATION5BAUD);
                                     break;
                                 default:
+                                    writeValue(wr, wo, null, K_LINE.StimulationMode.ToString());
                                     break;
                             }
                             writeValue(wr, wo, null, toHex(K_LINE.ECUAddress));
@@ -364,10 +365,10 @@ namespace bravelia.ASAP2.KWP
             List<SECURITY_ACCESS> security_accessList = new List<SECURITY_ACCESS>();
 
             // The second token picks the layout. If it parses as a KWP_VERSION name, the newer
-            // layout follows; otherwise it is read as the ECU address of the older layout. On
-            // failure, Enum.TryParse resets kwpVersion to the enum's zero value, and the writer
-            // switches on that value to pick a layout again.
-            if (Enum.TryParse(s, out kwpVersion))
+            // layout follows; otherwise it is read as the ECU address of the older layout. A
+            // numeric token is never taken as a version. On failure, kwpVersion keeps the enum's
+            // zero value, and the writer switches on that value to pick a layout again.
+            if (Enum.IsDefined(typeof(KWP_VERSION), s) && Enum.TryParse(s, out kwpVersion))
             {
                 // The byte order comes right after the version token in the newer layout. In the
                 // older layout it sits fourth, after the two addresses and the stimulation token.
@@ -440,9 +441,9 @@ namespace bravelia.ASAP2.KWP
                 // parsed here instead of being read again.
                 ECUAddress = (ushort)s.parse2IntVal();
                 TesterAddress = (ushort)parameterList[i++].parse2IntVal();
-                // The stimulation token is skipped without being looked at, so the older layout
-                // always reads back as _WuP.
-                StimulationMode = KWP_STIMULATION_MODE._WuP; i++;
+                // The stimulation token reads back as _5Baud when it names 5-baud, and as _WuP
+                // otherwise.
+                StimulationMode = (parameterList[i] == A2LC_STIMULATION5BAUD || parameterList[i] == KWP_STIMULATION_MODE._5Baud.ToString().Substring(1)) ? KWP_STIMULATION_MODE._5Baud : KWP_STIMULATION_MODE._WuP; i++;
                 ByteOrder = parameterList[i++].parseEnum<BYTEORDER_TYPE>(parser, this, false);
                 // Only "1" counts as true.
                 StartDiagWithoutBdSwitch = parameterList[i++] == "1";
