@@ -189,7 +189,7 @@ namespace bravelia.ASAP2.Values
 
         /// <summary>
         /// Checks whether clipboard text fits this value and parses it into values[column, row],
-        /// reading the text from the system clipboard. values stays null on the returns made before
+        /// reading the text from cbString. values stays null on the returns made before
         /// the array is created.
         /// </summary>
         protected internal PasteResult canPasteFromClipboard(string cbString, DataGridViewSelectedCellCollection targetCells, out double[,] values)
@@ -213,7 +213,7 @@ namespace bravelia.ASAP2.Values
                 default: break;
             }
 
-            string s = Clipboard.GetData(DataFormats.Text) as string;
+            string s = cbString;
             if (String.IsNullOrEmpty(s))
                 return PasteResult.ErrSrcFormatNotAvailable;
 
@@ -247,7 +247,7 @@ namespace bravelia.ASAP2.Values
             // matching the whole-value copy layout. For a curve the header row is found through
             // mAxisValue.Length + 1 rows. Example: a map with 4 x and 3 y points copied whole
             // gives 4 rows of 5 cells, so xaxis = yaxis = 1 and values is 4 by 3.
-            int yaxis = mAxisValue != null && (mAxisValue.Length + 1 == srcData.GetLength(1) ||
+            int yaxis = mAxisValue != null && ((mAxisValue.Length == 1 && mAxisValue.Length + 1 == srcData.GetLength(1)) ||
                       (mAxisValue.Length > 1 && mAxisValue[1].Length + 1 == srcData.GetLength(1))) ? 1 : 0;
             values = new double[srcData.GetLength(0) - xaxis, srcData.GetLength(1) - yaxis];
 
