@@ -210,7 +210,7 @@ namespace bravelia.ASAP2.Values {
 					default: {
 						// axis pts
 						double[] axisVals = value.Value as double[];
-						if (axisVals != null && axisVals.Length > 0 && double.IsNaN(axisVals[0]))
+						if (axisVals == null || axisVals.Length > 0 && double.IsNaN(axisVals[0]))
 							continue;
 						var axisPts = valueType;
 						str.WriteLine("STUETZSTELLENVERTEILUNG {0} {1}", axisPts.Name, axisVals.Length);
@@ -257,7 +257,8 @@ namespace bravelia.ASAP2.Values {
 					return writeValues(str, values, forceFmt);
 				}
 			}
-			catch {
+			catch (Exception ex) {
+				_log.Error(string.Format("caught exception while writing ({0})", path), ex);
 				return -1;
 			}
 		}
