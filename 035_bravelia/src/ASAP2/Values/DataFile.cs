@@ -164,7 +164,7 @@ public abstract class DataFile : ICloneable
                 var memSeg = SegmentList[j];
                 // Every existing segment is taken over by this file, overlapped or not.
                 memSeg.DataFile = (IDataFile)this;
-                if (memSeg.Address + memSeg.Size > importSegment.Address && memSeg.Address <= importSegment.Address + importSegment.Size)
+                if (memSeg.Address + memSeg.Size > importSegment.Address && memSeg.Address < importSegment.Address + importSegment.Size)
                 {
                     // A run marked as merged is dropped afterwards, so its bytes outside all
                     // existing segments are not kept.
