@@ -104,7 +104,7 @@ public class DataFileBin(string filename, MemorySegmentList segments, uint epkAd
                 long memSegStartIndex = memorySegment.Address - offset;
                 // A candidate that would place the segment past the end of the file is skipped; if
                 // none fits, the segments stay unchanged and no error is raised.
-                if (memSegStartIndex + memorySegment.Size > fileData.Length)
+                if (memSegStartIndex < 0 || memSegStartIndex + memorySegment.Size > fileData.Length)
                     continue;
                 Array.Copy(fileData, memSegStartIndex, newData, 0L, memorySegment.Size);
                 memorySegment.setDataBytes(0, newData);
