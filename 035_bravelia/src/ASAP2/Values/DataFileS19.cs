@@ -172,7 +172,7 @@ namespace bravelia.ASAP2.Values
 
             if (fileType == S19RecordType.Address16)
             {
-                var address16 = isLittleEndian ? address.changeEndianess() : address;
+                ushort address16 = isLittleEndian ? ((ushort)address).changeEndianess() : (ushort)address;
                 arr[2] = (byte)address16;
                 arr[3] = (byte)(address16 >> 8);
             }
