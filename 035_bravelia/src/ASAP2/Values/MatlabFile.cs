@@ -278,7 +278,7 @@ namespace bravelia.ASAP2.Values
                                                     sw.Write(ColSep);
                                                 }
                                             }
-                                            if (j < columns - 1)
+                                            if (j < columns - 1 || z < num1 - 1)
                                             {
                                                 sw.Write(mEOL);
                                             }
@@ -315,7 +315,7 @@ namespace bravelia.ASAP2.Values
                                                         sw.Write(ColSep);
                                                     }
                                                 }
-                                                if (j < columns - 1)
+                                                if (j < columns - 1 || z < num1 - 1 || w < num2 - 1)
                                                 {
                                                     sw.Write(mEOL);
                                                 }
@@ -358,7 +358,7 @@ namespace bravelia.ASAP2.Values
                                                             sw.Write(ColSep);
                                                         }
                                                     }
-                                                    if (m < columns - 1)
+                                                    if (m < columns - 1 || l < num1 - 1 || k < num2 - 1 || j < num3 - 1)
                                                     {
                                                         sw.Write(mEOL);
                                                     }
@@ -523,7 +523,7 @@ namespace bravelia.ASAP2.Values
                     // known characteristic. All other names are ignored.
                     if (!recordLayouts.TryGetValue(measName, out recordLayout))
                     {
-                        if (measName.EndsWith("_AXIS"))
+                        if (measName.EndsWith("_AXIS") && measName.Length >= 7)
                         {
                             // Removing the last 7 characters strips "_X_AXIS" (or Y, Z, 4, 5). For
                             // example, "IgnMap_Y_AXIS" becomes "IgnMap".
@@ -616,10 +616,10 @@ namespace bravelia.ASAP2.Values
                                 text = match.Groups[2].Value.Trim(ARRAY_CHAR);
                                 digits = text.Split(Constants.WS_DELIMITER);
                                 // The sizes come from MaxAxisPoints in the description, not from
-                                // the file. For example, X=8 and Y=6 accept at most 48 numbers.
+                                // the file. For example, X=8 and Y=6 accept exactly 48 numbers.
                                 var x2 = a2l_axisDescrs[0].MaxAxisPoints;
                                 var y2 = a2l_axisDescrs[1].MaxAxisPoints;
-                                if (digits.Length > x2 * y2)
+                                if (digits.Length != x2 * y2)
                                 {
                                     continue; // not match
                                 }
@@ -644,7 +644,7 @@ namespace bravelia.ASAP2.Values
                                 x2 = a2l_axisDescrs[0].MaxAxisPoints;
                                 y2 = a2l_axisDescrs[1].MaxAxisPoints;
                                 var z = a2l_axisDescrs[2].MaxAxisPoints;
-                                if (digits.Length > x2 * y2 * z)
+                                if (digits.Length != x2 * y2 * z)
                                 {
                                     continue; // not match
                                 }
@@ -671,7 +671,7 @@ namespace bravelia.ASAP2.Values
                                 y2 = a2l_axisDescrs[1].MaxAxisPoints;
                                 z = a2l_axisDescrs[2].MaxAxisPoints;
                                 var p = a2l_axisDescrs[3].MaxAxisPoints;
-                                if (digits.Length > x2 * y2 * z * p)
+                                if (digits.Length != x2 * y2 * z * p)
                                 {
                                     continue; // not match
                                 }
@@ -702,7 +702,7 @@ namespace bravelia.ASAP2.Values
                                 z = a2l_axisDescrs[2].MaxAxisPoints;
                                 p = a2l_axisDescrs[3].MaxAxisPoints;
                                 var q = a2l_axisDescrs[4].MaxAxisPoints;
-                                if (digits.Length > x2 * y2 * z * p * q)
+                                if (digits.Length != x2 * y2 * z * p * q)
                                 {
                                     continue; // not match
                                 }
@@ -805,7 +805,7 @@ namespace bravelia.ASAP2.Values
         /// Group 1 is the name. Group 2 is either one number or a bracketed list of numbers
         /// separated by whitespace. Spaces around '=' are required, as save() writes them.
         /// </summary>
-        static readonly Regex rgxValue = new Regex(@"(\w+)\s+=\s+([-\d\.]+|\[[-\d\.\s]+\])", RegexOptions.None);
+        static readonly Regex rgxValue = new Regex(@"(\w+)\s+=\s+([-+\d\.eE]+|\[[-+\d\.eE\s]+\])", RegexOptions.None);
 
         /// <summary>
         /// The position in this array gives the letter for axis index i in
