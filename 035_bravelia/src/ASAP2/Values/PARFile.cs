@@ -644,9 +644,9 @@ namespace bravelia.ASAP2.Values
                         value.AxisValue = new double[axis.Count][];
                         for (int i = 0; i < axis.Count; i++)
                         {
-                            // Only common axes get an axis buffer, sized by MaxAxisPoints. Entries
-                            // for other axes stay null.
-                            if (axis[i].AxisType == AXIS_TYPE.COM_AXIS)
+                            // Common axes and axes stored in the record layout get an axis buffer,
+                            // sized by MaxAxisPoints. Entries for other axes stay null.
+                            if (axis[i].AxisType == AXIS_TYPE.COM_AXIS || recLayRef.RefRecordLayout.AxisPts[i] != null)
                                 value.AxisValue[i] = new double[axis[i].MaxAxisPoints];
                         }
                     }
