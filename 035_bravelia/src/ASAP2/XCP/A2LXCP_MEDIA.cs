@@ -66,6 +66,10 @@ namespace bravelia.ASAP2.XCP
             {
                 writeValue(wr, prefix, null, Checksum.ToString());
             }
+            if (MaxBusLoad > 0)
+            {
+                writeValue(wr, prefix, A2LC_MAX_BUS_LOAD, MaxBusLoad.ToString());
+            }
             // The instance name is written only when non-empty, matching getTsStr.
             if (!string.IsNullOrEmpty(TransportLayerInstance))
             {
@@ -73,7 +77,7 @@ namespace bravelia.ASAP2.XCP
             }
             foreach (var item in OptionalTLCmds)
             {
-                writeValue(wr, prefix, A2LC_OPTIONAL_CMD, item);
+                writeValue(wr, prefix, A2LC_OPTIONAL_TL_SUBCMD, item);
             }
             // Own values are written before the base output, so the fixed fields precede any child
             // nodes.
@@ -588,7 +592,9 @@ namespace bravelia.ASAP2.XCP
         /// </summary>
         protected A2LXCP_MEDIA(A2LXCP_MEDIA src) : base(int.MaxValue)
         {
-            _OptionalTLCmds = new OptionalCommandSet();
+            _OptionalTLCmds = new OptionalCommandSet(src.OptionalTLCmds ?? Enumerable.Empty<string>());
+            TransportLayerInstance = src.TransportLayerInstance;
+            MaxBusLoad = src.MaxBusLoad;
             Parent = src.Parent;
             if (src.Childs is object)
             {
