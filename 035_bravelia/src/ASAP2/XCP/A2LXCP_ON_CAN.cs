@@ -143,7 +143,7 @@ namespace bravelia.ASAP2.XCP
             if (!string.IsNullOrEmpty(TransportLayerInstance))
                 write(wr, node_name, true, A2LC_TRANSPORT_LAYER_INSTANCE, TransportLayerInstance);
             foreach (var optCmd in OptionalTLCmds)
-                writeValue(wr, node_name, A2LC_OPTIONAL_CMD, optCmd);
+                writeValue(wr, node_name, A2LC_OPTIONAL_TL_SUBCMD, optCmd);
             base.writeNode(wr, major, minor, filteredNodes);
         }
         /// <summary> Initializes a new instance of the <see cref="A2LXCP_ON_CAN"/> class.</summary>
