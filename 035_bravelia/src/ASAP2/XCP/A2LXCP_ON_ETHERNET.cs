@@ -56,8 +56,12 @@ namespace bravelia.ASAP2.XCP
             // so member names must stay the exact suffix.
             if (PacketAlignment != XCP_PACKET_ALIGMENT.NotSet)
                 writeValue(wr, node_name, null, "PACKET_ALIGNMENT" + PacketAlignment.ToString());
+            if (MaxBitRate > 0)
+                writeValue(wr, node_name, A2LC_MAX_BIT_RATE, MaxBitRate.ToString());
+            if (MaxBusLoad > 0)
+                writeValue(wr, node_name, A2LC_MAX_BUS_LOAD, MaxBusLoad.ToString());
             foreach (var optCmd in OptionalTLCmds)
-                writeValue(wr, node_name, A2LC_OPTIONAL_CMD, optCmd);
+                writeValue(wr, node_name, A2LC_OPTIONAL_TL_SUBCMD, optCmd);
             // The base class writes its own content after the Ethernet parameters.
             base.writeNode(wr, major, minor, filteredNodes);
         }
@@ -69,8 +73,12 @@ namespace bravelia.ASAP2.XCP
         protected A2LXCP_ON_ETHERNET(A2LXCP_ON_ETHERNET src) : base(src)
         {
             Version = src.Version;
-            Address = "127.0.0.1";
+            Address = src.Address;
             Port = src.Port;
+            HostName = src.HostName;
+            IPV6 = src.IPV6;
+            MaxBitRate = src.MaxBitRate;
+            PacketAlignment = src.PacketAlignment;
         }
         /// <summary>Reads the configuration from stream.</summary>
         internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
