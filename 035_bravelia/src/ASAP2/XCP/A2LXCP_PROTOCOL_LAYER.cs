@@ -217,8 +217,8 @@ namespace bravelia.ASAP2.XCP
             MaxCTO = (byte)Math.Min(parameterList[idx++].parse2IntVal(), 255);
             MaxDTO = (ushort)Math.Min(parameterList[idx++].parse2IntVal(), 0xFFFF);
             // Optional keywords may come in any order. Unknown tokens are skipped one at a time,
-            // and the last list entry is never looked at as a keyword.
-            while (idx < parameterList.Count - 1)
+            // and every list entry up to the last is looked at as a keyword.
+            while (idx < parameterList.Count)
             {
                 // The keyword itself is consumed here. Keywords with an argument advance idx again
                 // in their case.
