@@ -62,7 +62,7 @@ namespace bravelia.Comm.CCP
                 PIDSlaveMaster pidSlave = (PIDSlaveMaster)Data[0];
                 if (Data[0] >= 0xFE)
                 {
-                    strRet = $"{pidSlave}({(CmdResult)Data[1]})";
+                    strRet = Data.Length > 1 ? $"{pidSlave}({(CmdResult)Data[1]})" : pidSlave.ToString();
                 }
                 else
                 {
@@ -168,7 +168,7 @@ namespace bravelia.Comm.CCP
             try
             {
                 ptr = Marshal.AllocHGlobal(msgSize);
-                Marshal.StructureToPtr(objectToSend, ptr, true);
+                Marshal.StructureToPtr(objectToSend, ptr, false);
                 Marshal.Copy(ptr, returnBytes, 0, msgSize);
 
                 if (additionalData != null)
