@@ -567,9 +567,12 @@ namespace bravelia.Comm.CCP
                 if (!runProgram && page == ECUPage.Flash)
                     return false;
 
-                address = this.mapAddress(address);
-                if (s.Default.CCPAddressTranslation)
-                    address = mCCPIf.computeAddress(addressExtension, address, page);
+                if (address != UInt32.MaxValue)
+                {
+                    address = this.mapAddress(address);
+                    if (s.Default.CCPAddressTranslation)
+                        address = mCCPIf.computeAddress(addressExtension, address, page);
+                }
 
                 var rc = CmdResult.OK;
                 try
@@ -679,8 +682,8 @@ namespace bravelia.Comm.CCP
             if (ActivePage == page) return true;
 
             // from cache
-            RespBase tmp1;
-            if (!this.mResponses.TryGetValue(CommandCode.GetActiveCALPage, out tmp1))
+            RespBase tmp1 = GetResponse<RespBase>(CommandCode.GetActiveCALPage);
+            if (tmp1 == null)
                 return false;
             var tmp2 = (RespGetActiveCALPage)tmp1;
             A2LCCP_DEFINED_PAGES tmp;
@@ -751,7 +754,8 @@ namespace bravelia.Comm.CCP
             // ExchangeID is read again to check that the protection bit of this resource has
             // cleared. If it is still set, the result is Generic.
             RespExchangeID respId;
-            ExchangeID(out respId);
+            if ((res = ExchangeID(out respId)) != CmdResult.OK)
+                return res;
             if ((respId.Protection & resource) != ResourceType.None)
                 return CmdResult.Generic;
 
@@ -909,7 +913,8 @@ namespace bravelia.Comm.CCP
         }
 
         /// <summary>
-        /// Always stops with START_STOP_ALL, whatever doSynchronized says. The finally block clears
+        /// Stops with START_STOP_ALL when allowed, whatever doSynchronized says, else each list
+        /// with START_STOP. The finally block clears
         /// the running flag even when the command fails, so incoming frames are dropped from then
         /// on.
         /// </summary>
@@ -926,8 +931,20 @@ namespace bravelia.Comm.CCP
                 }
 
                 CmdResult result;
-                if ((result = StartStopAll(StartStopMode.Stop)) != CmdResult.OK)
-                    return false;
+                if (isAllowedRequest(CommandCode.StartStopAll))
+                {
+                    if ((result = StartStopAll(StartStopMode.Stop)) != CmdResult.OK)
+                        return false;
+                }
+                else
+                {
+                    foreach (DAQList daq in daqActiveLists)
+                    {
+                        if (daq.ODTs.Count > 0 &&
+                            (result = StartStop(StartStopMode.Stop, (Byte)daq.DAQNo, (byte)(daq.ODTs.Count - 1), (byte)SourceAndRasterMap[daq.DAQNo].Raster.EvtChnNo, 1)) != CmdResult.OK)
+                            return false;
+                    }
+                }
 
                 mLog.Debug(String.Format("{0} DAQ lists stopped", daqActiveLists.Count));
                 return true;
