@@ -79,10 +79,10 @@ namespace bravelia.Comm.CCP {
         [Description("internal timeout")] InternalTimeout = 0x12,
         [Description("key request")] KeyRequest = 0x18,
         [Description("session status request")] SessionStateRequest = 0x19,
-        [Description("cold start request")] ColdStartRequest = 0x1A,
-        [Description("cal. data init. request")] CALDataInitRequest = 0x1B,
-        [Description("DAQ list init. request")] DAQListInitRequest = 0x1C,
-        [Description("code update request")] CodeUpdateRequest = 0x1D,
+        [Description("cold start request")] ColdStartRequest = 0x20,
+        [Description("cal. data init. request")] CALDataInitRequest = 0x21,
+        [Description("DAQ list init. request")] DAQListInitRequest = 0x22,
+        [Description("code update request")] CodeUpdateRequest = 0x23,
 
         // Spec says to return an error to master if any of these
         // errors are detected.
