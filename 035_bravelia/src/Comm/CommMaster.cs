@@ -295,7 +295,7 @@ namespace bravelia.Comm
                 if (!(sucess = this.setPage(ECUPage.RAM))) return sucess;
             }
             
-            sucess = this.writeSync(0, address, data);
+            sucess = this.writeSync((byte)layoutRef.AddressExtension, address, data);
 
             if (sucess && writeAxisRefs)
             {
@@ -307,7 +307,7 @@ namespace bravelia.Comm
                         A2LAXIS_PTS axisPts = descrList[i].RefAxisPtsRef;
                         // Shared axis points are written without following their own axis
                         // references. A missing axis reference counts as failure.
-                        sucess = (axisPts != null && this.writeCharacteristic(dataFile, axisPts, false, criterionValues));
+                        sucess &= (axisPts != null && this.writeCharacteristic(dataFile, axisPts, false, criterionValues));
                     }
                 }
             }
@@ -344,7 +344,7 @@ namespace bravelia.Comm
                     if (descrList[i].AxisType == AXIS_TYPE.COM_AXIS)
                     {
                         A2LAXIS_PTS axisPts = descrList[i].RefAxisPtsRef;
-                        sucess = (axisPts != null && this.readCharacteristic(pageToReadFrom, dataFile, axisPts, false, criterionValues));
+                        sucess &= (axisPts != null && this.readCharacteristic(pageToReadFrom, dataFile, axisPts, false, criterionValues));
                     }
                 }
             }
