@@ -161,6 +161,11 @@ namespace bravelia.Comm
 					// measurement and its address mapping.
 					while (elemOffset > 0)
 					{
+						if (lastODTList.Count == 0)
+						{
+							ODTs.Remove(lastODTList.PID);
+							lastODTList = ODTs.Last().Value;
+						}
 						idx = lastODTList.Count - 1;
 						var entry = lastODTList[idx];
 						elemOffset -= (byte)entry.Size;
