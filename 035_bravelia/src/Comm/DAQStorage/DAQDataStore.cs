@@ -66,13 +66,14 @@ namespace bravelia.Comm.DAQStorage
             if (entry.DAQPosition < 0)
                 throw new NotSupportedException("this is only a data part of requested argument");
 
+            double appendedUpTo = double.NaN;
             if (!append)
             {
                 times.Clear();
                 values.Clear();
             }
             else if (times.Count > 0)
-                start = times[times.Count - 1] + double.Epsilon;
+                start = appendedUpTo = times[times.Count - 1];
 
             if (end < start)
                 return;
@@ -95,6 +96,8 @@ namespace bravelia.Comm.DAQStorage
             var bitMask = measurement.BitMask;
             foreach (var sample in samples)
             {
+                if (sample.Time <= appendedUpTo)
+                    continue;
                 times.Add((double)sample.Time);
                 var value = sample.Data.getSingleRawValue(entry.DAQPosition, dataType, byteOrder, bitMask, 1);
                 if (compuMethod != null)
