@@ -105,7 +105,7 @@ namespace bravelia.Comm.XCP
             {
                 // The check runs before a list is added, so the last accepted list can take the
                 // total past 252 ODTs.
-                if (littleEndian && odtCount >= 0xFF - 3)
+                if (ID_offset == 1 && odtCount >= 0xFF - 3)
                     break;
 
                 var daqNo = item.Key;
