@@ -74,9 +74,9 @@ namespace bravelia.Comm.XCP
                         return double.NaN;
                     ticks = dataFrame[index];
                     // A smaller tick count than last time is taken as a counter wrap, and the
-                    // difference is measured up to the counter maximum. Example: last 0xF0, now
-                    // 0x10 gives 0x10 + (0xFF - 0xF0) = 31 ticks.
-                    rawValue = ticks < lastTimeStampTicks ? ticks + (0xFFL - lastTimeStampTicks) : ticks - lastTimeStampTicks; // sic!
+                    // difference is counted through the wrap. Example: last 0xF0, now
+                    // 0x10 gives 0x10 + (0x100 - 0xF0) = 32 ticks.
+                    rawValue = ticks < lastTimeStampTicks ? ticks + (0x100L - lastTimeStampTicks) : ticks - lastTimeStampTicks;
                     break;
                 case (XCP_TIMESTAMP_SIZE.WORD):
                     if (dataFrame.Length - index < 2)
@@ -84,13 +84,13 @@ namespace bravelia.Comm.XCP
                     // BitConverter reads in host order; littleEndian requests an extra byte swap
                     // on top of that.
                     ticks = littleEndian ? BitConverter.ToUInt16(dataFrame, index).changeEndianess() : BitConverter.ToUInt16(dataFrame, index);
-                    rawValue = ticks < lastTimeStampTicks ? ticks + (0xFFFFL - lastTimeStampTicks) : ticks - lastTimeStampTicks; // sic!
+                    rawValue = ticks < lastTimeStampTicks ? ticks + (0x10000L - lastTimeStampTicks) : ticks - lastTimeStampTicks;
                     break;
                 case (XCP_TIMESTAMP_SIZE.DWORD):
                     if (dataFrame.Length - index < 4)
                         return double.NaN;
                     ticks = littleEndian ? BitConverter.ToUInt32(dataFrame, index).changeEndianess() : BitConverter.ToUInt32(dataFrame, index);
-                    rawValue = ticks < lastTimeStampTicks ? ticks + (0xFFFFFFFFL - lastTimeStampTicks) : ticks - lastTimeStampTicks; // sic!
+                    rawValue = ticks < lastTimeStampTicks ? ticks + (0x100000000L - lastTimeStampTicks) : ticks - lastTimeStampTicks;
                     break;
                 default:
                     return double.NaN;
