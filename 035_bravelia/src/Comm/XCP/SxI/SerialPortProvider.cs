@@ -72,6 +72,11 @@ namespace bravelia.Comm.XCP.SxI
         {
             try
             {
+                // Any earlier read loop must finish before the write lock is taken.
+                _shutdownEvent.Set();
+                _readTask?.Wait();
+                _readTask?.Dispose();
+                _readTask = null;
                 m_rwLock.EnterWriteLock();
                 // Any earlier port is disposed before a new one is opened on the same name.
                 m_sPort?.Dispose();
@@ -129,7 +134,7 @@ namespace bravelia.Comm.XCP.SxI
                     m_rwLock.EnterReadLock();
                     // Drains all waiting bytes into one buffer of at most 64 KiB. Errors, such as
                     // a port that is gone, end this pass silently.
-                    while (m_sPort.BytesToRead > 0)
+                    while (readed < buffer.Length && m_sPort.BytesToRead > 0)
                     {
                         int rlen = m_sPort.Read(buffer, readed, buffer.Length - readed);
                         readed += rlen;
