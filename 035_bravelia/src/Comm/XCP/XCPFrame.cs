@@ -268,10 +268,11 @@ namespace bravelia.Comm.XCP
         public override string ToString()
         {
             string type;
-            // Requires at least one data byte, unlike getTypeStr, which labels empty frames
-            // "Unknown".
-            byte firstByte = Data[0];
-            if (IsMasterFrame)
+            // Empty frames are labelled "Unknown", like getTypeStr does.
+            byte firstByte = Data.Length > 0 ? Data[0] : (byte)0;
+            if (Data.Length == 0)
+                type = "Unknown";
+            else if (IsMasterFrame)
                 type = ((CommandCode)firstByte).ToString();
             else if (firstByte >= 0xFC)
                 type = ((PIDSlaveMaster)firstByte).ToString();
@@ -444,7 +445,7 @@ namespace bravelia.Comm.XCP
             {
                 // Create object first
                 pnt = Marshal.AllocHGlobal(xcpFrameDataLen);
-                Marshal.StructureToPtr(objectToSend, pnt, true);
+                Marshal.StructureToPtr(objectToSend, pnt, false);
 
                 // Check for header bytes
                 if (headerLenoffset > 0)
