@@ -369,6 +369,8 @@ namespace bravelia.Comm.XCP
         public CmdResult ShortDownload(byte[] bytes, byte addressExtension, uint address)
         {
             var cmd = new CmdShortDownload((byte)bytes.Length, addressExtension, address);
+            if (ChangeEndianess)
+                cmd.changeEndianness();
             var request = XCPFrame.toByteArray(mHeaderLen, mCtr, cmd, bytes);
             return CommKernel.Transceive<RespBase>(this, request, out RespBase _, -1);
         }
@@ -454,6 +456,8 @@ namespace bravelia.Comm.XCP
             // frame, so 20 entries go out as 7, 7 and 6.
             int maxEntries = (MaxCTO - 2) / 8, position = 0;
             CmdResult result = CmdResult.OK;
+            if (maxEntries < 1 && entries.Count > 0)
+                return CmdResult.ERR_INVALID_ARGUMENT;
             while (position < entries.Count)
             {
                 var data = new List<byte>();
@@ -735,7 +739,7 @@ namespace bravelia.Comm.XCP
         {
             isFixed = false;
             respCANID = uint.MaxValue;
-            var data = BitConverter.GetBytes(daqListNo);
+            var data = BitConverter.GetBytes(ChangeEndianess ? daqListNo.changeEndianess() : daqListNo);
             CmdResult result = TransportLayerCmd((byte)TransportLayerCmds.GetDaqId, data, out byte[] respData);
             // A response that is too short keeps the result code and leaves isFixed false and
             // respCANID at uint.MaxValue. An OK result alone therefore does not prove an id was
