@@ -105,11 +105,15 @@ namespace bravelia.Comm.XCP
 
                 FrameData.CopyTo(alignment, data, 0, length);
 
-                // The first two bytes after the padding hold the packet length, little-endian on
-                // the wire.
-                ushort msgLen = BitConverter.ToUInt16(data, 0);
-                if (!BitConverter.IsLittleEndian)
-                    msgLen = msgLen.changeEndianess();
+                // The first byte, or the first two bytes for word formats, after the padding hold
+                // the packet length, little-endian on the wire.
+                ushort msgLen = data[0];
+                if (FrameFormat != XCP_HEADER_LEN.BYTE && FrameFormat != XCP_HEADER_LEN.CTR_BYTE && FrameFormat != XCP_HEADER_LEN.FILL_BYTE)
+                {
+                    msgLen = BitConverter.ToUInt16(data, 0);
+                    if (!BitConverter.IsLittleEndian)
+                        msgLen = msgLen.changeEndianess();
+                }
 
                 // Example: msgLen 3 with a CTR_WORD header (4 bytes) and a word checksum (2 bytes)
                 // gives 9 bytes.
@@ -129,7 +133,8 @@ namespace bravelia.Comm.XCP
 
                 // The frame bytes are consumed before the checksum test, so a corrupt frame is
                 // discarded and not retried.
-                FrameData.RemoveRange(0, frameLength);
+                FrameData.RemoveRange(0, alignment + frameLength);
+                alignment = 0;
 
                 // checksum
                 if (ChecksumLen > 0 && !checksumValid(data, frameLength))
@@ -223,6 +228,7 @@ namespace bravelia.Comm.XCP
                             else
                             {
                                 searchState = SEARCH_STATE.WAIT_FOR_SYNC;
+                                FrameData.Clear();
                                 continue;
                             }
                             break;
@@ -244,6 +250,8 @@ namespace bravelia.Comm.XCP
                         // the next call.
                         break;
                     }
+                    else if (FrameData.Count == 0)
+                        searchState = SEARCH_STATE.WAIT_FOR_SYNC;
                 }
 
                 // Removes only the bytes examined so far, including any dropped before a SYNC.
