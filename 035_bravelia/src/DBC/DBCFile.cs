@@ -324,7 +324,7 @@ namespace bravelia.DBC
 
                         case Keyword.NS_:
                             if (!string.IsNullOrEmpty(remainder))
-                                ns.Add(keyword);
+                                ns.Add(remainder);
                             while ((line2 = reader.ReadLine()?.Trim(SPACE_SEMICOLON_DELIMITER)) != null)
                             {
                                 if (line2.StartsWith(Keyword.BS_.ToString()) ||
@@ -513,7 +513,7 @@ namespace bravelia.DBC
                                             if (m.Success)
                                             {
                                                 line2 = line2.Substring(m.Index + m.Length);
-                                                if (file.Sources.TryGetValue(attribName, out SourceType src))
+                                                if (file.Sources.TryGetValue(m.Groups[1].Value, out SourceType src))
                                                     src.Attributes[attribName] = new AttributeType(attrDef, line2.Trim(QUOTE_SEMICOLON_DELIMITER));
                                             }
                                             break;
@@ -549,7 +549,7 @@ namespace bravelia.DBC
                                             if (m.Success)
                                             {
                                                 line2 = line2.Substring(m.Index + m.Length);
-                                                if (file.Environments.TryGetValue(attribName, out EnvironmentType env))
+                                                if (file.Environments.TryGetValue(m.Groups[1].Value, out EnvironmentType env))
                                                     env.Attributes[attribName] = new AttributeType(attrDef, line2.Trim(QUOTE_SEMICOLON_DELIMITER));
                                             }
                                             break;
@@ -696,6 +696,12 @@ namespace bravelia.DBC
                 if (!string.IsNullOrEmpty(Comment))
                     writer.WriteLine("CM_ \"" + Comment + "\";");
 
+                foreach (EnvironmentType env in Environments.Values)
+                {
+                    string envComment = ((IDBCComment)env).toFileComment();
+                    if (!string.IsNullOrEmpty(envComment)) writer.WriteLine(envComment);
+                }
+
                 foreach (SourceType source in Sources.Values)
                 {
                     string comment = ((IDBCComment)source).toFileComment();
@@ -739,6 +745,12 @@ namespace bravelia.DBC
                                 writer.WriteLine(attrValue.toFileString(signal));
                         }
                     }
+                }
+
+                foreach (EnvironmentType env in Environments.Values)
+                {
+                    foreach (AttributeType attrValue in env.Attributes.Values)
+                        writer.WriteLine(attrValue.toFileString(env));
                 }
 
                 // VAL_
@@ -1340,7 +1352,7 @@ namespace bravelia.DBC
                         sb.Append($"{Convert.ToInt64(Min)} {Convert.ToInt64(Max)}");
                         break;
                     case AttribDefValueType.FLOAT:
-                        sb.Append($"{Min} {Max}");
+                        sb.Append(string.Format(CultureInfo.InvariantCulture, "{0} {1}", Min, Max));
                         break;
                     case AttribDefValueType.ENUM:
                         if (Enums != null)
@@ -1448,6 +1460,9 @@ namespace bravelia.DBC
                         break;
                     case SignalType x:
                         sb.Append($"BA_ \"{name}\" SG_ {x.Msg.ID} {x.Name} {strValue};");
+                        break;
+                    case EnvironmentType x:
+                        sb.Append("BA_ \"" + name + "\" EV_ " + x.Name + " " + strValue + ";");
                         break;
                     default:
                         // Any other parent, null included, gives the network form without an
@@ -1654,7 +1669,7 @@ namespace bravelia.DBC
                 StringBuilder sb = new StringBuilder();
                 // Integer environments write limits and start value truncated toward zero, so 2.7
                 // becomes 2. Access is written as DUMMY_NODE_VECTOR plus its enum number.
-                sb.AppendFormat("EV_ {0}: {1} [{2}|{3}] \"{4}\" {5} {6} {7}",
+                sb.AppendFormat(CultureInfo.InvariantCulture, "EV_ {0}: {1} [{2}|{3}] \"{4}\" {5} {6} {7}",
                     Name, // 0
                     (int)Type,// 1
                     Type == EnvType.Integer ? (long)Min : Min,// 2
@@ -2057,7 +2072,7 @@ namespace bravelia.DBC
                         }
                         byte[] buffer = signal.toRaw(phy);
                         for (int i = 0; i < buffer.Length; i++)
-                            raw |= (ulong)buffer[i] << (i * 8) + signal.Start;
+                            raw |= (BigInteger)buffer[i] << (i * 8) + signal.Start;
                         // Only signals that received a value count toward the frame length.
                         maxBitLen = Math.Max(maxBitLen, signal.Start + signal.Len);
                     }
@@ -2280,7 +2295,7 @@ namespace bravelia.DBC
                 {
                     if (!_bitPosCorrected)
                         return _start;
-                    return getOriginaStart(_start);
+                    return getFileStart(_start);
                 }
             }
 
@@ -2596,7 +2611,7 @@ namespace bravelia.DBC
 
             /// <summary>
             /// Maps a big-endian start bit as written in the file to the bit position that
-            /// getRawValue shifts by, and OriginalStart runs the same mapping again for saving. If
+            /// getRawValue shifts by; OriginalStart maps it back for saving. If
             /// the signal fits in the bits from newStart down to bit 0 of its byte, the result is
             /// newStart - _len + 1: start 15 with length 4 gives 12, and start 7 with length 8
             /// gives 0. Otherwise the bit index is mirrored inside its byte, and 65528 (0xFFF8)
@@ -2607,6 +2622,16 @@ namespace bravelia.DBC
                 return (ushort)(7 - (newStart % 8) + (_len - 1) < 8 ?
                     newStart - _len + 1 : // new start fits into the same byte 
                     (~newStart & 7) + (newStart & 65528)); // new start overlaps byte
+            }
+
+            /// <summary>
+            /// Inverse of getOriginaStart: maps a corrected start bit back to file numbering.
+            /// </summary>
+            private ushort getFileStart(ushort start)
+            {
+                return (ushort)((start % 8) + _len <= 8 ?
+                    start + _len - 1 :
+                    (~start & 7) + (start & 65528));
             }
 
             /// <summary>
@@ -2953,7 +2978,7 @@ namespace bravelia.DBC
 
                 // Start is written as OriginalStart, so the file keeps its own bit numbering even
                 // after open has remapped big-endian signals.
-                sb.AppendFormat(" SG_ {0}{1} : {2}|{3}@{4}{5} ({6},{7}) [{8}|{9}] \"{10}\"",
+                sb.AppendFormat(CultureInfo.InvariantCulture, " SG_ {0}{1} : {2}|{3}@{4}{5} ({6},{7}) [{8}|{9}] \"{10}\"",
                     Name,
                     (_flags & SignalFlagsType.MultiplexSignal) > 0 ? " M" :
                         ((_flags & SignalFlagsType.Multiplexed) > 0 ? $" m{_index}" : string.Empty),
