@@ -68,7 +68,7 @@ namespace bravelia.Diagnose.Comm.DoIp
                     Socket.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref mRemoteEP, receive, this);
                 }
                 else
-                    Socket.BeginReceive(buffer, 0, buffer.Length, SocketFlags.None, receive, this);
+                    Socket.BeginReceive(buffer, mWritePos, buffer.Length - mWritePos, SocketFlags.None, receive, this);
             }
 
             public bool sendTo(BaseFrame frame, EndPoint ep)
