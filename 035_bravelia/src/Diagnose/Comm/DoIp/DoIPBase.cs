@@ -184,6 +184,7 @@ namespace bravelia.Diagnose.Comm.DoIp
         protected internal void receive(IAsyncResult ar)
         {
             var comm = (Communicator)ar.AsyncState;
+            bool restarted = false;
             try
             {
                 List<BaseFrame> frames = new List<BaseFrame>();
@@ -202,6 +203,7 @@ namespace bravelia.Diagnose.Comm.DoIp
                         frames.Add(frame);
                     }
                     comm.beginReceive(receive);
+                    restarted = true;
                 }
                 foreach (var x in frames)
                 {
@@ -212,6 +214,17 @@ namespace bravelia.Diagnose.Comm.DoIp
             }
             catch
             {
+                if (!restarted)
+                {
+                    comm.mReadPos = comm.mWritePos = 0;
+                    try
+                    {
+                        comm.beginReceive(receive);
+                    }
+                    catch
+                    {
+                    }
+                }
             }
         }
 
