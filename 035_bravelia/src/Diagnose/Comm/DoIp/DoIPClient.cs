@@ -164,6 +164,8 @@ namespace bravelia.Diagnose.Comm.DoIp
                 }
                 catch
                 {
+                    comm.Socket?.Dispose();
+                    comm.Socket = null;
                 }
             }
             return comm;
@@ -271,13 +273,19 @@ namespace bravelia.Diagnose.Comm.DoIp
                     comm.BytesReceived += bytesRead;
                     // All complete frames in the buffer are collected first, because one datagram
                     // may hold several.
-                    while (tryAcquire(comm, ip, out BaseFrame frame))
+                    try
                     {
-                        frames.Add(frame);
+                        while (tryAcquire(comm, ip, out BaseFrame frame))
+                        {
+                            frames.Add(frame);
+                        }
                     }
-                    // Receiving is re-armed before the collected frames are handled. A read of
-                    // zero bytes does not re-arm, so listening ends there.
-                    comm.setReceiveCallback(entityDiscoveryReceive); // continue receive
+                    finally
+                    {
+                        // Receiving is re-armed before the collected frames are handled. A read of
+                        // zero bytes does not re-arm, so listening ends there.
+                        comm.setReceiveCallback(entityDiscoveryReceive); // continue receive
+                    }
                 }
                 foreach (BaseFrame frame in frames)
                 {
@@ -308,7 +316,7 @@ namespace bravelia.Diagnose.Comm.DoIp
                                         // The tester address grows with the entity count. With two
                                         // entities already stored, the next one uses 0x0E80 + 2 =
                                         // 0x0E82 (3714).
-                                        data.Client = new DoIPClient(localEp, anneoncement,
+                                        data.Client = new DoIPClient(((IPEndPoint)ip).Address, localEp,
                                             Activation.Default, (ushort)(DefaultTesterAdr + Entities.Count));
                                         // Status and power mode are queried synchronously while
                                         // Entities and Interfaces are locked, so readers of either
@@ -341,6 +349,7 @@ namespace bravelia.Diagnose.Comm.DoIp
         {
             lock (oDiscoverySync)
             {
+                mEntityAnnouncementComm?.Dispose();
                 mEntityAnnouncementComm = new Communicator(createBroadcastSocket(localIp.AddressFamily),
                     entityDiscoveryReceive, new IPEndPoint(localIp, port), true);
             }
