@@ -112,7 +112,7 @@ namespace bravelia.Diagnose.Comm {
                             mSequenceNo++;
 
                             if (SendData.Count == DataPos + remainingBytes)
-                                State = MsgState.PendingRcv;
+                                State = mAwaitResponse ? MsgState.PendingRcv : MsgState.Success;
                             // block complete, wait for next flow control frame?
                             else if (--mBlockCounter == 0 && mRequestBlockSize > 0) {
                                 mBlockCounter = mRequestBlockSize;
@@ -152,7 +152,7 @@ namespace bravelia.Diagnose.Comm {
             ushort ta = BitConverter.ToUInt16(a, 2);
             if (BitConverter.IsLittleEndian) ta = ta.changeEndianess();
 
-            return onReceived(a);
+            return onReceived(a.Skip(4).ToArray());
         }
 
             public MsgState onReceived(byte[] data) {
