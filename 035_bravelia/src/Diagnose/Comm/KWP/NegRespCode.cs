@@ -23,7 +23,7 @@ namespace bravelia.Diagnose.Comm.KWP
 		ExceededNumberOfAttempts = 0x36,
 		RequiredTimeDelayNotExpired = 0x37,
 		DownloadNotAccepted = 0x40,
-		ImproperDownloadType = 0x42,
+		ImproperDownloadType = 0x41,
 		CanNotDownloadToSpecifiedAddress = 0x42,	// see 8.2.4.3
 		CanNotDownloadNumberOfBytesRequested = 0x43, // see 8.2.4.3
 		UploadNotAccepted = 0x50,
