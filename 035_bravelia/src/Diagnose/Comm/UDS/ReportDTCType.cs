@@ -42,6 +42,6 @@ namespace bravelia.Diagnose.Comm.UDS
 		/// member.
 		/// </summary>
 		ReportWWHOBDDTCByMaskRecord = 0x42,
-		ReportWWHOBDDTCWithPermanentStatus = 0x43,
+		ReportWWHOBDDTCWithPermanentStatus = 0x55,
 	}
 }
