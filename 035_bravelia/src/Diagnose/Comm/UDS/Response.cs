@@ -287,6 +287,8 @@ namespace bravelia.Diagnose.Comm.UDS
             var list = new List<DTCAndStatusRecord>();
             while (offset < response.Count)
             {
+                // Each record starts with a severity byte and a functional unit byte before the DTC and status.
+                offset += 2;
                 list.Add(new DTCAndStatusRecord(response, ref offset));
             }
             this.DTCs = list.ToArray();
