@@ -120,7 +120,11 @@ namespace bravelia.Diagnose.Comm.UDS {
                 if (Monitor.TryEnter ( ( object ) mInstances, 0 ))
                     try {
                         foreach (var uds in mInstances)
-                            uds.updateServices ( );
+                            try {
+                                uds.updateServices ( );
+                            } catch (Exception ex) {
+                                mLog.Error ( ex.ToString ( ) );
+                            }
                     } catch {
                     } finally {
                         Monitor.Exit ( ( object ) mInstances );
@@ -336,8 +340,6 @@ namespace bravelia.Diagnose.Comm.UDS {
         }
 
         public override void Dispose() {
-            base.Dispose ( );
-            clearServices ( );
             lock (mInstances) {
                 // flag task for termination when no instances are active
                 mInstances.Remove(this);
@@ -346,6 +348,8 @@ namespace bravelia.Diagnose.Comm.UDS {
                     mUpdateTask.Wait ( );
                 }
             }
+            base.Dispose ( );
+            clearServices ( );
         }
 
         public sealed class IdentifierRequest {
