@@ -140,6 +140,8 @@ namespace bravelia.Diagnose.Comm.UDS
         {
             // The client assumes the ECU starts in the default session (1).
             _currentDiagSession = 1;
+            _p2Client = p2Client;
+            _p3Client = p3Client;
             _canProvider = canProvider;
             // The handler is registered with the provider here and removed again in Dispose.
             _canProvider.RegisterClient(rspId, _canProvider_OnRxFrame);
@@ -385,7 +387,7 @@ namespace bravelia.Diagnose.Comm.UDS
             var sizeLen = numToByteLength(size);
             // One byte of the reply is taken by the response SID, so at most MaxMsgLen - 1 data
             // bytes fit.
-            if (size > MaxMsgLen - 1)
+            if (_isoTp != null && size > MaxMsgLen - 1)
                 throw new ArgumentException($"Parameter must be <= {MaxMsgLen - 1}", nameof(size));
             // The high nibble is the size length and the low nibble the address length. For
             // example, address 0x80000000 with size 0x100 gives 0x24. The nibbles never overlap,
@@ -515,7 +517,7 @@ namespace bravelia.Diagnose.Comm.UDS
         {
             var addrLen = numToByteLength(address);
             var sizeLen = numToByteLength(size);
-            if (size > MaxMsgLen - 1)
+            if (_isoTp != null && size > MaxMsgLen - 1)
                 throw new ArgumentException($"Parameter must be <= {MaxMsgLen - 1}", nameof(size));
             // The format byte is built the same way as in ReadMemoryByAddress. The size bytes are
             // followed by the payload.
