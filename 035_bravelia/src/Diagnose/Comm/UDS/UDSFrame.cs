@@ -43,7 +43,7 @@ namespace bravelia.Diagnose.Comm.UDS
             get
             {
                 var str = new StringBuilder(this.Service.ToString());
-                if (this.IsError && this.Data.Length > 1)
+                if (this.IsError && this.Data.Length > 2)
                 {
                     str.Append($"({(NegRespCode)this.Data[2]})");
                 }
