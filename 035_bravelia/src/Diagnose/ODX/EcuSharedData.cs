@@ -130,6 +130,8 @@ namespace bravelia.Diagnose.ODX
                 NegResponses.AddRange(this.NEG_RESPONSES);
             if (DIAG_COMMS != null)
                 DiagServices.AddRange(this.DIAG_COMMS);
+            if (STATE_CHARTS != null)
+                StateCharts.AddRange(this.STATE_CHARTS);
             // The dictionary spec is passed on without a null check, even when its element is
             // absent.
             DiagDataDictionarySpec.initialize(this.DIAG_DATA_DICTIONARY_SPEC);
