@@ -61,7 +61,9 @@ namespace bravelia.Diagnose.ODX
                 // Parent is the last one.
                 if (r is BaseVariantRef br)
                 {
-                    Parent = odx.GetRef<BaseVariant>(br);
+                    var parent = odx.GetRef<BaseVariant>(br);
+                    if (parent == null) continue;
+                    Parent = parent;
                     // Collections are appended without removing duplicates.
                     DiagServices.AddRange(Parent.DiagServices);
                     FunctClasses.AddRange(Parent.FunctClasses);
