@@ -73,10 +73,9 @@ namespace bravelia.Diagnose.ODX
             switch(dop.DIAG_CODED_TYPE)
             {
                 case DiagCodedTypeStd std:
-                    // A swap is needed when host order differs from the coded order: a
-                    // little-endian host with high-low data, or a big-endian host with low-high
-                    // data.
-                    ChangeEndianess = BitConverter.IsLittleEndian == std.IS_HIGHLOW_BYTE_ORDER;
+                    // A swap is needed for low-high data, since toValue reads the field with the
+                    // first byte most significant whatever the host order.
+                    ChangeEndianess = !std.IS_HIGHLOW_BYTE_ORDER;
                     _BitLength = (int)std.BIT_LENGTH;
                     Bitmask = Extensions.buildBitmask(BitLength);
                     int byteLength = Extensions.getByteLenFromBitLen(BitLength);
@@ -138,7 +137,7 @@ namespace bravelia.Diagnose.ODX
             // BitLength 10 give a shift of 16 - 2 - 10 = 4.
             int offs = bArr.Length * 8 - (int)ParValue.BIT_POSITION - BitLength;
             big >>= offs;
-            big &= Bitmask;
+            big &= Bitmask != 0 ? Bitmask : (BigInteger.One << BitLength) - 1;
 
             double? v;
             switch (DataType)
