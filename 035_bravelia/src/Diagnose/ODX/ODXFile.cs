@@ -67,7 +67,7 @@ namespace bravelia.Diagnose.ODX
             xmlns.Add("xsi", "http://www.w3.org/2001/XMLSchema-instance");
 
             var dir = Path.GetDirectoryName(path);
-            if (!Directory.Exists(dir))
+            if (!string.IsNullOrEmpty(dir) && !Directory.Exists(dir))
             {
                 Directory.CreateDirectory(dir);
             }
@@ -214,6 +214,8 @@ namespace bravelia.Diagnose.ODX
                                 builder.Append("</table>");
                             }
                         }
+                    }
+                }
 
                         if (value.COMPANY_DATAS?.Count > 0)
                         {
@@ -266,8 +268,6 @@ namespace bravelia.Diagnose.ODX
                             }
                             builder.Append("</table>");
                         }
-                    }
-                }
 
                 if (value is DiagLayerContainer dv)
                 {
@@ -424,6 +424,10 @@ namespace bravelia.Diagnose.ODX
         public static ODXFile open(string path)
         {
             var odx = open(path, true, out var files);
+            if (odx == null)
+            {
+                throw new NonCompliantException("not an ODX file");
+            }
             return open(odx, files);
         }
 
@@ -554,7 +558,7 @@ namespace bravelia.Diagnose.ODX
                         files.Add(file);
                     }
                 }
-                catch
+                catch (Exception) when (!main || Path.GetFileName(file).ToLower() != mainFile)
                 {
                 }
             }
@@ -680,7 +684,7 @@ namespace bravelia.Diagnose.ODX
             {
                 var builder = new StringBuilder(result);
                 var text = match.Groups["hrefvalue"].Value;
-                var str = string.Format("<li><a href=\"file://{0}/{1}\">{2}</a></li>", Path.GetDirectoryName(SourceFile).Replace('\\', '/'), text.Replace("%20", " "), match.Groups["innerxml"].Value);
+                var str = string.Format("<li><a href=\"file://{0}/{1}\">{2}</a></li>", Path.GetDirectoryName(SourceFile)?.Replace('\\', '/'), text.Replace("%20", " "), match.Groups["innerxml"].Value);
                 var value = match.Groups["href"].Value;
                 result = builder.Replace(match.Value, str, match.Index, match.Value.Length).ToString();
                 position = match.Index;
