@@ -53,7 +53,7 @@ namespace bravelia.Diagnose.ODX
             ParBase right)
         {
             if (!(left is ParBaseDef cplx))
-                return 1;
+                return right is ParBaseDef ? 1 : 0;
             if (!(right is ParBaseDef p))
                 return -1;
             int i = cplx.BYTE_POSITION.CompareTo(p.BYTE_POSITION);
