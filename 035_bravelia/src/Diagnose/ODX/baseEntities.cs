@@ -258,9 +258,8 @@ namespace bravelia.Diagnose.ODX
         /// </summary>
         public sealed override string ToString()
         {
-            // The first attribute returned for the concrete type must be its XmlTypeAttribute; any
-            // other attribute there makes the cast throw InvalidCastException.
-            return ((XmlTypeAttribute)this.GetType().GetCustomAttributes(false)[0]).TypeName;
+            // The concrete type must carry an XmlTypeAttribute; other attributes are skipped.
+            return ((XmlTypeAttribute)this.GetType().GetCustomAttributes(typeof(XmlTypeAttribute), false)[0]).TypeName;
         }
     }
 
@@ -389,7 +388,10 @@ namespace bravelia.Diagnose.ODX
             // A null array makes the length comparison false. Null arrays or other lengths fall
             // through and return rawValue unchanged.
             if (this.NUMERATOR?.Length == 2) // linear conversion
-                return (rawValue + this.NUMERATOR[0]) * this.NUMERATOR[1];
+            {
+                double linear = this.NUMERATOR[0] + this.NUMERATOR[1] * rawValue;
+                return this.DENOMINATOR?.Length > 0 ? linear / this.DENOMINATOR[0] : linear;
+            }
             else if (this.NUMERATOR?.Length == 3 && this.DENOMINATOR?.Length == 3) // quadratic polynomial
             {
                 // Any exception falls back to returning rawValue unchanged.
