@@ -45,15 +45,15 @@ namespace bravelia.MDF
         }
 
         /// <summary>
-        /// Master and virtual master channels sort first, and x is checked before y. All other
-        /// channels are ordered by name.
+        /// Master and virtual master channels sort first. Channels of the same kind are ordered by
+        /// name.
         /// </summary>
         internal static int CompareByTypeAndName(ICNBLOCK x, ICNBLOCK y)
         {
             if (x == y)
                 return 0;
             if (x.ChannelType == ChannelType.Master || x.ChannelType == ChannelType.VirtualMaster)
-                return -1;
+                return (y.ChannelType == ChannelType.Master || y.ChannelType == ChannelType.VirtualMaster) ? x.Name.CompareTo(y.Name) : -1;
             if (y.ChannelType == ChannelType.Master || y.ChannelType == ChannelType.VirtualMaster)
                 return 1;
             return x.Name.CompareTo(y.Name);
