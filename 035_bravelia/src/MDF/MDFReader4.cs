@@ -59,6 +59,8 @@ namespace bravelia.MDF
             {
                 int toCopy = (int)Math.Min(dt.Size - dataCopied, 1024 * 64);
                 byte[] chunk = br.ReadBytes(toCopy);
+                if (chunk.Length < toCopy)
+                    throw new EndOfStreamException("Unexpected end of data block.");
                 unzipped.Write(chunk, 0, toCopy);
                 dataCopied += toCopy;
             }
