@@ -455,16 +455,16 @@ namespace bravelia.MDF
 			// check for negative timshift
 			if (!isAnnotation && !double.IsNaN(lastTimestamp) && diff < lastTimestamp)
 			{
-				// A group going backwards moves the time base to that group's last relative time.
-				// Example: base 100, group last at 5, new timestamp 50 gives -50. That is below 5,
-				// so the base becomes 5 and 45 is stored.
-				mLastTimestamp = lastTimestamp;
+				// A group going backwards moves the time base so the entry lands at that group's
+				// last relative time. Example: base 100, group last at 5, new timestamp 50 gives
+				// -50. That is below 5, so the base becomes 45 and 5 is stored.
+				mLastTimestamp = timestamp - lastTimestamp;
 				diff = timestamp - mLastTimestamp;
 				invalid = true;
 			}
             // Annotations skip the check above, so this call cannot re-enter the jump check.
             if (invalid)
-                addAnnotation(diff, Resources.strMDFInvalidTSDesc);
+                addAnnotation(timestamp, Resources.strMDFInvalidTSDesc);
 			return diff;
 		}
 
@@ -517,7 +517,7 @@ namespace bravelia.MDF
 			if (mReceivingDisabled) return;
 
             ChannelGroup cGrp;
-            if (!mChannelGroups.TryGetValue(handle, out cGrp))
+            if (!mChannelGroups.TryGetValue(handle >= 0 ? handle + 1 : handle, out cGrp))
 				throw new ArgumentException(string.Format(Resources.strMDFHandleNotAllocated, handle));
 
 			ICGBLOCK cg = this[handle];
@@ -575,7 +575,7 @@ namespace bravelia.MDF
             cg.CNBlocks.Add(cn);
 			// At least one byte is reserved, even for types narrower than 8 bits.
 			uint byteSize = Math.Max(1, (bits / 8));
-			recSize = bitOffset == 0 ? Math.Max(recSize + byteSize, recSize) : Math.Max(bitOffset + byteSize + 8, recSize);
+			recSize = bitOffset == 0 ? Math.Max(recSize + byteSize, recSize) : Math.Max(bitOffset / 8 + byteSize + 8, recSize);
             cg.RecordSize = (uint)recSize;
 
 			// MDF V3 has a record size limit
@@ -795,7 +795,7 @@ namespace bravelia.MDF
                         throw new ArgumentException(string.Format(Resources.strMDFRecordSizeExeeded, Type, 65534));
                 }
 			}
-			return handle;
+			return daqListNo;
 		}
 
         /// <summary>
@@ -844,7 +844,7 @@ namespace bravelia.MDF
 				if (Type == MDFType.V3 && offset > 65535)
 					throw new ArgumentException(string.Format(Resources.strMDFRecordSizeExeeded, Type, 65534));
 			}
-			return handle;
+			return daqListNo;
 		}
 
 
