@@ -74,9 +74,10 @@ namespace bravelia.MDF
         {
             lock(bw)
             {
+                string zipTemp = null;
                 try
                 {
-                    string zipTemp = Path.GetTempFileName();
+                    zipTemp = Path.GetTempFileName();
 
                     using (BinaryWriter zipBw = new BinaryWriter(new FileStream(zipTemp, FileMode.Create, FileAccess.Write, FileShare.None, 1024 * 1024)))
                     {
@@ -97,7 +98,15 @@ namespace bravelia.MDF
                 }
                 catch
                 {
+                    try
+                    {
+                        if (zipTemp != null && zipTemp != TempFileName)
+                            File.Delete(zipTemp);
+                    }
+                    catch
+                    {
 
+                    }
                 }
                 finally
                 {
