@@ -180,7 +180,7 @@ namespace bravelia.MDF.V3
                     this.NoOfBits = noOfBits;
                     // Splits the combined offset into whole bytes and a bit within a byte. For
                     // example, addOffset 0 and bitOffset 19 give AddOffset 2 and BitOffset 3.
-                    this.AddOffset = (ushort)((addOffset + bitOffset) / 8U);
+                    this.AddOffset = (ushort)(addOffset + bitOffset / 8U);
                     this.BitOffset = (ushort)(bitOffset % 8U);
                     this.ccBlock = ccBlock;
                     this.Comment = comment;
@@ -487,8 +487,10 @@ namespace bravelia.MDF.V3
         {
             long position = bw.BaseStream.Position;
             bw.BaseStream.Position += BlockSize;
-            // Empty or null text writes no text block; the link stays at 0 unless it was set
-            // earlier.
+            // Empty or null text writes no text block and leaves its link at 0.
+            this.longNameLink = 0;
+            this.displayNameLink = 0;
+            this.commentLink = 0;
             if (!string.IsNullOrEmpty(this.LongName))
             {
                 this.longNameLink = (uint)new TXBLOCK(this.LongName).writeBlock(bw, true);
@@ -514,11 +516,15 @@ namespace bravelia.MDF.V3
                 this.cdBlockLink = (uint)this.CDBlock.writeBlock(bw, true);
             }
             // The next sibling is expected here, right after this block's linked blocks. When
-            // isLast is true, nextBlockLink is left as it is.
+            // isLast is true, nextBlockLink is 0.
             long offset = bw.BaseStream.Position;
             if (!isLast)
             {
                 this.nextBlockLink = (uint)offset;
+            }
+            else
+            {
+                this.nextBlockLink = 0;
             }
             bw.BaseStream.Position = position;
             base.writeBlock(bw, true);
