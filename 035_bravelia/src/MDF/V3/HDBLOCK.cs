@@ -199,11 +199,15 @@ namespace bravelia.MDF.V3
                 mCommentOffset = (uint)bw.BaseStream.Position;
                 new TXBLOCK(Comment).writeBlock(bw, true);
             }
+            else
+                mCommentOffset = 0;
             if (!string.IsNullOrEmpty(ProgramSpecificData))
             {
                 mProgramDataOffset = (uint)bw.BaseStream.Position;
                 new TXBLOCK(ProgramSpecificData).writeBlock(bw, true);
             }
+            else
+                mProgramDataOffset = 0;
             // Zero when there are no groups, which ends the chain on read.
             mFirstDGOffset = (uint)(DGBlocks.Count > 0 ? bw.BaseStream.Position : 0);
             for (int i = 0; i < DGBlocks.Count; i++)
@@ -220,10 +224,14 @@ namespace bravelia.MDF.V3
             bw.Write(mOrganization);
             bw.Write(mProject);
             bw.Write(mSubject);
-            bw.Write(mTimeStamp);
-            bw.Write(UTCOffset);
-            bw.Write((UInt16)TimeQuality);
-            bw.Write(mTimerID);
+            if (bw.BaseStream.Position - 64 < BlockSize)
+                bw.Write(mTimeStamp);
+            if (bw.BaseStream.Position - 64 < BlockSize)
+                bw.Write(UTCOffset);
+            if (bw.BaseStream.Position - 64 < BlockSize)
+                bw.Write((UInt16)TimeQuality);
+            if (bw.BaseStream.Position - 64 < BlockSize && mTimerID != null)
+                bw.Write(mTimerID);
 
             return 64;
         }
