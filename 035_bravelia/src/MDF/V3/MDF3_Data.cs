@@ -339,9 +339,9 @@ namespace bravelia.MDF.V3
         public VectorCANType VectorCAN { get { return vectorCAN; } set { vectorCAN = value; } }
         public override long writeBlock(BinaryWriter bw, bool isLast = true)
         {
-            // The body size is added to whatever BlockSize holds, so this assumes it is still the
-            // bare 6. Examples: DIM 6 + 118 = 124, VectorCAN 6 + 80 = 86.
-            BlockSize += (ExtensionType == ExtensionType.DIM ? 6 + 80 + 32 : 8 + 36 + 36);
+            // The size is the bare 6 plus the body size. Examples: DIM 6 + 118 = 124, VectorCAN
+            // 6 + 80 = 86.
+            BlockSize = 6 + (ExtensionType == ExtensionType.DIM ? 6 + 80 + 32 : 8 + 36 + 36);
             long start = base.writeBlock(bw);
             bw.Write((UInt16)ExtensionType);
             byte[] data;
@@ -456,8 +456,8 @@ namespace bravelia.MDF.V3
         public override string Name { get { return "Dependency"; } }
         public override long writeBlock(BinaryWriter bw, bool isLast = true)
         {
-            // Adds to the current BlockSize. With 3 dependencies, 8 + 3 x 12 = 44.
-            this.BlockSize += this.Dependencies.Count * 3 * 4;
+            // Sets BlockSize from the fixed 8 bytes. With 3 dependencies, 8 + 3 x 12 = 44.
+            this.BlockSize = 8 + this.Dependencies.Count * 3 * 4;
             long start = base.writeBlock(bw);
             bw.Write(this.DependencyType);
             // The count is 16 bits, so more than 65535 entries wrap.
