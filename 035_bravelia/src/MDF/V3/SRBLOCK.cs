@@ -59,6 +59,10 @@ namespace bravelia.MDF.V3
             {
                 this.nextBlockLink = (uint)offset;
             }
+            else
+            {
+                this.nextBlockLink = 0;
+            }
             bw.BaseStream.Position = position;
             base.writeBlock(bw, isLast);
             bw.Write(this.nextBlockLink);
