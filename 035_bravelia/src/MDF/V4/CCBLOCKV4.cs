@@ -234,9 +234,12 @@ namespace bravelia.MDF.V4
                     links.Add(new TXBLOCKV4(DefaultText, false).writeBlock(bw));
                     break;
                 case ConversionType.TextRange:
-                    TabSize = (ushort)(KeyValuePairs.Count + 1);
-                    BlockSize += TabSize * 20;
+                    TabSize = (ushort)(KeyValuePairs.Count * 2);
+                    BlockSize += (TabSize << 3) + (KeyValuePairs.Count + 1) * 8;
                     bw.BaseStream.Position = pos + BlockSize;
+                    foreach (string txt in KeyValuePairs.Keys)
+                        links.Add(new TXBLOCKV4(txt, false).writeBlock(bw));
+                    links.Add(new TXBLOCKV4(DefaultText, false).writeBlock(bw));
                     break;
                 case ConversionType.None:
                 case ConversionType.TabRange:
@@ -339,6 +342,11 @@ namespace bravelia.MDF.V4
                         bw.Write(key);
                     break;
                 case ConversionType.TextRange:
+                    foreach (sRange range in KeyValuePairs.Values)
+                    {
+                        bw.Write(range.Min);
+                        bw.Write(range.Max);
+                    }
                     break;
             }
 
