@@ -316,7 +316,7 @@ namespace bravelia.MDF.V4
 
             this.syncType = syncType;
             this.NoOfBits = noOfBits;
-            this.addOffset = (addOffset + bitOffset) / 8;
+            this.addOffset = addOffset + bitOffset / 8;
             this.bitOffset = (byte)(bitOffset % 8);
             this.Flags = flags;
             this.invalBitPos = invalBitPos;
@@ -547,9 +547,9 @@ namespace bravelia.MDF.V4
             bw.Write((uint)AddOffset);
             bw.Write((uint)NoOfBits);
 
-            // Writing overwrites Min and Max from the conversion block and may set
-            // LimitRangeValid, so this call changes the object's state.
-            if (CCBlock != null)
+            // Writing overwrites Min and Max from the conversion block when it has both limits and
+            // may set LimitRangeValid, so this call changes the object's state.
+            if (CCBlock != null && !double.IsNaN(CCBlock.Min) && !double.IsNaN(CCBlock.Max))
             {
                 Min = CCBlock.Min;
                 Max = CCBlock.Max;
