@@ -215,7 +215,7 @@ namespace bravelia.MDF.V4
 
         /// <summary>
         /// Fills the buffer from offset. If the block there holds fewer bytes than the buffer, the
-        /// rest is taken from the block at offset + num. When num is 0, nothing is read.
+        /// rest is taken from the following blocks in turn. When num is 0, nothing is read.
         /// </summary>
         void IDataContainer.readData(long offset, byte[] buffer)
         {
@@ -235,11 +235,18 @@ namespace bravelia.MDF.V4
                 {
                     reader.Read(buffer, 0, (int)num);
                 }
-                offset += num;
-                BinaryReader reader2 = getReader(offset, out long num2);
-                if (reader2 != null)
+                int done = (int)num;
+                while (done < buffer.Length)
                 {
-                    reader2.Read(buffer, (int)num, buffer.Length - (int)num);
+                    offset += num;
+                    BinaryReader reader2 = getReader(offset, out num);
+                    if (reader2 == null || num <= 0L)
+                    {
+                        break;
+                    }
+                    int count = (int)Math.Min(num, (long)(buffer.Length - done));
+                    reader2.Read(buffer, done, count);
+                    done += count;
                 }
             }
         }
