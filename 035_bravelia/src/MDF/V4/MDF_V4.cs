@@ -176,7 +176,7 @@ namespace bravelia.MDF.V4
         internal static void skipBlock(System.IO.BinaryWriter bw, string text, bool forceAlign = false)
         {
             if (string.IsNullOrEmpty(text)) return;
-            bw.BaseStream.Position +=   (24 + text.Length + 1); //write \0
+            bw.BaseStream.Position +=   (24 + Encoding.UTF8.GetByteCount(text) + 1); //write \0
             long num = bw.BaseStream.Position % 8;
             if (forceAlign)
             {
@@ -487,6 +487,7 @@ namespace bravelia.MDF.V4
         private readonly long evSyncBaseValue;
         private readonly double evSyncFactor;
         private string evComment;
+        private string evName;
 
         internal EVBLOCKV4(System.IO.BinaryReader br)
         {
@@ -538,6 +539,9 @@ namespace bravelia.MDF.V4
             Comment = new TXBLOCKV4(br, comment).Text;
         }
 
+        [Category("Data")]
+        public override string Name
+        { get => evName; protected set => evName = value; }
         [Category("Data")]
         public EventType Type => evType;
         [Category("Data")]
