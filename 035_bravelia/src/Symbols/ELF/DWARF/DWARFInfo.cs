@@ -195,14 +195,14 @@ namespace bravelia.Symbols.ELF.DWARF
                             attr.Value = 1;
                             break;
                         case DW_FORM.ref1:
-                            attr.Value = offsetSet + readValue(reader, 1, header.ChangeEndianess) + offsetDie;
+                            attr.Value = offsetSet + readValue(reader, 1, header.ChangeEndianess);
                             break;
                         case DW_FORM.data1:
                         case DW_FORM.flag:
                             attr.Value = (byte)readValue(reader, 1, header.ChangeEndianess);
                             break;
                         case DW_FORM.ref2:
-                            attr.Value = offsetSet + readValue(reader, 2, header.ChangeEndianess) + offsetDie;
+                            attr.Value = offsetSet + readValue(reader, 2, header.ChangeEndianess);
                             break;
                         case DW_FORM.data2:
                             attr.Value = (ushort)readValue(reader, 2, header.ChangeEndianess);
