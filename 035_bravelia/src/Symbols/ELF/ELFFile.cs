@@ -364,7 +364,7 @@ namespace bravelia.Symbols.ELF
                     return false;
                 }
 
-                if (sv.Name.Equals(".bss", StringComparison.OrdinalIgnoreCase))
+                if (".bss".Equals(sv.Name, StringComparison.OrdinalIgnoreCase))
                 {
                     data = new byte[size];
                 }
@@ -984,6 +984,8 @@ namespace bravelia.Symbols.ELF
             MemoryStream ms = null;
 
             fs = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.Read);
+            try
+            {
             if (fs.Length < ELFHeader32.Size1)
             {
                 fs.Close();
@@ -1087,7 +1089,10 @@ namespace bravelia.Symbols.ELF
             }
 
             // Set names
-            res.Sections.setNames(zeroSection, br);
+            if (zeroSection != null)
+            {
+                res.Sections.setNames(zeroSection, br);
+            }
 
             // Get Symtab and strtab
             {
@@ -1149,10 +1154,19 @@ namespace bravelia.Symbols.ELF
                 res.Dwarf = new DWARFInfo(res);
             }
 
-            br?.Close();
-            fs?.Close();
-            ms?.Close();
+            if (copyFileToMemory)
+            {
+                fs.Close();
+            }
             return res;
+            }
+            catch
+            {
+                br?.Close();
+                fs.Close();
+                ms?.Close();
+                throw;
+            }
         }
 
         [Obsolete("Obsolete, use the analyzeDwarf parameter in the ELFFile.open method to disable DWARF support", true)]
@@ -1213,15 +1227,15 @@ namespace bravelia.Symbols.ELF
                     bool isModule = a2lAddr is A2LRECORD_LAYOUT_REF;
                     if (isModule)
                     {
+                        ulong endAddr = Math.Max(dataSegStart == ulong.MaxValue ? 0 : dataSegStart + dataSegLen, s.Address + s.ByteSize);
                         dataSegStart = Math.Min(dataSegStart, s.Address);
-                        ulong endAddr = dataSegStart + s.ByteSize;
-                        dataSegLen = Math.Max(dataSegLen, endAddr - dataSegStart);
+                        dataSegLen = endAddr - dataSegStart;
                     }
 
                     int localA2lSize = a2lAddr.getMemorySize();
-                    if ((ulong)a2lAddr.Address + (ulong)slack == s.Address && localA2lSize == (long)s.ByteSize)
+                    if ((ulong)a2lAddr.Address == s.Address + (ulong)slack && localA2lSize == (long)s.ByteSize)
                     {
-                        values.Add(new UpdateData(a2lAddr, UpdateType.Matched, a2lAddr.Address + (ulong)slack, (ulong)localA2lSize));
+                        values.Add(new UpdateData(a2lAddr, UpdateType.Matched, (ulong)a2lAddr.Address, (ulong)localA2lSize));
                     }
                     else
                     {
@@ -1233,7 +1247,10 @@ namespace bravelia.Symbols.ELF
             }
 
             // finish segment (32-bit aligned)
-            dataSegStart = (ulong)((int)dataSegStart).alignDown(4);
+            if (dataSegStart != ulong.MaxValue)
+            {
+                dataSegStart &= ~3UL;
+            }
             return values;
         }
 
