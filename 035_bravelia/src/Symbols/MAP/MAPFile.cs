@@ -56,7 +56,7 @@ namespace bravelia.Symbols.MAP
                     sb.Insert(0, Name[i]);
                 }
 
-                len = sb.Length; return len <= 0 ? 0 : int.Parse(sb.ToString());
+                len = sb.Length; return len <= 0 ? 0 : int.TryParse(sb.ToString(), out int v) ? v : int.MaxValue;
             }
         }
 
@@ -191,8 +191,8 @@ namespace bravelia.Symbols.MAP
                 }
             }
 
-            // dataSegStart is cast to int before aligning, so only its low 32 bits are used.
-            dataSegStart = (ulong)((int)dataSegStart).alignDown(4);
+            // dataSegStart is aligned down to 4 bytes over its full width, or 0 when nothing matched.
+            dataSegStart = dataSegStart == ulong.MaxValue ? 0 : dataSegStart & ~3UL;
             return ret;
 
             #region Local Functions
