@@ -129,7 +129,7 @@ namespace bravelia.Symbols
                         // A '.' right after a digit ends the part but is also kept as the closing
                         // separator of the next part's index, so "a.1.b" yields a with index 1,
                         // then b.
-                        if (char.IsDigit(symbol[pos])) goto case '_';
+                        if (pos >= 0 && char.IsDigit(symbol[pos])) goto case '_';
                         continue;
                     case '[':
                         if (inName) goto case '_';
