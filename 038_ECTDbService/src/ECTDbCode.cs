@@ -24,7 +24,7 @@ namespace ECTDbService
                 IpInjectorSinkProvider oClientIpInjectorProvider = new IpInjectorSinkProvider();
                 Hashtable p = new Hashtable();
 
-                oServerFromatterProvider.TypeFilterLevel = TypeFilterLevel.Full;
+                oServerFromatterProvider.TypeFilterLevel = TypeFilterLevel.Low;
                 p["portName"] = "TELLARODbServiceIPCPort";
                 p["name"] = "TELLAROServiceBasedDatabaseServer";
                 p["authorizedGroup"] = "Everyone";
