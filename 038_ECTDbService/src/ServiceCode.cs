@@ -80,7 +80,7 @@ namespace ECTDbService
                 // for more (if when does, we ask for more again in the while loop below)
 
 
-                RequestAdditionalTime(nMaxWait);
+                TryRequestAdditionalTime(nMaxWait);
 
                 // create a task to run the OnStop processsing
                 Task t = Task.Factory.StartNew(() => EndServiceTask());
@@ -101,7 +101,7 @@ namespace ECTDbService
                         // this could happen anywhere in the loop
                         break;
                     }
-                    RequestAdditionalTime(nMaxWait);
+                    TryRequestAdditionalTime(nMaxWait);
                 }
 
                 return;
@@ -109,6 +109,18 @@ namespace ECTDbService
 
             }
             base.OnCustomCommand(command);
+        }
+
+        private void TryRequestAdditionalTime(int milliseconds)
+        {
+            try
+            {
+                RequestAdditionalTime(milliseconds);
+            }
+            catch (InvalidOperationException)
+            {
+                // only valid while the service is in a pending state
+            }
         }
 
         protected override void OnStop()
@@ -125,13 +137,16 @@ namespace ECTDbService
             {
                 SafelyEndStatus = (int)SAFELYEND.PERFORMING;
 
-                // shutdown the server from handling any additional client requests
-                RemoteDatabaseManagementStartStopObj.EndRemoting();
+                if (RemoteDatabaseManagementStartStopObj != null)
+                {
+                    // shutdown the server from handling any additional client requests
+                    RemoteDatabaseManagementStartStopObj.EndRemoting();
 
 
-                // called to make sure any primed removable drives are
-                // safely removed before the service is stopped
-                RemoteDatabaseManagementStartStopObj.Dispose();
+                    // called to make sure any primed removable drives are
+                    // safely removed before the service is stopped
+                    RemoteDatabaseManagementStartStopObj.Dispose();
+                }
                 SafelyEndStatus = (int)SAFELYEND.DONE;
             }            
             
@@ -166,7 +181,9 @@ namespace ECTDbService
             }           
             catch (Exception err)
             {
-                Serilog.Log.Information(err.ToString());  
+                Serilog.Log.Error(err.ToString());
+                ExitCode = 1;
+                Stop();
             }
         }
 
