@@ -13,6 +13,7 @@ using IxneLor;
 using ElneTix;
 using GallaNor;
 using System.Data;
+using System.Security;
 
 namespace EvteLio
 {
@@ -344,14 +345,14 @@ namespace EvteLio
                     {
                         // Every channel of the active configuration table is written, and a
                         // channel with no autoscale entry is stored as False. Names are inserted
-                        // without XML escaping.
+                        // with XML escaping.
                         string channelName = (string)row["Name"];
                         bool autoscale;
                         if (!autoScaleByChannel.TryGetValue(channelName, out autoscale))
                             autoscale = false;
                         EnabledChannels += "<channel>";
                         EnabledChannels += "<name>";
-                        EnabledChannels += channelName;
+                        EnabledChannels += SecurityElement.Escape(channelName);
                         EnabledChannels += "</name>";
                         EnabledChannels += "<autoscale>";
                         EnabledChannels += autoscale.ToString();
