@@ -365,7 +365,8 @@ namespace EvteLio
                         // A 1x1 bitmap is used only to get a Graphics object for measuring text.
                         // The combo width becomes the widest name plus 40 pixels, but never less
                         // than 200. For example, a name 230 pixels wide gives a width of 270.
-                        using (Graphics graphics = Graphics.FromImage(new Bitmap(1, 1)))
+                        using (Bitmap measureBitmap = new Bitmap(1, 1))
+                        using (Graphics graphics = Graphics.FromImage(measureBitmap))
                         {
                             SizeF size = graphics.MeasureString(channel.name, this.Font);
                             int newTextWidth = (int)(size.Width + 40);
