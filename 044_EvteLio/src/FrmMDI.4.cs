@@ -159,6 +159,12 @@ namespace EvteLio
         /// </summary>
         void OnAcquisitionCompleted(object m, RunWorkerCompletedEventArgs o)
         {
+            if (o.Error != null)
+            {
+                CommonModuleAC.SuperDebugPrint(o.Error.Message);
+                acquisitionMode = AcquisitionMode.GracefulEnding;
+                return;
+            }
             if (acquisitionMode == AcquisitionMode.Running)
             {
                 RunDataTransfer();
