@@ -358,10 +358,10 @@ namespace EvteLio
 
                     bool parseError = false;
 
-                    // Relative tolerance of 1/10000 of the reference, floored at 1e-8. For
-                    // example, a reference of 250 gives 0.025. A reference of 0 or a negative
-                    // value gives a tolerance below the floor, so the floor applies.
-                    double tolerance = referenceValue / 10000f;
+                    // Relative tolerance of 1/10000 of the reference magnitude, floored at 1e-8. For
+                    // example, a reference of 250 or -250 gives 0.025. A reference of 0 gives a
+                    // tolerance below the floor, so the floor applies.
+                    double tolerance = Math.Abs(referenceValue) / 10000f;
 
                     if(tolerance < 1e-08)
                     {
@@ -508,8 +508,7 @@ namespace EvteLio
             else
             {
                 // One slot of the list element's byte size per channel. Each channel address is
-                // converted to 4 bytes by BitConverter, so a slot size other than 4 misaligns or
-                // overflows the copy.
+                // converted by BitConverter to 2, 4 or 8 bytes to match the slot size.
                 int bufferSize = addressSize * (selectedChannelFactoryNamesList.Count);
                 byte[] buffer = new byte[] { };
                 Array.Resize(ref buffer, bufferSize);
@@ -533,7 +532,7 @@ namespace EvteLio
                         break;
                     }
 
-                    byte[] addressBytes = BitConverter.GetBytes((uint)channelAddress);
+                    byte[] addressBytes = addressSize == 2 ? BitConverter.GetBytes((ushort)channelAddress) : (addressSize == 8 ? BitConverter.GetBytes((ulong)channelAddress) : BitConverter.GetBytes((uint)channelAddress));
 
                     // BitConverter produces little-endian bytes on Windows, so they are reversed
                     // when the device is not LSB-first.
@@ -654,16 +653,15 @@ namespace EvteLio
                 }
 
                 long ecuAddress = (long)0;
-                // The device slot is read as a signed integer. An address with the top bit set
-                // comes back negative and will not equal the unsigned value from the attributes.
-                // Sizes other than 2, 4 or 8 give 0.
+                // 2- and 4-byte slots are read as unsigned integers, so they match the unsigned
+                // value from the attributes. Sizes other than 2, 4 or 8 give 0.
                 if (addressSize == 2)
                 {
-                    ecuAddress = BitConverter.ToInt16(addressBytes, 0);
+                    ecuAddress = BitConverter.ToUInt16(addressBytes, 0);
                 }
                 else if (addressSize == 4)
                 {
-                    ecuAddress = BitConverter.ToInt32(addressBytes, 0);
+                    ecuAddress = BitConverter.ToUInt32(addressBytes, 0);
                 }
                 else if (addressSize == 8)
                 {
