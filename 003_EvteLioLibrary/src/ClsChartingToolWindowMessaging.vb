@@ -74,14 +74,14 @@ Public Class ClsChartingToolWindowMessaging
     Public Function GetLoWord(ByVal l As Long) As Integer
         Dim LoWord As Integer
 
-        LoWord = (l / (2 ^ 16)) And &HFFFF&
+        LoWord = l And &HFFFF&
         Return LoWord
     End Function
 
-    ' Returns the LoWord number out of Long LParam
+    ' Returns the HiWord number out of Long LParam
     Public Function GetHiWord(ByVal l As Long) As Integer
         Dim HiWord As Integer
-        HiWord = l And &HFFFF&
+        HiWord = (l >> 16) And &HFFFF&
         Return HiWord
     End Function
 
