@@ -430,9 +430,10 @@ Public Class ECT
                 ' Write needs bit 2 of byte 12 of the rights array. If the rights could not be
                 ' read, the array is empty and indexing it throws, and the catch turns that into
                 ' False.
-                If GallaNor.MathModule.Valore_dei_bit(authorizationFlags(authorizationByteIndex + 1), authorizationBit, authorizationBit, False) = 0 Then Return False
+                If GallaNor.MathModule.Valore_dei_bit(authorizationFlags(authorizationByteIndex + 1), authorizationBit, authorizationBit, False) = 0 Then UnlockServer() : Return False
             Catch ex As Exception
                 lastError = ex.Message
+                UnlockServer()
                 Return False
             End Try
         End If
@@ -457,9 +458,10 @@ Public Class ECT
                 Dim authorizationByteIndex As Integer = 11
                 Dim authorizationBit As Integer = 0
                 ' Reading memory needs bit 0 of byte 12 of the rights array.
-                If GallaNor.MathModule.Valore_dei_bit(authorizationFlags(authorizationByteIndex + 1), authorizationBit, authorizationBit, False) = 0 Then Return False
+                If GallaNor.MathModule.Valore_dei_bit(authorizationFlags(authorizationByteIndex + 1), authorizationBit, authorizationBit, False) = 0 Then UnlockServer() : Return False
             Catch ex As Exception
                 lastError = ex.Message
+                UnlockServer()
                 Return False
             End Try
         End If
@@ -484,9 +486,10 @@ Public Class ECT
 
                 Dim authorizationByteIndex As Integer = 11
                 Dim authorizationBit As Integer = 0
-                If GallaNor.MathModule.Valore_dei_bit(authorizationFlags(authorizationByteIndex + 1), authorizationBit, authorizationBit, False) = 0 Then Return False
+                If GallaNor.MathModule.Valore_dei_bit(authorizationFlags(authorizationByteIndex + 1), authorizationBit, authorizationBit, False) = 0 Then UnlockServer() : Return False
             Catch ex As Exception
                 lastError = ex.Message
+                UnlockServer()
                 Return False
             End Try
         End If
@@ -1057,9 +1060,9 @@ Public Class ECT
             Dim propertiesResult As String = ""
             Dim propertiesFlag As Boolean = False
 
-            ' Needs a connected node to read device properties. Without one the call fails, but
-            ' the freshly loaded dataset stays cached.
-            If currentNode Is Nothing Then Return False
+            ' Needs a connected node to read device properties. Without one the call fails, and
+            ' the load time is cleared so the next request reloads.
+            If currentNode Is Nothing Then loadedDeviceFileTime = Date.MinValue : Return False
 
             Call TalvaLor.DeviceProperties.Get_Properties_ByDeviceName(agent, devicesXml, currentNode.ECTCommObj, availableLines, True, propertiesFlag, True, forceStaticTableReadFlag, deviceDataSet, openFilter, fullDevicePath, propertiesResult)
 
@@ -1142,8 +1145,9 @@ Public Class ECT
     End Function
 
     Private Function InitSingleCalibrationValue(ByVal deviceName As String, ByVal deviceId As String, ByVal descriptorName As String, ByVal calibrationName As String) As Boolean
-        ' Uses slot 0 of the existing array without resizing it. Slot 0 exists unless a previous
-        ' list call with no names emptied the array.
+        ' ReDim without Preserve drops all cached slots, so a single calibration request always
+        ' builds a fresh definition in slot 0.
+        ReDim onTheFlyChannels(0)
         Return InitCalibrationValue(0, deviceName, deviceId, descriptorName, calibrationName)
     End Function
 
@@ -1947,7 +1951,7 @@ Public Class ECT
 
         ' The request list grows to twice its upper bound plus the new size, so one call never
         ' overflows it.
-        If deviceInfos(deviceName).RequestCount + size > UBound(requests) Then ReDim Preserve requests(UBound(requests) * 2 + size)
+        If requestCount + size > UBound(requests) Then ReDim Preserve requests(UBound(requests) * 2 + size)
 
         Dim index As Long
         Dim firstIndex As Long = deviceInfos(deviceName).RequestCount + 1
@@ -2527,8 +2531,9 @@ Public Class ECT
 
     Private Function ReverseHexBytes(ByVal hexText As String) As String
         Dim _Ris As String = ""
-        ' Reverses the order of byte pairs: "A1B2C3" becomes "C3B2A1". With an odd length the last
-        ' single digit is dropped, so "ABC" becomes "AB".
+        ' Reverses the order of byte pairs: "A1B2C3" becomes "C3B2A1". With an odd length a leading
+        ' "0" is added first, so "ABC" becomes "BC0A".
+        If hexText.Length Mod 2 = 1 Then hexText = "0" & hexText
         For index As Integer = 0 To hexText.Length - 2 Step 2
             _Ris = hexText.Substring(index, 2) + _Ris
         Next
