@@ -57,22 +57,22 @@ Partial Public Class JalvaNo
         If (devdataset.Tables("CommunicationLineSettings").Columns.Contains("BitRate")) AndAlso _
             (devdataset.Tables("CommunicationLineSettings").Columns("BitRate").DataType Is GetType(Short)) Then
 
-            ' Removing a column drops its values, so the Short value of row 0 is read first and
+            ' Removing a column drops its values, so the Short value of row 0, if any, is read first and
             ' written back into the rebuilt column. Only row 0 is carried over.
-            BRsh = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("BitRate"), Integer)
+            If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then BRsh = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("BitRate"), Integer)
             devdataset.Tables("CommunicationLineSettings").Columns.Remove("BitRate")
             devdataset.Tables("CommunicationLineSettings").Columns.Add(CommonModuleAC.AggiungiCampo("BitRate", 4, Nothing))
-            devdataset.Tables("CommunicationLineSettings").Rows(0)("BitRate") = CInt(BRsh)
+            If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then devdataset.Tables("CommunicationLineSettings").Rows(0)("BitRate") = CInt(BRsh)
 
             modified = True
         End If
         If (devdataset.Tables("CommunicationLineSettings").Columns.Contains("BitRate_Kernel")) AndAlso _
            (devdataset.Tables("CommunicationLineSettings").Columns("BitRate_Kernel").DataType Is GetType(Short)) Then
 
-            BRsh_K = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("BitRate_Kernel"), Integer)
+            If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then BRsh_K = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("BitRate_Kernel"), Integer)
             devdataset.Tables("CommunicationLineSettings").Columns.Remove("BitRate_Kernel")
             devdataset.Tables("CommunicationLineSettings").Columns.Add(CommonModuleAC.AggiungiCampo("BitRate_Kernel", 4, Nothing))
-            devdataset.Tables("CommunicationLineSettings").Rows(0)("BitRate_Kernel") = CInt(BRsh_K)
+            If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then devdataset.Tables("CommunicationLineSettings").Rows(0)("BitRate_Kernel") = CInt(BRsh_K)
 
             modified = True
         End If
@@ -132,10 +132,10 @@ Partial Public Class JalvaNo
                 If devdataset.Tables("CommunicationLineSettings").Columns("Applied_BitRate").DataType Is GetType(Short) Then
                     Dim AppliedBitRateSent As Integer
 
-                    AppliedBitRateSent = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate"), Integer)
+                    If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then AppliedBitRateSent = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate"), Integer)
                     devdataset.Tables("CommunicationLineSettings").Columns.Remove("Applied_BitRate")
                     devdataset.Tables("CommunicationLineSettings").Columns.Add(CommonModuleAC.AggiungiCampo("Applied_BitRate", 4, Nothing))
-                    devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate") = CInt(AppliedBitRateSent)
+                    If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate") = CInt(AppliedBitRateSent)
                 End If
             End If
 
@@ -146,10 +146,10 @@ Partial Public Class JalvaNo
                 If devdataset.Tables("CommunicationLineSettings").Columns("Applied_BitRate_Kernel").DataType Is GetType(Short) Then
                     Dim AppliedBitRateKernelSent As Integer
 
-                    AppliedBitRateKernelSent = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate_Kernel"), Integer)
+                    If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then AppliedBitRateKernelSent = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate_Kernel"), Integer)
                     devdataset.Tables("CommunicationLineSettings").Columns.Remove("Applied_BitRate_Kernel")
                     devdataset.Tables("CommunicationLineSettings").Columns.Add(CommonModuleAC.AggiungiCampo("Applied_BitRate_Kernel", 4, Nothing))
-                    devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate_Kernel") = CInt(AppliedBitRateKernelSent)
+                    If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate_Kernel") = CInt(AppliedBitRateKernelSent)
                 End If
             End If
 
