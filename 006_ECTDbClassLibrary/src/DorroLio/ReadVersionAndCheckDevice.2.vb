@@ -228,6 +228,7 @@ Namespace ECTDbClassLibrary
 			If (VersioneMinore_COMPLETA(_device.FileVers, BRISATIXVer) Or (Not _device.SignatureIsOk)) AndAlso _
 				_device.DeviceDataSet.Tables.Contains("MemoryMap") AndAlso _device.DeviceDataSet.Tables("MemoryMap").Columns.Contains("EcuInfo") Then
 				_device.DeviceDataSet.Tables("MemoryMap").Columns.Remove("EcuInfo")
+				updateDevice = True
 				_device.ModificaInizialeStruttura = True
 				_device.ModificaInizialeStruttura_string += vbNewLine + "MemoryMap remove field EcuInfo"
 			End If
@@ -340,6 +341,7 @@ Namespace ECTDbClassLibrary
 				If Tab.Columns.Contains("Notes") = False Then
 					'aggiungo il campo "Notes"
 					Tab.Columns.Add(AggiungiCampo("Notes", 10, ""))
+					updateDevice = True
 					_device.ModificaInizialeStruttura = True
 					_device.ModificaInizialeStruttura_string += vbNewLine + Tab.TableName + " add field Notes"
 				End If
@@ -366,6 +368,7 @@ Namespace ECTDbClassLibrary
 				If Tab.Columns.Contains("WriteDefaultValueIfDisabled") = False Then
 					'se non esiste lo aggiunge
 					Tab.Columns.Add(AggiungiCampo("WriteDefaultValueIfDisabled", 1, False))
+					updateDevice = True
 					_device.ModificaInizialeStruttura = True
 					_device.ModificaInizialeStruttura_string += vbNewLine + Tab.TableName + " add field WriteDefaultValueIfDisabled"
 				End If
