@@ -20,6 +20,10 @@ namespace ValnoTix
             {
                 components.Dispose();
             }
+            if (disposing && (myToolTip != null))
+            {
+                myToolTip.Dispose();
+            }
             base.Dispose(disposing);
         }
 

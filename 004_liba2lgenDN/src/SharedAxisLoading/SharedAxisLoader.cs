@@ -187,8 +187,14 @@ namespace SharedAxisLoading
                         {
                             errors.Append("   Incorrect type, should be ").AppendFormat("{0}, ", 0x3C).AppendFormat("{0}", 0x3D).Append(StaticClass.NewLine);
                         }
-                        // Empty CalibrationTypeId and BreakPoint1_ScalingID reject a row but add
-                        // no reason line, so the block can show only the header.
+                        if (String.IsNullOrEmpty(entry.CalibrationTypeId))
+                        {
+                            errors.Append("   Empty CalibrationTypeID, should not be empty").Append(StaticClass.NewLine);
+                        }
+                        if (String.IsNullOrEmpty(entry.BreakPointScalingId))
+                        {
+                            errors.Append("   Empty BreakPoint1_ScalingID, should not be empty").Append(StaticClass.NewLine);
+                        }
                         errors.Append(StaticClass.NewLine);
                         result = false;
                     }

@@ -43,9 +43,8 @@ namespace lib_a2lgen_DN
             }
             else
             {
-                // The rational function needs the scaling's coefficients, so a missing scaling
-                // aborts the whole entry: one error is counted and nothing after the open
-                // COMPU_METHOD block is written, leaving that block unterminated in the output.
+                // The rational function needs the scaling's coefficients. A missing scaling counts
+                // one error and writes the identity coefficients, so the block is still closed.
                 formatField = Format(curve.FormatSpec);
                 _ = output.Append(tabs).Append("\t").Append("RAT_FUNC ").Append(formatField).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\"").Append(curve.Unit).Append("\"").Append(NewLine);
@@ -56,9 +55,12 @@ namespace lib_a2lgen_DN
                 {
                     _ = errors.Append("Var_ScalingID >").Append(curve.ScalingId).Append("< not found!!! Variable name : ").Append(curve.Name).Append(NewLine);
                     errorCount += 1;
-                    return;
+                    scaling = new ScalingEntry { Minimum = 1d, Maximum = 0d, Step = 0d, Resolution = 1d };
                 }
-                scaling = scalingList.Scalings[scalingKey.Name];
+                else
+                {
+                    scaling = scalingList.Scalings[scalingKey.Name];
+                }
 
                 // Coefficients are written in a fixed order as the six RAT_FUNC values: 0,
                 // -Resolution, Maximum, 0, Step, -Minimum. For Resolution 2, Maximum 1, Step 0,
@@ -279,10 +281,12 @@ namespace lib_a2lgen_DN
                 {
                     _ = errors.Append("Var_ScalingID >").Append(map.VarScalingId).Append("< not found!!! Variable name : ").Append(map.FactoryName).Append(NewLine);
                     errorCount += 1;
-                    return;
+                    scaling = new ScalingEntry { Minimum = 1d, Maximum = 0d, Step = 0d, Resolution = 1d };
                 }
-
-                scaling = scalingList.Scalings[scalingKey.Name];
+                else
+                {
+                    scaling = scalingList.Scalings[scalingKey.Name];
+                }
                 _ = output.Append(tabs).Append("\t").Append(FormatDouble(-1 * scaling.Resolution)).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append(FormatDouble(scaling.Maximum)).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("0").Append(NewLine);

@@ -9,9 +9,9 @@ Partial Friend Module BitSequenceHelper
 
     Public Sub AppendDeviceRange(ByRef entries As Dictionary(Of String, DeviceCacheEntry), ByVal deviceName As String, ByRef columns() As AppState.DisplayState.ColumnInfo, ByRef columnCount As Integer, ByVal baseAddress As ULong, ByVal count As Integer)
         If Not entries.ContainsKey(deviceName) Then entries.Add(deviceName, New DeviceCacheEntry)
-        ' The array grows to twice its upper bound plus count. For example, UBound 10, ThirdIndex
+        ' The array grows to twice its upper bound plus count. For example, UBound 10, columnCount
         ' 8 and count 4 give 12 > 10, so the array becomes 0 to 24.
-        If entries(deviceName).ThirdIndex + count > UBound(columns) Then ReDim Preserve columns(UBound(columns) * 2 + count)
+        If columnCount + count > UBound(columns) Then ReDim Preserve columns(UBound(columns) * 2 + count)
         Dim first As Long = entries(deviceName).ThirdIndex + 1
         Dim last As Long = first + count - 1
         Dim x As Long

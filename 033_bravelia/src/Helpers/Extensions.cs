@@ -530,9 +530,8 @@ namespace bravelia.Helpers
                 int staticSize     = (UInt16)Marshal.SizeOf(typeof(T));
                 int totalSize      = staticSize + (additionalBytes != null ? additionalBytes.Length : 0);
                 ptr                = Marshal.AllocHGlobal(totalSize);
-                // Passing true lets StructureToPtr free any previous contents of the block. The
-                // block comes fresh from AllocHGlobal and holds no such contents.
-                Marshal.StructureToPtr(instance, ptr, true);
+                // The block comes fresh from AllocHGlobal, so there are no old contents to free.
+                Marshal.StructureToPtr(instance, ptr, false);
                 byte[] result      = new byte[totalSize];
                 Marshal.Copy(ptr, result, 0, staticSize);
                 if (additionalBytes != null)

@@ -170,12 +170,13 @@ Partial Friend Class DisplayWindow
 
     ''' <summary>
     ''' Reverses the order of two-character pairs. Example: "A1B2C3" becomes "C3B2A1". An odd
-    ''' trailing character is dropped ("ABC" gives "AB"), and a string shorter than 2 gives "".
+    ''' length gets a leading "0" first ("ABC" gives "BC0A"), and an empty string gives "".
     ''' </summary>
     Private Function ReverseHexBytes(ByVal NewValue As String) As String
 
         Dim z As String = ""
         Dim i As Integer
+        If NewValue.Length Mod 2 = 1 Then NewValue = "0" & NewValue
         For i = 0 To NewValue.Length - 2 Step 2
             z = NewValue.Substring(i, 2) + z
         Next

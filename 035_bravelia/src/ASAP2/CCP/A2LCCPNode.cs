@@ -571,7 +571,7 @@ namespace bravelia.ASAP2.CCP {
         {
             // The range is half-open: Address is inside and Address + Length is outside. A zero
             // Length matches nothing.
-            return address >= Address && address < Address + Length;
+            return address >= Address && address - Address < Length;
         }
 
         public override string ToString()

@@ -26,9 +26,11 @@ namespace bravelia.ASAP2.Values
             if ((result = canPasteFromClipboard(cbString, targetCells, out double[,] values)) != PasteResult.Ok) return result;
             getBoundingRect(targetCells, out Rectangle boundingRect);
             double[] vals = (double[])mValue;
-            // Pasted rows fill consecutive entries from the selection's left column, e.g. X 2 and
-            // three rows fill entries 2 to 4; only the first pasted column is read.
-            for (int i = 0; i < values.GetLength(0); i++) vals[i + boundingRect.X] = values[i, 0];
+            // Pasted values, read row by row, fill consecutive entries from the selection's left
+            // column, e.g. X 2 and three values fill entries 2 to 4.
+            int cols = values.GetLength(0);
+            if (values.Length > vals.Length - boundingRect.X) return PasteResult.WarnDoesNotFit;
+            for (int i = 0; i < values.Length; i++) vals[i + boundingRect.X] = values[i % cols, i / cols];
             CharacteristicValue.setValue(dataFile, this, null);
             return PasteResult.Ok;
         }
