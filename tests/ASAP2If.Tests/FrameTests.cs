@@ -1,5 +1,6 @@
 using System.IO;
 using bravelia.Comm.CAN;
+using bravelia.Comm.LIN;
 using bravelia.Helpers;
 using Xunit;
 
@@ -27,6 +28,30 @@ public class FrameTests
         var j1939 = J1939FrameQueue.Instance.getFrames(out _);
         Assert.Equal(0xFEF1u, j1939[0].PGN);
         Assert.Equal(5, j1939[0].SourceAddress);
+    }
+
+    private sealed class OneFrameLin : LINProvider
+    {
+        private LINFrame mFrame;
+        public OneFrameLin(LINFrame frame) { mFrame = frame; }
+        public override bool isAvailable() => true;
+        public override int send(byte id, byte[] data) => 0;
+        public override void Close() { }
+        public override int OnReceive(out LINFrame frame)
+        {
+            frame = System.Threading.Interlocked.Exchange(ref mFrame, null);
+            return frame != null ? 0 : 1;
+        }
+        public void Run() { Start(); System.Threading.Thread.Sleep(200); Stop(); }
+    }
+
+    [Fact]
+    public void Received_Lin_Frame_Is_Queued_Once()
+    {
+        string bus = "LIN1";
+        LINFrameQueue.Instance.clear();
+        new OneFrameLin(new LINFrame(ref bus, 0x10, new byte[] { 1, 2 }, false)).Run();
+        Assert.Single(LINFrameQueue.Instance.getFrames(out _));
     }
 
     [Fact]

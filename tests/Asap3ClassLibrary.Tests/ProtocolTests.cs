@@ -117,4 +117,15 @@ public class ProtocolTests : IDisposable
         Assert.Contains("Value name not found", Encoding.UTF8.GetString(Ask(Asap3Shared.GET_PARAMETER_COMMAND, false, Word(lun), Text("TEMP"))));
         Assert.Contains("Value name not found", Encoding.UTF8.GetString(Ask(Asap3Shared.GET_PARAMETER_COMMAND, false, Word(lun + 1), Text("RPM"))));
     }
+
+    [Fact]
+    public void AnEarlierEmulatorStillAnswersAfterASecondIsOpened()
+    {
+        short first = OpenEmulator();
+        var second = Ask(Asap3Shared.SELECT_DESCRIPTION_FILE_AND_BINARY_FILE_COMMAND, false, Text("GEAR.A2L"), Text("GEAR.HEX"), Word(0));
+        Assert.Equal(first + 1, second[6] << 8 | second[7]);
+        var read = Ask(Asap3Shared.GET_PARAMETER_COMMAND, false, Word(first), Text("RPM"));
+        Assert.Equal(0, Status(read));
+        Assert.Equal(300.25f, Single(read, 6));
+    }
 }

@@ -72,4 +72,55 @@ public class A2LTests
         Assert.Equal(6, ((A2LCOMPU_METHOD)parser.Project.CompDict["Half"]).toPhysical(10));
         Assert.Equal(0x2000u, parser.Project.MeasDict["CoolantTemp"].Address);
     }
+
+    [Fact]
+    public void Formulas_With_Constants_Repeats_Or_A_Second_Variable_Leave_The_Others_Compiled()
+    {
+        // engine.a2l with a system constant and FORM conversions: a constant, a repeated variable, two
+        // functions whose names overlap, and one with two variables that cannot be compiled
+        string Form(string name, string formula) => "    /begin COMPU_METHOD " + name + " \"\" FORM \"%6.1\" \"-\"\n      /begin FORMULA \"" + formula + "\"\n      /end FORMULA\n    /end COMPU_METHOD\n";
+        var file = Path.GetTempFileName();
+        File.WriteAllText(file, File.ReadAllText(DataFile("engine.a2l"))
+            .Replace("\"parameters\"\n", "\"parameters\"\n      SYSTEM_CONSTANT \"k\" \"2\"\n")
+            .Replace("    /begin RECORD_LAYOUT RL_UW", Form("Scaled", "X1*$(k)") + Form("Square", "X1*X1") + Form("Tan", "tan(X1)+atan(X1)") + Form("Two", "X1+X2") + "    /begin RECORD_LAYOUT RL_UW"));
+        var comp = Parse(file).Project.CompDict;
+        Assert.Equal(20, ((A2LCOMPU_METHOD)comp["Scaled"]).toPhysical(10));
+        Assert.Equal(9, ((A2LCOMPU_METHOD)comp["Square"]).toPhysical(3));
+        Assert.Equal(System.Math.Tan(1) + System.Math.Atan(1), ((A2LCOMPU_METHOD)comp["Tan"]).toPhysical(1), 9);
+    }
+
+    [Fact]
+    public void Layout_Alignments_And_Virtual_Measurements_Are_Kept()
+    {
+        // engine.a2l with the curve's words aligned to 4 and two virtual measurements
+        var file = Path.GetTempFileName();
+        File.WriteAllText(file, File.ReadAllText(DataFile("engine.a2l"))
+            .Replace("NO_AXIS_PTS_X 1 UBYTE\n", "NO_AXIS_PTS_X 1 UBYTE\n      ALIGNMENT_WORD 4\n")
+            .Replace("      ECU_ADDRESS 0x2000\n", "      ECU_ADDRESS 0x2000\n      /begin VIRTUAL CoolantTemp\n      /end VIRTUAL\n    /end MEASUREMENT\n    /begin MEASUREMENT Virtual2 \"\" UWORD Temp 0 0 -40 200\n      /begin VIRTUAL CoolantTemp\n      /end VIRTUAL\n"));
+        var project = Parse(file).Project;
+        // UBYTE count, UWORD axis aligned to 4, 3 axis points, values aligned to 4, 3 values
+        Assert.Equal(18, project.CharDict["WarmupCurve"].getSize());
+        Assert.Equal(new[] { "CoolantTemp", "Virtual2" }, project.VirtualDict.Keys.OrderBy(k => k));
+        Assert.Same(project.VirtualDict["Virtual2"], project.MeasDict["Virtual2"].getNode<A2LVIRTUAL>());
+    }
+
+    [Fact]
+    public void KWP_IF_DATA_Reads_Back_As_Written()
+    {
+        // engine.a2l with a KWP2000 IF_DATA: a TP_BLOB of the older layout (ECU address 1, 5-baud),
+        // a seven-value QP_BLOB and a routine parameter
+        var kwp = "    /begin IF_DATA ASAP1B_KWP2000\n      /begin TP_BLOB 0x100 1 0xF1 5Baud MSB_LAST 1 0x1000\n      /end TP_BLOB\n" +
+                  "      /begin SOURCE \"acq\" 103 1 QP_BLOB KLINE BLOCKMODE 0x2 3 4 0x5 6\n      /end SOURCE\n" +
+                  "      /begin ROUTINE_PARA RequestRoutineResults 3 RNC_RESULT 1 2\n      /end ROUTINE_PARA\n    /end IF_DATA\n";
+        var file = Path.GetTempFileName();
+        File.WriteAllText(file, File.ReadAllText(DataFile("engine.a2l")).Replace("  /end MODULE", kwp + "  /end MODULE"));
+        var copy = Path.GetTempFileName();
+        Assert.True(Parse(file).write(copy));
+        var module = Parse(copy).Project.getNode<A2LMODULE>(true);
+        var tp = module.getNode<bravelia.ASAP2.KWP.A2LKWP_TP_BLOB>(true);
+        Assert.Equal((ushort)1, tp.ECUAddress);
+        Assert.Equal(bravelia.ASAP2.KWP.KWP_STIMULATION_MODE._5Baud, tp.StimulationMode);
+        Assert.Equal(5u, module.getNode<bravelia.ASAP2.KWP.A2LKWP_SOURCE>(true).QPBlob.CANId);
+        Assert.Equal(new byte[] { 1, 2 }, module.getNode<bravelia.ASAP2.KWP.A2LKWP_ROUTINE_PARA>(true).RNC_RESULT);
+    }
 }

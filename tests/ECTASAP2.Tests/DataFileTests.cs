@@ -60,4 +60,65 @@ public class DataFileTests
         var e2 = Assert.ThrowsAny<Exception>(() => bravelia.ASAP2.Values.DataFile.open(spoiled, segments));
         Assert.StartsWith("Line 3:", e2.Message);
     }
+
+    [Fact]
+    public void Memory_Segments_Cover_Only_Their_Own_Bytes()
+    {
+        var low = new MemorySegment(0x1000, 0x100, MEMORYPRG_TYPE.DATA);
+        var high = new MemorySegment(0x1100, 0x100, MEMORYPRG_TYPE.DATA);
+        // The last byte of the lower segment is found in it, not in the one that starts right after.
+        Assert.Same(low, new MemorySegmentList(new[] { low, high }).findMemSeg(0x10FF, 1));
+        // A range over the whole segment and beyond uses all of it, no more.
+        Assert.Equal(100.0, low.getUsageInPercent(new MemoryRangeList { new MemoryRange(0x0F00, 0x1200) }));
+    }
+
+    static (A2LParser, IDataFile) Load(string s19File)
+    {
+        var parser = new A2LParser();
+        Assert.True(parser.parse(DataFile("engine.a2l")));
+        return (parser, bravelia.ASAP2.Values.DataFile.open(s19File, parser.Project.getNode<A2LMODULE>(true).createInitialMemorySegments(false)));
+    }
+
+    [Fact]
+    public void S19_Saved_As_S19_Keeps_Its_Addresses()
+    {
+        var (_, s19) = Load(DataFile("engine.s19"));
+        var copy = Path.ChangeExtension(Path.GetTempFileName(), ".s19");
+        Assert.True(s19.save(copy));
+        var (parser, again) = Load(copy);
+        Assert.Equal(60.0, (double)((ICharValue)CharacteristicValue.getValue<SingleValue>(again, (A2LCHARACTERISTIC)parser.Project.CharDict["IdleTemp"])).Value);
+    }
+
+    [Fact]
+    public void Records_Ending_Where_A_Segment_Starts_Are_Kept()
+    {
+        // 16 bytes at 0xFF0, right before the Cal segment at 0x1000, and the record at 0x1010
+        var lines = File.ReadAllLines(DataFile("engine.s19"));
+        lines[1] = "S1130FF00102030405060708090A0B0C0D0E0F1065";
+        var file = Path.ChangeExtension(Path.GetTempFileName(), ".s19");
+        File.WriteAllLines(file, lines);
+        var (_, s19) = Load(file);
+        Assert.Equal(new byte[] { 1, 2, 3 }, s19.findMemSeg(0xFF0).getDataBytes(0xFF0, 3));
+    }
+
+    [Fact]
+    public void A_Pasted_Column_Fills_The_Curve()
+    {
+        var (parser, s19) = Load(DataFile("engine.s19"));
+        var curve = (A2LCHARACTERISTIC)parser.Project.CharDict["WarmupCurve"];
+        ICharValue value = CharacteristicValue.getValue<CurveValue>(s19, curve);
+        Assert.Equal(PasteResult.Ok, value.pasteClipboardString("11\r\n12\r\n13", s19, null));
+        Assert.Equal(new[] { 11.0, 12.0, 13.0 }, (double[])((ICharValue)CharacteristicValue.getValue<CurveValue>(s19, curve)).Value);
+    }
+
+    [Fact]
+    public void PAR_Curve_Reads_Back_With_Its_Axis()
+    {
+        var (parser, s19) = Load(DataFile("engine.s19"));
+        var module = parser.Project.getNode<A2LMODULE>(true);
+        var file = Path.GetTempFileName();
+        Assert.Equal(2, PARFile.save(DataFile("engine.a2l"), s19, module, file, ""));
+        var curve = PARFile.open(file, module).Values.Single(v => v.Characteristic.Name == "WarmupCurve");
+        Assert.Equal(new[] { 0.0, 20.0, 40.0 }, curve.AxisValue[0]);
+    }
 }

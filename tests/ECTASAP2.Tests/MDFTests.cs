@@ -1,8 +1,10 @@
 using System;
 using System.IO;
 using System.Linq;
+using bravelia.ASAP2;
 using bravelia.Helpers;
 using bravelia.MDF;
+using bravelia.MDF.V4;
 using Xunit;
 
 public class MDFTests
@@ -30,5 +32,62 @@ public class MDFTests
             Assert.Equal(new[] { 0.0, 0.1, 0.2 }, samples.Select(s => Math.Round(s.X, 6)));
             Assert.Equal(new[] { 10.0, 15.0, 20.0 }, samples.Select(s => s.Y));
         }
+    }
+
+    [Theory]
+    [InlineData(MDFType.V3)]
+    [InlineData(MDFType.V4)]
+    public void DAQ_List_Keeps_Its_Times_When_The_Clock_Jumps_Back(MDFType type)
+    {
+        var parser = new A2LParser();
+        Assert.True(parser.parse(Path.Combine(Path.GetDirectoryName(typeof(MDFTests).Assembly.Location), "data", "engine.a2l")));
+        var path = Path.GetTempFileName();
+        using (var writer = new MDFWriter(type: type))
+        {
+            int handle = writer.addMeasurements(0, new A2LCONVERSION_REF[] { parser.Project.MeasDict["CoolantTemp"] });
+            foreach (var t in new[] { 100.0, 100.1, 50.0, 50.2 })
+                Assert.True(writer.addDataEntry(handle, t, BitConverter.GetBytes((ushort)100)));
+            Assert.True(writer.save(path));
+        }
+        using (var reader = MDFReader.open(path))
+        {
+            var samples = reader.enumSamples(reader.OpenChannels.Single(c => c.Name == "CoolantTemp")).ToArray();
+            Assert.Equal(new[] { 0.0, 0.1, 0.1, 0.3 }, samples.Select(s => Math.Round(s.X, 6)));
+        }
+    }
+
+    [Fact]
+    public void Text_Range_Conversion_Reads_Back()
+    {
+        var cc = new CCBLOCKV4(ConversionType.TextRange, "");
+        cc.KeyValuePairs["low"] = new sRange { Min = 0, Max = 10 };
+        cc.KeyValuePairs["high"] = new sRange { Min = 11, Max = 20 };
+        cc.DefaultText = "none";
+        var ms = new MemoryStream();
+        cc.writeBlock(new BinaryWriter(ms));
+        ms.Position = 0;
+        var read = new CCBLOCKV4(new BinaryReader(ms));
+        Assert.Equal("none", read.DefaultText);
+        Assert.Equal(11.0, ((sRange)read.KeyValuePairs["high"]).Min);
+        Assert.Equal(10.0, ((sRange)read.KeyValuePairs["low"]).Max);
+    }
+
+    [Fact]
+    public void Saving_An_Opened_File_Keeps_Its_Content()
+    {
+        // The UTF-8 name takes one byte more than its characters, which moves its block end to the next 8-byte slot.
+        var path = Path.GetTempFileName();
+        using (var writer = new MDFWriter("tester"))
+        {
+            int handle = writer.createChannelGroup("group");
+            writer.addMeasurement(handle, "\u00d6l_Temp", "degC", -40, 200, DATA_TYPE.UWORD, BYTEORDER_TYPE.MSB_LAST, "oil");
+            Assert.True(writer.addDataEntry(handle, 0, BitConverter.GetBytes((ushort)100)));
+            Assert.True(writer.save(path));
+        }
+        var copy = Path.GetTempFileName();
+        File.Copy(path, copy, true);
+        using (var reader = MDFReader.open(path))
+            reader.save(copy);
+        Assert.Equal(File.ReadAllBytes(path), File.ReadAllBytes(copy));
     }
 }

@@ -208,4 +208,20 @@ Public Class DeviceDatabaseTests
         Assert.True(again.DeviceDataSet.Tables("Channels").Columns.Contains("LoggerNBytes"))
     End Sub
 
+    <Fact>
+    Public Sub AnEmptyLineTableWithShortRateColumnsGetsTheDefaultRow()
+        Dim ds As New DataSet("ENGINE")
+        With ds.Tables.Add("CommunicationLineSettings")
+            .Columns.Add("BitRate", GetType(Short)) : .Columns.Add("Applied_BitRate", GetType(Short))
+        End With
+        Dim rate, dataRate, kernelRate, kernelDataRate, applied, appliedKernel As Integer
+        Dim line As String = "", kernelLine As String = ""
+        Dim modified As Boolean
+        Call New JalvaNo().Carica_BitRate(DeviceSession.Agent, ds, rate, dataRate, kernelRate, kernelDataRate, line, kernelLine, applied, appliedKernel, modified)
+        Assert.True(modified)
+        Dim row = ds.Tables("CommunicationLineSettings").Rows.Cast(Of DataRow).Single()
+        Assert.Equal(1000, CInt(row("BitRate")))
+        Assert.Equal(1000, CInt(row("Applied_BitRate")))
+    End Sub
+
 End Class

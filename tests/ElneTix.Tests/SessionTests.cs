@@ -118,6 +118,38 @@ namespace ElneTix.Tests
         }
 
         [Fact]
+        public void CsvRowsAfterATimeStepBackAreKeptAndTheSamplingRatesAreInOrder()
+        {
+            // The row at 0.4 s (before the one at 0.5 s) is left out; the rows after it load.
+            PartClass part = Load(Csv("back.csv", "Time;Speed\n0;1\n0.5;2\n0.4;3\n0.75;4\n1.25;5\n"), true)[0].parti[0];
+            Assert.Equal(new double[] { 1, 2, 4, 5 }, Values(part, "Speed"));
+            // Steps of 0.5 s and 0.25 s: 2 Hz at least, 4 Hz at most.
+            DataRow speed = part.Channels.Rows.Cast<DataRow>().Single(r => (string)r["Name"] == "Speed");
+            Assert.Equal(2, (double)speed["MinimumSamplingRate"], 6);
+            Assert.Equal(4, (double)speed["MaximumSamplingRate"], 6);
+        }
+
+        [Fact]
+        public void ChannelWithAMultiByteNameOfThirtyOneCharactersIsWrittenAsMdf3()
+        {
+            // 31 characters, 32 bytes in UTF-8: the short-name field of the channel block is 32 bytes.
+            string name = "Temperatura acqua del motore \u00b0C";
+            PartClass part = Load(Csv("deg.csv", "Time;" + name + "\n0;20\n0.5;20.5\n1;21\n"), true)[0].parti[0];
+            string mdf = Path.Combine(dir, "deg.mdf");
+            Assert.True(MDFUtility.GeneraMDF2(owner, new List<BandClass>(), mdf, part, true));
+            Assert.Equal(new[] { 20, 20.5, 21 }, Values(Assert.Single(Load(mdf, false)[0].parti), name));
+        }
+
+        [Fact]
+        public void MdfIntegerFieldsOfAnyWidthAreDecoded()
+        {
+            // A 12-bit field at bit 0 and a 4-bit field at bit 4, unsigned and signed.
+            Assert.Equal(0xABCUL, CNBLOCK3.UnsignedBitExtracted(new byte[] { 0xBC, 0x0A }, 12, 0, 0));
+            Assert.Equal(-1L, CNBLOCK3.SignedBitExtracted(new byte[] { 0xFF, 0x0F }, 12, 0, 0));
+            Assert.Equal(-2L, CNBLOCK3.SignedBitExtracted(new byte[] { 0xE0 }, 4, 0, 4));
+        }
+
+        [Fact]
         public void SessionWrittenAsEblReadsBackWithTheSameValues()
         {
             SessionClass session = Load(Csv("source.csv", "Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n"), true)[0];
@@ -179,6 +211,14 @@ namespace ElneTix.Tests
             double[][] speed = TdmsSpeed("nosamples.tdms");
             Assert.Equal(new[] { 800, 1000, 1500, 2000, 2500.5, 3000 }, speed[0]);
             Assert.Equal(new[] { 0, 0.25, 0.5, 0.75, 1, 1.25 }, speed[1]);
+        }
+
+        [Fact]
+        public void TdmsSegmentWhoseChannelHoldsNoValuesIsPassedOver()
+        {
+            // data/emptyfirst.tdms: the first segment lists the channel with 0 values, the second holds 3.
+            double[][] speed = TdmsSpeed("emptyfirst.tdms");
+            Assert.Equal(new double[] { 800, 1000, 1500 }, speed[0]);
         }
 
         [Fact]

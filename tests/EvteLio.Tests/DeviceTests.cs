@@ -66,6 +66,22 @@ namespace EvteLio.Tests
         }
 
         [Fact]
+        public void AChannelListOfTwoByteSlotsIsWrittenAndConfirmed()
+        {
+            using (var bench = new Bench())
+            {
+                // The list register's static-table entry (9, at 0x10000 + 9 * 6) says 2-byte slots.
+                Bench.Memory(0x10000u + 9 * 6 + 4, new byte[] { 2 });
+                var osc = Select(bench);
+                Bench.Grant(0x05);
+                osc.selectedChannelFactoryNamesList.AddRange(new[] { "*20", "*21" });
+                Assert.True(osc.SendAcquiredChannelsList());
+                Assert.Equal(new byte[] { 0x00, 0x21, 0x04, 0x21 }, Bench.Memory(Bench.ChannelListAddress, 4));
+                Assert.True(osc.UIAcquiredChannelsListMatchesECUAcquiredChannelsList());
+            }
+        }
+
+        [Fact]
         public void TriggerLevelsTheChannelCannotHoldAreRefused()
         {
             using (var bench = new Bench())

@@ -10,15 +10,15 @@ using Xunit;
 public class ElfTests
 {
     /// <summary>
-    /// Builds data/ecu.c with gcc (DWARF 3, as ECU tool chains write it) into a temp folder.
+    /// Builds data/ecu.c (or another source there) with gcc (DWARF 3, as ECU tool chains write it) into a temp folder.
     /// </summary>
-    internal static string CompileEcu()
+    internal static string CompileEcu(string source = "ecu.c", int dwarfVersion = 3)
     {
         var dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
         Directory.CreateDirectory(dir);
         var elf = Path.Combine(dir, "ecu.elf");
-        var src = Path.Combine(Path.GetDirectoryName(typeof(ElfTests).Assembly.Location), "data", "ecu.c");
-        using (var p = Process.Start(new ProcessStartInfo("gcc", $"-g -gdwarf-3 -O0 -no-pie -o \"{elf}\" \"{src}\"") { UseShellExecute = false }))
+        var src = Path.Combine(Path.GetDirectoryName(typeof(ElfTests).Assembly.Location), "data", source);
+        using (var p = Process.Start(new ProcessStartInfo("gcc", $"-g -gdwarf-{dwarfVersion} -O0 -no-pie -o \"{elf}\" \"{src}\"") { UseShellExecute = false }))
             p.WaitForExit();
         Assert.True(File.Exists(elf), "gcc did not build the test ELF");
         return elf;
@@ -54,6 +54,22 @@ public class ElfTests
         Assert.Equal(1, byName["STATIC_ecu_c.gain"].flagStatic);
         Assert.Equal("main", byName["STATIC_ecu_c.main.counter"].functionName);
         Assert.DoesNotContain(byName.Keys, n => n.Contains("flags") || n.Contains("mode"));
+    }
+
+    [Fact]
+    public void Dwarf_4_Unit_Line_Table_Offset_Takes_Four_Bytes_On_A_64_Bit_Target()
+    {
+        // DWARF 4 gives the unit its line table as a DW_FORM_sec_offset (4 bytes, the address size is 8);
+        // the variable right after the unit's attributes is found only when they are skipped exactly.
+        var file = CompileEcu("speed.c", 4);
+        Assert.Equal(Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS, ELFReader.Load2(file, out IELF elf));
+        var speed = ((ISymbolTable)elf.GetSection(".symtab")).Entries.First(s => s.Name == "speed");
+        long address = 0;
+        string value = null, error = null;
+        ECTSharedEnumAndTypes.ElfObjectType_ECT[] items = null;
+        var analyzer = new Dwarf_analyzer(file, elf, new List<string>(), false, null);
+        Assert.Equal(Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS, analyzer.Analyze("speed", ref address, ref value, ref error, ref items, false));
+        Assert.Equal((uint)speed.Value, (uint)address);
     }
 
     [Fact]

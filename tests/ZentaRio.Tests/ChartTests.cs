@@ -148,6 +148,33 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void CursorOneRightOfCursorTwoGivesTheSamplesOfTheMinimumAndMaximum()
+        {
+            SessionClass session = LoadCsv("Time;Speed\n0;1000\n0.5;1100\n1;1250.5\n1.5;900\n2;1000\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.ResetFullView(false);
+            chart.EspandiDettagli();
+            chart.SetCursorsCount(2);
+            chart.AdjustCursorPositionOnActuallyUsedX(0, 1.5, false);
+            chart.AdjustCursorPositionOnActuallyUsedX(1, 0.5, false);
+            string speed = SeriesKey("Speed");
+            // Minimum 900 is sample 3 (1.5 s), maximum 1250.5 sample 2 (1 s).
+            Assert.Equal(new[] { 3, 2 }, new[] { chart.SeriesData.GetMinimumBetweenCursorsIndex(speed), chart.SeriesData.GetMaximumBetweenCursorsIndex(speed) });
+        }
+
+        [Fact]
+        public void AChannelMovedToASecondSegmentGetsOneDivider()
+        {
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            chart.SeriesData.SetSegment(SeriesKey("Temp"), 1);
+            chart.SetSeriesSegment();
+            Assert.Single(Descendants(chart).OfType<LightningChartLib.WinForms.Charting.LightningChart>().Single(c => c.Name == "Main").ViewXY.ConstantLines);
+        }
+
+        [Fact]
         public void OnANarrowChartCursorTwoReadsTheSampleNearestInTime()
         {
             SessionClass session = LoadCsv("Time;Temp\n0;5\n0.4;-4\n1;3\n1.5;8\n1.6;-10\n2.5;26\n");
@@ -258,6 +285,19 @@ namespace ZentaRio.Tests
                 back.CoordinatePuntiCanale[i].GetValues(ref v);
                 Assert.Equal(name == "Speed" ? new[] { 1000, 1100, 1250.5 } : new[] { 20, 20.5, 21 }, v);
             }
+        }
+
+        [Fact]
+        public void AViewBetweenTwoSamplesExportsNoMdfFile()
+        {
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            chart.SetSideCount(1);
+            // Zoomed in between the 0.5 s and 1 s samples: no sample in view, nothing to export.
+            chart.PerformProgrammaticMainChartXRange(0.6, 0.9);
+            string export = Path.Combine(dir, "export.mdf");
+            Assert.Equal(export, chart.ExportToMDFFile(export, true));
+            Assert.False(File.Exists(export));
         }
 
         [Fact]

@@ -20,7 +20,7 @@ public class GeneratorTests
     /// <summary>
     /// A device database with one channel and one calibration value.
     /// </summary>
-    static string WriteDevice()
+    static string WriteDevice(Action<DataSet> more = null)
     {
         var ds = new DataSet("Device");
         Table(ds, "TabCan", ("Descrizione", typeof(string))).Rows.Add("Engine ECU");
@@ -38,6 +38,7 @@ public class GeneratorTests
         Table(ds, "CalibrationCurves", ("FactoryName", typeof(string)));
         Table(ds, "CalibrationMaps", ("FactoryName", typeof(string)));
         Table(ds, "CalibrationSharedAxes", ("FactoryName", typeof(string)));
+        more?.Invoke(ds);
         var file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".xml");
         ds.WriteXml(file, XmlWriteMode.WriteSchema);
         return file;
@@ -84,6 +85,48 @@ public class GeneratorTests
         var group = project.enumChildNodes<A2LGROUP>().Single();
         Assert.Equal("Engine", group.Name);
         Assert.Equal(new[] { "IdleTemp", "CoolantTemp" }, group.ReferencedNodes.Select(n => n.Name));
+    }
+
+    [Fact]
+    public void Maps_With_An_Unknown_Scaling_Still_Give_A_Well_Formed_A2L()
+    {
+        string device = WriteDevice(ds =>
+        {
+            var maps = ds.Tables["CalibrationMaps"];
+            foreach (var c in new[] { "GroupID", "Var_ScalingID", "Var_Format", "VarNameL0", "BreakPoint1_ScalingID", "BreakPoint1_Format", "BreakPoint2_ScalingID", "BreakPoint2_Format" })
+                maps.Columns.Add(c, typeof(string));
+            foreach (var c in new[] { "Type", "NByte", "BreakPoint1_Count", "BreakPoint2_Count" })
+                maps.Columns.Add(c, typeof(int));
+            // Type 3 is a MAP with its own axes, type 73 a VAL_BLK, both in group Engine; "Gain" is not among the scalings.
+            maps.Rows.Add("GainMap", "Engine", "Gain", "00.0", "Gain_Map", "Gain", "000.", "Gain", "000.", 3, 4, 2, 2);
+            maps.Rows.Add("GainBlk", "Engine", "Gain", "00.0", "Gain_Blk", "", "", "", "", 73, 4, 2, 2);
+        });
+        var output = Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(Path.GetRandomFileName()) + ".a2l");
+        int code = new Lib_a2lgen_DN().A2lgenDoA2L(Data("device.ini"), device, output, 1, 0, false);
+        Assert.Equal((int)A2lgenEECode.ErrorCheckErrLog, code);
+        Assert.Contains("Var_ScalingID >Gain< not found!!! Variable name : GainMap", File.ReadAllText(Path.ChangeExtension(output, null) + "_error.log"));
+
+        var parser = new A2LParser();
+        Assert.True(parser.parse(output));
+        Assert.Equal(0, parser.CountErrors);
+        Assert.True(parser.Project.CharDict.ContainsKey("GainMap") && parser.Project.CharDict.ContainsKey("GainBlk"));
+    }
+
+    [Fact]
+    public void An_Eight_Byte_Channel_Gets_The_Full_Unsigned_Range_As_Its_Limits()
+    {
+        string device = WriteDevice(ds =>
+        {
+            ds.Tables["CalibrationScalings"].Rows.Add("One", 1.0, 0.0, 0.0, 1.0);
+            ds.Tables["Channels"].Rows.Add("Odometer", "404020", 0, 8, "m", false, "One", "Engine", 0.0, 0.0, 0.0, 0.0, "%6.1", 1, "Odometer", "distance", true);
+        });
+        var output = Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(Path.GetRandomFileName()) + ".a2l");
+        new Lib_a2lgen_DN().A2lgenDoA2L(Data("device.ini"), device, output, 1, 0, false);
+        var parser = new A2LParser();
+        Assert.True(parser.parse(output));
+        var odometer = parser.Project.MeasDict["Odometer"];
+        Assert.Equal(0.0, odometer.LowerLimit);
+        Assert.Equal(18446744073709551615.0, odometer.UpperLimit);
     }
 
     [Fact]

@@ -1,0 +1,16 @@
+using System.Collections.Generic;
+using bravelia.DBC;
+using Xunit;
+
+public class DBCTests
+{
+    [Fact]
+    public void Signal_Past_Bit_64_Lands_In_Its_Byte()
+    {
+        // A CAN FD frame: the signal sits in byte 8.
+        var msg = new DBCFile.MsgType("FD", "");
+        msg.addSignal(new DBCFile.SignalType("S", "") { Start = 64, Len = 8 });
+        var data = msg.createRawData(new Dictionary<string, double> { ["S"] = 0x5A });
+        Assert.Equal(new byte[] { 0, 0, 0, 0, 0, 0, 0, 0, 0x5A }, data);
+    }
+}

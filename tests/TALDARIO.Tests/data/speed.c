@@ -1,0 +1,2 @@
+unsigned short speed;
+int main(void) { return speed; }
