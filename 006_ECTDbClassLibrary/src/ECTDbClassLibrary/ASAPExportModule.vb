@@ -349,6 +349,7 @@ Public Module ASAPExportModule
                 For Each drDel As DataRow In localExportData.Tables("CalibrationCurves").Select("ELFVarType = 3")
                     drDel.Delete()
                 Next
+                localExportData.Tables("CalibrationCurves").AcceptChanges()
                 AddOriginalECTFields(localExportData, "CalibrationCurves", local_language)
 
                 'Replace
@@ -376,6 +377,7 @@ Public Module ASAPExportModule
                 For Each drDel As DataRow In localExportData.Tables("CalibrationMaps").Select("ELFVarType = 3")
                     drDel.Delete()
                 Next
+                localExportData.Tables("CalibrationMaps").AcceptChanges()
                 AddOriginalECTFields(localExportData, "CalibrationMaps", local_language)
                 'Replace
                 AsapReplacement(localExportData, "CalibrationMaps", local_language, local_replaceDisplayIdentifierWithAsap3Name, local_replaceNameWithAsap3Name)
@@ -400,6 +402,7 @@ Public Module ASAPExportModule
                 For Each drDel As DataRow In localExportData.Tables("CalibrationCuboids").Select("ELFVarType = 3")
                     drDel.Delete()
                 Next
+                localExportData.Tables("CalibrationCuboids").AcceptChanges()
                 AddOriginalECTFields(localExportData, "CalibrationCuboids", local_language)
                 'Replace
                 AsapReplacement(localExportData, "CalibrationCuboids", local_language, local_replaceDisplayIdentifierWithAsap3Name, local_replaceNameWithAsap3Name)
@@ -423,6 +426,7 @@ Public Module ASAPExportModule
                 For Each drDel As DataRow In localExportData.Tables("CalibrationSharedAxes").Select("ELFVarType = 3")
                     drDel.Delete()
                 Next
+                localExportData.Tables("CalibrationSharedAxes").AcceptChanges()
                 AddOriginalECTFields(localExportData, "CalibrationSharedAxes", local_language)
                 'Replace
                 AsapReplacement(localExportData, "CalibrationSharedAxes", local_language, local_replaceDisplayIdentifierWithAsap3Name, local_replaceNameWithAsap3Name)
@@ -683,10 +687,10 @@ Public Module ASAPExportModule
 
                             ' Both sides of the conflict are recorded: the group seen first and
                             ' the current one.
-                            If Not incompatibleDuplicateSubGroupID.Contains(New IncompatibleDuplicateSubGroupIDClass(subgrouppartsname, val.Id, equalReferencedVariableLists, equalDescendents, equalLabels)) Then _
+                            If Not incompatibleDuplicateSubGroupID.Exists(Function(x) x.SubGroupNamePartUpperName = subgrouppartsname AndAlso x.FullGroupID = val.Id) Then _
                                 incompatibleDuplicateSubGroupID.Add(New IncompatibleDuplicateSubGroupIDClass(subgrouppartsname, val.Id, equalReferencedVariableLists, equalDescendents, equalLabels))
 
-                            If Not incompatibleDuplicateSubGroupID.Contains(New IncompatibleDuplicateSubGroupIDClass(subgrouppartsname, RootFullGroupName, equalReferencedVariableLists, equalDescendents, equalLabels)) Then _
+                            If Not incompatibleDuplicateSubGroupID.Exists(Function(x) x.SubGroupNamePartUpperName = subgrouppartsname AndAlso x.FullGroupID = RootFullGroupName) Then _
                                 incompatibleDuplicateSubGroupID.Add(New IncompatibleDuplicateSubGroupIDClass(subgrouppartsname, RootFullGroupName, equalReferencedVariableLists, equalDescendents, equalLabels))
 
                         End If
