@@ -100,8 +100,8 @@ Public Class Asap2MemorySegmentManager
                     If i > -1 Then
                         If line.Length > i + 1 Then
 
-                            ' Everything after the first "=" is kept as it is, with no trimming.
-                            line = line.Substring(i + 1, line.Length - i - 1)
+                            ' Everything after the first "=" is kept, with surrounding whitespace trimmed.
+                            line = line.Substring(i + 1, line.Length - i - 1).Trim
                             'Nella string line è contenuto tutto quello che c'è dopo il simbolo =
                             Sale = line
 
@@ -121,7 +121,7 @@ Public Class Asap2MemorySegmentManager
 
             ' The SOURCE value is taken relative to the ini file's folder. Path.Combine keeps it
             ' unchanged when it is already rooted.
-            Sale = Path.Combine(Path.GetDirectoryName(inifile), Sale)
+            If Sale IsNot Nothing Then Sale = Path.Combine(Path.GetDirectoryName(inifile), Sale)
 
             'Leggo il file .a2l
             If File.Exists(Sale) Then
@@ -136,7 +136,7 @@ Public Class Asap2MemorySegmentManager
                     '/begin MEMORY_SEGMENT
                     '/end MEMORY_SEGMENT
 
-                    Dim allText As String = String.Join("", allLines)
+                    Dim allText As String = String.Join(" ", allLines)
 
                     'rimuovo tabulazioni e converto in spazio
                     allText = allText.Trim
@@ -360,10 +360,10 @@ Public Class Asap2MemorySegmentManager
 
             R("Name") = rec.Name
             R("LongIdentifier") = rec.LongIdentifier
-            R("PrgType") = PrgTypeList(rec.PrgType)
+            R("PrgType") = If(rec.PrgType >= 0, PrgTypeList(rec.PrgType), "")
 
-            R("MemoryType") = MemoryTypeList(rec.MemoryType)
-            R("Attribute") = AttributeList(rec.Attribute)
+            R("MemoryType") = If(rec.MemoryType >= 0, MemoryTypeList(rec.MemoryType), "")
+            R("Attribute") = If(rec.Attribute >= 0, AttributeList(rec.Attribute), "")
             R("StartAddress") = "0x" & LandaVik.StringModule.HEX_From_Dec(rec.StartAddress)
             R("Size") = "0x" & LandaVik.StringModule.HEX_From_Dec(rec.Size)
 
