@@ -294,7 +294,7 @@ Namespace ECTDbClassLibrary
                                 ind_bb = 2
                                 Do
                                     If GruppiRiga(a).nome(ind_bb) <> "" Then
-                                        GruppiRiga(1).nome(ind_bb) = GruppiRiga(a).nome(ind_bb)
+                                        GruppiRiga(a).nome(1) = GruppiRiga(a).nome(ind_bb)
                                         Exit Do
                                     End If
                                     ind_bb = ind_bb + 1
@@ -1420,6 +1420,7 @@ Namespace ECTDbClassLibrary
 
             For i As Int32 = 1 To NumeroGruppi
 
+                toAdd = New ZenbeDor.FieldToAdd()
                 Dim GroupID = StringModule.DesNormalizzaNomeC(DescrizioneInumero(i).nome(1))
                 toAdd.Add("ID", GroupID, "")
                 toAdd.Add("Visible", DescrizioneInumero(i).GroupISVisible, "")
@@ -1476,7 +1477,7 @@ Namespace ECTDbClassLibrary
 
                             'limiti
                             toAdd.Add("ID", DESCRIZIONE(I).tipo, "")
-                            toAdd.Add("NByte", 2, "")
+                            toAdd.Add("NByte", DESCRIZIONE(I).BytesSingolaVar, "")
                             ' The limit's ID is its type number. Both limits of a pair share one
                             ' block: the maximum (type 20 or below) at its start, the minimum at
                             ' its middle. A block starting at 1-based byte 11 with length 4 gives
