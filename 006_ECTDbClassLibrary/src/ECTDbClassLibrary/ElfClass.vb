@@ -1640,6 +1640,7 @@ Esci_da_cerca2:
 
 
                 Dim tempFolder As String = ""
+                Dim res1 As ECTSCUILibraryAC.CircularProgressForm = Nothing
 
                 Try
 
@@ -1656,7 +1657,7 @@ Esci_da_cerca2:
                         Dim filenames As String() = Directory.GetFiles(tempFolder, "*.o")
                         bres = ELF.Consts.DWARF_ANALYSIS_RESULTCODE.SUCCESS
 
-                        Dim res1 As ECTSCUILibraryAC.CircularProgressForm
+                        TMPListaVariabiliElfOriginale = New ElfObjectType_ECT() {}
 
                         res1 = New ECTSCUILibraryAC.CircularProgressForm
                         res1.SetMaximum(100)
@@ -1743,6 +1744,7 @@ Esci_da_cerca2:
                         Threading.Thread.Sleep(150)
                         res1.Close()
                         res1.Dispose()
+                        res1 = Nothing
 
                     Else
                         bres = ELF.Consts.DWARF_ANALYSIS_RESULTCODE.FORMAT_NOTLIBRARY_ERROR
@@ -1751,6 +1753,12 @@ Esci_da_cerca2:
                 Catch ex As Exception
 
                     ErrorMessage = ex.Message
+
+                    If res1 IsNot Nothing Then
+                        res1.Close()
+                        res1.Dispose()
+                        res1 = Nothing
+                    End If
 
                     bres = ELF.Consts.DWARF_ANALYSIS_RESULTCODE.UNHANDLED_ERROR
 
