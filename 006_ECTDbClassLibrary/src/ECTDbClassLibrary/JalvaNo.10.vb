@@ -122,9 +122,12 @@ Namespace ECTDbClassLibrary
                         risultato = i
 
                         Dim baseNameLocaleStr As String = CStr(deviceListDataSet.Tables("Devices").Rows(i)("DeviceName"))
-                        ' Unlike the branch above, ELFName is appended here whatever the
-                        ' ChildrenCount.
-                        Dim completeNameLocaleStr As String = CStr(deviceListDataSet.Tables("Devices").Rows(i)("DeviceName")) & "." & CStr(deviceListDataSet.Tables("Devices").Rows(i)(Me.ElfEstNameIndevices))
+                        ' As in the branch above, ELFName is appended only when the
+                        ' ChildrenCount is negative.
+                        Dim completeNameLocaleStr As String = CStr(deviceListDataSet.Tables("Devices").Rows(i)("DeviceName"))
+                        If CInt(deviceListDataSet.Tables("Devices").Rows(i)("ChildrenCount")) < 0 Then
+                            completeNameLocaleStr += "." & CStr(deviceListDataSet.Tables("Devices").Rows(i)(Me.ElfEstNameIndevices))
+                        End If
 
                         MemorizzaDeviceBaseInRegistro_WITHMultiDeviceId(baseNameLocaleStr)
                         MemorizzaDeviceCompletoInRegistro_WITHMultiDeviceId(completeNameLocaleStr)
