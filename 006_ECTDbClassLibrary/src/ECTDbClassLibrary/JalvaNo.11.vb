@@ -22,8 +22,8 @@ Namespace ECTDbClassLibrary
         ''' </summary>
         Public Sub MacroAggiornaListaDevice(applicationTitle As String, ListaDeviceSuperGrid As SuperGridControl, MyRemotableDatabaseManagementInterfaceObj As RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface, MyRemotable32AgentInterfaceObj As Remotable32AgentInterface.IRemotable32AgentInterface, devicelistmenu As DataSet, langString As String, multiDeviceEnabled As Boolean, searchTextBoxText As String, visibleColumnsList As List(Of String), MyAlterParameter As AlterDeviceEnum, myCursor As Cursor, rileggilistadafile As Boolean, riletturaDiTuttiIDeviceENonSoloDelFileRiassuntivoDevicesXML As Boolean, rigeneraLaGridConTuttiIDevice As Boolean, calibrationCategory As SoftwareCategory, minVersion As ECTVersion)
             Dim myCursor_old As Cursor
-            myCursor_old = myCursor
-            myCursor = Cursors.WaitCursor
+            myCursor_old = Cursor.Current
+            Cursor.Current = Cursors.WaitCursor
             Dim nomeDeviceCorrente As String = ""
             Dim nomeinternoDeviceCorrente As String = ""
             Dim descrizioneDeviceCorrente As String = ""
@@ -69,8 +69,8 @@ Namespace ECTDbClassLibrary
                     ' The grid row order need not follow the Devices table, so the table row is
                     ' taken from DeviceIndexColumn, not from i.
                     Dim indicedevice As Integer = CType(CType(ListaDeviceSuperGrid.PrimaryGrid.Rows(i), GridRow).Cells(ListaDeviceSuperGrid.PrimaryGrid.Columns("DeviceIndexColumn").ColumnIndex).Value, Integer)
-                    ' From here on, the Devices row is read at the position given by this ID
-                    ' value, not by indicedevice.
+                    ' From here on, the Devices row is read at the position given by indicedevice,
+                    ' not by this ID value.
                     Dim newIDdevice As Integer = CType(deviceListDataSet.Tables("Devices").Rows(indicedevice).Item("ID"), Integer)
                     Dim nomeDeviceindice As String = Trim(UCase(CType(deviceListDataSet.Tables("Devices").Rows(indicedevice).Item("DeviceName"), String)))
                     Dim nomeinternoDeviceindice As String = Trim(UCase(CType(deviceListDataSet.Tables("Devices").Rows(indicedevice).Item(ElfEstNameIndevices), String)))
@@ -80,7 +80,7 @@ Namespace ECTDbClassLibrary
                         ' RowIndex is used below to index PrimaryGrid.Rows, so it is taken as the
                         ' row's position there.
                         newIndiceRiga = CType(ListaDeviceSuperGrid.PrimaryGrid.Rows(i), GridRow).RowIndex
-                        PrecNomeDeviceCorrenteIndiceTrovato = newIDdevice
+                        PrecNomeDeviceCorrenteIndiceTrovato = indicedevice
                         Exit For
                     End If
                 Next i
@@ -88,7 +88,7 @@ Namespace ECTDbClassLibrary
                 If newIndiceRiga >= 0 Then
                     'se ho trovato il device che era precedentemente selezionato lo seleziono
                     ListaDeviceSuperGrid.PrimaryGrid.SetActiveRow(CType(ListaDeviceSuperGrid.PrimaryGrid.Rows(newIndiceRiga), GridRow))
-                    ' If the ID is negative, the row stays selected but none of its cells are
+                    ' If the index is negative, the row stays selected but none of its cells are
                     ' rewritten.
                     If PrecNomeDeviceCorrenteIndiceTrovato >= 0 Then
                         Dim Description As String = CType(deviceListDataSet.Tables("Devices").Rows(PrecNomeDeviceCorrenteIndiceTrovato).Item("Description"), String)
@@ -210,7 +210,7 @@ Namespace ECTDbClassLibrary
             'aggiorno la descrizione dello status dei dispositivi nel datagridview
             NotifyDeviceListStatusChange()
 
-            myCursor = myCursor_old
+            Cursor.Current = myCursor_old
         End Sub
 
 #End Region
