@@ -105,6 +105,7 @@ Partial Public Class JalvaNo
 
         dt = New DataSet
         dt.DataSetName = fl
+        Try
 
         '20/01/2021
         Dim TabelleDaCaricare(-1) As String
@@ -117,11 +118,11 @@ Partial Public Class JalvaNo
 
             '11/03/2020
             'Se in NTD c'è il campo TestIdDevice e non c'è nell'XML, lo aggiungo...
-            If dt.Tables("TabCan").Columns.Contains("TestIdDevice") Then
+            If dt.Tables("TabCan").Columns.Contains("TestIdDevice") AndAlso dt.Tables("TabCan").Rows.Count > 0 Then
 
                 Dim SignatureTestIdDevice As Boolean
 
-                ' TabCan must have at least one row. The first row's flag is copied into the other
+                ' The first TabCan row's flag is copied into the other
                 ' tables.
                 SignatureTestIdDevice = CBool(dt.Tables("TabCan").Rows(0)("TestIdDevice"))
 
@@ -179,7 +180,7 @@ Partial Public Class JalvaNo
             End If
 
             'Aggiustiamo la faccenda Gateway
-            If dt.Tables("TabCan").Columns.Contains("CanAdr") Then
+            If dt.Tables("TabCan").Columns.Contains("CanAdr") AndAlso dt.Tables("TabCan").Rows.Count > 0 Then
 
                 ' The EURO1 question is asked only when the first TabCan row has CanAdr 127.
                 If CInt(dt.Tables("TabCan").Rows(0)("CanAdr")) = 127 Then
@@ -195,14 +196,14 @@ Partial Public Class JalvaNo
                         descrString.ToUpper.Contains("E1") = True) Then
 
                         If MsgBox("Does the device" & vbCrLf & FileModule.GetFileNameWithoutExtension_WithEmptyStringCheck(NomeCompletoDDB) & vbCrLf & "belong to the EURO1 family?", MsgBoxStyle.YesNo, "?") = MsgBoxResult.Yes Then
-                            ' If the DDB already holds a Microchip table, Add throws
-                            ' DuplicateNameException.
-                            dt.Tables.Add("Microchip")
+                            ' If the DDB already holds a Microchip table, it is
+                            ' reused.
+                            If Not dt.Tables.Contains("Microchip") Then dt.Tables.Add("Microchip")
                             With dt.Tables("Microchip")
-                                .Columns.Add("MC_LSBMSB", Type.GetType("System.Boolean"))
-                                .Columns.Add("MC_ForceTSAddressToMSBLSB", Type.GetType("System.Boolean"))
-                                ' The new table holds exactly one row, with both flags True.
-                                .Rows.Add(1)
+                                If Not .Columns.Contains("MC_LSBMSB") Then .Columns.Add("MC_LSBMSB", Type.GetType("System.Boolean"))
+                                If Not .Columns.Contains("MC_ForceTSAddressToMSBLSB") Then .Columns.Add("MC_ForceTSAddressToMSBLSB", Type.GetType("System.Boolean"))
+                                ' An empty table gets one row. The first row gets both flags True.
+                                If .Rows.Count = 0 Then .Rows.Add(1)
                                 .Rows(0)("MC_LSBMSB") = True
                                 .Rows(0)("MC_ForceTSAddressToMSBLSB") = True
                             End With
@@ -263,9 +264,11 @@ Partial Public Class JalvaNo
 
 
         ' Both objects are disposed on the success and the corrupted-DDB path alike.
+        Finally
         dt.Dispose()
 
         tbELVENO.Dispose()
+        End Try
 
     End Function
 
