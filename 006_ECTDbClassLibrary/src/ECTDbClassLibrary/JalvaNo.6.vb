@@ -798,6 +798,7 @@ Partial Public Class JalvaNo
                             deviceListDataSet.Tables("Devices").Rows(ID_Base)("ChildrenCount") = ChildrenCount_Base
                         End If
                         ChildrenCount_Base = 0
+                        ID_Base = -1
                         DeviceName_Base_Name = device_name_base
                     End If
 
@@ -952,7 +953,7 @@ Partial Public Class JalvaNo
                                                             ' Clears Main from every other same-named child with
                                                             ' a different ELF name, so that only one child of
                                                             ' the device holds it.
-                                                            If String.Compare(strDeviceName, device_name_to_verify_As, True) = 0 AndAlso String.Compare(strELFName, device_full_path_to_verify_base_As) <> 0 Then
+                                                            If String.Compare(strDeviceName, device_name_to_verify_As, True) = 0 AndAlso String.Compare(strELFName, device_full_path_to_verify_base_As, True) <> 0 Then
                                                                 If CBool(deviceListDataSet.Tables("Devices").Rows(j3As)("Main")) Then
                                                                     deviceListDataSet.Tables("Devices").Rows(j3As)("Main") = False
                                                                 End If
