@@ -26,9 +26,9 @@ Partial Public Class JalvaNo
         deviceIDInAnyForm = ECTDeviceFunctions.CleanMultiDeviceSuffix(deviceIDInAnyForm)
 
         Dim pureDeviceNameWithoutPathAndWithoutExtensionAndWithoutELFName As String
-        pureDeviceNameWithoutPathAndWithoutExtensionAndWithoutELFName = ExtractPureDeviceNameWithoutPathAndWithoutExtensionAndWithoutELFName_FromDeviceFileNameInAnyForm(deviceIDInAnyForm)
+        pureDeviceNameWithoutPathAndWithoutExtensionAndWithoutELFName = UCase(ExtractPureDeviceNameWithoutPathAndWithoutExtensionAndWithoutELFName_FromDeviceFileNameInAnyForm(deviceIDInAnyForm))
         Dim deviceIDExtractedFromSimpleFile As String
-        deviceIDExtractedFromSimpleFile = Path.GetFileNameWithoutExtension(deviceIDInAnyForm)
+        deviceIDExtractedFromSimpleFile = UCase(Path.GetFileNameWithoutExtension(deviceIDInAnyForm))
 
         If Me.deviceListDataSet.Tables.Count > 0 Then
             If Me.deviceListDataSet.Tables.Contains("Devices") Then
@@ -54,9 +54,8 @@ Partial Public Class JalvaNo
                                     End If
                                 End If
                             Else
-                                ' Variant rows match on "NAME.ELF". The row side is upper-cased
-                                ' but the key side is not, so the key must already be upper case
-                                ' to match here.
+                                ' Variant rows match on "NAME.ELF". Both the row side and the key
+                                ' side are upper-cased before comparing.
                                 If UCase(LandaVik.StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(i), "DeviceName")) & "." & UCase(LandaVik.StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(i), ElfEstNameIndevices)) = deviceIDExtractedFromSimpleFile Then
                                     Return i
                                 End If
@@ -508,7 +507,7 @@ Partial Public Class JalvaNo
 
         ' The primary ID is joined in front of the multi-device list, so it comes first in the
         ' result.
-        usedToECU_CanIdAr = (StringaNonNull(deviceListDataSet.Tables("Devices").Rows(deviceIndex), "ToEcu_App_CAN_Id").Trim & " " & StringaNonNull(deviceListDataSet.Tables("Devices").Rows(deviceIndex), "ToEcu_App_CAN_Id_MultiDevice").Trim).Split()
+        usedToECU_CanIdAr = (StringaNonNull(deviceListDataSet.Tables("Devices").Rows(deviceIndex), "ToEcu_App_CAN_Id").Trim & " " & StringaNonNull(deviceListDataSet.Tables("Devices").Rows(deviceIndex), "ToEcu_App_CAN_Id_MultiDevice").Trim).Split(New Char() {}, StringSplitOptions.RemoveEmptyEntries)
 
         ToECU_CanIds = New List(Of Integer)
 
