@@ -298,13 +298,19 @@ Partial Public Class ReadVersionAndCheckDevice
 					' On an empty table the Int16 column is left as it is, so a later call will
 					' convert it once rows exist.
 					If _device.DeviceDataSet.Tables("TabDiagReset").Rows.Count > 0 Then
-						' The value has to be read before Remove, because removing the column
-						' discards its data. Only row 0 is saved and restored. Any other rows lose
-						' their value.
+						' The values have to be read before Remove, because removing the column
+						' discards its data. Every row's value is saved and restored.
 						Myv = _device.DeviceDataSet.Tables("TabDiagReset").Rows(0)("RequestValue")
+						Dim vals(_device.DeviceDataSet.Tables("TabDiagReset").Rows.Count - 1) As Object
+						For i As Integer = 1 To vals.Length - 1
+							vals(i) = _device.DeviceDataSet.Tables("TabDiagReset").Rows(i)("RequestValue")
+						Next
 						_device.DeviceDataSet.Tables("TabDiagReset").Columns.Remove("RequestValue")
 						_device.DeviceDataSet.Tables("TabDiagReset").Columns.Add(AggiungiCampo("RequestValue", TipoCampo.Intero, Nothing))
 						_device.DeviceDataSet.Tables("TabDiagReset").Rows(0)("RequestValue") = Myv
+						For i As Integer = 1 To vals.Length - 1
+							_device.DeviceDataSet.Tables("TabDiagReset").Rows(i)("RequestValue") = vals(i)
+						Next
 						retval = True
 						_device.ModificaInizialeStruttura = True
 						_device.ModificaInizialeStruttura_string = _device.ModificaInizialeStruttura_string & vbCrLf & "TabDiagReset modified field RequestValue"
@@ -314,12 +320,19 @@ Partial Public Class ReadVersionAndCheckDevice
 			If _device.DeviceDataSet.Tables("TabDiagReset").Columns.Contains("ResponseValue") Then
 				If _device.DeviceDataSet.Tables("TabDiagReset").Columns("ResponseValue").DataType.Name.Equals("Int16") Then
 					If _device.DeviceDataSet.Tables("TabDiagReset").Rows.Count > 0 Then
-						' Same order as for RequestValue: read row 0, drop the column, re-add it,
-						' then write the saved value back.
+						' Same order as for RequestValue: read every row, drop the column, re-add it,
+						' then write the saved values back.
 						Myv2 = _device.DeviceDataSet.Tables("TabDiagReset").Rows(0)("ResponseValue")
+						Dim vals2(_device.DeviceDataSet.Tables("TabDiagReset").Rows.Count - 1) As Object
+						For i As Integer = 1 To vals2.Length - 1
+							vals2(i) = _device.DeviceDataSet.Tables("TabDiagReset").Rows(i)("ResponseValue")
+						Next
 						_device.DeviceDataSet.Tables("TabDiagReset").Columns.Remove("ResponseValue")
 						_device.DeviceDataSet.Tables("TabDiagReset").Columns.Add(AggiungiCampo("ResponseValue", TipoCampo.Intero, Nothing))
 						_device.DeviceDataSet.Tables("TabDiagReset").Rows(0)("ResponseValue") = Myv2
+						For i As Integer = 1 To vals2.Length - 1
+							_device.DeviceDataSet.Tables("TabDiagReset").Rows(i)("ResponseValue") = vals2(i)
+						Next
 						retval = True
 						_device.ModificaInizialeStruttura = True
 						_device.ModificaInizialeStruttura_string = _device.ModificaInizialeStruttura_string & vbCrLf & "TabDiagReset modified field ResponseValue"
