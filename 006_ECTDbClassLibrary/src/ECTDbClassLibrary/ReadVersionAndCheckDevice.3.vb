@@ -250,6 +250,7 @@ Partial Public Class ReadVersionAndCheckDevice
             End If
             If Not TmpDataTable.Columns.Contains("Size") Then
                 TmpDataTable.Columns.Add(AggiungiCampo("Size", 10))
+                EnsureCalibrationSchema = True
                 _device.LogicallyDeclaredChangeFlag = True
                 _device.ModificaInizialeStruttura = True
                 _device.ModificaInizialeStruttura_string &= vbCrLf & "CalibrationTypes add field Size"
@@ -1019,6 +1020,7 @@ Partial Public Class ReadVersionAndCheckDevice
 
             If Not TmpDataTable.Columns.Contains("BreakPoint2_FactoryName") Then
                 TmpDataTable.Columns.Add(AggiungiCampo("BreakPoint2_FactoryName", 10))
+                EnsureCalibrationSchema = True
                 _device.LogicallyDeclaredChangeFlag = True
                 _device.ModificaInizialeStruttura = True
                 _device.ModificaInizialeStruttura_string &= vbCrLf & TmpDataTable.TableName & " add field BreakPoint2_FactoryName"
