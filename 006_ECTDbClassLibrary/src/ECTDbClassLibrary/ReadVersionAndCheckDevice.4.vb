@@ -51,12 +51,11 @@ Partial Public Class ReadVersionAndCheckDevice
                                 Select Case ChannelsTable.TableName
                                     Case "Channels"
                                         ' Takes the second-lowest byte of Type and scales it back
-                                        ' by 256. For example, Type 770 gives 770/256 ≈ 3.01,
-                                        ' which rounds to 3, so TypeValue is 768 and UseMaxSize is
-                                        ' True. CInt rounds to nearest (ties to even), so a low
-                                        ' byte of 128 or more raises the result to the next step:
-                                        ' 896 gives 3.5, then 4, then 1024.
-                                        Dim TypeValue As Integer = (CInt(CInt(rigaChannel("Type")) / CDbl(256)) And 255) * 256
+                                        ' by 256. For example, Type 770 gives 770\256 = 3,
+                                        ' so TypeValue is 768 and UseMaxSize is
+                                        ' True. Integer division drops the low byte, so
+                                        ' 896 gives 3, then 768.
+                                        Dim TypeValue As Integer = ((CInt(rigaChannel("Type")) \ 256) And 255) * 256
                                         Select Case TypeValue
                                             Case 512, 768, 1024, 1280
                                                 rigaChannel("UseMaxSize") = True
