@@ -229,6 +229,7 @@ Partial Public Class ReadVersionAndCheckDevice
                         ' in these checks.
                         If Val(LandaVik.StringModule.StringaNonNull(calrow, "NBit")) > 0 Then
                             calrow.Item("NBit") = 0
+                            Cambiamenti = True
                             _device.LogicallyDeclaredChangeFlag = True
                             _device.ModificaInizialeContenuto = True
                             _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NBit"
@@ -237,12 +238,14 @@ Partial Public Class ReadVersionAndCheckDevice
                             'elf integrati
                             If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByte")) <> 0 Then
                                 calrow.Item("NByte") = 0
+                                Cambiamenti = True
                                 _device.LogicallyDeclaredChangeFlag = True
                                 _device.ModificaInizialeContenuto = True
                                 _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByte -> 0"
                             End If
                             If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByteSingleValue")) <> 0 Then
                                 calrow.Item("NByteSingleValue") = 0
+                                Cambiamenti = True
                                 _device.LogicallyDeclaredChangeFlag = True
                                 _device.ModificaInizialeContenuto = True
                                 _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByteSingleValue -> 0"
@@ -251,12 +254,14 @@ Partial Public Class ReadVersionAndCheckDevice
                             'elf esterni
                             If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByte")) = 0 Then
                                 calrow.Item("NByte") = 1
+                                Cambiamenti = True
                                 _device.LogicallyDeclaredChangeFlag = True
                                 _device.ModificaInizialeContenuto = True
                                 _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByte 0->1"
                             End If
                             If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByteSingleValue")) = 0 Then
                                 calrow.Item("NByteSingleValue") = 1
+                                Cambiamenti = True
                                 _device.LogicallyDeclaredChangeFlag = True
                                 _device.ModificaInizialeContenuto = True
                                 _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByteSingleValue 0->1"
@@ -266,6 +271,7 @@ Partial Public Class ReadVersionAndCheckDevice
                     Case 10
                         If Val(LandaVik.StringModule.StringaNonNull(calrow, "NBit")) > 0 Then
                             calrow.Item("NBit") = 0
+                            Cambiamenti = True
                             _device.LogicallyDeclaredChangeFlag = True
                             _device.ModificaInizialeContenuto = True
                             _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NBit"
@@ -274,12 +280,14 @@ Partial Public Class ReadVersionAndCheckDevice
                             'elf integrati
                             If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByte")) <> 0 Then
                                 calrow.Item("NByte") = 0
+                                Cambiamenti = True
                                 _device.LogicallyDeclaredChangeFlag = True
                                 _device.ModificaInizialeContenuto = True
                                 _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByte -> 0"
                             End If
                             If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByteSingleValue")) <> 0 Then
                                 calrow.Item("NByteSingleValue") = 0
+                                Cambiamenti = True
                                 _device.LogicallyDeclaredChangeFlag = True
                                 _device.ModificaInizialeContenuto = True
                                 _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByteSingleValue -> 0"
@@ -288,12 +296,14 @@ Partial Public Class ReadVersionAndCheckDevice
                             'elf esterni
                             If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByte")) <> 2 Then
                                 calrow.Item("NByte") = 2
+                                Cambiamenti = True
                                 _device.LogicallyDeclaredChangeFlag = True
                                 _device.ModificaInizialeContenuto = True
                                 _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByte ->2"
                             End If
                             If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByteSingleValue")) <> 2 Then
                                 calrow.Item("NByteSingleValue") = 2
+                                Cambiamenti = True
                                 _device.LogicallyDeclaredChangeFlag = True
                                 _device.ModificaInizialeContenuto = True
                                 _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByteSingleValue ->2"
@@ -303,12 +313,14 @@ Partial Public Class ReadVersionAndCheckDevice
                     Case 9
                         If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByte")) > 0 Then
                             calrow.Item("NByte") = 0
+                            Cambiamenti = True
                             _device.LogicallyDeclaredChangeFlag = True
                             _device.ModificaInizialeContenuto = True
                             _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByte"
                         End If
                         If Val(LandaVik.StringModule.StringaNonNull(calrow, "NByteSingleValue")) > 0 Then
                             calrow.Item("NByteSingleValue") = 0
+                            Cambiamenti = True
                             _device.LogicallyDeclaredChangeFlag = True
                             _device.ModificaInizialeContenuto = True
                             _device.ModificaInizialeContenuto_string &= vbCrLf & "CalibrationValues NByteSingleValue"
