@@ -331,12 +331,11 @@ Partial Public Class ReadVersionAndCheckDevice
                         Dim FactoryName As String
                         FactoryName = row.Item("FactoryName")
                         Dim Xtype As Integer
-                        ' Type / 256 is a floating-point division and CInt rounds to the nearest
-                        ' whole number instead of truncating. The result is masked with And 255
-                        ' and multiplied back by 256, then compared with 1024. For example, Type
-                        ' 1027 gives 4.01, which becomes 4 and then 1024, so UseMaxSize is set to
+                        ' Type \ 256 is an integer division that truncates. The result is masked
+                        ' with And 255 and multiplied back by 256, then compared with 1024. For
+                        ' example, Type 1027 gives 4 and then 1024, so UseMaxSize is set to
                         ' True.
-                        Xtype = (CInt(CInt(row.Item("Type")) / 256) And 255) * 256
+                        Xtype = ((CInt(row.Item("Type")) \ 256) And 255) * 256
 
                         ' String arrays default to UseMaxSize True for compatibility; every other
                         ' type, and every non-array row, gets False.
