@@ -359,7 +359,7 @@ Tremo32.BlowFishDecrypt(Criptok, dataBuffer, dataBuffer)
                     TableHasChanged = False
                     ' The backup is copied from disk before the upgrade save below, so it holds
                     ' the file as it was read.
-                    If Filename <> "" Then BackupFile(Filename)
+                    If Filename <> "" AndAlso Not DaAggiornare Then BackupFile(Filename)
                     ' An upgrade is needed when the version flags 0, 1 and 2 are below 2, 0, 2.
                     ' Save always writes 2, 0, 2.
                     If Not DaAggiornare Then
@@ -691,7 +691,7 @@ Exit_fn:
             Exit Function
         End If
 
-        If Not ELVENODtbTableGetCell(In_RigaID, In_IDFieldName, In_ValueFieldName, Risultato, Out_RX, Out_CX, Out_error) Then Exit Function
+        If Not ELVENODtbTableGetCell(In_IDFieldName, In_RigaID, In_ValueFieldName, Risultato, Out_RX, Out_CX, Out_error) Then Exit Function
         cellData(Out_CX, Out_RX) = In_Valore
 
         ELVENODtbTableSetCell = True
@@ -1663,6 +1663,7 @@ Exit_fn:
         tables(ELVENODtbTablesCount).StartPos = cnvlen
         tables(ELVENODtbTablesCount).EndPos = cnvlen
         ELVENOCurrentTableIndex = ELVENODtbTablesCount
+        ELVENOCurrentTableName = Nome
         ELVENODtbTableFieldsCount = 1
         ReDim tableFields(ELVENODtbTableFieldsCount)
         tableFields(1).Name = "Field1"
@@ -1688,6 +1689,7 @@ Exit_fn:
         ' all. Index 0 is ignored.
         Dim tbstart As Integer, d As Integer
         If Tableindex = 0 Then Exit Sub
+        If ELVENOCurrentTableIndex <> Tableindex Then Call StoreActiveTable()
         tbstart = tables(Tableindex).StartPos
         d = (UBound(dataBuffer) - tables(Tableindex).EndPos)
         ReDim workBuffer(tbstart + d - 1)
@@ -1705,6 +1707,8 @@ Exit_fn:
             ' The removed table's bytes are gone, so its pending edits are dropped rather than
             ' stored.
             TableHasChanged = False
+        ElseIf ELVENOCurrentTableIndex > Tableindex Then
+            ELVENOCurrentTableIndex = ELVENOCurrentTableIndex - 1
         End If
         DtbHasChanged = True
     End Sub
@@ -1972,9 +1976,8 @@ Exit_fn:
             End If
 
             If Bremo32 IsNot Nothing Then
-                buff1 = dataBuffer
+                buff1 = CType(dataBuffer.Clone(), Byte())
                 Bremo32.BlowFishEncrypt(password, dataBuffer, buff1)
-                dataBuffer = buff2
             End If
 
             Bremo32 = Nothing
@@ -2066,11 +2069,13 @@ Exit_fn:
 
                 ' BinaryWriter.Write with a byte array writes raw bytes, so the UTF8 argument does
                 ' not change the output.
-                Dim writer As New System.IO.BinaryWriter(File.Open(databaseFileName, FileMode.Append, FileAccess.Write), System.Text.Encoding.UTF8)
+                Using writer As New System.IO.BinaryWriter(File.Open(databaseFileName, FileMode.Append, FileAccess.Write), System.Text.Encoding.UTF8)
 
-                writer.Write(preparelist)
+                    writer.Write(preparelist)
 
-                writer.Close()
+                    writer.Close()
+                End Using
+                DtbHasChanged = False
             Catch ex As Exception
 
                 If c = 3 Then
@@ -2088,7 +2093,6 @@ Exit_fn:
             End Try
             Exit For
         Next c
-        DtbHasChanged = False
 
     End Sub
     ''' <summary>
