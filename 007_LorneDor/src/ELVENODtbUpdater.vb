@@ -435,6 +435,7 @@ Public Class ELVENODtbUpdater
             'scorro le regehe del db
             For I As Integer = 1 To dtb.ELVENODtbTableRecordsCount
                 dtb.ELVENODtbTableRecordsPointerOut() = I
+                XA_FieldValue = ""
                 If StFieldExists Then
                     StFieldValue = dtb(StFieldName)
                     If StFieldValue <> "-1" Then
@@ -493,6 +494,7 @@ Public Class ELVENODtbUpdater
             'scorro le regehe del db
             For I As Integer = 1 To dtb.ELVENODtbTableRecordsCount
                 dtb.ELVENODtbTableRecordsPointerOut() = I
+                XA_FieldValue = ""
                 If StFieldExists Then
                     StFieldValue = dtb(StFieldName)
                     If StFieldValue <> "" Then XA_FieldValue = StFieldValue
@@ -529,6 +531,7 @@ Public Class ELVENODtbUpdater
             'scorro le regehe del db
             For I As Integer = 1 To dtb.ELVENODtbTableRecordsCount
                 dtb.ELVENODtbTableRecordsPointerOut() = I
+                XA_FieldValue = ""
 
                 If StFieldExists Then
                     StFieldValue = dtb(StFieldName)
@@ -713,6 +716,7 @@ Public Class ELVENODtbUpdater
             'scorro le regehe del db
 
             For I As Integer = 0 To Tabella.Rows.Count - 1
+                XA_FieldValue = ""
                 If StFieldExists Then
                     StFieldValue = Tabella.Rows(I)(StFieldName)
                     If StFieldValue <> "-1" Then
