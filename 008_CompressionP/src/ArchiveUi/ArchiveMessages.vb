@@ -130,12 +130,12 @@ End Function
 Public Sub ShowMessage(ByVal o As String,ByVal q As System.Windows.Forms.MessageBoxIcon)
 Dim r As System.Windows.Forms.MessageBoxOptions
 ' Right-to-left UI cultures get right-aligned, right-to-left reading text.
-If System.Threading.Thread.CurrentThread.CurrentUICulture.TextInfo.IsRightToLeft Then r=System.Windows.Forms.MessageBoxOptions.RightAlign Or System.Windows.Forms.MessageBoxOptions.RtlReading Else r=System.Windows.Forms.MessageBoxOptions.DefaultDesktopOnly
+If System.Threading.Thread.CurrentThread.CurrentUICulture.TextInfo.IsRightToLeft Then r=System.Windows.Forms.MessageBoxOptions.RightAlign Or System.Windows.Forms.MessageBoxOptions.RtlReading Else r=CType(0,System.Windows.Forms.MessageBoxOptions)
 MessageBox.Show(o,ResultCaption,MessageBoxButtons.OK,q,MessageBoxDefaultButton.Button1,r)
 End Sub
 Public Sub ShowError(ByVal o As String)
 Dim q As System.Windows.Forms.MessageBoxOptions
-If System.Threading.Thread.CurrentThread.CurrentUICulture.TextInfo.IsRightToLeft Then q=System.Windows.Forms.MessageBoxOptions.RightAlign Or System.Windows.Forms.MessageBoxOptions.RtlReading Else q=System.Windows.Forms.MessageBoxOptions.DefaultDesktopOnly
+If System.Threading.Thread.CurrentThread.CurrentUICulture.TextInfo.IsRightToLeft Then q=System.Windows.Forms.MessageBoxOptions.RightAlign Or System.Windows.Forms.MessageBoxOptions.RtlReading Else q=CType(0,System.Windows.Forms.MessageBoxOptions)
 MessageBox.Show(o,ErrorCaption,MessageBoxButtons.OK,MessageBoxIcon.Error,MessageBoxDefaultButton.Button1,q)
 End Sub
 Public Function ConfirmReplace(ByVal o As String) As System.Windows.Forms.DialogResult
@@ -144,7 +144,7 @@ Dim r As String
 Dim s As DialogResult
 Dim t As MessageBoxButtons
 Dim u As DialogResult
-If System.Threading.Thread.CurrentThread.CurrentUICulture.TextInfo.IsRightToLeft Then q=System.Windows.Forms.MessageBoxOptions.RightAlign Or System.Windows.Forms.MessageBoxOptions.RtlReading Else q=System.Windows.Forms.MessageBoxOptions.DefaultDesktopOnly
+If System.Threading.Thread.CurrentThread.CurrentUICulture.TextInfo.IsRightToLeft Then q=System.Windows.Forms.MessageBoxOptions.RightAlign Or System.Windows.Forms.MessageBoxOptions.RtlReading Else q=CType(0,System.Windows.Forms.MessageBoxOptions)
 ' Plain replacement rather than String.Format, so braces elsewhere in the text or in the file name
 ' cause no format error.
 r=FileReplaceFormat.Replace("{0}",o)
