@@ -107,6 +107,9 @@ Public Class ZipReader
 
             If IsHashValid(entry.GetCrc, b) Then
                 ms.Write(b, 0, b.Length)
+            Else
+                ArchiveMessages.ShowError(ArchiveMessages.IoErrorText)
+                Return False
             End If
 
             ms.Seek(0, SeekOrigin.Begin)
@@ -132,12 +135,16 @@ Public Class ZipReader
                 End If
             End If
             If extdot Then
-                Dim outputStream As FileStream
-                outputStream = New FileStream(strDir, FileMode.Create)
-                b = New Byte(entry.Size - 1) {}
-                Decompression.Read(b, 0, entry.Size)
-                outputStream.Write(b, 0, entry.Size)
-                outputStream.Close()
+                Using outputStream As New FileStream(strDir, FileMode.Create)
+                    b = New Byte(entry.Size - 1) {}
+                    Dim iRead As Integer = 0
+                    Dim iCount As Integer
+                    Do
+                        iCount = Decompression.Read(b, iRead, entry.Size - iRead)
+                        iRead += iCount
+                    Loop While iCount > 0 AndAlso iRead < entry.Size
+                    outputStream.Write(b, 0, iRead)
+                End Using
             End If
 
 
@@ -184,6 +191,9 @@ Public Class ZipReader
                 Else
                     Dim idx As Integer = entry.Name.LastIndexOf("\")
                     FileName = entry.Name.Substring(uni + 1, idx - uni - 1)
+                    If Array.IndexOf(FileName.Split("\"c, "/"c), "..") >= 0 Then
+                        Throw New IOException()
+                    End If
                     If FileName.Length <> 0 Then
                         If Not Directory.Exists(startPath & "\" & FileName) Then
                             di.CreateSubdirectory(FileName)
@@ -240,6 +250,9 @@ Public Class ZipReader
             Dim FileName As String = ""
             idx = entry.Name.LastIndexOf("\")
             FileName = entry.Name.Substring(uni + 1, idx - uni - 1)
+            If Array.IndexOf(FileName.Split("\"c, "/"c), "..") >= 0 Then
+                Throw New IOException()
+            End If
 
             If FileName.Length <> 0 Then
                 If Not Directory.Exists(startPath & "\" & FileName) Then
@@ -286,6 +299,8 @@ Public Class ZipReader
             Dim i As Integer = 0
             While i < iNumberOfFiles
                 entry = ReadZipEntry()
+                ' A malformed entry header (already reported) makes the archive a corrupted one.
+                If entry Is Nothing Then Throw New ArgumentOutOfRangeException()
                 XIP_GetAllEntries.Add(entry)
                 archiveStream.Seek(entry.CompressedSize, SeekOrigin.Current)
                 i += 1
