@@ -173,7 +173,8 @@ Public Class ZipWriter
             CloseEntryData(CInt(lMemoryStream.Length), ComputeMD5(comp), dataEntry)
 
         Catch ex As IO.IOException
-            ArchiveMessages.ShowError(ArchiveMessages.IoErrorText)
+            ' Add reports it and returns False.
+            Throw
         Catch ex As ArgumentException
             ArchiveMessages.ShowError(ArchiveMessages.SeekErrorText)
         Finally
@@ -239,8 +240,8 @@ Public Class ZipWriter
     ''' <returns>성공여부</returns>
     Public Function Add(entry As ZipEntry) As Boolean
 
+        Dim fs As FileStream = Nothing
         Try
-            Dim fs As FileStream
             fs = File.OpenRead(entry.Name)
 
             entry.Size = CType(fs.Length, Integer)
@@ -263,6 +264,8 @@ Public Class ZipWriter
             ArchiveMessages.ShowError(ArchiveMessages.MemoryErrorText)
         Catch ex As UnauthorizedAccessException
             ArchiveMessages.ShowError(ArchiveMessages.FileNotFoundText)
+        Finally
+            If fs IsNot Nothing Then fs.Close()
         End Try
 
         Return False
