@@ -34,9 +34,10 @@ Module FileDialogHelper
         ' list ends on an unpaired part.
         l_strFilters = l_strFilters.Remove(l_strFilters.Length - 1) 'remove last |
 
-        Dim l_openfile As New System.Windows.Forms.OpenFileDialog
+        Using l_openfile As New System.Windows.Forms.OpenFileDialog
 
         PickDeviceDataFile = ShowOpenDialog(l_openfile, p_xmlFilename, l_strFilesDescr, l_strDefFilename, l_strDefExt, l_strDefPath, l_strFilters)
+        End Using
 
     End Function
 
@@ -51,9 +52,10 @@ Module FileDialogHelper
         Dim l_strDefPath As String = ""
         Dim l_strFilters As String = "Device Data Files(*.DDB)|*.DDB"
 
-        Dim l_openfile As New System.Windows.Forms.OpenFileDialog
+        Using l_openfile As New System.Windows.Forms.OpenFileDialog
 
         PickDdbFile = ShowOpenDialog(l_openfile, p_xmlFilename, l_strFilesDescr, l_strDefFilename, l_strDefExt, l_strDefPath, l_strFilters)
+        End Using
 
     End Function
     ''' <summary>
