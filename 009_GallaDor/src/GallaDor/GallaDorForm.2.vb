@@ -38,7 +38,10 @@ Partial Public Class GallaDorForm
     End Function
 
     Private Sub InitializeFormState(sender As Object, al As ControlEventArgs)
-        Dim FormSizeCoefficientForDPI As Double = Me.CreateGraphics.DpiX / 96
+        Dim FormSizeCoefficientForDPI As Double
+        Using g As Graphics = Me.CreateGraphics()
+            FormSizeCoefficientForDPI = g.DpiX / 96
+        End Using
         ' Scales pixel sizes by screen DPI against 96. The Double is rounded to Integer with
         ' banker's rounding, e.g. at 120 DPI 16 becomes 20, 18 gives 22.5 and becomes 22, and 20
         ' becomes 25.
@@ -174,7 +177,9 @@ Partial Public Class GallaDorForm
             Dim RowsHeight As Integer
             ' The height of "Mg" covers both ascender and descender, plus 4 pixels, and is never
             ' allowed below diciottino.
-            RowsHeight = CInt(LandaVik.StringModule.DimensionestringaGenerico(MyDataGrid.CreateGraphics(), "Mg", MyDataGrid.Font).Height + 4)
+            Using g As Graphics = MyDataGrid.CreateGraphics()
+                RowsHeight = CInt(LandaVik.StringModule.DimensionestringaGenerico(g, "Mg", MyDataGrid.Font).Height + 4)
+            End Using
 
             If RowsHeight < diciottino Then RowsHeight = diciottino
             ' RowTemplate affects only rows added later, so existing rows are set one by one.
@@ -189,6 +194,7 @@ Partial Public Class GallaDorForm
             Try
                 If MyDataGrid.DataSource IsNot Nothing Then
                     MyDataGrid.DataBindings.Clear()
+                    MyDataGrid.DataSource = Nothing
                 End If
             Catch ex As Exception
                 Call GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)
