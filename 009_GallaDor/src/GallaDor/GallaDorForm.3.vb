@@ -174,7 +174,7 @@ Partial Public Class GallaDorForm
                     ' (1,3), then all of rows 2 and 0, then (1,0) and (1,1). The starting cell
                     ' itself is never tested, so pressing Return again moves on to the next match.
                     For IndiceFieldCorrenteBase0 = FieldPartenza + 1 To MyDataSet.Tables(NomeTabellaSelezionata).Columns.Count - 1
-                        If UCase(CStr(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0))) Like Ricercato Then
+                        If Not IsDBNull(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0)) AndAlso UCase(CStr(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0))) Like Ricercato Then
                             RigaTrovata = CShort(IndiceRecordCorrenteBase0)
                             ColonnaTrovata = CShort(IndiceFieldCorrenteBase0)
                             GoTo Trovato
@@ -182,7 +182,7 @@ Partial Public Class GallaDorForm
                     Next
                     For IndiceRecordCorrenteBase0 = RecordPartenza + 1 To MyDataSet.Tables(NomeTabellaSelezionata).Rows.Count - 1
                         For IndiceFieldCorrenteBase0 = 0 To MyDataSet.Tables(NomeTabellaSelezionata).Columns.Count - 1
-                            If UCase(CStr(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0))) Like Ricercato Then
+                            If Not IsDBNull(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0)) AndAlso UCase(CStr(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0))) Like Ricercato Then
                                 RigaTrovata = CShort(IndiceRecordCorrenteBase0)
                                 ColonnaTrovata = CShort(IndiceFieldCorrenteBase0)
                                 GoTo Trovato
@@ -191,7 +191,7 @@ Partial Public Class GallaDorForm
                     Next
                     For IndiceRecordCorrenteBase0 = 0 To RecordPartenza - 1
                         For IndiceFieldCorrenteBase0 = 0 To MyDataSet.Tables(NomeTabellaSelezionata).Columns.Count - 1
-                            If UCase(CStr(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0))) Like Ricercato Then
+                            If Not IsDBNull(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0)) AndAlso UCase(CStr(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0))) Like Ricercato Then
                                 RigaTrovata = CShort(IndiceRecordCorrenteBase0)
                                 ColonnaTrovata = CShort(IndiceFieldCorrenteBase0)
                                 GoTo Trovato
@@ -202,7 +202,7 @@ Partial Public Class GallaDorForm
                     ' instead of jumping there.
                     IndiceRecordCorrenteBase0 = RecordPartenza
                     For IndiceFieldCorrenteBase0 = 0 To FieldPartenza - 1
-                        If UCase(CStr(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0))) Like Ricercato Then
+                        If Not IsDBNull(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0)) AndAlso UCase(CStr(MyDataSet.Tables(NomeTabellaSelezionata).Rows(IndiceRecordCorrenteBase0)(IndiceFieldCorrenteBase0))) Like Ricercato Then
                             RigaTrovata = CShort(IndiceRecordCorrenteBase0)
                             ColonnaTrovata = CShort(IndiceFieldCorrenteBase0)
                             Exit For
@@ -246,6 +246,7 @@ Trovato:
             ' logged, so the rest of the reset still runs.
             If MyDataGrid.DataSource IsNot Nothing Then
                 MyDataGrid.DataBindings.Clear()
+                MyDataGrid.DataSource = Nothing
             End If
         Catch ex As Exception
             SuperDebugPrint(ex.Message)
@@ -276,7 +277,10 @@ Trovato:
         ' "Mg" is measured because it has both a tall capital and a descender. Four pixels of
         ' padding are then added. For example, a measured height of 13.6 gives CInt(17.6) = 18,
         ' and the result is raised to diciottino if it is smaller.
-        Dim Dimensione As SizeF = DimensionestringaGenerico(MyDataGrid.CreateGraphics(), "Mg", fonte)
+        Dim Dimensione As SizeF
+        Using Grafica As Graphics = MyDataGrid.CreateGraphics()
+            Dimensione = DimensionestringaGenerico(Grafica, "Mg", fonte)
+        End Using
         Dim AltezzaRiga As Integer = CInt(Dimensione.Height + 4)
         If AltezzaRiga < diciottino Then
             AltezzaRiga = diciottino
@@ -319,7 +323,10 @@ Trovato:
         End If
         LIstaTabelle.PrimaryGrid.Rows.Clear()
         ChangeFont(fonte)
-        Dim Dimensione As SizeF = DimensionestringaGenerico(MyDataGrid.CreateGraphics(), "Mg", fonte)
+        Dim Dimensione As SizeF
+        Using Grafica As Graphics = MyDataGrid.CreateGraphics()
+            Dimensione = DimensionestringaGenerico(Grafica, "Mg", fonte)
+        End Using
         Dim AltezzaRiga As Integer = CInt(Dimensione.Height + 4)
         If AltezzaRiga < diciottino Then
             AltezzaRiga = diciottino
@@ -336,7 +343,7 @@ Trovato:
                 NomeTab = NomiTabelle(j)
                 Dim NuovaRiga As GridRow = LIstaTabelle.PrimaryGrid.NewRow()
                 NuovaRiga.Cells("TableName").Value = NomeTab
-                NuovaRiga.CellStyles.Default.Font = New Font(fonte, Stile)
+                NuovaRiga.CellStyles.Default.Font = LIstaTabelle.PrimaryGrid.CellStyles.Default.Font
                 NuovaRiga.RowHeight = AltezzaRiga
                 LIstaTabelle.PrimaryGrid.Rows.Add(NuovaRiga)
             Next
@@ -357,7 +364,10 @@ Trovato:
         Dim Stile As FontStyle = Fonte.Style
         LIstaTabelle.Font = New Font(Fonte, Stile)
         LIstaTabelle.PrimaryGrid.CellStyles.Default.Font = New Font(Fonte, Stile)
-        Dim Dimensione As SizeF = DimensionestringaGenerico(MyDataGrid.CreateGraphics(), "Mg", Fonte)
+        Dim Dimensione As SizeF
+        Using Grafica As Graphics = MyDataGrid.CreateGraphics()
+            Dimensione = DimensionestringaGenerico(Grafica, "Mg", Fonte)
+        End Using
         Dim AltezzaRiga As Integer = CInt(Dimensione.Height + 4)
         If AltezzaRiga < diciottino Then
             AltezzaRiga = diciottino
