@@ -35,10 +35,14 @@ Partial Public Class GallaDorForm
         Dim PullitoDataSet As DataSet = LocalDataSet.Copy
 
         ' Eliminazione del database se esistente
+        Dim CopiaPrecedente As String = ""
         If System.IO.File.Exists(LocalDatabaseFileName) Then
             Try
-                ' The existing file is removed before any writer runs. From here on, the previous
-                ' content exists only in the dataset. A failed delete is ignored.
+                ' The existing file is copied aside and removed before any writer runs. The copy is
+                ' put back if the save fails. A failed delete is ignored.
+                Dim CopiaTemporanea As String = System.IO.Path.GetTempFileName()
+                System.IO.File.Copy(LocalDatabaseFileName, CopiaTemporanea, True)
+                CopiaPrecedente = CopiaTemporanea
                 System.IO.File.Delete(LocalDatabaseFileName)
             Catch
             End Try
@@ -50,6 +54,7 @@ Partial Public Class GallaDorForm
         ' Accodo Filler sulle tabelle, le ripulisco dai caratteri illegali
         ' e SALVO INFINE IL DATABASE CREATO
 
+        Try
         Select Case UCase(Estensione)
             Case "DLIX"
 
@@ -107,7 +112,29 @@ Partial Public Class GallaDorForm
                 Call SalvaDatabaseTestoDaDataSet(LocalDatabaseFileName, _textDatabase, PullitoDataSet, Me.Criptok_Originale, Me.Criptok_Modificata)
 
         End Select
+        Catch
+            RipristinaCopia(LocalDatabaseFileName, CopiaPrecedente)
+            Throw
+        End Try
 
+        If Errore Then
+            RipristinaCopia(LocalDatabaseFileName, CopiaPrecedente)
+            Throw New System.IO.IOException("Database not saved: " & LocalDatabaseFileName)
+        End If
+
+        If CopiaPrecedente <> "" Then
+            Try
+                System.IO.File.Delete(CopiaPrecedente)
+            Catch
+            End Try
+        End If
+
+    End Sub
+
+    Private Sub RipristinaCopia(ByVal FileName As String, ByVal Copia As String)
+        If Copia = "" Then Exit Sub
+        System.IO.File.Copy(Copia, FileName, True)
+        System.IO.File.Delete(Copia)
     End Sub
 
 
@@ -540,9 +567,14 @@ Partial Public Class GallaDorForm
 
         risposta = MsgBox("Do you want to remove the selected records ?", MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "?")
         If risposta = MsgBoxResult.No Then Exit Sub
+        Dim RigheDaRimuovere As New System.Collections.Generic.List(Of DataRow)
         For Each item As DataGridViewRow In MyDataGrid.SelectedRows
+            Dim Vista As DataRowView = TryCast(item.DataBoundItem, DataRowView)
+            If Vista IsNot Nothing Then RigheDaRimuovere.Add(Vista.Row)
+        Next
+        For Each Riga As DataRow In RigheDaRimuovere
             Try
-                MyDataSet.Tables(NomeTabellaSelezionata).Rows.RemoveAt(item.Index)
+                MyDataSet.Tables(NomeTabellaSelezionata).Rows.Remove(Riga)
                 Me.OtherChanges = True
             Catch ex As Exception
             End Try
@@ -604,7 +636,12 @@ Partial Public Class GallaDorForm
         If NewName = "" Then Exit Sub
 
         'Rinomino il campo
-        MyDataSet.Tables(NomeTabellaSelezionata).Columns(CurrentName).ColumnName = NewName
+        Try
+            MyDataSet.Tables(NomeTabellaSelezionata).Columns(CurrentName).ColumnName = NewName
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "!")
+            Exit Sub
+        End Try
         ' The caption is kept equal to the name, because AddField checks for duplicates on the
         ' caption.
         MyDataSet.Tables(NomeTabellaSelezionata).Columns(NewName).Caption = NewName
