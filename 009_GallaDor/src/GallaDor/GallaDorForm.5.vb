@@ -461,6 +461,7 @@ Partial Public Class GallaDorForm
             RaiseEvent OperazioniDiCaricamento_event()
         End If
 
+        AperturaDatabase_in_corso = False
     End Sub
 
     Private Sub ExportDdbClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportToDDB.Click
