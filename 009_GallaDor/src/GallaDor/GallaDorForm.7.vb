@@ -290,7 +290,10 @@ Partial Public Class GallaDorForm
     Public Sub UpdateFont(fonte As Drawing.Font)
         ' 96 DPI is the 100% baseline. At 120 DPI the factor is 1.25 and 18 * 1.25 = 22.5, which
         ' CInt rounds to even, giving 22; at 144 DPI it gives 27.
-        Dim cScaleFactor As Double = Me.CreateGraphics.DpiX / 96
+        Dim cScaleFactor As Double
+        Using g As Drawing.Graphics = Me.CreateGraphics
+            cScaleFactor = g.DpiX / 96
+        End Using
         Dim MaxDimY As Integer = CInt(18 * cScaleFactor)
         IxneLor.FormAndControlModule.ChangeFont(Me, fonte, MaxDimY)
     End Sub
@@ -338,7 +341,7 @@ Partial Public Class GallaDorForm
         RaiseEvent Generale_Clickka()
     End Sub
 
-    Private Sub OnTabellaRowHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles MyDataGrid.ColumnHeaderMouseClick
+    Private Sub OnTabellaRowHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles MyDataGrid.RowHeaderMouseClick
         RaiseEvent Tabella_RowHeaderMouseClickka(e)
         RaiseEvent Generale_Clickka()
     End Sub
