@@ -597,7 +597,7 @@ Public Class A2LECTPArameters
         If (j + 1 < parse.Length) Then
             UNIT.Exists = True
             j += 1
-            UNIT.Unit = StringModule.ReplaceNewLineEscapeWithEnvironmentNewLine(RemoveEnclosingDoubleQuotes(EscapedDoubleQuoteToPlaceholder(parse(j)))) '/udpate eca ini file GUI !!!!!!!!!!!
+            UNIT.Unit = PlaceholderToDoubleQuote(StringModule.ReplaceNewLineEscapeWithEnvironmentNewLine(RemoveEnclosingDoubleQuotes(EscapedDoubleQuoteToPlaceholder(parse(j))))) '/udpate eca ini file GUI !!!!!!!!!!!
             '/get valid!!!
         Else
             '/get invalid!!!!
