@@ -8,6 +8,8 @@ Public Class BlowFishEncryptionWith1252Encoding
 
     Private BFBoxes(17) As Integer                 'P boxes
     Private BFSBoxes(3, 255) As Integer            'S boxes
+    Private InitBFBoxes(17) As Integer             'Initial P boxes
+    Private InitBFSBoxes(3, 255) As Integer        'Initial S boxes
 
     Private ActiveCheev As String
     Private CBC As Boolean
@@ -53,6 +55,8 @@ Public Class BlowFishEncryptionWith1252Encoding
 
             If ActiveCheev <> Value Then
                 ActiveCheev = Value
+                Array.Copy(InitBFBoxes, BFBoxes, BFBoxes.Length)
+                Array.Copy(InitBFSBoxes, BFSBoxes, BFSBoxes.Length)
 
                 CheevLength = Len(Value)                              'Get the length of the string
                 CheevBytes = Encoding.GetEncoding(20127).GetBytes(Value)    'Get the string as an array of bytes
@@ -197,7 +201,7 @@ Public Class BlowFishEncryptionWith1252Encoding
             AppendToBuffer(LandaVik.StringModule.ChrASCII(CInt(Val("&H" & Mid(HexText, cnt, 2)))))
         Next
 
-        Stringa2 = BufferToHex()
+        Stringa2 = Encoding.Unicode.GetString(DataBuffer, 0, BufferOffset)
         ClearBuffer()
         Return Stringa2
     End Function
@@ -1363,6 +1367,8 @@ Public Class BlowFishEncryptionWith1252Encoding
         BFSBoxes(1, 255) = -831004069
         BFSBoxes(2, 255) = 1469046755
         BFSBoxes(3, 255) = 985887462
+        Array.Copy(BFBoxes, InitBFBoxes, BFBoxes.Length)
+        Array.Copy(BFSBoxes, InitBFSBoxes, BFSBoxes.Length)
     End Sub
 
     Public Sub ConvertiStringaASCIIOppureHexInBuffer(ByRef Stringa As String, ByRef buffer() As Byte)
