@@ -79,6 +79,9 @@ Public Class MRU
 
    ' Write the MRU files into the registry.
    Private Sub SaveMRUList()
+      ' With no application name nothing is written.
+      If m_ApplicationName Is Nothing Then Exit Sub
+      If m_ApplicationName = "" Then Exit Sub
       Dim i As Integer
 
       ' Empty the key.
@@ -180,8 +183,8 @@ Public Class MRU
       Dim i As Integer = m_FilesList.Count - 1
 
       For i = 0 To m_FilesList.Count - 1
-         If CType(m_FilesList.Item(i + 1), String) = _
-             file_name Then Return i
+         If String.Equals(CType(m_FilesList.Item(i + 1), String), _
+             file_name, StringComparison.OrdinalIgnoreCase) Then Return i
       Next i
       Return -1
    End Function
