@@ -473,10 +473,13 @@ Public Module CommonModuleAC
         ' Mono has no power status (it throws): the system is then left as it is.
         Try : status = SystemInformation.PowerStatus : Catch ex As NotImplementedException : Return : End Try
         ' The flags include ES_CONTINUOUS, so the request stays in force for this thread until
-        ' another call clears it. Nothing in this module clears it.
+        ' another call clears it. Below the threshold the request is cleared again.
         If (status.PowerLineStatus = PowerLineStatus.Online) Or (status.BatteryLifePercent * 100 > 10) Then
             ' prevents the sleep of the system
             SetThreadExecutionState(&H80000001 Or &H40)
+        Else
+            ' allows the sleep of the system again
+            SetThreadExecutionState(&H80000000)
         End If
     End Sub
 
