@@ -390,6 +390,7 @@ Public Class DeviceMapClass
 		' Only the first two dot-separated parts are used, so in A.B.C the C is dropped from the
 		' ELF name. An empty part on either side makes the whole name the short name.
 		Dim DevNameSplit() As String = Split(CurrDevName, ".", -1, CompareMethod.Binary)
+		Me.ELFFileFullName = ""
 		If DevNameSplit.Length > 1 Then
 			If DevNameSplit(0).Length > 0 And DevNameSplit(1).Length > 0 Then
 				Me.shortDeviceNameNOELFExt = DevNameSplit(0).ToUpper()
