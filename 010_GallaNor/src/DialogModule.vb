@@ -98,7 +98,7 @@ DefaultFilter As String, DefaultDirectory As String, Optional OverwritePrompt As
 
         objSalvaFile.Title = titolo
 
-        objSalvaFile.Filter = "File " & DefaultExt & " (*." & DefaultExt & ")|*." & DefaultExt
+        objSalvaFile.Filter = If(DefaultExt = "", "File * (*.*)|*.*", "File " & DefaultExt & " (*." & DefaultExt & ")|*." & DefaultExt)
         Dim startexclu As Integer
         Dim endexclu As Integer
         ' Filtro di default
