@@ -537,7 +537,7 @@ Partial Public Module ECTCalibrationMethods
                                 FormattedStringValuesMatrix(0, index + 1) = CStr(valore_ing)
                                 BinaryValuesMatrix(0, index + 1) = CLng(valore_ing)
                             Else
-                                GetBinValueOfCalibrationarray(ArrayDescriptorObject, CalibrationContent, .byte_inizio.QByte + ((index + OffsetC) * 2), LSBMSB, valore_binario)
+                                GetBinValueOfCalibrationarray(ArrayDescriptorObject, CalibrationContent, .byte_inizio.QByte + ((index + OffsetC) * .BytesSingolaVar), LSBMSB, valore_binario)
                                 valore_ing = .riga(3).Scaling.BintoingDouble_X(valore_binario, .BytesSingolaVar, .Signed)
                                 ValuesMatrix(0, index + 1) = valore_ing
                                 FormattedStringValuesMatrix(0, index + 1) = FORMATTA_VALORE(valore_ing, .riga(3).Format)
@@ -564,7 +564,7 @@ Partial Public Module ECTCalibrationMethods
                                 FormattedStringValuesMatrix(index + 1, 0) = CStr(valore_ing)
                                 BinaryValuesMatrix(index + 1, 0) = CLng(valore_ing)
                             Else
-                                GetBinValueOfCalibrationarray(ArrayDescriptorObject, CalibrationContent, .byte_inizio.QByte + ((index + OffsetC) * 2), LSBMSB, valore_binario)
+                                GetBinValueOfCalibrationarray(ArrayDescriptorObject, CalibrationContent, .byte_inizio.QByte + ((index + OffsetC) * .BytesSingolaVar), LSBMSB, valore_binario)
                                 valore_ing = .riga(4).Scaling.BintoingDouble_X(valore_binario, .BytesSingolaVar, .Signed)
                                 ValuesMatrix(index + 1, 0) = valore_ing
                                 FormattedStringValuesMatrix(index + 1, 0) = FORMATTA_VALORE(valore_ing, .riga(4).Format)
