@@ -555,7 +555,7 @@ Partial Public Module ECTCalibrationMethods
                                 Dim tempVal() As Byte = BitConverter.GetBytes(ValoreBIN)
                                 Array.Resize(tempVal, .BytesSingolaVar)
                                 If Not LSBMSB Then Array.Reverse(tempVal)
-                                Array.ConstrainedCopy(tempVal, 0, CalibrationContent, .byte_inizio.QByte + ((nColonna + OffsetAssi) * 2), .BytesSingolaVar)
+                                Array.ConstrainedCopy(tempVal, 0, CalibrationContent, .byte_inizio.QByte + ((nColonna + OffsetAssi) * .BytesSingolaVar), .BytesSingolaVar)
                                 FormattedStringValuesMatrix(0, nColonna + 1) = FORMATTA_VALORE(ValoreReale, .riga(3).Format)
                                 BinaryValuesMatrix(0, nColonna + 1) = SegnaBinario(ValoreBIN, ArrayDescriptorObject)
                             End If
@@ -574,7 +574,7 @@ Partial Public Module ECTCalibrationMethods
                             Dim ValoreReale As Double = ValuesMatrix(nRiga + 1, 0)
                             Dim ValoreBIN As ULong = AS2.riga(3).Scaling.Ingtobin_X(ValoreReale, AS2.BytesSingolaVar, AS2.Signed, Nothing)
                             Dim tempVal() As Byte = BitConverter.GetBytes(ValoreBIN)
-                            Array.Resize(tempVal, .BytesSingolaVar)
+                            Array.Resize(tempVal, AS2.BytesSingolaVar)
                             If Not LSBMSB Then Array.Reverse(tempVal)
                             Array.ConstrainedCopy(tempVal, 0, CalibrationContent, AS2.byte_inizio.QByte + (nRiga * AS2.BytesSingolaVar), AS2.BytesSingolaVar)
                             FormattedStringValuesMatrix(nRiga + 1, 0) = FORMATTA_VALORE(ValoreReale, AS2.riga(3).Format)
