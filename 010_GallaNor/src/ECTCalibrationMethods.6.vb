@@ -27,10 +27,10 @@ Partial Public Module ECTCalibrationMethods
         Else
             If LSBMSB = True Then
                 dest = 0
-                dest_fine = oggetto.BytesSingolaVar - 1
+                dest_fine = bytesdav - 1
                 srcdir = 1
             Else
-                dest = oggetto.BytesSingolaVar - 1
+                dest = bytesdav - 1
                 dest_fine = 0
                 srcdir = -1
             End If
@@ -192,7 +192,7 @@ Partial Public Module ECTCalibrationMethods
             ' and "BIN." both become "BIN". A Nothing argument throws here.
             Dim extension As String = calibrationFileNameExtension.ToUpperInvariant.Trim(New Char() {"."c})
             selectFilter = "(Category = " & Str(LandaVik.LorneNex.SoftwareCategory.CUSTOM_DESCRIPTOR_CALIBRATION_FILE_EXTENSION) & ") AND " & _
-                           "(CustomDescriptorCalibrationExtension ='" & extension & "')"
+                           "(CustomDescriptorCalibrationExtension ='" & extension.Replace("'", "''") & "')"
 
             Return (database.Tables("CalibrationTypes").Select(selectFilter).Length > 0)
         End If
