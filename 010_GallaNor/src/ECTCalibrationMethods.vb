@@ -311,7 +311,7 @@ Partial Public Module ECTCalibrationMethods
                     Oggetti(adi).lunghezza_in_bytes.QByte = CInt(CalibrationValuesRow("NByte"))
                     Oggetti(adi).riga(2).VarName = CStr(CalibrationValuesRow("FactoryName"))
                 Case 52   ' Bit
-                    Oggetti(adi).lunghezza_in_bytes.QByte = CInt(CalibrationValuesRow("NBits"))
+                    Oggetti(adi).lunghezza_in_bytes.QBit = CByte(CalibrationValuesRow("NBit"))
             End Select
         Next
 
@@ -1091,6 +1091,7 @@ Partial Public Module ECTCalibrationMethods
                     spare = spare + 1
                     OggettiSenzaBuchi(spare) = New OggettoDescrittoreClassFromDatabase
                     OggettiSenzaBuchi(spare) = CType(OggettoSpare.Clone, OggettoDescrittoreClassFromDatabase)
+                    OggettiSenzaBuchi(spare).byte_inizio.QByte = Destinazione.QByte
                     OggettiSenzaBuchi(spare).byte_inizio.QBit = Destinazione.QBit
                     OggettiSenzaBuchi(spare).lunghezza_in_bytes.QBit = CByte(count)
                 End If
