@@ -58,11 +58,11 @@ Public Class GenericObjectTree
             KeyToUse = mykey
         End If
 
-        ' Add throws ArgumentException when the key already exists in this node. Both keys are
-        ' recorded on the new child, so each child's firstKey and lastKey equal its own key.
+        ' Add throws ArgumentException when the key already exists in this node. This node
+        ' records the first and last keys added to it.
         MyBase.Add(KeyToUse, New GenericObjectTree(childData, True))
-        If Item(KeyToUse).firstKey = Nothing Then Item(KeyToUse).firstKey = KeyToUse
-        Item(KeyToUse).lastKey = KeyToUse
+        If firstKey = Nothing Then firstKey = KeyToUse
+        lastKey = KeyToUse
         Return KeyToUse
     End Function
 
@@ -118,12 +118,18 @@ Public Class GenericObjectTree
 
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
         MyBase.New(info, context)
+        Data = info.GetValue("Data", GetType(Object))
+        firstKey = info.GetString("firstKey")
+        lastKey = info.GetString("lastKey")
     End Sub
 
     ''' <summary>
-    ''' Only the dictionary entries go into info; Data, firstKey and lastKey are not added.
+    ''' The dictionary entries go into info together with Data, firstKey and lastKey.
     ''' </summary>
     Public Overrides Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext)
         MyBase.GetObjectData(info, context)
+        info.AddValue("Data", Data)
+        info.AddValue("firstKey", firstKey)
+        info.AddValue("lastKey", lastKey)
     End Sub
 End Class
