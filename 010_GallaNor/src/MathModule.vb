@@ -251,7 +251,7 @@ Public Module MathModule
             End If
         Next
 
-        If pippo2 > 0 Then
+        If pippo2 > 0 AndAlso Ultimo > 7 Then
             For possibitbyte = size1 To size2 Step inc
                 indice = indice + 1
                 valore1 = 2 ^ possibitbyte
