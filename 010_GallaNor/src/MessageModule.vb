@@ -85,7 +85,7 @@ Public Module MessageModule
          ' trim, so the receiver gets the padding too.
          tmpstring = tmpstring.PadRight(1024)
          outtemp = System.Text.Encoding.UTF8.GetBytes(tmpstring)
-         outtemp.CopyTo(outval, 0)
+         Array.Copy(outtemp, outval, 1024)
          ReDim outtemp(0 To Len(Mittente) - 1)
          outtemp = BitConverter.GetBytes(Mittente)
          outtemp.CopyTo(outval, 1024)
@@ -158,7 +158,7 @@ Public Module MessageModule
 
       Next
 
-      SendDebugMessage(100, st)
+      SendDebugMessage(MyID, st)
 
    End Sub
 
