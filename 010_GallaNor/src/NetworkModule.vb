@@ -12,6 +12,7 @@ Public Module NetworkModule
       ' are still pinged.
       If ippolo = "127.0.0.1" Then
          VerificaSeIPRaggiungibile = True
+         pingSender.Dispose()
          Exit Function
       End If
 
@@ -26,6 +27,8 @@ Public Module NetworkModule
          VerificaSeIPRaggiungibile = (reply.Status = IPStatus.Success)
       Catch ex As Exception
          VerificaSeIPRaggiungibile = False
+      Finally
+         pingSender.Dispose()
       End Try
 
    End Function
