@@ -27,6 +27,7 @@ Public Class OggettoDescrittoreClassFromDatabase
       tempogg = CType(Me.MemberwiseClone, OggettoDescrittoreClassFromDatabase)
       tempogg.byte_inizio = CType(Me.byte_inizio.Clone, ByteBitClass)
       tempogg.lunghezza_in_bytes = CType(Me.lunghezza_in_bytes.Clone(), ByteBitClass)
+      ReDim tempogg.riga(UBound(Me.riga))
       tempogg.riga(1) = CType(Me.riga(1).Clone, RigaClassFromDatabase)
       tempogg.riga(3) = CType(Me.riga(3).Clone, RigaClassFromDatabase)
       tempogg.riga(2) = CType(Me.riga(2).Clone, RigaClassFromDatabase)
