@@ -29,6 +29,7 @@ Public Class OggettoDescrittoreClassProDesFile
       tempogg = CType(Me.MemberwiseClone, OggettoDescrittoreClassProDesFile)
       tempogg.byte_inizio = CType(Me.byte_inizio.Clone, ByteBitClass)
       tempogg.lunghezza_in_bytes = CType(Me.lunghezza_in_bytes.Clone(), ByteBitClass)
+      ReDim tempogg.riga(UBound(Me.riga))
       tempogg.riga(1) = CType(Me.riga(1).Clone, RigaClassProDesFile)
       tempogg.riga(3) = CType(Me.riga(3).Clone, RigaClassProDesFile)
       tempogg.riga(2) = CType(Me.riga(2).Clone, RigaClassProDesFile)
