@@ -279,7 +279,9 @@ Public  Module ProcessAndWindowModule
         p.Start()
         p.WaitForExit()
 
-        Return p.ExitCode
+        Dim code As Int32 = p.ExitCode
+        p.Dispose()
+        Return code
 
     End Function
     Private eventhandlerexecuted As Boolean
@@ -326,6 +328,7 @@ Public  Module ProcessAndWindowModule
 
         End If
 
+        p.Dispose()
         Return (Success And respondedok)
 
     End Function
@@ -367,7 +370,7 @@ Public  Module ProcessAndWindowModule
             Loop Until chronometro.ElapsedMilliseconds >= 10000
 
             If respondedok = False Then
-                p.Kill()
+                If p.HasExited = False Then p.Kill()
                 p.Close()
                 p.Dispose()
                 p = Nothing
@@ -435,6 +438,7 @@ Public  Module ProcessAndWindowModule
                         If p.Responding Then Exit Do
                     End If
                 Loop Until Environment.TickCount - startz >= 10000
+                p.Close()
 
 
             End If
@@ -485,6 +489,8 @@ Public  Module ProcessAndWindowModule
 
     End Sub
 
+    Private instanceMutex As System.Threading.Mutex
+
     Public Function CheckPreviousInstance() As Boolean
         'controllo se c'è già una app con lo stesso nome attivo
         Dim Mew As System.Threading.Mutex
@@ -493,6 +499,7 @@ Public  Module ProcessAndWindowModule
         ' is flattened to a legal unique name.
         Dim pname As String = System.Windows.Forms.Application.ExecutablePath.Replace("\", "_")
         Mew = New System.Threading.Mutex(False, pname) ' istanziamento del Mutex
+        instanceMutex = Mew
 
         'provo ad acquisirlo
         If Mew.WaitOne(1, True) Then
