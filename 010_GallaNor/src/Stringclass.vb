@@ -112,7 +112,7 @@ Public Class Stringclass
                                     ASTR = ArgumentsSTR(BSourceAvailable)
                                 End If
                                 If (ConvertArgument(TMiscArg, VariantType.Integer)) Then
-                                    BForceWidth = TMiscArg
+                                    BForceWidth = CInt(CHExInBasHEx(TMiscArg))
                                 Else
                                     BForceWidth = -1
                                 End If
@@ -434,7 +434,7 @@ FormattedArgument:
                 End If
                 ' With the "#" flag the fraction digits are optional: "%#.3f" of 2.5 gives "2.5",
                 ' and without the flag it gives "2.500".
-                If TPrecision > 0 Then TPattern = "0." & New String(CChar(TBase), TPrecision)
+                If TPrecision > 0 Then TPattern = If(TPattern = TBase OrElse TPattern = "", "0", TPattern) & "." & New String(CChar(TBase), TPrecision)
                 ' Format follows the current culture, so a decimal comma it produces is turned
                 ' into a point.
                 TCiphers = Format$(Math.Abs(TValue), TPattern)
