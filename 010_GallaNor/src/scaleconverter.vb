@@ -545,6 +545,10 @@ Public Class ScaleConverter
                 valoreing = MaxBinAssoluto / 2 - 1
                 RicondottoForzatamenteNeiLimiti = True
             End If
+            If valoreing < -(MaxBinAssoluto / 2) Then
+                valoreing = -(MaxBinAssoluto / 2)
+                RicondottoForzatamenteNeiLimiti = True
+            End If
             If valoreing < 0 Then
                 ' Negative values become their unsigned pattern within MaxBinAssoluto codes. With
                 ' 4096, -96 becomes 4000.
@@ -605,7 +609,7 @@ Public Class ScaleConverter
             valoreing = ValoreMassimoPossibileIngOrig
             RicondottoForzatamenteNeiLimiti = True
         ElseIf valoreing < ValoreMinimoPossibileIngOrig Then
-            valoreing = ValoreMassimoPossibileIngOrig
+            valoreing = ValoreMinimoPossibileIngOrig
             RicondottoForzatamenteNeiLimiti = True
         End If
 
@@ -648,7 +652,7 @@ Public Class ScaleConverter
             valoreing = ValoreMassimoPossibileIngOrig
             RicondottoForzatamenteNeiLimiti = True
         ElseIf valoreing < ValoreMinimoPossibileIngOrig Then
-            valoreing = ValoreMassimoPossibileIngOrig
+            valoreing = ValoreMinimoPossibileIngOrig
             RicondottoForzatamenteNeiLimiti = True
         End If
 
@@ -662,7 +666,7 @@ Public Class ScaleConverter
 
         RicondottoForzatamenteNeiLimiti = False
         If Not Me.IsIdentity() Then
-            Dim divisore As Double = (G1 - valoreing * G2)
+            Dim divisore As Double = (G1 - ((valoreing - m_O3) / m_G3) * G2)
 
             If divisore = 0 Then
                 RicondottoForzatamenteNeiLimiti = True
@@ -681,6 +685,10 @@ Public Class ScaleConverter
         If Signed Then
             If valoreing > 256 ^ Nbyte / 2 - 1 Then
                 valoreing = (256 ^ Nbyte / 2 - 1)
+                RicondottoForzatamenteNeiLimiti = True
+            End If
+            If valoreing < -(256 ^ Nbyte / 2) Then
+                valoreing = -(256 ^ Nbyte / 2)
                 RicondottoForzatamenteNeiLimiti = True
             End If
             ' Negative results are stored as their unsigned bit pattern. With Nbyte = 1, -56 + 256
@@ -754,6 +762,10 @@ Public Class ScaleConverter
                 ValoreIngNoLimitiInBin = MaxBinAssoluto / 2 - 1
                 RicondottoForzatamenteNeiLimiti = True
             End If
+            If ValoreIngNoLimitiInBin < -(MaxBinAssoluto / 2) Then
+                ValoreIngNoLimitiInBin = -(MaxBinAssoluto / 2)
+                RicondottoForzatamenteNeiLimiti = True
+            End If
             If ValoreIngNoLimitiInBin < 0 Then
 
                 ' Two's complement pattern for the wider range. With Nbyte = 8, -1 becomes
@@ -796,10 +808,10 @@ Public Class ScaleConverter
             valoreingValoreNonArrotondato = (valoreingValoreNonArrotondato * m_O2 - m_O1) / (m_G1 - valoreingValoreNonArrotondato * m_G2)
             If valoreingValoreNonArrotondato >= 0 And valoreingValoreNonArrotondato <= Nvalori Then
                 ' Assigning a Double to Integer rounds to nearest with ties to even. Out-of-range
-                ' results are forced to 0 or to Nvalori.
+                ' results are forced to 0 (signed fields: to the signed minimum) or to Nvalori.
                 valoreIngArrotondatoInBin = valoreingValoreNonArrotondato
             ElseIf valoreingValoreNonArrotondato < 0 Then
-                valoreIngArrotondatoInBin = Nothing
+                If Signed And QBit > 1 Then valoreIngArrotondatoInBin = Math.Max(valoreingValoreNonArrotondato, -(Nvalori + 1) / 2) Else valoreIngArrotondatoInBin = Nothing
             Else
                 valoreIngArrotondatoInBin = Nvalori
             End If
