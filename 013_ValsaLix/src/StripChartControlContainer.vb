@@ -167,10 +167,11 @@ Public Class StripChartControlContainer
 
         ChartNCartesianChart = New NCartesianChart
         ' this call initializes the default chart look
-        NStyleSheet.CreatePredefinedStyleSheet(CType(20, Nevron.Chart.PredefinedStyleSheet))
+        Dim styleSheet As NStyleSheet = NStyleSheet.CreatePredefinedStyleSheet(CType(20, Nevron.Chart.PredefinedStyleSheet))
         ' This is the only chart panel added, so Charts(0) elsewhere refers to
         ' ChartNCartesianChart.
         UPD_NChartPanel_defaults(ChartNCartesianChart, Nothing, Nothing)
+        styleSheet.Apply(NStripChartControl.Document)
 
         AddHandler NStripChartControl.MouseDown, AddressOf NStripChartControl_MouseDownEvent
         AddHandler NStripChartControl.PreviewKeyDown, AddressOf NStripChartControl_PreviewKeyDown
@@ -1215,7 +1216,7 @@ Public Class StripChartControlContainer
         If elemento = CType(2, ChartElement) Then
 
             CalcolaIndicePuntoPiuVicino(e, hitResult, indiceHit)
-            Dim xTrovato As Double = CDbl(CType(NStripChartControl.Charts(0).Series(0), NLineSeries).XValues(indiceHit))
+            Dim xTrovato As Double = CDbl(CType(hitResult.Object.ParentNode, NLineSeries).XValues(indiceHit))
 
             For i As Integer = 0 To CType(NStripChartControl.Charts(0).Series(0), NLineSeries).GetDataPointCount() - 1
                 If Math.Abs(CDbl(CType(NStripChartControl.Charts(0).Series(0), NLineSeries).XValues(i)) - xTrovato) < 0.01 Then
@@ -1253,7 +1254,8 @@ Public Class StripChartControlContainer
     Private Sub CalcolaIndicePuntoPiuVicino(ByVal e As MouseEventArgs, ByVal hitResult As NHitTestResult, ByRef indicePunto As Integer)
 
         Dim chart As NChart = NStripChartControl.Charts(0)
-        Dim numeroPunti As Integer = CType(chart.Series(0), NLineSeries).GetDataPointCount()
+        Dim serieHit As NLineSeries = CType(hitResult.Object.ParentNode, NLineSeries)
+        Dim numeroPunti As Integer = serieHit.GetDataPointCount()
         Dim scalePoint As New NVector3DF()
         Dim modelPoint As New NVector3DF()
         Dim clientPoint As New NVector3DF()
@@ -1261,12 +1263,12 @@ Public Class StripChartControlContainer
         indicePunto = hitResult.DataPointIndex
 
         Dim punti(1) As NPointF
-        punti(0).X = CSng(CType(chart.Series(0), NLineSeries).XValues(hitResult.DataPointIndex))
+        punti(0).X = CSng(serieHit.XValues(hitResult.DataPointIndex))
 
         ' Refinement needs a following point; on the last point the hit index is kept.
         If hitResult.DataPointIndex < numeroPunti - 1 Then
 
-            punti(1).X = CSng(CType(chart.Series(0), NLineSeries).XValues(hitResult.DataPointIndex + 1))
+            punti(1).X = CSng(serieHit.XValues(hitResult.DataPointIndex + 1))
 
             Dim distanzaMinima As Double = Double.MaxValue
 
