@@ -473,11 +473,11 @@ Namespace DatabaseComparison
                             If AncoraDaVedere = True Then
                                 i = 1
                             Else
-                                AncoraDaVedere = AlignRows(table1, table0, MinIndex0, MinIndex1)
+                                AncoraDaVedere = AlignRows(table1, table0, MinIndex1, MinIndex0)
                                 i = 0
                             End If
                         Else
-                            AncoraDaVedere = AlignRows(table1, table0, MinIndex0, MinIndex1)
+                            AncoraDaVedere = AlignRows(table1, table0, MinIndex1, MinIndex0)
                             If AncoraDaVedere = True Then
                                 i = 0
                             Else
@@ -833,15 +833,14 @@ Namespace DatabaseComparison
                         End With
                     End If
 
-                    ' This check sits inside the column loop. For panel 0, a row is therefore
-                    ' added once for every column from its first differing one onward, so it can
-                    ' appear several times. Rows are still added in ascending order, and
-                    ' UpdateNavigationButtons reads only the first and last entries.
-                    If rowDifferent Then
-                        foundDifferences = True
-                        DbControls(0).DifferentRowsList.Add(row)
-                    End If
                 Next
+                ' Checked once the whole row has been scanned, so each differing row is added
+                ' once. Rows are added in ascending order, and UpdateNavigationButtons reads
+                ' only the first and last entries.
+                If rowDifferent Then
+                    foundDifferences = True
+                    DbControls(0).DifferentRowsList.Add(row)
+                End If
             Next
 
             DbControls(1).DifferentRowsList.Clear()
@@ -1381,8 +1380,8 @@ Namespace DatabaseComparison
         End Sub
 
         ''' <summary>
-        ''' True when both tables have the same number of columns and every column name of table 0
-        ''' is found in table 1. Two tables with no columns at all give False, because found starts
+        ''' True when both tables have the same number of columns and every column of table 0 is
+        ''' found in table 1 with the same name and data type. Two tables with no columns at all give False, because found starts
         ''' False.
         ''' </summary>
         Public Function HaveSameColumns(ByVal dataSets() As DataSet, ByVal tableName As String) As Boolean
@@ -1393,7 +1392,7 @@ Namespace DatabaseComparison
                 For Each column0 As DataColumn In dataSets(0).Tables(tableName).Columns
                     found = False
                     For Each column1 As DataColumn In dataSets(1).Tables(tableName).Columns
-                        If column1.ColumnName = column0.ColumnName AndAlso column1.GetType.Equals(column0.GetType) Then
+                        If column1.ColumnName = column0.ColumnName AndAlso column1.DataType.Equals(column0.DataType) Then
                             found = True
                             Exit For
                         End If
