@@ -42,6 +42,7 @@ Public Module CommonHelpers
         Dim iPos As Integer
         Dim sStrTmp_1 As String
         Dim sStrTmp_2 As String
+        Dim iStart As Integer = 1
 
         ' If [string_to_be_seached_for] equals [string_that_replaces] (ignoring case),
         ' nothing is replaced.
@@ -49,14 +50,14 @@ Public Module CommonHelpers
             Exit Sub
         End If
 
-        If InStr(source, searchFor) = 0 Then
+        If Len(searchFor) = 0 OrElse InStr(source, searchFor) = 0 Then
             Exit Sub
         End If
 
 Rest:
         ' [string_to_be_seached_for] is in [string_to_be_searched]. Replace all occurrances of 
         ' [string_to_be_seached_for] in [string_to_be_searched] with [string_that_replaces]
-        iPos = InStr(source, searchFor)
+        iPos = InStr(iStart, source, searchFor)
         If iPos > 1 Then
             ' iPos is 1-based, so a match at position 1 leaves no prefix.
             sStrTmp_1 = Left(source, iPos - 1)
@@ -71,10 +72,11 @@ Rest:
             sStrTmp_2 = ""
         End If
         source = sStrTmp_1 & replaceWith & sStrTmp_2
+        iStart = Len(sStrTmp_1) + Len(replaceWith) + 1
 
-        ' Each pass rescans from the start, so a match formed where the prefix, replacement and
-        ' tail join is also replaced.
-        If InStr(source, searchFor) > 0 Then
+        ' Each pass resumes after the inserted replacement, so text it contributes is not
+        ' matched again.
+        If InStr(iStart, source, searchFor) > 0 Then
             GoTo Rest
         End If
 
@@ -93,7 +95,7 @@ Rest:
         directory = System.IO.Path.GetDirectoryName(fullPath)
         fileName = System.IO.Path.GetFileName(fullPath)
         extension = System.IO.Path.GetExtension(fullPath)
-        extension.TrimStart(New Char() {"."c})
+        extension = extension.TrimStart(New Char() {"."c})
 
     End Sub
 
