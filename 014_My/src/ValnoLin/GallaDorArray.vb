@@ -42,8 +42,10 @@ Public Class GallaDorArray
 
         If Me.Count > 0 Then
             ' Taken off the form before the list, because Item finds the panel through the list.
-            mFrmMaster.Controls.Remove(Item(Me.Count - 1))
+            Dim nGallaDor As GallaDorForm = Item(Me.Count - 1)
+            mFrmMaster.Controls.Remove(nGallaDor)
             List.RemoveAt(Me.Count - 1)
+            nGallaDor.Dispose()
 
         End If
 
