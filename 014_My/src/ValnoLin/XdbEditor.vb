@@ -283,8 +283,12 @@ Public Class XdbEditor
 
                 ' The last on-screen row is ensured first and the first row last, so the other
                 ' list ends up with the top row in view.
-                DatabaseComparer.GetDbControls()(1).LIstaTabelle.PrimaryGrid.Rows(DatabaseComparer.GetDbControls()(0).LIstaTabelle.PrimaryGrid.LastOnScreenRowIndex).EnsureVisible()
-                DatabaseComparer.GetDbControls()(1).LIstaTabelle.PrimaryGrid.Rows(DatabaseComparer.GetDbControls()(0).LIstaTabelle.PrimaryGrid.FirstOnScreenRowIndex).EnsureVisible()
+                If DatabaseComparer.GetDbControls()(1).LIstaTabelle.PrimaryGrid.Rows.Count > DatabaseComparer.GetDbControls()(0).LIstaTabelle.PrimaryGrid.LastOnScreenRowIndex Then
+                    DatabaseComparer.GetDbControls()(1).LIstaTabelle.PrimaryGrid.Rows(DatabaseComparer.GetDbControls()(0).LIstaTabelle.PrimaryGrid.LastOnScreenRowIndex).EnsureVisible()
+                End If
+                If DatabaseComparer.GetDbControls()(1).LIstaTabelle.PrimaryGrid.Rows.Count > DatabaseComparer.GetDbControls()(0).LIstaTabelle.PrimaryGrid.FirstOnScreenRowIndex Then
+                    DatabaseComparer.GetDbControls()(1).LIstaTabelle.PrimaryGrid.Rows(DatabaseComparer.GetDbControls()(0).LIstaTabelle.PrimaryGrid.FirstOnScreenRowIndex).EnsureVisible()
+                End If
 
             End If
         End If
@@ -1184,11 +1188,11 @@ Public Class XdbEditor
                     indici_selezioni(0) = DatabaseComparer.GetDbControls()(0).MyDataSet
                     indici_selezioni(1) = DatabaseComparer.GetDbControls()(1).MyDataSet
 
-                    ' Cloning the area is enabled only when every cell selected on the other grid
-                    ' lies within that grid's rows.
+                    ' Cloning the area is enabled only when every cell selected on this grid
+                    ' lies within the other grid's rows.
                     Dim CanShow As Boolean = True
                     If CanShow Then
-                        For Each c1 As DataGridViewCell In DatabaseComparer.GetDbControls()(index2).MyDataGrid.SelectedCells
+                        For Each c1 As DataGridViewCell In DatabaseComparer.GetDbControls()(Index).MyDataGrid.SelectedCells
                             If c1.RowIndex > DatabaseComparer.GetDbControls()(index2).MyDataGrid.Rows.Count - 1 Then
                                 CanShow = False
                                 Exit For
@@ -1332,6 +1336,7 @@ Public Class XdbEditor
                     Dim EmptylistofExcludedFields(-1) As String
                     key.SetValue("ExcludedFromComparison", EmptylistofExcludedFields, RegistryValueKind.MultiString)
                 End If
+                key.Close()
 
             End If
             ' Recompares with the new exclusions. This runs only after OK.
@@ -1621,6 +1626,7 @@ Public Class XdbEditor
         ' The menu item sizes come from measuring the second combo item's text in the grid font.
         ' The combo gets 20% extra width.
         Dim dima As SizeF = StringModule.DimensionestringaGenerico(dima1, AutomaticColumnSizeAdjustment.Items(1).ToString, Font1)
+        dima1.Dispose()
 
         FontToolStripMenuItem.Height = CInt(dima.Height)
         AutomaticColumnSizeAdjustment.Height = CInt(dima.Height)
