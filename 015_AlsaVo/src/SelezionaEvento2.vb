@@ -62,6 +62,7 @@ Public Class SelezionaEvento2
     Private Sub cmdDeleteEvent_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDeleteEvent.Click
         Dim AnsYN As Microsoft.VisualBasic.MsgBoxResult
 
+        If Eventosel = "" Then Exit Sub
         AnsYN = MsgBox(MSG145 & Eventosel & vbCrLf & vbCrLf & MSG146, MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, Titolo3)
         If AnsYN = MsgBoxResult.Ok Then
             Try
@@ -234,8 +235,7 @@ Public Class SelezionaEvento2
                     ' Every qualifying entry is listed, whether or not it belongs to the user.
                     cbNameInEvent.Items.Add(abc)
                     i = i + 1
-                    If IsNumeric(abc) Then
-                        MaxMes = CShort(abc)
+                    If IsNumeric(abc) AndAlso Integer.TryParse(abc, MaxMes) Then
 
                         If MaxMes > N Then N = MaxMes
                     End If
