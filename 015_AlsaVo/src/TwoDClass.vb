@@ -280,8 +280,8 @@ Public Class TwoDClass
             End If
         Next
         ' Example: freq 80 stops at 50 and returns 100. A freq below every value returns the last,
-        ' smallest one. A freq above the first value leaves y at 0, and vet(-1) throws.
-        Return Val(vet(y - 1))
+        ' smallest one. A freq above the first value leaves y at 0 and returns the first, largest one.
+        Return Val(vet(Math.Max(y - 1, LBound(vet))))
     End Function
 
     Public Sub RegExpTest(ByRef patrn As String, ByRef separator As String, ByRef strng As String, ByRef Vettore() As String, Optional ByRef removeOnlyOutsideSpaces As Boolean = False)
@@ -456,6 +456,7 @@ Public Class TwoDClass
 
             Dim filenum As Integer = FreeFile()
             FileOpen(filenum, nomeMatrice, OpenMode.Output)
+            Try
             '[DOWNLOAD]
             '        Basic samplingrate = 100.0000 [Hz]
             '        Date = 01.12.14
@@ -502,7 +503,9 @@ Public Class TwoDClass
                 PrintLine(filenum, LTrim(Str$(i) & "=" & linea))
             Next
 
-            FileClose(filenum)
+            Finally
+                FileClose(filenum)
+            End Try
 
 
             Dim MiaTestata As THeader
@@ -561,6 +564,7 @@ Public Class TwoDClass
             Next
 
             Dim scala As TCalibration
+            Try
             For i = 0 To numeroColonne - 1 Step 1
                 Dim Channel As Tchannel
                 Channel.BASE.size = MiaDescrizione.ItemSize
@@ -586,7 +590,9 @@ Public Class TwoDClass
                 bites = Channel.ToByteArray
                 myFileStream0.Write(bites, 0, bites.Length)
             Next
-            myFileStream0.Close()
+            Finally
+                myFileStream0.Close()
+            End Try
 
             'Qui bisogna filare in parallelo il valore in long dei vari
             'canali su altrettanti file binari aperti
@@ -799,7 +805,7 @@ Public Class TwoDClass
     Public Function Bintoing_edit_long(ByVal valorebin As Integer, ByVal num1 As Double, ByVal num2 As Double, ByVal den1 As Double, ByVal den2 As Double) As Double
 
         If (valorebin * den1) + den2 = 0 Then
-            Return 256 ^ 2 - 1 * Math.Sign((valorebin * num1) + num2)
+            Return (256 ^ 2 - 1) * Math.Sign((valorebin * num1) + num2)
         Else
             Return ((valorebin * num1) + num2) / ((valorebin * den1) + den2)
         End If
