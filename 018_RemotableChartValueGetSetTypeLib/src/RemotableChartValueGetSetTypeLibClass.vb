@@ -32,7 +32,7 @@ Public Class RemotableChartValueGetSetTypeLibClass
     ''' Nothing becomes an empty string and so matches blank entries.
     ''' </summary>
     Private Shared Function EscapeFilterValue(value As String) As String
-        Return If(value, String.Empty).Replace("'", "''")
+        Return If(value, String.Empty).Trim().Replace("'", "''")
     End Function
 
     Public Function GetChartingToolChannelValue(DeviceName As String, IDSymbol As String, ChannelFactoryName As String, ByRef Value As Double) As Boolean Implements IRemotableChartValueGetSetInterface.GetChartingToolChannelValue
@@ -63,6 +63,7 @@ Public Class RemotableChartValueGetSetTypeLibClass
     End Function
 
     Public Function SetChartingToolChannelValue(DeviceName As String, IDSymbol As String, ChannelFactoryName As String, Value As Double) As Boolean Implements IRemotableChartValueGetSetInterface.SetChartingToolChannelValue
+        SyncLock ChartingToolChannelValues
         Try
             Dim selectstr As String = "(DeviceName  = '" & EscapeFilterValue(DeviceName) & "') AND (IDSymbol  = '" & EscapeFilterValue(IDSymbol) & "') AND (ChannelFactoryName  = '" & EscapeFilterValue(ChannelFactoryName) & "')"
             Dim relrows() As DataRow = ChartingToolChannelValues.Tables("ValueList").Select(selectstr)
@@ -84,6 +85,7 @@ Public Class RemotableChartValueGetSetTypeLibClass
         Catch ex As Exception
             Return False
         End Try
+        End SyncLock
     End Function
 
     Public Function ClearChartingToolChannelValues() As Boolean Implements IRemotableChartValueGetSetInterface.ClearChartingToolChannelValues
