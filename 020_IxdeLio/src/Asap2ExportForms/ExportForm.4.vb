@@ -26,13 +26,13 @@ Partial Friend Class ExportForm
         Try
             ' The flag is the inverse of the stored ExportAllVariables setting. Only a value that
             ' parses to 0 means open-only; any other number means all variables. If reading fails,
-            ' "1" is written back and the flag is set True for this session.
+            ' "1" is written back and the flag is set False for this session.
             HtmlOpenOnly = CInt(Val(SharedVars.JalvaNoObj.Carica_SingoloSettaggio(SharedVars.MyRemotableDatabaseManagementInterfaceObj, SharedVars.MyAlterParameter, SharedVars.extern_UserName, "HTML", "ExportAllVariables"))) = 0
 
         Catch
 
             SharedVars.JalvaNoObj.Salva_Settaggi(SharedVars.MyRemotableDatabaseManagementInterfaceObj, SharedVars.MyAlterParameter, SharedVars.extern_UserName, "HTML", "ExportAllVariables", "1")
-            HtmlOpenOnly = True
+            HtmlOpenOnly = False
 
         End Try
 
@@ -404,9 +404,9 @@ Partial Friend Class ExportForm
 
             Dim CalFilter As String = ""
 
-            ' Relies on LoadDescriptors having put one entry in ExcludedCalibrationIds. The ID is
+            ' Uses the entry LoadDescriptors put in ExcludedCalibrationIds, if any. The ID is
             ' placed between single quotes in a DataTable filter expression.
-            Dim LocalFilter As String = " AND (CalibrationTypeID='" & ExcludedCalibrationIds(0) & "')"
+            Dim LocalFilter As String = If(ExcludedCalibrationIds.Count > 0, " AND (CalibrationTypeID='" & ExcludedCalibrationIds(0).Replace("'", "''") & "')", "")
 
             Select Case SelectedFormat
 
