@@ -103,7 +103,7 @@ Module CalibrationRowHelper
 					scalingId = DeviceContext.ActiveDevice.CurrentDevice.GetIdentityScaling
 				End If
 				newRow("Format") = format
-				newRow("TabAdr") = CStr(tabAdr)
+				If table.Columns.Contains("TabAdr") Then newRow("TabAdr") = CStr(tabAdr)
 				newRow("NByte") = nByte
 				newRow("NByteSingleValue") = nByteSingleValue
 				newRow("Channel_ScalingID") = scalingId
@@ -256,6 +256,7 @@ Module CalibrationRowHelper
 			End Select
 			If applies Then
 				If IsDBNull(row(prefix & "Format")) Then
+					row(prefix & "Format") = ""
 					setFormat = True
 				Else
 					If CStr(row(prefix & "Format")) = "" Or forceDefault Then
