@@ -99,7 +99,7 @@ Module CalibrationTypeTools
 
             ' Custom calibration types need this column. It is added only once, and the device is
             ' then marked changed.
-            If Not CurrentDevice.DeviceDataSet.Tables("CalibrationTypes").Columns.Contains("CustomDescriptorCalibrationExtension") Then
+            If CurrentDevice.DeviceDataSet.Tables.Contains("CalibrationTypes") AndAlso Not CurrentDevice.DeviceDataSet.Tables("CalibrationTypes").Columns.Contains("CustomDescriptorCalibrationExtension") Then
                 CurrentDevice.DeviceDataSet.Tables("CalibrationTypes").Columns.Add(AggiungiCampo("CustomDescriptorCalibrationExtension", ColumnType.AsciiType, ""))
                 CurrentDevice.LogicallyDeclaredChangeFlag = True
             End If
