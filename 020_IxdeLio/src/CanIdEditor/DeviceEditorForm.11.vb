@@ -243,6 +243,7 @@ Partial Class DeviceEditorForm
             Else
                 If Filtered_Gestione_MsgBox(SharedVars.CurrentForm, SharedVars.extern_DialogIsActive, SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, MsgBoxStyle.YesNo, 54) = MsgBoxResult.Yes Then
                     Dim EstrattoNuovaVersione As New IndefiniteProgress(False)
+                    Try
                     EstrattoNuovaVersione.Show()
                     EstrattoNuovaVersione.Refresh()
                     SetECTClientSettingRegistryValue("IxdeLioNewDeviceVersion", True)
@@ -293,7 +294,9 @@ Partial Class DeviceEditorForm
 
                     CalibrationValidationUi.ClearCalibrationTabIcons()
 
+                    Finally
                     EstrattoNuovaVersione.Dispose()
+                    End Try
                 End If
             End If
         Else 'case blank device
