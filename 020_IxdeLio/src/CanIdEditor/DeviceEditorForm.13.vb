@@ -157,7 +157,7 @@ Partial Friend Class DeviceEditorForm
 
                     LabelDataBitrate_Kernel.Visible = True
                     DataBitRate_Kernel.Visible = True
-                    LineBitrateIdLayout_Kernel.RowStyles(3).Height = LineBitrateIdLayout.RowStyles(2).Height
+                    LineBitrateIdLayout_Kernel.RowStyles(3).Height = LineBitrateIdLayout_Kernel.RowStyles(2).Height
 
                     LayoutExtendedID_Kernel.Visible = True
                     If CANFRAMEFORMATLIST_KER.SelectedIndex < 0 Then CANFRAMEFORMATLIST_KER.SelectedIndex = 0
@@ -274,7 +274,7 @@ Partial Friend Class DeviceEditorForm
             ' without a value. The flag is written only after this loop, so a cancel leaves the
             ' dataset untouched.
             Do
-                Dim Frm As New IxdeLio.FrmBits(InputBase_b18, InputBase_CANId)
+                Using Frm As New IxdeLio.FrmBits(InputBase_b18, InputBase_CANId)
                 DialogRes = Frm.ShowDialog(SharedVars.CurrentForm)
                 If DialogRes = Windows.Forms.DialogResult.Cancel Then
                     ' The stored flag is still False at this point. If resetting the index calls
@@ -289,6 +289,7 @@ Partial Friend Class DeviceEditorForm
                 Catch ex As Exception
                     SuperDebugPrintError(ex.Message)
                 End Try
+                End Using
             Loop
 
             '18/06/2007 - Salvataggio in .rCF del bit b18 dell'Extended CAN Id -
