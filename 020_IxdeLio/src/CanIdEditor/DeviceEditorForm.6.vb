@@ -146,9 +146,11 @@ Partial Friend Class DeviceEditorForm
                 Else
                     dataBaudRate = CInt(Val(DataBitRate_App.Items(0).ToString))
                 End If
-            ' These line types use the same rule as Ethernet. Any other line type leaves the rate
-            ' at 0.
+            ' On these line types the data rate equals the application rate and is written by
+            ' ApplyLineBitRates, except on the CAN FD line (Line_App index 3), the only one whose
+            ' data-rate list is filled and shown. Any other line type leaves the rate at 0.
             Case CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.RS232), CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.BOOTLOADER), CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.CanDirect)
+                If Line_App.SelectedIndex <> 3 Then Exit Sub
                 If DataBitRate_App.SelectedIndex >= 0 Then
                     dataBaudRate = CInt(Val(DataBitRate_App.Items(DataBitRate_App.SelectedIndex).ToString))
                 Else
