@@ -84,7 +84,7 @@ Partial Friend Class DeviceEditorForm
                 checkElfDate = GallaNor.TimeModule.GetDateFromSwedishString(ELfDateString)
                 ' With an empty date string the box keeps whatever text it already had.
                 If ELfDateString <> "" Then
-                    ELFDateBox.Text = Format(checkElfDate, "yyyy/MMM/dd hh:mm:ss")
+                    ELFDateBox.Text = Format(checkElfDate, "yyyy/MMM/dd HH:mm:ss")
                 End If
             Else
                 ' If the file is missing, checkElfDate keeps DateTime's default value and that is
@@ -172,7 +172,7 @@ Partial Friend Class DeviceEditorForm
         End If
         ControlRegistry.GetChannels().ChannelsNavigator_GestioneVariabiliELF.Visible = ActiveDevice.CurrentDevice.ElfOriented And ActiveDevice.CurrentDevice.ELFESTExists
         ControlRegistry.GetChannels().ChannelsNavigator_TSSizeChecker.Visible = Not ActiveDevice.CurrentDevice.ElfOriented
-        ControlRegistry.GetChannels().ChannelsNavigator_AddNewItem.Visible = Not ActiveDevice.CurrentDevice.ElfOriented
+        ControlRegistry.GetChannels().ChannelsNavigator_AddNewItem.Visible = Not ActiveDevice.CurrentDevice.ElfOriented Or ActiveDevice.CurrentDevice.ELFESTExists
         ControlRegistry.GetChannels().ChannelsNavigator_CompleteWithDevice.Visible = ActiveDevice.CurrentDevice.ElfOriented And ActiveDevice.CurrentDevice.ELFESTExists
         ControlRegistry.GetChannels().ChannelsNavigator_ImportFromA2l.Visible = ActiveDevice.CurrentDevice.ElfOriented And ActiveDevice.CurrentDevice.ELFESTExists
 
