@@ -341,6 +341,9 @@ Partial Friend Class DeviceEditorForm
 				' Anything longer than 10 characters is rejected before conversion.
 				If idText.Length > 10 Then
 					isValid = False
+				ElseIf LandaVik.StringModule.ValTollerante_BinEsaDecSeparatori(idText) > Integer.MaxValue Then
+					' Values beyond the Integer range are rejected before conversion.
+					isValid = False
 				Else
 					canIdValue = CInt(LandaVik.StringModule.ValTollerante_BinEsaDecSeparatori(idText))
 					If ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).App_Extended_CAN_Id_Flag Then
