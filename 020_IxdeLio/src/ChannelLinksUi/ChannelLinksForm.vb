@@ -156,12 +156,11 @@ Partial Friend Class ChannelLinksForm
 
     Private Sub MappaCollegamentiCanali_DragDrop(sender As Object, e As DragEventArgs) Handles MappaCollegamentiCanali.DragDrop
         ' Mostra il testo
-        Dim point As System.Drawing.Point = Me.PointToClient(New System.Drawing.Point(e.X, e.Y))
-        ' Turns the drop point into a row index using the first row's height. Example: Y 120,
-        ' header 20, top 23, margin 4 gives 73, and 73 \ 22 = row 3. Rows must share that height
-        ' and start at the top.
-        Dim y As Integer = point.Y - MappaCollegamentiCanali.ColumnHeadersHeight - MappaCollegamentiCanali.Top - 4
-        Dim i As Integer = y \ MappaCollegamentiCanali.Rows(0).Height
+        Dim point As System.Drawing.Point = MappaCollegamentiCanali.PointToClient(New System.Drawing.Point(e.X, e.Y))
+        ' Turns the drop point into the row under it, taking scrolling into account. A drop
+        ' outside any row is ignored.
+        Dim i As Integer = MappaCollegamentiCanali.HitTest(point.X, point.Y).RowIndex
+        If i < 0 Then Exit Sub
         MappaCollegamentiCanali.Rows(i).Cells(1).Value = e.Data.GetData(DataFormats.Text).ToString()
     End Sub
 
@@ -449,12 +448,14 @@ Partial Friend Class ChannelLinksForm
                                 If Not SingleChannelAddress = "" Then
                                     Dim key As String = SingleChannelAddress
                                     If rename_map.ContainsKey(key) And Not key = rename_map(key) And Not rename_map(key) = "_NOCHANGE" Then
-                                        ' Replacements accumulate in snew, so several channels in
-                                        ' one structure are all rewritten.
-                                        snew = snew.Replace(key, rename_map(key))
+                                        ' Each token rewrites only its own v(...) part, so several
+                                        ' channels in one structure are all rewritten.
+                                        Dim pos As Integer = CurrentToken.IndexOf("v(" & key & ")", StringComparison.OrdinalIgnoreCase)
+                                        If pos >= 0 Then tokens(instanceid - 1) = CurrentToken.Substring(0, pos + 2) & rename_map(key) & CurrentToken.Substring(pos + 2 + key.Length)
                                     End If
                                 End If
                             Next
+                            snew = ReportStructureTokens(0) & "," & String.Join(",", tokens)
                         End If
                         If Not snew = s Then
                             riga(dc.ColumnName) = snew
@@ -490,6 +491,7 @@ Partial Friend Class ChannelLinksForm
     Private Sub Form_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' Stops the timer so no Tick runs after closing.
         MainTimerAsTimersTimer.Stop()
+        RemoveHandler Microsoft.Win32.SystemEvents.PowerModeChanged, AddressOf SystemEvents_PowerModeChanged
     End Sub
 
     Private Sub Form_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
