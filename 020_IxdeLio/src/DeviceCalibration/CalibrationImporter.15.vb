@@ -311,18 +311,20 @@ Partial Module CalibrationImporter
         InitStep += 1
 
         ' Cuboids have three breakpoint axes, created from Bp3 down to Bp1, followed by the value
-        ' tab. Bp2, Bp1 and Var are wired like the maps controls. Bp3 is the exception.
+        ' tab. Bp3, Bp2, Bp1 and Var are wired like the maps controls.
         DeviceEditorControlRegistry.ControlRegistry.SetCuboidsBp3(New IxdeLio.BpControl(3, 3, "BreakPoint3_") With {.Padding = New Padding(0), .Margin = New Padding(0)})
-        ' Only ReloadArrayItem and CheckExportToAsap2_Method are wired for Bp3. Every other
-        ' breakpoint control in this method also raises BPCountChanged and BPPrefixStatusChanged
-        ' into its main editor, but Bp3 does not. It also gets no BpBar.ChangeItem calls for items
-        ' 91 and 92, so those items keep whatever BpControl gave them.
+        ' Bp3 raises all four events into CuboidsMain, like every other breakpoint control in
+        ' this method, and gets the same BpBar.ChangeItem calls for items 91 and 92.
+        AddHandler DeviceEditorControlRegistry.ControlRegistry.GetCuboidsBp3().BPCountChanged, AddressOf DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().ArrayBPXCOUNTChanged
+        AddHandler DeviceEditorControlRegistry.ControlRegistry.GetCuboidsBp3().BPPrefixStatusChanged, AddressOf DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().ArrayBPPrefixStatusChanged
         AddHandler DeviceEditorControlRegistry.ControlRegistry.GetCuboidsBp3().ReloadArrayItemFromBP, AddressOf DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().ReloadArrayItem
         AddHandler DeviceEditorControlRegistry.ControlRegistry.GetCuboidsBp3().CheckExportToAsap2, AddressOf DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().CheckExportToAsap2_Method
 
         DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().ArrayTabControl.Tabs("Bp3Band").AttachedControl.Padding = New Padding(0)
         DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().ArrayTabControl.Tabs("Bp3Band").AttachedControl.Margin = New Padding(0)
         DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().ArrayTabControl.Tabs("Bp3Band").AttachedControl.Controls.Add(DeviceEditorControlRegistry.ControlRegistry.GetCuboidsBp3())
+        DeviceEditorControlRegistry.ControlRegistry.GetCuboidsBp3().BpBar.ChangeItem(91, , , , True, True, , , , , )
+        DeviceEditorControlRegistry.ControlRegistry.GetCuboidsBp3().BpBar.ChangeItem(92, , , , , True, , , , , )
         DeviceEditorControlRegistry.ControlRegistry.GetCuboidsBp3().Dock = DockStyle.Fill
         DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().ArrayTabControl.Tabs("Bp3Band").Tooltip = VoceDiDatabaseMenu(IxdeLio.Generico.SharedVars, DeviceEditorHost.EditorStartup.CurrentDescriptor.Name, "TAB_C_BP3")
 
