@@ -62,8 +62,8 @@ Partial Module CalibrationImporter
             x = x + 1
             col.DisplayIndex = x
             col.AllowEdit = False
-            col.CellStyles.Default.Background.Color1 = System.Drawing.SystemColors.Window
-            col.CellStyles.Default.Background.Color2 = System.Drawing.SystemColors.Window
+            col.CellStyles.Default.Background.Color1 = System.Drawing.SystemColors.Control
+            col.CellStyles.Default.Background.Color2 = System.Drawing.SystemColors.Control
 
             Call CopyGridColumnSettings(e.PrimaryGrid.Columns("TabAdr"), col)
         End If
