@@ -148,7 +148,7 @@ Partial Module CalibrationImporter
                             firstRow = dgv.Rows.Count - 1
                         End If
                         If firstRow >= 0 Then
-                            If dgv.Columns(firstCol).Visible Then
+                            If firstCol >= 0 AndAlso firstCol < dgv.Columns.Count AndAlso dgv.Columns(firstCol).Visible Then
                                 dgv.FirstDisplayedCell = dgv.Rows(firstRow).Cells(firstCol)
                             End If
                         End If
@@ -191,7 +191,7 @@ Partial Module CalibrationImporter
                         firstRow = dgv.Rows.Count - 1
                     End If
                     If firstRow >= 0 Then
-                        If dgv.Columns(firstCol).Visible Then
+                        If firstCol >= 0 AndAlso firstCol < dgv.Columns.Count AndAlso dgv.Columns(firstCol).Visible Then
                             dgv.FirstDisplayedCell = dgv.Rows(firstRow).Cells(firstCol)
                         End If
                     End If
@@ -419,9 +419,9 @@ Partial Module CalibrationImporter
 
             Dim XXType As Integer = CType(drCanale("Type"), Integer)
 
-            ' Type is divided by 256 and rounded, keeps its low 8 bits and is scaled back. For
+            ' Type is divided by 256 dropping the remainder, keeps its low 8 bits and is scaled back. For
             ' example, Type 259 gives 1, then 256, and is handled as SIGNED.
-            XXType = ((CType(XXType / 256, Integer) And 255)) * 256
+            XXType = ((CType(XXType \ 256, Integer) And 255)) * 256
 
             Dim ELFVarTypeInteger As Byte
             ' ELFVarType is read only for ELF-oriented devices whose table has that column. In
