@@ -425,9 +425,15 @@ Partial Module CalibrationImporter
 
         End If
 
+        If IsDBNull(riga("Min")) Then riga("Min") = 0
+
+        If IsDBNull(riga("MaxGraph")) Then riga("MaxGraph") = 0
+
+        If IsDBNull(riga("Max")) Then riga("Max") = 0
+
         If ELFVarType = 3 Then
-            ' The graph minimum is bounded by Min and MaxGraph, which are read here before their
-            ' own DBNull defaults further down.
+            ' The graph minimum is bounded by Min and MaxGraph, which are given their DBNull
+            ' defaults just above.
             ControlRegistry.GetChannels().ChannelsBar.ChangeItem(22, Nothing, PreciseRepresentation(CType(riga("MinGraph"), Double)), Nothing, Nothing, Nothing, Nothing, Nothing, CType(riga("Min"), Double), CType(riga("MaxGraph"), Double), Nothing)
         Else
             ControlRegistry.GetChannels().ChannelsBar.ChangeItem(22, Nothing, PreciseRepresentation(CType(riga("MinGraph"), Double)), Nothing, Nothing, Nothing, Nothing, Nothing, CType(riga("Min"), Double), CType(riga("MaxGraph"), Double), Nothing)
@@ -486,7 +492,7 @@ Partial Module CalibrationImporter
             isinerror = False
 
             ' In ELF mode, an empty Address or a zero NByte flags item 1 as in error.
-            If CType(riga("Address"), String) = "" Then
+            If IsDBNull(riga("Address")) OrElse CType(riga("Address"), String) = "" Then
 
                 isinerror = True
 
