@@ -237,7 +237,12 @@ Partial Module CalibrationImporter
         '£«««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
         '£«  Imposto la colonna per l'ordinamento
         '£««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
-        If FrmListaOggettiDaEreditare.My_List.Rows.Count = 0 Then Exit Sub
+        If FrmListaOggettiDaEreditare.My_List.Rows.Count = 0 Then
+            FrmListaOggettiDaEreditare.Dispose()
+            UpdateChangeFlagAndRefresh()
+            DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False
+            Exit Sub
+        End If
         FrmListaOggettiDaEreditare.My_ColumnNameToSort = "OffsetByte"
         '£«««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
         '£«  Imposto il vettore Array delle colonne da visualizzare nella lista delle variabili
