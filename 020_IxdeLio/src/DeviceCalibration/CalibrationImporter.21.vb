@@ -304,7 +304,7 @@ Partial Module CalibrationImporter
             DeviceEditorControlRegistry.ControlRegistry.GetChannels().ChannelsBar.ChangeGroup(4, Nothing, channelCount > 0 And HasDataloggerTable(), Nothing)
             DeviceEditorControlRegistry.ControlRegistry.GetChannels().ChannelsBar.ChangeGroup(2, Nothing, channelCount > 0, Nothing)
             DeviceEditorControlRegistry.ControlRegistry.GetChannels().ChannelsBar.ChangeGroup(3, Nothing, channelCount > 0, Nothing)
-            DeviceEditorControlRegistry.ControlRegistry.GetChannels().ChannelsBar.ChangeGroup(7, Nothing, channelCount > 0, Nothing)
+            DeviceEditorControlRegistry.ControlRegistry.GetChannels().ChannelsBar.ChangeGroup(1, Nothing, channelCount > 0, Nothing)
             DeviceEditorControlRegistry.ControlRegistry.GetChannels().ChannelsBar.ChangeGroup(0, Nothing, channelCount > 0, Nothing)
 
             .CHANNELS_eliminaLinkAGruppo.Enabled = channelCount > 0
