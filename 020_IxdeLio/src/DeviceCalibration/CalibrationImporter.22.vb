@@ -102,7 +102,10 @@ Namespace DeviceCalibration
                                                              IDStringSize,
                                                              Err,
                                                              CLng(IDStringAddress))
-                If Not NewLoad Then Return False
+                If Not NewLoad Then
+                    FrmBase.Dispose()
+                    Return False
+                End If
 
                 AssegnaVariabileInDtb(Generico.SharedVars.MyRemotable32AgentInterfaceObj, ActiveDevice.CurrentDevice, Generico.elfo, ELFPath, Generico.SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag)
                 UpdateChangeFlagAndRefresh()
