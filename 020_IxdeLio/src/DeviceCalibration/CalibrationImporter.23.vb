@@ -96,7 +96,7 @@ Partial Module CalibrationImporter
         Dim nAddress As UInt64
         Dim NumEl As Int64
         HasOfflineAddress = ECTDeviceFunctions.GetOfflineAddressFromContent(content, Nome, nAddress, NumEl)
-        Return nAddress >= 0
+        Return HasOfflineAddress
 
     End Function
 
