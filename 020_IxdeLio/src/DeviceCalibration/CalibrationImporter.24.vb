@@ -30,6 +30,7 @@ Partial Module CalibrationImporter
             Return False
         End If
 
+        ELFName_String = StringaNonNull(Dati_DS.Tables("ELFData").Rows(0), "ELFName")
         Dim FactoryName_String As String = ""
         Dim ret3 As Boolean = _
      ResolveCalibrationType(Dati_DS, _
@@ -159,7 +160,10 @@ Partial Module CalibrationImporter
         ' Str pads a non-negative number with a leading space, so Str(3) gives " 3" and the filter
         ' reads "(Category =  3)". The Select expression accepts the extra space.
         Dim Filter_String As String = "(Category = " & Str(ActiveDevice.CurrentDevice.CategoriaDesAttivo) & ")"
-        Dim Rows_Array() As DataRow = Dati_DS.Tables("CalibrationTypes").Select(Filter_String)
+        Dim Rows_Array() As DataRow = New DataRow() {}
+        If (Dati_DS.Tables.Contains("CalibrationTypes")) Then
+            Rows_Array = Dati_DS.Tables("CalibrationTypes").Select(Filter_String)
+        End If
         Dim TypeName_String As String = ""
         Dim SameDescriptor_Boolean As Boolean = False
 
@@ -307,7 +311,7 @@ Partial Module CalibrationImporter
                         Else
                             ' The first ELFData row must carry a non-empty ELFName. A missing
                             ' table and an empty name both show message 49.
-                            If (StringaNonNull(Dati_DS.Tables("ELFData").Rows(0), "ELFName") = "") Then
+                            If (Dati_DS.Tables("ELFData").Rows.Count = 0 OrElse StringaNonNull(Dati_DS.Tables("ELFData").Rows(0), "ELFName") = "") Then
                                 Valid_Boolean = False
                                 CymeTix.Filtered_Gestione_MsgBox(SharedVars.CurrentForm, SharedVars.extern_DialogIsActive, SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, MsgBoxStyle.OkOnly, 49, Nothing)
                             End If
