@@ -208,20 +208,20 @@ Partial Module CalibrationImporter
                 'Fill it with default values
                 For Each C As DataColumn In ActiveDevice.CurrentDevice.DeviceDataSet.Tables(TableName).Columns
                     If C.DataType.Name.Equals("String") Then
-                        If C.DefaultValue IsNot Nothing Then
+                        If C.DefaultValue IsNot Nothing AndAlso Not IsDBNull(C.DefaultValue) Then
                             RowN.Item(C.ColumnName) = C.DefaultValue
                         Else
                             RowN.Item(C.ColumnName) = ""
                         End If
 
                     ElseIf C.DataType.Name.Equals("Boolean") Then
-                        If C.DefaultValue IsNot Nothing Then
+                        If C.DefaultValue IsNot Nothing AndAlso Not IsDBNull(C.DefaultValue) Then
                             RowN.Item(C.ColumnName) = C.DefaultValue
                         Else
                             RowN.Item(C.ColumnName) = False
                         End If
                     Else
-                        If C.DefaultValue IsNot Nothing Then
+                        If C.DefaultValue IsNot Nothing AndAlso Not IsDBNull(C.DefaultValue) Then
                             RowN.Item(C.ColumnName) = C.DefaultValue
                         Else
                             RowN.Item(C.ColumnName) = 0
@@ -250,7 +250,7 @@ Partial Module CalibrationImporter
                             ' The ID is uppercased before matching. The lookup below uses exact
                             ' string equality, so a current scaling ID in another case is not
                             ' matched.
-                            scalingID = CStr(R.Item(C.ColumnName)).ToUpper
+                            scalingID = StringaNonNull(R.Item(C.ColumnName)).ToUpper
 
                             ' An empty scaling ID leaves the column at its default from the fill
                             ' loop.
