@@ -44,7 +44,7 @@ Partial Module CalibrationImporter
 
             Dim row As DataRow
 
-            For Each row In table.Select(idColumn & "='" & descriptorName & "'")
+            For Each row In table.Select(idColumn & "='" & descriptorName.Replace("'", "''") & "'")
                 ' On ELF-oriented devices, rows that are not validated do not count toward the
                 ' range.
                 If ActiveDevice.CurrentDevice.ElfOriented And Not CBool(row("Validated")) Then Continue For
@@ -112,7 +112,7 @@ Partial Module CalibrationImporter
             ControlRegistry.GetTypes().EsportaADES.Visible = False
             ControlRegistry.GetTypes().ImportaA2L.Visible = ControlRegistry.IsCalTypeAvailable And ActiveDevice.CurrentDevice.ElfOriented And ActiveDevice.CurrentDevice.ELFESTExists
             ControlRegistry.GetTypes().ImportaA2L.ToolTipText = Gestione_ToolTip(SharedVars.ApplicationMenu, SharedVars.CommonMenu, SharedVars.Extern_LinguaSel, "IMPORTA2LVARIABLES", Nothing)
-            ControlRegistry.GetTypes().ExportDescriptorToCSVFile.Visible = ControlRegistry.IsCalTypeAvailable And IsCsvExportEnabled()
+            ControlRegistry.GetTypes().ExportDescriptorToCSVFile.Visible = ControlRegistry.IsCalTypeAvailable AndAlso IsCsvExportEnabled()
 
             ControlRegistry.GetTypes().RenameDescriptor.Enabled = ControlRegistry.IsCalTypeAvailable
             ControlRegistry.GetTypes().TYPE_MAXSIZE.Enabled = ControlRegistry.IsCalTypeAvailable
@@ -176,11 +176,14 @@ Partial Module CalibrationImporter
                 Select Case column.Name
                     Case "Validated"
                         If column.Visible Then
-                            ' This branch only ever turns the cell red. It never restores the
-                            ' colour once the value becomes True.
+                            ' This branch turns the cell red while the value is False, and
+                            ' restores the default colour once the value becomes True.
                             If CBool(cell.Value) = False And cell.CellStyles.Default.Background.Color1 <> Color.Red Then
                                 cell.CellStyles.Default.Background.Color1 = Color.Red
                                 cell.CellStyles.Default.Background.Color2 = Color.Red
+                            ElseIf CBool(cell.Value) = True Then
+                                cell.CellStyles.Default.Background.Color1 = Color.Empty
+                                cell.CellStyles.Default.Background.Color2 = Color.Empty
                             Else
                             End If
                         End If
@@ -191,7 +194,7 @@ Partial Module CalibrationImporter
                             ' Case-sensitive matching means names that differ only in case are not
                             ' counted as duplicates.
                             sourceTable.CaseSensitive = True
-                            Dim matchCount As Integer = sourceTable.Select(filterPrefix & column.Name & " = '" & cellText & "'").Length
+                            Dim matchCount As Integer = sourceTable.Select(filterPrefix & column.Name & " = '" & cellText.Replace("'", "''") & "'").Length
                             ' The cell's own row always matches, so only a count above 1 marks a
                             ' duplicate.
                             If matchCount > 1 Then
@@ -226,11 +229,12 @@ Partial Module CalibrationImporter
         If ActiveDevice.CurrentDevice.ElfOriented Then
             If grid.Columns.Contains("Validated") Then
                 If grid.Columns("Validated").Visible Then
-                    ' The cell turns red but is never reset here, so a later True value keeps the
-                    ' red background.
+                    ' The cell turns red while the value is False, and a later True value
+                    ' restores the default background.
                     If CBool(grid.Rows(rowIndex).Cells("Validated").Value) = False Then
                         grid.Rows(rowIndex).Cells("Validated").Style.BackColor = Color.Red
                     Else
+                        grid.Rows(rowIndex).Cells("Validated").Style.BackColor = Color.Empty
                     End If
                 End If
             End If
