@@ -280,15 +280,15 @@ Partial Module CalibrationImporter
                     Dim row2 As DataRow = actc._lists.Rows(index)
                     Dim filter As String
                     If ActiveDevice.CurrentDevice.ElfOriented Then
-                        filter = "CalibrationTypeID = '" & CStr(form.My_Record(0).Item("Descriptor")) & "' AND " &
-                            "FactoryName ='" & CStr(row2.Item("FactoryName")) & "'"
+                        filter = "CalibrationTypeID = '" & CStr(form.My_Record(0).Item("Descriptor")).Replace("'", "''") & "' AND " &
+                            "FactoryName ='" & CStr(row2.Item("FactoryName")).Replace("'", "''") & "'"
                     Else
                         If row2.Table.Columns.Contains("OffsetBit") Then
-                            filter = "CalibrationTypeID = '" & CStr(form.My_Record(0).Item("Descriptor")) & "' AND " &
+                            filter = "CalibrationTypeID = '" & CStr(form.My_Record(0).Item("Descriptor")).Replace("'", "''") & "' AND " &
                                      "OffsetByte = " & CStr(row2.Item("OffsetByte")) & " AND " &
                                      "OffsetBit = " & CStr(row2.Item("OffsetBit"))
                         Else
-                            filter = "CalibrationTypeID = '" & CStr(form.My_Record(0).Item("Descriptor")) & "' AND " &
+                            filter = "CalibrationTypeID = '" & CStr(form.My_Record(0).Item("Descriptor")).Replace("'", "''") & "' AND " &
                                      "OffsetByte = " & CStr(row2.Item("OffsetByte"))
                         End If
                     End If
