@@ -113,7 +113,8 @@ Partial Module CalibrationImporter
     ''' </summary>
     Public Function HandleGridKeyDown(grid As DataGridView, keyArgs As KeyEventArgs) As Integer
         If keyArgs.Control And keyArgs.KeyCode = Keys.C Then
-            Clipboard.SetDataObject(grid.GetClipboardContent())
+            Dim content As DataObject = grid.GetClipboardContent()
+            If content IsNot Nothing Then Clipboard.SetDataObject(content)
             keyArgs.Handled = True
             Return 1
         ElseIf keyArgs.Control And keyArgs.KeyCode = Keys.V Then   ' se vogliamo scrivere non possono essere in header
@@ -228,7 +229,7 @@ Partial Module CalibrationImporter
             For j As Integer = 0 To grid.PrimaryGrid.Columns.Count - 1   ''''RIPETUTO TROPPE VOLTE
                 If grid.PrimaryGrid.Columns.Item(j).Visible Then
                     ActualLen += 1
-                    ColumnOrders(grid.PrimaryGrid.Columns.Item(j).DisplayIndex) = j
+                    ColumnOrders(VisibleColumnOrder(grid, grid.PrimaryGrid.Columns.Item(j))) = j
                 End If
             Next
             Array.Resize(ColumnOrders, ActualLen)
@@ -240,7 +241,7 @@ Partial Module CalibrationImporter
                 If C.Visible Then
                     If C.RowIndex < MinRowIndex Then MinRowIndex = C.RowIndex
                     If C.RowIndex > MaxRowIndex Then MaxRowIndex = C.RowIndex
-                    Dim ColumnOrderTemp As Integer = C.GridColumn.DisplayIndex
+                    Dim ColumnOrderTemp As Integer = VisibleColumnOrder(grid, C.GridColumn)
                     ' Cells whose display position falls outside the mapped range are left out of
                     ' the bounding box.
                     If ColumnOrders.Length > ColumnOrderTemp Then
@@ -258,7 +259,7 @@ Partial Module CalibrationImporter
                 Dim ActiveRow As GridRow = CType(grid.PrimaryGrid.Rows.Item(RowIndex), GridRow)
                 For ColumnIndex As Integer = MinColumnOrder To MaxColumnOrder
                     If ActiveRow.Cells(ColumnOrders(ColumnIndex)).IsSelected Then
-                        val &= DirectCast(ActiveRow.Cells(ColumnOrders(ColumnIndex)).Value, Object).ToString & ControlChars.Tab
+                        val &= Convert.ToString(ActiveRow.Cells(ColumnOrders(ColumnIndex)).Value) & ControlChars.Tab
                     Else
                         val &= ControlChars.Tab
                     End If
@@ -287,10 +288,10 @@ Partial Module CalibrationImporter
             EditorStartup.CurrentDescriptor.GeneralProgressBar.Visible = True
             Dim minRowIndex As Integer = grid.PrimaryGrid.ActiveCell.RowIndex
             Dim minCSDI As Integer = grid.PrimaryGrid.ActiveCell.ColumnIndex
-            Dim minColIndex As Integer = grid.PrimaryGrid.Columns.Item(minCSDI).DisplayIndex
+            Dim minColIndex As Integer = VisibleColumnOrder(grid, grid.PrimaryGrid.Columns.Item(minCSDI))
             For Each i As GridCell In grid.PrimaryGrid.SelectedCells
                 If i.RowIndex < minRowIndex Then minRowIndex = i.RowIndex
-                If grid.PrimaryGrid.Columns.Item(i.ColumnIndex).DisplayIndex < minColIndex Then minColIndex = grid.PrimaryGrid.Columns.Item(i.ColumnIndex).DisplayIndex
+                If VisibleColumnOrder(grid, grid.PrimaryGrid.Columns.Item(i.ColumnIndex)) < minColIndex Then minColIndex = VisibleColumnOrder(grid, grid.PrimaryGrid.Columns.Item(i.ColumnIndex))
             Next
             Dim ReciprocoFirstDisplayedCell_RowIndex As Integer = grid.PrimaryGrid.FirstOnScreenRow.Index
             Dim ReciprocoFirstDisplayedCell_ColumnIndex As Integer = grid.PrimaryGrid.FirstOnScreenColumn.ColumnIndex
@@ -299,7 +300,7 @@ Partial Module CalibrationImporter
             For j As Integer = 0 To grid.PrimaryGrid.Columns.Count - 1   ''''RIPETUTO TROPPE VOLTE
                 If grid.PrimaryGrid.Columns.Item(j).Visible Then
                     ActualLen += 1
-                    ColumnOrders(grid.PrimaryGrid.Columns.Item(j).DisplayIndex) = j
+                    ColumnOrders(VisibleColumnOrder(grid, grid.PrimaryGrid.Columns.Item(j))) = j
                 End If
             Next
             Array.Resize(ColumnOrders, ActualLen)
@@ -358,6 +359,14 @@ Partial Module CalibrationImporter
 
     Public Sub DoNothing()
     End Sub
+
+    Private Function VisibleColumnOrder(grid As SuperGridControl, column As GridColumn) As Integer
+        Dim order As Integer = 0
+        For Each K As GridColumn In grid.PrimaryGrid.Columns
+            If K.Visible And K.DisplayIndex < column.DisplayIndex Then order += 1
+        Next
+        Return order
+    End Function
 
 
     Public Sub ClearInfoText(textBox As ToolStripTextBox)
