@@ -51,9 +51,9 @@ Partial Module CalibrationImporter
 
                         ' On a failed load the variables are still assigned and the change flag
                         ' refreshed, but LoadElf is reset so callers skip the ELF checks.
+                        ECTDeviceValidationModule.AssegnaVariabileInDtb(Generico.SharedVars.MyRemotable32AgentInterfaceObj, ActiveDevice.CurrentDevice, Generico.elfo, elfName, Generico.SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag)
+                        UpdateChangeFlagAndRefresh()
                         If Not loaded Then
-                            ECTDeviceValidationModule.AssegnaVariabileInDtb(Generico.SharedVars.MyRemotable32AgentInterfaceObj, ActiveDevice.CurrentDevice, Generico.elfo, elfName, Generico.SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag)
-                            UpdateChangeFlagAndRefresh()
                             LoadElf = False
                         End If
                 End Select
