@@ -438,18 +438,18 @@ Partial Module CalibrationImporter
             ".EST".Trim("."c)
         }
 
-        ' Every MemoryMap ID is added as stored, with no dot removal or trimming. A DBNull ID
+        ' Every MemoryMap ID is added in normalized form, with dots removed and trimmed. A DBNull ID
         ' makes CStr throw.
         For Each row As DataRow In ActiveDevice.CurrentDevice.DeviceDataSet.Tables("MemoryMap").Rows
-            Extensions.Add(CStr(row("ID")))
+            Extensions.Add(CStr(row("ID")).Replace(".", "").Trim().ToUpper())
         Next
 
         If ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationTypes").Columns.Contains("CustomDescriptorCalibrationExtension") Then
             For Each row As DataRow In ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationTypes").Rows
-                Dim CustomExtension As String = CStr(row("CustomDescriptorCalibrationExtension")).Trim()
-                ' Emptiness is tested on the trimmed value, but the untrimmed value is what gets
+                Dim CustomExtension As String = CStr(row("CustomDescriptorCalibrationExtension")).Replace(".", "").Trim().ToUpper()
+                ' Emptiness is tested on the normalized value, and the normalized value is what gets
                 ' added.
-                If CustomExtension <> "" Then Extensions.Add(CStr(row("CustomDescriptorCalibrationExtension")))
+                If CustomExtension <> "" Then Extensions.Add(CustomExtension)
             Next
         End If
 
