@@ -105,7 +105,7 @@ Partial Module CalibrationImporter
                 ' A settings file that cannot be read is deleted, so later loads do not meet it
                 ' again.
                 File.Delete(StartupModule.GetDeviceSettingsPath())
-                ControlRegistry.DeviceSettingsDataSet = Nothing
+                ControlRegistry.DeviceSettingsDataSet = New DataSet With {.DataSetName = "DeviceSettings"}
             End Try
         End If
 
