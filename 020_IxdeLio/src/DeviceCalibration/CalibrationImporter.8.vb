@@ -213,7 +213,7 @@ Partial Module CalibrationImporter
                     Dim FinalPreciseRepresentation As String = PreciseRepresentation(doublecurrentvalue)
                     If FinalPreciseRepresentation <> ValoretextBox Then
                         ValoretextBox = FinalPreciseRepresentation
-                        If ValoretextBox.Length <> FinalPreciseRepresentation.Length Then FormatiProgrammaticamenteModificati = True
+                        FormatiProgrammaticamenteModificati = True
                     End If
 
                     ValoreNumerico = doublecurrentvalue
