@@ -67,7 +67,7 @@ Partial Module CalibrationImporter
         If row.Table.Columns(columnName).DataType.Name.Equals("String") Then
 
 
-            If CType(row.Item(columnName), String) <> newValue Then
+            If IsDBNull(row.Item(columnName)) OrElse CType(row.Item(columnName), String) <> newValue Then
                 ' A locked field is never written, and the call returns False even though the
                 ' value differs.
                 If isLocked = True Then
@@ -516,8 +516,6 @@ Finitonovita:
             If CurrentDevice.ElfOriented Then
                 DeviceEditor.Validation.CalibrationValidationUi.UpdateValidationTabIcons()
             End If
-
-            BindScalings()
 
             UpdateChangeFlagAndRefresh()
 
