@@ -36,6 +36,7 @@ Module EditorStartup
         ' 96 DPI gives a factor of 1.0. At 144 DPI the factor is 1.5, giving RowCount 24,
         ' ColumnCount 27, SelectedIndex 30 and RetryCount 39.
         ControlRegistry.ScaleFactor = g.DpiX / 96
+        g.Dispose()
 
         ' CInt rounds halves to even. At 120 DPI, 18 × 1.25 = 22.5 becomes 22 and 26 × 1.25 = 32.5
         ' becomes 32.
