@@ -19,7 +19,10 @@ Module DeviceChannelSync
                 Dim currdev As DeviceMapClass = ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId)
                 If Generico.SharedVars.MyRemotable32AgentInterfaceObj.InitializeDevice(currdev.GetDeviceFileFullRealPathWithOUTMultiDeviceID, currdev.BitRate_Application, currdev.DataBitRate_Application, currdev.LineString_Application, currdev.BitRate_Kernel, currdev.DataBitRate_Kernel, currdev.LineString_Kernel, currdev.KernelID, currdev.ProtocolType, currdev.FrameDelay, currdev.EcuInfo, currdev.NewKernel, currdev.App_Extended_CAN_Id_Flag, currdev.Kernel_Extended_CAN_Id_Flag, currdev.AskBaseCANId_Application, currdev.AskBaseCANId_Kernel, currdev.AnswerBaseCANId_Application, currdev.AnswerBaseCANId_Kernel, currdev.AskBaseCANId_Application_IDEFI, currdev.AskBaseCANId_Kernel_IDEFI, currdev.Extended_CAN_Id_MS18BITS_Application, currdev.Extended_CAN_Id_MS18BITS_Kernel_ToECU, currdev.Extended_CAN_Id_MS18BITS_Kernel_ToPC, currdev.LSBMSB, currdev.ForceTSAddressToMSBLSB, currdev.ElfOriented, currdev.AddressMapLocation, currdev.SourceName, currdev.SourceIDName, currdev.SourceIDSize, currdev.SourceIDValue, currdev.SourceIDAddress) = True Then
                     Dim CN0000R As DataRow = CalibrationImporter.GetCurrentChannelRow()
-                    If CN0000R Is Nothing Then Exit Sub
+                    If CN0000R Is Nothing Then
+                        Generico.SharedVars.MyRemotable32AgentInterfaceObj.DisconnectFromCommunicationServer()
+                        Exit Sub
+                    End If
                     Dim Address As String = CStr(CN0000R.Item("Address"))
                     Dim Index As Integer = 0
                     Dim NByte As Integer = CInt(CN0000R.Item("NByte"))
@@ -153,8 +156,12 @@ Module DeviceChannelSync
             Else 'Check by address
                 ' A numeric ELF address resolves without a row. ris_as_found then stays as the
                 ' caller set it, and the read uses repn 0, NByte 0 and the default format.
-                fattore_moltiplicativo = Convert.ToInt32(str_address_adapted)
-                AddressResolved = True
+                Try
+                    fattore_moltiplicativo = Convert.ToInt32(str_address_adapted)
+                    AddressResolved = True
+                Catch ex As Exception
+                    CommonModuleAC.SuperDebugPrintError(ex.Message)
+                End Try
             End If
         Else
             Dim ChannelsTable As DataTable = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels")
@@ -192,7 +199,7 @@ Module DeviceChannelSync
                 _NByteSingleValue = CInt(RowsFound(0).Item("NByteSingleValue"))
                 ' The representation sits in the second byte of Type. For example, Type 1024 gives
                 ' repn 4, and repn * 256 below brings back 1024 for the Select Case.
-                repn = CInt(Val(RowsFound(0).Item("Type")) / 256) And 255
+                repn = (CInt(Val(RowsFound(0).Item("Type"))) \ 256) And 255
                 EvneZa.GetScalingParameters(RowsFound(0), ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationScalings"), "Channel_ScalingID", scaler)
                 format = CStr(RowsFound(0).Item("Format"))
                 ' Files without an ELFVarType column are treated as type 0, so they never take the
