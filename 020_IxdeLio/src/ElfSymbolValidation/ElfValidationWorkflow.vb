@@ -108,9 +108,9 @@ Module ElfValidationWorkflow
                 End Select
 
                 EditorStartup.CurrentDescriptor.ElfNameBox.Text = myELFDescription
-                ' hh is a 12-hour clock with no AM/PM marker, so 14:05:09 shows as 02:05:09. MMM
+                ' HH is a 24-hour clock, so 14:05:09 shows as 14:05:09. MMM
                 ' gives the month abbreviation of the current culture.
-                EditorStartup.CurrentDescriptor.ELFDateBox.Text = Format(myELFDate, "yyyy/MMM/dd hh:mm:ss")
+                EditorStartup.CurrentDescriptor.ELFDateBox.Text = Format(myELFDate, "yyyy/MMM/dd HH:mm:ss")
                 EditorStartup.CurrentDescriptor.ElfIdBox.Text = myElfDB_ID
                 EditorStartup.CurrentDescriptor.DescrizioneDiTabCan.Text = myElfDB_ID
                 ActiveDevice.CurrentDevice.AggiornaDescrizioneDevice(myElfDB_ID)
