@@ -501,8 +501,6 @@ Partial Public Module ASAP2Import
             DeviceEditor.Validation.CalibrationValidationUi.UpdateValidationTabIcons()
         End If
 
-        CalibrationImporter.BindScalings()
-
         CalibrationImporter.ResetInitFlags()
 
         CalibrationImporter.RefreshAllNavigators()
@@ -1926,7 +1924,7 @@ Partial Public Module ASAP2Import
             Errors.AppendLine("")
             Errors.AppendLine("Adding numeric variable to channel list " & FactoryName & "...")
 
-            NByte = NBYteSharedOr(NByte, iparameters)
+            NByte = NBYteSharedOr(a2lchr.getSize, iparameters)
             Dim NbyteSingleValue As Integer = NByteSinglevalueSharedOr(NByte, iparameters)
 
             Dim ChannelType As Short
