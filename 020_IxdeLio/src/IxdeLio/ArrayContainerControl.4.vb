@@ -51,11 +51,13 @@ Partial Public Class ArrayContainerControl
         ' The previous flag value is restored near the end. The early exits above return before
         ' this point, so they never change it.
         Dim prevstate As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+        Try
 
         ' When Navigator_text is disabled, the property fill is skipped, but the range check and
         ' the address check below still run on the current record.
         If Navigator_text.Enabled Then
             CalibrationImporter.ShowDetails = True
+            Try
 
             If Not ArraysMainSplitterContainer.Visible Then
                 ArraysMainSplitterContainer.Visible = True
@@ -265,7 +267,9 @@ Partial Public Class ArrayContainerControl
 
             ' This is reached only when the fill ran. An exit path that skips the fill never sets
             ' the flag.
+            Finally
             CalibrationImporter.ShowDetails = False
+            End Try
         End If ' If Navigator_text.Enabled Then
 
         '---- Check per vedere se il descrittore e' fuori range---------------
@@ -304,7 +308,9 @@ Partial Public Class ArrayContainerControl
         End If
         ' The flag is restored before the non-ELF address and size check, so that check runs with
         ' the caller's original value.
+        Finally
         CalibrationImporter.ExchangeFlagValue(prevstate)
+        End Try
         ' This runs on every pass that gets past the guards, whether or not the property fill ran.
         VerificaIndirizzoESizePerDatabaseNonELF_array(DirectCast(DirectCast(MyNavigator.BindingSource.Current, System.Data.DataRowView).Row, System.Data.DataRow))
 
