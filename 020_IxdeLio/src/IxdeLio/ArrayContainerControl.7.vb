@@ -381,6 +381,7 @@ Partial Public Class ArrayContainerControl
 
 
     Private Sub OnNavigatorAction(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Array_pulsante_Esporta.Click
+        If CalibrationImporter.ShowDetails Then Exit Sub
 
         CalibrationImporter.ImportTargetDescriptors(Me.NomeTabella, Me.ARRAY_ALL, Me.MyNavigator)
 
@@ -417,7 +418,7 @@ Partial Public Class ArrayContainerControl
             ' Item 60 shows Exportable in both branches. Only the sixth argument differs: False
             ' when a formula is in use, True otherwise.
             ArrayBar.ChangeItem(60, Nothing, CType(Me.MyNavigator.BindingSource.Current, DataRowView).Row.Item("Exportable"), Nothing, Nothing, False, Nothing, Nothing)
-        Else
+        ElseIf Me.MyNavigator IsNot Nothing AndAlso Me.MyNavigator.BindingSource IsNot Nothing AndAlso Me.MyNavigator.BindingSource.Current IsNot Nothing Then
             ArrayBar.ChangeItem(60, Nothing, CType(Me.MyNavigator.BindingSource.Current, DataRowView).Row.Item("Exportable"), Nothing, Nothing, True, Nothing, Nothing)
         End If
     End Sub
