@@ -150,7 +150,7 @@ Partial Public Class ArrayContainerControl
                 End If
             End If
 
-            Dim VariableEnable As Boolean = Not VarNameDiffFrom_
+            Dim VariableEnable As Boolean = False
             If ACustomReferenceChannelCanBeSetForCurveOrMapWithSharedAxisWithoutReferenceChannel() Then
                 VariableEnable = Not VarNameDiffFrom_
             End If
