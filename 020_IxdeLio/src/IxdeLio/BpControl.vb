@@ -311,8 +311,9 @@ Public Class BpControl
                                                             ' BPCountChanged itself. MaxMinEditUpdate is set
                                                             ' only if the row differs afterwards.
                                                             myValue = CStr(GetBindingSource().Row.Item(_prefix & "FactoryName"))
+                                                            Dim previousFactoryName As String = myValue
                                                             CaricaAsseCondiviso(myValue)
-                                                            If myValue <> CStr(GetBindingSource().Row.Item(_prefix & "FactoryName")) Then
+                                                            If previousFactoryName <> CStr(GetBindingSource().Row.Item(_prefix & "FactoryName")) Then
                                                                 MaxMinEditUpdate = True
                                                             End If
                                                     End Select
