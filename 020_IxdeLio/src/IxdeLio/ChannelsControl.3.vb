@@ -286,6 +286,7 @@ Partial Public Class ChannelsControl
         TheReturn = CalibrationImporter.ConfirmAndLoadElf(TheDevicePosition)
 
         If TheReturn = False Then
+            SourceDeviceDS.Dispose()
             Return False
         End If
 
@@ -380,19 +381,19 @@ Partial Public Class ChannelsControl
                     ' get a value of the right kind.
                     For Each TableColumn As System.Data.DataColumn In ActiveDevice.CurrentDevice.DeviceDataSet.Tables(GroupName).Columns
                         If TableColumn.DataType.Name.Equals("String") = True Then
-                            If TableColumn.DefaultValue IsNot Nothing Then
+                            If Not IsDBNull(TableColumn.DefaultValue) Then
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = TableColumn.DefaultValue
                             Else
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = CStr("")
                             End If
                         ElseIf TableColumn.DataType.Name.Equals("Boolean") = True Then
-                            If TableColumn.DefaultValue IsNot Nothing Then
+                            If Not IsDBNull(TableColumn.DefaultValue) Then
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = TableColumn.DefaultValue
                             Else
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = CBool(False)
                             End If
                         Else
-                            If TableColumn.DefaultValue IsNot Nothing Then
+                            If Not IsDBNull(TableColumn.DefaultValue) Then
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = TableColumn.DefaultValue
                             Else
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = CInt(0)
