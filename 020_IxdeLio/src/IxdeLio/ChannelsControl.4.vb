@@ -289,7 +289,7 @@ Partial Public Class ChannelsControl
         If Not selezionati.Contains(e) Then
             ' Keeps only the second byte of Type, shifted back into place, so only rows whose Type
             ' falls in 0..511 reach the ELFVarType test; e.g. Type 256 gives 1 * 256 = 256.
-            Select Case (CInt(CInt(e.Item("Type")) / 256) And 255) * 256
+            Select Case ((CInt(e.Item("Type")) \ 256) And 255) * 256
                 Case 0, 256
                     If CByte(e("ELFVarType")) <> 3 Then
                         alternate = (MathModule.DoubleNonNull(e, "MinGraph") <> MathModule.DoubleNonNull(e, "Min")) Or _
