@@ -122,7 +122,7 @@ Partial Public Class ChannelsControl
                 Dim GRow As DevComponents.DotNetBar.SuperGrid.GridRow = GCell.GridRow
                 Dim RV As DataRowView = CType(GRow.DataItem, DataRowView)
                 Dim CHRow As DataRow = RV.Row
-                myTabAndWidth.Add(CInt(RV.Item("TabAdr")), CHRow)
+                If Not myTabAndWidth.ContainsKey(CInt(RV.Item("TabAdr"))) Then myTabAndWidth.Add(CInt(RV.Item("TabAdr")), CHRow)
             Next
             ControlRegistry.EditorFlag02 = True
 
@@ -257,6 +257,8 @@ Partial Public Class ChannelsControl
             TheFrmListaOggettiDaEreditare.My_List.AcceptChanges()
             ' When no other channel qualifies as a source, the dialog is never shown.
             If TheFrmListaOggettiDaEreditare.My_List.Rows.Count = 0 Then
+                TheFrmListaOggettiDaEreditare.Dispose()
+                ControlRegistry.EditorFlag02 = False
                 Return
             End If
             TheFrmListaOggettiDaEreditare.My_ColumnNameToSort = "FactoryName"
