@@ -131,7 +131,7 @@ Partial Public Class ChannelsControl
         Dim pGridRow As GridRow = grid.PrimaryGrid.Rows(e.GridCell.RowIndex)
 
         If Not (pGridRow.Cells(e.GridCell.ColumnIndex).EditorType Is Nothing) Then
-            If pGridRow.Cells(e.GridCell.ColumnIndex).GetType.Name = "DataGridViewCheckBoxCell" Then
+            If pGridRow.Cells(e.GridCell.ColumnIndex).EditorType Is GetType(GridCheckBoxXEditControl) Then
                 CalibrationImporter.SetSaveControlsEnabled(ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag)
                 CalibrationImporter.UpdateAsap2MenuEnabled()
             Else
