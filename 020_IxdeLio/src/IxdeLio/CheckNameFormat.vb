@@ -33,6 +33,7 @@ Public Class CheckNameFormat
     ''' column. The scrollbar steps through them in that order.
     ''' </summary>
     Private m_contaErrori As List(Of CellPosition)
+    Private m_ContextMenu As ContextMenuStrip
 #End Region
 
 #Region "Public data"
@@ -399,7 +400,9 @@ Public Class CheckNameFormat
                     If colIndex >= 0 Then
                         Select Case SymbolNames.Columns(colIndex).Name
                             Case "Exportable"
+                                If m_ContextMenu IsNot Nothing Then m_ContextMenu.Dispose()
                                 Dim mnu As New ContextMenuStrip
+                                m_ContextMenu = mnu
                                 mnu.Items.Clear()
 
                                 mnu.Items.Add(VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "COMMAND_CheckAllForExportation", Nothing))
@@ -423,7 +426,9 @@ Public Class CheckNameFormat
                                 CalibrationImporter.ActiveName = "Exportable"
                                 mnu.Show(sender, localPoint.X, localPoint.Y)
                             Case "Open"
+                                If m_ContextMenu IsNot Nothing Then m_ContextMenu.Dispose()
                                 Dim mnu As New ContextMenuStrip
+                                m_ContextMenu = mnu
                                 mnu.Items.Clear()
 
                                 mnu.Items.Add(VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "COMMAND_CheckAllAsOpen", Nothing))
@@ -485,6 +490,8 @@ Public Class CheckNameFormat
         ' Unchanged instead of Added.
         ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
         Tabella.AcceptChanges()
+        GridErrorChecker()
+        ShowCheckResult()
         If Not InFaseDiCaricamento Then
             RaiseEvent NotificainUILaSituazioneDelleValidazioni()
         End If
