@@ -552,6 +552,7 @@ Public Class FormulasControl
         Do
             eliminati = False
             For i As Integer = 0 To DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationFormulas").Rows.Count - 1
+                If DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationFormulas").Rows(i).RowState = DataRowState.Deleted Then Continue For
                 Dim ScalingID As String = CStr(DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationFormulas").Rows(i).Item("ID"))
                 Dim ChannelTypeIDNome_sel_comp As String = CStr(DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationFormulas").Rows(i).Item("CalibrationTypeID"))
 
@@ -758,7 +759,7 @@ Public Class FormulasControl
 
         If Formulas_Navigator.BindingSource.Current Is Nothing Then Exit Sub
 
-        If CStr(CType(Formulas_Navigator.BindingSource.Current, DataRowView).Row("Notes")) <> DeviceEditorControlRegistry.ControlRegistry.GetFormulas().FORMULA_NOTES.Text Then
+        If StringaNonNull(CType(Formulas_Navigator.BindingSource.Current, DataRowView).Row, "Notes") <> DeviceEditorControlRegistry.ControlRegistry.GetFormulas().FORMULA_NOTES.Text Then
             CType(Formulas_Navigator.BindingSource.Current, DataRowView).Row("Notes") = DeviceEditorControlRegistry.ControlRegistry.GetFormulas().FORMULA_NOTES.Text
             DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
 
