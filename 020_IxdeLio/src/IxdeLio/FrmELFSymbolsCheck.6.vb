@@ -175,7 +175,7 @@ Partial Public Class FrmELFSymbolsCheck
         Dim IndexPosition As Integer
 
         'Ho selezionato il click...
-        IndexPosition = CurrentTableGrid.CurrentCell.RowIndex
+        If CurrentTableGrid.CurrentCell IsNot Nothing Then IndexPosition = CurrentTableGrid.CurrentCell.RowIndex
 
         Dim CorrectErrorCount As Integer
 
@@ -253,9 +253,10 @@ Partial Public Class FrmELFSymbolsCheck
 
                         'Qui sotto correggo gli indici delle righe DataGrid!!!!!!!!!
                         For Intx As Integer = 0 To CurrentTableGrid.Rows.Count - 1
-                            Dim CurrTextVal As Integer = CInt(CurrentTableGrid.Rows(Intx).Cells("TabAdr").Value)
+                            Dim TabRow As DataRow = CType(CurrentTableGrid.Rows(Intx).DataBoundItem, DataRowView).Row
+                            Dim CurrTextVal As Integer = CInt(TabRow("TabAdr"))
                             If CurrTextVal <> Intx Then
-                                CurrentTableGrid.Rows(Intx).Cells("TabAdr").Value = Intx
+                                TabRow("TabAdr") = Intx
                             End If
                         Next
 
@@ -501,7 +502,7 @@ Partial Public Class FrmELFSymbolsCheck
                 'Nome asap...
                 ''''''''''''''''''
                 CurrFieldName = "ASAPName"
-                If DeviceContext.ActiveDevice.CurrentDevice.ELFCheck_Table.Columns.Contains(CurrFieldName) Then
+                If DeviceContext.ActiveDevice.CurrentDevice.ELFCheck_Table.Columns.Contains(CurrFieldName) AndAlso Not .Columns.Contains(CurrFieldName) Then
                     .Columns.Add(CurrFieldName, CurrFieldName)
                     .Columns(.Columns.Count - 1).DataPropertyName = CurrFieldName
                     .Columns(.Columns.Count - 1).ReadOnly = True
