@@ -300,7 +300,7 @@ Partial Public Class FrmELFSymbolsCheck
 			If Me.MyObjectsNavigator.BindingSource.Current IsNot Nothing Then
 				Dim Riga As DataRow
 				Riga = CType(Me.MyObjectsNavigator.BindingSource.Current, DataRowView).Row
-				_isBreakPointsEnabled = (NewName.Text <> CStr(Riga(Brute_Colonna_VAR_name)))
+				_isBreakPointsEnabled = (NewName.Text <> Convert.ToString(Riga(Brute_Colonna_VAR_name)))
 				' A trailing "]" is taken as array index syntax, so "tab[3]" sets IsExported and
 				' "tab" clears it.
 				Dim ArrayIndices As Boolean = NewName.Text.Trim.EndsWith("]")
