@@ -246,6 +246,8 @@ Public Class FrmListaOggettiELF
             GetRecord()
         Catch
             CommonModuleAC.SuperDebugPrint("catch")
+            My_Record = Nothing
+            My_RecordsCount = 0
         End Try
         ' The dialog closes even when GetRecord fails.
         Me.Close()
@@ -437,7 +439,7 @@ Public Class FrmListaOggettiELF
             Next
         End If
         ' Cleared so that later paints no longer look for this value.
-        My_ElementToFind = ""
+        My_ElementToFind = Nothing
 
     End Sub
 
@@ -581,7 +583,7 @@ Public Class FrmListaOggettiELF
         Dim Shift As Integer = eventArgs.KeyData \ &H10000
         Select Case KeyCode
             Case Windows.Forms.Keys.Enter
-                Dim searchedElementIndex As Integer
+                Dim searchedElementIndex As Integer = -1
                 Dim searchedVar As String
                 Dim selectedrow As Integer
                 Dim I As Integer
