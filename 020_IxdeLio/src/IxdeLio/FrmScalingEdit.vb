@@ -524,14 +524,14 @@ Partial Public Class FrmScalingEdit
             BinDMin = 0
             BinDMax = CLng(Math.Pow(256, bytes) - 1)
         Else
-            BinDMin = CLng(Math.Pow(256, bytes) / 2)
+            BinDMin = -CLng(Math.Pow(256, bytes) / 2)
             BinDMax = CLng(Math.Pow(256, bytes) / 2 - 1)
         End If
 
-        Dim g1 As Double
-        Dim o1 As Double
-        Dim g2 As Double
-        Dim o2 As Double
+        Dim g1 As Double = CDbl(Me.SCALING_G1_DI.Value)
+        Dim o1 As Double = CDbl(Me.SCALING_O1_DI.Value)
+        Dim g2 As Double = CDbl(Me.SCALING_G2_DI.Value)
+        Dim o2 As Double = CDbl(Me.SCALING_O2_DI.Value)
 
         Ricava_conv_lineare_da_limiti(BinDMin, BinDMax, Val(Me.ScalingPreviewMin.Text), Val(Me.ScalingPreviewMax.Text), g1, o1, g2, o2)
 
@@ -620,6 +620,7 @@ Partial Public Class FrmScalingEdit
     Private Sub Form_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         ' Stopping the timer first prevents a later tick from calling Close on a closed form.
         RefreshTimer.Stop()
+        RemoveHandler Microsoft.Win32.SystemEvents.PowerModeChanged, AddressOf SystemEvents_PowerModeChanged
 
         Me.Chiudi()
     End Sub
