@@ -140,7 +140,7 @@ Public Module Generico
                 ' devo mettere il valore della tabella Local Machine dentro la variabile
                 SetECTClientSettingRegistryValue("UserName", SharedVars.extern_UserName)
             Else
-                If Not Directory.Exists(Folders.GET_Directory_Data_ECT("") & "\USER\" & "\*.USR") Then
+                If Directory.GetDirectories(Folders.GET_Directory_Data_ECT("") & "\USER\", "*.USR").Length = 0 Then
                     ' qua devo settare il default e caricarlo
                     If Not Directory.Exists(Folders.GET_Directory_Data_ECT("") & "\USER\DEFAULT.USR") Then
                         Directory.CreateDirectory(Folders.GET_Directory_Data_ECT("") & "\USER\DEFAULT.USR")
