@@ -704,8 +704,8 @@ Public Class GroupsControl
 
         End If
 
-        CalibrationImporter.ApplyAndPopGridState(GROUP_DATAGRID)
         CalibrationImporter.UpdateChangeFlagAndRefresh()
+        CalibrationImporter.ApplyAndPopGridState(GROUP_DATAGRID)
     End Sub
 
     Private Sub RepairAmbiguousSubGroupID(ByVal IdDaCambiare As String, ByVal PosizioneDaConsiderare As Integer, ByVal radice As String, ByVal nuovaradice As String)
