@@ -40,8 +40,8 @@ Public Class IncrementsControl
     Private DisableValidaNuovonomeIncrement As Boolean
 
     ''' <summary>
-    ''' Renames the current increment. References are matched by the old ID, and only the
-    ''' Var_IncrementID column is rewritten, in every table except Increments. After that, the
+    ''' Renames the current increment. References are matched by the old ID, and the variable,
+    ''' channel and breakpoint increment columns are rewritten, in every table except Increments. After that, the
     ''' Increments row itself is renamed.
     ''' </summary>
     Public Sub ValidanuovonomeIncrement(ByVal nome_Increment As String)
@@ -85,16 +85,18 @@ Public Class IncrementsControl
         For Each tmpTable In ActiveDevice.CurrentDevice.DeviceDataSet.Tables
 
             If tmpTable.TableName <> "Increments" Then
-                If tmpTable.Columns.Contains("Var_IncrementID") Then
-                    For Each tmpRiga As DataRow In tmpTable.Rows
-                        If LandaVik.StringModule.StringaNonNull(tmpRiga, "Var_IncrementID") = old_nome_Increment Then
-                            tmpRiga.BeginEdit()
-                            tmpRiga.Item("Var_IncrementID") = new_nome_Increment
-                            tmpRiga.EndEdit()
-                            ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
-                        End If
-                    Next
-                End If
+                For Each colName As String In New String() {"Var_IncrementID", "Channel_IncrementID", "BreakPoint1_IncrementID", "BreakPoint2_IncrementID", "BreakPoint3_IncrementID"}
+                    If tmpTable.Columns.Contains(colName) Then
+                        For Each tmpRiga As DataRow In tmpTable.Rows
+                            If LandaVik.StringModule.StringaNonNull(tmpRiga, colName) = old_nome_Increment Then
+                                tmpRiga.BeginEdit()
+                                tmpRiga.Item(colName) = new_nome_Increment
+                                tmpRiga.EndEdit()
+                                ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
+                            End If
+                        Next
+                    End If
+                Next
             End If
         Next
 
