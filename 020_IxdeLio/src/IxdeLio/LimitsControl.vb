@@ -189,11 +189,15 @@ Public Class LimitsControl
     ''' This fires on every keystroke and also when a record load sets the text.
     ''' </summary>
     Private Sub LIMITS_FORMAT_TextChanged(sender As Object, e As EventArgs) Handles LIMITS_FORMAT.TextChanged
-        CalibrationImporter.BindTextBoxValue(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row, LIMITS_FORMAT, False, "", False, False)
+        If ControlRegistry.EditorFlag14 AndAlso Limits_Navigator.BindingSource.Current IsNot Nothing Then
+            CalibrationImporter.BindTextBoxValue(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row, LIMITS_FORMAT, False, "", False, False)
+        End If
     End Sub
 
     Private Sub LIMITS_UNIT_TextChanged(sender As Object, e As EventArgs) Handles LIMITS_UNIT.TextChanged
-        CalibrationImporter.BindTextBoxValue(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row, LIMITS_UNIT, False, "", False, False)
+        If ControlRegistry.EditorFlag14 AndAlso Limits_Navigator.BindingSource.Current IsNot Nothing Then
+            CalibrationImporter.BindTextBoxValue(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row, LIMITS_UNIT, False, "", False, False)
+        End If
     End Sub
 
     Private Sub DeleteLimitsButton_Click(sender As Object, e As EventArgs) Handles DeleteLimitsButton.Click
