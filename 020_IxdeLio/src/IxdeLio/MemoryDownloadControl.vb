@@ -24,8 +24,9 @@ Public Class MemoryDownloadControl
     Dim toolTip1 As ToolTip
 
     ''' <summary>
-    ''' Set only by LeggiValoriRecordMemoryDownload from the binding position, and used as an index
-    ''' into TabDownloadAddresses.Rows, so the binding list order must match the table row order.
+    ''' Set only by LeggiValoriRecordMemoryDownload to the index in TabDownloadAddresses.Rows of
+    ''' the row at the binding position; rows deleted since the last save stay in Rows, so the two
+    ''' indexes can differ.
     ''' </summary>
     Dim mMemoryDownloadIndex As Integer
 
@@ -47,6 +48,8 @@ Public Class MemoryDownloadControl
             ' Position is -1 on an empty list, and the fields then keep whatever the previous
             ' record showed.
             If mMemoryDownloadIndex >= 0 Then
+
+                mMemoryDownloadIndex = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("TabDownloadAddresses").Rows.IndexOf(DirectCast(MemoryDownloadNavigator.BindingSource.List(mMemoryDownloadIndex), DataRowView).Row)
 
                 With DirectCast(MemoryDownloadNavigator.BindingSource.List(MemoryDownloadNavigator.BindingSource.Position), DataRowView).Row
 
