@@ -452,8 +452,10 @@ Partial Public Class Memory_Control
         ' selected row's Extension is returned.
         If listForm.My_Record IsNot Nothing Then
             newExtension = CStr(listForm.My_Record(0)("Extension"))
+            listForm.Dispose()
             Return True
         Else
+            listForm.Dispose()
             Return False
         End If
     End Function
