@@ -483,7 +483,7 @@ Partial Public Class Memory_Control
         End If
 
 
-        ' Any exception in this block is swallowed with no message.
+        ' Any exception in this block is shown to the user in a message.
         Try
             Dim Riga As DataRow
             Dim Index As Integer = _memoryAreaManager.CurrentMemoryAreaIndex
@@ -491,9 +491,9 @@ Partial Public Class Memory_Control
             If Index >= 0 Then
                 Riga = _memoryAreaManager.GetMemoryAreaRecord(Index)
                 Dim actualValue As Boolean = False
-                ' When the table has no SRecordAutoGen column, the stored value counts as False.
-                ' The column is added only once the checkbox differs from that.
-                If Riga.Table.Columns.Contains("SRecordAutoGen") Then
+                ' When the table has no SRecordAutoGen column, or the cell is empty, the stored
+                ' value counts as False. The column is added only once the checkbox differs from that.
+                If Riga.Table.Columns.Contains("SRecordAutoGen") AndAlso Not IsDBNull(Riga("SRecordAutoGen")) Then
                     actualValue = CBool(Riga("SRecordAutoGen"))
                 End If
                 If AutomaticallyCreateS19CopyOfHdrCptFile.Checked <> actualValue Then
@@ -507,8 +507,8 @@ Partial Public Class Memory_Control
                     ResetMemoryAreaState()
                 End If
             End If
-        Catch
-            'do nothing
+        Catch ex As Exception
+            Generico.AlertOk(Me, ex.Message)
         End Try
 
     End Sub
