@@ -118,6 +118,7 @@ Namespace IxdeLio
                     Dim category As LandaVik.LorneNex.SoftwareCategory = CType(frm.My_Record(0)("CalibrationType"), LandaVik.LorneNex.SoftwareCategory)
                     ModeComboBox_SelectedIndexChanged_Code(category)
                 End If
+                frm.Dispose()
 
             ElseIf MemoryMapDataGrid.Columns(columnIndex).Name = "MemoryAreaTransmissionType" Then
                 Dim frm As New IxneLor.FrmListaStringhePlain
@@ -170,6 +171,7 @@ Namespace IxdeLio
                     Dim transmission As Integer = CInt(frm.My_Record(0)("ToDeviceVia"))
                     ToDeviceViaComboBox_SelectionChangeCommitted_Code(transmission)
                 End If
+                frm.Dispose()
             End If
         End Sub
 
