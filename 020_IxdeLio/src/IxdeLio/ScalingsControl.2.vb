@@ -30,8 +30,8 @@ Partial Public Class ScalingsControl
         Dim NomeTabellaVirtuale As String
         Dim DescrizioneTabella As String
 
-        ' This value is not reset for each item. VirtualChannels and unmatched table names leave
-        ' it as it was, so their Offset shows the previous item's value, or 0 for the first item.
+        ' This value is reset to 0 for each item. VirtualChannels and unmatched table names leave
+        ' it at 0, so their Offset shows 0.
         Dim indicerelative As Integer
         Dim MiaDimx As Integer
 
@@ -85,6 +85,7 @@ Partial Public Class ScalingsControl
                                 Indice += 1
                                 ' 'DESCRIZIONE TABELLA
                                 DescrizioneTabella = ""
+                                indicerelative = 0
                                 Select Case FtObject.TableName
                                     Case "Channels"
                                         DescrizioneTabella = DescrizioneCanali
@@ -287,6 +288,7 @@ Partial Public Class ScalingsControl
             SharedVars.extern_DialogIsActive = True
             Miopannello.ShowDialog(SharedVars.CurrentForm)
             SharedVars.extern_DialogIsActive = Bloccato
+            Miopannello.Dispose()
 
             If CalibrationImporter.CurrentMode.Confirmed = True Then
                 idscala = ECTDbClassLibrary.ZenbeDor.GetNewScalingsID(ActiveDevice.CurrentDevice, 1, CDbl(CalibrationImporter.CurrentMode.Row.Item("G1")), CDbl(CalibrationImporter.CurrentMode.Row.Item("O1")), CDbl(CalibrationImporter.CurrentMode.Row.Item("G2")), CDbl(CalibrationImporter.CurrentMode.Row.Item("O2")), "", 0, 0, 0)
