@@ -298,11 +298,11 @@ Partial Public Class ScalingsControl
     ''' bound row changes only if the dialog reports ScalingEdited.
     ''' </summary>
     Private Sub Button_Edit_Scaling_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Edit_Scaling.Click
-        Dim FormEditScaling As New FrmScalingEdit
 
 
         ' With an empty list, Current would be Nothing and the cast below would fail.
         If ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.List.Count = 0 Then Exit Sub
+        Dim FormEditScaling As New FrmScalingEdit
 
         Dim My_DataRow As DataRow = CType(ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current, DataRowView).Row
 
@@ -328,6 +328,7 @@ Partial Public Class ScalingsControl
         SharedVars.extern_DialogIsActive = True
         FormEditScaling.ShowDialog(SharedVars.CurrentForm)
         SharedVars.extern_DialogIsActive = MyDialogIsActive
+        FormEditScaling.Dispose()
 
 
         ' COSA E' SUCCESSO ?
