@@ -391,6 +391,7 @@ Public Class TypesControl
             Dim ReportErr As String = ""
 
             If Not elfo.LoadElfForValidation(SharedVars.MyRemotable32AgentInterfaceObj, SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag, thisELFestName, DeviceContext.ActiveDevice.CurrentDevice.GetExcludedPrefixesList(), DeviceContext.ActiveDevice.CurrentDevice.GetUseIncludedAddressRangesList(), DeviceContext.ActiveDevice.CurrentDevice.GetAddressRangesList(), DeviceContext.ActiveDevice.CurrentDevice.Get_ArrayGroupingFlag(DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet), ThisELFIDstringName, ThisELFIDstringMaxSize, ReportErr, ThisELFIDstringAddres) Then
+                f.Dispose()
                 Return False
             End If
 
@@ -975,7 +976,7 @@ Public Class TypesControl
                     ' are checked under a single name. A name already known as a calibration is
                     ' left out.
                     Dim iarraystring As String = DeviceCalibration.CalibrationImporter.StripBracketedText(elfo.ListaVariabiliElfOriginaleCompatta(t).oggettobase.DaDll.Name)
-                    If Not myGhostList.Contains(iarraystring) Then
+                    If Not myGhostList.Contains(iarraystring) And Not varlist.Contains(iarraystring) Then
                         varlist.Add(iarraystring)
                     End If
                 End If
