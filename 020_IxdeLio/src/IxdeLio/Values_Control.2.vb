@@ -168,9 +168,19 @@ Partial Public Class Values_Control
                                 ' saved value and the value shown in the panel are the scaled
                                 ' representation.
                                 Case "Var_MinEdit"
-                                    FormatVariableValue("Var_", CType(Values_Navigator.BindingSource.Current, DataRowView), textValue)
+                                    Dim conversionError As Boolean = TextIsNotANumber(textValue)
+                                    If conversionError Then
+                                        textValue = GallaNor.MathModule.PreciseRepresentation(CDbl(CType(Values_Navigator.BindingSource.Current, DataRowView).Row(item.Name)))
+                                    Else
+                                        FormatVariableValue("Var_", CType(Values_Navigator.BindingSource.Current, DataRowView), textValue)
+                                    End If
                                 Case "Var_MaxEdit"
-                                    FormatVariableValue("Var_", CType(Values_Navigator.BindingSource.Current, DataRowView), textValue)
+                                    Dim conversionError As Boolean = TextIsNotANumber(textValue)
+                                    If conversionError Then
+                                        textValue = GallaNor.MathModule.PreciseRepresentation(CDbl(CType(Values_Navigator.BindingSource.Current, DataRowView).Row(item.Name)))
+                                    Else
+                                        FormatVariableValue("Var_", CType(Values_Navigator.BindingSource.Current, DataRowView), textValue)
+                                    End If
                             End Select
                             ' This save runs for every text item under its own column name.
                             ' Min/max recalculation and colouring follow only when the save
@@ -217,6 +227,18 @@ Partial Public Class Values_Control
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' True for Nothing, which ValVirgoleDouble flags, and for text that it cannot read as a
+    ''' number and reads as 0 without flagging. Text that it reads as empty counts as 0, as there.
+    ''' </summary>
+    Friend Shared Function TextIsNotANumber(ByVal text As String) As Boolean
+        If text Is Nothing Then Return True
+        text = text.Replace(",", ".")
+        If text.Contains("(") Then text = RimuoviContenutoParentesi(text)
+        Dim parsedValue As Double
+        Return text <> "" AndAlso Not Double.TryParse(text, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, parsedValue)
+    End Function
 
     ''' <summary>
     ''' Parses the entered text to a double, applies the current record's Var_ scaling and writes
