@@ -78,7 +78,7 @@ Partial Public Class Values_Control
 
                             ' Sizes 2 and 4 are narrowed to 1. Any NByte not in this list is kept
                             ' as it stands.
-                            Case 1, 2, 4
+                            Case 2, 4
 
                                 'Forza il data type a 1 byte
 
