@@ -139,7 +139,7 @@ Partial Public Class Values_Control
         Dim Nbyte_maximum As Double = Int16.MaxValue
         Main_property_Dictionary.Add(5, New ValnoTix.Types.propertyItem("NByte", VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "LABEL_C_NBYTE"), ValnoTix.Types.PROPERTYCONTROL_ITEMTYPE.STANDARD_TEXT, Nothing, Nothing, Nothing, Not DeviceContext.ActiveDevice.CurrentDevice.ElfOriented, True, ValuesBar.EnabledControlForeColor, Nothing, -1, Nbyte_minimum, Nbyte_maximum))
         ' A seconda di dove viene aperto il device, ramo Elf o CTD+, dall'albero dei device la Property NumeroTotaleDeiBit puo essere modificata o meno
-        Main_property_Dictionary.Add(6, New ValnoTix.Types.propertyItem("NBit", VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "LABEL_C_NBIT"), ValnoTix.Types.PROPERTYCONTROL_ITEMTYPE.STANDARD_TEXT, Nothing, Nothing, Nothing, Not DeviceContext.ActiveDevice.CurrentDevice.ElfOriented, True, ValuesBar.EnabledControlForeColor, Nothing, -1, OffsetByte_minimum, OffsetByte_maximum))
+        Main_property_Dictionary.Add(6, New ValnoTix.Types.propertyItem("NBit", VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "LABEL_C_NBIT"), ValnoTix.Types.PROPERTYCONTROL_ITEMTYPE.STANDARD_TEXT, Nothing, Nothing, Nothing, Not DeviceContext.ActiveDevice.CurrentDevice.ElfOriented, True, ValuesBar.EnabledControlForeColor, Nothing, -1, 0, Int32.MaxValue))
         ' This passes ElfOriented in the position where other items pass Not ElfOriented. Address,
         ' Float and Exportable do the same, so these items switch the opposite way from
         ' FactoryName and the offset fields.
