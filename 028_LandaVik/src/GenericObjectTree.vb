@@ -83,11 +83,11 @@ Public Class GenericObjectTree
 			Me.Add(mykey2, New GenericObjectTree(childData, True))
 		End If
 
-		If Me(mykey2).FirstKey = Nothing Then
-			Me(mykey2).FirstKey = mykey2
+		If Me.FirstKey = Nothing Then
+			Me.FirstKey = mykey2
 		End If
 
-		Me(mykey2).LastKey = mykey2
+		Me.LastKey = mykey2
 
 		Return mykey2
 
@@ -164,10 +164,16 @@ Public Class GenericObjectTree
 	''' </summary>
 	Protected Sub New(info As SerializationInfo, context As StreamingContext)
 		MyBase.New(info, context)
+		Me.Data = info.GetValue("Data", GetType(Object))
+		Me.FirstKey = info.GetString("FirstKey")
+		Me.LastKey = info.GetString("LastKey")
 	End Sub
 
 	Public Overrides Sub GetObjectData(info As SerializationInfo, context As StreamingContext)
 		MyBase.GetObjectData(info, context)
+		info.AddValue("Data", Me.Data)
+		info.AddValue("FirstKey", Me.FirstKey)
+		info.AddValue("LastKey", Me.LastKey)
 	End Sub
 
 End Class
