@@ -33,7 +33,7 @@ Public Module MessageModule
             ' Short messages are padded with spaces, so "abc" becomes "abc" followed by 1021
             ' spaces and the numeric fields always follow the text block.
             strPRM = strPRM.PadRight(1024)
-            System.Text.Encoding.UTF8.GetBytes(strPRM).CopyTo(myByteArr, 0)
+            Array.Copy(System.Text.Encoding.UTF8.GetBytes(strPRM), myByteArr, 1024)
             '
             ReDim myByteArrPRM(0 To Len(Mittente) - 1)
             ' The sender id goes at byte 1024 and the ticks at byte 1028, both in the machine's
@@ -201,7 +201,7 @@ Public Module MessageModule
         For i = 0 To UBound(Vals)
             sMessagges = sMessagges + StringaDaVariant(Vals(i)) + " "
         Next
-        SendDebugMessage(100, sMessagges)
+        SendDebugMessage(MyID, sMessagges)
     End Sub
     '
 End Module
