@@ -471,7 +471,7 @@ Public Class ScaleConverter
         ' The flag is reset on entry, so after the call it reports only this conversion.
         RicondottoForzatamenteNeiLimiti = False
         If Not Me.IsIdentity() Then
-            Dim divisore As Double = (m_G1 - valoreing * m_G2)
+            Dim divisore As Double = (m_G1 - ((valoreing - m_O3) / m_G3) * m_G2)
 
             ' No raw value maps to this engineering value, so the top code is returned and the
             ' caller is told through the flag.
@@ -524,7 +524,7 @@ Public Class ScaleConverter
         RicondottoForzatamenteNeiLimiti = False
 
         If Not Me.IsIdentity() Then
-            Dim divisore As Double = (m_G1 - valoreing * m_G2)
+            Dim divisore As Double = (m_G1 - ((valoreing - m_O3) / m_G3) * m_G2)
 
             If divisore = 0 Then
                 RicondottoForzatamenteNeiLimiti = True
@@ -580,10 +580,10 @@ Public Class ScaleConverter
 
         'ottimizzazione dell'identita
         If Not Me.IsIdentity() Then
-            Dim divisore As Double = (m_G1 - valoreing * m_G2)
+            Dim divisore As Double = (m_G1 - ((valoreing - m_O3) / m_G3) * m_G2)
 
             If divisore = 0 Then
-                Dim SensoInfinito As Double = valoreing * m_O2 - m_O1
+                Dim SensoInfinito As Double = ((valoreing - m_O3) / m_G3) * m_O2 - m_O1
                 ' A zero numerator falls to the minimum.
                 If SensoInfinito > 0 Then '= infinito positivo
                     IngToIng_Scaled_to_Orig_X_Double = ValoreMassimoPossibileIngOrig
@@ -622,10 +622,10 @@ Public Class ScaleConverter
         Dim risultato As Single
         'ottimizzazione dell'identita
         If Not IsIdentity() Then
-            Dim divisore As Double = (m_G1 - valoreing * m_G2)
+            Dim divisore As Double = (m_G1 - ((valoreing - m_O3) / m_G3) * m_G2)
 
             If divisore = 0 Then
-                Dim SensoInfinito As Double = valoreing * m_O2 - m_O1
+                Dim SensoInfinito As Double = ((valoreing - m_O3) / m_G3) * m_O2 - m_O1
                 If SensoInfinito > 0 Then '= infinito positivo
                     risultato = ValoreMassimoPossibileIngOrig
                 Else '= infinito negativo
@@ -731,7 +731,7 @@ Public Class ScaleConverter
         If Me.IsIdentity() Then
             ValoreIngNoLimitiInBin = CType(valoreing, BigInteger)
         Else
-            Dim divisore As Double = (G1 - CType(valoreing, Double) * G2)
+            Dim divisore As Double = (G1 - ((CType(valoreing, Double) - m_O3) / m_G3) * G2)
 
             If divisore = 0 Then
                 RicondottoForzatamenteNeiLimiti = True
@@ -801,7 +801,7 @@ Public Class ScaleConverter
         ' QBit = 0 would allow only code 0, so the range is widened to 0..1.
         If Nvalori = 0 Then Nvalori = 1 'min no negative 0
 
-        If G1 - ValoreIng * G2 = 0 Then
+        If G1 - ((ValoreIng - m_O3) / m_G3) * G2 = 0 Then
             valoreIngArrotondatoInBin = Nothing
         Else
             valoreingValoreNonArrotondato = (ValoreIng - m_O3) / m_G3
