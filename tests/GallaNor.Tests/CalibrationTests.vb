@@ -68,6 +68,35 @@ Public Class CalibrationTests
     End Sub
 
     <Fact>
+    Public Sub OneByteMapAxesSitOneByteApart()
+        ' a 2 x 2 map (type 5) of one-byte elements: the first axis, the second, then the body
+        Dim m As New OggettoDescrittoreClassFromDatabase With {.tipo = 5, .Bp1Count = 2, .Bp2Count = 2, .BytesSingolaVar = 1}
+        For r = 2 To 4 : m.riga(r).Scaling = New ScaleConverter(2, 0, 0, 1) : Next
+        Dim memory As Byte() = {1, 2, 3, 4, 5, 6, 7, 8}
+        Dim values(,) As Double = Nothing, texts(,) As String = Nothing, raws(,) As Long = Nothing
+        ECTCalibrationMethods.GetIngMatrixOfCalibrationArray(m, Nothing, memory, True, values, texts, raws)
+        Assert.Equal({2.0, 4.0, 6.0, 8.0}, {values(0, 1), values(0, 2), values(1, 0), values(2, 0)})
+        values(0, 2) = 40
+        values(2, 0) = 60
+        ECTCalibrationMethods.SetIngMatrixOfCalibrationArray(m, Nothing, memory, True, values, texts, raws)
+        Assert.Equal(New Byte() {1, 20, 3, 30, 5, 6, 7, 8}, memory)
+    End Sub
+
+    <Fact>
+    Public Sub CloneKeepsItsOwnRows()
+        Dim source As New OggettoDescrittoreClassFromDatabase
+        source.riga(2).VarName = "A"
+        Dim copy = CType(source.Clone(), OggettoDescrittoreClassFromDatabase)
+        source.riga(2).VarName = "B"
+        Assert.Equal("A", copy.riga(2).VarName)
+        Dim fileSource As New OggettoDescrittoreClassProDesFile
+        fileSource.riga(2).VarName = "A"
+        Dim fileCopy = CType(fileSource.Clone(), OggettoDescrittoreClassProDesFile)
+        fileSource.riga(2).VarName = "B"
+        Assert.Equal("A", fileCopy.riga(2).VarName)
+    End Sub
+
+    <Fact>
     Public Sub SRecordsAreConvertedToTheChosenRange()
         ' S1 records at 0x1000 and 0x1004, a header and an end record.
         Dim s19 = "S00600004844521B" & vbCrLf & "S1071000DEADBEEFB0" & vbCrLf & "S1051004AA55E7" & vbCrLf & "S9031000EC" & vbCrLf

@@ -125,6 +125,30 @@ Public Class ScalingAndTextTests
     End Sub
 
     <Fact>
+    Public Sub ScalingClampsBelowTheSignedMinimumAndInvertsTheOuterStage()
+        ' eng = raw * 0.5 - 40: -120 needs raw -160, below the one-byte minimum -128
+        Dim clipped As Boolean
+        Assert.Equal(128UL, New ScaleConverter(0.5, -40, 0, 1).Ingtobin_X(-120.0, 1, True, clipped))
+        Assert.True(clipped)
+        ' eng = raw / (raw + 1) * 10: 8 is raw 4, and 1 is raw 0.11, a plain value
+        Dim scaling As New ScaleConverter(1, 0, 1, 1, 10, 0)
+        Assert.Equal(4UL, scaling.Ingtobin_X(8.0, 1, False, clipped))
+        Assert.Equal(0UL, scaling.Ingtobin_X(1.0, 1, False, clipped))
+        Assert.False(clipped)
+    End Sub
+
+    <Fact>
+    Public Sub BlowfishIsKeyedAgainAndReadsHexText()
+        ' a text of 7 characters (UTF-16, as DimmiStringa takes it) in whole blocks
+        Dim text = Encoding.Unicode.GetBytes("Zündung")
+        Dim plain = New Byte(7) {}.Concat(BitConverter.GetBytes(text.Length)).Concat(text).Concat(New Byte(5) {}).ToArray()
+        Dim hex = BitConverter.ToString(BlowfishEncrypt(New BlowFishEncryptionWith1252Encoding With {.ASCIICheev = "other key"}, plain)).Replace("-", "")
+        ' the same instance used first with another key
+        Dim bf As New BlowFishEncryptionWith1252Encoding With {.ASCIICheev = "a key"}
+        Assert.Equal("Zündung", bf.DimmiStringa(hex, "other key", True))
+    End Sub
+
+    <Fact>
     Public Sub HybridDataKeepsAProtectedTemporaryFile()
         Dim install = Path.Combine(Path.GetTempPath(), "gn" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(install)
