@@ -20,7 +20,7 @@ namespace Nevron.Chart
     public enum LineSegmentShape { Line, Tape, Tube }
     public enum PredefinedStyleSheet { None }
 
-    public class NStyleSheet
+    public partial class NStyleSheet
     {
         public PredefinedStyleSheet Kind { get; private set; }
         public static NStyleSheet CreatePredefinedStyleSheet(PredefinedStyleSheet kind) { return new NStyleSheet { Kind = kind }; }

@@ -177,7 +177,7 @@ namespace Nevron.Chart.WinForm
                 for (int i = 0; i < xy.Values.Count; i++)
                 {
                     float px = xAxis.TransformScaleToModel(false, xy.XValues[i]), py = yAxis.TransformScaleToModel(false, xy.Values[i]);
-                    if (Math.Abs(px - x) <= 5 && Math.Abs(py - y) <= 5) { result.ChartElement = ChartElement.DataPoint; result.DataPointIndex = i; break; }
+                    if (Math.Abs(px - x) <= 5 && Math.Abs(py - y) <= 5) { result.ChartElement = ChartElement.DataPoint; result.DataPointIndex = i; result.Object = new NDataPointNode(xy); break; }
                     // In the plot elsewhere: the point at or left of the mouse (the first when left of all).
                     if (result.ChartElement == ChartElement.Plot && (i == 0 || px <= x)) result.DataPointIndex = i;
                 }
