@@ -81,4 +81,35 @@ Public Class TextDatabaseTests
         Assert.Equal("Display", back("Section"))
         Assert.Equal(1, CInt(back.ELVENODtbGetFlag(4)))
     End Sub
+
+    <Fact>
+    Public Sub ACellIsSetInTheRecordFoundByItsKey()
+        Dim db = Create(NewFile("setcell.WDB"), "Channels")
+        db.ELVENODtbTableAddRecord(1)
+        db.ELVENODtbTableRecordsPointerOut = 1
+        db("Section") = "RPM"
+        db.ELVENODtbTableRecordsPointerOut = 2
+        db("Section") = "TPS"
+        Dim rx, cx, err As Integer
+        Assert.True(db.ELVENODtbTableSetCell("TPS", "Section", "Field1", "42", rx, cx, err))
+        db.ELVENODtbTableRecordsPointerOut = 2
+        Assert.Equal("42", db("Field1"))
+    End Sub
+
+    <Fact>
+    Public Sub RemovingAnEarlierTableKeepsTheEditsOfTheActiveOne()
+        Dim file = NewFile("remove.WDB")
+        Dim db = Create(file, "A", "B")
+        db.ELVENODtbTableRecordsPointerOut = 1
+        db("Section") = "kept"
+        db.ELVENODtbRemoveTable(2)
+        db.ELVENODtbSave()
+
+        Dim back As New EFITBaseNET
+        Assert.True(back.ELVENODtbLoad(file))
+        Assert.False(back.ELVENODtbTableExists("A"))
+        Assert.True(back.ELVENODtbSetActiveTable("B"))
+        back.ELVENODtbTableRecordsPointerOut = 1
+        Assert.Equal("kept", back("Section"))
+    End Sub
 End Class
