@@ -41,4 +41,14 @@ Public Class TwoDExportTests
         Directory.Delete(Path.Combine(data, eventName), True)
         Assert.Equal({1000US, 2000US, 3000US}, Enumerable.Range(0, 3).Select(Function(i) BitConverter.ToUInt16(rpm, 2 * i)))
     End Sub
+
+    <Fact>
+    Public Sub ARateAboveTheHighestStandardOneIsResampledAt200Hz()
+        Dim export As New TwoDClass(1, "L1", Menu("MsgBox", {"MSG1", "Done", "I", ""}), Menu("MsgBox_Types", {"I", "", "", "0x40"}))
+        Dim rate As Double
+        Dim times() As Double = {}
+        Dim values(-1, -1) As Double
+        Assert.True(export.NormalizeMatrix(3, 0.3, 500, False, rate, {0, 0.1, 0.2}, times, {{1, 2, 3}}, values))
+        Assert.Equal(200.0, rate)
+    End Sub
 End Class
