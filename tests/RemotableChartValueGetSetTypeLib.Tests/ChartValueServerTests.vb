@@ -55,4 +55,15 @@ Public Class ChartValueServerTests
         Assert.False(client.SetChartingToolChannelValue(Nothing, "ID3", "MAP", 1))
     End Sub
 
+
+    <Fact>
+    Public Sub ANameWithLeadingBlanksIsUpdatedAndFound()
+        Dim client = ConnectedClient()
+        Dim value As Double
+        client.SetChartingToolChannelValue(" ENG", "ID1", "RPM", 1)
+        client.SetChartingToolChannelValue(" ENG", "ID1", "RPM", 2)
+        Assert.True(client.GetChartingToolChannelValue(" ENG", "ID1", "RPM", value))
+        Assert.Equal(2.0, value)
+    End Sub
+
 End Class
