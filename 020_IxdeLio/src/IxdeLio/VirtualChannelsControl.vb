@@ -496,19 +496,19 @@ ViSposti:
                 ' it.
                 For Each column In deviceData.Tables(tabella_target).Columns
                     If column.DataType.Name.Equals("String") Then
-                        If column.DefaultValue IsNot Nothing Then
+                        If Not IsDBNull(column.DefaultValue) Then
                             rowN(column.ColumnName) = column.DefaultValue
                         Else
                             rowN(column.ColumnName) = ""
                         End If
                     ElseIf column.DataType.Name.Equals("Boolean") Then
-                        If column.DefaultValue IsNot Nothing Then
+                        If Not IsDBNull(column.DefaultValue) Then
                             rowN(column.ColumnName) = column.DefaultValue
                         Else
                             rowN(column.ColumnName) = False
                         End If
                     Else
-                        If column.DefaultValue IsNot Nothing Then
+                        If Not IsDBNull(column.DefaultValue) Then
                             rowN(column.ColumnName) = column.DefaultValue
                         Else
                             rowN(column.ColumnName) = 0
