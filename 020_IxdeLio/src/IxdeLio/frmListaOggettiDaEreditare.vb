@@ -334,7 +334,7 @@ Public Class FrmListaOggettiDaEreditare
                                         ' high byte is 2, which gives the lookups LISTDTYPE3 and
                                         ' LISTCONV2.
                                         bnfverbL = bhfverb And 255
-                                        bnfverbH = CInt(bhfverb / 256) And 255
+                                        bnfverbH = (bhfverb \ 256) And 255
                                         descrizione = ""
                                         ' Str puts a leading space before positive numbers, so
                                         ' Trim is needed to build the key.
