@@ -133,10 +133,8 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
                 Dim params As DataRow = qresult(0)
                 VariTipe = CInt(Val(params("Type"))) And &HFF
                 ' Type packs two bytes: the low byte is the variable kind and the next byte is the
-                ' word mode. CInt rounds the quotient instead of truncating it. Type 1283 gives
-                ' 1283/256 = 5.01, so mode 5, but a low byte of 128 or more can round the mode up
-                ' by one.
-                WORDMODE = CInt(Val(params("Type")) / 256) And &HFF
+                ' word mode. Type 1283 gives 1283 \ 256 = 5, so mode 5.
+                WORDMODE = (CInt(Val(params("Type"))) \ 256) And &HFF
                 'first make and fill conversioni
                 GallaNor.EvneZa.GetScalingParameters(params, DB.DataSet.Tables("CalibrationScalings"), "Channel_ScalingID", scalingConverter)
                 FormatSTR = params("Format")
