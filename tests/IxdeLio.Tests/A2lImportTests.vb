@@ -14,9 +14,9 @@ Public Class A2lImportTests
 /end PROJECT
 "
 
-    Private Shared Function Import() As DeviceCalibration.CalibrationImporter.ImportCounter
+    Private Shared Function Import(Optional text As String = A2l) As DeviceCalibration.CalibrationImporter.ImportCounter
         Dim file = Path.Combine(LandaVik.Folders.GET_Directory_Data_ECT("DEVICE"), "ENGINE.A2L")
-        IO.File.WriteAllText(file, A2l)
+        IO.File.WriteAllText(file, text)
         Dim counter As New DeviceCalibration.CalibrationImporter.ImportCounter()
         IxdeLio.ASAP2Import.ImportA2lToDatabase(New Text.StringBuilder, file, True, True, False, counter)
         Return counter
@@ -37,6 +37,19 @@ Public Class A2lImportTests
         Assert.Equal("MAIN", value("CalibrationTypeID"))
         Assert.Equal(2, CInt(value("NByte")))
         Assert.Equal(1, counter.ChannelCount)
+        FullDevice.CloseEditor(editor)
+    End Sub
+
+    <Fact>
+    Public Sub AValueTheFileMarksAsAChannelKeepsItsByteCount()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = FullDevice.LoadEditor(device)
+        FullDevice.NewDescriptor(device, "MAIN")
+        Import(A2l.Replace("0 CM_SPEED 0 2000 /end", "0 CM_SPEED 0 2000 /begin IF_DATA TELLARO 1 MEASUREMENT_VALUE IDLE_SPEED /end IF_DATA /end"))
+        ' an unsigned word: 2 bytes, not a float of 0 bytes
+        Dim channel = device.DeviceDataSet.Tables("Channels").Select("FactoryName = 'IDLE_SPEED'").Single()
+        Assert.Equal(2, CInt(channel("NByte")))
+        Assert.Equal(2, CInt(channel("NByteSingleValue")))
         FullDevice.CloseEditor(editor)
     End Sub
 
