@@ -31,4 +31,21 @@ Public Class A2LExportTests
         Assert.Contains("/begin MEMORY_SEGMENT RAM", a2l)
     End Sub
 
+    <Fact>
+    Public Sub MemorySegmentsAreReadFromAnIniWithASpacedSourceAndFromUnindentedLines()
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim ini = Path.Combine(folder, "a2l.ini")
+        File.WriteAllLines(Path.Combine(folder, "mod_par.txt"), {"/begin MOD_PAR ""ecu""",
+            "/begin MEMORY_SEGMENT RAM ""work memory"" DATA RAM INTERN", "0x400000 0x10000", "/end MEMORY_SEGMENT",
+            "/begin MEMORY_SEGMENT NVM ""store"" DATA NVRAM INTERN 0x500000 0x100", "/end MEMORY_SEGMENT", "/end MOD_PAR"})
+        File.WriteAllLines(ini, {"[MOD_PAR]", "SOURCE = mod_par.txt"})
+        Dim segments = New Asap2MemorySegmentManager(ini).GetSegmentTable()
+        Assert.Equal({"RAM", "NVM"}, segments.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Name"))))
+        Assert.Equal("0x400000", segments.Rows(0)("StartAddress"))
+        ' an ini without a MOD_PAR source gives no segments
+        File.WriteAllLines(ini, {"[MOD_COMMON]", "SOURCE=mod_par.txt"})
+        Assert.Equal(0, New Asap2MemorySegmentManager(ini).GetSegmentTable().Rows.Count)
+    End Sub
+
 End Class
