@@ -46,4 +46,25 @@ Public Class ChannelLinksTests
             Assert.True(device.LogicallyDeclaredChangeFlag)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ReportStructureRenamesOnlyTheChosenChannel()
+        Dim device = EditorSession.OpenEngine()
+        ' *1 is also the start of *12, which keeps its place
+        device.DeviceDataSet.Tables("DeviceInformation").Rows(0)("ReportStructure") = "Report,v(*1),v(*12)"
+        Using editor As New CanIdEditor.DeviceEditorForm
+            IxdeLio.Generico.SharedVars.CurrentForm = editor
+            DeviceEditorHost.EditorStartup.CurrentDescriptor = editor
+            Using form As New ChannelLinksUi.ChannelLinksForm
+                DialogDriver.WhenShown(Function(c) TypeOf c Is DataGridView,
+                                       Sub(c)
+                                           Dim grid = CType(c, DataGridView)
+                                           grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "*1").Cells(1).Value = "*0"
+                                           CType(DialogDriver.AllControls(grid.FindForm()).First(Function(b) b.Name = "ok"), Button).PerformClick()
+                                       End Sub)
+                form.ShowDialog()
+            End Using
+            Assert.Equal("Report,v(*0),v(*12)", device.DeviceDataSet.Tables("DeviceInformation").Rows(0)("ReportStructure"))
+        End Using
+    End Sub
 End Class
