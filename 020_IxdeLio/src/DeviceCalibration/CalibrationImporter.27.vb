@@ -210,7 +210,7 @@ Partial Module CalibrationImporter
                             If column.Visible Then
                                 Dim varTable As DataTable = CType(CType(grid.PrimaryGrid.DataSource, BindingSource).DataSource, DataView).Table
                                 varTable.CaseSensitive = True
-                                Dim varMatchCount As Integer = varTable.Select(filterPrefix & column.Name & " = '" & cellText & "'").Length
+                                Dim varMatchCount As Integer = varTable.Select(filterPrefix & column.Name & " = '" & cellText.Replace("'", "''") & "'").Length
                                 If varMatchCount > 1 Then
                                     cell.CellStyles.Default.Background.Color1 = Color.Orange
                                     cell.CellStyles.Default.Background.Color2 = Color.Orange
@@ -304,7 +304,7 @@ Partial Module CalibrationImporter
 
                     ' Rows are taken from the active descriptor, not from the descriptor named in
                     ' the passed row.
-                    For Each otherRow In table.Select("CalibrationTypeID = '" & ActiveDevice.CurrentDevice.NomeDesAttivo & "'")
+                    For Each otherRow In table.Select("CalibrationTypeID = '" & Replace(ActiveDevice.CurrentDevice.NomeDesAttivo, "'", "''") & "'")
 
                         otherStart = otherRow("OffsetByte")
                         If otherRow.Table.Columns.Contains("OffsetBit") Then otherStart += CDbl(otherRow("OffsetBit")) / 8
@@ -362,7 +362,7 @@ Partial Module CalibrationImporter
                     Case 62 To 65, 67, 68
                         Dim axisRows As DataRow() = New DataRow() {}
                         If ActiveDevice.CurrentDevice.DeviceDataSet.Tables.Contains("CalibrationSharedAxes") And ActiveDevice.CurrentDevice.ElfOriented Then
-                            axisRows = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationSharedAxes").Select("FactoryName='" & CStr(row(prefix & "FactoryName")) & "' AND CalibrationTypeID='" & CStr(row("CalibrationTypeID")) & "'")
+                            axisRows = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationSharedAxes").Select("FactoryName='" & CStr(row(prefix & "FactoryName")).Replace("'", "''") & "' AND CalibrationTypeID='" & CStr(row("CalibrationTypeID")).Replace("'", "''") & "'")
                         End If
                         ' Zero or several matching shared axes both give Nothing, and resultPrefix
                         ' is left unassigned. Non-ELF devices always end here because the array
