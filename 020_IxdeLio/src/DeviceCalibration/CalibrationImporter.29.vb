@@ -317,7 +317,7 @@ Partial Module CalibrationImporter
                 UpdateChangeFlagAndRefresh()
                 ' The value controls stay enabled only while the active descriptor still has rows
                 ' in this table.
-                Dim vdown As Boolean = (ActiveDevice.CurrentDevice.DeviceDataSet.Tables(tablename).Select("CalibrationTypeID='" & ActiveDevice.CurrentDevice.NomeDesAttivo & "'").Length > 0)
+                Dim vdown As Boolean = (ActiveDevice.CurrentDevice.DeviceDataSet.Tables(tablename).Select("CalibrationTypeID='" & Replace(ActiveDevice.CurrentDevice.NomeDesAttivo, "'", "''") & "'").Length > 0)
                 SetValuesControlsEnabled(vdown)
                 If ActiveDevice.CurrentDevice.ElfOriented Then ElfValidationWorkflow.ValidateActiveElf(False, "", False)
                 ' The message reports only the rows actually added, not the rows skipped as
