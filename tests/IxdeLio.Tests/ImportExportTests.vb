@@ -135,6 +135,8 @@ Public Class ImportExportTests
     <InlineData("no ELF", "The file names no ELF file.")>
     <InlineData("limits", "The file holds calibration limits and cannot be imported.")>
     <InlineData("other category", "The file holds no descriptor of the active descriptor's category.")>
+    <InlineData("no ELF row", "The file names no ELF file.")>
+    <InlineData("no descriptors", "The file holds no descriptor of the active descriptor's category.")>
     Public Sub RefusedFileGetsItsMessage(fault As String, message As String)
         Dim device = FullDevice.OpenFullEngine()
         Dim editor = LoadEditor(device)
@@ -146,13 +148,15 @@ Public Class ImportExportTests
                                                Case "no ELF" : other.Tables("ELFData").Rows(0)("ELFName") = ""
                                                Case "limits" : other.Tables("CalibrationLimits").Rows.Add(other.Tables("CalibrationLimits").NewRow())
                                                Case "other category" : other.Tables("CalibrationTypes").Rows(0)("Category") = LandaVik.LorneNex.SoftwareCategory.LDS
+                                               Case "no ELF row" : other.Tables("ELFData").Rows.Clear()
+                                               Case "no descriptors" : other.Tables.Remove("CalibrationTypes")
                                            End Select
                                        End Sub)
         Dim before = device.DeviceDataSet.Tables("CalibrationValues").Rows.Count
         Dim shown As New List(Of String)
         PickFile(file, Sub()
                            AnswerMessages(shown, "OK")
-                           If fault <> "other category" Then CancelFileDialog()
+                           If fault <> "other category" AndAlso fault <> "no descriptors" Then CancelFileDialog()
                        End Sub)
         Assert.False(CalibrationImporter.ImportCalibrationFile("CalibrationValues"))
         FullDevice.CloseEditor(editor)
