@@ -83,4 +83,27 @@ Public Class MemoryMapTests
             Assert.Equal({"ID", "Mode"}, {memory.MemoryMapDataGrid.Columns("ID").HeaderText, memory.MemoryMapDataGrid.Columns("MemoryAreaType").HeaderText})
         End Using
     End Sub
+
+    ' a download row saved before is deleted (it stays in the table until the next save): the fields edit the
+    ' row shown
+    <Fact>
+    Public Sub DownloadFieldsEditTheRowShownAfterADeletedOne()
+        Dim device = FullDevice.OpenFullEngine()
+        Dim editor = FullDevice.LoadEditor(device)
+        Dim download = CType(editor.MemoryDownloadTab.Controls(0), IxdeLio.MemoryDownloadControl)
+        Dim table = device.DeviceDataSet.Tables("TabDownloadAddresses")
+        For Each name In {"first", "second"}
+            Dim row = table.NewRow()
+            row("ID") = table.Rows.Count : row("Description") = name : row("Type") = "" : row("Size") = 16
+            row("Comparison") = 0 : row("ASCII") = 0 : row("MaxDownloadBuffer") = 16 : row("XA_StartAddress") = "0x1000"
+            table.Rows.Add(row)
+        Next
+        table.AcceptChanges()
+        download.LeggiValoriRecordMemoryDownload()
+        GetType(IxdeLio.MemoryDownloadControl).GetMethod("ButtonDelete_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(download, {Nothing, EventArgs.Empty})
+        download.Value_Description.Text = "edited"
+        GetType(Control).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(download.Value_Description, {EventArgs.Empty})
+        FullDevice.CloseEditor(editor)
+        Assert.Equal("edited", table.Rows(1)("Description"))
+    End Sub
 End Class
