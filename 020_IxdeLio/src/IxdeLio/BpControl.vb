@@ -277,6 +277,9 @@ Public Class BpControl
 
                                             If currentitem.Name.Contains("Count") Then
                                                 myValue = Convert.ToString(Convert.ToInt32(numericToSave))
+                                            ElseIf (currentitem.Name.Contains("MinEdit") Or currentitem.Name.Contains("MaxEdit")) AndAlso Values_Control.TextIsNotANumber(tempValue) Then
+                                                ' Text that is not a number keeps the stored limit.
+                                                myValue = PreciseRepresentation(CDbl(GetBindingSource().Row(currentitem.Name)))
                                             Else
                                                 ' Limits pass through the axis scaling before
                                                 ' formatting, so the stored text can differ from
