@@ -257,8 +257,8 @@ Partial Public Class FrmELFSymbolsCheck
         If DeviceContext.ActiveDevice.CurrentDevice.ELFCheck_Table.TableName <> "Channels" Then
             If BreakPoint2_Count.Enabled Then
                 If CInt(TYPES_LIST.SelectedValue) > 0 Then
-                    Dim CurrentRow As DataRow = CType(MyObjectsNavigator.BindingSource.Current, DataRowView).Row
                     Try
+                        Dim CurrentRow As DataRow = CType(MyObjectsNavigator.BindingSource.Current, DataRowView).Row
                         UpdateSizeResult()
                     Catch ex As Exception
                         SuperDebugPrintError(ex.Message)
