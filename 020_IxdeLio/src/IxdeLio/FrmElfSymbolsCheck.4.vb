@@ -253,7 +253,7 @@ Partial Public Class FrmELFSymbolsCheck
 					Riga = CType(Me.MyObjectsNavigator.BindingSource.Current, DataRowView).Row
 					' This is True when the typed name differs from the current row's FactoryName,
 					' or when there is no current row.
-					NewRowhasbeenselected = (NewName.Text <> CStr(Riga(Brute_Colonna_VAR_name)))
+					NewRowhasbeenselected = (NewName.Text <> Convert.ToString(Riga(Brute_Colonna_VAR_name)))
 				Else
 					NewRowhasbeenselected = True
 				End If
@@ -287,7 +287,7 @@ Partial Public Class FrmELFSymbolsCheck
 				If Me.MyObjectsNavigator.BindingSource.Current IsNot Nothing Then
 					Dim Riga As DataRow
 					Riga = CType(Me.MyObjectsNavigator.BindingSource.Current, DataRowView).Row
-					NewRowhasbeenselected = (NewName.Text <> CStr(Riga(Brute_Colonna_VAR_name)))
+					NewRowhasbeenselected = (NewName.Text <> Convert.ToString(Riga(Brute_Colonna_VAR_name)))
 				Else
 					NewRowhasbeenselected = True
 				End If
