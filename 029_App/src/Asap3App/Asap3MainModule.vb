@@ -551,7 +551,7 @@ Module Asap3MainModule
             SetECTClientSettingRegistryValue("UserName", _
                     UserName)
             Return
-        ElseIf Not (System.IO.Directory.Exists(GET_Directory_Data_ECT() & "\USER\" & "\*.USR")) Then
+        ElseIf System.IO.Directory.GetDirectories(GET_Directory_Data_ECT() & "\USER\", "*.USR").Length = 0 Then
 
             If Not (System.IO.Directory.Exists(GET_Directory_Data_ECT() & "\USER\DEFAULT.USR")) Then
                 System.IO.Directory.CreateDirectory(GET_Directory_Data_ECT() & "\USER\DEFAULT.USR")
