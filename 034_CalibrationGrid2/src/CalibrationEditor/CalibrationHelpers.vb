@@ -107,7 +107,7 @@ Namespace CalibrationEditor
 					CorreggiUserName(DeviceHelpers.DeviceUtilities.user_name)
 					LandaVik.RegistryUtilityModule.SetECTClientSettingRegistryValue("UserName", DeviceHelpers.DeviceUtilities.user_name)
 				Else
-					If Not IO.Directory.Exists(GET_Directory_Data_ECT("") & "\USER\\*.USR") Then
+					If IO.Directory.GetDirectories(GET_Directory_Data_ECT("") & "\USER\", "*.USR").Length = 0 Then
 						If Not IO.Directory.Exists(GET_Directory_Data_ECT("") & "\USER\DEFAULT.USR") Then
 							IO.Directory.CreateDirectory(GET_Directory_Data_ECT("") & "\USER\DEFAULT.USR")
 						End If
