@@ -111,7 +111,7 @@ Module ClientHelpers
             Exit Sub
         End If
 
-        If Not (System.IO.Directory.Exists(Folders.GET_Directory_Data_ECT("") + "\USER\\*.USR")) Then
+        If System.IO.Directory.GetDirectories(Folders.GET_Directory_Data_ECT("") + "\USER\", "*.USR").Length = 0 Then
             If Not (System.IO.Directory.Exists(Folders.GET_Directory_Data_ECT("") + "\USER\DEFAULT.USR")) Then System.IO.Directory.CreateDirectory(Folders.GET_Directory_Data_ECT("") + "\USER\DEFAULT.USR")
             Constants.DeviceHelpers.SettingsSection = "DEFAULT.USR"
             CorreggiUserName(Constants.DeviceHelpers.SettingsSection)
