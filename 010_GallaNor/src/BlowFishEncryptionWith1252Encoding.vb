@@ -35,11 +35,6 @@ Public Class BlowFishEncryptionWith1252Encoding
         BufferOffset += cnt
     End Sub
 
-    Private Function BufferToHex() As String
-        Dim Stringa2 As String = BitConverter.ToString(DataBuffer, 0, BufferOffset)
-        Return Stringa2
-    End Function
-
     Public WriteOnly Property ASCIICheev() As String
         Set(ByVal Value As String)
 

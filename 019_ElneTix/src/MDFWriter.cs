@@ -267,85 +267,85 @@ namespace ElneTix
             fsize = new BinaryWriter(new FileStream(fileName, FileMode.Create, FileAccess.Write));
             try
             {
-            int pointer_fsize = 0;
+                int pointer_fsize = 0;
 
-            fsize.Write(FileIdBlock);
-            pointer_fsize += FileIdBlock.Length;
-            fsize.Write(HeaderBlock);
-            pointer_fsize += HeaderBlock.Length;
+                fsize.Write(FileIdBlock);
+                pointer_fsize += FileIdBlock.Length;
+                fsize.Write(HeaderBlock);
+                pointer_fsize += HeaderBlock.Length;
 
-            // The header was already written, so the link is patched by seeking back to its
-            // absolute offset and then returning to the end.
-            PosBytes = System.BitConverter.GetBytes(cntText);
-            fsize.Seek((int)hdCommentLink, System.IO.SeekOrigin.Begin);
-            fsize.Write(PosBytes);
-            fsize.Seek(pointer_fsize, System.IO.SeekOrigin.Begin);
+                // The header was already written, so the link is patched by seeking back to its
+                // absolute offset and then returning to the end.
+                PosBytes = System.BitConverter.GetBytes(cntText);
+                fsize.Seek((int)hdCommentLink, System.IO.SeekOrigin.Begin);
+                fsize.Write(PosBytes);
+                fsize.Seek(pointer_fsize, System.IO.SeekOrigin.Begin);
 
-            PosBytes = System.BitConverter.GetBytes(pos_dg);
-            fsize.Seek((int)hdFirstDgLink, System.IO.SeekOrigin.Begin);
-            fsize.Write(PosBytes);
-            fsize.Seek(pointer_fsize, System.IO.SeekOrigin.Begin);
+                PosBytes = System.BitConverter.GetBytes(pos_dg);
+                fsize.Seek((int)hdFirstDgLink, System.IO.SeekOrigin.Begin);
+                fsize.Write(PosBytes);
+                fsize.Seek(pointer_fsize, System.IO.SeekOrigin.Begin);
 
-            fsize.Write(CommentBlock);
-            pointer_fsize += CommentBlock.Length;
+                fsize.Write(CommentBlock);
+                pointer_fsize += CommentBlock.Length;
 
-            fsize.Write(DataGroupBlock);
-            pointer_fsize += DataGroupBlock.Length;
+                fsize.Write(DataGroupBlock);
+                pointer_fsize += DataGroupBlock.Length;
 
-            // The same seek-back patch is applied to the data group's first channel group link and
-            // then to the channel group's first channel link. This works because the stored
-            // offsets are absolute and already lie in written bytes.
-            PosBytes = System.BitConverter.GetBytes(cntcg);
-            fsize.Seek((int)dgFirstCgLink, System.IO.SeekOrigin.Begin);
-            fsize.Write(PosBytes);
-            fsize.Seek(pointer_fsize, System.IO.SeekOrigin.Begin);
+                // The same seek-back patch is applied to the data group's first channel group link and
+                // then to the channel group's first channel link. This works because the stored
+                // offsets are absolute and already lie in written bytes.
+                PosBytes = System.BitConverter.GetBytes(cntcg);
+                fsize.Seek((int)dgFirstCgLink, System.IO.SeekOrigin.Begin);
+                fsize.Write(PosBytes);
+                fsize.Seek(pointer_fsize, System.IO.SeekOrigin.Begin);
 
-            fsize.Write(ChannelGroupBlock);
-            pointer_fsize += ChannelGroupBlock.Length;
+                fsize.Write(ChannelGroupBlock);
+                pointer_fsize += ChannelGroupBlock.Length;
 
-            PosBytes = System.BitConverter.GetBytes(pos_cn_first);
-            fsize.Seek((int)cgFirstCnLink, System.IO.SeekOrigin.Begin);
-            fsize.Write(PosBytes);
-            fsize.Seek(pointer_fsize, System.IO.SeekOrigin.Begin);
-
-
-            // This order must match the order in which the blocks advanced `currentPosition`:
-            // channels, conversions, long names, display names, extensions, then data. Any
-            // reordering invalidates every patched link.
-            fsize.Write(ChannelBlocks);
-            pointer_fsize += ChannelBlocks.Length;
-            fsize.Write(ChannelBlocksCanalTemp);
-            pointer_fsize += ChannelBlocksCanalTemp.Length;
-            fsize.Write(ChannelBlocksCanali);
-            pointer_fsize += ChannelBlocksCanali.Length;
-            fsize.Write(ChannelBlocksDisplayNames);
-            pointer_fsize += ChannelBlocksDisplayNames.Length;
-            fsize.Write(ChannelBlocksExtensions);
-            pointer_fsize += ChannelBlocksExtensions.Length;
+                PosBytes = System.BitConverter.GetBytes(pos_cn_first);
+                fsize.Seek((int)cgFirstCnLink, System.IO.SeekOrigin.Begin);
+                fsize.Write(PosBytes);
+                fsize.Seek(pointer_fsize, System.IO.SeekOrigin.Begin);
 
 
-            BinaryReader fmemScan;
-            fmemScan = new BinaryReader(new FileStream(dasalvare, FileMode.Open, FileAccess.Read));
-            try
-            {
-                CopyStream(fmemScan, fsize);
+                // This order must match the order in which the blocks advanced `currentPosition`:
+                // channels, conversions, long names, display names, extensions, then data. Any
+                // reordering invalidates every patched link.
+                fsize.Write(ChannelBlocks);
+                pointer_fsize += ChannelBlocks.Length;
+                fsize.Write(ChannelBlocksCanalTemp);
+                pointer_fsize += ChannelBlocksCanalTemp.Length;
+                fsize.Write(ChannelBlocksCanali);
+                pointer_fsize += ChannelBlocksCanali.Length;
+                fsize.Write(ChannelBlocksDisplayNames);
+                pointer_fsize += ChannelBlocksDisplayNames.Length;
+                fsize.Write(ChannelBlocksExtensions);
+                pointer_fsize += ChannelBlocksExtensions.Length;
 
-                pointer_fsize = (int)(pointer_fsize + fmemScan.BaseStream.Length);
-            }
-            finally
-            {
-                fmemScan.Close();
-            }
-            // A failed delete of the temporary file is only logged, and the export still counts as
-            // successful.
-            try
-            {
-                File.Delete(dasalvare);
-            }
-            catch (Exception cex)
-            {
-                CommonModuleAC.SuperDebugPrint(cex.Message);
-            }
+
+                BinaryReader fmemScan;
+                fmemScan = new BinaryReader(new FileStream(dasalvare, FileMode.Open, FileAccess.Read));
+                try
+                {
+                    CopyStream(fmemScan, fsize);
+
+                    pointer_fsize = (int)(pointer_fsize + fmemScan.BaseStream.Length);
+                }
+                finally
+                {
+                    fmemScan.Close();
+                }
+                // A failed delete of the temporary file is only logged, and the export still counts as
+                // successful.
+                try
+                {
+                    File.Delete(dasalvare);
+                }
+                catch (Exception cex)
+                {
+                    CommonModuleAC.SuperDebugPrint(cex.Message);
+                }
 
             }
             finally
