@@ -539,7 +539,7 @@ ViSposti:
                                 GScaling2 = 0
                                 OScaling2 = 1
                             End If
-                            Dim scaling_setted As String = ""
+                            Dim scaling_setted As String = Nothing
                             Dim scaling_completely_setted As Boolean = False
                             ' An existing scaling with the same ID always wins. Differing
                             ' parameters are only logged, and the channel keeps using the current
@@ -551,7 +551,7 @@ ViSposti:
                                     Exit For
                                 End If
                             Next
-                            If scaling_setted <> "" Then
+                            If scaling_setted IsNot Nothing Then
                                 log.Add(" Scaling " & st & " exists in the current device")
                                 If scaling_completely_setted Then
                                     log.Add("  and the Scalings of the 2 devices have the same parameters")
@@ -824,6 +824,7 @@ ViSposti:
             DeviceCalibration.CalibrationImporter.SaveSuperGridState(VIRTUALCHANNELS_ALL)
             Dim newPosition As Integer
             newPosition = Position
+            Dim rowsBefore As Integer = DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("VirtualChannels").Rows.Count
             If Not DeviceContext.ActiveDevice.CurrentDevice.ElfOriented Then
                 ' pendingPosition is read once in DataBindingComplete. There it is clamped to the
                 ' last row if the list has shrunk below it.
@@ -866,6 +867,12 @@ ViSposti:
                     Next
                     DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("VirtualChannels").AcceptChanges()
                 End If
+            End If
+            If DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("VirtualChannels").Rows.Count = rowsBefore Then
+                Me.pendingPosition = -1
+                DeviceCalibration.CalibrationImporter.RestoreSuperGridState(VIRTUALCHANNELS_ALL)
+                DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False
+                Exit Sub
             End If
             Me.Visible = False
             ' The flag is forced to True only around AcceptChanges and then restored.
@@ -966,7 +973,7 @@ ViSposti:
         frmH4.My_List = DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("VirtualChannels").Copy()
         DataSetUtilitiesModule.DataTableSelect(frmH4.My_List, listfilter)
         frmH4.My_List.AcceptChanges()
-        If frmH4.My_List.Rows.Count = 0 Then Exit Sub
+        If frmH4.My_List.Rows.Count = 0 Then frmH4.Dispose() : DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False : Exit Sub
         frmH4.My_ColumnNameToSort = "ID"
         frmH4.My_ColumnNamesToShowInTheVariableList = New String(0, 1) {}
         frmH4.My_ColumnNamesToShowInTheVariableList(0, 0) = "ID"
