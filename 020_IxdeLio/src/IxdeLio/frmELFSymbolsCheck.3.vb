@@ -469,7 +469,7 @@ Partial Public Class FrmELFSymbolsCheck
             ' uses the same FactoryName.
             If RigaConNomeEsatto Then
                 For RigaGriglia = 0 To CurrentTableGrid.Rows.Count - 1
-                    If RigaGriglia <> CurrentTableGrid.CurrentRow.Index Then
+                    If CurrentTableGrid.CurrentRow Is Nothing OrElse RigaGriglia <> CurrentTableGrid.CurrentRow.Index Then
                         If NewName.Text = CStr(CurrentTableGrid.Rows(RigaGriglia).Cells(Brute_Colonna_VAR_name).Value) Then
                             NewName.BackColor = Color.Orange
                             Exit For
