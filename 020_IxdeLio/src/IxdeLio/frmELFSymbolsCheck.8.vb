@@ -376,10 +376,11 @@ Partial Public Class FrmELFSymbolsCheck
             ' _isRebuildingTabs stays True for the whole tab rebuild and is cleared only after
             ' AggiornaUIDaDatabase returns.
             _isRebuildingTabs = True
-            ' Both pages are emptied before the pages are removed, so at least two tab pages must
-            ' exist here. Afterwards only the "Completa" page with _bruteSearchPanel remains.
-            ListsTabControl.TabPages(1).Controls.Clear()
-            ListsTabControl.TabPages(0).Controls.Clear()
+            ' Every existing page is emptied before the pages are removed. Afterwards only the
+            ' "Completa" page with _bruteSearchPanel remains.
+            For Each Pagina As TabPage In ListsTabControl.TabPages
+                Pagina.Controls.Clear()
+            Next
             ListsTabControl.TabPages.Clear()
             ListsTabControl.TabPages.Add("Completa", VoceDiDatabaseMenu(SharedVars, "frmELFSymbolsCheck", "TAB1", Nothing))
             ListsTabControl.TabPages(0).Controls.Add(_bruteSearchPanel)
