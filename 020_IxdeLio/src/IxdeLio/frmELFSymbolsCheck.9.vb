@@ -23,8 +23,16 @@ Partial Public Class FrmELFSymbolsCheck
             ' The first page's controls are cleared before the pages are removed, so _elfVariables
             ' is detached before it is re-added. At least one tab page must already exist, or
             ' TabPages(0) throws.
+            Dim oldPages As New System.Collections.Generic.List(Of TabPage)
+            For Each oldPage As TabPage In ListsTabControl.TabPages
+                oldPages.Add(oldPage)
+            Next
             ListsTabControl.TabPages(0).Controls.Clear()
             ListsTabControl.TabPages.Clear()
+            For Each oldPage As TabPage In oldPages
+                oldPage.Controls.Remove(_bruteSearchPanel)
+                oldPage.Dispose()
+            Next
             ListsTabControl.TabPages.Add("Strutturata", VoceDiDatabaseMenu(SharedVars, "frmELFSymbolsCheck", "TAB0", Nothing))
             ListsTabControl.TabPages.Add("Completa", VoceDiDatabaseMenu(SharedVars, "frmELFSymbolsCheck", "TAB1", Nothing))
             ListsTabControl.TabPages(0).Controls.Add(_elfVariables)
