@@ -93,7 +93,7 @@ Partial Public Class FrmELFSymbolsCheck
                     End If
                 Next
 
-                For ii As Integer = 0 To FromIndex
+                For ii As Integer = 0 To Math.Min(FromIndex, CurrentTableGrid.Rows.Count - 1)
                     If UCase(CStr(CurrentTableGrid.Rows(ii).Cells(Brute_Colonna_VAR_name).Value)) Like ComparePhrase Then
                         IndElementoTrovato = ii
                         Exit For
@@ -341,9 +341,9 @@ TrovatoSuccessivo:
 
             If (nbyteDatabase Mod NbyteSingleValue <> 0) Then
 
-                ' CType rounds half to even: 6 bytes of 4-byte values gives 1.5 → 2 → 8, but 10
-                ' bytes gives 2.5 → 2 → 8.
-                nbyteDatabase = CType(nbyteDatabase / NbyteSingleValue, Integer) * NbyteSingleValue
+                ' A partial element counts as a whole one: 6 bytes of 4-byte values gives 1.5 → 2 → 8,
+                ' and 10 bytes gives 2.5 → 3 → 12.
+                nbyteDatabase = CInt(Math.Ceiling(nbyteDatabase / NbyteSingleValue)) * NbyteSingleValue
 
             End If
 
@@ -414,6 +414,7 @@ TrovatoSuccessivo:
     Private Sub OnRefreshRowColorsRequested(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CurrentTableGrid.Sorted
 
         ' Sorting reorders the rows, so statuses are recomputed for the new positions.
+        ReDim _appliedRowStatus(DeviceContext.ActiveDevice.CurrentDevice.ELFCheck_Table.Rows.Count - 1)
         AggiornaColoriRighe()
 
     End Sub
