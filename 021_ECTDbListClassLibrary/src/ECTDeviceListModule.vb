@@ -57,9 +57,7 @@ Public Module ECTDeviceListModule
                 .HeaderText = Stringa_Nome
             }
 
-            Using valueColumn
-                .Columns.Add(valueColumn)
-            End Using
+            .Columns.Add(valueColumn)
             .Columns("ValueColumn").AutoSizeMode = DataGridViewAutoSizeColumnMode.None
 
             Dim activeColumn As New DataGridViewImageColumn With {
