@@ -654,6 +654,7 @@ Namespace RemoteDeviceManagementTypeLib
                 zz._entries(key) = clsObj1
             Else
                 ' A failing Add is swallowed, and the entry stays out of the cache.
+                zz.TrimToLimit()
                 zz._entries.Add(key, clsObj1)
             End If
 
