@@ -9,8 +9,9 @@ Public Class IxraDex
 
     Public Sub New(ip As String, debugfile As Boolean)
         Try
-            Dim pingSender As New Ping()
-            Dim status As IPStatus = pingSender.Send(ip, 500).Status
+            Using pingSender As New Ping()
+                Dim status As IPStatus = pingSender.Send(ip, 500).Status
+            End Using
         Catch
         End Try
         ECTCommObj = New SyneBex(ip, debugfile)
@@ -70,9 +71,10 @@ Public Class OperationBackgroundClass
             s += OP + " -> "
         Next
 
-        ' TrimEnd strips any trailing space, '-' or '>' characters, not the literal separator:
-        ' "a","b" gives "a -> b", but an operation ending in '>' loses it too.
-        Return s.TrimEnd(" -> ".ToCharArray())
+        ' Only the final literal separator is removed:
+        ' "a","b" gives "a -> b", and an operation ending in '>' keeps it.
+        If s.EndsWith(" -> ") Then s = s.Substring(0, s.Length - 4)
+        Return s
     End Function
 
 End Class
