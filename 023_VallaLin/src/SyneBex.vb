@@ -2136,13 +2136,13 @@ JUMPLINE:
 
         If Not DialogueWithServerIsAllowed Then Exit Sub
 
+        If DeviceName = "" Then
+            Exit Sub
+        End If
+
         ' Interface presence is checked only for lines other than ISO CAN.
         If DevIDVAR(DeviceName).LineString_Application <> LorneNex.CommunicationLineTypeHelper.FromCodeToString(LorneNex.CommunicationLineType.isocan) Then
             InterfaceIsPresent = SCO_InterfacciaCollegata()
-        End If
-
-        If DeviceName = "" Then
-            Exit Sub
         End If
 
         Start_Address = New AddressS
@@ -2838,7 +2838,7 @@ Error2:
 
         For i = 0 To numblocks - 1
             ReadErrorDetected1 = False
-            If SCO_ReadCAN_versioni(on_line_mode, DeviceName, StartAddress, computedByteLength, ReadPacket, ReadErrorDetected1) < 0 Then
+            If SCO_ReadCAN_versioni(on_line_mode, DeviceName, StartAddress, computedByteLength, ReadPacket, ReadErrorDetected1) <> computedByteLength Then
                 Return res
             Else
                 For i2 = 1 To computedByteLength
@@ -2850,7 +2850,7 @@ Error2:
         Next
         If remaining > 0 Then
             ReadErrorDetected2 = False
-            If SCO_ReadCAN_versioni(on_line_mode, DeviceName, StartAddress, remaining, ReadPacket, ReadErrorDetected2) < 0 Then
+            If SCO_ReadCAN_versioni(on_line_mode, DeviceName, StartAddress, remaining, ReadPacket, ReadErrorDetected2) <> remaining Then
                 Return res
             Else
                 For i2 = 1 To remaining
@@ -3812,7 +3812,7 @@ Error2:
 
                             Dim fl_idesteso_calcolato_per_diagnosi As Integer
                             If fl_esteso_per_diagnosi = 1 Then
-                                fl_idesteso_calcolato_per_diagnosi = (DevIDVAR(DeviceName).Extended_CAN_Id_MS18BITS_Application << 12) Or varAnswerBaseCANId
+                                fl_idesteso_calcolato_per_diagnosi = (DevIDVAR(DeviceName).Extended_CAN_Id_MS18BITS_Application << 11) Or varAnswerBaseCANId
                             Else
                                 fl_idesteso_calcolato_per_diagnosi = varAnswerBaseCANId
                             End If
@@ -3968,7 +3968,7 @@ Error2:
                             Dim fl_idesteso_calcolato_per_diagnosi As Integer
 
                             If fl_esteso_per_diagnosi = 1 Then
-                                fl_idesteso_calcolato_per_diagnosi = (Extended_CAN_Id_MS18BITS << 12) Or varAnswerBaseCANId
+                                fl_idesteso_calcolato_per_diagnosi = (Extended_CAN_Id_MS18BITS << 11) Or varAnswerBaseCANId
                             Else
                                 fl_idesteso_calcolato_per_diagnosi = varAnswerBaseCANId
                             End If
