@@ -259,7 +259,7 @@ Module DeviceSetupModule
                 End If
             Else
                 IncludeDeviceNameInCrp = 0
-                .Salva_Settaggi(RemoteDevice, AlterDevice, Constants.DeviceHelpers.SettingsSection, "HDP_CRP_IncludeDeviceNameInCRP", "Enabled", CStr(ShowMessageAfterAdding))
+                .Salva_Settaggi(RemoteDevice, AlterDevice, Constants.DeviceHelpers.SettingsSection, "HDP_CRP_IncludeDeviceNameInCRP", "Enabled", CStr(IncludeDeviceNameInCrp))
             End If
 
             '=== Legge se deve mostrare un messaggio CRP aggiunto su Create ReProgramming
