@@ -60,6 +60,8 @@ Namespace CalibrationTransfer
                 ' True, the read data is only compared with a reference digest; when False, it is
                 ' saved to a file.
                 DownloadCalibration = ReadSingleDeviceCalibration(device_id, calibration_dataset_H, working_path, calibration_flag, verify_only, calibration_number, download_cat, calibration_index, calibration_type_id, calibration_file_name, progress_calibration, default_folder, custom_cal_type_extension)
+            Else
+                DownloadCalibration = 10200
             End If
             ' Disposed whether or not the device macro could be read.
             calibration_dataset_H.Dispose()
@@ -224,7 +226,9 @@ Namespace CalibrationTransfer
                     Dim operationcancelled As Boolean
 
                     operationcancelled = False
-                    GetSRecordAddressSpace(address_type_indirizzo, devicefile_array_buffer_CheckSum_file_name, allineamento, operationcancelled)
+                    Dim last_address As New AddressS
+                    last_address.SetAddress(CULng(address_type_indirizzo.ReadOnlyAddressValue + CULng(Math.Max(devicefile_array_buffer.Length - 1, 0))))
+                    GetSRecordAddressSpace(last_address, devicefile_array_buffer_CheckSum_file_name, allineamento, operationcancelled)
 
                     ' Cancelling the address format prompt clears the file name. This skips the
                     ' learn merges, the checksum, the notes, the saved extension and the .MD5
@@ -412,7 +416,7 @@ SkipSave:
             aValue = -1
 
             ' aValue is the format the file extension asks for, and cValue is the smallest format
-            ' the start address allows: 0 for S19, 1 for S28, 2 for S37. Callers add 2, which
+            ' the given address allows: 0 for S19, 1 for S28, 2 for S37. Callers add 2, which
             ' gives 2, 3 or 4, the address width in bytes of S1, S2 and S3 records.
             Select Case UCase("." & FileModule.GetExtension(devicefile_as_string))
                 Case ".S19"
@@ -428,13 +432,13 @@ SkipSave:
 
             If aValue >= 0 Then
 
-                ' Example: a start address of &H20000 (131072) is above 2^16, so cValue becomes 1
-                ' and a .S19 choice is raised to S28. An address above 2^24 raises it to S37.
-                If ECU_address_space.ReadOnlyAddressValue > 2 ^ 16 Then
+                ' Example: an address of &H20000 (131072) is at least 2^16, so cValue becomes 1
+                ' and a .S19 choice is raised to S28. An address of at least 2^24 raises it to S37.
+                If ECU_address_space.ReadOnlyAddressValue >= 2 ^ 16 Then
                     cValue = 1
                 End If
 
-                If ECU_address_space.ReadOnlyAddressValue > 2 ^ 24 Then
+                If ECU_address_space.ReadOnlyAddressValue >= 2 ^ 24 Then
                     cValue = 2
                 End If
 
