@@ -199,6 +199,7 @@ Module DeviceGridUtilities
 #Region "Evidenziazione Device"
 
     Dim _MainGrid As DataGridView
+    Dim _ContextMenu As ContextMenuStrip
 
     Sub OnGridMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
@@ -209,7 +210,9 @@ Module DeviceGridUtilities
 
         ' A new menu is built on every right-click. The handler goes on the item just added, which
         ' is the last one.
+        If _ContextMenu IsNot Nothing Then _ContextMenu.Dispose()
         Dim xmenuShort As New ContextMenuStrip
+        _ContextMenu = xmenuShort
 
         xmenuShort.Items.Clear()
 
@@ -388,7 +391,10 @@ ErrComm2:
                 Try
 
 
-                    ' The editor always starts from the empty text in s.
+                    ' The editor starts from the stored notes, or from empty text when there are none.
+                    If dt IsNot Nothing AndAlso dt.Rows.Count > 0 AndAlso dt.Columns.Contains("Notes") AndAlso Not IsDBNull(dt.Rows(0)("Notes")) Then
+                        s = System.Text.Encoding.UTF8.GetString(System.Convert.FromBase64String(CStr(dt.Rows(0)("Notes"))))
+                    End If
                     System.IO.File.WriteAllText(ss, s)
                     ' ssValue is read from the same temp file right after this call, which only
                     ' reflects the editor's changes once the editor has finished.
@@ -406,6 +412,12 @@ ErrComm2:
                         ds.WriteXml(filePath, XmlWriteMode.WriteSchema)
                     End If
                 Catch ex As Exception
+                    SuperDebugPrint(ex.Message)
+                    Try
+                        If System.IO.File.Exists(ss) Then System.IO.File.Delete(ss)
+                    Catch
+                    End Try
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                 End Try
             End If
             ds.Dispose()
