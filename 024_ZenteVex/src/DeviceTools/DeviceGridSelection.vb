@@ -89,9 +89,10 @@ Friend Module DeviceGridSelection
             If elfName <> "" Then
                 grid.GetNodeForRow(grid.Rows(rowIndex)).Expand()
                 For row As Integer = rowIndex To grid.Rows.Count - 1
-                    ' The DeviceIndexColumn value is compared straight with deviceIndex here, not
-                    ' looked up through the Devices table.
-                    deviceId = grid.Rows(row).Cells("DeviceIndexColumn").Value
+                    ' The DeviceIndexColumn value is looked up through the Devices table, and the
+                    ' resulting ID is compared with deviceIndex.
+                    listIndex = grid.Rows(row).Cells("DeviceIndexColumn").Value
+                    deviceId = AppSession.DeviceSetupModule.DevicesXml.deviceListDataSet.Tables("Devices").Rows(listIndex).Item("ID")
                     fullPath = System.IO.Path.GetFileName(AppSession.DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(grid, row))
                     If deviceId = deviceIndex Then
                         grid.Rows(row).Selected = True
