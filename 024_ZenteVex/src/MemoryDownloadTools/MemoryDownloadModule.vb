@@ -39,9 +39,10 @@ Module MemoryDownloadModule
                     End Select
                 Next
                 ' Lines reach the file only after every value converts. Any error ends the method
-                ' without a file or a report.
+                ' without a file and passes on to the caller.
                 IO.File.WriteAllLines(filePath, lines.ToArray)
             Catch
+                Throw
             End Try
         End If
     End Sub
@@ -93,6 +94,7 @@ Module MemoryDownloadModule
         Dim rateWidth As Byte
         Dim elapsedText, chunkRateText, remainingText, averageRateText As String
         Dim progressForm As BarForm
+        Dim blockStartAddress As ULong = startAddress
 
         elapsedText = ""
         chunkRateText = ""
@@ -361,7 +363,7 @@ EndDownload:
                     FileModule.Split_FileName_Into_Parts(compareFiles(0), folder, compareName, compareExtension)
                     DeviceSetupModule.DevicesXml.Salva_Settaggi(DeviceSetupModule.RemoteDevice, DeviceSetupModule.AlterDevice, DeviceHelpers.SettingsSection, "MemoryDownload", "Compare", folder, False, False)
 
-                    If Not AppUtilities.CompareFilesAndLogDifferences(startAddress, filePath, compareFiles(0)) Then
+                    If Not AppUtilities.CompareFilesAndLogDifferences(blockStartAddress, filePath, compareFiles(0)) Then
                         AppUtilities.ShowDataMessageBox(My.Forms.frmMDI, MenuItems.MainMenuData, MenuItems.ContextMenuData, DeviceSetupModule.LanguageCode, MsgBoxStyle.OkOnly, 87, Nothing)
                         Exit Function
                     Else
