@@ -102,6 +102,7 @@ Partial Friend Class frmMDI
         Else
             DeviceSetupModule.IsCompact = True
             MenuController.CloseOpenPages(eventArgs.Cancel)
+            If eventArgs.Cancel Then Exit Sub
         End If
 
         MainTime.Enabled = False
@@ -110,8 +111,8 @@ Partial Friend Class frmMDI
         If DeviceSetupModule.IsConfirmed Then
             DeviceSetupModule.IsConfirmed = False
         End If
-        ' Outside safe mode, Cancel ends up as it was on entry, whatever CloseOpenPages left in
-        ' it.
+        ' Outside safe mode, when no open page asked to cancel, Cancel ends up as it was on
+        ' entry.
         eventArgs.Cancel = oldclose
     End Sub
 
@@ -278,6 +279,7 @@ Partial Friend Class frmMDI
         Dim g As System.Drawing.Graphics = Me.CreateGraphics
         ' Ratio of the form's horizontal DPI to 96. For example, 144 DPI gives 1.5.
         DeviceSetupModule.ScaleFactor = g.DpiX / 96
+        g.Dispose()
         ' These three counts are taken before the clamp below, so they use the full ratio. At 1.5
         ' they come to 24, 27 and 30.
         DeviceSetupModule.PendingCount = CInt(16 * DeviceSetupModule.ScaleFactor)
