@@ -161,12 +161,16 @@ Partial Module ScriptRunner
                             Try
                                 File.WriteAllBytes(clsCommand.OutputFileName, DecryptedCsvBytes)
                                 ' The remap from 10300 to 10019 happens only if the bytes were
-                                ' written. A write exception skips it and leaves the save result
-                                ' unchanged.
+                                ' written. A write exception skips it, adds the error and turns a
+                                ' save result of 0 into 10300.
                                 If result.ReturnCode = 10300 Then
                                     result.ReturnCode = 10019
                                 End If
-                            Catch
+                            Catch ex As Exception
+                                result.AddError(ex.Message)
+                                If result.ReturnCode = 0 Then
+                                    result.ReturnCode = 10300
+                                End If
                             End Try
                         Else
                             Dim EncryptedCSVList1 As New List(Of String)
@@ -184,7 +188,11 @@ Partial Module ScriptRunner
                                 If result.ReturnCode = 10300 Then
                                     result.ReturnCode = 10020
                                 End If
-                            Catch
+                            Catch ex As Exception
+                                result.AddError(ex.Message)
+                                If result.ReturnCode = 0 Then
+                                    result.ReturnCode = 10300
+                                End If
                             End Try
 
                         End If
