@@ -43,7 +43,7 @@ Friend Class ShellIconHelper
     Private Shared Function GetIconCache(ByVal path As String) As String
         Dim key As String = ""
         ' Keys by extension, so all files of one type share one image. Exe and lnk files are keyed
-        ' by name, and paths without an extension get one fixed key for folders and another for
+        ' by full path, and paths without an extension get one fixed key for folders and another for
         ' files. A path that exists nowhere keeps an empty key, so all such paths share one slot
         ' per size.
         If IO.File.Exists(path) OrElse IO.Directory.Exists(path) Then
@@ -59,7 +59,7 @@ Friend Class ShellIconHelper
                 Catch
                 End Try
             ElseIf (key.Equals(".exe", StringComparison.InvariantCultureIgnoreCase) OrElse key.Equals(".lnk", StringComparison.InvariantCultureIgnoreCase)) Then
-                key = file.Name
+                key = file.FullName
             End If
         End If
         Return key
@@ -70,14 +70,13 @@ Friend Class ShellIconHelper
         ' 0 is used for a large icon and 1 for a small one.
         Dim flags = If(large, 0, 1)
         flags = flags Or SHGFI_ICON
-        ' Makes the shell use FILE_ATTRIBUTE_NORMAL and the name instead of reading the file
-        ' itself.
-        If linkOverlay Then flags = flags Or SHGFI_USEFILEATTRIBUTES
+        ' Makes the shell draw the link overlay on the icon.
+        If linkOverlay Then flags = flags Or SHGFI_LINKOVERLAY
         If SHGetFileInfo(path, FILE_ATTRIBUTE_NORMAL, shfi, Marshal.SizeOf(shfi), flags) <> 0 Then
-            Dim iconPtr As New IntPtr(shfi.IconHandle)
+            Dim iconPtr As IntPtr = shfi.IconHandle
             If iconPtr <> IntPtr.Zero Then
-                Dim fileIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(iconPtr)
-                DeleteObject(iconPtr)
+                Dim fileIcon As System.Drawing.Icon = CType(System.Drawing.Icon.FromHandle(iconPtr).Clone(), System.Drawing.Icon)
+                DestroyIcon(iconPtr)
                 Return fileIcon
             End If
         End If
@@ -91,7 +90,7 @@ Friend Class ShellIconHelper
     ''' reordered or resized.
     ''' </summary>
     Private Structure ShellFileInfo
-        Public IconHandle As Integer                    ' : handle to the icon that represents the file 
+        Public IconHandle As IntPtr                     ' : handle to the icon that represents the file 
         Public IconIndex As Integer                     ' : index of the icon image within the system image list 
         Public Attributes As Integer                    ' : SFGAO_ flags 
         <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=MAX_PATH)>
@@ -113,6 +112,10 @@ Friend Class ShellIconHelper
     Private Shared Sub DeleteObject(ByVal p0 As IntPtr)
     End Sub
 
+    <DllImport("user32", EntryPoint:="DestroyIcon")>
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
 #End Region
 
     Private Class IconImageLists
@@ -133,9 +136,10 @@ Friend Class ShellIconHelper
     Private Const SHGFI_ICON As Integer = &H100                 ' get icon 
     Private Const SHGFI_TYPENAME As Integer = &H400             ' get type name 
     Private Const SHGFI_USEFILEATTRIBUTES As Integer = &H10     ' use passed dwFileAttribute 
+    Private Const SHGFI_LINKOVERLAY As Integer = &H8000         ' put a link overlay on icon 
     Private Const FILE_ATTRIBUTE_NORMAL As Integer = &H80
 
-    Private Const MAX_PATH As Integer = 256
+    Private Const MAX_PATH As Integer = 260
 
 #End Region
 
