@@ -41,7 +41,7 @@ Module AppUtilities
         Dim rimando As Double = totalSeconds
         ' Example: 90061 seconds gives 1 s, 1 min, 1 h and 1 day, formatted as "1 01.01.01". The
         ' day part is left out when it is zero, and the fields are separated by dots.
-        lngSeconds = CShort(rimando Mod 60)
+        lngSeconds = CShort(Math.Floor(rimando Mod 60))
         rimando = (rimando - lngSeconds) / 60
         lngMinutes = CShort(rimando Mod 60)
         rimando = (rimando - lngMinutes) / 60
@@ -155,7 +155,7 @@ Module AppUtilities
         ' matching row and foundIndex holds its index. If nothing matches, foundIndex is left
         ' unchanged.
         For Each row In grid.Rows
-            If CStr(row.Cells(columnIndex).Value).ToUpper = searchText.ToUpper Then
+            If UCase(CStr(row.Cells(columnIndex).Value)) = searchText.ToUpper Then
                 Try
                     grid.FirstDisplayedScrollingRowIndex = row.Index
                 Catch
@@ -174,7 +174,7 @@ Module AppUtilities
         Else
             Dim row As DataGridViewRow
             For Each row In grid.Rows
-                If CStr(row.Cells(columnIndex).Value).ToUpper = searchText.ToUpper Then
+                If UCase(CStr(row.Cells(columnIndex).Value)) = searchText.ToUpper Then
                     foundIndex = row.Index
                     Return True
                 End If
@@ -387,7 +387,7 @@ Module AppUtilities
                 Dim info As New DirectoryInfo(folder)
                 If (info.Attributes And (FileAttributes.Hidden Or FileAttributes.System)) = 0 _
                 Or info.FullName.ToUpper = commonDataPath.ToUpper Or info.FullName.ToUpper = commonDataPath _
-                Or info.FullName.ToUpper = companyPath Or info.FullName.ToUpper = productPath Then
+                Or info.FullName.ToUpper = companyPath.ToUpper Or info.FullName.ToUpper = productPath.ToUpper Then
                     Dim row As New DevComponents.DotNetBar.SuperGrid.GridRow(info.Name)
                     row.RowHeight = container.SuperGrid.Font.Height + 6
                     row.RowsUnresolved = True
@@ -467,7 +467,10 @@ Module AppUtilities
             Return False
         End If
         For I As Integer = 1 To aascParts.Length - 1
-            For Each child As DevComponents.DotNetBar.SuperGrid.GridRow In CType(current, DevComponents.DotNetBar.SuperGrid.GridContainer).Rows
+            If aascParts(I).Length = 0 Then Continue For
+            Dim parentRow As DevComponents.DotNetBar.SuperGrid.GridRow = current
+            current = Nothing
+            For Each child As DevComponents.DotNetBar.SuperGrid.GridRow In CType(parentRow, DevComponents.DotNetBar.SuperGrid.GridContainer).Rows
                 If Replace(CStr(child.Cells(0).Value), "\", "").ToUpper = aascParts(I).ToUpper Then
                     child.Expanded = True
                     current = child
