@@ -32,7 +32,7 @@ Public Class ClsWindowMessaging
         Dim i As Integer
 
         For i = 0 To 25
-            If unitmask = Math.Pow(2, i) Then
+            If (unitmask And (1 << i)) <> 0 Then
                 Return ChrASCII(ASCASCII("A") + i)
             End If
         Next i
@@ -173,9 +173,14 @@ Public Class ClsWindowMessaging
 
 
     Public Sub Dispose() Implements System.IDisposable.Dispose
-        'release the handle
+        'destroy the window
         If Not Me.Handle.Equals(IntPtr.Zero) Then
-            Me.ReleaseHandle()
+            Try
+                Me.DestroyHandle()
+            Catch ex As InvalidCastException
+                ' Mono's X11 driver destroys only a control's window; this one is released instead.
+                Me.ReleaseHandle()
+            End Try
         End If
     End Sub
 
