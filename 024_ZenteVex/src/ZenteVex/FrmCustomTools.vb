@@ -215,6 +215,7 @@ Public Class FrmCustomTools
                     ExecProcess((STR_ToolsFullPath & "\Tools\" & FILENAMEWITHOUTEXT & "\" & FILENAME).Replace("\"c, Path.DirectorySeparatorChar), LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(newnamedev), True)
 
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message)
                 End Try
 
                 frmMDI.MainToolStripDev.Enabled = True
