@@ -547,6 +547,7 @@ Public Class FrmDiagSelection
                                 ' LetturaStatoFinale starts at 0, so only a non-zero status gets
                                 ' past the inner test and is reported red. A zero status is
                                 ' reported by the catch-all line below.
+                                NumAzioneLettura = 0
                                 If DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_get_valore_da_posizione_tab_statica(MainFormHelper.IsOnlineMode, deviceid, Trim(Str(NumStatusST)), NumAzioneLettura) Then
                                     If NumAzioneLettura <> LetturaStatoFinale Then
                                         If NumAzioneLettura = 0 Then
@@ -813,7 +814,7 @@ Public Class FrmDiagSelection
                 ' single row is used whatever its ID.
                 If DiagOutTable.Rows.Count > 1 Then
                     Rows = DiagOutTable.Select("ID=" & Str(ConstantValues.ShortCode), "Output ASC")
-                Else
+                ElseIf DiagOutTable.Rows.Count = 1 Then
                     ReDim Rows(0)
                     Rows(0) = DiagOutTable.Rows(0)
                 End If
