@@ -453,7 +453,7 @@ Partial Public Class frmTrasTable
         Try
             ' Seleziona la prima parte dello splitContain del menù
             ' 22/02/2013
-            BinariETabelleSplitContainer.Panel1MinSize = 80 * (ScreenResulution.Bounds.Height \ 1080)
+            BinariETabelleSplitContainer.Panel1MinSize = (80 * ScreenResulution.Bounds.Height) \ 1080
             BinariETabelleSplitContainer.Refresh()
         Catch ex As Exception
         End Try
