@@ -182,6 +182,8 @@ Partial Public Class frmTrasTable
 
 
                             Catch ex As Exception
+                                SuperDebugPrint(ex.Message)
+                                MsgBox(ex.Message, MsgBoxStyle.Critical)
                             End Try
                         End If
                     End Using
