@@ -119,6 +119,7 @@ Partial Public Class frmTrasTable
                                         End If
                                     End If
                                 Catch ex As Exception
+                                    MsgBox("Failed to save calibration file: " & ex.Message, vbExclamation, "!")
 
                                 End Try
                             End If
