@@ -295,7 +295,7 @@ Partial Public Class frmTrasTable
                             ' The S-record save needs all three columns present and all three
                             ' values non-empty. Meeting this also sets IsDeviceListReady.
                             If selectedGeneralRow(0).Table.Columns.Contains("SRecordStartAddress") And selectedGeneralRow(0).Table.Columns.Contains("SRecordMaxSize") And selectedGeneralRow(0).Table.Columns.Contains("SRecordFill") Then
-                                If (CStr(selectedGeneralRow(0)("SRecordStartAddress")) <> "" And CStr(selectedGeneralRow(0)("SRecordMaxSize")) <> "" And CStr(selectedGeneralRow(0)("SRecordFill")) <> "") Then
+                                If (Convert.ToString(selectedGeneralRow(0)("SRecordStartAddress")) <> "" And Convert.ToString(selectedGeneralRow(0)("SRecordMaxSize")) <> "" And Convert.ToString(selectedGeneralRow(0)("SRecordFill")) <> "") Then
                                     SaveGeneralCalibrationSRecord.Enabled = True
                                     DeviceGridSelection.IsDeviceListReady = True
                                 End If
