@@ -108,6 +108,7 @@ Partial Public Class frmTrasTable
                         End If
                         MsgBox("Failed To convert calibration file To binary format", MsgBoxStyle.Exclamation, "!")
 
+                        binaryCalibration.Close()
                         Exit Sub
                     End If
 
