@@ -104,7 +104,7 @@ Partial Public Class frmTrasTable
                                          ColumnNames, _
                                          ColumnValues, _
                                          False, _
-                                         Nothing)
+                                         ColSoftwareCategoryList)
         End Select
 
 
