@@ -462,8 +462,8 @@ Namespace Access
             myGrid.DefaultCellStyle.BackColor = DisplayState.CellBackColor
 
             'salva su vettore_default il valore delle variabili nella griglia
-            For j = 0 To CShort(myGrid.Rows.Count - 1)
-                For k = 0 To CShort(myGrid.Columns.Count - 1)
+            For j = 0 To CShort(pot.BreakPoint2_Count)
+                For k = 0 To CShort(pot.BreakPoint1_Count)
                     pot.Vettore_default_let(j, k, pot.Vettore_visualizzato_get(j, k))
                 Next
             Next
@@ -580,16 +580,16 @@ LBL_EXIT:
 
                 MdiController.DeviceXmlStore.RicavaInsiemi_download_upload_editable_exportable(DisplayState.FormStates(window_index).Redraw_control_from_variable_DbDeviceDiverso.Dataset.Tables("MemoryMap"), LorneNex.SoftwareCategory.CalibrationType_Map, "", value_array, calibrationCount)
 
-                TabType = MdiController.ServerNodes(0).ECTCommObj.Get_XA_AMMStartAddress(DisplayState.IsTooltipShown, eCanName, value_array(0), "XA_AMMStartAddress")
-
-                If Not TabType.IsOK() Then
-                    Exit Sub
-                End If
-
                 cat = 1
 
                 If value_array.Length < cat Then
                     MyAns = CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.OkOnly, 31, New String() {Str(cat)})
+                    Exit Sub
+                End If
+
+                TabType = MdiController.ServerNodes(0).ECTCommObj.Get_XA_AMMStartAddress(DisplayState.IsTooltipShown, eCanName, value_array(0), "XA_AMMStartAddress")
+
+                If Not TabType.IsOK() Then
                     Exit Sub
                 End If
 
@@ -718,7 +718,6 @@ LBL_EXIT:
                 ' For cuboids, DataRow_OffsetByte is pointed at the slice chosen by Bp_3d_corrente
                 ' before each build, so BuildPotentiometerGrid reads that slice.
                 pot.DataRow_OffsetByte = pot.Get_break_3d_byte_inizio(pot.Bp_3d_corrente)
-                pot.DataRow_Size += 1
             End If
 
             If res Then
@@ -906,7 +905,7 @@ LBL_EXIT:
                             trov_k = k1
                         End If
                     Next k1
-                    If RT1 > 1 Then
+                    If RT1 > 0 Then
                         'ricerca BP2
                         For j1 = RT1 To 0 Step -1
                             valuta_2 = Val(myGrid.Rows(j1).HeaderCell.Value)
@@ -1294,9 +1293,8 @@ LBL_EXIT:
             Dim readback() As Byte
             Dim readBusy As Boolean
 
-            ' Keeps reading until the bytes match or 500 ms have passed since T0. T0 is reset each
-            ' time ValidatePasswordAndOpenMapping succeeds, so each successful re-open gives the
-            ' read-back another full 500 ms.
+            ' Keeps reading until the bytes match or 500 ms have passed since T0. T0 is set once
+            ' before the loop, so all re-opens share the same 500 ms.
             Do
                 double_delta = double_delta + 1
                 Ris_var = True
@@ -1342,9 +1340,7 @@ LBL_EXIT:
                 Dim devConnString As String = CalibrationWindowLoader.GetWindowTitle(DisplayWindowManager.CurrentWindow)
                 Dim mappingOpened As Boolean = False
 
-                If BitSequenceHelper.ValidatePasswordAndOpenMapping(window_index, variab_pot.DeviceName, LorneNex.SoftwareCategory.CalibrationType_Map, DisplayWindowManager.CurrentWindow.StoreDescriptorName, 1, variab_pot.ContenutoCampoPerAperturaMappa, variab_pot.Parola_richiesta, variab_pot.IndirizzoAssolutoWwTabSelezionata, devConnString, False, mappingOpened) Then
-                    T0 = My.Computer.Clock.TickCount
-                End If
+                BitSequenceHelper.ValidatePasswordAndOpenMapping(window_index, variab_pot.DeviceName, LorneNex.SoftwareCategory.CalibrationType_Map, DisplayWindowManager.CurrentWindow.StoreDescriptorName, 1, variab_pot.ContenutoCampoPerAperturaMappa, variab_pot.Parola_richiesta, variab_pot.IndirizzoAssolutoWwTabSelezionata, devConnString, False, mappingOpened)
 
                 MdiController.ServerNodes(0).ECTCommObj.SCO_EnWren()
 
@@ -2125,7 +2121,7 @@ L0:
                 If pot.SharedAxesBased Then
                     axisRows = ds.Tables("CalibrationSharedAxes").Select("FactoryName='" & EscapeFilterValue(CStr(row(prefix & "FactoryName"))) & "'")
                     If axisRows.Length = 0 Then
-                        pot.BreakPoint1_Count = 0
+                        pot.BreakPoint2_Count = 0
                         Exit Sub
                     End If
                     'gli assi condivisi usano sempre le colonne BreakPoint1_
