@@ -345,20 +345,20 @@ Namespace App.Calibration
 
                 ' Any item whose text equals an earlier item's text is hidden, and item 0 always
                 ' stays. Empty entries count as equal, so only the first empty one remains. An
-                ' item hidden this way stays hidden after its text changes, until a count change
-                ' rebuilds the strip.
+                ' item hidden this way is shown again once its text no longer matches an earlier
+                ' item.
                 If CheckDevOrTick Then
                     'check replicazioni
 
                     For CalIndex As Integer = 1 To ContentPanel.GetCalibrationSessionStrip().Items.Count - 1
-                        If ContentPanel.GetCalibrationSessionStrip().Items(CalIndex).Visible Then
-                            For CalIndex2 As Integer = 0 To CalIndex - 1
-                                If ContentPanel.GetCalibrationSessionStrip().Items(CalIndex).Text = ContentPanel.GetCalibrationSessionStrip().Items(CalIndex2).Text Then
-                                    ContentPanel.GetCalibrationSessionStrip().Items(CalIndex).Visible = False
-                                    Exit For
-                                End If
-                            Next
-                        End If
+                        Dim IsDuplicate As Boolean = False
+                        For CalIndex2 As Integer = 0 To CalIndex - 1
+                            If ContentPanel.GetCalibrationSessionStrip().Items(CalIndex).Text = ContentPanel.GetCalibrationSessionStrip().Items(CalIndex2).Text Then
+                                IsDuplicate = True
+                                Exit For
+                            End If
+                        Next
+                        ContentPanel.GetCalibrationSessionStrip().Items(CalIndex).Visible = Not IsDuplicate
                     Next
 
                     If Not ContentPanel.GetCalibrationSessionStrip().Visible Then
