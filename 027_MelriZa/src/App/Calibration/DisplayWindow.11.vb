@@ -229,8 +229,8 @@ fine_scrittura_potenziometro_f4:
                                     If dato_ing_prov < limite_minimo_da_usare_potenziometro Then dato_ing_prov = limite_minimo_da_usare_potenziometro
                                     If dato_ing_prov > limite_massimo_da_usare_potenziometro Then dato_ing_prov = limite_massimo_da_usare_potenziometro
 
-                                    ' dato_ing_scalato_bin is assigned only on this non-float
-                                    ' path. The write and read-back check further down compare
+                                    ' dato_ing_scalato_bin is assigned on both the integer and
+                                    ' float paths. The write and read-back check further down compare
                                     ' against it. Converting engineering to binary and back makes
                                     ' the shown value one the raw encoding can actually hold.
                                     If CTRL_WIN.DtbELFVarType <> 3 Then
@@ -249,8 +249,10 @@ fine_scrittura_potenziometro_f4:
                                         Dim dato_ing_scalato_orig As Double
                                         If NBytesVarPot = 8 Then
                                             dato_ing_scalato_orig = CTRL_WIN.CustomScaling.IngToIng_Scaled_to_Orig_X_Double(dato_ing_prov, False)
+                                            dato_ing_scalato_bin = System.BitConverter.ToUInt64(System.BitConverter.GetBytes(dato_ing_scalato_orig), 0)
                                         Else
                                             dato_ing_scalato_orig = CTRL_WIN.CustomScaling.IngToIng_Scaled_to_Orig_X_Single(CSng(dato_ing_prov), False)
+                                            dato_ing_scalato_bin = System.BitConverter.ToUInt32(System.BitConverter.GetBytes(CSng(dato_ing_scalato_orig)), 0)
                                         End If
                                         CTRL_WIN.Dato_ING_Scaled = dato_ing_prov
                                         risp = NUM_to_STRINGA_formato(CTRL_WIN.Dato_ING_Scaled, CTRL_WIN.CustomFormat)
