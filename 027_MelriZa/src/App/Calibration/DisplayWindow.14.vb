@@ -62,7 +62,7 @@ Partial Friend Class DisplayWindow
             ' Focus is assigned only when the looked-up control is visible.
             If bAtLeastOneFound = True Then
                 Ctrl = New System.Windows.Forms.Control
-                Call TryGetControl(CtrlObj.MyKeyInCollection, bFound, Ctrl)
+                Call TryGetControl(SelectedObj.MyKeyInCollection, bFound, Ctrl)
                 If bAtLeastOneFound = True Then
                     'Se è visibile
                     If Ctrl.Visible = True Then DisplayState.FormStates(WindowIndex).Oggetto_focusato = SelectedObj.ID
