@@ -568,7 +568,7 @@ Namespace App.Calibration
                 If AppState.DisplayState.FormStates(ownerIndex).Sottomodalita_comunicazione = MelriZa.DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_CALIBRAZIONE Then
                     If New String(AppState.DisplayState.FormStates(ownerIndex).CalibrazionePassaggio.ECTObjectGUID).Trim <> "" Then
                         CalibrationNotifications.WindowMessageNotifier.SendCopyDataPayload(AppState.DisplayState.FormStates(ownerIndex).CalibrazionePassaggio, 1100, Nothing)
-                        AppState.DisplayState.FormStates(Me.WindowIndex).CalibrazionePassaggio.Initialize()
+                        AppState.DisplayState.FormStates(ownerIndex).CalibrazionePassaggio.Initialize()
                     End If
                 End If
                 AppState.DisplayState.FormStates(ownerIndex).Base = New GallaNor.CalibrationInfoType
