@@ -162,9 +162,13 @@ Namespace App.Calibration
             ' in a visible box is kept. The flag then tells the slider to resync too.
             If mytrovatoInDictionary = False Then
                 If Not (editBox.Visible) Then
+                    Dim oldFont As Font = editBox.Font
                     editBox.Font = myfont
+                    If oldFont IsNot Nothing Then oldFont.Dispose()
                     editBox.Text = linea_var.MyValueText
                     flag_modifica_valore_attivata = True
+                Else
+                    myfont.Dispose()
                 End If
             Else
                 ' Handlers are attached only on creation. Attaching them again on each call would
