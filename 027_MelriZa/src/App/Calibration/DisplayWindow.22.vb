@@ -113,8 +113,8 @@ Partial Friend Class DisplayWindow
         '+, -, Enter, Esc
         If HasEnabledValueWriter() Then
             Select Case AscUni
-                ' These are the key codes for '+' on the numeric keypad and on the main keyboard.
-                Case 43, 107, 187 'valori per tastiera numerica e per tastiera normale
+                ' This is the character code for '+', from the numeric keypad and the main keyboard.
+                Case 43 'valori per tastiera numerica e per tastiera normale
                     ' With an empty text box, +/- are neither handled nor suppressed, so the
                     ' character is typed normally.
                     If TBX.TextLength = 0 Then Exit Sub
@@ -127,7 +127,7 @@ Partial Friend Class DisplayWindow
                         overrideKey = True
                     End If
 
-                Case 45, 109, 189
+                Case 45
                     If TBX.TextLength = 0 Then Exit Sub
                     If SLD.Visible Then
                         SLD.Decrementa(My.Computer.Keyboard.ShiftKeyDown)
