@@ -159,7 +159,7 @@ Partial Friend Class DisplayWindow
         End If
 
         '** Load dell'indirizzo relativo al tab selezionato **************************
-        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(ActualCtrl.DbMisBasePuro_get()).ElfOriented Then
+        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DbMisP).ElfOriented Then
             ' Only ELF-oriented devices take the table start from the Address column. Otherwise
             ' AddressOfSelectedTable stays 0.
             AddressOfSelectedTable = CLng(StringModule.ValTollerante_BinEsaDecSeparatori(CStr(CalibrationTypes_Filtered_From_ID_Selection(0)("Address")), False))
@@ -176,7 +176,7 @@ Partial Friend Class DisplayWindow
         VarRows = New DataRow() {}
         'Trova l'Indice della variabile corrispondente
         '*** inizio testing feature per test ricerca variabile
-        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(ActualCtrl.DbMisBasePuro_get()).ElfOriented Then
+        If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DbMisP).ElfOriented Then
             Dim FactoryName As String = ActualCtrl.VarAddressAndSize.VarSource.FactoryName
             Dim FinalElfFilterString As String = "(FactoryName='" & FactoryName & "') AND (CalibrationTypeID='" & DisplayState.FormStates(WindowIndex).Base.CalibrationDescriptorName & "')"
             ' The Validated filter is added only when the column exists, so tables without it
@@ -188,7 +188,7 @@ Partial Friend Class DisplayWindow
                 If DisplayState.FormStates(WindowIndex).Redraw_control_from_variable_DbDeviceDiverso.databaseIsEncrypted Then FinalElfFilterString += " AND (Open = True)"
             End If
             VarRows = DbTableP.Select(FinalElfFilterString)
-            CommonModuleAC.RiduciRigheInBaseACase2(VarRows, "FactoryName", FactoryName, True, MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(ActualCtrl.DbMisBasePuro_get()).ElfOriented)
+            CommonModuleAC.RiduciRigheInBaseACase2(VarRows, "FactoryName", FactoryName, True, MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(DbMisP).ElfOriented)
         Else
             'Trova l'Indice della variabile corrispondente
             CalibrationOffsetInt = CInt(ActualCtrl.VarAddressAndSize.VarSource.CalibrationOffset)
