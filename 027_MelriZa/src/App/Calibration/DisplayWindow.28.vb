@@ -225,6 +225,8 @@ Namespace App.Calibration
                     RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).KeyDown, AddressOf HandleKeyDown
                     RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).ResizeBegin, AddressOf HandleActivate
                     RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).ResizeEnd, AddressOf HandleDeactivate
+                    RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).Move, AddressOf HandleLayoutUpdate
+                    RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).Resize, AddressOf HandleActiveUpdate
                     RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).Click, AddressOf OnItemActivated
                     RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).FormClosing, AddressOf OnFormClosing
                     RemoveHandler DirectCast(ChildForm, ChildForm_NATIVE).Activated, AddressOf OnDisplayItemClick
@@ -234,6 +236,8 @@ Namespace App.Calibration
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).KeyDown, AddressOf HandleKeyDown
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).ResizeBegin, AddressOf HandleActivate
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).ResizeEnd, AddressOf HandleDeactivate
+                    RemoveHandler DirectCast(ChildForm, ChildForm_METRO).Move, AddressOf HandleLayoutUpdate
+                    RemoveHandler DirectCast(ChildForm, ChildForm_METRO).Resize, AddressOf HandleActiveUpdate
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).Click, AddressOf OnItemActivated
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).FormClosing, AddressOf OnFormClosing
                     RemoveHandler DirectCast(ChildForm, ChildForm_METRO).Activated, AddressOf OnDisplayItemClick
@@ -390,6 +394,7 @@ Namespace App.Calibration
             Else
                 ApplyColorToSelection(color)
             End If
+            dlg.Dispose()
         End Sub
 
         Private Sub OnColorPicked(ByVal newColor As Color, ByVal oldColor As Color)
