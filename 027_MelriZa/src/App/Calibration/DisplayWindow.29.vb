@@ -95,6 +95,7 @@ Friend Partial Class DisplayWindow
         For miniGridCntr = 0 To UBound(_cells)
             _cells(miniGridCntr).DrawMarker(miniGridGr)
         Next miniGridCntr
+        miniGridGr.Dispose()
         If imageBox IsNot Nothing Then
             imageBox.Image = miniGridImage
         End If
@@ -118,6 +119,7 @@ Friend Partial Class DisplayWindow
         Dim imageHeigthInCms As Integer = cpImage.Height
 
         If imageWidthInCms = 0 Or imageHeigthInCms = 0 Then
+            cpImage.Dispose()
             Return False
         End If
 
@@ -126,7 +128,15 @@ Friend Partial Class DisplayWindow
 
         ' Both zero checks guard the divisions below.
         If ctrlWidthInCms = 0 Or ctrlHeigthInCms = 0 Then
+            cpImage.Dispose()
             Return False
+        End If
+
+        If _imageBox IsNot Nothing Then
+            If _imageBox.Image IsNot Nothing Then
+                _imageBox.Image.Dispose()
+            End If
+            _imageBox.Dispose()
         End If
 
         _imageBox = New PictureBox With {
@@ -143,9 +153,16 @@ Friend Partial Class DisplayWindow
 
         BuildCells(_imageBox, tileScaleWidth, tileScaleHeight)
         DrawCells(_imageBox, ctrl)
+        If _imageBox.Image IsNot cpImage Then
+            cpImage.Dispose()
+        End If
 
         ' Clone again so the control does not share the bitmap held by _imageBox.
+        Dim oldBackground As Image = ctrl.BackgroundImage
         ctrl.BackgroundImage = CType(_imageBox.Image.Clone, Image)
+        If oldBackground IsNot Nothing AndAlso oldBackground IsNot srcImage Then
+            oldBackground.Dispose()
+        End If
 
 
         Return True
