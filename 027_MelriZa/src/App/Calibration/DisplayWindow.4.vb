@@ -492,11 +492,11 @@ Partial Friend Class DisplayWindow
                         ' Width keeps the image's aspect ratio. For a height of 40 and a 120×60
                         ' image the width is 80. The integer sizes divide with "/" as Double, and
                         ' CInt then rounds the product to an Integer.
-                        commandObj.ControlWidth = CInt(commandObj.ControlHeight * (My.Resources.pressedQ.Width / My.Resources.pressedQ.Height))
+                        commandObj.ControlWidth = CInt(commandObj.ControlHeight * ResourceAspect(My.Resources.pressedQ))
 
                     Case 1
 
-                        commandObj.ControlWidth = CInt(commandObj.ControlHeight * ((My.Resources.qon.Width / My.Resources.qon.Height)))
+                        commandObj.ControlWidth = CInt(commandObj.ControlHeight * ResourceAspect(My.Resources.qon))
 
                 End Select
 
@@ -513,11 +513,11 @@ Partial Friend Class DisplayWindow
 
                         ' The width is written only when it differs from the computed value, so an
                         ' unchanged size is not assigned again.
-                        If commandObj.ControlWidth <> CInt(commandObj.ControlHeight * (My.Resources.pressedQ.Width / My.Resources.pressedQ.Height)) Then commandObj.ControlWidth = CInt(commandObj.ControlHeight * ((My.Resources.pressedQ.Width / My.Resources.pressedQ.Height)))
+                        If commandObj.ControlWidth <> CInt(commandObj.ControlHeight * ResourceAspect(My.Resources.pressedQ)) Then commandObj.ControlWidth = CInt(commandObj.ControlHeight * ResourceAspect(My.Resources.pressedQ))
 
                     Case 1
 
-                        If commandObj.ControlWidth <> CInt(commandObj.ControlHeight * (My.Resources.qon.Width / My.Resources.qon.Height)) Then commandObj.ControlWidth = CInt(commandObj.ControlHeight * ((My.Resources.qon.Width / My.Resources.qon.Height)))
+                        If commandObj.ControlWidth <> CInt(commandObj.ControlHeight * ResourceAspect(My.Resources.qon)) Then commandObj.ControlWidth = CInt(commandObj.ControlHeight * ResourceAspect(My.Resources.qon))
 
                 End Select
 
@@ -526,6 +526,16 @@ Partial Friend Class DisplayWindow
         End If
 
         Return CType(ctrlmisura.Controls.Item(ctrlmisura.CommandIndex), Controllo_Command)
+
+    End Function
+
+    Private Function ResourceAspect(ByVal img As System.Drawing.Image) As Double
+
+        Try
+            Return img.Width / img.Height
+        Finally
+            img.Dispose()
+        End Try
 
     End Function
 
@@ -548,7 +558,10 @@ Partial Friend Class DisplayWindow
             ' with no command present, nothing is removed.
             If ppCtrl.Controls.Count = ppCtrl.CommandIndex + 1 Then
 
+                Dim removedCommand As Controllo_Command = CType(ppCtrl.Controls.Item(ppCtrl.CommandIndex), Controllo_Command)
+                RemoveHandler removedCommand.MouseDown, AddressOf OnCommandImageMouseDown
                 ppCtrl.Controls.RemoveAt(ppCtrl.CommandIndex)
+                removedCommand.Dispose()
 
             End If
 
