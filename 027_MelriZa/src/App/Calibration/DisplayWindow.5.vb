@@ -530,8 +530,10 @@ Partial Friend Class DisplayWindow
     Public Function GetMaxLimit(ByVal c As VallaLin.CtrlWinClass) As Double 'andrebbe settinviso nell indiazione
         Dim nbytes As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(c, (MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(c.DbMisBasePuro_get).ElfOriented))
         Dim bg As Double = c.PotLimMaxCustom_NOT_scaled
-        ' The same conversion as for the minimum, applied whenever the representation is signed.
-        If IsSigned(c.RepresentationAndControlType) Then CONV_COMP2_Limite_con_segno(bg, nbytes)
+        ' The same conversion as for the minimum, applied to signed non-string variables.
+        If c.DtbELFVarType <> ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.StringType Then
+            If IsSigned(c.RepresentationAndControlType) Then CONV_COMP2_Limite_con_segno(bg, nbytes)
+        End If
         Return bg
     End Function
 
