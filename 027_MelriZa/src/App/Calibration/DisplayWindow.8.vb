@@ -105,7 +105,7 @@ Partial Friend Class DisplayWindow
             ' box has no text, so a value already on screen is kept.
             SetPotentiometerText(oControl, PassThrough(""))
         Else
-            If oControl._potValueBox.Text Is Nothing Then
+            If String.IsNullOrEmpty(oControl._potValueBox.Text) Then
                 SetPotentiometerText(oControl, PassThrough(""))
             End If
         End If
@@ -261,6 +261,7 @@ Partial Friend Class DisplayWindow
             ' The key must leave the Collection before the replacement is added under the same key
             ' further down, because Collection.Add raises an error when the key already exists.
             ControlsByKey.Remove(oFieldData.MyKeyInCollection)
+            oControl.Dispose()
 
             'creiamo il gauge lineare al posto del circolare
             Dim MyGauge As Controllo_tipo_LinearGauge
@@ -319,6 +320,7 @@ Partial Friend Class DisplayWindow
             'eliminiamo il gauge lineare
             ContentPanel.Controls.Remove(oControl) 'eliminiamo il controllo
             ControlsByKey.Remove(oFieldData.MyKeyInCollection)
+            oControl.Dispose()
 
             'creiamo il gauge circolare al posto del lineare
             Dim miCircularGauge As New Controllo_tipo_CircularGauge(oFieldData.MyKeyInCollection, DisplayState.FormStates(Me.WindowIndex).BackGroungControls_Ratio)
