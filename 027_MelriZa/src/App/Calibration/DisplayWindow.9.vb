@@ -36,9 +36,11 @@ Partial Friend Class DisplayWindow
             Dim SearchString As String
 
             Tabella_Canali = AppState.DisplayState.FormStates(WindowIndex).Redraw_control_from_variable_DbDeviceDiverso.Dataset.Tables("Channels")
-            existElfVarType = Tabella_Canali.Columns.Contains("ELFVarType")
-            existValidated = Tabella_Canali.Columns.Contains("Validated")
-            existOpen = Tabella_Canali.Columns.Contains("Open")
+            If Not Tabella_Canali Is Nothing Then
+                existElfVarType = Tabella_Canali.Columns.Contains("ELFVarType")
+                existValidated = Tabella_Canali.Columns.Contains("Validated")
+                existOpen = Tabella_Canali.Columns.Contains("Open")
+            End If
 
             RowView_channels = AppState.DisplayState.FormStates(b.windowindex).CurrentChannelBaseView(App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented)
 
