@@ -323,6 +323,7 @@ Partial Friend Class DisplayWindow
         Dim Visualizza As New frmSamplingValueList(WindowIndex)
         ' Modal with frmMDI as owner; returns only when the list is closed.
         Visualizza.ShowDialog(My.Forms.frmMDI)
+        Visualizza.Dispose()
     End Sub
 #End Region
 
@@ -355,6 +356,8 @@ Partial Friend Class DisplayWindow
         ' New values come back through the NewTime event, not through the dialog result.
         AddHandler Visualizza.NewTime, AddressOf ShowNewTimeInEveryVariable
         Visualizza.ShowDialog(My.Forms.frmMDI)
+        RemoveHandler Visualizza.NewTime, AddressOf ShowNewTimeInEveryVariable
+        Visualizza.Dispose()
 
         ' The sampling rates text is rebuilt after every close of the dialog, whether or not a
         ' value changed.
