@@ -46,7 +46,7 @@ Module InputDialogHelper
         Dim previousDialogOpen As Boolean = App.Devices.MdiController.IsModalDialogOpen
         App.Devices.MdiController.IsModalDialogOpen = True
         'Open Form
-        _state.Response = InputBox(titleText, promptText, defaultValue)
+        _state.Response = InputBox(promptText, titleText, defaultValue)
 
         'Set cancelled flag if user press cancel
         _state.IsEmpty = (_state.Response = "")
