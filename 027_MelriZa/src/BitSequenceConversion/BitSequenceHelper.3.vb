@@ -676,6 +676,7 @@ Namespace BitSequenceConversion
                                     ' have an id are cleared.
                                     If potenziometro.BreakPoint1_ReferenceChannel.TemporaryReferenceChannelID <> "" Then potenziometro.BreakPoint1_ReferenceChannel.AzzeraValore()
                                     If potenziometro.BreakPoint2_ReferenceChannel.TemporaryReferenceChannelID <> "" Then potenziometro.BreakPoint2_ReferenceChannel.AzzeraValore()
+                                    If potenziometro.BreakPoint3_ReferenceChannel.TemporaryReferenceChannelID <> "" Then potenziometro.BreakPoint3_ReferenceChannel.AzzeraValore()
 
                                 End If
                             End If
