@@ -98,8 +98,10 @@ Partial Module BitSequenceHelper
                             inipos = CInt(bitposition(i))
                             If Bit_on(TarVal8, inipos) Then
                                 CtrlBits = "1" & CtrlBits
+                                CtrlValue = "1"
                             Else
                                 CtrlBits = "0" & CtrlBits
+                                CtrlValue = "0"
                             End If
                             offs += 1
                         Next
