@@ -297,15 +297,14 @@ Partial Module BitSequenceHelper
                 If bAutoSearch Then
                     'se la direzione è da destra a sinistra allora ........
                     iStartBit = 0
-                    ' This branch uses NumberOfBytes itself, not the limited count, and arrHelper
-                    ' has only slots 0 to 3. NumberOfBytes must not exceed 4 or the write below
-                    ' goes out of range.
-                    iEndBit = NumberOfBytes - 1
+                    ' This branch uses the limited count, not NumberOfBytes itself, because
+                    ' arrHelper has only slots 0 to 3.
+                    iEndBit = MyLimitedNumberOfByteTraitated - 1
                     StepForIndex = 1
 
                 Else
                     'se la direzione è da sinistra a destra allora ......
-                    iStartBit = (NumberOfBytes - 1)
+                    iStartBit = (MyLimitedNumberOfByteTraitated - 1)
                     iEndBit = 0
                     StepForIndex = -1
 
