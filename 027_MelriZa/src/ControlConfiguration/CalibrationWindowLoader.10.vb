@@ -141,6 +141,7 @@ Partial Module CalibrationWindowLoader
 
                 dbFolder = newFolder
                 dbName = nomeStartMdb
+                dbFullPath = newDbPath
             Else
                 ' With the same name nothing is copied. The layout is written into the current
                 ' file after confirmation.
