@@ -620,11 +620,11 @@ Partial Module CalibrationWindowLoader
                                         db.ELVENODtbTableRecordSet("ControlMax") = obj.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).ReadOnlyAddressValue()
 
 
-                                        ' controlStep is declared outside the loop and never
-                                        ' reset. A type 1 control, or a representation value not
-                                        ' listed here, therefore writes whatever the previous
-                                        ' control left (0 before the first one). Signed
-                                        ' representations always get 2.
+                                        ' controlStep is reset to 0 for each control. A type 1
+                                        ' control, or a representation value not listed here,
+                                        ' therefore writes 0. Signed representations always
+                                        ' get 2.
+                                        controlStep = 0
                                         Select Case controlType
 
                                             Case 11, 13
