@@ -70,6 +70,7 @@ Namespace ControlConfiguration
             End If
 
             Dim OutlookRegValue As String = masterReg.GetValue("")
+            masterReg.Close()
             If OutlookRegValue Is Nothing Then
                 Return False
             End If
@@ -147,8 +148,8 @@ Namespace ControlConfiguration
             If Path.GetDirectoryName(dbname) = Path.GetDirectoryName(dbname2) And Path.GetFileNameWithoutExtension(dbname) = Path.GetFileNameWithoutExtension(dbname2) Then
                 ' Only the first three characters of the extension are compared, counting the dot.
                 ' ".mdb" and ".mde" both give ".md" and count as the same file. An extension
-                ' shorter than three characters, including none, makes Substring throw.
-                If Path.GetExtension(dbname).Substring(0, 3) = Path.GetExtension(dbname2).Substring(0, 3) Then
+                ' shorter than three characters, including none, is compared whole.
+                If Left(Path.GetExtension(dbname), 3) = Left(Path.GetExtension(dbname2), 3) Then
                     dtbTrovato = True
                 End If
             End If
