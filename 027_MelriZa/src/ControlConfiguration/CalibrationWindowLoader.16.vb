@@ -293,6 +293,8 @@ Partial Module CalibrationWindowLoader
                                         Case MelriZa.CtrlTypeEnum.ConfigurAzione_LISTA_TARATURA
 
 
+                                        Case Else
+                                            CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.OkOnly, 54, Copertur)
                                     End Select
 
                                 End If
