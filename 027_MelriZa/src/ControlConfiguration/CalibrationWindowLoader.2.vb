@@ -531,10 +531,10 @@ Namespace ControlConfiguration
                 Dim loadedPrograms As List(Of DisplayState.ProgramInfo)
                 Dim missingPrograms As List(Of DisplayState.ProgramInfo)
                 Dim rowCounter As Integer
+                Dim xmlStream As FileStream = Nothing
 
                 Try
                     ds_win = New DataSet
-                    Dim xmlStream As FileStream = Nothing
                     Dim openStart As Long = My.Computer.Clock.TickCount
                     ' Opening is retried while TryOpenFileStream returns True. After more than
                     ' 5000 ms the lock is logged and the load is abandoned.
@@ -618,6 +618,16 @@ Namespace ControlConfiguration
                         GoTo uscita
                     End Try
                 Catch exOuter As Exception
+                    GallaNor.CommonModuleAC.SuperDebugPrint("catch: " & exOuter.Message)
+                    GallaNor.EvneZa.InstantErrorLog("Device XML read - Can't read db:" & dbNameSetAndVerified, True)
+                    If xmlStream IsNot Nothing Then
+                        Try
+                            xmlStream.Close()
+                        Catch ex2 As Exception
+                            GallaNor.CommonModuleAC.SuperDebugPrint("catch: " & ex2.Message)
+                            GallaNor.EvneZa.InstantErrorLog("Device XML read - can't close stream:" & dbNameSetAndVerified, True)
+                        End Try
+                    End If
                     DisplayState.FormStates(winIdx).StatoDatiModificati = False
                     DisplayState.FormStates(winIdx).Loaded = False
                     GoTo uscita
@@ -888,7 +898,7 @@ Namespace ControlConfiguration
                 End If
             End If
 
-            If Path.GetExtension(dbNameSetAndVerified).ToUpper() = ".WDB" Then
+            If Path.GetExtension(dbNameSetAndVerified).ToUpper() = ".CDB" Then
                 myDb.ELVENODtbSave()
             End If
 
@@ -921,7 +931,7 @@ Namespace ControlConfiguration
 ' these are changed, so they have nothing to restore.
 uscita:
             UpdateCommandVisibility()
-            If Path.GetExtension(dbNameSetAndVerified).ToUpper() = ".WDB" Then
+            If Path.GetExtension(dbNameSetAndVerified).ToUpper() = ".CDB" Then
                 myDb.Dispose()
             Else
                 ds_win = Nothing
