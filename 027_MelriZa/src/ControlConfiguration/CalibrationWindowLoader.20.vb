@@ -21,13 +21,13 @@ Partial Module CalibrationWindowLoader
         encrypted = False
 
         Dim y As Boolean = True
+        Dim stream As FileStream = Nothing
 
         Try
 
             dataSet = New DataSet
 
             Dim fileLocked As Boolean = False
-            Dim stream As FileStream = Nothing
             Dim startTick As Long = My.Computer.Clock.TickCount
 
             ' Loops while TryOpenFileStream returns True; once more than 5000 ms (Clock.TickCount)
@@ -139,6 +139,15 @@ Partial Module CalibrationWindowLoader
             End Try
 
         Catch ex As Exception
+
+            If stream IsNot Nothing Then
+                Try
+                    stream.Close()
+                Catch ex1 As Exception
+                    SuperDebugPrint("catch: " & ex1.Message)
+                    EvneZa.InstantErrorLog("Device XML read - can't close stream:" & filePath$, True)
+                End Try
+            End If
 
             Return False
 
