@@ -160,10 +160,10 @@ Partial Module CalibrationWindowLoader
             Exit Function
         End If
 
+        Dim fsh As FileStream = Nothing
         Try
             BaseDataSet = New DataSet
             Dim noStreamLock As Boolean = False
-            Dim fsh As FileStream = Nothing
             ' LastWriteTime is reused to hold the start tick of the open-retry wait, so on return
             ' it holds a tick count and not a file time.
             LastWriteTime = My.Computer.Clock.TickCount
@@ -261,6 +261,14 @@ Partial Module CalibrationWindowLoader
                 Exit Function
             End Try
         Catch ex As Exception
+            If fsh IsNot Nothing Then
+                Try
+                    fsh.Close()
+                Catch ex1 As Exception
+                    SuperDebugPrint("catch: " + ex1.Message)
+                    InstantErrorLog("Device XML read - can't close stream:" + reading_string, True)
+                End Try
+            End If
             DisplayState.FormStates(DisplayFormIniSectionIndex).StatoDatiModificati = False
             DisplayState.FormStates(DisplayFormIniSectionIndex).Loaded = False
             Exit Function
