@@ -167,7 +167,7 @@ Partial Module CalibrationWindowLoader
                           'aggiungiamo il device scelto dall'utente al gruppo BaseCollection
                           devicePath = Trim(UCase(devicePath))
                           Dim newDevice As DisplayState.ProgramInfo
-                          newDevice.Title = UCase(.DbMisBase_get())
+                          newDevice.Title = UCase(.DbMisCompleto_get())
                           newDevice.FilePath = UCase(devicePath)
                           newDevice.Version = baseDevice
                           loadedDevices.Add(newDevice)
@@ -819,7 +819,6 @@ Partial Module CalibrationWindowLoader
               ' Dictionary.Add throws on a duplicate ID and aborts the load. Controls added before
               ' it stay in the dictionary.
               controls.Add(.ID, newControl)
-              newControl.Dispose()
 
             End With
           Case Else
