@@ -89,7 +89,7 @@ Partial Module CalibrationWindowLoader
             ' Earlier substitutions for a missing database are looked up by title and by base name
             ' (Version) before the user is asked.
             For Each RecECF In DB_FullPathX_new_ListaTabelleECF
-                If Trim(UCase(RecECF.Title)) = Trim(UCase(CtrlWin.DbMisCompleto_get)) And RecECF.Version = TableEcfBaseDev Then
+                If Trim(UCase(RecECF.Title)) = Trim(UCase(CtrlWin.DbMisBase_get)) And RecECF.Version = TableEcfBaseDev Then
                     TableEcfDataDev = UCase(RecECF.FilePath)
                     Exit For
                 End If
