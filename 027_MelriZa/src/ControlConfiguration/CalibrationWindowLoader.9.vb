@@ -203,8 +203,8 @@ Namespace ControlConfiguration
             Next
 
             ' Event-sampled controls add nothing to the list. If they are the only ones, the text
-            ' is empty and the " oo" marker is never shown.
-            If SamplingRateAsFrequencyList.Count = 0 Then
+            ' holds only the " oo" marker.
+            If SamplingRateAsFrequencyList.Count = 0 AndAlso Not SamplingRateEventMode Then
                 MdiController.CurrentDeviceName = ""
 
             Else
@@ -219,8 +219,8 @@ Namespace ControlConfiguration
                     MdiController.CurrentDeviceName = MdiController.CurrentDeviceName + " oo;"
                 End If
 
-                ' The list is non-empty here, so the text always ends in ";". This drops only that
-                ' last separator before " )" is added.
+                ' A rate or the " oo" marker is always present here, so the text always ends in ";".
+                ' This drops only that last separator before " )" is added.
                 MdiController.CurrentDeviceName = MdiController.CurrentDeviceName.Substring(0, MdiController.CurrentDeviceName.Length - 1)
 
                 MdiController.CurrentDeviceName = MdiController.CurrentDeviceName + " )"
