@@ -114,8 +114,9 @@ MyExit:
             ControlConfiguration.CalibrationWindowLoader.Flags = App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(NomeDevice).CpVersion
             Dim Row() As System.Data.DataRow
             ' Only the first CalibrationType=1 row by ascending Counter is used. If no row
-            ' matches, Row(0) throws.
+            ' matches, the fields keep their previous values.
             Row = Dataset.Tables("MemoryMap").Select("CalibrationType=1", "Counter ASC")
+            If Row.Length > 0 Then
             ' An empty column clears the field, so a value left from a previous device is not
             ' kept.
             If CStr(Row(0)("XA_DefaultStatusAddress")) <> "" Then
@@ -127,6 +128,7 @@ MyExit:
                 ControlConfiguration.CalibrationWindowLoader.LearnStatusDetail = CStr(Row(0)("XA_EnableAddress"))
             Else
                 ControlConfiguration.CalibrationWindowLoader.LearnStatusDetail = ""
+            End If
             End If
         End If
         Dataset.Dispose()
