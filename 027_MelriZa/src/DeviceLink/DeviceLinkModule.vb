@@ -25,6 +25,7 @@ Module DeviceLinkModule
     Private receivedFrame() As Byte
 
     Private frameReceived As Boolean
+    Private committedFrame() As Byte
     Public ConnectionMode As Integer
     ''' <summary>
     ''' 0 means not detected yet. 1 and 2 are set from the first reply byte.
@@ -664,7 +665,7 @@ errPORTA_NON_VALIDA2:
         Dim byteTemp() As Byte
 
         ' frameReceived is not cleared here. The last TCP frame is parsed again on every poll
-        ' until a new one arrives or ClearFrameReceived runs.
+        ' until a new one arrives or ClearFrameReceived runs, but a frame commits only once.
         If frameReceived Then
             If receivedFrame IsNot Nothing AndAlso receivedFrame.Length >= 8 Then
 
@@ -710,7 +711,8 @@ errPORTA_NON_VALIDA2:
                     If receivedFrame(receivedFrame.Length - 1) = APACy Then
                         DataValid = True
 
-                        If ETHidxyzAVR = 33 Then
+                        If ETHidxyzAVR = 33 AndAlso receivedFrame IsNot committedFrame Then
+                            committedFrame = receivedFrame
                             PotentiometerCalibrationModule.CommitCalibrationChanges()
                         End If
                     End If
@@ -781,16 +783,15 @@ errPORTA_NON_VALIDA2:
                                 Dim codaTimeOut1 As Long = My.Computer.Clock.TickCount
                                 Dim byteDisponibili As Integer = 0
 
-                                ' byteAttesi starts at 0 on every call, so the wait ends on the
-                                ' first byte that arrives or after 100 ms. The read below takes
-                                ' whatever has arrived by then.
+                                ' The timer restarts whenever BytesToRead changes, so the wait
+                                ' ends once no new byte has arrived for 100 ms. The read below
+                                ' takes whatever has arrived by then.
                                 Do While My.Computer.Clock.TickCount - codaTimeOut1 < 100
                                     Try
                                         byteDisponibili = MdiController.MdiForm.GetPotSerialPort().BytesToRead
                                         If byteAttesi <> byteDisponibili Then
                                             codaTimeOut1 = My.Computer.Clock.TickCount
                                             byteAttesi = byteDisponibili
-                                            Exit Do
                                         End If
                                     Catch ex As Exception
                                         SuperDebugPrint(ex.Message)
