@@ -318,9 +318,9 @@ Module CommonHelpers
         If Not UguaglianzaTollerante(in_multiplier, 1.0) Then
             ' Worked example: 10 × 1.5 gives 15. Size is in f's own unit.
             Dim new_size As Single = CSng(f.Size * in_multiplier)
-            ' f is ByRef, so the caller's variable now points to a new Font. This constructor uses
-            ' its default unit, points, whatever unit f had.
-            f = New Font(f.FontFamily, new_size, f.Style)
+            ' f is ByRef, so the caller's variable now points to a new Font. The new Font keeps
+            ' the same unit that f had.
+            f = New Font(f.FontFamily, new_size, f.Style, f.Unit)
         End If
     End Sub
 
