@@ -217,10 +217,10 @@ Module LogManager
                                         Case CtrlTypeEnum.CALIBRATION_SCALAR, CtrlTypeEnum.CALIBRATION_ARRAY
 
                                             ln = False
+                                            Exit For
                                     End Select
-                                    ' The For Each stops after the first control, so that control
-                                    ' alone decides whether a calibration display is left out.
-                                    Exit For
+                                    ' The For Each stops at the first calibration scalar or array,
+                                    ' which leaves the calibration display out.
 
                                 Next
 
@@ -616,6 +616,7 @@ Module LogManager
         fileNum = FreeFile()
         'apro il file in scrittura
         FileOpen(fileNum, initialPath, OpenMode.Output, OpenAccess.Default, OpenShare.LockWrite)
+        Try
         '8.3 standardizzo la data/ora
         PrintLine(fileNum, Format(creationTime, "yyyy/MM/dd HH:mm:ss"))
         PrintLine(fileNum, " ")
@@ -838,7 +839,9 @@ Module LogManager
 
 
         PrintLine(fileNum, " ")
-        FileClose(fileNum)
+        Finally
+            FileClose(fileNum)
+        End Try
         ' LastExportTick is set only after the file is closed, so the same-tick guard applies to
         ' completed exports.
         LastExportTick = My.Computer.Clock.TickCount
@@ -935,6 +938,7 @@ Module LogManager
             CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.OkOnly, 401, Nothing)
             myWorkBook = Nothing
 
+            myAppXL.Quit()
             myAppXL = Nothing
 
             Return
@@ -1176,6 +1180,7 @@ Module LogManager
             Catch ex As Exception
                 CommonModuleAC.SuperDebugPrint(ex.Message)
             End Try
+            myAppXL.Quit()
             Return
         Else
 
@@ -1195,6 +1200,7 @@ Module LogManager
                 Catch ex1 As Exception
                     CommonModuleAC.SuperDebugPrint(ex1.Message)
                 End Try
+                myAppXL.Quit()
 
                 CommonHelpers.ShowDataSetMessageBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, MsgBoxStyle.OkOnly, 402, Nothing)
             End Try
