@@ -502,10 +502,11 @@ Module DisplayWorkspaceModule
 
                                     .Rows.Add()
                                     With .Rows(.Rows.Count - 1)
-                                        ' PageIndex is the tab position found by the window's
-                                        ' subtitle at export time. Import uses it as an index into
+                                        ' PageIndex is the window's page position, found by its
+                                        ' subtitle, counting only the pages written to
+                                        ' DisplayPages. Import uses it as an index into
                                         ' the pages it recreates from DisplayPages.
-                                        .Item("PageIndex") = ControlConfiguration.CalibrationWindowLoader.FindTabIndexByName(AppState.DisplayState.DisplayForms(i).Subtitle)
+                                        .Item("PageIndex") = GetExportedPageIndex(AppState.DisplayState.DisplayForms(i).Subtitle)
 
                                         ' BarIndex is written only in fixed window mode. Otherwise
                                         ' it stays DBNull, and import falls back to the first
@@ -563,7 +564,7 @@ Module DisplayWorkspaceModule
                                         .Rows.Add()
                                         With .Rows(.Rows.Count - 1)
 
-                                            .Item("PageIndex") = ControlConfiguration.CalibrationWindowLoader.FindTabIndexByName(AppState.DisplayState.DisplayForms(i).Subtitle)
+                                            .Item("PageIndex") = GetExportedPageIndex(AppState.DisplayState.DisplayForms(i).Subtitle)
 
                                             If AppState.DisplayState.RefreshCounter = MelriZa.WINDOW_MODE.FIXED_WINDOW_MODE Then
 
@@ -760,6 +761,7 @@ Module DisplayWorkspaceModule
                             Dim row As DataRow
 
                             For Each row In .Rows
+                                Try
                                 Dim barIndex As String = ""
 
                                 If .Columns.Contains("BarIndex") Then
@@ -835,6 +837,9 @@ Module DisplayWorkspaceModule
 
                                 End If
 
+                                Catch ex As Exception
+                                    GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)
+                                End Try
                             Next
 
 
@@ -849,6 +854,7 @@ Module DisplayWorkspaceModule
                             Dim row As DataRow
 
                             For Each row In .Rows
+                                Try
                                 Dim barIndex As String = ""
 
                                 If .Columns.Contains("BarIndex") Then
@@ -899,6 +905,9 @@ Module DisplayWorkspaceModule
 
                                 End If
 
+                                Catch ex As Exception
+                                    GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)
+                                End Try
                             Next
 
 
@@ -1215,6 +1224,7 @@ Module DisplayWorkspaceModule
                             End If
 
                             For Each row In .Rows
+                                Try
 
                                 Dim pageIndex As Integer
                                 ' PageIndex is used as an index into the tab list rebuilt above,
@@ -1271,6 +1281,9 @@ Module DisplayWorkspaceModule
 
                                 OpenDisplayWindow(left, top, right, bottom, ws, pageIndex, barIndex, pathBuff, displayrelativepath, diplayname)
 
+                                Catch ex As Exception
+                                    GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)
+                                End Try
 
                             Next
 
@@ -1300,6 +1313,7 @@ Module DisplayWorkspaceModule
                             Dim row As DataRow
 
                             For Each row In .Rows
+                                Try
 
                                 Dim diplayname As String = CType(row.Item("DisplayName"), String)
 
@@ -1320,6 +1334,9 @@ Module DisplayWorkspaceModule
                                 ' passed in the bar position.
                                 OpenFloatingDisplayWindow(left, top, right, bottom, ws, "", pathBuff, displayrelativepath, diplayname)
 
+                                Catch ex As Exception
+                                    GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)
+                                End Try
 
                             Next
 
@@ -1338,6 +1355,7 @@ Module DisplayWorkspaceModule
                             End If
 
                             For Each row In .Rows
+                                Try
 
                                 Dim pageIndex As Integer
                                 If IsDBNull(row.Item("PageIndex")) Then
@@ -1387,6 +1405,9 @@ Module DisplayWorkspaceModule
 
                                 OpenCalibrationDisplayWindow(left, top, right, bottom, ws, pageIndex, barIndex, pathBuff, displayrelativepath, diplayname)
 
+                                Catch ex As Exception
+                                    GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)
+                                End Try
 
                             Next
 
@@ -1622,6 +1643,21 @@ Module DisplayWorkspaceModule
         End If
 
     End Sub
+    ''' <summary>
+    ''' Tab position of the named page, not counting hidden tabs placed before it.
+    ''' </summary>
+    Private Function GetExportedPageIndex(ByVal pageName As String) As Integer
+        Dim idx As Integer = ControlConfiguration.CalibrationWindowLoader.FindTabIndexByName(pageName)
+        Dim result As Integer = idx
+        Dim k As Integer
+        For k = 0 To idx - 1
+            If App.Devices.MdiController.MdiForm.PagesTabStrip.Tabs(k).Name = ZenmeRix.MainModule.GetHiddenTabName() Then
+                result -= 1
+            End If
+        Next
+        Return result
+    End Function
+
     ''' <summary>
     ''' ExportRequested is cleared even when the workspace folder is missing, so ExportWorkspace
     ''' returns "" until it is set again.
