@@ -191,7 +191,7 @@ Module EngineOnOffHelper
                                         Dim temp(-1) As Byte
                                         ReadStat = MdiController.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(DisplayState.IsTooltipShown, CommandPath, SendComm.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).ReadOnlyAddressValue, SendComm.VarAddressAndSize.VarSource.VariableDesignedSize(DisplayState.IsTooltipShown), WaitDataRai, ToECUPos, temp)
                                         REM check data quality
-                                        If temp(2) = RealValue + 128 Then
+                                        If temp IsNot Nothing AndAlso temp.Length > 2 AndAlso temp(2) = RealValue + 128 Then
                                             REM ok
                                         Else
                                             REM restituirà un valore nullo in quanto variabile dummy
@@ -207,7 +207,7 @@ Module EngineOnOffHelper
                                         Dim temp(-1) As Byte
                                         ReadStat = MdiController.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(DisplayState.IsTooltipShown, CommandPath, SendComm.VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).ReadOnlyAddressValue, SendComm.VarAddressAndSize.VarSource.VariableDesignedSize(DisplayState.IsTooltipShown), WaitDataRai, ToECUPos, temp)
                                         REM check data quality
-                                        If temp(2) = RealValue + 128 Then
+                                        If temp IsNot Nothing AndAlso temp.Length > 2 AndAlso temp(2) = RealValue + 128 Then
                                             REM ok
                                         Else
                                             REM restituirà un valore nullo in quanto variabile dummy
