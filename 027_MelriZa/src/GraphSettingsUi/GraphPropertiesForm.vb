@@ -165,7 +165,7 @@ Friend Class GraphPropertiesForm
 
     Private Sub CMD2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command_background_color.Click
 
-        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.GRAPH_DATA_STRUCT.BackColor)
+        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.EDIT_Graph_STRUCT.BackColor)
         ' Azzera_Dialogs is forced True only while the colour dialog is open. Its earlier value is
         ' put back afterwards rather than set to False.
         Dim Temp_Old_Azzera_Dialogs As Boolean = MdiController.Azzera_Dialogs
@@ -185,7 +185,7 @@ Friend Class GraphPropertiesForm
 
     Private Sub CMD3_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command_Grid_color.Click
 
-        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.GRAPH_DATA_STRUCT.GridColor)
+        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.EDIT_Graph_STRUCT.GridColor)
         ' This uses the same save, force and restore of Azzera_Dialogs as the background picker.
         Dim Temp_Old_Azzera_Dialogs As Boolean = MdiController.Azzera_Dialogs
         MdiController.Azzera_Dialogs = True
@@ -201,7 +201,7 @@ Friend Class GraphPropertiesForm
 
     Private Sub CMD4_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command_NormalLine_Color.Click
 
-        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.GRAPH_DATA_STRUCT.LinesColor)
+        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.EDIT_Graph_STRUCT.LinesColor)
         ' This uses the same save, force and restore of Azzera_Dialogs as the background picker.
         Dim Temp_Old_Azzera_Dialogs As Boolean = MdiController.Azzera_Dialogs
         MdiController.Azzera_Dialogs = True
@@ -217,7 +217,7 @@ Friend Class GraphPropertiesForm
 
     Private Sub CMD5_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command_HighlightedLine_Color.Click
 
-        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.GRAPH_DATA_STRUCT.HLineColor)
+        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.EDIT_Graph_STRUCT.HLineColor)
         ' This uses the same save, force and restore of Azzera_Dialogs as the background picker.
         Dim Temp_Old_Azzera_Dialogs As Boolean = MdiController.Azzera_Dialogs
         MdiController.Azzera_Dialogs = True
@@ -233,7 +233,7 @@ Friend Class GraphPropertiesForm
 
     Private Sub CMD6_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command_Cursor_Color.Click
 
-        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.GRAPH_DATA_STRUCT.CursorColor)
+        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.EDIT_Graph_STRUCT.CursorColor)
         ' This uses the same save, force and restore of Azzera_Dialogs as the background picker.
         Dim Temp_Old_Azzera_Dialogs As Boolean = MdiController.Azzera_Dialogs
         MdiController.Azzera_Dialogs = True
@@ -249,7 +249,7 @@ Friend Class GraphPropertiesForm
 
     Private Sub CMD7_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command_CurrentValue_Color.Click
 
-        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.GRAPH_DATA_STRUCT.CurrentValueColor)
+        _colorDialog.Color = IxneLor.FormAndControlModule.GetNETColorFromInt(ChartColorSettings.EDIT_Graph_STRUCT.CurrentValueColor)
         ' This uses the same save, force and restore of Azzera_Dialogs as the background picker.
         Dim Temp_Old_Azzera_Dialogs As Boolean = MdiController.Azzera_Dialogs
         MdiController.Azzera_Dialogs = True
