@@ -20,8 +20,8 @@ Friend Class InputBoxForm
         IxneLor.FormAndControlModule.Carico_lingua_form(App.Devices.MdiController.LanguageDataSet, AppState.DisplayState.TitleText, Me, Me.Name, False)
         Me.KeyPreview = True
         With App.Dialogs.InputDialogHelper._state
-            Prompt.Text = Trim(.Title)
-            Me.Text = Trim(.Prompt)
+            Prompt.Text = Trim(.Prompt)
+            Me.Text = Trim(.Title)
             If .IsOptionalFlag Then
                 Testo.Visible = False
                 TestoMultiline.Visible = True
