@@ -305,10 +305,11 @@ Public Class AlarmClass
                 'FAI LO SCREENCAPTURE
                 Try
                     'cattura lo screen nella sola area di working!
-                    Dim bitmap As New Bitmap(My.Computer.Screen.WorkingArea.Width, My.Computer.Screen.WorkingArea.Height)
+                    Using bitmap As New Bitmap(My.Computer.Screen.WorkingArea.Width, My.Computer.Screen.WorkingArea.Height)
 
                     Dim capture As Graphics = Graphics.FromImage(bitmap)
                     capture.CopyFromScreen(New Point(0, 0), Point.Empty, bitmap.Size)
+                    capture.Dispose()
                     ' The name has one-second resolution. An older file with the same name is
                     ' deleted first, and if that fails no attachment is added.
                     fileName = IO.Path.Combine(Path.GetTempPath(), "screenshot " + Now.ToString("yyyy-MM-dd HH-mm-ss") + ".jpg")
@@ -325,11 +326,12 @@ Public Class AlarmClass
                         Dim icolor As ImageCodecInfo = GetEncoder("image/jpeg")
                         Dim ptc As System.Drawing.Imaging.Encoder = System.Drawing.Imaging.Encoder.Quality
                         Dim parms As New EncoderParameters(1)
-                        Dim p As New EncoderParameter(ptc, CType(255, Long))
+                        Dim p As New EncoderParameter(ptc, CType(100, Long))
                         parms.Param(0) = p
                         bitmap.Save(fileName, icolor, parms)
                         tmpFileList.Add(fileName)
                     End If
+                    End Using
                 Catch
                 End Try
 
