@@ -18,6 +18,7 @@ Public Class ChildForm_METRO
 
         ' Aggiungere le eventuali istruzioni di inizializzazione dopo la chiamata a InitializeComponent().
         myWindowIndex = in_windowindex
+        Me.KeyPreview = True
         MainContainer = New ScreenContent(myWindowIndex)
 
         MainContainer.VScrollBarO.Visible = False
