@@ -85,7 +85,7 @@ Public Class Controllo_SliderDouble2
                         TripliDoppiaParolaAlto = CULng(Math.Pow(256, crry_NoByteFiltratoPerVarPotenziometro) / 2 - 1)
                     Else
                         DoppiaParola = 0
-                        TripliDoppiaParolaAlto = CULng(Math.Pow(256, crry_NoByteFiltratoPerVarPotenziometro))
+                        TripliDoppiaParolaAlto = CULng(Math.Pow(256, crry_NoByteFiltratoPerVarPotenziometro) - 1)
                     End If
                 Catch ex As Exception
                     SuperDebugPrint(ex.Message)
