@@ -299,8 +299,8 @@ Partial Public Class Controllo_tipo_CalibrationArray
             nuovoMaxAss += Ampiezza / 10
 
             axisView = New NRangeAxisView(New NRange1DD(nuovoMinAss, nuovoMaxAss), True, True)
-            ' The view is replaced only when both its begin and its end differ from the new range.
-            If ChartTemp.Axis(StandardAxis.PrimaryY).View.GetViewRange(New NRange1DD, False).Begin <> nuovoMinAss And ChartTemp.Axis(StandardAxis.PrimaryY).View.GetViewRange(New NRange1DD, False).End <> nuovoMaxAss Then
+            ' The view is replaced when its begin or its end differs from the new range.
+            If ChartTemp.Axis(StandardAxis.PrimaryY).View.GetViewRange(New NRange1DD, False).Begin <> nuovoMinAss Or ChartTemp.Axis(StandardAxis.PrimaryY).View.GetViewRange(New NRange1DD, False).End <> nuovoMaxAss Then
                 ChartTemp.Axis(StandardAxis.PrimaryY).View = axisView
             End If
             If Not ChartTemp.Axis(StandardAxis.PrimaryY).Visible Then
@@ -463,7 +463,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
                         AppState.DisplayState.FormStates(ArrayIndex).StripVXName = Dr5(BPPrefix1 & "Label")
                         AppState.DisplayState.FormStates(ArrayIndex).StripVYName = Dr("VarName" & AppState.DisplayState.TitleText)
-                        AppState.DisplayState.FormStates(ArrayIndex).StripTitle = CStr(Dr6(BPPrefix1 & "Label")) & " " & GetHeaderText(s, 0)
+                        AppState.DisplayState.FormStates(ArrayIndex).StripTitle = CStr(Dr6(BPPrefix2 & "Label")) & " " & GetHeaderText(s, 0)
 
 
                         s = cellX
