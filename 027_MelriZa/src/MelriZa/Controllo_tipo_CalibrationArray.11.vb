@@ -144,7 +144,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
 
     Private Sub HandleCalibrationClick(MouseButton As MouseButtons)
-        If MouseButton = 2 Then
+        If MouseButton = MouseButtons.Right Then
             Exit Sub
         End If
 
