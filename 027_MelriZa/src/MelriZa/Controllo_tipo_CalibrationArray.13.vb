@@ -823,6 +823,9 @@ Partial Public Class Controllo_tipo_CalibrationArray
       '
       ' qusto è il Breakpoint attuale
       '
+      ir = Math.Min(DisplayState.FormStates(ArrayIndex).Lastr_trovato, GetRowCount() - 1)
+      jr = Math.Min(DisplayState.FormStates(ArrayIndex).Lastc_trovato, GetColumnCount() - 1)
+      '
     End If
     '
     ChartVar_animated_pre_C_BP = jr
