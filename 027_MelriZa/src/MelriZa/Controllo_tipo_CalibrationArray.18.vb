@@ -63,6 +63,7 @@ Partial Class Controllo_tipo_CalibrationArray
         Dim g As Graphics = Graphics.FromImage(c)
         Dim p As Brush = New SolidBrush(Color.FromArgb(255, 255, 255, 255))
         g.FillPolygon(p, GetCrossPolygon(New RectangleF(0, 0, i - 1, i - 1), halfWidth + 1))
+        p.Dispose()
         p = New SolidBrush(fillColor)
         g.FillPolygon(p, GetCrossPolygon(New RectangleF(0, 0, i - 1, i - 1), halfWidth))
         p.Dispose()
@@ -300,7 +301,7 @@ Partial Class Controllo_tipo_CalibrationArray
 
         ' The start value is Int32.MaxValue, so the first corner always wins. A later corner
         ' replaces it only when strictly closer, so ties keep the earlier corner.
-        Dim distance As Integer = Int32.MaxValue
+        Dim distance As Double = Int32.MaxValue
 
         For i = 0 To 3
             modelPoint.X = CType(serie.XValues(aPoints(i).x), Single)
@@ -321,7 +322,7 @@ Partial Class Controllo_tipo_CalibrationArray
             distanceNow = Math.Sqrt((Math.Pow(CType(point2d.X - mouse_x, Double), 2) + Math.Pow(CType(point2d.Y - mouse_y, Double), 2)))
 
             If distanceNow < distance Then
-                distance = CInt(distanceNow)
+                distance = distanceNow
 
                 extern_current_x_index = aPoints(i).x
                 extern_current_z_index = aPoints(i).z
