@@ -518,7 +518,7 @@ Partial Class Controllo_tipo_CalibrationArray
                     End If
                     x = ScalingV.BintoingDouble_X(s, _maxIndex, _isPointSelected)
                     SetCalibrationLabel(m, c, x)
-                    ArrayContent.Vettore_visualizzato(0, m, c) = CInt(s)
+                    ArrayContent.Vettore_visualizzato(0, m, c) = CInt(If((s And &HFFFFFFFFUL) > &H7FFFFFFFUL, CLng(s And &HFFFFFFFFUL) - &H100000000L, CLng(s And &HFFFFFFFFUL)))
                 Next
             Next
             SetGridHeaderColor(Grid_New, 0, 0, LandaVik.LorneNex.COLORE_VALORI)
@@ -615,7 +615,7 @@ Partial Class Controllo_tipo_CalibrationArray
 
             IsReadOnly = False
 
-            TmpReferenceChannelName = CStr(AppState.DisplayState.FormStates(ArrayIndex).CalibrationArrayElementBp1DataRow.Item("Var_ReferenceChannel"))
+            TmpReferenceChannelName = CStr(AppState.DisplayState.FormStates(ArrayIndex).CalibrationArrayElementValuesDataRow.Item("Var_ReferenceChannel"))
 
             TmpReferenceChannelBP1Name = CStr(AppState.DisplayState.FormStates(ArrayIndex).CalibrationArrayElementBp1DataRow.Item(AppState.DisplayState.FormStates(ArrayIndex).CalibrationArrayElementBp1Prefix & "ReferenceChannel"))
 
