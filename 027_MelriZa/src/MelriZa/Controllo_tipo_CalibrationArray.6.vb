@@ -174,6 +174,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
             ctrlwin_local = ControlConfiguration.CalibrationWindowLoader.FindCtrlByKey(CtrlWinKey, False)
         Catch ex As Exception
             SuperDebugPrint(ex.Message)
+            IsHandlingCommand = False
             Exit Sub
         End Try
 
