@@ -40,8 +40,8 @@ Partial Public Class Controllo_tipo_CalibrationArray
             Call SetToolbarItemEnable(ToolStripVettore.Items("BUTTON08"), DisplayState.MinWidth = 1)
             Call SetToolbarItemEnable(ToolStripVettore.Items("BUTTON09"), DisplayState.MinWidth = 1)
         End If
-        ToolStripVettore.Items("SEPARATOREMODIFICHE").Visible = GetToolbarItemVisibility(ToolStripVettore.Items("BUTTON08")) Or GetToolbarItemVisibility(ToolStripVettore.Items("BUTTON09")) Or GetToolbarItemVisibility(ToolStripOnLine.Items("BUTTON23")) Or GetToolbarItemVisibility(ToolStripVettore.Items("BUTTON24"))
         Call SetToolbarItemVisibility(ToolStripVettore.Items("BUTTON24"), HasSavedState And DisplayState.MinWidth = 1)
+        ToolStripVettore.Items("SEPARATOREMODIFICHE").Visible = GetToolbarItemVisibility(ToolStripVettore.Items("BUTTON08")) Or GetToolbarItemVisibility(ToolStripVettore.Items("BUTTON09")) Or GetToolbarItemVisibility(ToolStripOnLine.Items("BUTTON23")) Or GetToolbarItemVisibility(ToolStripVettore.Items("BUTTON24"))
         Call SetToolbarItemEnable(ToolStripVettore.Items("BUTTON24"), HasSavedState And DisplayState.MinWidth = 1)
 
 
@@ -339,14 +339,14 @@ Partial Public Class Controllo_tipo_CalibrationArray
                 i1 = ChartVar_animated_C_BP - cc
                 j1 = ChartVar_animated_R_BP - rr
 
-                ' An index above the grid size goes to the last index and a negative one goes to
+                ' An index at or above the grid size goes to the last index and a negative one goes to
                 ' 0. The size check below still guards the index before it is used.
-                If i1 > gridSeries.Data.GridSizeX Then
+                If i1 >= gridSeries.Data.GridSizeX Then
                     i1 = gridSeries.Data.GridSizeX - 1
                 ElseIf i1 < 0 Then
                     i1 = 0
                 End If
-                If j1 > gridSeries.Data.GridSizeZ Then
+                If j1 >= gridSeries.Data.GridSizeZ Then
                     j1 = gridSeries.Data.GridSizeZ - 1
                 ElseIf j1 < 0 Then
                     j1 = 0
@@ -384,8 +384,9 @@ Partial Public Class Controllo_tipo_CalibrationArray
 
             End If
 
-            ' The pen and Graphics are released once all markers have been drawn.
+            ' The pen, brush and Graphics are released once all markers have been drawn.
             colorBp_bmp.Dispose()
+            brushBp_bmp.Dispose()
             g.Dispose()
 
         End With
@@ -465,6 +466,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
             'valuta disegno puntino animato
             If ChartVar_ValidAnimationPoint Then
 
+                thirdbps_value = 0#
                 If ChartVar_animated_C_BP - ArrayColumn >= 0 And ChartVar_animated_C_BP - ArrayColumn <= UBound(Dati3d.matrix3d, 1) And ChartVar_animated_R_BP - ArrayRow >= 0 And ChartVar_animated_R_BP - ArrayRow <= UBound(Dati3d.matrix3d, 2) Then
                     Dim point As Point3d = Dati3d.matrix3d(ChartVar_animated_C_BP - ArrayColumn, ChartVar_animated_R_BP - ArrayRow)
                     thirdbps_value = point.y
