@@ -83,8 +83,11 @@ Public Class Controllo_tipo_LinearGauge
         ' Restarting this watch makes Let_Gauge_Pointer_Value ignore live values for 150 ms after
         ' each raise, so the incoming value does not snap the pointer back while the operator is
         ' still moving it.
+        ' Each pending value is reported once, then cleared.
+        Dim newvalue As Double = valuetobeset
+        valuetobeset = Double.NaN
         joystickWatch.Restart()
-        RaiseEvent MyGauge_PointerChanged_Event(icona_ctrlWinKey, valuetobeset)
+        RaiseEvent MyGauge_PointerChanged_Event(icona_ctrlWinKey, newvalue)
 
     End Sub
     Public Event MyGauge_PointerChanged_Event(ByVal MyCtrlWinKey As String, ByVal newvalue As Double)
