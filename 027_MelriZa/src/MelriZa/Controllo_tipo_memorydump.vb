@@ -28,6 +28,7 @@ Public Class Controllo_tipo_memorydump
         ' Aggiungere le eventuali istruzioni di inizializzazione dopo la chiamata a InitializeComponent()
         '
         m_CtrlWinKey = IN_ctrlWinKey
+        m_SizeRatio = CSng(SizeRatio)
         ' Stays hidden until the owner sets Visible.
         Me.Visible = False
     End Sub
@@ -35,8 +36,7 @@ Public Class Controllo_tipo_memorydump
 
 #Region "variabili interne"
     ''' <summary>
-    ''' Stays 0 until SizeRatio is set, and every scaled getter divides by it, so set SizeRatio
-    ''' before any other property.
+    ''' Taken from the constructor's ratio argument, and every scaled getter divides by it.
     ''' </summary>
     Private m_SizeRatio As Single
     Private m_CtrlWinKey As String
