@@ -79,6 +79,7 @@ Partial Public Class Controllo_tipo_potenziometro
         SizeRatio = IN_sizeratio
         Past_ctrlWinKey = IN_ctrlWinKey
         InitializeComponent()
+        AddHandler _potValueBox.MouseWheel, AddressOf MyPotValue_MouseWheel
         ' The control is created hidden, so the caller has to set Visible to show it.
         Me.Visible = False
 
@@ -609,13 +610,12 @@ Partial Public Class Controllo_tipo_potenziometro
         ' the same object in the clone and in the original.
         cloned = DirectCast(MemberwiseClone(), Controllo_tipo_potenziometro)
 
-        ' These lines copy array references only. The clone and the original read and write the
-        ' same breakpoint and table arrays.
-        cloned.BreaK_3d_2_valore = BreaK_3d_2_valore
-        cloned.BreaK_3d_2_byte_inizio = BreaK_3d_2_byte_inizio
+        ' These lines give the clone its own copies of the breakpoint and table arrays.
+        cloned.BreaK_3d_2_valore = DirectCast(BreaK_3d_2_valore.Clone, Double())
+        cloned.BreaK_3d_2_byte_inizio = DirectCast(BreaK_3d_2_byte_inizio.Clone, Integer())
 
-        cloned.Vettore_visualizzato = Vettore_visualizzato
-        cloned.Vettore_default = Vettore_default
+        cloned.Vettore_visualizzato = DirectCast(Vettore_visualizzato.Clone, Integer(,))
+        cloned.Vettore_default = DirectCast(Vettore_default.Clone, Integer(,))
 
         ' The scalings and reference channels are replaced with their own Clone results, instead
         ' of the references MemberwiseClone left in place.
@@ -743,7 +743,7 @@ Partial Public Class Controllo_tipo_potenziometro
         AppState.DisplayState.KbWheelVarValueByOneChar = movement
     End Sub
 
-    Private Sub MyPotValue_MouseWheel(sender As Object, e As MouseEventArgs) Handles MyPotTitle.MouseWheel
+    Private Sub MyPotValue_MouseWheel(sender As Object, e As MouseEventArgs)
         Dim movement As Integer = e.Delta
         AppState.DisplayState.KbWheelVarValueByOneChar = movement
     End Sub
