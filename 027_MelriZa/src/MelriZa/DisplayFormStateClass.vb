@@ -308,12 +308,13 @@ Public Class DisplayFormStateClass
             Dim databaseChainedToPrimaryKey As Boolean
             databaseChainedToPrimaryKey = False
             If JalvaNoObj.MyRead_DEVICE_MACRO(MyRemotableDatabaseManagementInterfaceObj, App.Devices.MdiController.RemoteAgent, App.Devices.MdiController.CurrentAlterDeviceMode, Redraw_control_from_variable_DbDeviceDiverso.Dataset, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(JalvaNoObj.Xmlforce(JalvaNoObj.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(FullPathDeviceName))), IPlocalhostAddress_int, Raw0Pack1Ascii2_int, FastSend_NoTorn_int, FullPathOpenedDBname_str, False, databaseIsEncrypted, databaseChainedToPrimaryKey, False, True) Then
-                ' The name is stored only on success. After a failure the old name stays, so the
-                ' next call with the new device differs again and retries.
+                ' The name is stored only on success. After a failure the name is emptied, so the
+                ' next call with any device differs again and retries.
                 Redraw_control_from_variable_DbDeviceDiverso.FullPathDatabaseName = JalvaNoObj.Xmlforce(JalvaNoObj.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(FullPathDeviceName))
                 Redraw_control_from_variable_DbDeviceDiverso.databaseIsEncrypted = databaseIsEncrypted
                 Return True
             Else
+                Redraw_control_from_variable_DbDeviceDiverso.FullPathDatabaseName = ""
                 Return False
             End If
 
