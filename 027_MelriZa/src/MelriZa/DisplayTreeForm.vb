@@ -70,7 +70,7 @@ Public Class DisplayTreeForm
     End Sub
     ''' <summary>
     ''' Matching ignores case because both texts are upper-cased. A parent is tested before its
-    ''' children. A matching child then shows and expands its direct parent, even if that parent was
+    ''' children. A matching child then shows and expands all of its ancestors, even if they were
     ''' hidden for not matching.
     ''' </summary>
     Private Overloads Sub hideTreeNodes(ByVal parentnode As DevComponents.AdvTree.Node, ByVal searchstring As String)
@@ -99,10 +99,12 @@ Public Class DisplayTreeForm
                     childnode.Visible = False
                 Else
                     childnode.Visible = True
-                    If childnode.Parent IsNot Nothing Then
-                        childnode.Parent.Visible = True
-                        childnode.Parent.Expanded = True
-                    End If
+                    Dim ancestor As DevComponents.AdvTree.Node = childnode.Parent
+                    While ancestor IsNot Nothing
+                        ancestor.Visible = True
+                        ancestor.Expanded = True
+                        ancestor = ancestor.Parent
+                    End While
                 End If
                 Call hideTreeNodes(childnode, searchstring)
             Next
