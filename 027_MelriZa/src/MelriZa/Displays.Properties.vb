@@ -21,6 +21,7 @@ Partial Public Class FrmProperties
 
         Dim fontDiciamo_Gauche As Font
         fontDiciamo_Gauche = New Font(Control.DefaultFont.Name, GetCustomFontSize(DisplayState.ScaleFactor), Drawing.FontStyle.Bold)
+        fontDiciamo_Gauche.Dispose()
 
         GeneralGrid.Rows(0).Cells(_valueColumnIndex).Value = IO.Path.GetFileNameWithoutExtension(CurrentWindow.DbMisBase_get())
         GeneralGrid.Rows(0).Visible = True
@@ -215,6 +216,7 @@ Partial Public Class FrmProperties
 
         Dim fontDiciamo_Gauche As Font
         fontDiciamo_Gauche = New Font(Control.DefaultFont.Name, GetCustomFontSize(DisplayState.ScaleFactor), Drawing.FontStyle.Bold)
+        fontDiciamo_Gauche.Dispose()
 
         GeneralGrid.Rows(0).Cells(_valueColumnIndex).Value = IO.Path.GetFileNameWithoutExtension(CurrentWindow.DbMisBase_get())
         GeneralGrid.Rows(0).Visible = True
