@@ -154,7 +154,7 @@ Public Module FormAndControlModule32
             Mybuttons = CInt(U_buttons) And &H7
             ' This strips the low byte and keeps the default-button bits. For example YesNo +
             ' DefaultButton2 = 4 + 256 = 260 gives buttons 4 and default 256, which is Button2.
-            Mydeault = CInt(U_buttons) - (CInt(U_buttons) Mod &H100)
+            Mydeault = CInt(U_buttons) And &H300
 
             ' MsgBoxResult and DialogResult share values for OK through No, so the cast keeps the
             ' answer.
@@ -223,6 +223,16 @@ Public Module FormAndControlModule32
                     defaultButton = MessageBoxDefaultButton.Button1
                 End If
             End If
+            If (buttonStyle And MsgBoxStyle.AbortRetryIgnore) = MsgBoxStyle.AbortRetryIgnore Then
+                boxButtons = boxButtons Or MessageBoxButtons.AbortRetryIgnore
+                If (buttonStyle And MsgBoxStyle.DefaultButton2) = MsgBoxStyle.DefaultButton2 Then
+                    defaultButton = MessageBoxDefaultButton.Button2
+                ElseIf (buttonStyle And MsgBoxStyle.DefaultButton3) = MsgBoxStyle.DefaultButton3 Then
+                    defaultButton = MessageBoxDefaultButton.Button3
+                Else
+                    defaultButton = MessageBoxDefaultButton.Button1
+                End If
+            End If
             If (buttonStyle And MsgBoxStyle.YesNoCancel) = MsgBoxStyle.YesNoCancel Then
                 boxButtons = boxButtons Or MessageBoxButtons.YesNoCancel
                 If (buttonStyle And MsgBoxStyle.DefaultButton2) = MsgBoxStyle.DefaultButton2 Then
@@ -244,7 +254,9 @@ Public Module FormAndControlModule32
                     result = MsgBoxResult.Yes
                 Case DialogResult.OK
                     result = MsgBoxResult.Ok
-                ' Abort, Retry, Ignore and any other result are reported as Cancel.
+                Case DialogResult.Retry
+                    result = MsgBoxResult.Retry
+                ' Abort, Ignore and any other result are reported as Cancel.
                 Case Else
                     result = MsgBoxResult.Cancel
             End Select
