@@ -47,6 +47,7 @@ Public Class FrmAlarm
         MailServerHost.Text = MdiController.AlarmManager.OutgoingMailServer.Host
         MailServerPort.Value = MdiController.AlarmManager.OutgoingMailServer.Port
         MailServerUser.Text = MdiController.AlarmManager.OutgoingMailServer.User
+        MailServerPassword.Text = MdiController.AlarmManager.OutgoingMailServer.Password
         MailServerDomain.Text = MdiController.AlarmManager.OutgoingMailServer.Domain
         MailServerEnableSSL.Checked = MdiController.AlarmManager.OutgoingMailServer.Ssl
 
@@ -78,7 +79,7 @@ Public Class FrmAlarm
         MailServer.Host = MailServerHost.Text
         MailServer.Port = MailServerPort.Value
         MailServer.User = MailServerUser.Text
-        ' The password box is never filled on load, so saving stores whatever is typed in it,
+        ' The password box is filled on load, so saving stores whatever it then holds,
         ' including an empty string.
         MailServer.Password = MailServerPassword.Text
         MailServer.Domain = MailServerDomain.Text
@@ -136,6 +137,7 @@ Public Class FrmAlarm
         FormulaOk = True
         If Recipients.Text = "" Then
             Recipients.BackColor = Color.Red
+            FormulaOk = False
         Else
             Dim recipientList As List(Of String)
             recipientList = New List(Of String)
