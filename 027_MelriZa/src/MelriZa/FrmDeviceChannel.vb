@@ -1891,10 +1891,10 @@ Public Class FrmDeviceChannel
                             ' The label comes from the "DescL" column for the current language,
                             ' e.g. "DescL2".
                             CalibrationComboBox.Nodes.Add(CalibrationModule.AggiungiNodoCalibrazione(CalibrationComboBox, DisplayState.ScaleFactor, calnode, CStr(descriptionnumber), CStr(editablecalibration(descriptionnumber - 1)("DescL" & Trim(Str(DisplayState.LanguageIndex)))), CStr(descriptionnumber), Color.Black, allowed))
-                            ' The pending index is applied once descriptionnumber - 1 exceeds it;
-                            ' until then node 0 is selected. For example, pending 1 with three
-                            ' entries ends on 1, but with two entries it ends on 0.
-                            If Pendent_SelectedGroupTab >= 0 And Pendent_SelectedGroupTab < descriptionnumber - 1 Then
+                            ' The pending index is applied once the node it refers to has been
+                            ' added; until then node 0 is selected. For example, pending 1 with
+                            ' two or three entries ends on 1, but with one entry it ends on 0.
+                            If Pendent_SelectedGroupTab >= 0 And Pendent_SelectedGroupTab < CalibrationComboBox.Nodes.Count Then
                                 CalibrationComboBox.SelectedIndex = Pendent_SelectedGroupTab
                             Else
                                 CalibrationComboBox.SelectedIndex = 0
