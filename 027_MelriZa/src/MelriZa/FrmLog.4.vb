@@ -128,18 +128,18 @@ Namespace MelriZa
             ' Both lists are cleared first, so loading the form again does not add duplicate
             ' suggestions.
             ConditionTextBox.AutoCompleteCustomSource.Clear()
-            ConditionResultTextBoxAlternativeInterval.AutoCompleteCustomSource.Clear()
+            ConditionTextBoxAlternativeInterval.AutoCompleteCustomSource.Clear()
 
             For Each ch As String In UserDbStrList
                 '05/11/2011
                 ConditionTextBox.AutoCompleteCustomSource.Add("{ " & ch & " , [" & App.Devices.MdiController.GetLocalizedText("frmLog", "SUGGESTEDCHANNEL", Nothing) & "] }")
-                ConditionResultTextBoxAlternativeInterval.AutoCompleteCustomSource.Add("{ " & ch & " , [" & App.Devices.MdiController.GetLocalizedText("frmLog", "SUGGESTEDCHANNEL", Nothing) & "] }")
+                ConditionTextBoxAlternativeInterval.AutoCompleteCustomSource.Add("{ " & ch & " , [" & App.Devices.MdiController.GetLocalizedText("frmLog", "SUGGESTEDCHANNEL", Nothing) & "] }")
             Next
 
             ConditionTextBox.AutoCompleteMode = AutoCompleteMode.Suggest
-            ConditionResultTextBoxAlternativeInterval.AutoCompleteMode = AutoCompleteMode.Suggest
+            ConditionTextBoxAlternativeInterval.AutoCompleteMode = AutoCompleteMode.Suggest
             ConditionTextBox.AutoCompleteSource = AutoCompleteSource.CustomSource
-            ConditionResultTextBoxAlternativeInterval.AutoCompleteSource = AutoCompleteSource.CustomSource
+            ConditionTextBoxAlternativeInterval.AutoCompleteSource = AutoCompleteSource.CustomSource
 
 
             ' The trigger fields are enabled or disabled only after their suggestion lists are
