@@ -244,7 +244,7 @@ Partial Public Class FrmLog
             MdiController.DeviceXmlStore.Salva_Settaggi(MdiController.RemoteDeviceManager, MdiController.CurrentAlterDeviceMode, AppUtilities.LastStatusText, logmode, "MDF", "0", False, False)
         End If
         ' Only ASCII letters, digits, space, '-' and '_' are passed as allowed characters for the
-        ' saved extension. The log parameters below take MDFCustomExtension.Text unmasked.
+        ' saved extension. The log parameters below take the same masked value.
         MdiController.DeviceXmlStore.Salva_Settaggi(MdiController.RemoteDeviceManager, MdiController.CurrentAlterDeviceMode, AppUtilities.LastStatusText, logmode, "MDF_Extension", MASCHERA_INPUT_STRINGA_CUSTOM(MDFCustomExtension.Text, "QWERTYUIOPASDFGHJKLZXCVBNMqwertyuiopasdfghjklzxcvbnm1234567890 -_", ""), False, False)
 
         ' The pending flag is cleared and the active flag is set before Gestione_Log_Start runs.
@@ -288,7 +288,7 @@ Partial Public Class FrmLog
         myLogParam.formaSetupLog_EBL_Checked = EBL.Checked
         myLogParam.formaSetupLog_ETL_Checked = ETL.Checked
         myLogParam.formaSetupLog_MDF_Checked = MDF.Checked
-        myLogParam.formaSetupLog_MDF_Extension = MDFCustomExtension.Text
+        myLogParam.formaSetupLog_MDF_Extension = MASCHERA_INPUT_STRINGA_CUSTOM(MDFCustomExtension.Text, "QWERTYUIOPASDFGHJKLZXCVBNMqwertyuiopasdfghjklzxcvbnm1234567890 -_", "")
         myLogParam.formaSetupLog_CustomLogFileName = BitSequenceHelper.IsAlarmEnabled
         ' This passes the full index range of DisplayState.FormStates, from 0 to its upper bound.
         _logSettings.Gestione_Log_Start(myLogParam, 0, UBound(DisplayState.FormStates))
