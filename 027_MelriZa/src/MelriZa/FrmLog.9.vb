@@ -54,6 +54,7 @@ Partial Public Class FrmLog
         ' The scrollbar shows only while the window is shorter than _elapsedCount.
         VScrollBarAdv1.Visible = Me.Height < _elapsedCount
         If Not Me.Height < _elapsedCount Then
+            VScrollBarAdv1.Value = 0
             MainLayout.Top = 3
         End If
         MoveMainLayout()
