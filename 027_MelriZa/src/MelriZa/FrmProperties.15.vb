@@ -163,7 +163,12 @@ jump1:
 
                     ' Row 5 is parsed as binary, hex or decimal with separators. Results outside 1
                     ' to 1024 bring back the stored CustomSize.
-                    SizeBinInDecimale = CInt(ValTollerante_BinEsaDecSeparatori(SizeBinario, Lastcharacter))
+                    Try
+                        SizeBinInDecimale = CInt(ValTollerante_BinEsaDecSeparatori(SizeBinario, Lastcharacter))
+                    Catch ex As Exception
+                        SuperDebugPrint(ex.Message)
+                        SizeBinInDecimale = 0
+                    End Try
 
                     If SizeBinInDecimale < 1 Or SizeBinInDecimale > 1024 Then
 
