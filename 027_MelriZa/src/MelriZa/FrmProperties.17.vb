@@ -179,11 +179,14 @@ Partial Public Class FrmProperties
             _modified = True
         End If
         'Cambio colore alla cella di colore
-        Dim averageColor As Color = GetAverageColor(My.Resources.pressedQFlat, My.Resources.pressedQFlat.Width * 0.25, My.Resources.pressedQFlat.Width * 0.5, My.Resources.pressedQFlat.Height * 0.25, My.Resources.pressedQFlat.Height * 0.5)
-        ' The sampled area is given as fractions of the bitmap size, so the swatch does not depend
-        ' on the resource's pixel dimensions.
-        Dim bmp As Bitmap = ChangeHue(DisplayWindowManager.CurrentWindow.CommandHue, My.Resources.pressedQFlat)
-        CommandGrid.Rows(6).Cells(_valueColumnIndex).Style.BackColor = GetAverageColor(bmp, bmp.Width * 0.25, bmp.Width * 0.5, bmp.Height * 0.25, bmp.Height * 0.5)
+        Using flat As Bitmap = My.Resources.pressedQFlat
+            Dim averageColor As Color = GetAverageColor(flat, flat.Width * 0.25, flat.Width * 0.5, flat.Height * 0.25, flat.Height * 0.5)
+            ' The sampled area is given as fractions of the bitmap size, so the swatch does not depend
+            ' on the resource's pixel dimensions.
+            Using bmp As Bitmap = ChangeHue(DisplayWindowManager.CurrentWindow.CommandHue, flat)
+                CommandGrid.Rows(6).Cells(_valueColumnIndex).Style.BackColor = GetAverageColor(bmp, bmp.Width * 0.25, bmp.Width * 0.5, bmp.Height * 0.25, bmp.Height * 0.5)
+            End Using
+        End Using
     End Sub
 
     Public Sub Verifica_CommandShortCut()
@@ -548,6 +551,7 @@ Partial Public Class FrmProperties
                                     CommandGrid.Rows(6).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.CommandHue
                                     Aggiorna_ControdaModificare_Da_Interfaccia_Properties(CalibrationWindowLoader.GetActiveWindowIndex())
                                 End If
+                                FrmSceltaColore.Dispose()
                                 MdiController.Runningonmainthread = old1
 
                         End Select
