@@ -687,7 +687,7 @@ Partial Public Class FrmProperties
         ' The gauge page is built only when the flag is set and the window's privilege level is
         ' exactly 1. Level 0 or a level above 1 gets no gauge page at all, even though levels
         ' above 1 count as more privileged for editing elsewhere in this method.
-        If gaugeflag And DisplayState.DisplayForms(num).LivelloPrivilegio = 1 Then
+        If gaugeflag AndAlso DisplayState.DisplayForms(num).LivelloPrivilegio = 1 Then
             Me._gaugeGrid = New DBDataGridView With {.Font = New Font(Me.Font.FontFamily, GetCustomFontSize(DisplayState.ScaleFactor))}
             AddHandler _gaugeGrid.CurrentCellDirtyStateChanged, AddressOf HandleCurrentCellDirty
             _gaugeGrid.Name = "GaugeGrid"
@@ -1105,7 +1105,9 @@ Partial Public Class FrmProperties
             ' shifting it to the window's command hue. The four numbers are a quarter and a half
             ' of the image's width and height. For a 30-pixel-wide image they are CInt(7.5) = 8
             ' and 15, because CInt rounds halves to even.
-            CommandGrid.Rows(6).Cells(_valueColumnIndex).Style.BackColor = GetAverageColor(ChangeHue(DisplayWindowManager.CurrentWindow.CommandHue, My.Resources.pressedQFlat), CInt(My.Resources.pressedQFlat.Width * 0.25), CInt(My.Resources.pressedQFlat.Width * 0.5), CInt(My.Resources.pressedQFlat.Height * 0.25), CInt(My.Resources.pressedQFlat.Height * 0.5))
+            Using pressedImg = My.Resources.pressedQFlat, shiftedImg = ChangeHue(DisplayWindowManager.CurrentWindow.CommandHue, pressedImg)
+                CommandGrid.Rows(6).Cells(_valueColumnIndex).Style.BackColor = GetAverageColor(shiftedImg, CInt(pressedImg.Width * 0.25), CInt(pressedImg.Width * 0.5), CInt(pressedImg.Height * 0.25), CInt(pressedImg.Height * 0.5))
+            End Using
             ' The value cell stores the raw hue number, and the back colour shows it. The cell is
             ' read-only, so the hue can only change through the "..." button.
             CommandGrid.Rows(6).Cells(_valueColumnIndex).Value = DisplayWindowManager.CurrentWindow.CommandHue
