@@ -994,6 +994,7 @@ Partial Public Class FrmProperties
     End Select
 
     RisistemaColonne()
+    datfont.Dispose()
     ' Releases the guard set at the top. An Exit Sub added anywhere after the guard would leave it
     ' set and block every later pass.
     _isGridLoaded = False
