@@ -245,6 +245,7 @@ Partial Public Class FrmProperties
             Case CStr(CType(ColorGrid.Rows(11).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(1))  '"Center"
                 IndiceTab = 1
             Case Else   '"Right"
+                IndiceTab = 2
         End Select
 
 
@@ -298,6 +299,7 @@ Partial Public Class FrmProperties
             Case CStr(CType(ColorGrid.Rows(13).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(1))  '"Forward"
                 IndiceTab = 1
             Case Else   '"UpDown"
+                IndiceTab = 2
         End Select
 
         ' With ColumnFlags(13) True nothing is written and _modified is left as it is, even though
