@@ -397,7 +397,7 @@ Partial Public Class FrmProperties
             Select Case DisplayWindowManager.CurrentWindow.RepresentationAndControlType
 
                 Case 768
-                    If Len(CommandvalueOFF) > 0 Then
+                    If Len(CommandvalueOFF.Trim) > 0 Then
                         If CommandvalueOFF.EndsWith("b") = False Then
                             CommandvalueOFF = CommandvalueOFF & "b"
                         End If
