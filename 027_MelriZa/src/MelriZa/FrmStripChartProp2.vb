@@ -450,7 +450,7 @@ Public Class FrmStripChartProp2
     ''' </summary>
     Private Sub ElementiGrid_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles ElementiGrid.CellClick
         'Verifico se è stata cliccata una colonna che mi interessa per selezionare le grandezze
-        If Not DBDataGridView_caricamento_finito Then Exit Sub
+        If Not DBDataGridView_caricamento_finito OrElse e.RowIndex < 0 Then Exit Sub
         Dim Clicked_column As Integer = e.ColumnIndex
 
         Dim EsequiAction As Boolean
