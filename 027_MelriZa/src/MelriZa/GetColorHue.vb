@@ -78,7 +78,7 @@ Public Class GetColorHue
         mHue = TrackBar1.Value
 
         ' Generate the output bitmap
-        mOutBmp = CType(mBmp.Clone, System.Drawing.Bitmap)
+        Dim oldBmp As System.Drawing.Bitmap = mOutBmp
 
         mOutBmp = GallaNor.CommonModuleAC.ChangeHue(mHue, mBmp)
 
@@ -89,6 +89,7 @@ Public Class GetColorHue
 
         ' Show the image on the picturebox
         Preview.Image = mOutBmp
+        If oldBmp IsNot Nothing Then oldBmp.Dispose()
 
     End Sub
 
@@ -120,12 +121,13 @@ Public Class GetColorHue
             TrackBar1.Value = CInt(mHue)
 
             ' Generate the output bitmap
-            mOutBmp = CType(mBmp.Clone, System.Drawing.Bitmap)
+            Dim oldBmp As System.Drawing.Bitmap = mOutBmp
 
             mOutBmp = GallaNor.CommonModuleAC.ChangeHue(mHue, mBmp)
 
             ' Show the image on the picturebox
             Preview.Image = mOutBmp
+            If oldBmp IsNot Nothing Then oldBmp.Dispose()
 
 
         End If
