@@ -389,6 +389,7 @@ Public Class LogClass
                 Try
                     System.IO.File.Move(FullFileNameTMPUnderExecution_With_Path, FileNameTMP)
                 Catch exMove As Exception
+                    SuperDebugPrint(exMove.Message)
                 End Try
             End Try
 
@@ -1372,7 +1373,7 @@ Public Class LogClass
                             LogRows += 1
                             PostTriggerAcquisizioni.Clear()
                         Else
-                            PostTriggerAcquisizioni.Insert(0, Acq)
+                            PostTriggerAcquisizioni.Insert(0, PreTriggerAcquisizioni(rowIndex))
                         End If
                     Next
                 End If
@@ -1639,8 +1640,8 @@ Public Class LogClass
                                             ", " & dbBase &
                                             ", " & VariableIDSymbolBase64 &
                                             ", " & DisplayName
-                                ' Both conditions must hold: G3 2 with O3 0 adds nothing.
-                                If Not (newdata.G3 = 1) And Not (newdata.O3 = 0) Then
+                                ' Either non-default value adds the third stage: G3 2 with O3 0 adds it.
+                                If Not (newdata.G3 = 1) Or Not (newdata.O3 = 0) Then
                                     VariablePhysicalG1_G2_1_0_O1_O2_String += ", " & NUM_to_STRINGA_decimali_significativi(newdata.G3, 10, ".") & ", " & NUM_to_STRINGA_decimali_significativi(newdata.O3, 10, ".") & ", "
                                 End If
 
@@ -1756,11 +1757,11 @@ Public Class LogClass
                                         Call EvneZa.MinMaxIngCalcolato(newdata, VariabileConDatoProcessato.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown), 0, EvneZa.IsSigned(VariabileConDatoProcessato.RepresentationAndControlType), EvneZa.IsFloat(VariabileConDatoProcessato.DtbELFVarType), VariablePhysicalMinimumValue, VariablePhysicalMaximumValue, 0UL, 0UL)
                                 End Select
 
-                                ' Rows are addressed by indcan - 1. A failing row is logged and
-                                ' the remaining rows continue.
+                                ' Rows are addressed by column position, as added by Stampa_scale.
+                                ' A failing row is logged and the remaining rows continue.
                                 Try
-                                    Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Channels.Rows(indcan - 1).Item("Minimum") = VariablePhysicalMinimumValue
-                                    Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Channels.Rows(indcan - 1).Item("Maximum") = VariablePhysicalMaximumValue
+                                    Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Channels.Rows(CurrentPartControlscolumcounter - 1).Item("Minimum") = VariablePhysicalMinimumValue
+                                    Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Channels.Rows(CurrentPartControlscolumcounter - 1).Item("Maximum") = VariablePhysicalMaximumValue
                                 Catch ex As Exception
                                     SuperDebugPrint(ex.Message)
                                 End Try
