@@ -248,14 +248,14 @@ Public Class LoggerPartClass
             If CInt(Channels.Rows(vvv).Item("Size")) <> CSize Then Channels.Rows(vvv).Item("Size") = CSize
 #Region "Writing the Data Channels"
             ' For this path only sizes 1, 4 and 8 produce output. Any other CSize writes nothing
-            ' to this channel's file for the record. If a conversion throws, for example valoriL
-            ' of 300 into a Byte, the message is logged and this channel gets no bytes for this
-            ' record.
+            ' to this channel's file for the record. At size 1 only the low byte of valoriL is
+            ' kept, so 300 is stored as 44. If a conversion throws, the message is logged and this
+            ' channel gets no bytes for this record.
             If CurrentPartControls(vvv).RepresentationAndControlType = ECTBlockClass.DATA_INTEGER And CurrentPartControls(vvv).DtbELFVarType = ECTDbClassLibrary.ElfClass.ELFVarTypeEnum.FloatType Then
                 Select Case CSize
                     Case 1
                         Try
-                            Dim bb As Byte = acq.valoriL(vvv)
+                            Dim bb As Byte = CByte(acq.valoriL(vvv) And &HFFUL)
                             ChannelsBinaryWriter(vvv).Write(bb)
                             If MDF_Output_Flag Then
                                 DataBlockBinaryWriter.Write(bb)
@@ -285,8 +285,8 @@ Public Class LoggerPartClass
                         End Try
                 End Select
             Else
-                ' Raw integer path: sizes 1, 2 and 4 are narrowed from valoriL. Any other size,
-                ' including 8, writes nothing to the channel file.
+                ' Raw integer path: sizes 1, 2 and 4 are narrowed from valoriL and size 8 is
+                ' written whole. Any other size writes nothing to the channel file.
                 Select Case CSize
                     Case 1
                         Try
@@ -306,6 +306,13 @@ Public Class LoggerPartClass
                         Try
                             Dim wwVV As UInteger = acq.valoriL(vvv)
                             ChannelsBinaryWriter(vvv).Write(wwVV)
+                        Catch ex As Exception
+                            CommonModuleAC.SuperDebugPrint(ex.Message)
+                        End Try
+                    Case 8
+                        Try
+                            Dim qqZZ As ULong = acq.valoriL(vvv)
+                            ChannelsBinaryWriter(vvv).Write(qqZZ)
                         Catch ex As Exception
                             CommonModuleAC.SuperDebugPrint(ex.Message)
                         End Try
@@ -343,6 +350,13 @@ Public Class LoggerPartClass
                                 Try
                                     Dim wwVV As UInteger = acq.valoriL(vvv)
                                     DataBlockBinaryWriter.Write(wwVV)
+                                Catch ex As Exception
+                                    CommonModuleAC.SuperDebugPrint(ex.Message)
+                                End Try
+                            Case 8
+                                Try
+                                    Dim qqZZ As ULong = acq.valoriL(vvv)
+                                    DataBlockBinaryWriter.Write(qqZZ)
                                 Catch ex As Exception
                                     CommonModuleAC.SuperDebugPrint(ex.Message)
                                 End Try
