@@ -61,7 +61,7 @@ Public Class LoggerSessionClass
                 SavingWorker?.Dispose()
                 SavingBinaryWriter?.Dispose()
                 ' Dispose of managed resources
-                For Each part As LoggerPartClass In SessionParts
+                For Each part As LoggerPartClass In If(SessionParts, New LoggerPartClass() {})
                     part?.Dispose()
                 Next
             End If
@@ -374,9 +374,10 @@ Public Class LoggerSessionClass
     ''' thread.
     ''' </summary>
     Public Function ScriviFileBinarioComplessivo(nomefile As String) As Boolean
+        Dim myBW As BinaryWriter = Nothing
         Try
 
-            Dim myBW As New BinaryWriter(New FileStream(nomefile, FileMode.Create, FileAccess.ReadWrite))
+            myBW = New BinaryWriter(New FileStream(nomefile, FileMode.Create, FileAccess.ReadWrite))
 
             Dim TimeStampDoInizioSessione_sec As Double = 0
 
@@ -469,6 +470,7 @@ Public Class LoggerSessionClass
             Return True
 
         Catch ex As Exception
+            myBW?.Dispose()
             Return False
         End Try
     End Function
