@@ -272,6 +272,7 @@ Public Class MDFWriter
         End If
 
         'write on the file
+        Try
         ParteBin = New BinaryWriter(New FileStream(OutputFileName, FileMode.Create, FileAccess.Write), Encoding.GetEncoding(65001))
         Dim FilePos As Integer = 0
 
@@ -354,6 +355,15 @@ Public Class MDFWriter
 
         ParteBin.Close()
         Success = True
+        Finally
+            If FileBin IsNot Nothing Then FileBin.Close()
+            If ParteBin IsNot Nothing Then ParteBin.Close()
+            Try
+                File.Delete(TempDataBlock)
+            Catch ex As Exception
+
+            End Try
+        End Try
     End Sub
 
     Private Sub DataBinCopy(ByVal source As BinaryReader, ByVal destination As BinaryWriter)
@@ -472,6 +482,8 @@ Public Class MDFWriter
         StringInBuffer(measureDescription, HDBuffer, byteIndex)
 
         ' time of measure since 01/01/1970 nanoseconds 
+        ' The stored time counts local time (UTC plus the offset written below), as the date and
+        ' time text of this block, so the epoch is taken as local time and shifted to UTC.
         Dim refDate As New DateTime(621355968000000000) ' 01/01/1970
         refDate = refDate.ToUniversalTime
         Dim fileStartTime As DateTime = logger_part.Parte_DataInizio.ToUniversalTime
