@@ -60,6 +60,7 @@ Public Class ScreenContent
         Dim key = CType(msg.WParam.ToInt32(), System.Windows.Forms.Keys)
         If My.Computer.Keyboard.CtrlKeyDown Then key = key Or System.Windows.Forms.Keys.Control
         If My.Computer.Keyboard.ShiftKeyDown Then key = key Or System.Windows.Forms.Keys.Shift
+        If My.Computer.Keyboard.AltKeyDown Then key = key Or System.Windows.Forms.Keys.Alt
 
 
         Dim kArgs = New KeyEventArgs(key)
@@ -75,30 +76,17 @@ Public Class ScreenContent
         Const WM_KEYDOWN = &H100
         Const WM_KEYUP = &H101
 
+        lctrl = (ModifierKeys And Keys.Control) = Keys.Control
+        lshift = (ModifierKeys And Keys.Shift) = Keys.Shift
+
         Select Case m.Msg
             Case WM_KEYDOWN
 
-                Dim key = m.WParam.ToInt32()
-                If m.WParam.ToInt32() = Keys.ControlKey Then
-                    lctrl = True
-                Else
-                    ' Ctrl comes from lctrl, set on ControlKey down and cleared on its key up. The
-                    ' ControlKey press itself is sent without the Control flag. Ctrl held, then A
-                    ' (&H41): &H41 Or &H20000 = &H20041.
-                    If lctrl Then
-                        key = key Or Keys.Control
-                    End If
-                End If
-                If m.WParam.ToInt32() = Keys.ShiftKey Then
-                    lshift = True
-                Else
-                    If lshift Then
-                        key = key Or Keys.Shift
-                    End If
-                End If
+                If m.WParam.ToInt32() = Keys.ControlKey Then lctrl = True
+                If m.WParam.ToInt32() = Keys.ShiftKey Then lshift = True
 
-                Dim kArgs = New KeyEventArgs(key)
-                RaiseEvent KeyDownPre(Me, kArgs)
+                ' KeyDownPre for this key down, with its modifiers, was already raised by
+                ' ProcessCmdKey, which also sees the keys that dialog processing (Tab) consumes.
                 processed = True
                 Exit Select
 
