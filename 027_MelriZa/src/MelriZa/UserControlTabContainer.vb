@@ -46,7 +46,6 @@ Public Class UserControlTabContainer
 
 
 
-        EliminoTutteLeDockBar()
         If DotNetBarManager1.Bars.Count > 1 Then
             SuperDebugPrint(CStr(DotNetBarManager1.Bars.Count))
         End If
