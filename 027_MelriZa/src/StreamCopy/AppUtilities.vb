@@ -35,7 +35,10 @@ Module AppUtilities
         Dim eToastGlowColor As eToastGlowColor = eToastGlowColor.Blue
         ToastNotification.ToastBackColor = Color.Orange
         ToastNotification.ToastForeColor = Color.DarkBlue
-        Dim SEtoastfont As New Font("Microsoft Sans Serif", GetCustomFontSize(ScaleFactor))
+        Static SEtoastfont As Font
+        If SEtoastfont Is Nothing OrElse SEtoastfont.Size <> GetCustomFontSize(ScaleFactor) Then
+            SEtoastfont = New Font("Microsoft Sans Serif", GetCustomFontSize(ScaleFactor))
+        End If
         ToastNotification.ToastFont = SEtoastfont
         Dim eToastPosition As eToastPosition = eToastPosition.BottomCenter
         ' The timeout grows with the text length: a 40-character message gives 40 * 50 = 2000.
@@ -91,9 +94,14 @@ Module AppUtilities
             End If
             Dim bytes() As Byte = New Byte() {}
             Array.Resize(bytes, bufferLength)
-            reader.BaseStream.Read(bytes, 0, bufferLength)
+            Dim readTotal As Integer = 0
+            Do While readTotal < bufferLength
+                Dim readCount As Integer = reader.BaseStream.Read(bytes, readTotal, bufferLength - readTotal)
+                If readCount = 0 Then Exit Do
+                readTotal = readTotal + readCount
+            Loop
             ' Write the data to the output stream in small chunks.
-            writer.Write(bytes)
+            writer.Write(bytes, 0, readTotal)
             bufferSize = bufferSize + bufferLength
         Loop While bufferSize < length
     End Sub
@@ -127,10 +135,15 @@ Module AppUtilities
             End If
             Dim bytes() As Byte = New Byte() {}
             Array.Resize(bytes, bufferLength)
-            reader.BaseStream.Read(bytes, 0, bufferLength)
+            Dim readTotal As Integer = 0
+            Do While readTotal < bufferLength
+                Dim readCount As Integer = reader.BaseStream.Read(bytes, readTotal, bufferLength - readTotal)
+                If readCount = 0 Then Exit Do
+                readTotal = readTotal + readCount
+            Loop
 
             ' Write the data to the output stream in small chunks.
-            writer.Write(bytes)
+            writer.Write(bytes, 0, readTotal)
             bufferSize = bufferSize + bufferLength
         Loop While bufferSize < length
     End Sub
