@@ -54,6 +54,7 @@ Module StripChartHost
 
             'setta il collegamento con gli oggetti della maschera
             ParentWindow = windowParent
+            Me.WindowID = ParentWindow.WindowIndex
 
             ' The chart font follows the MDI form's family, and its size follows the display scale
             ' factor.
@@ -1165,7 +1166,7 @@ Module StripChartHost
             ' Clicks within 300 ms of the last accepted snapshot are ignored. The timestamp is
             ' stored only after the trigger has been set, so a click refused by ActivateWindow
             ' does not restart the wait.
-            If (Environment.TickCount - LastMillisLOGSTORE_STRIPCHARTSNAPSHOT) < 300 Then
+            If ((Environment.TickCount - LastMillisLOGSTORE_STRIPCHARTSNAPSHOT) And &HFFFFFFFFL) < 300 Then
                 Exit Sub
             End If
 
