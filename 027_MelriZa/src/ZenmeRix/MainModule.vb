@@ -92,14 +92,15 @@ Module MainModule
             If GetFreezeRayStatus() Then
                 Dim workspaceData As DataSet = GetFreezeRayWorkspace()
                 Dim workspaceFolder = LandaVik.Folders.GetWorkspaceDirectory("")
-                ' IsStartupComplete is already set, so leaving here skips, for good, the redraw
-                ' and the re-enabling of the main form and toolbar below.
-                If Not System.IO.Directory.Exists(workspaceFolder) Then Exit Sub
+                ' Without the workspace directory the load is skipped, but the redraw and the
+                ' re-enabling of the main form and toolbar below still run.
+                If System.IO.Directory.Exists(workspaceFolder) Then
                 Dim importPath As String = DisplayWorkspaceModule.GetImportFilePath()
                 ' The workspace is written to the import path before LoadWorkspaceAndStart is
                 ' called.
                 workspaceData.WriteXml(importPath)
                 DisplayWorkspaceModule.LoadWorkspaceAndStart()
+                End If
             Else
                 If DisplayState.IsUpdating Then
                     DisplayState.IsUpdating = False
@@ -1282,7 +1283,7 @@ EndRefresh:
         Dim bsnej() As String = {}
         Dim cndh As Boolean
         Dim newName As String = CommonHelpers.ShowInputBox(MdiController.ActiveChildForm, MdiController.LanguageDataSet, MdiController.MenuDataSet, DisplayState.TitleText, 7, bsnej, tabItem.Name, "", cndh, False)
-        If IsValidPageName(newName) And Not cndh And Not newName = "" Then
+        If IsValidPageName(newName) And Not cndh And Not newName = "" And Not PageTabStrip.Tabs.Contains(newName) Then
             tabItem.Text = newName
             tabItem.Name = newName
             PageTabStrip.SelectedTab = tabItem
