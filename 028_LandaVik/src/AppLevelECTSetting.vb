@@ -131,14 +131,14 @@ Public Class ECTGPSettings
             CreateFile(_ApplicationLevelSettingsFullFileName)
         End If
 
-        ' Read errors are caught and the DataSet is still returned. Without a "Settings"
-        ' table, GetSetting falls back to defaults and SetSetting returns False.
+        ' A file that cannot be read is deleted, made again from the template and read again.
         Try
             myds = New DataSet
             myds.ReadXml(_ApplicationLevelSettingsFullFileName)
 
         Catch ex As Exception
             myex = ex
+            myds = Nothing
 
         End Try
 
