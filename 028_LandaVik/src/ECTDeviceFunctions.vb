@@ -5,6 +5,7 @@ Imports System.IO
 Imports System.Math
 Imports TorriRix
 Imports System.Numerics
+Imports System.Globalization
 
 Public Module ECTDeviceFunctions
 
@@ -119,14 +120,14 @@ Public Module ECTDeviceFunctions
                         ' Decimal text is accepted only when it equals its own round trip. "123"
                         ' gives 123, while "007", "12abc" or "1.5" leave Value at 0 and still
                         ' return True.
-                        If Trim(Str(CLng(Val(Contenutoxa)))) = Contenutoxa Then
-                            Try
+                        Try
+                            If Trim(Str(CLng(Val(Contenutoxa)))) = Contenutoxa Then
                                 Value = CLng(Val(Contenutoxa))
-                            Catch
-                                Value = 0
-                                Return False
-                            End Try
-                        End If
+                            End If
+                        Catch
+                            Value = 0
+                            Return False
+                        End Try
                     End If
                 Else
                     StOElfName = Contenutoxa
@@ -181,9 +182,10 @@ Public Module ECTDeviceFunctions
                             Abs_Address = 0
                         End Try
                     Else
-                        If Trim(Str(CLng(Val(Contenutoxa)))) = Contenutoxa Then
+                        Dim ParsedAddress As ULong
+                        If ULong.TryParse(Contenutoxa, NumberStyles.None, CultureInfo.InvariantCulture, ParsedAddress) AndAlso ParsedAddress.ToString(CultureInfo.InvariantCulture) = Contenutoxa Then
                             Try
-                                Abs_Address = CULng(Val(Contenutoxa))
+                                Abs_Address = ParsedAddress
                             Catch
                                 Abs_Address = 0
                             End Try
