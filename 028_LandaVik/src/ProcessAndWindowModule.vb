@@ -24,7 +24,7 @@ Public Module ProcessAndWindowModule
     ''' <summary>
     ''' Returns nonzero on success and writes the executable's kind into p1.
     ''' </summary>
-    <DllImport("kernel32.dll", EntryPoint:="GetBinaryType", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
+    <DllImport("kernel32.dll", EntryPoint:="GetBinaryTypeA", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)>
     Private Function GetBinaryType(ByVal p0 As String, ByRef p1 As ProcessAndWindowModule.BinaryType) As Integer
         '
     End Function
@@ -222,10 +222,13 @@ Public Module ProcessAndWindowModule
             Dim lista As List(Of Process) = Process.GetProcesses.Where(Function(p) (p.ProcessName.ToUpper.StartsWith(ProcessName))).ToList()
             '
             If (Not lista Is Nothing) AndAlso lista.Count > 0 Then
-                ' The first exception ends the loop and is swallowed, so later processes in the
-                ' list keep running.
+                ' A process that cannot be killed is skipped, and the rest of the list is still
+                ' killed.
                 For i As Integer = 0 To lista.Count - 1
-                    lista(i).Kill()
+                    Try
+                        lista(i).Kill()
+                    Catch
+                    End Try
                     lista(i).Close()
                     lista(i).Dispose()
                 Next i
@@ -315,6 +318,7 @@ Public Module ProcessAndWindowModule
         myProcess.Start()
         myProcess.WaitForExit()
         ExecProcessAndWait = myProcess.ExitCode
+        myProcess.Dispose()
         '
     End Function
 
@@ -349,6 +353,7 @@ Public Module ProcessAndWindowModule
             Loop Until myStopwatch.ElapsedMilliseconds >= 10000L
         End If
         ExecProcessAndLetGo = Implementazione And UnaVoltaPartito
+        myProcess.Dispose()
         '
     End Function
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -383,7 +388,10 @@ Public Module ProcessAndWindowModule
             ' A process that never responded within 10 seconds is killed, and the caller gets
             ' Nothing.
             If Not UnaVoltaPartito Then
-                myProcess.Kill()
+                Try
+                    myProcess.Kill()
+                Catch ex As InvalidOperationException
+                End Try
                 myProcess.Close()
                 myProcess.Dispose()
                 myProcess = Nothing
@@ -429,12 +437,12 @@ Public Module ProcessAndWindowModule
                 ' still seen. DoEvents keeps the calling window painting during the wait.
                 AddHandler myProcess.Exited, AddressOf OnProcessExit
                 myProcess.EnableRaisingEvents = True
-                ' ExitionTimeout is shared by the whole module, so overlapping waits, or any other
-                ' caller resetting it, affect each other.
+                ' ExitionTimeout is shared by the whole module, so the process's own exit state is
+                ' checked as well.
                 Do
                     System.Threading.Thread.Sleep(100)
                     Application.DoEvents()
-                Loop Until ExitionTimeout = True
+                Loop Until ExitionTimeout = True OrElse myProcess.HasExited
                 ' GOING TO EXIT
                 UnaVoltaPartito = myProcess.ExitCode
                 ' GOODBYE
@@ -457,6 +465,7 @@ Public Module ProcessAndWindowModule
                 Loop Until System.Environment.TickCount - EndStopper >= 10000L
             End If
         End If
+        myProcess.Dispose()
         ExecProcess = UnaVoltaPartito
         '
     End Function
