@@ -16,7 +16,7 @@ Public Module RegistryUtilityModule
         ' backslash, so a bare hive name or any other root returns Nothing. The Registry32 view
         ' makes a 64-bit process see the same keys as a 32-bit one.
         If keypath.ToUpper.StartsWith("HKEY_LOCAL_MACHINE\") Then
-            keypath = keypath.Replace("HKEY_LOCAL_MACHINE\", "")
+            keypath = keypath.Substring("HKEY_LOCAL_MACHINE\".Length)
             ' Any exception, such as denied access, is swallowed, so callers see Nothing whether
             ' the key is missing or just unreadable.
             Try
@@ -27,7 +27,7 @@ Public Module RegistryUtilityModule
                 actk = Nothing
             End Try
         ElseIf keypath.ToUpper.StartsWith("HKEY_CURRENT_USER\") Then
-            keypath = keypath.Replace("HKEY_CURRENT_USER\", "")
+            keypath = keypath.Substring("HKEY_CURRENT_USER\".Length)
             Try
                 'We are opening the subkey from the Regustry.CurrentUsers's key group. It's different from the simple OpenSubkey function since
                 'it requires a RegistryView entry, needed to setup the way that we will read the Registry in a 64.bit Windows system.
@@ -36,7 +36,7 @@ Public Module RegistryUtilityModule
                 actk = Nothing
             End Try
         ElseIf keypath.ToUpper.StartsWith("HKEY_CLASSES_ROOT\") Then
-            keypath = keypath.Replace("HKEY_CLASSES_ROOT\", "")
+            keypath = keypath.Substring("HKEY_CLASSES_ROOT\".Length)
             Try
                 'We are opening the subkey from the Registry.ClassesRoot's key group. It's different from the simple OpenSubkey function since
                 'it requires a RegistryView entry, needed to setup the way that we will read the Registry in a 64.bit Windows system.
@@ -91,6 +91,7 @@ Public Module RegistryUtilityModule
         'This function checks that a registry key is existing in the Windows registry. It calls the Function GetKey32 from the same module.
 
         Dim regkey As RegistryKey = GetKey32(keyname, False)
+        If regkey IsNot Nothing Then regkey.Close()
 
         Return (regkey IsNot Nothing)
 
@@ -109,6 +110,7 @@ Public Module RegistryUtilityModule
             ' Array.IndexOf compares names with String.Equals, so the name must match exactly as
             ' GetValueNames returns it.
             valore = (Array.IndexOf(actk.GetValueNames, valuename) > -1)
+            actk.Close()
         End If
         Return valore
 
@@ -145,6 +147,7 @@ Public Module RegistryUtilityModule
 
             Catch
             End Try
+            regkey.Close()
         End If
     End Sub
 
@@ -266,7 +269,8 @@ Public Module RegistryUtilityModule
             'branch of the current user, we try to create it here.
             'If it cannot be created, the most probable reason is that the Admin wanted to set the ECUCommClient ECTSettings value to a fixed setting on all users.
 
-            If Registry.CurrentUser.CreateSubKey(Replace("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient", "HKEY_CURRENT_USER\", "") + "\ECTSettings") Is Nothing Then
+            RegSubKey = Registry.CurrentUser.CreateSubKey(Replace("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient", "HKEY_CURRENT_USER\", "") + "\ECTSettings")
+            If RegSubKey Is Nothing Then
                 'We had no success in creating the ECTSettings subkey inside the Software\PelreRen Srl\ECUCommClient branch of the current user.
                 'This means that the user account is not having write permission for the registry hives in the CurrentUser region. In this case, we will
                 'not update the registry value and will let the software follow the settings the admin has setup in hte LocalMachine Region.
@@ -275,6 +279,7 @@ Public Module RegistryUtilityModule
 
             End If
         End If
+        RegSubKey.Close()
 
         If Not Value Is Nothing Then
             Try
@@ -290,6 +295,8 @@ Public Module RegistryUtilityModule
                 'registry hive settings.
 
                 Return False
+            Finally
+                If RegSubKey IsNot Nothing Then RegSubKey.Close()
             End Try
 
         Else
@@ -316,19 +323,22 @@ Public Module RegistryUtilityModule
             regbasekey = "HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient"
         End If
 
-        ' The base key is opened writable, so reading from the machine-wide hive needs write
-        ' access there. If that open fails, Result stays Nothing rather than Defaultvalue.
-        Dim regsinglekey As RegistryKey = GetKey32(regbasekey + "\ECTSettings", True)
+        ' The base key is opened writable only in the per-user hive. If that open fails,
+        ' Result stays Nothing rather than Defaultvalue.
+        Dim regsinglekey As RegistryKey = GetKey32(regbasekey + "\ECTSettings", regbasekey.StartsWith("HKEY_CURRENT_USER\"))
         If regsinglekey IsNot Nothing Then
-            Dim KeyTeppe As RegistryKey = regsinglekey.OpenSubKey(SubKeyName, True)
+            Dim KeyTeppe As RegistryKey = regsinglekey.OpenSubKey(SubKeyName, False)
             If KeyTeppe Is Nothing Then
                 ' A missing subkey is created before reading, so the GetKey32 call below finds it.
-                regsinglekey.CreateSubKey(SubKeyName)
+                KeyTeppe = regsinglekey.CreateSubKey(SubKeyName)
             End If
+            If KeyTeppe IsNot Nothing Then KeyTeppe.Close()
             regsinglekey.Close()
-            Result = GetKey32(regbasekey + "\ECTSettings\" + SubKeyName, False).GetValue(ValueName, Defaultvalue)
+            Dim ReadKey As RegistryKey = GetKey32(regbasekey + "\ECTSettings\" + SubKeyName, False)
+            Result = ReadKey.GetValue(ValueName, Defaultvalue)
+            ReadKey.Close()
 
-            If regbasekey = "HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient" Then
+            If regbasekey = "HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient" AndAlso Result IsNot Nothing Then
                 ' A value read from the machine-wide hive is copied into the per-user hive, so
                 ' later reads take the per-user branch.
                 SetECTClientSettingSubKeyRegistryValue(SubKeyName, ValueName, Result) 'Solo se legge da Local Machine
@@ -347,11 +357,14 @@ Public Module RegistryUtilityModule
         If regsinglekey IsNot Nothing Then
             Dim KeyTeppe As RegistryKey = regsinglekey.OpenSubKey(SubKeyName, True)
             If KeyTeppe Is Nothing Then
-                regsinglekey.CreateSubKey(SubKeyName)
+                KeyTeppe = regsinglekey.CreateSubKey(SubKeyName)
             End If
+            If KeyTeppe IsNot Nothing Then KeyTeppe.Close()
             regsinglekey.Close()
 
-            GetKey32("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings\" + SubKeyName, True).SetValue(ValueName, Value)
+            Dim WriteKey As RegistryKey = GetKey32("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings\" + SubKeyName, True)
+            WriteKey.SetValue(ValueName, Value)
+            WriteKey.Close()
         End If
     End Sub
 
@@ -392,7 +405,7 @@ Public Module RegistryUtilityModule
 
     Public Sub SalvaIPClientInRegistro(ByVal VALORE As String)
         '*** Aggiornare la stringa IP nella sottochiave del registro preposta
-        GetKey32("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", True).SetValue("IP", VALORE)
+        SetECTClientSettingRegistryValue("IP", VALORE)
     End Sub
     Public Function CaricaIP2ClientDaRegistro() As String
         Return GetECTClientSettingRegistryValue(False, "IP2", "127.0.0.1")
@@ -400,7 +413,7 @@ Public Module RegistryUtilityModule
 
     Public Sub SalvaIP2ClientInRegistro(ByVal VALORE As String)
         '*** Aggiornare la stringa IP nella sottochiave del registro preposta
-        GetKey32("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", True).SetValue("IP2", VALORE)
+        SetECTClientSettingRegistryValue("IP2", VALORE)
     End Sub
 
     Public Function CaricaSettaggioGenericoDaRegistro(ByVal stringadona As String) As String
