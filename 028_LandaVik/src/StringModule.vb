@@ -85,7 +85,7 @@ Public Module StringModule
         ' 10. Errore is set only by the decimal branch.
         If ValidBinary(Stringa) Then
             ValTollerante_BinEsaDecSeparatori = ValEsa("0x" + BIN_TO_ESA(Stringa))
-        ElseIf ValidEsa0x(Stringa) Or ValidEsaFinalh(Stringa) Then
+        ElseIf (ValidEsa0x(Stringa) AndAlso Stringa.StartsWith("0x", StringComparison.OrdinalIgnoreCase)) Or (ValidEsaFinalh(Stringa) AndAlso Stringa.EndsWith("h", StringComparison.OrdinalIgnoreCase)) Then
             ValTollerante_BinEsaDecSeparatori = ValEsa(Stringa)
         Else
             ValTollerante_BinEsaDecSeparatori = ValVirgoleDouble(Stringa, Errore)
@@ -233,6 +233,8 @@ Public Module StringModule
         Dim doublevalue As Double
         Dim errore As Boolean
         doublevalue = ValTollerante_BinEsaDecSeparatori(Value, errore)
+        ' The Double reading gives 0 without Errore for text that is no number; the Single one sets it.
+        If doublevalue = 0 AndAlso Not (ValidBinary(Trim(Value)) OrElse ValidEsa0x(Trim(Value)) OrElse ValidEsaFinalh(Trim(Value))) Then ValVirgoleSingle(Trim(Value), errore)
 
         If errore Then Return False
 
@@ -409,9 +411,9 @@ Public Module StringModule
     End Function
 
     Public Sub SostituisciStringa(ByRef Complessiva As String, vecchia As String, nuova As String)
-        ' The compare ignores case, so when old and new text differ only in case nothing is
-        ' replaced.
-        If String.Compare(vecchia, nuova, True) = 0 Then Exit Sub
+        ' The compare is case-sensitive, so only identical old and new text skips the
+        ' replacement.
+        If String.Compare(vecchia, nuova, False) = 0 Then Exit Sub
         If StringaNonNull(Complessiva) Is "" Then Exit Sub
         Complessiva = Complessiva.Replace(vecchia, nuova)
 
@@ -448,12 +450,18 @@ Public Module StringModule
                     Dim v() As String = Split(stringa, "E")
                     If v.Length = 2 Then
                         Dim myexp As Integer = Convert.ToInt32(v(1))
+                        Dim segno As String = ""
+                        If v(0).StartsWith("-") Then
+                            segno = "-"
+                            v(0) = v(0).Substring(1)
+                        End If
+                        v(0) = v(0).Replace(".", "")
                         If Math.Sign(myexp) = -1 Then
                             'negativo
-                            stringa = "0." & New String("0", -myexp - 1) & v(0).Substring(0, 1) & v(0).Substring(2, v(0).Length - 2)
+                            stringa = segno & "0." & New String("0", -myexp - 1) & v(0)
                         Else
                             v(0) = v(0) + New String("0", myexp)
-                            stringa = v(0).Substring(0, 1) & v(0).Substring(2, myexp)
+                            stringa = segno & v(0).Substring(0, myexp + 1)
                         End If
 
                     End If
@@ -612,7 +620,7 @@ Public Module StringModule
         formato = Replace(formato, ",", ".")
         NUM_to_STRINGA_formato = ""
 
-        If NUMERO.GetType Is GetType(Decimal) Then
+        If String.IsNullOrEmpty(formato) Then
             NUM_to_STRINGA_formato = NUMERO.ToString
         Else
             NUM_to_STRINGA_formato = Trim(Format(NUMERO, formato))
@@ -957,7 +965,7 @@ Public Module StringModule
 
     End Function
 
-    Private Const labelSintaxErrorreg_dd As String = "\b\d+\b"
+    Private Const labelSintaxErrorreg_dd As String = "^\d+$"
     Private Const psro_dd As RegexOptions = RegexOptions.Compiled
 
     Private psre_dd As New Regex(labelSintaxErrorreg_dd, psro_dd)
@@ -1003,7 +1011,7 @@ Public Module StringModule
         Dim terminatorio As Integer
         ' The search starts at index 1, so a zero byte at index 0 is kept and the text stops at
         ' the first later zero byte. Example: "414200" gives "AB".
-        terminatorio = Array.IndexOf(hx, CByte(0), 1)
+        terminatorio = Array.IndexOf(hx, CByte(0), Math.Min(1, hx.Length))
         If terminatorio < 0 Then terminatorio = hx.Length
 
         MyMain = New System.Text.UTF8Encoding(False).GetString(hx, 0, terminatorio)
@@ -1013,7 +1021,7 @@ Public Module StringModule
 
     Public Function STRING_FROM_BUFFER(ByVal buffer() As Byte) As String
         Dim terminatorio As Integer
-        terminatorio = Array.IndexOf(buffer, CByte(0), 1)
+        terminatorio = Array.IndexOf(buffer, CByte(0), Math.Min(1, buffer.Length))
         If terminatorio < 0 Then terminatorio = buffer.Length
 
         Return New System.Text.UTF8Encoding(False).GetString(buffer, 0, terminatorio)
