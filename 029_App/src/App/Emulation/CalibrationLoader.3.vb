@@ -311,7 +311,7 @@ Namespace App.Emulation
             ' Runs the checks at most once per ElapsedTicks milliseconds, timed by the millisecond
             ' tick counter. With LastPollTick 10000 and ElapsedTicks 500, the next pass runs once
             ' the counter exceeds 10500.
-            If My.Computer.Clock.TickCount - LastPollTick > ElapsedTicks Then
+            If ((CLng(My.Computer.Clock.TickCount) - LastPollTick) And &HFFFFFFFFL) > ElapsedTicks Then
                 ValutoSeInibireStandBy()
 
                 ' Resume comes before the connection check, so communication resumed here is
