@@ -310,6 +310,7 @@ Partial Module CalibrationLoader
                             Dim myStArl As String = listaStringhe.My_Record(0)("Address")
                             calibrationStartAddress = StringModule.ValEsa(myStArl)
                         Else
+                            listaStringhe.Dispose()
                             m_LoginOk = False
                             Exit Sub
                         End If
