@@ -371,6 +371,8 @@ Partial Module CalibrationLoader
 
                     OpenAsapLogFile()
 
+                    Try
+
                     While Asap3ClassLibrary.Asap3Shared.SocketConnected(Asap3ClassLibrary.Asap3Shared.TCPclient)
 
                         IsReceiving = True
@@ -455,11 +457,19 @@ Partial Module CalibrationLoader
 
                     End While 'fine while socket è connesso
 
+                    Catch ex As System.Net.Sockets.SocketException
+
+                        GallaNor.CommonModuleAC.SuperDebugPrint("SocketException: " + ex.Message)
+
+                    Finally
+
                     IsReceiving = False
                     LogEndOfSession(MyLogFile)
                     ResetConnectionState()
 
                     Asap3ClassLibrary.Asap3Shared.TCPclient.Close()
+
+                    End Try
 
                 End If
 
@@ -562,8 +572,13 @@ Partial Module CalibrationLoader
 
                             If MessageLenght <= receivedBytes Then
 
-                                ' Only the current message is handed to the parser. The buffer is
-                                ' then regrown and receivedBytes reset to 0.
+                                ' Only the current message is handed to the parser. Bytes past it
+                                ' are kept and put back at offset 0 once the buffer is regrown.
+                                Dim LastTotalBuffer() As Byte
+                                ReDim LastTotalBuffer(receivedBytes - MessageLenght - 1)
+                                If LastTotalBuffer.Length > 0 Then
+                                    Array.Copy(TotalBuffer, MessageLenght, LastTotalBuffer, 0, LastTotalBuffer.Length)
+                                End If
                                 ReDim Preserve TotalBuffer(MessageLenght - 1)
 
                                 ' gestione dei messaggi
@@ -577,6 +592,11 @@ Partial Module CalibrationLoader
 
                                     ReDim Preserve TotalBuffer(65534)
                                     receivedBytes = 0
+
+                                    If LastTotalBuffer.Length > 0 Then
+                                        Array.Copy(LastTotalBuffer, 0, TotalBuffer, 0, LastTotalBuffer.Length)
+                                        receivedBytes = LastTotalBuffer.Length
+                                    End If
 
                                 End If
 
@@ -597,8 +617,12 @@ Partial Module CalibrationLoader
 
         Catch ex As Net.Sockets.SocketException
 
-            ' Only SocketException is caught here. Any other exception reaches RunWorkerCompleted
-            ' after the port is closed in Finally.
+            ' Socket, I/O and access errors are caught here. Any other exception reaches
+            ' RunWorkerCompleted after the port is closed in Finally.
+            GallaNor.CommonModuleAC.SuperDebugPrint(String.Format("COM ERROR : {0}", ex.Message))
+
+        Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+
             GallaNor.CommonModuleAC.SuperDebugPrint(String.Format("COM ERROR : {0}", ex.Message))
 
 
