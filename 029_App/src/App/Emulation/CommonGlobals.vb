@@ -227,6 +227,8 @@ jmp:        ReadDescriptorPair = success
 
                         If values.ContainsKey(placeholder) = True Then
                             formula = Replace(formula, "{" & placeholder & "}", values(placeholder).Value)
+                        Else
+                            GoTo jmp
                         End If
 
                     Loop
