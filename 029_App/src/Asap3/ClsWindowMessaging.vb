@@ -121,7 +121,13 @@ Public Class ClsWindowMessaging
     Public Sub Dispose() Implements IDisposable.Dispose
         ' A second call finds a zero handle and does nothing.
         If Me.Handle.Equals(IntPtr.Zero) = False Then
-            Me.ReleaseHandle()
+            Try
+                Me.DestroyHandle()
+            Catch ex As InvalidCastException
+                ' Mono's X11 driver cannot destroy a window that belongs to no control: there the
+                ' handle is only released.
+                Me.ReleaseHandle()
+            End Try
         End If
 
     End Sub
