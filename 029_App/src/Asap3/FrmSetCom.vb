@@ -33,7 +33,7 @@ Public Class FrmSetCom
 			Case (System.Windows.Forms.Keys.Escape)
 				' Escape is ignored until loading has finished.
 				If IsFrmLoaded Then
-					Call Me.Close()
+					Call Gestione_frmSetCom_CANCEL()
 				End If
 		End Select
 	End Sub
