@@ -28,9 +28,11 @@ Namespace My
                     TorriRix.Dpi.SetProcessDPIAware()
                 End If
                 Asap3App.Asap3MainModule.AboutDialog = New IxneLor.AboutBox(My.Application.Info)
-                ' Carries user settings over from an earlier install; must run before settings are
-                ' read.
-                My.Settings.Upgrade()
+                ' Carries user settings over from an earlier install when this version has none yet;
+                ' must run before settings are read.
+                If Not Global.System.Configuration.ConfigurationManager.OpenExeConfiguration(Global.System.Configuration.ConfigurationUserLevel.PerUserRoamingAndLocal).HasFile Then
+                    My.Settings.Upgrade()
+                End If
                 Asap3App.Asap3MainModule.GeneralSettings = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, My.Application.Info.AssemblyName)
                 ' Matches only the exact, untrimmed text "/DEBUGFILE", case-sensitive.
                 Asap3App.Asap3MainModule.ServerNodes = VallaLin.ECTCommunicationModule.GetIps(e.CommandLine.Contains("/DEBUGFILE"))
