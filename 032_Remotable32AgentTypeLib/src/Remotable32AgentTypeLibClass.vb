@@ -150,7 +150,7 @@ Public Class Remotable32AgentTypeLibClass
             ThisDevice.ProtocolType = ProtocolType
             ThisDevice.FrameDelay = FrameDelay
             ThisDevice.EcuInfo = EcuInfo
-            ThisDevice.NewKernel = True
+            ThisDevice.NewKernel = NewKernel
             ThisDevice.App_Extended_CAN_Id_Flag = App_Extended_CAN_Id_Flag
             ThisDevice.Kernel_Extended_CAN_Id_Flag = Kernel_Extended_CAN_Id_Flag
             ThisDevice.AskBaseCANId_Application = AskBaseCANId_Application
@@ -375,6 +375,7 @@ Public Class Remotable32AgentTypeLibClass
         inBuffer As Byte(),
         ByRef encryptedBuffer As Byte()) As Boolean _
         Implements IRemotable32AgentInterface.BlowFishEncrypt
+        Dim created As Boolean = False
         Try
             Dim r1 As Short
             Dim s1 As Short
@@ -384,6 +385,7 @@ Public Class Remotable32AgentTypeLibClass
             ' These calls pass no object handle, so one encrypt sequence relies on state kept in
             ' the DLL from bfObjCreate until bfObjDestroy.
             r1 = bfObjCreate
+            created = True
             ' The key length is narrowed to Short. A key longer than 32767 characters overflows,
             ' and the call returns False.
             s1 = bfObjInit(initString, Len(initString))
@@ -394,9 +396,11 @@ Public Class Remotable32AgentTypeLibClass
             ReDim encryptedBuffer(outbuflen - 1)
             s1 = bfObjEncryptBuffer(inBuffer(0), inbuflen, encryptedBuffer(0), outbuflen)
 
+            created = False
             s1 = bfObjDestroy()
             Return True
         Catch ex As Exception
+            If created Then bfObjDestroy()
             Return False
         End Try
     End Function
@@ -412,19 +416,23 @@ Public Class Remotable32AgentTypeLibClass
         ByRef decryptedBuffer As Byte()) As Boolean _
         Implements IRemotable32AgentInterface.BlowFishDecrypt
         Dim outbuflen As Integer
+        Dim created As Boolean = False
         Try
             Dim r1 As Short
             Dim inbuflen As Integer
 
             inbuflen = UBound(inBuffer) + 1
             r1 = bfObjCreate()
+            created = True
             bfObjInit(initString, Len(initString)) 'CUSTOM KEY !!!
             ReDim decryptedBuffer(inbuflen - 1)
             bfObjDecryptBuffer(inBuffer(0), inbuflen, decryptedBuffer(0), outbuflen)
             ReDim Preserve decryptedBuffer(outbuflen - 1)
+            created = False
             bfObjDestroy()
             Return True
         Catch ex As Exception
+            If created Then bfObjDestroy()
             Return False
         End Try
     End Function
