@@ -9,10 +9,11 @@ Module MenuTextHelper
 		' text.
 		If CStr(pControl.Tag) = "" Then Exit Sub
 
-		' The lookup key comes from the CalibC's name, not from the control.
-		sID = m_CalibC.Name
+		' The lookup key comes from the control's Tag, in the "frmMainMenu" section that the
+		' editor's other texts use.
+		sID = CStr(pControl.Tag)
 		Dim bError As Boolean
-		Text = GallaNor.EvneZa.GetMenuItem(App.Data.StartupModule.SettingsDataSet, sID, App.State.ApplicationState.LanguageCode, "ID", "", Nothing, bError)
+		Text = GallaNor.EvneZa.GetMenuItem(App.Data.StartupModule.SettingsDataSet, "frmMainMenu", App.State.ApplicationState.LanguageCode, sID, "", Nothing, bError)
 
 		If bError Then
 			pControl.Text = Text
