@@ -422,8 +422,7 @@ Partial Class Controllo_tipo_CalibrationArray
                         x = j + 1
                     End If
                     SetCalibrationLabel(0, j + 1, x)
-                    ' CInt throws OverflowException if the raw value is above Integer.MaxValue.
-                    ArrayContent.Vettore_visualizzato(0, 0, j + 1) = CInt(s)
+                    ArrayContent.Vettore_visualizzato(0, 0, j + 1) = CInt(If((s And &HFFFFFFFFUL) > &H7FFFFFFFUL, CLng(s And &HFFFFFFFFUL) - &H100000000L, CLng(s And &HFFFFFFFFUL)))
                 Next
                 ' Shared-axes and virtual layouts keep their breakpoints outside the value block,
                 ' so values start at entry 0. Otherwise the BP1 entries are skipped.
@@ -443,7 +442,7 @@ Partial Class Controllo_tipo_CalibrationArray
                             x = j + 1
                         End If
                         SetCalibrationLabel(j + 1, 0, x)
-                        ArrayContent.Vettore_visualizzato(0, j + 1, 0) = CInt(s)
+                        ArrayContent.Vettore_visualizzato(0, j + 1, 0) = CInt(If((s And &HFFFFFFFFUL) > &H7FFFFFFFUL, CLng(s And &HFFFFFFFFUL) - &H100000000L, CLng(s And &HFFFFFFFFUL)))
                     Next
                     ' i now points past both axes, which is where the value entries start.
                     i = i + _workIndexA
