@@ -106,9 +106,9 @@ Partial Public Class Controllo_tipo_CalibrationArray
             byteDefault = CByte(ArrayContent.Vettore_default(0, riga, colonna))
             valoreDefault = scala.BintoingDouble_X(byteDefault, nByte, conSegno)
         Else
-            longVisualizzato = CULng(ArrayContent.Vettore_visualizzato(0, riga, colonna))
+            longVisualizzato = CULng(CLng(ArrayContent.Vettore_visualizzato(0, riga, colonna)) And &HFFFFFFFFL)
             valoreVisualizzato = scala.BintoingDouble_X(longVisualizzato, nByte, conSegno)
-            longDefault = CULng(ArrayContent.Vettore_default(0, riga, colonna))
+            longDefault = CULng(CLng(ArrayContent.Vettore_default(0, riga, colonna)) And &HFFFFFFFFL)
             valoreDefault = scala.BintoingDouble_X(longDefault, nByte, conSegno)
         End If
         If GetOnlyOneSelected() Then
