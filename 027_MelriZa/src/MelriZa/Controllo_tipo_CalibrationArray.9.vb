@@ -130,12 +130,12 @@ Partial Public Class Controllo_tipo_CalibrationArray
         ' A neighbour outside the table or below the limits falls back to MAXBYTEWORD for the
         ' breakpoint length.
         If MINIMO >= 0 And min2 >= 0 And MINIMO <= _maxrow And min2 <= _maxcol And ((col = 0 And MINIMO >= _minrow) Or (row = 0 And min2 >= _mincol)) Then
-            minx = CType(ArrayContent.Vettore_visualizzato(0, MINIMO, min2), ULong)
+            minx = CULng(CLng(ArrayContent.Vettore_visualizzato(0, MINIMO, min2)) And &HFFFFFFFFL)
         Else
             minx = MAXBYTEWORD(CommonHelpers.GetTypeByteLength(riga))
         End If 'fine verifiche minimo corrente
         If MASSIMO >= 0 And mass2 >= 0 And MASSIMO <= _maxrow And mass2 <= _maxcol And ((col = 0 And MASSIMO >= _minrow) Or (row = 0 And mass2 >= _mincol)) Then
-            massx = CType(ArrayContent.Vettore_visualizzato(0, MASSIMO, mass2), ULong)
+            massx = CULng(CLng(ArrayContent.Vettore_visualizzato(0, MASSIMO, mass2)) And &HFFFFFFFFL)
         Else
             massx = MAXBYTEWORD(CommonHelpers.GetTypeByteLength(riga))
         End If 'fine verifiche massimo corrente
