@@ -49,9 +49,10 @@ Partial Public Class Controllo_tipo_CircularGauge
         ' finita l'attesa quindi rilegge valore programmabile dal puntatore
         MyTimerWatch.Restart()
 
-        ' This is raised again on every tick while the value is unchanged and the reading still
-        ' differs from it.
-        RaiseEvent MyGauge_PointerChanged_Event(MyCtrlWinKey, LastValueOfNewValue)
+        ' Each pending value is reported once, then cleared.
+        Dim newvalue As Double = LastValueOfNewValue
+        LastValueOfNewValue = Double.NaN
+        RaiseEvent MyGauge_PointerChanged_Event(MyCtrlWinKey, newvalue)
 
     End Sub
 
