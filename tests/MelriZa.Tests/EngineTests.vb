@@ -32,4 +32,22 @@ Public Class EngineTests
         CalibrationWindowLoader.UpdateEngineButton()
         Assert.False(engine.Visible)
     End Sub
+
+    <Fact>
+    Public Sub OneByteEngineCommandIsStillCleared()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("ENGINE1B", 800UL, rpm)
+        ' the command is 1 byte: its echo read holds no third byte
+        DisplaySession.WriteStaticTableEntry(1, &H20010UL, 1)
+        DisplaySession.WriteStaticTableEntry(2, &H20012UL, 1)
+        AppState.DisplayState.DisplayForms(w).ReactivateDevice("ENGINE", False)
+        DisplaySession.WriteEcu(&H20010UL, 0, 1)
+        DisplaySession.WriteEcu(&H20012UL, 55, 1)
+        CalibrationWindowLoader.UpdateEngineButton()
+        Dim engine = MdiController.MdiForm.Engine
+        Assert.EndsWith(" On", engine.Text)
+        ' pressed: the command is written, then cleared
+        engine.PerformClick()
+        Assert.Equal(0UL, DisplaySession.ReadEcu(&H20012UL, 1))
+    End Sub
 End Class
