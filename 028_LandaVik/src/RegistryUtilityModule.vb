@@ -64,19 +64,19 @@ Public Module RegistryUtilityModule
         ' CreateSubKey opens the key writable if it already exists. The result is Nothing for an
         ' unknown root or when creation throws.
         If keypath.ToUpper.StartsWith("HKEY_LOCAL_MACHINE\") Then
-            keypath = keypath.Replace("HKEY_LOCAL_MACHINE\", "")
+            keypath = keypath.Substring("HKEY_LOCAL_MACHINE\".Length)
             Try
                 actk = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32).CreateSubKey(keypath)
             Catch
             End Try
         ElseIf keypath.ToUpper.StartsWith("HKEY_CURRENT_USER\") Then
-            keypath = keypath.Replace("HKEY_CURRENT_USER\", "")
+            keypath = keypath.Substring("HKEY_CURRENT_USER\".Length)
             Try
                 actk = RegistryKey.OpenBaseKey(RegistryHive.CurrentUser, RegistryView.Registry32).CreateSubKey(keypath)
             Catch
             End Try
         ElseIf keypath.ToUpper.StartsWith("HKEY_CLASSES_ROOT\") Then
-            keypath = keypath.Replace("HKEY_CLASSES_ROOT\", "")
+            keypath = keypath.Substring("HKEY_CLASSES_ROOT\".Length)
             Try
                 actk = RegistryKey.OpenBaseKey(RegistryHive.ClassesRoot, RegistryView.Registry32).CreateSubKey(keypath)
             Catch
