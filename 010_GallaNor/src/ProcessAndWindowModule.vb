@@ -171,8 +171,8 @@ Public  Module ProcessAndWindowModule
     End Function
 
     ''' <summary>
-    ''' Ends every process whose name starts with the mapped code. Any exception ends the loop
-    ''' silently, and processes after it are left running.
+    ''' Ends every process whose name starts with the mapped code. A process that cannot be
+    ''' killed is skipped, and the rest are still killed.
     ''' </summary>
     Public Sub KillProcessByWindowName(lpWindowName As String)
         Dim processcode As String
@@ -186,7 +186,10 @@ Public  Module ProcessAndWindowModule
             If allProcesses.Count <= 0 Then Exit Sub
 
             For i = 0 To allProcesses.Count - 1 Step 1
-                allProcesses(i).Kill()
+                Try
+                    allProcesses(i).Kill()
+                Catch
+                End Try
                 allProcesses(i).Close()
                 allProcesses(i).Dispose()
             Next
@@ -413,8 +416,8 @@ Public  Module ProcessAndWindowModule
         Dim exitcode As Int32 = 1
         If Success Then
             If WaitForExit Then
-                ' eventhandlerexecuted is shared by the whole module, so only one wait may run at
-                ' a time.
+                ' eventhandlerexecuted is shared by the whole module, so the process's own exit
+                ' state is checked as well.
                 eventhandlerexecuted = False
                 AddHandler p.Exited, AddressOf ProcessExitHandler
                 p.EnableRaisingEvents = True
@@ -423,7 +426,7 @@ Public  Module ProcessAndWindowModule
                 Do
                     System.Threading.Thread.Sleep(100)
                     System.Windows.Forms.Application.DoEvents()
-                Loop Until eventhandlerexecuted
+                Loop Until eventhandlerexecuted OrElse p.HasExited
                 exitcode = p.ExitCode
                 RemoveHandler p.Exited, AddressOf ProcessExitHandler
                 If p.HasExited = False Then p.Kill()
