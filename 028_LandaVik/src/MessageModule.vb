@@ -173,7 +173,7 @@ Public Module MessageModule
         If Prm <> 0 Then
             Dim MyPassaggio As New PassaggioDatiDebug
             ' DEBUG
-            MyPassaggio.Ticks = CUInt(My.Computer.Clock.TickCount)
+            MyPassaggio.Ticks = CUInt(CLng(My.Computer.Clock.TickCount) And &HFFFFFFFFL)
             MyPassaggio.Mittente = CUInt(MyID)
             MyPassaggio.Messaggio = messaggio.ToCharArray()
             '
@@ -190,6 +190,7 @@ Public Module MessageModule
             M.lpData = P
             P = Nothing
             SuperSendMessageCopy(Prm, WM_COPYDATA, 101, M)
+            Marshal.FreeCoTaskMem(M.lpData)
         End If
     End Sub
     '
