@@ -122,7 +122,7 @@ Public Module MessageModule
       End If
 
       Dim dataio As New PassaggioDatiDebug
-      dataio.Ticks = CType(My.Computer.Clock.TickCount, UInteger)
+      dataio.Ticks = CType(CLng(My.Computer.Clock.TickCount) And &HFFFFFFFFL, UInteger)
       dataio.Mittente = CType(MyID, UInteger)
       dataio.Messaggio = CType(messaggio, Char())
       Dim outtemp As Byte()
