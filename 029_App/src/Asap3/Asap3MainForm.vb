@@ -231,7 +231,7 @@ Public Class Asap3MainForm
 
         ' TickTimer fires every 15 ms, but this block runs only once more than PollPeriodTicks
         ' have passed since StartTickCount. StartTickCount is not reset here.
-        If My.Computer.Clock.TickCount - StartTickCount > PollPeriodTicks Then
+        If ((CLng(My.Computer.Clock.TickCount) - StartTickCount) And &HFFFFFFFFL) > PollPeriodTicks Then
 
             If IsResumeRequested Then
                 ResumeCommunication()
@@ -411,7 +411,7 @@ Public Class Asap3MainForm
 
         ' This refresh is outside the poll gate. It runs on any tick while busy once
         ' ShortDelayTicks have passed since LastTickCount.
-        If CalibrationLoader.IsBusy AndAlso My.Computer.Clock.TickCount - LastTickCount > ShortDelayTicks Then
+        If CalibrationLoader.IsBusy AndAlso ((CLng(My.Computer.Clock.TickCount) - LastTickCount) And &HFFFFFFFFL) > ShortDelayTicks Then
             CalibrationLoader.RefreshAsapWindows()
         End If
 
