@@ -99,9 +99,15 @@ Public Class ClsChartingToolWindowMessaging
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ' After ReleaseHandle the handle reads as zero, so a second Dispose does nothing.
+        ' After DestroyHandle the handle reads as zero, so a second Dispose does nothing.
         If Not Handle.Equals(IntPtr.Zero) Then
-            ReleaseHandle()
+            Try
+                DestroyHandle()
+            Catch ex As InvalidCastException
+                ' Mono's X11 driver cannot destroy a window that belongs to no control: there the
+                ' handle is only released.
+                ReleaseHandle()
+            End Try
         End If
     End Sub
 
