@@ -45,7 +45,13 @@ Public Class ClsWindowMessaging
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Me.Handle.Equals(IntPtr.Zero) Then
-            Me.ReleaseHandle()
+            Try
+                Me.DestroyHandle()
+            Catch ex As InvalidCastException
+                ' Mono's X11 driver cannot destroy a window that belongs to no control: there the
+                ' handle is only released.
+                Me.ReleaseHandle()
+            End Try
         End If
     End Sub
 
