@@ -186,9 +186,15 @@ Namespace DalmeTra
 #Region "IDisposable Support"
         ' IDisposable
         Public Sub Dispose() Implements IDisposable.Dispose
-            ' ReleaseHandle leaves Handle at zero, so a second Dispose does nothing.
+            ' DestroyHandle leaves Handle at zero, so a second Dispose does nothing.
             If Not Handle.Equals(IntPtr.Zero) Then
-                ReleaseHandle()
+                Try
+                    DestroyHandle()
+                Catch ex As InvalidCastException
+                    ' Mono's X11 driver cannot destroy a window that belongs to no control: there the
+                    ' handle is only released.
+                    ReleaseHandle()
+                End Try
             End If
         End Sub
 #End Region
