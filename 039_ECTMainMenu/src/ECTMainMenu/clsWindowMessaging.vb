@@ -293,7 +293,13 @@ Public NotInheritable Class ClsWindowMessaging
     Public Sub Dispose() Implements System.IDisposable.Dispose
 
         If (Not Handle.Equals(IntPtr.Zero)) Then
-            ReleaseHandle()
+            Try
+                DestroyHandle()
+            Catch ex As InvalidCastException
+                ' Mono's X11 driver cannot destroy a window that belongs to no control: there the
+                ' handle is only released.
+                ReleaseHandle()
+            End Try
         End If
     End Sub
 End Class
