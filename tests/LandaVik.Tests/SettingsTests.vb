@@ -43,6 +43,17 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub UnreadableSettingsFileIsMadeAgainAndSavesHold()
+        Dim home = NewConfigHome()
+        Dim folder = Path.Combine(home, "ELVENO Technology", "ECT", "Broken")
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "Broken" & ECTGPSettings.APPLICATIONLEVEL_SETTINGS_EXTENSION), "not a settings file")
+        Dim store As New ECTGPSettings(Environment.SpecialFolder.ApplicationData, "Broken")
+        store.SetGeneralSetting("Colour", New AppLevelECTSetting("Red"))
+        Assert.Equal("Red", New ECTGPSettings(Environment.SpecialFolder.ApplicationData, "Broken").GetGeneralSetting("Colour", "none").settingValue)
+    End Sub
+
+    <Fact>
     Public Sub OldApplicationFolderIsMovedUnderEct()
         Dim home = NewConfigHome()
         Dim old = Path.Combine(home, "ELVENO Technology", "Moved")

@@ -31,6 +31,21 @@ Public Class StringAndDataTests
     End Sub
 
     <Fact>
+    Public Sub MaxFormatWritesSmallAndLargeValuesInFull()
+        Assert.Equal("0.00001", FORMATTA_VALORE(0.00001, "MAX"))
+        Assert.Equal("-0.000015", FORMATTA_VALORE(-0.000015, "MAX"))
+        Assert.Equal("100000000000000000000", FORMATTA_VALORE(1.0E+20, "MAX"))
+    End Sub
+
+    <Fact>
+    Public Sub DecimalAddressAboveTheSignedRangeIsRead()
+        Dim name As String = Nothing
+        Dim address As ULong
+        Assert.True(ECTDeviceFunctions.GetOfflineAddressFromContent("18446744073709551615", name, address))
+        Assert.Equal(ULong.MaxValue, address)
+    End Sub
+
+    <Fact>
     Public Sub MultiDeviceSuffixIsRemoved()
         Assert.Equal("ABC.hex", CleanMultiDeviceSuffix("ABC#0x1F.hex"))
         Assert.Equal("", CleanMultiDeviceSuffix("  "))
