@@ -290,7 +290,7 @@ Public Class LoggerPartClass
                 Select Case CSize
                     Case 1
                         Try
-                            Dim bb As Byte = acq.valoriL(vvv)
+                            Dim bb As Byte = CByte(acq.valoriL(vvv) And &HFFUL)
                             ChannelsBinaryWriter(vvv).Write(bb)
                         Catch ex As Exception
                             CommonModuleAC.SuperDebugPrint(ex.Message)
@@ -334,7 +334,7 @@ Public Class LoggerPartClass
                         Select Case CSize
                             Case 1
                                 Try
-                                    Dim bb As Byte = acq.valoriL(vvv)
+                                    Dim bb As Byte = CByte(acq.valoriL(vvv) And &HFFUL)
                                     DataBlockBinaryWriter.Write(bb)
                                 Catch ex As Exception
                                     CommonModuleAC.SuperDebugPrint(ex.Message)
