@@ -378,7 +378,7 @@ DoneStampaTabella:
 
         ' Presses within 250 ms of the last accepted one are ignored. Rejected presses do not move
         ' the timestamp, and any button counts as accepted, not only the right one.
-        If System.Environment.TickCount - LastMouseDownTick < 250 Then Exit Sub
+        If ((System.Environment.TickCount - LastMouseDownTick) And &HFFFFFFFFL) < 250 Then Exit Sub
 
         If e.Button = System.Windows.Forms.MouseButtons.Right Then
             RaiseEvent CalibrationArray_MouseDown_SWFMEA(sender, e)
