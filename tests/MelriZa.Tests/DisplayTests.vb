@@ -213,6 +213,46 @@ Public Class LoggingTests
             Assert.Equal(4321.0, read.Last())
         Next
     End Sub
+
+    <Fact>
+    Public Sub ThirdScalingStageWithGainAloneIsWrittenToTheTextLog()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("SCALED3", 1234UL, rpm)
+        Assert.True(DisplaySession.PumpUntil(Function() DisplayState.DisplayForms(w).GetValueText(rpm) = "1234", 15000), DisplayState.DisplayForms(w).GetValueText(rpm))
+        For i = 0 To UBound(DisplayState.FormStates)
+            If i <> w AndAlso DisplayState.FormStates(i).Loaded Then DisplayState.DisplayForms(i).DisableLogging()
+        Next
+        ' the channel's custom scaling: a third stage with gain 2 and offset 0
+        Dim sc = rpm.CustomScaling
+        rpm.CustomScaling = New GallaNor.ScaleConverter(sc.G1, sc.O1, sc.G2, sc.O2, 2, 0)
+        Dim folder = Path.Combine(DisplaySession.Data, "USER", "DEFAULT.USR")
+        Dim before = Directory.GetFiles(folder, "LOG*")
+        DialogDriver.WhenShown(Function(c) c.Name = "OK_Button" AndAlso c.FindForm().Name = "frmLog_generale",
+                               Sub(c)
+                                   For Each box In {"ETL", "EBL", "MDF"}
+                                       CType(c.FindForm().Controls.Find(box, True)(0), CheckBox).Checked = (box = "ETL")
+                                   Next
+                                   CType(c, Button).PerformClick()
+                               End Sub)
+        Dim main = Global.My.MyProject.Forms.frmMDI
+        main.LogF3Command.PerformClick()
+        Assert.True(DisplayLogging.LogManager.GeneralLogActive)
+        DisplaySession.Pump(1000)
+        main.LogF3Command.PerformClick()
+        Assert.False(DisplayLogging.LogManager.GeneralLogActive)
+        Dim made = Directory.GetFiles(folder, "LOG*").Except(before).ToList()
+        Try
+            ' the scaling line: name; G1, O1, G2, O2, kind, size, min, max, format, device, id, title, G3, O3
+            Dim line = IO.File.ReadAllLines(made.Single(Function(f) f.EndsWith(".ETL"))).First(Function(r) r.StartsWith("rpm;"))
+            Dim fields = line.Split(";"c)(1).Split(","c).Select(Function(f) f.Trim()).ToArray()
+            Assert.True(fields.Length > 13, line)
+            Assert.Equal("2", fields(12))
+            Assert.Equal("0", fields(13))
+        Finally
+            ' the general log test finds its files by their name alone
+            made.ForEach(Sub(f) IO.File.Delete(f))
+        End Try
+    End Sub
 End Class
 
 <Collection("Displays")>

@@ -2,6 +2,25 @@ Imports AppState
 Imports ZenmeRix
 
 <Collection("Displays")>
+Public Class PageRenameTests
+
+    <Fact>
+    Public Sub PageRenamedToAnotherPagesNameKeepsItsOwnName()
+        Dim selected = MainModule.PageTabStrip.SelectedTab
+        DisplaySession.AnswerInputBox("PAGE3")
+        MainModule.OpenNewPage(Nothing, EventArgs.Empty)
+        Dim page = MainModule.PageTabStrip.Tabs("PAGE3")
+        ' renamed to the first page's name: two tabs would share it, so the name stays
+        DisplaySession.AnswerInputBox("PAGE1")
+        MainModule.OnTabDoubleClick(page, EventArgs.Empty)
+        Assert.Equal("PAGE3", page.Name)
+        Assert.Equal(1, MainModule.PageTabStrip.Tabs.Cast(Of DevComponents.DotNetBar.BaseItem).Count(Function(t) t.Name = "PAGE1"))
+        MainModule.PageTabStrip.Tabs.Remove(page)
+        MainModule.PageTabStrip.SelectedTab = selected
+    End Sub
+End Class
+
+<Collection("Displays")>
 Public Class PageTests
 
     <Fact>
