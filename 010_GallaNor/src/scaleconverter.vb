@@ -865,8 +865,8 @@ Public Class ScaleConverter
             NUM_to_STRINGA_decimali_significativi(m_G2, 3, ".") + separator +
             NUM_to_STRINGA_decimali_significativi(m_O2, 3, ".")
 
-        ' The outer pair is shown only when G3 differs from 1 and O3 differs from 0 together.
-        If m_G3 <> 1 And m_O3 <> 0 Then
+        ' The outer pair is shown when G3 differs from 1 or O3 differs from 0.
+        If m_G3 <> 1 Or m_O3 <> 0 Then
             ris += "  " + NUM_to_STRINGA_decimali_significativi(m_G3, 3, ".") + separator +
                 NUM_to_STRINGA_decimali_significativi(m_O3, 3, ".")
         End If
