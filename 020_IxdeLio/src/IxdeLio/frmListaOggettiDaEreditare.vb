@@ -79,7 +79,7 @@ Public Class FrmListaOggettiDaEreditare
 
         ' An empty array becomes one entry whose name is Nothing. Nothing equals "" in VB
         ' comparison, so the next line points it at the first grid column.
-        If My_FieldColumnNamesToShow.Length = 0 Then ReDim My_FieldColumnNamesToShow(0, 0)
+        If My_FieldColumnNamesToShow.Length = 0 Then ReDim My_FieldColumnNamesToShow(0, 1)
         If My_FieldColumnNamesToShow(0, 0) = "" Then My_FieldColumnNamesToShow(0, 0) = ListaCampiDataGrid.Columns.Item(0).Name
         Dim Riga, actColumn, Colonna As Integer
         For Riga = 0 To ListaCampiDataGrid.Columns.Count - 1
@@ -129,7 +129,7 @@ Public Class FrmListaOggettiDaEreditare
         bindingSourceLista.DataSource = vista
 
         ListaIDVariabiliDataGrid.DataSource = bindingSourceLista
-        If My_ColumnNamesToShowInTheVariableList.Length = 0 Then ReDim My_ColumnNamesToShowInTheVariableList(0, 0)
+        If My_ColumnNamesToShowInTheVariableList.Length = 0 Then ReDim My_ColumnNamesToShowInTheVariableList(0, 1)
         If My_ColumnNamesToShowInTheVariableList(0, 0) = "" Then My_ColumnNamesToShowInTheVariableList(0, 0) = ListaIDVariabiliDataGrid.Columns.Item(0).Name
         Dim Riga, Colonna As Integer
         For Riga = 0 To ListaIDVariabiliDataGrid.Columns.Count - 1
@@ -475,6 +475,7 @@ vai21:
     ''' </summary>
     Private Sub FrmListaOggettiDaEreditare_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         Me.MainTimer.Stop()
+        RemoveHandler Microsoft.Win32.SystemEvents.PowerModeChanged, AddressOf SystemEvents_PowerModeChanged
         bindingSourceLista.Dispose()
         bindingSourceCampi.Dispose()
         Me.Dispose()
