@@ -378,10 +378,15 @@ Partial Public Class FrmELFSymbolsCheck
             _isRebuildingTabs = True
             ' Every existing page is emptied before the pages are removed. Afterwards only the
             ' "Completa" page with _bruteSearchPanel remains.
+            Dim oldPages As New System.Collections.Generic.List(Of TabPage)
             For Each Pagina As TabPage In ListsTabControl.TabPages
                 Pagina.Controls.Clear()
+                oldPages.Add(Pagina)
             Next
             ListsTabControl.TabPages.Clear()
+            For Each Pagina As TabPage In oldPages
+                Pagina.Dispose()
+            Next
             ListsTabControl.TabPages.Add("Completa", VoceDiDatabaseMenu(SharedVars, "frmELFSymbolsCheck", "TAB1", Nothing))
             ListsTabControl.TabPages(0).Controls.Add(_bruteSearchPanel)
             _bruteSearchPanel.Dock = DockStyle.Fill
