@@ -61,6 +61,16 @@ Public Class CommunicationTests
     End Sub
 
     <Fact>
+    Public Sub AFailedBlockReadIsNoSuccess()
+        Dim comm = Connect()
+        ' A rate the interface does not have: the ECU is not read, so the block read fails.
+        comm.DevIDVAR(Device).BitRate_Application = 300
+        Dim back() As Byte = {}
+        Assert.False(comm.SCO_ReadNBytesCAN(True, Device, &H3000UL, 4, back))
+        comm.LiberaClientEChiudiServer()
+    End Sub
+
+    <Fact>
     Public Sub AuthorizationsAreReadWhileConnectedOnly()
         Dim comm = Connect()
         Dim authorizations(31) As Byte
