@@ -345,7 +345,7 @@ Partial Public Class frmTrasTable
                             End If
 
                             If selectedSetupRow(0).Table.Columns.Contains("SRecordStartAddress") And selectedSetupRow(0).Table.Columns.Contains("SRecordMaxSize") And selectedSetupRow(0).Table.Columns.Contains("SRecordFill") Then
-                                If (CStr(selectedSetupRow(0)("SRecordStartAddress")) <> "" And CStr(selectedSetupRow(0)("SRecordMaxSize")) <> "" And CStr(selectedSetupRow(0)("SRecordFill")) <> "") Then
+                                If (Convert.ToString(selectedSetupRow(0)("SRecordStartAddress")) <> "" And Convert.ToString(selectedSetupRow(0)("SRecordMaxSize")) <> "" And Convert.ToString(selectedSetupRow(0)("SRecordFill")) <> "") Then
                                     SaveSetupCalibrationSRecord.Enabled = True
                                     DeviceGridSelection.IsDeviceListReady = True
                                 End If
@@ -420,7 +420,7 @@ Partial Public Class frmTrasTable
                                     DeviceGridSelection.IsSelectionDone = (CInt((selectedRows(0))("ToDeviceVia")) = 1 Or CInt((selectedRows(0))("ToDeviceVia")) = 3)
 
                                     If selectedRows(0).Table.Columns.Contains("SRecordStartAddress") And selectedRows(0).Table.Columns.Contains("SRecordMaxSize") And selectedRows(0).Table.Columns.Contains("SRecordFill") Then
-                                        If (CStr(selectedRows(0)("SRecordStartAddress")) <> "" And CStr(selectedRows(0)("SRecordMaxSize")) <> "" And CStr(selectedRows(0)("SRecordFill")) <> "") Then
+                                        If (Convert.ToString(selectedRows(0)("SRecordStartAddress")) <> "" And Convert.ToString(selectedRows(0)("SRecordMaxSize")) <> "" And Convert.ToString(selectedRows(0)("SRecordFill")) <> "") Then
                                             SalvaSRecord_B.Enabled = True
                                         End If
                                     End If
