@@ -106,11 +106,11 @@ Partial Public Class frmTrasTable
                                     Dim mem_map_row() As DataRow = DeviceTools.DeviceGridSelection.CachedDataSet.Tables("MemoryMap").Select("ID='" & Bin_extension.Replace("'", "''") & "'")
                                     If mem_map_row.Length > 0 Then
                                         ' S-record output needs all four columns present, three of
-                                        ' them non-empty, and SRecordAutoGen true. And evaluates
-                                        ' every operand, so each value is read even when an
-                                        ' earlier one fails.
+                                        ' them non-empty, and SRecordAutoGen true. SRecordAutoGen
+                                        ' is read only once the three are set, and an empty one
+                                        ' counts as false.
                                         If mem_map_row(0).Table.Columns.Contains("SRecordStartAddress") And mem_map_row(0).Table.Columns.Contains("SRecordMaxSize") And mem_map_row(0).Table.Columns.Contains("SRecordFill") And mem_map_row(0).Table.Columns.Contains("SRecordAutoGen") Then
-                                            If CStr(mem_map_row(0).Item("SRecordStartAddress")) <> "" And CStr(mem_map_row(0).Item("SRecordMaxSize")) <> "" And CStr(mem_map_row(0).Item("SRecordFill")) <> "" And CBool(mem_map_row(0).Item("SRecordAutoGen")) Then
+                                            If Convert.ToString(mem_map_row(0).Item("SRecordStartAddress")) <> "" And Convert.ToString(mem_map_row(0).Item("SRecordMaxSize")) <> "" And Convert.ToString(mem_map_row(0).Item("SRecordFill")) <> "" AndAlso Not IsDBNull(mem_map_row(0).Item("SRecordAutoGen")) AndAlso CBool(mem_map_row(0).Item("SRecordAutoGen")) Then
                                                 ' This extension is passed with its dots removed but
                                                 ' not upper-cased, unlike the ID used for the
                                                 ' lookup.
