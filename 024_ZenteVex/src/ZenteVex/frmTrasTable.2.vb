@@ -167,7 +167,7 @@ Partial Public Class frmTrasTable
                                         Dim _drw() As DataRow = DeviceTools.DeviceGridSelection.CachedDataSet.Tables("MemoryMap").Select("ID='" & t_ext & "'")
                                         If _drw.Length > 0 Then
                                             If _drw(0).Table.Columns.Contains("SRecordStartAddress") And _drw(0).Table.Columns.Contains("SRecordMaxSize") And _drw(0).Table.Columns.Contains("SRecordFill") And _drw(0).Table.Columns.Contains("SRecordAutoGen") Then
-                                                If CType(_drw(0)("SRecordStartAddress"), String) <> "" And CType(_drw(0)("SRecordMaxSize"), String) <> "" And CType(_drw(0)("SRecordFill"), String) <> "" And CType(_drw(0)("SRecordAutoGen"), Boolean) Then
+                                                If Convert.ToString(_drw(0)("SRecordStartAddress")) <> "" And Convert.ToString(_drw(0)("SRecordMaxSize")) <> "" And Convert.ToString(_drw(0)("SRecordFill")) <> "" AndAlso Not IsDBNull(_drw(0)("SRecordAutoGen")) AndAlso CType(_drw(0)("SRecordAutoGen"), Boolean) Then
                                                     'Genero un file SREC
                                                     ConvertToSRecord(filename_HEX, t_ext)
                                                 End If
