@@ -137,4 +137,11 @@ Public Class ReceiveTests
         saved.ReadXml(Path.Combine(target, "NOTED.TABX"))
         Assert.Equal("Run-in map, 2 laps", Text.Encoding.UTF8.GetString(Convert.FromBase64String(CStr(saved.Tables("CDFA").Rows(0)("Notes")))))
     End Sub
+
+    <Fact>
+    Public Sub ReceiveFromADeviceWhoseFileCannotBeReadFails()
+        ' the device's file no longer in its folder
+        Dim gone = Path.Combine(session.DataFolder, "GONE.DEVX")
+        Assert.NotEqual(0, CalibrationTransferModule.DownloadCalibration("", False, 1, LorneNex.SoftwareCategory.Main, 1, "", "", gone, Nothing, Folder("gone"), ""))
+    End Sub
 End Class

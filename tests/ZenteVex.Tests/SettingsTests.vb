@@ -63,4 +63,19 @@ Public Class SettingsTests
             MenuNavigation.MenuController.ChangeLanguage(was)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub MissingIncludeDeviceNameOptionIsStoredOffAtTheStart()
+        Dim settings = AppSession.DeviceSetupModule.DevicesXml
+        Dim remote = AppSession.DeviceSetupModule.RemoteDevice, alter = AppSession.DeviceSetupModule.AlterDevice
+        ' the message after adding a file on, as its default leaves it; the include-device-name entry missing from the profile
+        settings.Salva_Settaggi(remote, alter, Constants.DeviceHelpers.SettingsSection, "HDP_CRP_ShowMessageAfterAddingFile", "Enabled", "1")
+        AppSession.DeviceSetupModule.SaveDeviceSettings()
+        settings.Cancella_Settaggi(remote, alter, Constants.DeviceHelpers.SettingsSection, "HDP_CRP_IncludeDeviceNameInCRP", "Enabled")
+        AppSession.DeviceSetupModule.SaveDeviceSettings()
+        Assert.Equal("0", settings.Carica_SingoloSettaggio(remote, alter, Constants.DeviceHelpers.SettingsSection, "HDP_CRP_IncludeDeviceNameInCRP", "Enabled", False))
+        ' and the next start reads it back off
+        AppSession.DeviceSetupModule.SaveDeviceSettings()
+        Assert.Equal(0, CInt(AppSession.DeviceSetupModule.IncludeDeviceNameInCrp))
+    End Sub
 End Class
