@@ -203,8 +203,9 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
 
             End Select
         Else
+            TipoAlarm_formatted = FromOneBasedByteArrayToPureHexStringWithout0X(ctrlWinApp.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown), False, valori_arr)
             TipoAlarm_formatted = "0x" & TipoAlarm_formatted
-            Valore_letto = "0x" & TipoAlarm_formatted
+            Valore_letto = TipoAlarm_formatted
             powerfail = ""
 
         End If
@@ -245,6 +246,17 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
         Key = ""
     End Sub
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
+    Private Function IconFromBitmap(ByVal bmp As Bitmap) As Icon
+        Dim hIcon As IntPtr = bmp.GetHicon()
+        Try
+            Return CType(Icon.FromHandle(hIcon).Clone(), Icon)
+        Finally
+            DestroyIcon(hIcon)
+        End Try
+    End Function
+
     ''' <summary>
     ''' Channel and calibration types are matched in two separate Select blocks, and each type hits
     ''' only one of them. An unlisted type returns Nothing.
@@ -260,16 +272,16 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
                     ' found. Otherwise the plain icon is used whatever logValue says.
                     If forceLog Then isLogged = logValue
                     If isLocked And isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.display_lock_log.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.display_lock_log)
                     ElseIf isLocked And Not isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.display_lock.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.display_lock)
                     ElseIf Not isLocked And isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.display_log.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.display_log)
                     Else
-                        result = Icon.FromHandle(My.Resources.Resources.display.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.display)
                     End If
                 Else
-                    result = Icon.FromHandle(My.Resources.Resources.display.GetHicon())
+                    result = IconFromBitmap(My.Resources.Resources.display)
                 End If
             Case MelriZa.DisplayFormStateClass.CONTAINER_TYPE.CHANNELITEMS_LINK
                 Dim isLocked As Boolean
@@ -279,16 +291,16 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
                 If GetConfigSummaryInfoFromFile02(CalibrationOptions.ActiveTabTracker.GetLinkedName(containerName), isLocked, isLogged) Then
                     If forceLog Then isLogged = logValue
                     If isLocked And isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.display_lock_log_link.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.display_lock_log_link)
                     ElseIf isLocked And Not isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.display_lock_link.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.display_lock_link)
                     ElseIf Not isLocked And isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.display_log_link.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.display_log_link)
                     Else
-                        result = Icon.FromHandle(My.Resources.Resources.display_link.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.display_link)
                     End If
                 Else
-                    result = Icon.FromHandle(My.Resources.Resources.display_link.GetHicon())
+                    result = IconFromBitmap(My.Resources.Resources.display_link)
                 End If
         End Select
         Select Case containerType
@@ -298,16 +310,16 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
                 If GetConfigSummaryInfoFromFile02(containerName, isLocked, isLogged) Then
                     If forceLog Then isLogged = logValue
                     If isLocked And isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.calibrazione_lock_log.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.calibrazione_lock_log)
                     ElseIf isLocked And Not isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.calibrazione_lock.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.calibrazione_lock)
                     ElseIf Not isLocked And isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.calibrazione_log.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.calibrazione_log)
                     Else
-                        result = Icon.FromHandle(My.Resources.Resources.calibrazione.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.calibrazione)
                     End If
                 Else
-                    result = Icon.FromHandle(My.Resources.Resources.calibrazione.GetHicon())
+                    result = IconFromBitmap(My.Resources.Resources.calibrazione)
                 End If
             Case MelriZa.DisplayFormStateClass.CONTAINER_TYPE.CALIBRATIONITEMS_LINK
                 Dim isLocked As Boolean
@@ -315,16 +327,16 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
                 If GetConfigSummaryInfoFromFile02(CalibrationOptions.ActiveTabTracker.GetLinkedName(containerName), isLocked, isLogged) Then
                     If forceLog Then isLogged = logValue
                     If isLocked And isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.calibrazione_lock_log_link.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.calibrazione_lock_log_link)
                     ElseIf isLocked And Not isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.calibrazione_lock_link.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.calibrazione_lock_link)
                     ElseIf Not isLocked And isLogged Then
-                        result = Icon.FromHandle(My.Resources.Resources.calibrazione_log_link.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.calibrazione_log_link)
                     Else
-                        result = Icon.FromHandle(My.Resources.Resources.calibrazione_link.GetHicon())
+                        result = IconFromBitmap(My.Resources.Resources.calibrazione_link)
                     End If
                 Else
-                    result = Icon.FromHandle(My.Resources.Resources.calibrazione_link.GetHicon())
+                    result = IconFromBitmap(My.Resources.Resources.calibrazione_link)
                 End If
         End Select
         Return result
@@ -335,10 +347,11 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
         Dim closePos As Integer
         Dim result As String = text
         openPos = InStr(result, "(")
-        closePos = InStr(result, ")")
+        closePos = InStr(openPos + 1, result, ")")
         If openPos > 0 Then
-            ' A ")" must follow the first "(". If it is missing or comes first, the length goes
-            ' negative and Mid throws. Example: "Speed(rpm)" gives "rpm".
+            ' The text runs to the first ")" after the first "(", or to the end when there is
+            ' none. Example: "Speed(rpm)" gives "rpm".
+            If closePos = 0 Then closePos = Len(result) + 1
             result = Mid(result, openPos + 1, closePos - openPos - 1)
         Else
             If Len(result) > 0 Then
