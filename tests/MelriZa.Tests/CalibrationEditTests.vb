@@ -262,4 +262,15 @@ Public Class CalibrationEditTests
             CType(DisplayState.DisplayForms(w).ChildForm, Form).Close()
         End Try
     End Sub
+
+    ''' <summary>A table whose cells are 8 bytes wide (type 1, NbyteSingleValue 8): a cell's value comes from its first four bytes, in either byte order.</summary>
+    <Fact>
+    Public Sub AnEightByteCellIsReadFromItsFirstFourBytes()
+        Dim value As ULong
+        Dim cell As Byte() = {1, 2, 3, 4, 5, 6, 7, 8}
+        Assert.True(BitSequenceConversion.BitSequenceHelper.TryComputeValueFromBytes(True, 8, 0, value, cell))
+        Assert.Equal(&H4030201UL, value)
+        Assert.True(BitSequenceConversion.BitSequenceHelper.TryComputeValueFromBytes(False, 8, 0, value, cell))
+        Assert.Equal(&H1020304UL, value)
+    End Sub
 End Class

@@ -37,6 +37,13 @@ Public Class DisplayTests
         Assert.Matches("^Save the changes to the display \(\S*ASKED\)\?$", shown)
         Assert.False(DisplayState.FormStates(w).Loaded)
     End Sub
+
+    ''' <summary>Select by factory name on a memory window: its name is the title's text after "(", up to ")" or, when the title lacks it, to the end.</summary>
+    <Fact>
+    Public Sub FactoryNameOfATitleWithoutClosingParenthesisRunsToItsEnd()
+        Assert.Equal("rpm", CalibrationWindowLoader.ExtractParenthesizedText("Speed(rpm)"))
+        Assert.Equal("rpm", CalibrationWindowLoader.ExtractParenthesizedText("Speed(rpm"))
+    End Sub
 End Class
 
 <Collection("Displays")>
