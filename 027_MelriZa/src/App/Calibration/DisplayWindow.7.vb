@@ -95,8 +95,8 @@ Partial Friend Class DisplayWindow
             SetMeasureText(PhChartOnSinottico, PassThrough(""))
         Else
             ' MyValue must be a TextBox here, or the cast throws InvalidCastException. Without
-            ' forceValueRefresh, existing text is kept and only a Nothing text is reset.
-            If CType(PhChartOnSinottico.MyValue, System.Windows.Forms.TextBox).Text Is Nothing Then
+            ' forceValueRefresh, existing text is kept and only an empty text is reset.
+            If String.IsNullOrEmpty(CType(PhChartOnSinottico.MyValue, System.Windows.Forms.TextBox).Text) Then
                 SetMeasureText(PhChartOnSinottico, PassThrough(""))
             End If
         End If
