@@ -233,6 +233,30 @@ Public Class ControlKindTests
     End Sub
 
     <Fact>
+    Public Sub SliderSideGridOfAMapWithTwoLoadRowsMarksTheCellOfTheLiveLoad()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("SIDEGRID", 800UL, rpm)
+        DisplaySession.PickChannel("rpm")
+        DisplayState.DisplayForms(w).ExecuteMenuCommand("WINEDITOR_POPUP_POT")
+        Dim slider = DisplayState.ControlCache(w).Values.Single(Function(c) c.tipo = MelriZa.CtrlTypeEnum._POT)
+        Dim pot = CType(Shown(w, slider), MelriZa.Controllo_tipo_potenziometro)
+        ' its side grid as the slider's map lays it out (FUEL_MAP: rpm 10, 20, 30 by load 40, 50), shown
+        slider.StoreMapVisibility = True
+        Dim grid = pot.MySideGrid
+        grid.Rows.Clear()
+        grid.Columns.Clear()
+        For Each r In {"10", "20", "30"}
+            grid.Columns.Add(r, r)
+        Next
+        grid.Rows.Add(2)
+        grid.Rows(0).HeaderCell.Value = "40"
+        grid.Rows(1).HeaderCell.Value = "50"
+        ' the axes' channels at rpm 20, load 50: the marked cell (the one a store corrects) is row load 50, column rpm 20
+        Access.PotentiometerCalibrationModule.HighlightNearestCell(slider, pot, grid, CShort(w), 20.0, 50.0)
+        Assert.Equal({1, 1}, {pot.UltimaRigaModificata, pot.UltimaColonnaModificata})
+    End Sub
+
+    <Fact>
     Public Sub PropertiesOfAMemoryAddressOpenWithItsAddressAndApplyIt()
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("PROPS", 1234UL, rpm)
