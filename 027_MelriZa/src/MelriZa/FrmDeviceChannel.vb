@@ -906,11 +906,13 @@ Public Class FrmDeviceChannel
             If DeviceObj.MyRead_DEVICE_MACRO(MdiController.RemoteDeviceManager, MdiController.RemoteAgent, MdiController.CurrentAlterDeviceMode, _
                                              Redraw_control_from_variable_DbDeviceDiverso.Dataset, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceObj.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(databasethiefilename)), descrittoreCalibrazione,
                                             multidevice, ismultidevice_child, A2L_FileName, False, elfoverride, devididoverrideEditableCalibrationat0, False, True) Then
-                ' FullPathDatabaseName is updated only after a successful read. On failure the
-                ' False result is passed up and callers skip their refresh.
+                ' FullPathDatabaseName is updated only after a successful read. On failure it is
+                ' emptied, so the next call differs again and retries, and the False result is
+                ' passed up and callers skip their refresh.
                 Redraw_control_from_variable_DbDeviceDiverso.FullPathDatabaseName = DeviceObj.Xmlforce(databasethiefilename)
                 Return True
             Else
+                Redraw_control_from_variable_DbDeviceDiverso.FullPathDatabaseName = ""
                 Return False
             End If
         Else
