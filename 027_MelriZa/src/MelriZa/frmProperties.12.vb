@@ -119,7 +119,7 @@ Partial Public Class FrmProperties
         Try
             ' The representation type is the value divided by 256, so 512 selects item 2. An index
             ' outside the list throws, which is logged, and the row is still shown.
-            ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = DirectCast(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(DisplayControl.DisplayWindowManager.CurrentWindow.RepresentationAndControlType / 256)).ToString
+            ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = DirectCast(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(DisplayControl.DisplayWindowManager.CurrentWindow.RepresentationAndControlType \ 256)).ToString
         Catch ex As Exception
             CommonModuleAC.SuperDebugPrint(ex.Message)
         End Try
