@@ -1057,6 +1057,20 @@ Public Module FormAndControlModule
 
                 End If
 
+                If (buttons And MsgBoxStyle.AbortRetryIgnore) = MsgBoxStyle.AbortRetryIgnore Then
+                    the_buttons = the_buttons Or MessageBoxButtons.AbortRetryIgnore
+
+                    If (buttons And MsgBoxStyle.DefaultButton2) = MsgBoxStyle.DefaultButton2 Then
+                        the_default_button = MessageBoxDefaultButton.Button2
+                    ElseIf (buttons And MsgBoxStyle.DefaultButton3) = MsgBoxStyle.DefaultButton3 Then
+                        the_default_button = MessageBoxDefaultButton.Button3
+                    Else
+                        the_default_button = MessageBoxDefaultButton.Button1
+
+                    End If
+
+                End If
+
                 If (buttons And MsgBoxStyle.YesNoCancel) = MsgBoxStyle.YesNoCancel Then
                     the_buttons = the_buttons Or MessageBoxButtons.YesNoCancel
 
@@ -1078,8 +1092,8 @@ Public Module FormAndControlModule
 
                 msg_result = MessageBox.Show(New TorriRix.WindowWrapper(hidden_window.Handle), MessageContent, Title, the_buttons, the_icon, the_default_button)
 
-                ' Only Yes, No, OK and Cancel map through directly. Retry, Abort, Ignore and any
-                ' other result come back as Cancel.
+                ' Yes, No, OK, Cancel and Retry map through directly. Abort, Ignore and any other
+                ' result come back as Cancel.
                 Select Case msg_result
 
                     Case DialogResult.Cancel
@@ -1093,6 +1107,9 @@ Public Module FormAndControlModule
 
                     Case DialogResult.OK
                         ShowCenteredMessageBox = MsgBoxResult.Ok
+
+                    Case DialogResult.Retry
+                        ShowCenteredMessageBox = MsgBoxResult.Retry
 
                     Case Else
                         ShowCenteredMessageBox = MsgBoxResult.Cancel
