@@ -625,6 +625,36 @@ Public Class AlarmTests
     End Sub
 
     <Fact>
+    Public Sub AlarmDialogConfirmedAgainKeepsTheMailServersPassword()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        DisplaySession.OpenRpmDisplay("ALARMPW", 1234UL, rpm)
+        Dim smtp As New SmtpListener()
+        Dim main = Global.My.MyProject.Forms.frmMDI
+        ' the mail server as set before, with its user and password
+        Dim server = MdiController.AlarmManager.OutgoingMailServer
+        server.Host = "localhost" : server.Port = smtp.Port : server.User = "bench" : server.Password = "bench-pw"
+        MdiController.AlarmManager.OutgoingMailServer = server
+        Try
+            ' the dialog opened again: the condition and the subject changed, the password box left alone
+            DialogDriver.WhenShown(Function(c) c.Name = "OK_Button" AndAlso c.FindForm().Name = "FrmAlarm",
+                                   Sub(c)
+                                       Dim f = c.FindForm()
+                                       Dim field = Function(name As String) f.Controls.Find(name, True)(0)
+                                       field("Formula").Text = "{ENGINE,rpm} > 5000"
+                                       field("MailSubject").Text = "engine again"
+                                       field("Recipients").Text = "bench@localhost"
+                                       CType(c, Button).PerformClick()
+                                   End Sub)
+            main.AlarmCommand.PerformClick()
+            Assert.Equal("engine again", MdiController.AlarmManager.Title)
+            Assert.Equal("bench-pw", MdiController.AlarmManager.OutgoingMailServer.Password)
+        Finally
+            If MdiController.AlarmManager.AlarmCheckIsRunning Then main.AlarmCommand.PerformClick()
+            smtp.Stop()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ToolBarButtonEndsThePropertiesEditorAndLeavesTheWindowsShown()
         Dim rpm As VallaLin.CtrlWinClass = Nothing
         Dim w = DisplaySession.OpenRpmDisplay("TOOLBAR", 100UL, rpm)
