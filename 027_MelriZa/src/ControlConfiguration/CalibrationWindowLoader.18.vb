@@ -73,7 +73,7 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
         ' Replace strips every asterisk, not only the leading one. The address calculation above
         ' has already run on the name as passed in, asterisk included.
         varToread = Replace(varToread, "*", "")
-        ' An invalid address and a negative read result both set all three outputs to "#" and
+        ' An invalid address and a read that returns fewer bytes both set all three outputs to "#" and
         ' return before any database lookup.
         If ctrlWinApp.VarAddressAndSize.AddressIsOk(AppState.DisplayState.IsTooltipShown) = False Then
             TipoAlarm_formatted = "#"
@@ -83,7 +83,7 @@ ByVal e As MelriZa.DisplayFormStateClass.Redraw_control_from_variable_DbDeviceDi
         End If
         Dim valori_arr() As Byte = {}
         Dim InvalidREsponseNomeError As Boolean
-        If App.Devices.MdiController.ServerNodes(0).ECTCommObj.SCO_ReadCAN_versioni(AppState.DisplayState.IsTooltipShown, activedevice_in, ctrlWinApp.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue, ctrlWinApp.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown), valori_arr, InvalidREsponseNomeError) < 0 Then
+        If App.Devices.MdiController.ServerNodes(0).ECTCommObj.SCO_ReadCAN_versioni(AppState.DisplayState.IsTooltipShown, activedevice_in, ctrlWinApp.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue, ctrlWinApp.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown), valori_arr, InvalidREsponseNomeError) <> ctrlWinApp.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown) Then
             TipoAlarm_formatted = "#"
             Valore_letto = "#"
             powerfail = "#"
