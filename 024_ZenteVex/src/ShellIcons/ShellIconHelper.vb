@@ -108,10 +108,6 @@ Friend Class ShellIconHelper
                                           ) As Integer
     End Function
 
-    <DllImport("gdi32", EntryPoint:="DeleteObject")>
-    Private Shared Sub DeleteObject(ByVal p0 As IntPtr)
-    End Sub
-
     <DllImport("user32", EntryPoint:="DestroyIcon")>
     Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
     End Function
