@@ -133,7 +133,7 @@ Partial Module GeneralUtilities
 
         remaining = seconds
 
-        secs = remaining Mod 60
+        secs = Fix(remaining Mod 60)
         remaining = remaining - secs
         remaining = remaining / 60
 
@@ -368,34 +368,34 @@ Partial Module GeneralUtilities
         'Trova il tasto di ritorno
         If StartupModule.DeviceAlterFlag Then
 
-            If (CInt(style) And 0) = 0 Then
+            If (CInt(style) And 7) = 0 Then
                 Return MsgBoxResult.Ok
             End If
 
-            If (CInt(style) And 1) = 1 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Ok
+            If (CInt(style) And 7) = 1 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Ok
                 Return MsgBoxResult.Cancel
             End If
 
-            If (CInt(style) And 2) = 2 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Abort
+            If (CInt(style) And 7) = 2 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Abort
                 If (CInt(style) And 256) = 256 Then Return MsgBoxResult.Retry
                 If (CInt(style) And 512) = 512 Then Return MsgBoxResult.Ignore
             End If
 
-            If (CInt(style) And 2) = 3 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Yes
+            If (CInt(style) And 7) = 3 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Yes
                 If (CInt(style) And 256) = 256 Then Return MsgBoxResult.No
                 If (CInt(style) And 512) = 512 Then Return MsgBoxResult.Cancel
             End If
 
-            If (CInt(style) And 2) = 4 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Yes
+            If (CInt(style) And 7) = 4 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Yes
                 If (CInt(style) And 256) = 256 Then Return MsgBoxResult.No
             End If
 
-            If (CInt(style) And 2) = 5 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Retry
+            If (CInt(style) And 7) = 5 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Retry
                 If (CInt(style) And 256) = 256 Then Return MsgBoxResult.Cancel
             End If
 
@@ -425,32 +425,32 @@ Partial Module GeneralUtilities
 
         If StartupModule.DeviceAlterFlag Then
 
-            If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Ok
+            If (CInt(style) And 7) = 0 Then Return MsgBoxResult.Ok
 
-            If (CInt(style) And 1) = 1 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Ok
+            If (CInt(style) And 7) = 1 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Ok
                 Return MsgBoxResult.Cancel
             End If
 
-            If (CInt(style) And 2) = 2 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Abort
+            If (CInt(style) And 7) = 2 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Abort
                 If (CInt(style) And 256) = 256 Then Return MsgBoxResult.Retry
                 If (CInt(style) And 512) = 512 Then Return MsgBoxResult.Ignore
             End If
 
-            If (CInt(style) And 2) = 3 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Yes
+            If (CInt(style) And 7) = 3 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Yes
                 If (CInt(style) And 256) = 256 Then Return MsgBoxResult.No
                 If (CInt(style) And 512) = 512 Then Return MsgBoxResult.Cancel
             End If
 
-            If (CInt(style) And 2) = 4 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Yes
+            If (CInt(style) And 7) = 4 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Yes
                 If (CInt(style) And 256) = 256 Then Return MsgBoxResult.No
             End If
 
-            If (CInt(style) And 2) = 5 Then
-                If (CInt(style) And 0) = 0 Then Return MsgBoxResult.Retry
+            If (CInt(style) And 7) = 5 Then
+                If (CInt(style) And 768) = 0 Then Return MsgBoxResult.Retry
                 If (CInt(style) And 256) = 256 Then Return MsgBoxResult.Cancel
             End If
 
