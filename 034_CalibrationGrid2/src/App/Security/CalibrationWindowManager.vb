@@ -770,6 +770,10 @@ Module CalibrationWindowManager
 
         End Select
 
+        If new_editor_window_idx < 0 Then
+            Exit Sub
+        End If
+
         Calibrations(new_editor_window_idx).Device_della_calibrazione_fullPathDeviceName = Calibrations(iWindow).Device_selezionato_fullPathDeviceName
         Calibrations(new_editor_window_idx).descriptorName = Calibrations(iWindow).descriptorName
         Calibrations(new_editor_window_idx).Requested_Calibration_Category_assignment = Calibrations(iWindow).Requested_Calibration_Category
