@@ -134,9 +134,12 @@ Namespace AppOptions
 
          ' Shared-axis pass. A row here only names the object and gives an ArrayIndex. The axis
          ' values come from CalibrationArrayTopRow and the data from CalibrationArrayDataRow,
-         ' looked up by the same ArrayIndex. This pass and the two after it expect those tables
-         ' and CalibrationSharedAxes, CalibrationCurves and CalibrationMaps to be present in the
-         ' file.
+         ' looked up by the same ArrayIndex. Any of those tables, CalibrationSharedAxes,
+         ' CalibrationCurves or CalibrationMaps that is missing from the file is added empty, so
+         ' the pass that reads it finds no rows.
+         For Each tableName As String In {"CalibrationSharedAxes", "CalibrationCurves", "CalibrationMaps", "CalibrationArrayTopRow", "CalibrationArrayDataRow"}
+            If Not importedCalibrationDataSet.Tables.Contains(tableName) Then importedCalibrationDataSet.Tables.Add(tableName)
+         Next
          For Each importedSharedAxesRow As DataRow In importedCalibrationDataSet.Tables("CalibrationSharedAxes").Rows
             Dim importedCalibrationFacoryName As String = CType(importedSharedAxesRow.Item("FactoryName"), String).Trim
             Dim importedCalibrationVarName As String = CType(importedSharedAxesRow.Item("VarName"), String).Trim
@@ -233,8 +236,8 @@ Namespace AppOptions
                   With ApplicationState.Calibrations(calEditorIndex).OGGETTI_ARRAY(z)
 
                      'Recupero PARAMETRI
-                     Dim currentFactoryName As String = .FactoryName 'Fa riferimento al FactoryName
-                     Dim currentVarName As String = .DisplayIdentifierOggetto(ApplicationState.LanguageIndex + 1) 'Fa riferimento al VarName;
+                     Dim currentFactoryName As String = .FactoryName.Trim 'Fa riferimento al FactoryName
+                     Dim currentVarName As String = .DisplayIdentifierOggetto(ApplicationState.LanguageIndex + 1).Trim 'Fa riferimento al VarName;
                      Dim currentAsapName As String = .ASAPName.Trim
 
                      'Applicazione calibrazione
@@ -323,8 +326,8 @@ Namespace AppOptions
                   With ApplicationState.Calibrations(calEditorIndex).OGGETTI_ARRAY(z)
 
                      'Recupero PARAMETRI
-                     Dim currentFactoryName As String = .FactoryName 'Fa riferimento al FactoryName
-                     Dim currentVarName As String = .DisplayIdentifierOggetto(ApplicationState.LanguageIndex + 1) 'Fa riferimento al VarName;
+                     Dim currentFactoryName As String = .FactoryName.Trim 'Fa riferimento al FactoryName
+                     Dim currentVarName As String = .DisplayIdentifierOggetto(ApplicationState.LanguageIndex + 1).Trim 'Fa riferimento al VarName;
                      Dim currentAsapName As String = .ASAPName.Trim
 
                      'Applicazione calibrazione
@@ -1392,8 +1395,9 @@ Namespace AppOptions
                ' A negative result means no window, so the opener dialog is not shown.
                Dim calEditorIndex As Integer = CalibrationWindowManager.OpenCalibrationWindow(400601, SoftwareCategory.PARAMETERCALIBRATION, False)
                If calEditorIndex > -1 Then
-                  Dim openerForm As New DalmeTra.Opener(calEditorIndex)
-                  openerForm.ShowDialog(My.Forms.MainForm)
+                  Using openerForm As New DalmeTra.Opener(calEditorIndex)
+                     openerForm.ShowDialog(My.Forms.MainForm)
+                  End Using
                End If
                Return True
             Else
@@ -1664,6 +1668,7 @@ Namespace AppOptions
                                  ' Index 0 is the embedded device and 1 the current one. Choosing
                                  ' the current device keeps the dataset already read.
                                  Dim selectedIndex As Integer = CInt(Val(deviceChoiceForm.My_Record(0)("AbsoluteIndex")))
+                                 deviceChoiceForm.Dispose()
                                  If selectedIndex = 0 Then
                                     ' The embedded device's database replaces the dataset. After a
                                     ' version check it becomes the stored default and the selected
