@@ -37,7 +37,7 @@ Partial Module CalibrationCommands
 
         ' If LoadObjectData sets fCancellazioneUtente, because a download is running or the save
         ' prompt was cancelled, nothing is closed and the caller sees the flag.
-        Call LoadObjectData(i_idx, fCancellazioneUtente, False)
+        Call LoadObjectData(i_idx, fCancellazioneUtente, fCancellazioneProibita)
 
         If (fCancellazioneUtente = False) Then
 
