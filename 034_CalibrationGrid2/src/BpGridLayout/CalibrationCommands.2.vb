@@ -19,7 +19,9 @@ Partial Module CalibrationCommands
         If CalibrationGridModule.ShowHiddenItems = True Then Exit Sub
         ' The guard stays raised for the whole command and is lowered on every exit path of this
         ' method, both the early exit below and the last line.
+        Dim selchange_prec As Boolean = ApplicationState.Calibrations(canale_index_based).selchange_proibito
         CalibrationGridModule.ShowHiddenItems = True
+        Try
         Dim indice As Integer
         ' The channel index is used unchecked on ApplicationState.Calibrations. It must point to a
         ' loaded channel before any key is handled.
@@ -422,9 +424,14 @@ Partial Module CalibrationCommands
             Case Else
 
         End Select
+        Catch
+            ApplicationState.Calibrations(canale_index_based).selchange_proibito = selchange_prec
+            Throw
+        Finally
         ' Lowers the guard for every key, including unknown keys that fall into Case Else. The
         ' next toolbar click depends on this.
         CalibrationGridModule.ShowHiddenItems = False
+        End Try
     End Sub
 
 End Module
