@@ -129,15 +129,15 @@ Partial Module CalibrationCommands
 
 
         Dim m As Integer = ApplicationState.Calibrations(e).indice_oggetto
-        ' Stopping needs m > 0. When m is 0, the Else branch runs even if tracking is already
-        ' active, and the flag stays True.
-        If ApplicationState.Calibrations(e).animation_is_active And m > 0 Then
+        ' Stopping runs whenever tracking is active. The object-specific cleanup below runs
+        ' only when m > 0.
+        If ApplicationState.Calibrations(e).animation_is_active Then
 
             ApplicationState.Calibrations(e).animation_is_active = False
             UpdateToolbarValueVisibility(e, m)
             ' Chart cleanup only applies when StripRC is positive; otherwise only the grid and
             ' toolbar are reset.
-            If CType(ApplicationState.Calibrations(e).OGGETTI_ARRAY(m), GallaNor.OggettoDescrittoreClass).StripRC > 0 Then
+            If m > 0 AndAlso CType(ApplicationState.Calibrations(e).OGGETTI_ARRAY(m), GallaNor.OggettoDescrittoreClass).StripRC > 0 Then
                 ' SymbolClearingStatus makes this cleanup run once per stop. A second stop skips
                 ' it while the flag is still True.
                 If ApplicationState.Calibrations(e).SymbolClearingStatus = False Then
