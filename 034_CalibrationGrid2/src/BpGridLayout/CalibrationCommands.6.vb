@@ -187,7 +187,7 @@ Partial Module CalibrationCommands
 
     ''' <summary>
     ''' True only when both axes have more than one visible breakpoint. With a count of 0 or 1 the
-    ''' loop never runs and the result is False.
+    ''' result is False.
     ''' </summary>
     Public Function HasMultipleVisibleCells(ByVal i As Integer, ByVal oggetto As Integer) As Boolean
 
@@ -195,14 +195,14 @@ Partial Module CalibrationCommands
         Dim visibili_bp1 As Short = 0
         Dim visibili_bp2 As Short
 
-        ' The loop stops at Count - 1, so the last breakpoint is never counted. With Bp1Count = 4,
-        ' only indexes 1 to 3 are tested.
-        For k = 1 To DirectCast(ApplicationState.Calibrations(i).OGGETTI_ARRAY(oggetto), GallaNor.OggettoDescrittoreClass).Bp1Count - 1
+        ' The loop runs up to Count, so the last breakpoint is counted too. With Bp1Count = 4,
+        ' indexes 1 to 4 are tested.
+        For k = 1 To DirectCast(ApplicationState.Calibrations(i).OGGETTI_ARRAY(oggetto), GallaNor.OggettoDescrittoreClass).Bp1Count
             If ApplicationState.CalibrationEditors(i).Grid_Filter.GetBp1IsVisible(k) Then visibili_bp1 += 1
         Next
 
         visibili_bp2 = 0
-        For k = 1 To DirectCast(ApplicationState.Calibrations(i).OGGETTI_ARRAY(oggetto), GallaNor.OggettoDescrittoreClass).Bp2Count - 1
+        For k = 1 To DirectCast(ApplicationState.Calibrations(i).OGGETTI_ARRAY(oggetto), GallaNor.OggettoDescrittoreClass).Bp2Count
             If ApplicationState.CalibrationEditors(i).Grid_Filter.GetBp2IsVisible(k) Then visibili_bp2 += 1
         Next
 
