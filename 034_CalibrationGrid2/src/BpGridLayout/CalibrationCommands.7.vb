@@ -24,8 +24,8 @@ Partial Module CalibrationCommands
 			' When breakpoints are not being edited, a BP2 index below the first visible one is
 			' moved onto it.
 			If BP2_index < CalibrationGridModule.GetFirstVisibleBp2Index(m, num_oggetto) Then ApplicationState.CalibrationEditors(m).Grid_Filter.SetCurrentCellCoordinates(num_oggetto, CalibrationGridModule.GetFirstVisibleBp2Index(m, num_oggetto), BP1_index)
-			' This uses BP2_index as read at the start, not any value set on the line above.
-			If BP1_index < CalibrationGridModule.GetFirstVisibleBp1Index(m, num_oggetto) Then ApplicationState.CalibrationEditors(m).Grid_Filter.SetCurrentCellCoordinates(num_oggetto, BP2_index, CalibrationGridModule.GetFirstVisibleBp1Index(m, num_oggetto))
+			' This uses BP2_index, raised to the first visible one when it is below it.
+			If BP1_index < CalibrationGridModule.GetFirstVisibleBp1Index(m, num_oggetto) Then ApplicationState.CalibrationEditors(m).Grid_Filter.SetCurrentCellCoordinates(num_oggetto, Math.Max(BP2_index, CalibrationGridModule.GetFirstVisibleBp2Index(m, num_oggetto)), CalibrationGridModule.GetFirstVisibleBp1Index(m, num_oggetto))
 		End If
 
 
@@ -278,7 +278,7 @@ Partial Module CalibrationCommands
 						FormatBp1 = CType(.riga(RigaBp_indice), RigaClass).Format
 						VarNameBP1 = CType(Oggetto.riga(RigaBp_indice), RigaClass).VarName
 
-						UnitaBp1 = CType(Oggetto.riga(RigaBp_indice), RigaClass).VarName
+						UnitaBp1 = CType(Oggetto.riga(RigaBp_indice), RigaClass).Unita
 
 						ReDim Bp2Values(Math.Abs(firstBP1Index - lastBP1Index))
 
@@ -326,7 +326,7 @@ Partial Module CalibrationCommands
 							FormatBp2 = CType(.riga(RigaBp_indice), RigaClass).Format
 							VarNameBP2 = CType(Oggetto.riga(RigaBp_indice), RigaClass).VarName
 
-							UnitaBp2 = CType(Oggetto.riga(RigaBp_indice), RigaClass).VarName
+							UnitaBp2 = CType(Oggetto.riga(RigaBp_indice), RigaClass).Unita
 
 							ReDim Bp1Values(Math.Abs(firstBP2Index - lastBP2Index))
 
