@@ -323,6 +323,7 @@ Partial Module ComparisonModule
         trovatoUgualeConByteInizio_Tipo = True
         FinestraOpposta = App.State.ApplicationState.Calibrations(groupIndex).finestra_confronto
         If FinestraOpposta <= -1 Then  'vuol dire che il gruppo non è contraddistinto in modo ambiguo
+            letto_con_successo = False
         Else
             ' The first match in index order wins; later objects with the same type and start are
             ' never looked at.
