@@ -168,8 +168,8 @@ Partial Module ComparisonModule
 
                 If success Then
                     ' Both objects are marked as read only when the reads succeeded and count
-                    ' equals max_ind.
-                    If count = max_ind Then
+                    ' is the last offset visited.
+                    If count + per_salti_indici > max_ind Then
 
                         ApplicationState.Calibrations(Layout).OGGETTI_ARRAY(Member).GiaLetto = True
                         ApplicationState.Calibrations(LayoutCompare).OGGETTI_ARRAY(membro_che_compara).GiaLetto = True
