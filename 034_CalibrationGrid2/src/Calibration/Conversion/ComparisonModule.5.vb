@@ -516,7 +516,7 @@ Namespace Calibration.Conversion
                                     xcalx = dataOffset
                                     xcalx = xcalx + (step2 - 1) * .Bp1Count
                                     xcalx = xcalx + (step1 - 1)
-                                    CalibrationGridModule.ReadValueFromBytes(IdTabella2, ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1), .byte_inizio.QByte + xcalx * 2, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(IdTabella2).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, valueRaw, lowByteFirst)
+                                    CalibrationGridModule.ReadValueFromBytes(IdTabella1, ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1), .byte_inizio.QByte + xcalx * 2, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, valueRaw, lowByteFirst)
                                     valuedouble = CalibrationGridModule.ScaleRawValue(valueRaw, .riga(2), .BytesSingolaVar, .Signed)
                                     If valuedouble < ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).riga(2).MinEdit Or valuedouble > ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).riga(2).MaxEdit Then
                                         Return False
@@ -541,7 +541,7 @@ Namespace Calibration.Conversion
                                     xcalx = dataOffset
                                     xcalx = xcalx + (step2 - 1) * .Bp1Count
                                     xcalx = xcalx + (step1 - 1)
-                                    CalibrationGridModule.ReadValueFromBytes(IdTabella2, ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1), .byte_inizio.QByte + xcalx * 2, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(IdTabella2).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, valueRaw, lowByteFirst)
+                                    CalibrationGridModule.ReadValueFromBytes(IdTabella1, ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1), .byte_inizio.QByte + xcalx * 2, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, valueRaw, lowByteFirst)
                                     valuedouble = CalibrationGridModule.ScaleRawValue(valueRaw, .riga(2), .BytesSingolaVar, .Signed)
                                     If valuedouble < ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).riga(2).MinEdit Or valuedouble > ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).riga(2).MaxEdit Then
                                         Return False
@@ -670,7 +670,7 @@ Namespace Calibration.Conversion
 
                         With ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1)
                             Dim axis1 As OggettoDescrittoreClassFromDatabase = ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1).Bp1SharedAxes_Index)
-                            Dim axis1Limits As OggettoDescrittoreClassFromDatabase = ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).Bp1SharedAxes_Index)
+                            Dim axis1Limits As OggettoDescrittoreClassFromDatabase = ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).Bp1SharedAxes_Index)
                             dataOffset = 0
                             ' A shared-axis item keeps its own length in Bp1Count, and element n
                             ' sits at its own byte_inizio + n * BytesSingolaVar. Example: with a
@@ -755,7 +755,7 @@ Namespace Calibration.Conversion
                         Dim valueRaw As UInt64
                         Dim lowByteFirst As Boolean
                         Dim axis1 As OggettoDescrittoreClassFromDatabase = ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1).Bp1SharedAxes_Index)
-                        Dim axis1Limits As OggettoDescrittoreClassFromDatabase = ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1).Bp1SharedAxes_Index)
+                        Dim axis1Limits As OggettoDescrittoreClassFromDatabase = ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).Bp1SharedAxes_Index)
 
                         With ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1)
                             dataOffset = 0
@@ -833,7 +833,7 @@ Namespace Calibration.Conversion
                         Dim valueAxis1 As UInt64
                         Dim lowByteFirst As Boolean
                         Dim axis1 As OggettoDescrittoreClassFromDatabase = ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1).Bp1SharedAxes_Index)
-                        Dim axis1Limits As OggettoDescrittoreClassFromDatabase = ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).Bp1SharedAxes_Index)
+                        Dim axis1Limits As OggettoDescrittoreClassFromDatabase = ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).Bp1SharedAxes_Index)
 
                         With ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1)
                             For step1 As Integer = 0 To axis1.Bp1Count - 1
@@ -871,7 +871,7 @@ Namespace Calibration.Conversion
                             dataOffset = 0
                             For step1 As Integer = 0 To axis1.Bp1Count - 1
                                 CalibrationGridModule.ReadValueFromBytes(IdTabella1, axis1, axis1.byte_inizio.QByte + step1 * axis1.BytesSingolaVar, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, valueAxis1, lowByteFirst)
-                                valuedouble = CalibrationGridModule.ScaleRawValue(valueAxis1, .riga(3), .BytesSingolaVar, .Signed)
+                                valuedouble = CalibrationGridModule.ScaleRawValue(valueAxis1, axis1.riga(3), axis1.BytesSingolaVar, axis1.Signed)
                                 If valuedouble < axis1Limits.riga(3).MinEdit Or valuedouble > axis1Limits.riga(3).MaxEdit Then
                                     Return False
                                 End If
@@ -879,7 +879,7 @@ Namespace Calibration.Conversion
                             dataOffset = 0
                             For step1 As Integer = 0 To axis2.Bp1Count - 1
                                 CalibrationGridModule.ReadValueFromBytes(IdTabella1, axis2, axis2.byte_inizio.QByte + step1 * axis2.BytesSingolaVar, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, valueAxis2, lowByteFirst)
-                                valuedouble = CalibrationGridModule.ScaleRawValue(valueAxis2, .riga(4), .BytesSingolaVar, .Signed)
+                                valuedouble = CalibrationGridModule.ScaleRawValue(valueAxis2, axis2.riga(3), axis2.BytesSingolaVar, axis2.Signed)
                                 If valuedouble < axis2Limits.riga(3).MinEdit Or valuedouble > axis2Limits.riga(3).MaxEdit Then
                                     Return False
                                 End If
