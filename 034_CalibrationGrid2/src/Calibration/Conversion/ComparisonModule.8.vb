@@ -47,8 +47,9 @@ Partial Module ComparisonModule
         My.Forms.MainForm.Progresso.Enabled = False
 
         ' A PROGRESSIVO table is processed only after the lock is obtained and
-        ' VerifyProgressiveTable returns True. Otherwise execution jumps to L1, which only
-        ' restores the form and cursor. Write enable and lock are released at 212 and 213.
+        ' VerifyProgressiveTable returns True. Otherwise execution jumps to L1, which restores the
+        ' form and cursor, after releasing write enable and lock if they were taken. On the normal
+        ' path they are released after the checksum is shown.
         If ApplicationState.Calibrations(CurrCalibIndex).BasicCalibrationInfo.TabelType = CalibratableArray.TabelTypes.PROGRESSIVO Then
             If ApplicationState.Calibrations(CurrCalibIndex).ECTCommObj.SCO_Client_LockForMe = CalibratableArray.LockResults.LOCKED Then
                 ApplicationState.Calibrations(CurrCalibIndex).ECTCommObj.SCO_EnWren()
@@ -56,7 +57,11 @@ Partial Module ComparisonModule
                 Dim RifCLose As Boolean = False
                 Dim IsUpdated As Boolean = False
                 If AddressRangeChecker.VerifyProgressiveTable(CurrCalibIndex, ApplicationState.Calibrations(CurrCalibIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(CurrCalibIndex).BasicCalibrationInfo.ProgressiveMemoryMapCalibration1BasedIndex, ApplicationState.Calibrations(CurrCalibIndex).BasicCalibrationInfo.CalibrationOpenerFieldContent, ApplicationState.Calibrations(CurrCalibIndex).BasicCalibrationInfo.IndirizzoAssolutoWwTabSelezionata, RifCLose, False, IsUpdated) = True Then fx8Break = True
-                If Not fx8Break Then GoTo L1
+                If Not fx8Break Then
+                    ApplicationState.Calibrations(CurrCalibIndex).ECTCommObj.SCO_DisWren()
+                    ApplicationState.Calibrations(CurrCalibIndex).ECTCommObj.SCO_Client_UnLockForMe()
+                    GoTo L1
+                End If
 
             Else
                 GoTo L1
@@ -124,7 +129,7 @@ Partial Module ComparisonModule
                         Case 1
                             ' Type 1 objects are copied only when their FactoryName is among the
                             ' variables read from the source device macro at 70.
-                            If VariablesAndFormula.ContainsKey(CType(ApplicationState.Calibrations(i).OGGETTI_ARRAY(k), OggettoDescrittoreClass).FactoryName) Then
+                            If VariablesAndFormula IsNot Nothing AndAlso VariablesAndFormula.ContainsKey(CType(ApplicationState.Calibrations(i).OGGETTI_ARRAY(k), OggettoDescrittoreClass).FactoryName) Then
                                 If CompareObject(i, False, k, idx_dest) = True Then
                                 ElseIf idx_dest > -1 Then
 
