@@ -441,16 +441,15 @@ Partial Module ComparisonModule
 
                      '***** aggiorno i bytes effettivi
                      Dim bytesDest(1) As Byte
-                     ' In this branch the bytes are written from index 0 of newBytes. offset is
-                     ' not applied here.
+                     ' In this branch the bytes are written into newBytes starting at offset.
                      If .byte_inizio.QBit + .lunghezza_in_bytes.QBit > 8 Then
                         bytesDest(0) = bitvalue0
                         bytesDest(1) = bitvalue1
                         For k = 0 To 1
-                           newBytes(k) = bytesDest(k)
+                           newBytes(offset + k) = bytesDest(k)
                         Next
                      Else
-                        newBytes(0) = bitvalue0
+                        newBytes(offset) = bitvalue0
                      End If
                   End With
 
@@ -486,9 +485,9 @@ Partial Module ComparisonModule
                            ReDim Preserve bytesFloat(.BytesSingolaVar - 1)
                            If Not App.State.ApplicationState.Calibrations(dstIdx).ECTCommObj.DevIDVAR(App.State.ApplicationState.Calibrations(dstIdx).BasicCalibrationInfo.Devicename).LSBMSB Then Array.Reverse(bytesFloat)
                            ' The loop bound comes from the truncated array, so exactly
-                           ' BytesSingolaVar bytes are written, starting at index 0.
+                           ' BytesSingolaVar bytes are written, starting at offset.
                            For k = 0 To bytesFloat.GetUpperBound(0)
-                              newBytes(k) = bytesFloat(k)
+                              newBytes(offset + k) = bytesFloat(k)
                            Next
                         Else
                            Dim binDest As UInt32 = CUInt(.riga(2).Scaling.Ingtobin_X(realbitvalue, .BytesSingolaVar, .Signed, False))
@@ -496,14 +495,14 @@ Partial Module ComparisonModule
                            ReDim Preserve bytesInt(.BytesSingolaVar - 1)
                            If Not App.State.ApplicationState.Calibrations(dstIdx).ECTCommObj.DevIDVAR(App.State.ApplicationState.Calibrations(dstIdx).BasicCalibrationInfo.Devicename).LSBMSB Then Array.Reverse(bytesInt)
                            For k = 0 To bytesInt.GetUpperBound(0)
-                              newBytes(k) = bytesInt(k)
+                              newBytes(offset + k) = bytesInt(k)
                            Next
                         End If
                      Else
                         ' CByte throws an OverflowException when the scaled raw value is outside 0
                         ' to 255.
                         Dim byteDest As Byte = CByte(.riga(2).Scaling.Ingtobin_X(realbitvalue, .BytesSingolaVar, .Signed, False))
-                        newBytes(0) = byteDest
+                        newBytes(offset) = byteDest
                      End If
                   End With
 
