@@ -510,11 +510,12 @@ Partial Module CalibrationReportWriter
             ' element. WriteSchema puts an inline XSD with the column types ahead of the data.
             ' WriteStartDocument(True) adds standalone="yes". An existing file at xmlFilePath is
             ' overwritten.
-            Dim writer As New XmlTextWriter(xmlFilePath, System.Text.Encoding.UTF8) With {.Formatting = Formatting.Indented}
-            writer.WriteStartDocument(True)
-            outputSet.WriteXml(writer, XmlWriteMode.WriteSchema)
-            writer.Flush()
-            writer.Close()
+            Using writer As New XmlTextWriter(xmlFilePath, System.Text.Encoding.UTF8) With {.Formatting = Formatting.Indented}
+                writer.WriteStartDocument(True)
+                outputSet.WriteXml(writer, XmlWriteMode.WriteSchema)
+                writer.Flush()
+                writer.Close()
+            End Using
             result = True
         Catch
             result = False
@@ -537,7 +538,9 @@ Partial Module CalibrationReportWriter
                 System.IO.File.WriteAllLines(xmlFilePath, xmlLines)
                 ' The extension is appended to the temporary name so the shell opens the result as
                 ' HTML. The path ends in .tmp.HTML.
-                Dim htmlFilePath As String = System.IO.Path.GetTempFileName & ".HTML"
+                Dim tempFilePath As String = System.IO.Path.GetTempFileName
+                System.IO.File.Delete(tempFilePath)
+                Dim htmlFilePath As String = tempFilePath & ".HTML"
 
 
                 ' A failed transform is caught below and turns result to False, even though the
