@@ -1196,6 +1196,9 @@ Namespace CalibrationExport
 							' BytesSingolaVar is 2. Example: AssoluteStart 8 and k 3 read at
 							' byte_inizio + 22.
 							If Not CalibrationGridModule.ReadValueFromBytes(calIndex, ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex), .byte_inizio.QByte + (k + AssoluteStart) * 2, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, Value, ReadAlwaysFromPC) Then
+								TestoValore(k + 1, 1) = ""
+								TestoValoreBin(k + 1, 1) = ""
+								Continue For
 
 							End If
 
