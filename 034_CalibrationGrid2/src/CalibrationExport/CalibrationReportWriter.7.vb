@@ -158,6 +158,7 @@ Partial Module CalibrationReportWriter
         ''' plain String included, counts as equal, and ItemData plays no part.
         ''' </summary>
         Public Overrides Function Equals(ByVal obj As Object) As Boolean
+            If obj Is Nothing Then Return False
             Return obj.ToString() = _label
         End Function
 
