@@ -349,7 +349,7 @@ Module GridCalibration
                     messaggi_passo = {" (max = " & LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(MaxPasso, 3, ".") & ")"}
                     passo = Val(GeneralUtilities.ShowLocalizedInputBox(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, 18, messaggi_passo, "", "1234567890.-", annullato_passo, False))
                     If annullato_passo Then Exit Sub
-                Loop While _Result < MinEq Or _Result > MaxEq
+                Loop While _Result + (count - 1) * passo < MinEq Or _Result + (count - 1) * passo > MaxEq
             End If
         End If
 
@@ -558,7 +558,7 @@ Module GridCalibration
         If colonne = 0 Then
             If righe = count_bp2 Then
                 For riga = 1 To righe - 1
-                    For col = 0 To ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(indice_oggetto).Bp1Count - 1
+                    For col = 0 To ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(indice_oggetto).Bp1Count
                         StartupModule.ContentArray.Vettore_visualizzato(indice_applicazione, riga, col) = StartupModule.ContentArray.Vettore_visualizzato(indice_applicazione, righe, col)
                     Next
                 Next
@@ -566,7 +566,7 @@ Module GridCalibration
         Else
             If colonne = count_bp1 Then
                 For col = 1 To colonne - 1
-                    For riga = 0 To ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(indice_oggetto).Bp2Count - 1
+                    For riga = 0 To ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(indice_oggetto).Bp2Count
                         StartupModule.ContentArray.Vettore_visualizzato(indice_applicazione, riga, col) = StartupModule.ContentArray.Vettore_visualizzato(indice_applicazione, riga, colonne)
                     Next
                 Next
@@ -1455,13 +1455,13 @@ Module GridCalibration
         Dim Counts_Rbp1, Counts_Cbp2 As Integer
 
         ' Example: a bp2 range of offsets 0 to 5 with 2-byte variables gives 3. With no bp2 range,
-        ' Counts_Cbp2 is 1.
+        ' Counts_Rbp1 is 1.
         If fine_bp2 - inizio_bp2 > 0 Then
             Counts_Rbp1 = CInt((1 + fine_bp2 - inizio_bp2) / ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(ObjIndex).BytesSingolaVar)
             Counts_Cbp2 = CInt((1 + fine_bp1 - inizio_bp1) / ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(ObjIndex).BytesSingolaVar)
         Else
-            Counts_Rbp1 = CInt((1 + fine_bp1 - inizio_bp1) / ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(ObjIndex).BytesSingolaVar)
-            Counts_Cbp2 = 1
+            Counts_Rbp1 = 1
+            Counts_Cbp2 = CInt((1 + fine_bp1 - inizio_bp1) / ApplicationState.Calibrations(indice_applicazione).OGGETTI_ARRAY(ObjIndex).BytesSingolaVar)
         End If
 
         For j = 0 To Counts_Cbp2
