@@ -281,6 +281,7 @@ Namespace CalibrationGrid2
 
                 Else
                     ret = ""
+                    NomeTabella = ""
                 End If
 
                 ' A name read from the device wins over ret. Rows that yield neither are not
@@ -638,6 +639,7 @@ EndFunction:
 
                 Else
                     ret = ""
+                    ChosenCalibrationUpperCase = ""
                 End If
 
                 ' The upper-case form is preferred over ret, as NomeTabella is in category one.
