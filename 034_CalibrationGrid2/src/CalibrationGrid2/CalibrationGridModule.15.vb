@@ -351,7 +351,9 @@ Partial Module CalibrationGridModule
 
                         ' With a single candidate, or with DeviceAlterFlag set, the first entry is
                         ' taken without asking the user.
-                        If lst.Count = 1 Or StartupModule.DeviceAlterFlag Then
+                        If lst.Count = 0 And StartupModule.DeviceAlterFlag Then
+                            found = False
+                        ElseIf lst.Count = 1 Or StartupModule.DeviceAlterFlag Then
                             calibrationId = lst(0).ID
                             Partenza = lst(0).Partenza
                             Arrivo = lst(0).Arrivo
