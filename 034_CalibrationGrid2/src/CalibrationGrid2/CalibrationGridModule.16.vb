@@ -125,7 +125,11 @@ ContinueFor1:
                         o.Add(bh)
                     End If
                 End If
+            Else
+                x = True
             End If
+        Else
+            x = True
         End If
 ' Every path that created the DataSet ends here. The return value is ColumnFlags(e), not s, so s
 ' only matters on the early return.
