@@ -76,7 +76,7 @@ Partial Module CalibrationGridModule
                         ' * 2^ZN1 * ZN2 of at least about 58594.6. If it does not fit, the user is
                         ' asked again. When out-of-range values are allowed, the method instead
                         ' returns without writing anything.
-                        If Not (scala_stepLOC > 65535) Then Exit Do
+                        If scala_stepLOC >= 0 AndAlso scala_stepLOC <= 65535 Then Exit Do
                         If consentiValoriFuoriRange Then Exit Sub
                         ' Altrimenti rieseguo il ciclo per reinserimento valore
                     Loop
@@ -188,7 +188,7 @@ Partial Module CalibrationGridModule
                         ' Here ZN1 and ZN2 both come from this object.
                         scala_stepLOC = 3840000000.0 / (decimal_number * (scala_stopLOC - scala_start_defaultLOC) * default_apply_statoZN2)
                         scala_tempLOC = scala_stepLOC * decimal_number * scala_start_defaultLOC * default_apply_statoZN2 / 15000000.0
-                        If Not (scala_stepLOC > 65535) Then Exit Do
+                        If scala_stepLOC >= 0 AndAlso scala_stepLOC <= 65535 Then Exit Do
                         If consentiValoriFuoriRange Then Exit Sub
                         ' Altrimenti rieseguo il ciclo per reinserimento valore
                     Loop
@@ -472,7 +472,7 @@ Partial Module CalibrationGridModule
                     Do
                         EditDoubleValue(CalibrationEditors(Index_slave), valoreLOC, "", .DescrizioneOggetto(LanguageIndex + 1), Calibrations(Index_slave).OGGETTI_ARRAY(index_OGGETTI_ARRAY), .riga(2).VarName, .riga(2).Format, .riga(2).Unita, .riga(3).MinEdit, .riga(3).MaxEdit, cancel, consentiValoriFuoriRange, rif_modifica)
                         If cancel Then Exit Sub
-                    Loop While valoreLOC > 65535
+                    Loop While valoreLOC * (10 ^ .riga(3).XD2) > 65535
 
                     ' The entry is scaled to an integer by 10^XD2, so 2.5 with XD2 = 1 gives 25.
                     scala_stepLOC = valoreLOC * (10 ^ .riga(3).XD2)
