@@ -133,7 +133,7 @@ Public Function ReadCalibrationValues(ByVal Tabindex As Integer, Optional ByVal 
     ' Objects are numbered from 1 to num_oggetti.
     For k As Integer = 1 To ApplicationState.Calibrations(Tabindex).num_oggetti
         If CType(ApplicationState.Calibrations(Tabindex).OGGETTI_ARRAY(k), OggettoDescrittoreClass).tipo = 1 Then
-            If GlobalDictionary.ContainsKey(CType(ApplicationState.Calibrations(Tabindex).OGGETTI_ARRAY(k), OggettoDescrittoreClass).FactoryName) Then
+            If GlobalDictionary IsNot Nothing AndAlso GlobalDictionary.ContainsKey(CType(ApplicationState.Calibrations(Tabindex).OGGETTI_ARRAY(k), OggettoDescrittoreClass).FactoryName) Then
                 ' Indices 0 to 3 give four bytes, which is the width BitConverter reads from
                 ' offset 0 for both Single and UInt32. The array is re-created for each object.
                 ReDim bands(3)
@@ -155,10 +155,9 @@ Public Function ReadCalibrationValues(ByVal Tabindex As Integer, Optional ByVal 
                             Dim b As Byte = CByte(ifloat)
                             iInt = .riga(2).Scaling.BintoingDouble_X(b, .BytesSingolaVar, .Signed)
                         End If
-                        ' CUInt rounds half to even, so a scaled 2.5 is stored as 2 and 3.5 as 4.
+                        ' Math.Round rounds half to even, so a scaled 2.5 is stored as 2 and 3.5 as 4.
                         ' Integer variables always enter the dictionary as whole numbers.
-                        ifloat = CUInt(iInt)
-                        GlobalDictionary.Item(CType(ApplicationState.Calibrations(Tabindex).OGGETTI_ARRAY(k), OggettoDescrittoreClass).FactoryName).Value = ifloat
+                        GlobalDictionary.Item(CType(ApplicationState.Calibrations(Tabindex).OGGETTI_ARRAY(k), OggettoDescrittoreClass).FactoryName).Value = Math.Round(iInt)
                     End If
                 End With
             End If
