@@ -159,6 +159,7 @@ Partial Module CalibrationGridModule
 		Dim s As String
 		Dim j As Integer
 		Dim o_byte_dato_hex As UInt64
+		Dim o_lettura_ok As Boolean = True
 		Dim o_dato_single As Double
 		Dim o_offset As Integer
 		Dim o_da_seriale As Boolean = True
@@ -193,6 +194,8 @@ Partial Module CalibrationGridModule
 			' Entries are two bytes apart: QByte + (j + o_offset) * 2. For example, QByte 40 and j
 			' 3 read from byte 46.
 			If ReadValueFromBytes(o_indice_cal, ApplicationState.Calibrations(o_indice_cal).OGGETTI_ARRAY(o_indice_OGGETTI_ARRAY_para), oggetto.byte_inizio.QByte + (j + o_offset) * 2, ApplicationState.Calibrations(o_indice_cal).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(o_indice_cal).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), o_byte_dato_hex, o_da_seriale) = False Then '****SerialComm****
+				o_byte_dato_hex = 0
+				o_lettura_ok = False
 			End If
 			' Uses the same scaling as the image path, with the raw value returned by
 			' ReadValueFromBytes.
@@ -206,8 +209,8 @@ Partial Module CalibrationGridModule
 		For j = 1 To oggetto.Bp1Count
 			ApplicationState.CalibrationEditors(o_indice_cal).Grid_Filter.SetFilteredCellBackColor(1, j, COLORE_VALORI)
 		Next
-		' Set only after every entry has been written to the grid.
-		oggetto.GiaLetto = True 'flag già letto (x NON leggere ogni volta seriale)
+		' Set only after every entry has been read successfully and written to the grid.
+		If o_lettura_ok Then oggetto.GiaLetto = True 'flag già letto (x NON leggere ogni volta seriale)
 
 		' This only clears the local reference. The object stays in OGGETTI_ARRAY with GiaLetto
 		' set.
