@@ -79,12 +79,12 @@ Partial Module CalibrationGridModule
             ' byte 106.
             For k = 0 To item2.Bp1Count - 1
                 If Not ReadValueFromBytes(device, item2, item2.byte_inizio.QByte + k * item2.BytesSingolaVar, Calibrations(device).BasicCalibrationInfo.Devicename, Calibrations(device).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), rawValue, vero) Then
+                    rawValue = 0
                 End If
                 ValVarD = ScaleRawValue(rawValue, item2.riga(3), item2.BytesSingolaVar, item2.Signed)
-                ' CInt on the ULong raw value throws OverflowException for anything above
-                ' Integer.MaxValue.
-                StartupModule.ContentArray.Vettore_visualizzato(device, 0, k + 1) = CInt(rawValue)
-                StartupModule.ContentArray.Vettore_default(device, 0, k + 1) = CInt(rawValue)
+                ' The ULong raw value is stored as its low 32-bit pattern in an Integer.
+                StartupModule.ContentArray.Vettore_visualizzato(device, 0, k + 1) = RawToInt32(rawValue)
+                StartupModule.ContentArray.Vettore_default(device, 0, k + 1) = RawToInt32(rawValue)
                 ' Data columns start at 1 because column 0 holds the row labels set above.
                 WriteCellValue(device, 0, k + 1, ValVarD, MemoPannelloSelezionato, 3)
             Next
@@ -191,6 +191,12 @@ Partial Module CalibrationGridModule
         UpdateErrorDisplay(device, MemoPannelloSelezionato, False)
 
     End Sub
+
+    Private Function RawToInt32(ByVal value As ULong) As Integer
+        Dim low As UInteger = CUInt(value And &HFFFFFFFFUL)
+        If low > CUInt(Integer.MaxValue) Then Return CInt(CLng(low) - 4294967296L)
+        Return CInt(low)
+    End Function
 
 #End Region
 
