@@ -317,9 +317,9 @@ Partial Module CalibrationGridModule
             Dim minString As String = IIf(Not temp_MinFromTo, MenuTextHelper.GetMenuItemText("MsgBox", "MSG54", Nothing), "")
             Dim MaxString As String = IIf(Not temp_MaxFromTo, MenuTextHelper.GetMenuItemText("MsgBox", "MSG55", Nothing), "")
             ApplicationState.CalibrationEditors(e).ErrorLabel.BackColor = System.Drawing.Color.FromArgb(255, 100, 100)
-            ' The " ; " separator is added only after a non-empty minimum message, so a lone
-            ' maximum message has no leading separator.
-            ApplicationState.CalibrationEditors(e).ErrorLabel.Text = minString & CStr(IIf(minString <> "", " ; ", "")) & MaxString
+            ' The " ; " separator is added only between a non-empty minimum and a non-empty
+            ' maximum message, so a lone message has no separator.
+            ApplicationState.CalibrationEditors(e).ErrorLabel.Text = minString & CStr(IIf(minString <> "" And MaxString <> "", " ; ", "")) & MaxString
         Else
             ApplicationState.CalibrationEditors(e).Grid_layout.RowStyles(ApplicationState.CalibrationEditors(e).Grid_layout.RowCount - 1).Height = 0
             ApplicationState.CalibrationEditors(e).ErrorLabel.BackColor = System.Drawing.Color.FromArgb(255, 255, 255)
