@@ -88,6 +88,7 @@ Partial Module CalibrationGridModule
             For i = 0 To CType(descrittore_riga_bp1, OggettoDescrittoreClass).Bp1Count - 1
 
                 If Not ReadValueFromBytes(e, descrittore_riga_bp1, CType(descrittore_riga_bp1, OggettoDescrittoreClass).byte_inizio.QByte + i * CType(descrittore_riga_bp1, OggettoDescrittoreClass).BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), campo1_byte, Vettore_Monodimensionale) Then
+                    campo1_byte = 0
 
                 End If
 
@@ -106,6 +107,7 @@ Partial Module CalibrationGridModule
             For i = 0 To CType(descrittore_riga_bp2, OggettoDescrittoreClass).Bp1Count - 1
 
                 If Not ReadValueFromBytes(e, descrittore_riga_bp2, CType(descrittore_riga_bp2, OggettoDescrittoreClass).byte_inizio.QByte + i * CType(descrittore_riga_bp2, OggettoDescrittoreClass).BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), campo1_byte, Vettore_Monodimensionale) Then
+                    campo1_byte = 0
 
                 End If
 
