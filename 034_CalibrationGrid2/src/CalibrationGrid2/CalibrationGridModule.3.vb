@@ -19,7 +19,7 @@ Partial Module CalibrationGridModule
         ' dismissed.
         ap = False
 
-        Dim qh As UInteger
+        Dim qh As ULong
         ' Keep the incoming value so a cancelled dialog can restore it, because o is ByRef and
         ' gets overwritten.
         Dim qe As Double = o ' E' necessario salvare il valore
@@ -58,9 +58,11 @@ Partial Module CalibrationGridModule
                 If sh <> "" Then
 
                     Dim si As Double = ValTollerante_BinEsaDecSeparatori(sh, sf)
+                    ' The Double reading gives 0 without a flag for text that is no number; the Single one sets it.
+                    If si = 0 AndAlso Not (ValidBinary(Trim(sh)) OrElse ValidEsa0x(Trim(sh)) OrElse ValidEsaFinalh(Trim(sh))) Then ValVirgoleSingle(Trim(sh), sf)
 
                     ' Check se il dato editabile e' segnato
-                    If ApplicationState.Calibrations(e).ECTCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB = True And y.Representation_for_256_type = 512 Then
+                    If sf = False And ApplicationState.Calibrations(e).ECTCommObj.DevIDVAR(ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename).LSBMSB = True And y.Representation_for_256_type = 512 Then
 
                         ' Input a segno
                         Dim sj As Byte() = ToBytesByWidth(si, y.FloatValue, y.BytesSingolaVar)
@@ -186,8 +188,16 @@ Partial Module CalibrationGridModule
 
             ' Empty text is treated like Escape (see the Else branch).
             If qe <> "" Then
-                ' No parse-failure flag is checked here.
-                m = ValTollerante_BinEsaDecSeparatori(qe, False) 'trasformo in double il dato
+                ' Text that cannot be parsed is treated like Escape.
+                Dim sq As Boolean
+                m = ValTollerante_BinEsaDecSeparatori(qe, sq) 'trasformo in double il dato
+                ' The Double reading gives 0 without a flag for text that is no number; the Single one sets it.
+                If m = 0 AndAlso Not (ValidBinary(Trim(qe)) OrElse ValidEsa0x(Trim(qe)) OrElse ValidEsaFinalh(Trim(qe))) Then ValVirgoleSingle(Trim(qe), sq)
+                If sq = True Then
+                    ao = True
+                    m = at
+                    Exit Sub
+                End If
                 If ConfrontoTollerante(m, GallaNor.MathModule.DirezioniCOnfronto.minore_, al, 0.00000001) Then
 
                     If (IsOutOfRange(z, m, al, am) = True) Then
