@@ -82,6 +82,7 @@ Partial Module CalibrationGridModule
         For i = 0 To ObjAxis1.Bp1Count - 1
             Dim AxisValue As ULong
             If Not ReadValueFromBytes(e, ObjAxis1, ObjAxis1.byte_inizio.QByte + i * ObjAxis1.BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), AxisValue, AssumeUserSelection) Then
+                AxisValue = 0
             End If
 
             ivValore = ScaleRawValue(AxisValue, ObjAxis1.riga(3), ObjAxis1.BytesSingolaVar, ObjAxis1.Signed)
@@ -102,6 +103,7 @@ Partial Module CalibrationGridModule
         For i = 0 To ObjAxis2.Bp1Count - 1
             Dim AxisValue As ULong
             If Not ReadValueFromBytes(e, ObjAxis2, ObjAxis2.byte_inizio.QByte + i * ObjAxis2.BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), AxisValue, AssumeUserSelection) Then
+                AxisValue = 0
             End If
 
             ivValore = ScaleRawValue(AxisValue, ObjAxis2.riga(3), ObjAxis2.BytesSingolaVar, ObjAxis2.Signed)
@@ -123,15 +125,17 @@ Partial Module CalibrationGridModule
 
             For Bp1Col = 1 To MyObj.Bp1Count
 
-                ' One array slot per cell, row-major by Bp2 then Bp1, from byte_inizio. For
-                ' example, with QByte=100 and Bp1Count=8, row 2 column 3 gives 100 + 1*8 + 2 =
-                ' 110.
-                TargetByteIndex = (MyObj.byte_inizio.QByte + COUNT) + (Bp2Row - 1) * MyObj.Bp1Count + (Bp1Col - 1)
+                ' BytesSingolaVar array slots per cell, row-major by Bp2 then Bp1, from byte_inizio.
+                ' For example, with QByte=100, Bp1Count=8 and 2-byte cells, row 2 column 3 gives
+                ' 100 + (1*8 + 2)*2 = 120.
+                TargetByteIndex = (MyObj.byte_inizio.QByte + COUNT) + ((Bp2Row - 1) * MyObj.Bp1Count + (Bp1Col - 1)) * MyObj.BytesSingolaVar
 
-                ' An index outside the calibration array is logged and shown as the scaled value
-                ' of zero, so the rest of the grid still loads.
+                ' A failed read is shown as the scaled value of zero, and an exception is logged
+                ' first, so the rest of the grid still loads.
                 Try
-                    x = ApplicationState.Calibrations(e).Calibration_0based_Array(TargetByteIndex)
+                    If Not ReadValueFromBytes(e, MyObj, TargetByteIndex, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), x, AssumeUserSelection) Then
+                        x = 0
+                    End If
 
                 Catch ex As Exception
 
