@@ -109,9 +109,9 @@ Partial Module CalibrationGridModule
 
             For indice_ciclo = 0 To .Bp1Count - 1
 
-                ' colonna_prec is 0 here, so each value is 2 bytes after the previous one whatever
-                ' BytesSingolaVar is. Element 4 is at QByte + 8.
-                If Not ReadValueFromBytes(e, oOggXas_selez, .byte_inizio.QByte + ((indice_ciclo + colonna_prec) * 2), _
+                ' colonna_prec is 0 here, so each value is BytesSingolaVar bytes after the previous
+                ' one. With 2 bytes per element, element 4 is at QByte + 8.
+                If Not ReadValueFromBytes(e, oOggXas_selez, .byte_inizio.QByte + ((indice_ciclo + colonna_prec) * .BytesSingolaVar), _
                                                       ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, _
                                                       ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), valore_intero, blocco_set_colori) Then
 
