@@ -34,6 +34,7 @@ Partial Module CalibrationGridModule
         ApplicationState.CalibrationEditors(e).LayOutVettore.Refresh()
 
         If ReadCalibrationObject(e, m) = False Then
+            Exit Sub
         End If
 
         OggettoSingolo = ApplicationState.Calibrations(e).OGGETTI_ARRAY(m)
@@ -91,6 +92,7 @@ Partial Module CalibrationGridModule
             ' Each value sits two bytes after the previous one, counted from the object's start
             ' byte. With StartOffset 0, value a = 3 is read at byte_inizio.QByte + 6.
             If ReadValueFromBytes(e, ApplicationState.Calibrations(e).OGGETTI_ARRAY(m), CType(objDescriptor, GallaNor.OggettoDescrittoreClass).byte_inizio.QByte + (a + StartOffset) * 2, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), BufferReturned, _CodeOperation) = False Then
+                Exit Sub
             End If
 
             ' Scaling uses the format of riga(2) together with the object's byte width and
