@@ -73,6 +73,7 @@ Namespace CalibrationGrid2
                     Dim datoCol As ULong
 
                     If Not ReadValueFromBytes(e, ArrayBp2, CType(ArrayBp2, GallaNor.OggettoDescrittoreClass).byte_inizio.QByte + j * CType(ArrayBp2, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), datoCol, leggiDaDevice) Then
+                        Exit Sub
                     End If
 
                     valoreColAxis = ScaleRawValue(datoCol, ArrayBp2.riga(3), CType(ArrayBp2, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, CType(ArrayBp2, GallaNor.OggettoDescrittoreClass).Signed)
@@ -90,6 +91,7 @@ Namespace CalibrationGrid2
                     Dim datoRow As ULong
 
                     If Not ReadValueFromBytes(e, ArrayBp3, CType(ArrayBp3, GallaNor.OggettoDescrittoreClass).byte_inizio.QByte + j * CType(ArrayBp3, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), datoRow, leggiDaDevice) Then
+                        Exit Sub
                     End If
                     valoreRowAxis = ScaleRawValue(datoRow, ArrayBp3.riga(3), CType(ArrayBp3, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, CType(ArrayBp3, GallaNor.OggettoDescrittoreClass).Signed)
                     StartupModule.ContentArray.Vettore_visualizzato(e, j + 1, 0) = CInt(datoRow)
@@ -102,13 +104,14 @@ Namespace CalibrationGrid2
                 For j2 As Integer = 1 To CType(ArrayBp1, GallaNor.OggettoDescrittoreClass).Bp2Count
                     For j1 As Integer = 1 To CType(ArrayBp1, GallaNor.OggettoDescrittoreClass).Bp1Count
                         Dim offset As Integer = l
-                        ' Cells are stored row-major from byte_inizio, two bytes apart. With
-                        ' Bp1Count 8, j2 = 3 and j1 = 5, offset = 2*8 + 4 = 20, which gives byte
-                        ' 40.
+                        ' Cells are stored row-major from byte_inizio, BytesSingolaVar bytes apart.
+                        ' With Bp1Count 8, j2 = 3 and j1 = 5, offset = 2*8 + 4 = 20, which gives
+                        ' byte 40 for 2-byte cells.
                         offset = offset + (j2 - 1) * CType(ArrayBp1, GallaNor.OggettoDescrittoreClass).Bp1Count
                         offset = offset + (j1 - 1)
 
-                        If Not ReadValueFromBytes(e, ArrayBp1, CType(ArrayBp1, GallaNor.OggettoDescrittoreClass).byte_inizio.QByte + offset * 2, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), dato, leggiDaDevice) Then
+                        If Not ReadValueFromBytes(e, ArrayBp1, CType(ArrayBp1, GallaNor.OggettoDescrittoreClass).byte_inizio.QByte + offset * CType(ArrayBp1, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), dato, leggiDaDevice) Then
+                            Exit Sub
                         End If
                         Dim valoretemp As Double
                         valoretemp = ScaleRawValue(dato, .riga(2), CType(ArrayBp1, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, CType(ArrayBp1, GallaNor.OggettoDescrittoreClass).Signed)
