@@ -100,10 +100,10 @@ Partial Module CalibrationGridModule
                     offset += (j - 1) * .Bp1Count 'offset riga precedenti
                     offset += (i - 1) 'offset riga corrente
 
-                    ' Cells are stored row by row, two bytes apart, from byte_inizio. With
-                    ' Bp1Count = 8, j = 3 and i = 5, offset = 2*8 + 4 = 20, so the read starts 40
-                    ' bytes past the table start.
-                    risp = ReadValueFromBytes(e, ApplicationState.Calibrations(e).OGGETTI_ARRAY(m), .byte_inizio.QByte + offset * 2, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), valore, ActAddr)
+                    ' Cells are stored row by row, BytesSingolaVar bytes apart, from byte_inizio. With
+                    ' Bp1Count = 8, j = 3 and i = 5, offset = 2*8 + 4 = 20, so with two-byte cells the
+                    ' read starts 40 bytes past the table start.
+                    risp = ReadValueFromBytes(e, ApplicationState.Calibrations(e).OGGETTI_ARRAY(m), .byte_inizio.QByte + offset * .BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), valore, ActAddr)
                     rValue = ScaleRawValue(valore, .riga(2), .BytesSingolaVar, .Signed)
                     ' The raw value goes into both the displayed and default arrays so they begin
                     ' identical. Only the cell text gets the value scaled by ScaleRawValue.
