@@ -423,7 +423,7 @@ Partial Module CalibrationGridModule
 
                             If flag_writeSuccess Then Exit Do
 
-                            If Not functionReturnValue Then
+                            If functionReturnValue Then
                                 If (ApplicationState.Calibrations(idxDevice).BasicCalibrationInfo.CalibrationOpenerFieldContent <> "") Then
 
                                     Dim tmp_bErrPage As Boolean = False
@@ -447,6 +447,7 @@ Partial Module CalibrationGridModule
                         Loop Until (My.Computer.Clock.TickCount - startime) >= 500
 
                     Else
+                        ReDim Preserve ApplicationState.Calibrations(idxDevice).StepChangedBufferInfo(old_up - 1)
                         flag_writeSuccess = False
                     End If
 
