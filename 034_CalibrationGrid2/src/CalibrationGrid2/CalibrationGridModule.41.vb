@@ -74,14 +74,14 @@ Partial Friend Module CalibrationGridModule
 
             'effettuo copia condizionale memorizzando
             'PER UNA COPPIA DI TABELLE, LE 3 VARIABILI SOTTOSTANTI, LA PRIMA PER IL GRUPPO ASCISSA, LA 2 PER IL GRUPPO ORDINATA DATI E LA TERZA PER IL GRUPPO TESTA (SE CI SONO ASSI CONDIVISI PER LE ARRAY, E DATI PER LE NON ARRAY)
-            CanExportPrimaryRows = (AutoExpand) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).Equispaziato)) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).ArrayConAssiCondivisi)) And (Not (CType(obj, GallaNor.OggettoDescrittoreClass).BpVirtuali))
+            CanExportPrimaryRows = (AutoExpand) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).Equispaziato)) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).ArrayConAssiCondivisi)) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).BpVirtuali))
 
             'se anche una sola e' falsa settala falsa
             If (CanExportPrimaryRows = False) Then
                 AllowSorting = False
             End If
 
-            CanExportPrimaryColumns = (IsDirty) And (CType(objsource, GallaNor.OggettoDescrittoreClass).tipondim = 2) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).Equispaziato)) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).ArrayConAssiCondivisi)) And (Not (CType(obj, GallaNor.OggettoDescrittoreClass).BpVirtuali))
+            CanExportPrimaryColumns = (IsDirty) And (CType(objsource, GallaNor.OggettoDescrittoreClass).tipondim = 2) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).Equispaziato)) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).ArrayConAssiCondivisi)) And (Not (CType(objsource, GallaNor.OggettoDescrittoreClass).BpVirtuali))
             If (CanExportPrimaryColumns = False) Then
                 AllowResizing = False
             End If
