@@ -258,6 +258,7 @@ Partial Module CalibrationGridModule
 
         ' LEGGO CON ALLOCAZIONE DELLA MEMORIA
         Dim res As Boolean = ReadEcuMemoryChunked(ind_main_form, ApplicationState.Calibrations(ind_main_form).BasicCalibrationInfo.Devicename, private_server_address, lengthh, lunghezza_max_calibration_request, True, bytes)
+        If Not res Then Exit Sub
 
         ' Received byte i lands at AddOnArray + i - 1. With AddOnArray = 100 and lengthh = 4,
         ' bytes(1)..bytes(4) go to indices 100..103.
