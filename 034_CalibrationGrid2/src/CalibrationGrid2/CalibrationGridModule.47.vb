@@ -343,15 +343,17 @@ Module CalibrationGridModule
     End Sub
 
     ''' <summary>
-    ''' Negative or empty object slots are skipped. Each place refreshes the comparison columns of
-    ''' the parent of the matching group node.
+    ''' Negative or empty object slots are skipped. Each place with a matching group node refreshes
+    ''' the comparison columns of that node's parent.
     ''' </summary>
     Public Sub ExpandPlacesTree(ByVal myindex As Integer, ByVal ob As Integer)
         If ob < 0 Then Exit Sub
         If ApplicationState.Calibrations(myindex).OGGETTI_ARRAY(ob) Is Nothing Then Exit Sub
         For Each pl As String In CType(ApplicationState.Calibrations(myindex).OGGETTI_ARRAY(ob), OggettoDescrittoreClass).Places
             Dim nd As DevComponents.AdvTree.Node = FindDeviceNode(myindex, pl)
-            ComparisonModule.RefreshComparisonColumns(myindex, nd.Parent, False)
+            If nd IsNot Nothing Then
+                ComparisonModule.RefreshComparisonColumns(myindex, nd.Parent, False)
+            End If
         Next
     End Sub
 
