@@ -387,7 +387,7 @@ Partial Module CalibrationGridModule
 
                         ' With no breakpoint factory name, the curve has its own STD_AXIS, whose
                         ' values come from CalibrationArrayTopRow. Otherwise it is a COM_AXIS that
-                        ' points to the shared axis by that factory name.
+                        ' points to the shared axis by that axis's name under the current key field.
                         If Convert.ToString(CalibrationRow("BreakPoint1_FactoryName")) = "" Then
 
 
@@ -424,7 +424,7 @@ Partial Module CalibrationGridModule
                             stratima = stratima + 1
                             xmlInstances.Append(Tabbi(stratima) & "<CATEGORY>COM_AXIS</CATEGORY>" & System.Environment.NewLine)
                             xmlInstances.Append(Tabbi(stratima) & "<UNIT-DISPLAY-NAME xml:space=" & Virgolette() & " preserve" & Virgolette() & ">" & PULISCI_STRINGA_PER_XML(Convert.ToString(CalibrationRow("BreakPoint1_Unit"))) & "</UNIT-DISPLAY-NAME>" & System.Environment.NewLine)
-                            xmlInstances.Append(Tabbi(stratima) & "<SW-INSTANCE-REF>" & Convert.ToString(CalibrationRow("BreakPoint1_FactoryName")) & "</SW-INSTANCE-REF>" & System.Environment.NewLine)
+                            xmlInstances.Append(Tabbi(stratima) & "<SW-INSTANCE-REF>" & SharedAxisKeyName(ds, Convert.ToString(CalibrationRow("BreakPoint1_FactoryName"))) & "</SW-INSTANCE-REF>" & System.Environment.NewLine)
                             stratima = stratima - 1
                             xmlInstances.Append(Tabbi(stratima) & "</SW-AXIS-CONT>" & System.Environment.NewLine)
                             stratima = stratima - 1
@@ -644,6 +644,8 @@ Partial Module CalibrationGridModule
                 mess = ex.Message
                 rVal = False
             End Try
+        Else
+            rVal = False
         End If
 
         ' The temporary export file is removed after the build whether or not it succeeded.
@@ -687,6 +689,21 @@ Partial Module CalibrationGridModule
         End If
 
         Return rVal
+    End Function
+
+    Private Function SharedAxisKeyName(ByVal ds As DataSet, ByVal axisFactoryName As String) As String
+        For Each axisRow As DataRow In ds.Tables("CalibrationSharedAxes").Rows
+            If Convert.ToString(axisRow("FactoryName")) = axisFactoryName Then
+                Select Case ApplicationState.PrimaryKeyField
+                    Case KeyFieldEnum.Identifier
+                        Return Convert.ToString(axisRow("VarName")).Trim
+                    Case KeyFieldEnum.ASAPName
+                        Return Convert.ToString(axisRow("ASAPName")).Trim
+                End Select
+                Return axisFactoryName
+            End If
+        Next
+        Return axisFactoryName
     End Function
 
 End Module
