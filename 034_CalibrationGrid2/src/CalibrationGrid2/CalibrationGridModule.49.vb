@@ -97,7 +97,14 @@ Partial Module CalibrationGridModule
                         Case 4
                             Dim rawDWord As UInt32 = BitConverter.ToUInt32(rawData, 0)
                             scaledValue = item.riga(2).Scaling.BintoingDouble_X(rawDWord, item.BytesSingolaVar, item.Signed)
-                        ' Any width other than 1, 2 or 4 is shown as a scaled value of 0.
+                        Case 8
+                            If item.FloatValue Then
+                                scaledValue = item.riga(2).Scaling.IngOrigToScaledIng_X_Double(BitConverter.ToDouble(rawData, 0))
+                            Else
+                                Dim rawQWord As UInt64 = BitConverter.ToUInt64(rawData, 0)
+                                scaledValue = item.riga(2).Scaling.BintoingDecimal_X(rawQWord, item.BytesSingolaVar, item.Signed)
+                            End If
+                        ' Any width other than 1, 2, 4 or 8 is shown as a scaled value of 0.
                         Case Else
                             scaledValue = 0
                     End Select
@@ -233,16 +240,16 @@ Partial Module CalibrationGridModule
             Dim Node2 As DevComponents.AdvTree.Node = CType(y, DevComponents.AdvTree.Node)
             Dim Name1 As String, Name2 As String
 
-            ' Same ordering as ComparisonSorter: nodes whose Tag is True come first, then by
-            ' "cname" text.
+            ' Reverse of the ComparisonSorter ordering, which puts nodes whose Tag is True first,
+            ' then sorts by "cname" text.
             If CBool(Node1.Tag) Then Name1 = "AAA_" Else Name1 = "ZZZ_"
             If CBool(Node2.Tag) Then Name2 = "AAA_" Else Name2 = "ZZZ_"
 
             Name1 = Name1 & Node1.Cells("cname").Text
             Name2 = Name2 & Node2.Cells("cname").Text
 
-            If Name1 < Name2 Then : Return -1
-            ElseIf Name1 > Name2 Then : Return 1
+            If Name1 < Name2 Then : Return 1
+            ElseIf Name1 > Name2 Then : Return -1
             Else : Return 0
             End If
         End Function
