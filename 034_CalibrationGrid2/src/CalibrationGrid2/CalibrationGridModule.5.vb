@@ -29,17 +29,17 @@ Partial Module CalibrationGridModule
     ' restituisce False se l'indice è oltre la fine della tabella
     Function TryReadCalibrationByte(ByVal IndiceEditor As Integer, ByVal IndiceRispettoInizioTabella As Long, ByRef OutValue As Byte) As Boolean
 
-        If IndiceRispettoInizioTabella > ApplicationState.Calibrations(IndiceEditor).BasicCalibrationInfo.num_bytes_tabella Then
+        If IndiceRispettoInizioTabella >= ApplicationState.Calibrations(IndiceEditor).BasicCalibrationInfo.num_bytes_tabella Then
             Return False
         End If
 
         Try
             OutValue = ApplicationState.Calibrations(IndiceEditor).Calibration_0based_Array(IndiceRispettoInizioTabella)
         Catch ex As Exception
-            ' A failed read is returned as 0 with True, so callers cannot tell it from a stored
-            ' zero byte.
+            ' A failed read sets 0 and returns False.
             SuperDebugPrint(ex.Message)
             OutValue = 0
+            Return False
         End Try
 
         Return True
@@ -87,9 +87,11 @@ Partial Module CalibrationGridModule
 
             ' Buffer element 1 lands at ByteInizioDaDownloadare: with start 100, element 10 goes
             ' to byte 109.
-            For indice1 = 1 To UBound(TempBuffer)
-                ApplicationState.Calibrations(IndiceEditor).Calibration_0based_Array(ByteInizioDaDownloadare + indice1 - 1) = TempBuffer(indice1)
-            Next indice1
+            If ret Then
+                For indice1 = 1 To UBound(TempBuffer)
+                    ApplicationState.Calibrations(IndiceEditor).Calibration_0based_Array(ByteInizioDaDownloadare + indice1 - 1) = TempBuffer(indice1)
+                Next indice1
+            End If
         End If
 
         Return ret
@@ -349,8 +351,7 @@ tornamelo:
                 End If
             Else
                 ' The limit is the raw type 50 length, without the minimum of 8 that
-                ' GetType50SizeAndIndex applies. A length of 0 reaches GoTo tornamelo and reopens
-                ' the dialog.
+                ' GetType50SizeAndIndex applies. A length of 0 means no limit on the name.
                 If GetType50ObjectLength(IndiceEditor) > 0 Then 'esiste l'array descritto in 50
                     'CONTROLLO IL CHECK NUMERO CARATTERI, che se diverso da zero vale comunque per tutti
                     If Len(NomeSaveas) > 0 Then
@@ -398,11 +399,15 @@ tornamelo:
                             GoTo proseguiSave
                         End If
                     End If
+                Else
+                    If Len(NomeSaveas) > 0 Then
+                        GoTo proseguiSave
+                    End If
                 End If
             End If
 
         End If
-        ' Reached on an empty name, a type 50 length of 0, or No to the length warning. The dialog
+        ' Reached on an empty name or No to the length warning. The dialog
         ' opens again with the same filter and title.
         GoTo tornamelo
 
