@@ -232,6 +232,8 @@ Namespace CalibrationGrid2
                                         mystorage,
                                   True, Nothing) Then
                         DeviceUtilities.ShowGreenToast(m)
+                    Else
+                        z = True
                     End If
                 Case ".TABX", ".ECFX", ".LRNX"
                     With ApplicationState.CalibrationEditors(e)
@@ -280,11 +282,12 @@ Namespace CalibrationGrid2
                     writeXml.WriteStartDocument(True)
 
                     Try
-                        ' WriteSchema puts the column schema in the file. Write errors are ignored
-                        ' and only suppress the toast. The writer is still flushed and closed.
+                        ' WriteSchema puts the column schema in the file. A write error suppresses
+                        ' the toast and flags the save as failed. The writer is still flushed and closed.
                         DS2.WriteXml(writeXml, XmlWriteMode.WriteSchema)
                         DeviceUtilities.ShowGreenToast(m)
                     Catch
+                        z = True
                     End Try
                     writeXml.Flush()
                     writeXml.Close()
@@ -323,6 +326,8 @@ Namespace CalibrationGrid2
                     If file_ok Then
                         ' per il backup se scritto ok
                         DeviceUtilities.ShowGreenToast(m)
+                    Else
+                        z = True
                     End If
 
                 Case ".BIN"
@@ -378,7 +383,8 @@ Namespace CalibrationGrid2
                         End If
                         ' Returns False with no status or display update. Message 226 is shown
                         ' only when bRes is False.
-                        Exit Function
+                        z = True
+                        Exit Select
                     End If
 
                     Dim ok_save_bufsrecord As Boolean
@@ -440,6 +446,8 @@ Namespace CalibrationGrid2
                             ' was shown.
                             z = True
                         End If
+                    Else
+                        z = True
                     End If
 
             End Select
