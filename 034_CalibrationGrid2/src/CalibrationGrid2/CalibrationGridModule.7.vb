@@ -197,11 +197,11 @@ Partial Module CalibrationGridModule
                     cksumToDevRawBuf(1) = cksumRawValue_Dict_0Based(1)
 
 
-                    If Not WriteCalibrationBytes(Display_IndexOption, pDescOggetto.byte_inizio.QByte, cksumToDevRawBuf, 2, bsJustSave, ApplicationState.Calibrations(Display_IndexOption).BasicCalibrationInfo.DD_PageSize) Then
+                    If WriteCalibrationBytes(Display_IndexOption, pDescOggetto.byte_inizio.QByte, cksumToDevRawBuf, 2, bsJustSave, ApplicationState.Calibrations(Display_IndexOption).BasicCalibrationInfo.DD_PageSize) Then
+                        ' This value is updated only when WriteCalibrationBytes succeeds, so the
+                        ' next call compares against the newly computed checksum or writes again.
+                        cksum_device_last_known_value = ChksCalculKnwnValue
                     End If
-                    ' This value is updated after the write call whatever WriteCalibrationBytes
-                    ' returns, so the next call compares against the newly computed checksum.
-                    cksum_device_last_known_value = ChksCalculKnwnValue
                 End If
             End If
 
