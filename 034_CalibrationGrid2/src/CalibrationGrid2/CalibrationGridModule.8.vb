@@ -132,6 +132,12 @@ Partial Module CalibrationGridModule
                 Next
             End If
             'begin: verifica se il valore indirizzo assoluto inizio tabella statica di prima tabella del tipo 'ECTSCalibration.LorneNex.SoftwareCategory.Calibration' uguale a ' XA_AMMStartAddress'
+            If DownloadRows.Length = 0 Then
+                FocusHelpers.FocusUtilities.FocusCalibrationControl(CalibrationEditors(e))
+                DbDoc.Dispose()
+                AppOptions.CalibrationManager.ResetCalibrationView(e)
+                Exit Sub
+            End If
             Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTab1 = Calibrations(e).ECTCommObj.Get_XA_AMMStartAddress(IsOnline, Devicename, DownloadRows(0), "XA_AMMStartAddress")
             If Not Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTab1.IsOK Then
                 FocusHelpers.FocusUtilities.FocusCalibrationControl(CalibrationEditors(e))
