@@ -195,10 +195,10 @@ Partial Module CalibrationGridModule
                     Exit Sub
                 End If
 
-                ' The password requirement is taken from rows(0), the first filtered row, not from
-                ' the selected row rows(ActualNum - 1). mapDcpOrLegacyDefaultAddress is passed
+                ' The password requirement is taken from the selected row rows(ActualNum - 1).
+                ' mapDcpOrLegacyDefaultAddress is passed
                 ' here, and its IsOK is tested just below.
-                ApplicationState.Calibrations(m_ValoreIndice).Parola_richiesta = ApplicationState.Calibrations(m_ValoreIndice).ECTCommObj.CheckEuroCondition(rows(0), _
+                ApplicationState.Calibrations(m_ValoreIndice).Parola_richiesta = ApplicationState.Calibrations(m_ValoreIndice).ECTCommObj.CheckEuroCondition(rows(ActualNum - 1), _
                         deviceNameLocal, EvneZa.GetMapDcpOrLegacyDefault(ContenutoCampoMapDcpFromOpenedDatabase), _
                         ApplicationState.Calibrations(m_ValoreIndice).BasicCalibrationInfo.mapDcpOrLegacyDefaultAddress)
 
