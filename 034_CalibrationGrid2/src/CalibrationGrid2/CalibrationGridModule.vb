@@ -118,10 +118,10 @@ Partial Module CalibrationGridModule
             ' LSBMSB True keeps the read order in bytes_cal, False reverses it.
             If ApplicationState.Calibrations(ID_Device).ECTCommObj.DevIDVAR(IDVAR).LSBMSB Then
                 first = 0
-                final = rObj.BytesSingolaVar - 1
+                final = n_variabili - 1
                 incr = 1
             Else
-                first = rObj.BytesSingolaVar - 1
+                first = n_variabili - 1
                 final = 0
                 incr = -1
             End If
@@ -392,6 +392,7 @@ Partial Module CalibrationGridModule
         ' The comparison column keeps a fixed 20-pixel width.
         nodeBinder.NodesColumns("ccomparison").Width.Absolute = 20
 
+        RemoveHandler nodeBinder.NodesColumns.SortCells, AddressOf ApplicationState.CalibrationEditors(IDDevice).Treenodecellsorted
         AddHandler nodeBinder.NodesColumns.SortCells, AddressOf ApplicationState.CalibrationEditors(IDDevice).Treenodecellsorted
 
     End Sub
