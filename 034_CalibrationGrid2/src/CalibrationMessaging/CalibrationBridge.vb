@@ -198,6 +198,7 @@ Friend Module CalibrationBridge
             'value viene inviato nel LOWORD degli id di finestra del client/server
             'WM_COPYDATA
             SuperSendMessageCopy(calib_handle, 74, storage_index + 2, cds)
+            System.Runtime.InteropServices.Marshal.FreeCoTaskMem(NewDataBuffer)
         End If
         ' The list is emptied even when the main menu window was not found. Changes made while it
         ' is absent are therefore never sent later.
