@@ -789,7 +789,7 @@ Module StripChartHelper
     ''' </summary>
     Public Sub SelectNearestPoint(ByVal e As Integer, ByVal Button As System.Windows.Forms.MouseButtons)
 
-        If Button = 2 Then Exit Sub
+        If Button = System.Windows.Forms.MouseButtons.Right Then Exit Sub
         Dim downselected As Boolean
         Dim i_row_obj As Integer = ApplicationState.Calibrations(e).indice_oggetto
         If i_row_obj = 0 Then Exit Sub
