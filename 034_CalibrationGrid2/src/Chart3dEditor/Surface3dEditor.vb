@@ -17,6 +17,7 @@ Partial Module Surface3dEditor
     Private originalMouseDownColor As System.Drawing.Color = System.Drawing.Color.FromArgb(0, 0, 255)
     Private borderMouseDownColor As System.Drawing.Color = System.Drawing.Color.FromArgb(255, 0, 0)
     Private chart3dState As Integer
+    Private dotBitmaps As New Dictionary(Of Integer, Bitmap)
 
     Public BackgroundSetting As Integer
     Public SurfaceSetting As Integer
@@ -242,6 +243,7 @@ Partial Module Surface3dEditor
                 ' Without a valid animation point, the working-point label is emptied.
                 If ApplicationState.Calibrations(devnum).ChartVar_ValidAnimationPoint Then
 
+                    val_corr = 0.0
                     If (ApplicationState.Calibrations(devnum).ChartVar_animated_x_BP - row_bp2 >= 0 And ApplicationState.Calibrations(devnum).ChartVar_animated_y_BP - Col_bp1 >= 0 And ApplicationState.Calibrations(devnum).ChartVar_animated_x_BP - row_bp2 <= UBound(ApplicationState.Calibrations(devnum).Dati3d.matrix3d, 1) And ApplicationState.Calibrations(devnum).ChartVar_animated_y_BP - Col_bp1 <= UBound(ApplicationState.Calibrations(devnum).Dati3d.matrix3d, 2)) Then
 
                         Dim point1_3d_corr As TalvaLor.Calibration.Point3d = ApplicationState.Calibrations(devnum).Dati3d.matrix3d(ApplicationState.Calibrations(devnum).ChartVar_animated_x_BP - row_bp2, ApplicationState.Calibrations(devnum).ChartVar_animated_y_BP - Col_bp1)
@@ -289,6 +291,11 @@ Partial Module Surface3dEditor
             Do While (.Watermarks.Count > 2)
                 .Watermarks.RemoveAt(.Watermarks.Count - 1)
             Loop
+            Dim oldDots As Bitmap = Nothing
+            If dotBitmaps.TryGetValue(devnum, oldDots) Then
+                oldDots.Dispose()
+                dotBitmaps.Remove(devnum)
+            End If
 
             ' Retrieve the chart and surface series
             Dim modalChart As NChart                    'Declare a chart variable
@@ -312,6 +319,7 @@ Partial Module Surface3dEditor
             ' stays inside the bitmap.
             Dim sfw As Integer = 7
             b = New Bitmap(sfw, sfw, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+            dotBitmaps(devnum) = b
             e = Graphics.FromImage(b)
             p = New Pen(Color.Blue)
             bkBrush = New System.Drawing.SolidBrush(c)
@@ -456,6 +464,7 @@ Partial Module Surface3dEditor
             End If
 
             p.Dispose()
+            bkBrush.Dispose()
             ' Dispose off the graphics object.
             e.Dispose()
 
@@ -540,6 +549,7 @@ Partial Module Surface3dEditor
         ' painted over it. For example, with bounds 0 to 29 the centre is 14.5. A half width of 3
         ' gives coloured arms from 11.5 to 17.5 and white arms from 10.5 to 18.5.
         g.FillPolygon(fillBrush, GetCrossPolygon(New RectangleF(0, 0, CSng(bitmapSize - 1), CSng(bitmapSize - 1)), halfWidth + 1))
+        fillBrush.Dispose()
         fillBrush = New SolidBrush(fillColor)
         g.FillPolygon(fillBrush, GetCrossPolygon(New RectangleF(0, 0, CSng(bitmapSize - 1), CSng(bitmapSize - 1)), halfWidth))
         fillBrush.Dispose()
