@@ -143,12 +143,12 @@ Module ChartAnimator
 											Else
 												
 												App.State.ApplicationState.Calibrations(i).ChartVar_ValidAnimationPoint = True
-												If Not App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_Val = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp2_Val Then
-													App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_Val = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp2_Val
+												If Not App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_Val = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp1_Val Then
+													App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_Val = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp1_Val
 												End If
-												If Not App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_BP = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp2_BP Then
-													App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_BP = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp2_BP
-													App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_BP_Val = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp2_BP_Val
+												If Not App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_BP = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp1_BP Then
+													App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_BP = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp1_BP
+													App.State.ApplicationState.Calibrations(i).ChartVar_animated_2D_BP_Val = App.State.ApplicationState.Calibrations(i).ChartVar_animated_pre_Bp1_BP_Val
 												End If
 												
 												If GetStripChannelIndex(i, Ind_OGGETTO) = 1 And is_active_strip Then
@@ -402,7 +402,8 @@ Module ChartAnimator
 					'ELIMINARE TUTTE LE RIGHE NON AMMESSE
 					Call GallaNor.CommonModuleAC.RiduciRigheInBaseACase2(Rxs, "FactoryName", RiferimentoCanaleVerificaPresenzaInTACCorrente, True, ElfOriented)
 				Else
-					Rxs = Tb.Select("TabAdr = " & RiferimentoCanaleVerificaPresenzaInTACCorrente)
+					ReDim Rxs(-1)
+					If RiferimentoCanaleVerificaPresenzaInTACCorrente <> vbNullString Then Rxs = Tb.Select("TabAdr = " & RiferimentoCanaleVerificaPresenzaInTACCorrente)
 				End If
 				
 				' Exactly one matching row is required. Zero or several rows turn animation off
@@ -518,6 +519,15 @@ Module ChartAnimator
 	Private Sub ReadStandardTableChannelValue(ByVal whichform As Integer, ByVal i_obj As Integer, ByVal location As Integer, ByRef d_value As Double, ByVal RiferimentoCanaleVerificaPresenzaInTACCorrente As String)
 		Dim ElfOriented As Boolean
 		Dim dev_fullpath As String
+		
+		If App.State.ApplicationState.Calibrations(whichform).Device_selezionato_DeviceKey = vbNullString Then
+			d_value = 0
+			Exit Sub
+		End If
+		If Not App.State.ApplicationState.Calibrations(whichform).ECTCommObj.DevIDVAR.ContainsKey(App.State.ApplicationState.Calibrations(whichform).Device_selezionato_DeviceKey) Then
+			d_value = 0
+			Exit Sub
+		End If
 		
 		If App.State.ApplicationState.Calibrations(whichform).CanaliAnimazioni(location).CustomTitle = "" Then
 			
@@ -701,9 +711,7 @@ Module ChartAnimator
 			stDs.Dispose()
 		End If
 		
-		' The reference read also clears the grid flags to "", as the main channel read does.
-		App.State.ApplicationState.Calibrations(whichform).LastDatoX_Grid(1) = ""
-		App.State.ApplicationState.Calibrations(whichform).LastDatoX_Grid(2) = ""
+		' The reference read leaves the grid flags as the main channel read set them.
 		
 		If Not App.Data.StartupModule.SharedChartChannel.GetChartingTooolChannelValue(App.Data.StartupModule.ChartValueGetSet, App.State.ApplicationState.Calibrations(whichform).Device_selezionato_DeviceKey, App.State.ApplicationState.Calibrations(whichform).device_selezionato_descrizione_IDSymbol, App.State.ApplicationState.Calibrations(whichform).CanaliAnimazioni(location).VarAddressAndSize.VarSource.FactoryName, d_value) Then
 			If Not App.Data.StartupModule.SharedChartChannel.GetChartingTooolChannelValue(App.Data.StartupModule.ChartValueGetSet, App.State.ApplicationState.Calibrations(whichform).Device_selezionato_DeviceKey, App.State.ApplicationState.Calibrations(whichform).device_selezionato_descrizione_IDSymbol, App.State.ApplicationState.Calibrations(whichform).CanaliAnimazioni(location).DtbTitle(App.State.ApplicationState.LanguageIndex), d_value) Then
@@ -1076,6 +1084,8 @@ exit_bp_search: 'point of no return for performance saving
 		
 		Dim d_form_output As String
 		d_form_output = ".0"
+		Bp2_Display = App.State.ApplicationState.Calibrations(whichform).ChartVar_animated_pre_Bp2_BP
+		Bp1_Display = App.State.ApplicationState.Calibrations(whichform).ChartVar_animated_pre_Bp1_BP
 		App.State.ApplicationState.Calibrations(whichform).ChartVar_animated_pre_Bp1_Val = Bp1_Val
 		App.State.ApplicationState.Calibrations(whichform).ChartVar_animated_pre_Bp2_Val = Bp2_Val
 		
