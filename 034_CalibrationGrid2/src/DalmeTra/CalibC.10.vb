@@ -78,10 +78,11 @@ Partial Public Class CalibC
 #End Region
         Dim livello As Integer = startnode.Level
         Dim variabiliScansionate As Integer = 0
+        Dim scansionatiAlGiro As Integer = -1
         ' Scans one group at a time from the start point. When a group has no match, it moves to
         ' the next group and wraps to the first top-level group after the last one.
         Do While Not RicercaRicorsivaPerIndice(indice, startnode, startindex, variabiliScansionate)
-            ' This counter is the only stop when nothing matches. Once more visible variables have
+            ' This counter stops the scan when nothing matches. Once more visible variables have
             ' been visited than the tree holds, the whole tree has been covered and the selection
             ' is left unchanged.
             If variabiliScansionate > ApplicationState.Calibrations(myWindowIndex).numero_variabili_in_albero Then
@@ -134,6 +135,11 @@ Partial Public Class CalibC
                         startindex = 0
                     End If
                 End If
+            End If
+            ' A full pass from the first group that visits no visible variable also ends the scan.
+            If startnode.Equals(ElencoGruppiEOggettiTreeDEV.Nodes.Item(0).Nodes.Item(0)) AndAlso startindex = 0 Then
+                If variabiliScansionate = scansionatiAlGiro Then Exit Sub
+                scansionatiAlGiro = variabiliScansionate
             End If
             ' Checked again after moving, so a wrap that has already covered the tree does not
             ' start another scan.
