@@ -12,6 +12,8 @@ Namespace DalmeTra
 Partial Public Class CalibC
     Inherits System.Windows.Forms.UserControl
 
+    Private _treeContextMenu As ContextMenuStrip
+
     Private Sub ShowTreeContextMenu(ByVal sender As Object, ByVal e As DevComponents.AdvTree.TreeNodeMouseEventArgs) Handles ElencoGruppiEOggettiTreeDEV.NodeMouseDown
         If e.Button <> System.Windows.Forms.MouseButtons.Right Then Exit Sub
         Dim myIndex As Integer = myWindowIndex
@@ -32,7 +34,9 @@ Partial Public Class CalibC
         End If
 
         Dim mContextStribMenucell As ContextMenuStrip
+        If _treeContextMenu IsNot Nothing Then _treeContextMenu.Dispose()
         mContextStribMenucell = New ContextMenuStrip
+        _treeContextMenu = mContextStribMenucell
         mContextStribMenucell.Items.Clear()
         Dim QUALE_WANTED As Integer = App.State.ApplicationState.Calibrations(myIndex).finestra_confronto
         ' A value above -1 links a comparison window, and cloning targets it. Without one, cloning
@@ -232,13 +236,14 @@ Partial Public Class CalibC
                     Dim ReDimmedGgwithoutRoot(UBound(Gg) - 1) As String
                     System.Array.ConstrainedCopy(Gg, 1, ReDimmedGgwithoutRoot, 0, Gg.Length - 1)
                     Dim GgAsString As String = "[" & Join(ReDimmedGgwithoutRoot, "][") & "]"
-                    Dim G As Graphics = Me.CreateGraphics
+                    Using G As Graphics = Me.CreateGraphics
                     ' The title is cut one character at a time until it fits within the box width
                     ' minus 10 pixels. It never drops below one character.
                     While CShort(LandaVik.StringModule.DimensionestringaGenerico(G, GgAsString, GRANDEZZE.Font).Width) > (GRANDEZZE.Width - 10)
                         If GgAsString.Length = 1 Then Exit While
                         GgAsString = GgAsString.Substring(0, GgAsString.Length - 1)
                     End While
+                    End Using
                     GRANDEZZE.Text = GgAsString
                 End If
             Else
