@@ -29,9 +29,10 @@ Partial Public Class CalibC
         Select Case tag.Kind
             Case CalibrationTreeView.CalibrationTreeBuilder.NodeKind.TitoloGruppo, CalibrationTreeView.CalibrationTreeBuilder.NodeKind.TitoloGruppoUtente
                 Dim text As String = node.Cells(0).Text
-                Dim g As Drawing.Graphics = Me.CreateGraphics()
-                Dim width As Integer = CInt(LandaVik.StringModule.DimensionestringaGenerico(g, text, node.Style.Font).Width) + 20 + node.Cells(0).Bounds.Left
-                If width > maxWidth Then maxWidth = width
+                Using g As Drawing.Graphics = Me.CreateGraphics()
+                    Dim width As Integer = CInt(LandaVik.StringModule.DimensionestringaGenerico(g, text, node.Style.Font).Width) + 20 + node.Cells(0).Bounds.Left
+                    If width > maxWidth Then maxWidth = width
+                End Using
             Case CalibrationTreeView.CalibrationTreeBuilder.NodeKind.Oggetto
                 If titlesOnly = False Then
                     If node.Bounds.Right > maxWidth Then maxWidth = node.Bounds.Right
