@@ -262,6 +262,7 @@ Partial Public Class CalibC
                 Next
             End If
 
+            If Not ScritturaFallita Then
             ApplicationState.Calibrations(finestra).IllegalNameAndDateField = False
 
             ApplicationState.Calibrations(finestra).NomeInCalibrazione = Trim(newcampoCandido)
@@ -299,6 +300,7 @@ Partial Public Class CalibC
 
                 CalibrationGridModule.IsLoaded = False
 
+            End If
             End If
             '#############################################################################################
 
@@ -344,6 +346,7 @@ Partial Public Class CalibC
         CalibrationCommands.SaveEditorSettingsAndRefresh(finestra)
         Dim p As New Opener(finestra)
         p.ShowDialog(My.Forms.MainForm)
+        p.Dispose()
 
     End Sub
     Public Sub ValutaCompare()
