@@ -250,7 +250,7 @@ Partial Public Class CalibC
             Dim ss As String() = kx.GetSubKeyNames
             Dim subKey As String
             For Each subKey In ss
-                Dim RKh As Microsoft.Win32.RegistryKey = kx.OpenSubKey(subKey)
+                Using RKh As Microsoft.Win32.RegistryKey = kx.OpenSubKey(subKey)
                 Dim vv As String() = RKh.GetValueNames
                 Dim valueobject As String
                 ' Each value under each exporter subkey adds one menu item, titled with the
@@ -261,11 +261,12 @@ Partial Public Class CalibC
                     mi1.Tag = rel
                     AddHandler mi1.Click, AddressOf OnExportItemClicked
                 Next
+                End Using
             Next
             kx.Close()
 
         Catch ex As Exception
-
+            GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)
         End Try
     End Sub
 
