@@ -61,6 +61,11 @@ ByVal e As System.EventArgs)
             compare_ING = ApplicationState.Calibrations(scindex).CompareMode_ING_Possibile
             compare_NAME = ApplicationState.Calibrations(scindex).CompareMode_NAME_Possibile
             compareMode = ApplicationState.Calibrations(scindex).memberCompareMode
+            Dim ref_finestra_confronto As Integer = ApplicationState.Calibrations(refindex).finestra_confronto
+            Dim ref_compare_class As Integer = ApplicationState.Calibrations(refindex).CompareMode_Class
+            Dim ref_compare_ING As Boolean = ApplicationState.Calibrations(refindex).CompareMode_ING_Possibile
+            Dim ref_compare_NAME As Boolean = ApplicationState.Calibrations(refindex).CompareMode_NAME_Possibile
+            Dim ref_compareMode As Integer = ApplicationState.Calibrations(refindex).memberCompareMode
 
             ' Both windows are pointed at each other with class mode 1, member mode 1 and the ING
             ' and NAME modes off, so the transfer below compares and copies under those fixed
@@ -81,13 +86,17 @@ ByVal e As System.EventArgs)
             ' between the reference window and this one.
             ComparisonModule.TransferCalibrationTable(ApplicationState.Calibrations(scindex).finestra_confronto, scindex)
 
-            ' Only this window's settings are restored; the reference window keeps the values set
-            ' above.
+            ' The settings of both this window and the reference window are restored.
             ApplicationState.Calibrations(scindex).finestra_confronto = finestra_confronto
             ApplicationState.Calibrations(scindex).CompareMode_Class = compare_class
             ApplicationState.Calibrations(scindex).CompareMode_ING_Possibile = compare_ING
             ApplicationState.Calibrations(scindex).CompareMode_NAME_Possibile = compare_NAME
             ApplicationState.Calibrations(scindex).memberCompareMode = compareMode
+            ApplicationState.Calibrations(refindex).finestra_confronto = ref_finestra_confronto
+            ApplicationState.Calibrations(refindex).CompareMode_Class = ref_compare_class
+            ApplicationState.Calibrations(refindex).CompareMode_ING_Possibile = ref_compare_ING
+            ApplicationState.Calibrations(refindex).CompareMode_NAME_Possibile = ref_compare_NAME
+            ApplicationState.Calibrations(refindex).memberCompareMode = ref_compareMode
 
 
         End If
