@@ -19,15 +19,15 @@ Public Class FrmExport
 
 
     ''' <summary>
-    ''' Writes the choices back to CalibrationGridModule. A hidden box counts as not selected even
-    ''' when it is checked.
+    ''' Writes the choices back to CalibrationGridModule. A hidden or disabled box counts as not
+    ''' selected even when it is checked.
     ''' </summary>
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
         DialogResult = DialogResult.OK
 
-        CalibrationGridModule.AllowSorting = Export_BP1.Checked And Export_BP1.Visible
-        CalibrationGridModule.AllowResizing = Export_BP2.Checked And Export_BP2.Visible
-        CalibrationGridModule.CanCopyBlock = Export_Values.Checked And Export_Values.Visible
+        CalibrationGridModule.AllowSorting = Export_BP1.Checked And Export_BP1.Visible And Export_BP1.Enabled
+        CalibrationGridModule.AllowResizing = Export_BP2.Checked And Export_BP2.Visible And Export_BP2.Enabled
+        CalibrationGridModule.CanCopyBlock = Export_Values.Checked And Export_Values.Visible And Export_Values.Enabled
         If (Target_Option_Clipboard.Checked) Then
             ' ColumnCount carries the chosen target here: 1 means clipboard, 0 means calibration.
             CalibrationGridModule.ColumnCount = 1
