@@ -364,13 +364,13 @@ Public Class GridFilter
     Public Sub SetAllBp1CellOfBp2ForeColor(ByVal IndiceBp2 As Integer, ByVal Colore As Color)
         Try
             If protonicRev Then
-                If IndiceBp2 > 0 And Grid.Columns.Count > IndiceBp2 Then
+                If IndiceBp2 > 0 And Grid.Columns.Count >= IndiceBp2 Then
                     For k = 1 To Grid.Rows.Count
                         If Grid.Rows(k - 1).Cells(IndiceBp2 - 1).Style.ForeColor <> Colore Then Grid.Rows(k - 1).Cells(IndiceBp2 - 1).Style.ForeColor = Colore
                     Next
                 End If
             Else
-                If IndiceBp2 > 0 And Grid.Rows.Count > IndiceBp2 Then
+                If IndiceBp2 > 0 And Grid.Rows.Count >= IndiceBp2 Then
                     For k = 1 To Grid.Columns.Count
                         If Grid.Rows(IndiceBp2 - 1).Cells(k - 1).Style.ForeColor <> Colore Then Grid.Rows(IndiceBp2 - 1).Cells(k - 1).Style.ForeColor = Colore
                     Next
@@ -1551,8 +1551,8 @@ Public Class GridFilter
                 displayed = Grid.Columns(Bp2Index - 1).Displayed
                 If displayed = False Then Return False
                 If Grid.ColumnCount >= Bp2Index Then
-                    cellsel = Grid.GetCellDisplayRectangle(Grid.FirstDisplayedScrollingRowIndex, Bp2Index - 1, True)
-                    cell = Grid.GetCellDisplayRectangle(Grid.FirstDisplayedScrollingRowIndex, Bp2Index - 1, False)
+                    cellsel = Grid.GetCellDisplayRectangle(Bp2Index - 1, Grid.FirstDisplayedScrollingRowIndex, True)
+                    cell = Grid.GetCellDisplayRectangle(Bp2Index - 1, Grid.FirstDisplayedScrollingRowIndex, False)
                     Return (cellsel = cell)
                 End If
                 Return False
