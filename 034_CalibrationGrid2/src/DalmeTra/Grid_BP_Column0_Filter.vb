@@ -88,7 +88,7 @@ Public Class Grid_BP_Column0_Filter
             ' three rows.
             Case ApplicationState.CalibrationEditors(Finestra).BPGrid_Column0.Name
                 'Torno a CrLf
-                If Not result.Contains(vbCrLf) Then
+                If Not result.TrimEnd(ControlChars.Cr, ControlChars.Lf).Contains(vbCrLf) Then
                     'Trasformo
                     result = result.Replace(vbTab, vbCrLf)
                 End If
