@@ -584,9 +584,9 @@ Public Class Start
         Select Case MyCategory
             ' Gestione di tutte le categorie
             Case 0
-                ' Sends focus to ButtonMain when none of the first three buttons has focus, or
+                ' Sends focus to ButtonMain when none of the four buttons has focus, or
                 ' when a hidden button has it. Any error is logged and ends the check.
-                If (Not ButtonMain.Focused) And (Not ButtonSetup.Focused) And (Not ButtonLearn.Focused) Then
+                If (Not ButtonMain.Focused) And (Not ButtonSetup.Focused) And (Not ButtonLearn.Focused) And (Not ButtonCustom.Focused) Then
                     'imposto lo stato Setup corrente come il primo visibile che avrà Focus, con gestione come radio button quindi attendo persino allo stato MDI
                     'visto che sto generando questi segnali all'interno di un'operazione di Focus nella form destinataria, quindi interferirei se 
                     'cambiassi Tabcurrent.SetCurrent_StateMDI(eSTATE_MDI_EnumTypes.STATUS_MDI_STARTUP)... altrimenti interferirei con lo Startup generale.
@@ -632,10 +632,10 @@ Public Class Start
         Try
             Dim LastDate As DateTime
             If DataGridViewMain.RowCount > 0 Then
+                LastDate = CDate(DataGridViewMain.Rows(0).Cells("Date").Value)
                 If Not DataGridViewMain.Focused Then
                     DataGridViewMain.Focus()
                     DataGridViewMain.Rows(0).Selected = True
-                    LastDate = CDate(DataGridViewMain.Rows(0).Cells("Date").Value)
 
                     ' The tab order becomes a ring starting at the winning grid. The winning
                     ' grid's own button gets 7, the last place, so Tab walks through every other
@@ -655,10 +655,10 @@ Public Class Start
             If DataGridViewSetup.RowCount > 0 Then
                 Dim dataUltimoSetup As DateTime = CDate(DataGridViewSetup.Rows(0).Cells("Date").Value)
                 If DateDiff(DateInterval.Second, dataUltimoSetup, LastDate) < 0 Then
+                    LastDate = dataUltimoSetup
                     If Not DataGridViewSetup.Focused Then
                         DataGridViewSetup.Focus()
                         DataGridViewSetup.Rows(0).Selected = True
-                        LastDate = dataUltimoSetup
 
                         DataGridViewSetup.TabIndex = 0
                         ButtonLearn.TabIndex = 1
@@ -675,10 +675,10 @@ Public Class Start
             If DataGridViewLearn.RowCount > 0 Then
                 Dim dataUltimoLearn As DateTime = CDate(DataGridViewLearn.Rows(0).Cells("Date").Value)
                 If DateDiff(DateInterval.Second, dataUltimoLearn, LastDate) < 0 Then
+                    LastDate = dataUltimoLearn
                     If Not DataGridViewLearn.Focused Then
                         DataGridViewLearn.Focus()
                         DataGridViewLearn.Rows(0).Selected = True
-                        LastDate = dataUltimoLearn
 
                         DataGridViewLearn.TabIndex = 0
                         ButtonCustom.TabIndex = 1
@@ -695,10 +695,10 @@ Public Class Start
             If DataGridViewCustom.RowCount > 0 Then
                 Dim dataUltimoCustom As DateTime = CDate(DataGridViewCustom.Rows(0).Cells("Date").Value)
                 If DateDiff(DateInterval.Second, dataUltimoCustom, LastDate) < 0 Then
+                    LastDate = dataUltimoCustom
                     If Not DataGridViewCustom.Focused Then
                         DataGridViewCustom.Focus()
                         DataGridViewCustom.Rows(0).Selected = True
-                        LastDate = dataUltimoCustom
 
                         DataGridViewCustom.TabIndex = 0
                         ButtonMain.TabIndex = 1
