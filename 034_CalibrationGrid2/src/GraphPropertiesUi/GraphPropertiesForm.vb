@@ -55,9 +55,9 @@ Friend Class GraphPropertiesForm
         valore = Val(Me.spessore.Text)
 
         ' Val reads only the leading number, so "3abc" gives 3 and "" gives 0. Only values
-        ' strictly between 0 and 10 are kept. CShort rounds half to even, so 2.5 stores 2, 3.5
+        ' strictly between 0.5 and 10 are kept. CShort rounds half to even, so 2.5 stores 2, 3.5
         ' stores 4 and 9.7 stores 10.
-        If valore > 0 And valore < 10 Then
+        If valore > 0.5 And valore < 10 Then
             HL.hline_thickness = CShort(valore)
         Else
             ' Rejected input is replaced at once by the last accepted value, so the box can never
