@@ -113,7 +113,10 @@ Public Class BarForm
     End Function
 
     Private Sub BarForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-
+        If MyGraph IsNot Nothing Then
+            MyGraph.Dispose()
+            MyGraph = Nothing
+        End If
 
     End Sub
 
