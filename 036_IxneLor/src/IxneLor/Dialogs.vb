@@ -164,10 +164,10 @@ Public Module Dialogs
             ' is YesNo in both.
             i_buttons = (buttons And 7)
             Dim i_defbutton As System.Windows.Forms.MessageBoxDefaultButton
-            ' Keeps only the bits from 256 upward, which carry MessageBoxDefaultButton. Example:
-            ' YesNo with DefaultButton2 is 4 + 256 = 260. Then 260 Mod 256 = 4, so the default
-            ' button is 260 - 4 = 256, which is Button2.
-            i_defbutton = (buttons - (buttons Mod 256))
+            ' Keeps only the bits 256 and 512, which carry MessageBoxDefaultButton. Example:
+            ' YesNo with DefaultButton2 is 4 + 256 = 260. Then 260 And &H300 = 256, which is
+            ' Button2.
+            i_defbutton = (buttons And &H300)
 
             ' The DialogResult is returned as MsgBoxResult because both enums use the same
             ' numbers, for example 6 for Yes and 7 for No.
@@ -232,9 +232,9 @@ Public Module Dialogs
             DI_buttons = DI_buttons Or MessageBoxButtons.OK
             DI_defbutton = MessageBoxDefaultButton.Button1
         End If
-        ' Only the OK, Yes/No and Yes/No/Cancel layouts are built. A style that passes neither
-        ' test keeps DI_buttons at 0, which is OK. A style with bit 4 set, such as 5, passes the
-        ' Yes/No test.
+        ' The OK, Yes/No and Yes/No/Cancel layouts are built first. OK/Cancel, Abort/Retry/Ignore
+        ' and Retry/Cancel are set afterwards from the low three bits, replacing any earlier
+        ' match such as 5 passing the Yes/No test.
         If (buttons And MsgBoxStyle.YesNo) = MsgBoxStyle.YesNo Then
             DI_buttons = DI_buttons Or MessageBoxButtons.YesNo
 
@@ -257,6 +257,12 @@ Public Module Dialogs
             End If
         End If
 
+        Select Case (buttons And 7)
+            Case MsgBoxStyle.OkCancel, MsgBoxStyle.AbortRetryIgnore, MsgBoxStyle.RetryCancel
+                DI_buttons = CType(CInt(buttons And 7), MessageBoxButtons)
+                DI_defbutton = CType(CInt(buttons And &H300), MessageBoxDefaultButton)
+        End Select
+
         Dim msgownjwr As WindowWrapper = New WindowWrapper(Dialog_Owner.Handle)
 
         Select Case MessageBox.Show(msgownjwr, messageText, caption, DI_buttons, DI_Icona, DI_defbutton)
@@ -268,7 +274,13 @@ Public Module Dialogs
                 retTaskDialog = MsgBoxResult.Yes
             Case DialogResult.OK
                 retTaskDialog = MsgBoxResult.Ok
-            ' Any other result, such as Abort, Retry or Ignore, is reported as Cancel.
+            Case DialogResult.Abort
+                retTaskDialog = MsgBoxResult.Abort
+            Case DialogResult.Retry
+                retTaskDialog = MsgBoxResult.Retry
+            Case DialogResult.Ignore
+                retTaskDialog = MsgBoxResult.Ignore
+            ' Any other result is reported as Cancel.
             Case Else
                 retTaskDialog = MsgBoxResult.Cancel
         End Select
@@ -280,7 +292,7 @@ Public Module Dialogs
     End Function
 
     ''' <summary>
-    ''' Applies the same button and default-button rules as ShowOverlayMessageBox, expressed as
+    ''' Applies the OK, Yes/No and Yes/No/Cancel rules of ShowOverlayMessageBox, expressed as
     ''' DotNetBar task dialog flags combined with Or.
     ''' </summary>
     Private Function FromMsgbox2TaskDialogInfo(header As String, buttons As Microsoft.VisualBasic.MsgBoxStyle, iconStyle As Microsoft.VisualBasic.MsgBoxStyle, title As String) As DevComponents.DotNetBar.TaskDialogInfo
