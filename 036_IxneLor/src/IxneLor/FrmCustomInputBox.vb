@@ -435,10 +435,10 @@ Public Class FrmCustomInputBox
         Dim display As String = ""
 
 
-        ' The text is always rebuilt highest bit first. With None or Descending the rows are read
-        ' top down; with Ascending they are read bottom up.
+        ' The text is always rebuilt highest bit first. With Descending the rows are read
+        ' top down; with None or Ascending they are read bottom up.
         Select Case bitEditGrid.PrimaryGrid.Columns("Bit").SortDirection
-            Case DevComponents.DotNetBar.SuperGrid.SortDirection.None, DevComponents.DotNetBar.SuperGrid.SortDirection.Descending
+            Case DevComponents.DotNetBar.SuperGrid.SortDirection.Descending
                 Dim bit As Integer = 0
                 For i As Integer = 0 To bitEditGrid.PrimaryGrid.Rows.Count - 1
                     display += CStr(CType(bitEditGrid.PrimaryGrid.Rows(i), GridRow).Cells("Value").Value)
