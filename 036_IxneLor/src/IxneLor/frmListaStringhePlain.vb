@@ -93,7 +93,7 @@ Public Class FrmListaStringhePlain
         Dim gridWindow As IntPtr = Me.valori_discreti.Handle
         Me.valori_discreti.DataSource = Me.My_BindingSource
         If Me.My_ColumnNamesToShowInTheVariableList.Length = 0 Then
-            ReDim My_ColumnNamesToShowInTheVariableList(0, 0)
+            ReDim My_ColumnNamesToShowInTheVariableList(0, 1)
         End If
         ' With no columns named, the grid's first column is shown.
         If Me.My_ColumnNamesToShowInTheVariableList(0, 0) = "" Then
@@ -249,7 +249,7 @@ Public Class FrmListaStringhePlain
                 End If
             Next
         End If
-        Me.My_ElementToFind = ""
+        Me.My_ElementToFind = Nothing
     End Sub
 
 
