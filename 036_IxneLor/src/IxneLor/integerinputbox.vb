@@ -41,6 +41,7 @@ Public Module IntegerInputBoxModule
         ' ShowDialog blocks until the form closes, so Risultato and cancel are read only after the
         ' user answers.
         f1.ShowDialog()
+        f1.Dispose()
         IntegerInputBox = extern_integerinputbox_var.Risultato
         cancel = extern_integerinputbox_var.cancel
     End Function
@@ -182,6 +183,16 @@ Public Class TopMostMessageBox
         If tipo = MsgBoxStyle.DefaultButton1 Then
             bottoniveri = bottoniveri Or DevComponents.DotNetBar.eTaskDialogButton.Ok
             bottonedefault = DevComponents.DotNetBar.eTaskDialogButton.Ok
+        End If
+
+        If (tipo And (MsgBoxStyle.YesNoCancel Or MsgBoxStyle.YesNo)) = MsgBoxStyle.OkCancel Then
+            bottoniveri = bottoniveri Or DevComponents.DotNetBar.eTaskDialogButton.Ok
+            bottoniveri = bottoniveri Or DevComponents.DotNetBar.eTaskDialogButton.Cancel
+            If (tipo And MsgBoxStyle.DefaultButton2) = MsgBoxStyle.DefaultButton2 Then
+                bottonedefault = DevComponents.DotNetBar.eTaskDialogButton.Cancel
+            Else
+                bottonedefault = DevComponents.DotNetBar.eTaskDialogButton.Ok
+            End If
         End If
 
         ' YesNo (4) and YesNoCancel (3) share no bits, so at most one of these two blocks runs.
