@@ -209,6 +209,7 @@ Rileggi:
                             ' The chosen row's Index is the child position of the selected
                             ' software system.
                             index_software_systems = Val(frm1.My_Record(0).Item("Index"))
+                            frm1.Dispose()
                         End If
 
 
@@ -365,7 +366,7 @@ trovato_nomevariabileincdfx:
                                                                                                             Case "V"
                                                                                                                 ' Each V inside a VG group is written with the same
                                                                                                                 ' offset variable as the group's other values.
-                                                                                                                DaNomeVariabileEValoreNumericaAssegnaByteInBufferBinarioDellaTabella(finestra, OGGETTI_ARRAY(index_obj), 2, offset, variable_short_name, xmlchild10.InnerText, Calibration_0based_Array)
+                                                                                                                DaNomeVariabileEValoreNumericaAssegnaByteInBufferBinarioDellaTabella(finestra, OGGETTI_ARRAY(index_obj), v_index, offset, variable_short_name, xmlchild10.InnerText, Calibration_0based_Array)
                                                                                                         End Select
                                                                                                     Next
                                                                                             End Select
@@ -419,7 +420,7 @@ trovato_nomevariabileincdfx:
                                                                     Case "SW-CS-HISTORY"
                                                                         ' The SW-CS-HISTORY node is stored whole in the slot
                                                                         ' of the matched object.
-                                                                        If index_obj >= 0 Then
+                                                                        If index_obj > 0 Then
                                                                             ' The history array grows to index_obj + 1000 so
                                                                             ' that nearby objects fit without another resize.
                                                                             ' New slots get empty instances so every slot is
