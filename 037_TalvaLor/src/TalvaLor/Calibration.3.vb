@@ -400,7 +400,7 @@ Partial Public Class Calibration
 
                     offset = 0
                     Y0 = offset + 0
-                    Y1 = offset + .lunghezza_in_bytes.QByte
+                    Y1 = offset + .lunghezza_in_bytes.QByte - 1
 
                 Case GallaNor.TipoDescrittoreEnum.file
 
