@@ -46,13 +46,13 @@ Partial Public Class Calibration
                     valore_lettoHigh = VALORE2(1) * 256 + VALORE2(0)
                     assegnazione = valore_lettoLow
                     assegnazione2 = valore_lettoHigh
-                    If (assegnazione = 0 And assegnazione2 = 0) Then
+                    If (assegnazione = 0) Then
                         valorecalcolato = 0
                     Else
                         NZold = OGGETTI_ARRAY(indice_oggetto).riga(4).ZN2
                         If NZold = 0 Then NZold = 1
                         ' Example: low 1000, high 500, ZN1 2, ZN2 0 (taken as 1) give 1.5e7 * 500
-                        ' / (1000 * 4) = 1,875,000. When both values are 0 the limit is 0.
+                        ' / (1000 * 4) = 1,875,000. When the first value is 0 the limit is 0.
                         valorecalcolato = 1.5 * 10 ^ 7 * assegnazione2 / (assegnazione * 2 ^ OGGETTI_ARRAY(indice_oggetto).riga(4).ZN1) / NZold
                     End If
 
@@ -66,7 +66,7 @@ Partial Public Class Calibration
                     valore_lettoHigh = VALORE2(1) * 256 + VALORE2(0)
                     assegnazione = valore_lettoLow
                     assegnazione2 = valore_lettoHigh
-                    If (assegnazione = 0 And assegnazione2 = 0) Then
+                    If (assegnazione = 0) Then
                         valorecalcolato = 0
                     Else
                         NZold = OGGETTI_ARRAY(indice_oggetto).riga(4).ZN2
@@ -300,6 +300,8 @@ label_8000:
 
                 If ListaVariabiliFormule.ContainsKey(NomeVariabile) Then
                     temp_string = Replace(temp_string, "{" + NomeVariabile + "}", CStr(ListaVariabiliFormule.Item(NomeVariabile).Value), 1, -1, CompareMethod.Binary)
+                Else
+                    Exit Function
                 End If
             End While
 
