@@ -485,7 +485,7 @@ continuaqua:
                 Next
                 ' One bad row makes the function return False, even when other rows produced valid
                 ' entries.
-                If Not erroreDisponibilita Then
+                If Not erroreDisponibilita AndAlso ListaCalibrazioniDisponibiliPerLaSelezione.Count > 0 Then
                     ' In silent mode the first entry is always taken, even when several exist.
                     If ListaCalibrazioniDisponibiliPerLaSelezione.Count = 1 Or silentmode = True Then
                         IndiceInBase1AssolutoNellaTabellaMemoryMapCalibrazioneSELEZIONATA = ListaCalibrazioniDisponibiliPerLaSelezione(0).IDInBase1AssolutoSenzaFiltraturaDellaCalibrazioneNelMemoryMap
