@@ -114,7 +114,11 @@ Partial Public Class Calibration
         ' set up dell'array contenente i nomi dei gruppi di oggetti
         Dim gruppoLettoFromDb As DataRow()
         Dim temprow As DataRow
-        gruppoLettoFromDb = db.Tables("Groups").Select()
+        If db.Tables.Contains("Groups") Then
+            gruppoLettoFromDb = db.Tables("Groups").Select()
+        Else
+            gruppoLettoFromDb = New DataRow() {}
+        End If
         Dim trovato_gruppo As Boolean
         For gr As Integer = 0 To gruppoLettoFromDb.Length - 1
 
@@ -403,10 +407,10 @@ Partial Public Class Calibration
                 Select Case CType(OGGETTI_ARRAY(k), OggettoDescrittoreClass).tipo
                     Case 50
                         Dim TotalBytes As Integer
-                        ' TotalBytes is the index of the object's last byte: start 100 and length
-                        ' 32 give 131. For TabelType 1 the load stops when the table size is below
-                        ' that; a table of 120 shows message 173 with "  120 < 131".
-                        TotalBytes = CType(OGGETTI_ARRAY(k), OggettoDescrittoreClass).byte_inizio.QByte + CType(OGGETTI_ARRAY(k), OggettoDescrittoreClass).lunghezza_in_bytes.QByte - 1
+                        ' TotalBytes is the table size needed to hold the object's last byte: start
+                        ' 100 and length 32 give 132. For TabelType 1 the load stops when the table
+                        ' size is below that; a table of 120 shows message 173 with "  120 < 132".
+                        TotalBytes = CType(OGGETTI_ARRAY(k), OggettoDescrittoreClass).byte_inizio.QByte + CType(OGGETTI_ARRAY(k), OggettoDescrittoreClass).lunghezza_in_bytes.QByte
                         If BasicCalibrationInfo.TabelType = 1 AndAlso _
                            BasicCalibrationInfo.num_bytes_tabella < TotalBytes Then
                             If Not HideMsg Then Call Filtered_Gestione_MsgBox(silent_mode, parentform, _languageDataSet, _dictionaryDataSet, _
