@@ -417,18 +417,20 @@ Partial Public Class Calibration
     ''' </summary>
     Public Function Filtered_Gestione_MsgBox(silent_mode As Boolean, owner As Form, ApplicationMenu As DataSet, CommonMenu As DataSet, LinguaSel As String, MyStyle As MsgBoxStyle, ID As Short, ParamArray Arg As String()) As MsgBoxResult
         If silent_mode Then
-            If (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbOKOnly)) = Convert.ToInt32(vbOKOnly) Then
+            Dim buttons As Integer = Convert.ToInt32(MyStyle) And (Convert.ToInt32(vbOKCancel) Or Convert.ToInt32(vbAbortRetryIgnore) Or Convert.ToInt32(vbYesNo))
+            Dim defaultButton As Integer = Convert.ToInt32(MyStyle) And (Convert.ToInt32(vbDefaultButton2) Or Convert.ToInt32(vbDefaultButton3))
+            If buttons = Convert.ToInt32(vbOKOnly) Then
                 Return MsgBoxResult.Ok
-            ElseIf (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbOKCancel)) = Convert.ToInt32(vbOKCancel) Then
-                If (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbDefaultButton1)) = Convert.ToInt32(vbDefaultButton1) Then
+            ElseIf buttons = Convert.ToInt32(vbOKCancel) Then
+                If defaultButton = Convert.ToInt32(vbDefaultButton1) Then
                     Return MsgBoxResult.Ok
                 Else
                     Return MsgBoxResult.Cancel
                 End If
 
 
-            ElseIf (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbAbortRetryIgnore)) = Convert.ToInt32(vbAbortRetryIgnore) Then
-                If (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbDefaultButton1)) = Convert.ToInt32(vbDefaultButton1) Then
+            ElseIf buttons = Convert.ToInt32(vbAbortRetryIgnore) Then
+                If defaultButton = Convert.ToInt32(vbDefaultButton1) Then
                     Return MsgBoxResult.Abort
                 ElseIf (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbDefaultButton2)) = Convert.ToInt32(vbDefaultButton2) Then
                     Return MsgBoxResult.Retry
@@ -436,8 +438,8 @@ Partial Public Class Calibration
                     Return MsgBoxResult.Ignore
                 End If
 
-            ElseIf (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbAbortRetryIgnore)) = Convert.ToInt32(vbYesNoCancel) Then
-                If (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbDefaultButton1)) = Convert.ToInt32(vbDefaultButton1) Then
+            ElseIf buttons = Convert.ToInt32(vbYesNoCancel) Then
+                If defaultButton = Convert.ToInt32(vbDefaultButton1) Then
                     Return MsgBoxResult.Yes
                 ElseIf (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbDefaultButton2)) = Convert.ToInt32(vbDefaultButton2) Then
                     Return MsgBoxResult.No
@@ -445,15 +447,15 @@ Partial Public Class Calibration
                     Return MsgBoxResult.Cancel
                 End If
 
-            ElseIf (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbAbortRetryIgnore)) = Convert.ToInt32(vbYesNo) Then
-                If (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbDefaultButton1)) = Convert.ToInt32(vbDefaultButton1) Then
+            ElseIf buttons = Convert.ToInt32(vbYesNo) Then
+                If defaultButton = Convert.ToInt32(vbDefaultButton1) Then
                     Return MsgBoxResult.Yes
                 ElseIf (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbDefaultButton2)) = Convert.ToInt32(vbDefaultButton2) Then
                     Return MsgBoxResult.No
                 End If
 
-            ElseIf (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbAbortRetryIgnore)) = Convert.ToInt32(vbRetryCancel) Then
-                If (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbDefaultButton1)) = Convert.ToInt32(vbDefaultButton1) Then
+            ElseIf buttons = Convert.ToInt32(vbRetryCancel) Then
+                If defaultButton = Convert.ToInt32(vbDefaultButton1) Then
                     Return MsgBoxResult.Retry
                 ElseIf (Convert.ToInt32(MyStyle) And Convert.ToInt32(vbDefaultButton2)) = Convert.ToInt32(vbDefaultButton2) Then
                     Return MsgBoxResult.Cancel
