@@ -90,6 +90,7 @@ Public Module CalibrationModule
 
             Catch ex As Exception
                 GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message)
+                Return False
             End Try
 
             Return True
@@ -101,7 +102,7 @@ Public Module CalibrationModule
             If Binary_Format Then
                 My.Computer.FileSystem.WriteAllBytes(filedestinazione, BufferTabella_Scaricata, False)
             Else
-                ScriviFileTabellaDaBuffer(filedestinazione, BufferTabella_Scaricata)
+                If Not ScriviFileTabellaDaBuffer(filedestinazione, BufferTabella_Scaricata) Then Return False
             End If
 
             Return True
@@ -412,6 +413,9 @@ Public Module CalibrationModule
 
                     If RowIndex > 0 Then
                         CreaRiga(Righe_Array, Righe_Count, RowIndex, BufferRiga, RowStartAddress, RowEndAddress)
+                        BufferRiga(0) = bufferRiferimento(i)
+                        RowIndex = 0
+                        RowStartAddress = startAddress + i
                     End If
                     Righe_Count += 1
                     Righe_Array(Righe_Count - 1).Init()
@@ -612,7 +616,7 @@ Public Module CalibrationModule
 
                 End If
 
-                If s1 <> "" AndAlso TabellaDate = "" AndAlso LandaVik.StringModule.MASCHERA_INPUT_STRINGA_CUSTOM(s1, "0123456789-/", "") = s1 Then
+                If s1 <> "" AndAlso ll <> "" AndAlso TabellaDate = "" AndAlso LandaVik.StringModule.MASCHERA_INPUT_STRINGA_CUSTOM(s1, "0123456789-/", "") = s1 Then
 
                     TabellaDate = s1
 
