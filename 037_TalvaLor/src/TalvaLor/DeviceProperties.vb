@@ -159,9 +159,9 @@ Public Module DeviceProperties
                 If LocalDataSet.Tables("PrgProgrammerHeader").Columns.Contains("KernelID") Then
                     'se esiste il kernelid 
                     KernelBaseCANId_Filled_From_ApplicationKernelBaseCANId = CInt(Val(LocalDataSet.Tables("PrgProgrammerHeader").Rows(0).Item("KernelID"))) + &H50
-                    ' The hex of KernelID is appended to the text "0x7a". KernelID 3 gives ask id
-                    ' 0x53 and answer id "0x7a3"; KernelID 16 gives "0x7a10".
-                    KernelCanId = "0x7a" & Hex(LocalDataSet.Tables("PrgProgrammerHeader").Rows(0).Item("KernelID"))
+                    ' The answer id is 0x7a0 plus KernelID, written in hex. KernelID 3 gives ask id
+                    ' 0x53 and answer id "0x7A3"; KernelID 16 gives "0x7B0".
+                    KernelCanId = "0x" & Hex(&H7A0 + CInt(Val(LocalDataSet.Tables("PrgProgrammerHeader").Rows(0).Item("KernelID"))))
                 End If
             Else
 
