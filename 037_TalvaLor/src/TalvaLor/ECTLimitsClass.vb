@@ -67,6 +67,9 @@ Public Class ECTLimitsClass
 
         Dim filteredRows(-1) As DataRow
         JalvaNoObj.RicavaInsiemi_download_upload_editable_exportable(db.Tables("MemoryMap"), Base.CalibrationCategory, Base.CalibrationExtensionWithoutStartingDot, filteredRows, CalibrationTypeCountObj)
+        If filteredRows.Length = 0 Then
+            GoTo uscita
+        End If
         Base.IndirizzoAssolutoInizioTab1 = ECTCommObj.Get_XA_AMMStartAddress(True, devicename, filteredRows(0), "XA_AMMStartAddress")
 
         If Not Base.IndirizzoAssolutoInizioTab1.IsOK() Then
@@ -171,14 +174,14 @@ uscita:
             End If
         Else
             ' With one-byte values the first value's byte goes to index 0 of valore1 and the
-            ' second value's byte to index 1 of valore2. The second value starts one byte after
+            ' second value's byte to index 0 of valore2. The second value starts one byte after
             ' the first.
             mybytes = 1
             step1 = 1
             start1 = 0
             stop1 = 0
-            start2 = 1
-            stop2 = 1
+            start2 = 0
+            stop2 = 0
         End If
 
         ' The arrays are cleared first, so any position not written stays 0. Both must hold at
