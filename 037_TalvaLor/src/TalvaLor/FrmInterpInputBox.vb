@@ -163,7 +163,7 @@ Public Class FrmInterpInputBox
 
         ' If either comparison is true, the entry is out of range and is shown in red. Or
         ' evaluates both calls.
-        If ConfrontoTollerante(test_value, DirezioniCOnfronto.maggiore, DatiInterpolazione.val_min, 0.00000001) Or ConfrontoTollerante(test_value, DirezioniCOnfronto.minore, DatiInterpolazione.val_max, 0.00000001) Then
+        If ConfrontoTollerante(test_value, DirezioniCOnfronto.maggiore, Val(FORMATTA_VALORE(DatiInterpolazione.val_min, DatiInterpolazione.Formato_VALORI)), 0.00000001) Or ConfrontoTollerante(test_value, DirezioniCOnfronto.minore, Val(FORMATTA_VALORE(DatiInterpolazione.val_max, DatiInterpolazione.Formato_VALORI)), 0.00000001) Then
             TestoRC1.ForeColor = Color.Red
         Else
             TestoRC1.ForeColor = Color.Black
