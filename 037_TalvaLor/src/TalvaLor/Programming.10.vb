@@ -258,7 +258,7 @@ Namespace TalvaLor
 							Do
 								System.Windows.Forms.Application.DoEvents()
 							Loop Until _externalProcess.HasExited Or My.Computer.Clock.TickCount - processTick > 1000
-							_externalProcess.Kill()
+							If Not _externalProcess.HasExited Then _externalProcess.Kill()
 						End If
 						_externalProcess.Close()
 						_externalProcess.Dispose()
@@ -357,9 +357,10 @@ Namespace TalvaLor
 					Dim LengthCrc(nCalBlock - 1) As Integer
 					Dim StartAddrCrc(nCalBlock - 1) As Integer
 					Dim lastBlock As Integer = nCalBlock - 1
-					' With fewer than two blocks declared, no length or checksum test runs and the
-					' result stays True.
-					If lastBlock >= 1 Then
+					' With no block declared, no length or checksum test runs and the result is
+					' False.
+					bResult = lastBlock >= 0
+					If bResult Then
 						' READ ALL THE CALIBRATION FILE CRC STARTING ADDR AND LENGTH
 						For Conta = 0 To lastBlock
 							' 1. calibration block start addr in HydBinFileBuffer
