@@ -234,7 +234,7 @@ ElaboraDopoDetectionRxChecksumType:
                             ' value.
                             If StringaNonNull(DeviceTarget_MemoryMapRecord(0), "ExtApp_FileName") <> "" Then
                                 ExternalApplication = TranslatedFileName(CType(DeviceTarget_MemoryMapRecord(0)("ExtApp_FileName"), String))
-                                ExternalApplication_Parameters = CType(DeviceTarget_MemoryMapRecord(0)("ExtApp_Parameters"), String)
+                                ExternalApplication_Parameters = StringaNonNull(DeviceTarget_MemoryMapRecord(0), "ExtApp_Parameters")
 
                                 ' Every occurrence of {d} in the parameters is replaced by the
                                 ' full target device file name.
@@ -327,7 +327,7 @@ ElaboraDopoDetectionRxChecksumType:
                             If MemoryMapTable.Columns.Contains("ExtApp_FileName") Then
                                 If StringaNonNull(DeviceTarget_MemoryMapRecord(0), "ExtApp_FileName") <> "" Then
                                     ExternalApplication = TranslatedFileName(CType(DeviceTarget_MemoryMapRecord(0)("ExtApp_FileName"), String))
-                                    ExternalApplication_Parameters = CType(DeviceTarget_MemoryMapRecord(0)("ExtApp_Parameters"), String)
+                                    ExternalApplication_Parameters = StringaNonNull(DeviceTarget_MemoryMapRecord(0), "ExtApp_Parameters")
 
                                     ExternalApplication_Parameters = Replace(ExternalApplication_Parameters, "{d}", NomeCompletoFileDeviceTarget)
 
