@@ -309,6 +309,7 @@ Partial Public Class Programming
                 Dim CalibrationarrayDiByte(CalibrationCopy.StructureSize()) As Byte
                 Dim somebytes() As Byte = CalibrationCopy.ToByteArray()
                 Dim ptr0 As IntPtr = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(CalibrationCopy.StructureSize)
+                Try
                 ' ToByteArray must return at least StructureSize bytes, or Marshal.Copy throws and
                 ' the Catch ends the send.
                 System.Runtime.InteropServices.Marshal.Copy(somebytes, 0, ptr0, CalibrationCopy.StructureSize)
@@ -318,6 +319,9 @@ Partial Public Class Programming
                 SomethingInterestingAboutCalibrationDataStructMessage.lpData = ptr0
                 ' &H4A is WM_COPYDATA. lpData points to the unmanaged copy of the descriptor.
                 GallaNor.MessageModule.SuperSendMessageCopy(windowHandle, &H4A, CustomBase + 6, SomethingInterestingAboutCalibrationDataStructMessage)
+                Finally
+                    System.Runtime.InteropServices.Marshal.FreeCoTaskMem(ptr0)
+                End Try
             End If
         Catch
         End Try
