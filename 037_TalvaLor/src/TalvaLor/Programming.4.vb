@@ -487,7 +487,7 @@ Errore:
                             ByVal TempodiSpegnimentoIpotizzatoInSec As Double, _
                             ByVal MSG_Array() As String, _
                             ByVal LetturaInizioTSProibita As Boolean, _
-                            ByVal DurataLoopAckInmSec As Double, _
+                            ByRef DurataLoopAckInmSec As Double, _
                             ByVal Istruzioni() As Instruction, _
                             ByVal DeviceNameAux As String _
                             ) As Integer
