@@ -246,6 +246,7 @@ Uscita:
                     Logga("Error. Idr0 =" & Str(packet.Idr0), True)
                 End If
             Next pnro
+            If DetectedDeviceCount = 1 Then Exit Do
             Application.DoEvents()
             ' This is a fixed 50 s limit counted from entry. 26 is
             ' ERRORE_Timeout_Aspettando_key_on.
