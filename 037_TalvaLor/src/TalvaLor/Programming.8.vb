@@ -205,6 +205,7 @@ Partial Public Class Programming
                         Do
                             'ESC premuto
                             If (GetKeyState(27) And &H8000) <> 0 Then
+                                errore = 11
                                 Exit Do
                             End If
                             bufferScrittura(1) = CByte(codice(indice))
