@@ -397,8 +397,8 @@ Partial Public Class Programming
 
 
                 ' File-based fallback. The newest export present is tried first. If none of the
-                ' four exists, or the output file is missing, the result stays 0 and
-                ' DataOutputBuffer is resized to zero length.
+                ' four exists, or the output file is missing, the result becomes -1 and
+                ' ChiamaBinGen reports it as the generic "unknown" error.
                 Using HB As New HybridData(binarywriter) 'file sorgente
 
                     Hybridoutputfilename_ptr = ECTSCLibrary.StringUtilities.GetStringAddress(HB.Filename(False, ""))
@@ -431,6 +431,8 @@ Partial Public Class Programming
                     If Risultato_Binario = 0 AndAlso System.IO.File.Exists(Hybridoutputfilename) Then
                         myBinaryWriterFileBuffer = System.IO.File.ReadAllBytes(Hybridoutputfilename)
                         LandaVik.FileModule.SafeKill(Hybridoutputfilename)
+                    ElseIf Risultato_Binario = 0 Then
+                        Risultato_Binario = -1
                     End If
                 End Using
 
@@ -563,16 +565,17 @@ Partial Public Class Programming
                 End If
             End If
         Else
-            ' The replacements are written back into the field. After the first call the
-            ' placeholders are gone, so later calls reuse the first language and file name.
+            ' The replacements are made on a local copy, so the field keeps its placeholders
+            ' and each call uses the current language and file name.
+            Dim extParams As String
             If ExternalApplication_Parameters IsNot Nothing Then
-                ExternalApplication_Parameters = Replace(ExternalApplication_Parameters, "{l}", Lingua_abbreviata(CommErrorCode))
-                ExternalApplication_Parameters = Replace(ExternalApplication_Parameters, "{s}", DataToBeProgrammed_Hybrid.Filename(False, ""))
+                extParams = Replace(ExternalApplication_Parameters, "{l}", Lingua_abbreviata(CommErrorCode))
+                extParams = Replace(extParams, "{s}", DataToBeProgrammed_Hybrid.Filename(False, ""))
             Else
-                ExternalApplication_Parameters = ""
+                extParams = ""
             End If
             If ExternalApplication IsNot Nothing Then
-                LastProgrammerExecReturnValue = ProgramExecProcess(ExternalApplication, ExternalApplication_Parameters)
+                LastProgrammerExecReturnValue = ProgramExecProcess(ExternalApplication, extParams)
                 ' Listed exit codes map to 0. Any other code is offset by 100000, so exit code 3
                 ' returns 100003.
                 If ExternalApplication_PositiveResults.Contains(LastProgrammerExecReturnValue) Then
