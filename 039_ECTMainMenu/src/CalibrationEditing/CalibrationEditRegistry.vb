@@ -807,7 +807,7 @@ Partial Module CalibrationEditRegistry
 
         VBufferRiletto = MainMenuStartup.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(True, deviceKey, VControl.VarAddressAndSize.VarSource.FullAddressProperty(True).ReadOnlyAddressValue, VControl.VarAddressAndSize.VarSource.VariableDesignedSize(True), VNotUsedCurrentValidBitRequestwRead, VReadValue, VReadBytes)
 
-        If CLng(VReadBytes(2)) = CLng(VCommand) + 128 Then
+        If VReadBytes IsNot Nothing AndAlso VReadBytes.Length > 2 AndAlso CLng(VReadBytes(2)) = CLng(VCommand) + 128 Then
             ' Comando confermato dal BootLoader
             Dim VConfirmParameters(-1) As String
             MainMenuStartup.ShowMessageBoxWithTitle(owner, MenuItemHelper.FallbackMenuData, MenuItemHelper.FallbackMenuData, MainMenuStartup.LanguageCode, MsgBoxStyle.OkOnly, 76, VConfirmParameters)
@@ -1854,7 +1854,7 @@ Partial Module CalibrationEditRegistry
                                         If VUpdateHeader Then
                                             Dim VHeaderTable As String = "", VHeaderRecord As String = "", VHeaderDesignation As String = ""
                                             GallaNor.ECTCalibrationMethods.AggiornaIntestazioneBufferTabella(LandaVik.FileModule.GetFileNameWithoutExtension_WithEmptyStringCheck(VFileName), _
-                                                                                                                         M_NoteSize, CInt(M_NoteAddress), VCalibrationBuffer, VHeaderTable, VHeaderRecord, VHeaderDesignation)
+                                                                                                                         M_NoteSize, CInt(M_NoteAddress - CalibrationData.CalibrationStartAddress), VCalibrationBuffer, VHeaderTable, VHeaderRecord, VHeaderDesignation)
                                         End If
                                     Else
                                         VUpdateHeader = False
@@ -2050,7 +2050,12 @@ Partial Module CalibrationEditRegistry
                                 End If
 
                             Catch ex As Exception
-
+                                Try
+                                    If System.IO.File.Exists(NewCreatedTempFileName) Then System.IO.File.Delete(NewCreatedTempFileName)
+                                Catch exDelete As Exception
+                                End Try
+                                Dim VParameters() As String = {ex.Message}
+                                MainMenuStartup.ShowMessageBoxWithTitle(My.Forms.MainMenuForm, MenuItemHelper.MenuData, MenuItemHelper.FallbackMenuData, MainMenuStartup.LanguageCode, MsgBoxStyle.OkOnly, 225, VParameters)
                             End Try
 
                         End If
