@@ -58,6 +58,7 @@ Module CalibrationDataSender
                 cp.lpData = pData
                 ' e' messo cp cosi viene passato per reference e non per value
                 SuperSendMessageCopy(pCalibration, 74, 1001, cp)
+                Marshal.FreeCoTaskMem(pData)
             End If
 
             ' ************************************************************************* 
@@ -79,6 +80,7 @@ Module CalibrationDataSender
                 cp.lpData = pData
                 ' e' messo cp cosi viene passato per reference e non per value
                 SuperSendMessageCopy(pCalibration, 74, 1001, cp)
+                Marshal.FreeCoTaskMem(pData)
             End If
 
         Catch
@@ -114,6 +116,7 @@ Module CalibrationDataSender
                     cp.lpData = pData
                     ' e' messo cp cosi viene passato per reference e non per value
                     SuperSendMessageCopy(pCalibration, 74, 1301, cp)
+                    Marshal.FreeCoTaskMem(pData)
                 End If
             End If
 
@@ -138,6 +141,7 @@ Module CalibrationDataSender
                     cp.lpData = pData
                     ' e' messo cp cosi viene passato per reference e non per value
                     SuperSendMessageCopy(pCalibration, 74, 1301, cp)
+                    Marshal.FreeCoTaskMem(pData)
                 End If
 
             End If
