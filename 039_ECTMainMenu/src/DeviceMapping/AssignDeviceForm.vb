@@ -130,7 +130,7 @@ Partial Friend Class AssignDeviceForm
             ' Red marks rows whose choice differs from the current device name.
             If UCase(CStr(MappaDevice.Rows(Riga).Cells(1).Value)) <> UCase(CStr(MappaDevice.Rows(Riga).Cells(0).Value)) Then
                 MappaDevice.Rows(Riga).HeaderCell.Style.BackColor = Color.Red
-            ElseIf CStr(MappaDevice.Rows(Riga).Cells(1).Value) <> CStr(MappaDevice.Rows(Riga).Cells(0).Value) Then
+            ElseIf Not String.Equals(CStr(MappaDevice.Rows(Riga).Cells(1).Value), CStr(MappaDevice.Rows(Riga).Cells(0).Value), StringComparison.Ordinal) Then
                 MappaDevice.Rows(Riga).HeaderCell.Style.BackColor = GetNETColorFromInt(RGB(200, 200, 200))
             Else
                 MappaDevice.Rows(Riga).HeaderCell.Style.BackColor = MappaDevice.BackColor
@@ -151,6 +151,7 @@ Partial Friend Class AssignDeviceForm
         ' Holds one CAN id per grid row, indexed like the rows, so the WDB pass can use v(j) for
         ' the matching row j. Entries stay 0 when the loop below does not set them.
         Dim v(MappaDevice.Rows.Count - 1) As Integer
+        Dim vLetto(MappaDevice.Rows.Count - 1) As Boolean
         Dim Riga As Integer
 
         Riga = 0
@@ -178,6 +179,7 @@ Partial Friend Class AssignDeviceForm
                     Dim CurrentMainDeviceSelezionato As Boolean = False
                     DeviceProperties.Get_MainDevice_Properties_ByDeviceName(MainMenuStartup.Agent32Service, MainMenuStartup.DevicesXmlStore, MainMenuStartup.ServerNodes(0).ECTCommObj, MainMenuStartup.RecentFiles, False, CurrentMainDeviceSelezionato, False, False, RS, DatiDLDevice, FileName, CurrentDeviceSelezionato)
                     v(Riga) = MainMenuStartup.ServerNodes(0).ECTCommObj.DevIDVAR(CurrentDeviceSelezionato).AskBaseCANId_Application_IDEFI
+                    vLetto(Riga) = True
                 End If
                 ' Disposed whether or not the read succeeded.
                 RS.Dispose()
@@ -230,10 +232,10 @@ Partial Friend Class AssignDeviceForm
                                                 If CStr(MappaDevice.Rows(j).Cells(1).Value).ToUpper <> "_NOCHANGE" Then
                                                     ' Replace compares binary by default, which is why
                                                     ' both sides are upper case here. The chosen name
-                                                    ' keeps the combo's case and replaces every
-                                                    ' occurrence, e.g. "C:\OLD\OLD.DDB" with "New" gives
-                                                    ' "C:\New\New.DDB".
-                                                    dbDriveLetter = Replace(UCase(dbDriveLetter), DbDDBfilename, CStr(MappaDevice.Rows(j).Cells(1).Value))
+                                                    ' keeps the combo's case and replaces only the file
+                                                    ' name part, e.g. "C:\OLD\OLD.DDB" with "New" gives
+                                                    ' "C:\OLD\New.DDB".
+                                                    dbDriveLetter = ReplaceFileNamePart(UCase(dbDriveLetter), DbDDBfilename, CStr(MappaDevice.Rows(j).Cells(1).Value))
                                                 End If
                                             Else
                                                 ' qui dovrò cercare il codice
@@ -254,9 +256,9 @@ Partial Friend Class AssignDeviceForm
                                             ' Writes only when the stored value is non-empty and
                                             ' differs from the new text ignoring case. A _NOCHANGE
                                             ' row only upper-cases the text, so it never writes.
-                                            ' CanAdr takes v(j), which is 0 when the chosen
+                                            ' CanAdr takes v(j); nothing is written when the chosen
                                             ' device's file was missing or could not be read.
-                                            If CType(MyDB.ELVENODtbTableRecordSet("DBName"), String) <> "" And CType(MyDB.ELVENODtbTableRecordSet("DBName"), String) <> dbDriveLetter Then
+                                            If CType(MyDB.ELVENODtbTableRecordSet("DBName"), String) <> "" And CType(MyDB.ELVENODtbTableRecordSet("DBName"), String) <> dbDriveLetter And vLetto(j) Then
                                                 MyDB.ELVENODtbTableRecordSet("DBName") = dbDriveLetter
                                                 MyDB.ELVENODtbTableRecordSet("CanAdr") = v(j)
                                             End If
@@ -301,8 +303,8 @@ Partial Friend Class AssignDeviceForm
                                             If DbDDBfilename <> "" Then
                                                 If CStr(MappaDevice.Rows(j).Cells(1).Value).ToUpper <> "_NOCHANGE" Then
                                                     ' Same rule as the WDB pass: a binary Replace on
-                                                    ' upper-case text, with every occurrence replaced.
-                                                    dbDriveLetter = Replace(UCase(dbDriveLetter), DbDDBfilename, CStr(MappaDevice.Rows(j).Cells(1).Value))
+                                                    ' upper-case text, in the file name part only.
+                                                    dbDriveLetter = ReplaceFileNamePart(UCase(dbDriveLetter), DbDDBfilename, CStr(MappaDevice.Rows(j).Cells(1).Value))
                                                 End If
                                             Else
                                                 ' qui dovrò cercare il codice
@@ -355,9 +357,9 @@ Partial Friend Class AssignDeviceForm
                 ' Substring(3) must be exactly "X", so only four-character extensions ending in X
                 ' qualify: "DDBX" passes, "DDBXX" does not.
                 If ExtentioN.Substring(3) = "X" Then
-                    ' Any exception for this file, including CStr on a null DeviceName, skips the
-                    ' rest of the file without writing it. The loop then moves on to the next
-                    ' file.
+                    ' Any exception for this file skips the rest of the file without writing it and
+                    ' is shown to the user; a null DeviceName counts as empty. The loop then moves
+                    ' on to the next file.
                     Try
                         Dim Changed As Boolean = False
 
@@ -375,7 +377,7 @@ Partial Friend Class AssignDeviceForm
                                 If maintable.Tables(j).Rows.Count > 0 Then
                                     Dim h As Integer
                                     For h = 0 To maintable.Tables(j).Rows.Count - 1
-                                        devicename = CStr(maintable.Tables(j).Rows(h)("DeviceName"))
+                                        devicename = StringaNonNull(maintable.Tables(j).Rows(h), "DeviceName")
                                         If devicename <> "" Then
                                             Dim k As Integer
                                             For k = 0 To MappaDevice.Rows.Count - 1
@@ -434,7 +436,7 @@ Partial Friend Class AssignDeviceForm
                         End If
                         maintable = Nothing
                     Catch ex As Exception
-
+                        MsgBox(AFileName & vbCrLf & ex.Message, MsgBoxStyle.Exclamation)
                     End Try
                 End If
             End If
@@ -442,19 +444,27 @@ Partial Friend Class AssignDeviceForm
 
     End Sub
 
+    Private Function ReplaceFileNamePart(ByVal Percorso As String, ByVal NomeVecchio As String, ByVal NomeNuovo As String) As String
+        Dim Inizio As Integer = Percorso.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1
+        Return Percorso.Substring(0, Inizio) & Replace(Percorso.Substring(Inizio), NomeVecchio, NomeNuovo, 1, 1)
+    End Function
+
     Private Sub MappaDevice_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MappaDevice.DragDrop
         Dim e1 As Point = Me.PointToClient(New Point(e.X, e.Y))
         Dim y As Integer = e1.Y - (MappaDevice.ColumnHeadersHeight) - MappaDevice.Top - 4
         If MappaDevice.Rows.Count = 0 Then Exit Sub
         ' The row is the vertical offset below the header divided by the height of row 0, so all
         ' rows are assumed to be the same height. For example, an offset of 57 with a height of 22
-        ' gives row 2. Drops outside the rows are ignored.
-        Dim ROW As Integer = CInt(Fix(y / MappaDevice.Rows(0).Height))
+        ' gives row 2 past the first displayed row. Drops outside the rows are ignored.
+        Dim ROW As Integer = CInt(Fix(y / MappaDevice.Rows(0).Height)) + Math.Max(0, MappaDevice.FirstDisplayedScrollingRowIndex)
         If ROW < 0 OrElse ROW >= MappaDevice.Rows.Count Then Exit Sub
-        MappaDevice.Rows(ROW).Cells(1).Value = e.Data.GetData(DataFormats.Text).ToString()
+        Dim Testo As String = e.Data.GetData(DataFormats.Text).ToString()
+        Dim Cella As DataGridViewComboBoxCell = TryCast(MappaDevice.Rows(ROW).Cells(1), DataGridViewComboBoxCell)
+        If Cella Is Nothing OrElse Cella.Items.Contains(Testo) Then MappaDevice.Rows(ROW).Cells(1).Value = Testo
     End Sub
     Private Sub MappaDevice_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MappaDevice.DragEnter
-        ' Only text data can be dropped, and it becomes the column-1 value as is.
+        ' Only text data can be dropped, and it becomes the column-1 value as is when it is one of
+        ' that cell's items.
         If e.Data.GetDataPresent(DataFormats.Text) Then
             e.Effect = DragDropEffects.Copy
         Else
