@@ -62,6 +62,7 @@ Public Class Disclaimer
             ButtonAccept.Text = "I accept"
             ButtonDecline.Text = "I decline"
         End If
+        DisclaimerRichTextBox_VScroll(DisclaimerRichTextBox, System.EventArgs.Empty)
     End Sub
 
     Private Sub ButtonAccept_Click(sender As System.Object, e As System.EventArgs) Handles ButtonAccept.Click
@@ -79,12 +80,12 @@ Public Class Disclaimer
     Private Sub DisclaimerRichTextBox_VScroll(sender As Object, e As System.EventArgs) Handles DisclaimerRichTextBox.VScroll
         Dim myMin As Integer = 0, myMax As Integer = 0
 
-        ' Bar 1 is the vertical bar. Accept and the checkbox unlock only when the position equals
+        ' Bar 1 is the vertical bar. Accept and the checkbox unlock once the position reaches
         ' the range maximum minus the box height, and nothing disables them again.
         If MainMenuStartup.GetScrollRange(DisclaimerRichTextBox.Handle, 1, myMin, myMax) = True Then
             Dim myCurr As Integer = MainMenuStartup.GetScrollPos(CInt(DisclaimerRichTextBox.Handle), 1)
             SuperDebugPrint(Str(myCurr))
-            If myCurr = myMax - DisclaimerRichTextBox.Height Then
+            If myCurr >= myMax - DisclaimerRichTextBox.Height Then
                 ButtonAccept.Enabled = True
                 NeverMore.Enabled = True
             End If
