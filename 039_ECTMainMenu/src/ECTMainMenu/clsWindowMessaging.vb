@@ -273,6 +273,9 @@ Public NotInheritable Class ClsWindowMessaging
                                 If lenmyOptionalByteArray > 0 Then myByteArrayCommand.SetModifiedBytes(myMainModifiedByteInfo)
                                 CalibrationEditRegistry.ChangeBatches.Add(myByteArrayCommand)
                             Else
+                                myByteArrayCommand.EditData.FromByteArray(mybytestuffarray)
+                                myByteArrayCommand.Kind = CalibrationEditRegistry.PacketKind.RecordEdit
+                                CalibrationEditRegistry.ChangeBatches.Add(myByteArrayCommand)
                                 CommonModuleAC.SuperDebugPrint("???????")
                             End If
                         End If
