@@ -68,9 +68,11 @@ Friend Class MainMenuForm
         ' is re-enabled after any normal return.
         MainTimer.Enabled = False
 
-        ProcessPendingRequests()
-
-        MainTimer.Enabled = True
+        Try
+            ProcessPendingRequests()
+        Finally
+            MainTimer.Enabled = True
+        End Try
     End Sub
 
     ''' <summary>
@@ -475,6 +477,8 @@ Friend Class MainMenuForm
         If Not result Then
             MainTimer.Enabled = True
             Cancel = True
+            eventArgs.Cancel = Cancel
+            Exit Sub
         End If
 
         If MainMenuStartup.DeviceManagementService IsNot Nothing Then
@@ -1722,7 +1726,9 @@ Friend Class MainMenuForm
 
         m_pos = Me.PointToClient(New Point(System.Windows.Forms.Cursor.Position.X, System.Windows.Forms.Cursor.Position.Y))
 
-        If (m_pos.X <= Me.Width) And (m_pos.Y <= Me.Height) Then
+        Dim m_origin As Point = Me.PointToClient(Me.Location)
+
+        If (m_pos.X >= m_origin.X) And (m_pos.Y >= m_origin.Y) And (m_pos.X <= Me.Width) And (m_pos.Y <= Me.Height) Then
 
             If Not isMouseOverForm Then
                 isMouseOverForm = True
@@ -1831,11 +1837,13 @@ Friend Class MainMenuForm
 
             Dim g As Graphics
             g = Me.CreateGraphics
-            Dim ST2 As String = STESTO_DA_MISURARE & " "
-            result = CType(TextRenderer.MeasureText(ST2, An_Font), SizeF)
-            If result.Height = 0 Then
-                result.Height = g.MeasureString("Mg", An_Font).Height
-            End If
+            Using g
+                Dim ST2 As String = STESTO_DA_MISURARE & " "
+                result = CType(TextRenderer.MeasureText(ST2, An_Font), SizeF)
+                If result.Height = 0 Then
+                    result.Height = g.MeasureString("Mg", An_Font).Height
+                End If
+            End Using
         Catch ex As Exception
         End Try
 
@@ -1980,21 +1988,26 @@ Friend Class MainMenuForm
     ''' </summary>
     Public Function IsValidEncryptedArchive(ByVal cipher As GallaNor.Triple, ByVal encryptedFileName As String) As Boolean
         Dim isValid As Boolean
+        Dim tempnamezip23 As String = ""
+        Dim zfx As CompressionP.ZipFile = Nothing
         Try
 
             Dim mycontents As Byte() = System.IO.File.ReadAllBytes(encryptedFileName)
             Dim mydecdedData As Byte() = cipher.DecryptBuffer(mycontents)
-            Dim tempnamezip23 As String
-            tempnamezip23 = System.IO.Path.GetTempFileName & System.IO.Path.GetRandomFileName & ".xip"
+            tempnamezip23 = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetRandomFileName() & ".xip")
             System.IO.File.WriteAllBytes(tempnamezip23, mydecdedData)
-            Dim zfx As New CompressionP.ZipFile(tempnamezip23, IO.FileMode.Open, IO.FileAccess.Read, True)
+            zfx = New CompressionP.ZipFile(tempnamezip23, IO.FileMode.Open, IO.FileAccess.Read, True)
             isValid = zfx.Valid
-            zfx.Close()
-            IO.File.Delete(tempnamezip23)
 
         Catch ex As Exception
 
             isValid = False
+        Finally
+            Try
+                If zfx IsNot Nothing Then zfx.Close()
+                If tempnamezip23 <> "" Then IO.File.Delete(tempnamezip23)
+            Catch
+            End Try
         End Try
 
         Return isValid
