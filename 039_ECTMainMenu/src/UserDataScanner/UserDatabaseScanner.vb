@@ -158,7 +158,7 @@ Friend Module UserDatabaseScanner
                                 If dt.Columns.Contains("DeviceName") Then
                                     If dt.Rows.Count > 0 Then
                                         For Each row As DataRow In dt.Rows
-                                            Dim value1 As String = row("DeviceName")
+                                            Dim value1 As String = UCase(CStr(row("DeviceName")))
                                             ' For "ABC" the built path is
                                             ' .\DEVICE\ABC.DEV\ABC.DDB, and the next line reduces
                                             ' it back to "ABC".
