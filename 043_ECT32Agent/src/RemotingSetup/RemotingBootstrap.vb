@@ -35,7 +35,7 @@ Public Sub RegisterChannels()
     Dim channels As IChannel() = ChannelServices.RegisteredChannels
 
   Catch ex As Exception
-
+    Throw
   End Try
 
   If registered Then
