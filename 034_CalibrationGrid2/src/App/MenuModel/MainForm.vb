@@ -766,6 +766,7 @@ Partial Friend Class MainForm
         If ResPos > -1 Then
             Dim NEWFRM2 As New DalmeTra.Opener(ResPos)
             NEWFRM2.ShowDialog(Me)
+            NEWFRM2.Dispose()
 
         End If
     End Sub
@@ -777,6 +778,7 @@ Partial Friend Class MainForm
         If ResPos > -1 Then
             Dim NEWFRM2 As New DalmeTra.Opener(ResPos)
             NEWFRM2.ShowDialog(Me)
+            NEWFRM2.Dispose()
 
         End If
     End Sub
@@ -788,6 +790,7 @@ Partial Friend Class MainForm
         If ResPos > -1 Then
             Dim NEWFRM2 As New DalmeTra.Opener(ResPos)
             NEWFRM2.ShowDialog(Me)
+            NEWFRM2.Dispose()
 
         End If
     End Sub
@@ -800,6 +803,7 @@ Partial Friend Class MainForm
         If ResPos > -1 Then
             Dim NEWFRM2 As New DalmeTra.Opener(ResPos)
             NEWFRM2.ShowDialog(Me)
+            NEWFRM2.Dispose()
 
         End If
     End Sub
