@@ -34,6 +34,25 @@ Public Class ExportImportTests
     End Sub
 
     <Fact>
+    Public Sub EcsxWithTheSingleValuesAloneImportsThem()
+        ' A file holding only the table of single values (as the plausibility check's program writes one).
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            Dim file = IO.Path.Combine(window.Data, "ENGINE.ECSX")
+            Assert.True(CalibrationExport.CalibrationReportWriter.ExportCalibrationToXml(0, file))
+            Dim ds As New DataSet
+            ds.ReadXml(file, XmlReadMode.ReadSchema)
+            For Each t In ds.Tables.Cast(Of DataTable)().Where(Function(x) x.TableName <> "CalibrationValues").ToList()
+                ds.Tables.Remove(t)
+            Next
+            ds.WriteXml(file, XmlWriteMode.WriteSchema)
+            Array.Copy(New Byte() {&HB0, &H4, 50, 0}, window.Calibration.Calibration_0based_Array, 4)
+
+            AppOptions.CalibrationManager.ApplyCalibrationValues(0, file, TalvaLor.Calibration.KeyFieldEnum.FactoryName)
+            Assert.Equal(New Byte() {&H84, &H3, 90, 0}, window.Calibration.Calibration_0based_Array.Take(4).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CdfxExportImportsBackTheValues()
         Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
             Dim file = IO.Path.Combine(window.Data, "ENGINE.CDFX")
