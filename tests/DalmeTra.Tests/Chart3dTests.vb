@@ -17,4 +17,16 @@ Public Class Chart3dTests
             Assert.Equal(2, editor.Chart3d.Watermarks.Count)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub MapOfTwoLoadRowsOpensInThe3dView()
+        ' FUEL_MAP: rpm 10 20 30, load 40 80, both load rows shown.
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6})
+            Dim tree = App.State.ApplicationState.CalibrationEditors(0).ElencoGruppiEOggettiTreeDEV
+            tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary("FUEL_MAP"))
+            CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
+            BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON14")
+            Assert.True(CalibrationGrid2.CalibrationGridModule.Is3dVisualization(0))
+        End Using
+    End Sub
 End Class
