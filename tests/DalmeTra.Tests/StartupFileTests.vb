@@ -58,4 +58,15 @@ Public Class StartupFileTests
             Assert.Equal(IO.Path.Combine(window.Data, "SPARK.TABX"), open.file_tabella.Replace("\"c, IO.Path.DirectorySeparatorChar))
         End Using
     End Sub
+    <Fact>
+    Public Sub TheQuietModeAnswersAQuestionWithItsDefaultButton()
+        ' A question whose answer the caller checks (Yes/No, and Yes/No with No as the default).
+        App.Data.StartupModule.DeviceAlterFlag = True
+        Try
+            Assert.Equal(MsgBoxResult.Yes, App.Messages.GeneralUtilities.ShowDatabaseMessage(Nothing, Nothing, Nothing, "L1", MsgBoxStyle.YesNo, 37))
+            Assert.Equal(MsgBoxResult.No, App.Messages.GeneralUtilities.ShowDatabaseMessage(Nothing, Nothing, Nothing, "L1", MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2, 37))
+        Finally
+            App.Data.StartupModule.DeviceAlterFlag = False
+        End Try
+    End Sub
 End Class
