@@ -380,6 +380,7 @@ Module WindowMessageNotifier
             ' Message 74 is WM_COPYDATA, so the receiver gets cbData bytes at lpData. The wParam
             ' is childClass plus 3.
             GallaNor.MessageModule.SuperSendMessageCopy(hWnd, 74, childClass + 3, copyData)
+            System.Runtime.InteropServices.Marshal.FreeCoTaskMem(dataPtr)
 
         End If
 
