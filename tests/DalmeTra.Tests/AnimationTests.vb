@@ -35,4 +35,24 @@ Public Class AnimationTests
             Assert.Equal(grid.Rows(1).Cells(0).Style.BackColor, grid.Rows(1).Cells(2).Style.BackColor)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub MarkerStaysOnItsCellWhileTheChannelsHoldTheirValues()
+        ' The interval search of a tick (ChartAnimator.InterpolateGridSelection) on FUEL_MAP, whose cell rpm 20 / load 80
+        ' (the second breakpoints) an earlier tick found; the channels read rpm 20 and load 80 on two ticks running.
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6})
+            Dim editor = App.State.ApplicationState.CalibrationEditors(0)
+            window.Calibration.FormLoaded = True
+            Dim tree = editor.ElencoGruppiEOggettiTreeDEV
+            tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary("FUEL_MAP"))
+            CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
+            window.Calibration.LastBp1_trovato = 2
+            window.Calibration.LastBp2_trovato = 2
+            ChartAnimation.ChartAnimator.InterpolateGridSelection(0, 20, 80)
+            Dim marked = {window.Calibration.ChartVar_animated_pre_Bp1_BP, window.Calibration.ChartVar_animated_pre_Bp2_BP}
+            ' The next tick, with the same values, keeps the marker there.
+            ChartAnimation.ChartAnimator.InterpolateGridSelection(0, 20, 80)
+            Assert.Equal(marked, {window.Calibration.ChartVar_animated_pre_Bp1_BP, window.Calibration.ChartVar_animated_pre_Bp2_BP})
+        End Using
+    End Sub
 End Class
