@@ -192,6 +192,9 @@ Partial Public Class Controllo_tipo_CalibrationArray
         Chart3D_MostraLineeDeiBP_Controllo()
 
     End Sub
+    ' The marker image of the last call, disposed once its overlay panels are removed.
+    Private bpWatermarkImage As Bitmap
+
     Public Sub Chart3D_MostraLineeDeiBP_Controllo()
 
         If Chart3d Is Nothing Then Exit Sub
@@ -213,6 +216,8 @@ Partial Public Class Controllo_tipo_CalibrationArray
             While .Watermarks.Count > 2
                 .Watermarks.RemoveAt(.Watermarks.Count - 1)
             End While
+            If bpWatermarkImage IsNot Nothing Then bpWatermarkImage.Dispose()
+            bpWatermarkImage = Nothing
 
             Dim chart As NChart
             Dim p2 As NPointF
@@ -236,6 +241,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
             ' A 5x5 pixel marker. The ellipse spans 0..4 so its outline stays inside the bitmap.
             Dim bp_bmp_sizeI As Integer = 5
             bp_watermark_image = New Bitmap(bp_bmp_sizeI, bp_bmp_sizeI, Imaging.PixelFormat.Format32bppArgb)
+            bpWatermarkImage = bp_watermark_image
             g = Graphics.FromImage(bp_watermark_image)
             colorBp_bmp = New Drawing.Pen(System.Drawing.Color.Blue)
             brushBp_bmp = New SolidBrush(colorBg)
