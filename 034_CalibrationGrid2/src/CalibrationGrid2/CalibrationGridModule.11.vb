@@ -232,7 +232,7 @@ Partial Friend Module CalibrationGridModule
                 'INIZIO GESTIONE PASSWORD!
                 '*************************************************************************************
                 ApplicationState.Calibrations(DevIndex).Parola_richiesta = ApplicationState.Calibrations(DevIndex).ECTCommObj. _
-                                                           CheckEuroCondition(tbMemoryMapElementi(0), _
+                                                           CheckEuroCondition(tbMemoryMapElementi(errorState0_EntryCalibrationCount - 1), _
                                                                               DeviceRefDb, _
                                                                               GallaNor.EvneZa.GetMapDcpOrLegacyDefault(mapDcpContent), _
                                                                               ApplicationState.Calibrations(DevIndex).BasicCalibrationInfo. _
