@@ -56,14 +56,18 @@ Namespace CalibrationGrid2
                 Dim macroFlagC As Boolean = False
 
                 ' Collection runs only when the device macro read fills deviceDataSet and its
-                ' database version check passes; otherwise the list stays empty.
+                ' database version check passes; otherwise the list stays empty and the call fails.
                 If ApplicationState.Calibrations(deviceIndex).CalibJalvaNoObj.MyRead_DEVICE_MACRO(StartupModule.DeviceManagement, StartupModule.Remotable32Agent, StartupModule.AlterDeviceMode, deviceDataSet, CleanMultiDeviceSuffix(ApplicationState.Calibrations(deviceIndex).Device_selezionato_fullPathDeviceName), macroResult, macroFlagA, macroFlagB, macroMessage, Not StartupModule.DeviceAlterFlag, variantFlag, macroFlagC, False, True) Then
                     If CalibrationManager.CheckDatabaseVersion(deviceDataSet, False) Then
 
                         CollectCategoryOneCalibrations(deviceIndex, deviceDataSet, variantFlag, showMessages, calibrationList, abortRequested)
 
+                    Else
+                        abortRequested = True
                     End If
 
+                Else
+                    abortRequested = True
                 End If
 
                 deviceDataSet.Dispose()
@@ -470,7 +474,7 @@ EndFunction:
 
         ''' <summary>
         ''' This follows the same flow as category one, for SbyteAreaMap. The collector takes no
-        ''' abort flag, so abortRequested stays False and ColumnFlags is never cleared here.
+        ''' abort flag; abortRequested is set only when the device read or its version check fails.
         ''' </summary>
         Public Function LoadCategoryTwoCalibrations(ByVal deviceIndex As Integer, ByVal showMessages As Boolean, ByRef calibrationList As System.Collections.Generic.List(Of CalibrationInfo)) As Boolean
 
@@ -512,8 +516,12 @@ EndFunction:
 
                         CollectCategoryTwoCalibrations(deviceIndex, deviceDataSet, variantFlag, showMessages, calibrationList)
 
+                    Else
+                        abortRequested = True
                     End If
 
+                Else
+                    abortRequested = True
                 End If
 
                 deviceDataSet.Dispose()
@@ -722,8 +730,12 @@ EndFunction:
 
                         BuildCalibrationList(deviceIndex, deviceDataSet, variantFlag, showMessages, calibrationList, abortRequested)
 
+                    Else
+                        abortRequested = True
                     End If
 
+                Else
+                    abortRequested = True
                 End If
 
                 deviceDataSet.Dispose()
