@@ -43,4 +43,23 @@ Public Class ValueEditTests
         Assert.Equal(1500.0, Edit("2000", 800))
         Assert.Equal(500.0, Edit("100", 800))
     End Sub
+
+    ''' <summary>Text that is no number, typed into the bit-field editor (EditCalibrationBitValue), changes nothing.</summary>
+    <Fact>
+    Public Sub TextThatIsNoNumberLeavesTheBitFieldAsItWas()
+        Dim mode As New OggettoDescrittoreClassFromDatabase With {.tipo = 9, .BytesSingolaVar = 1}
+        mode.riga(2).Scaling = New ScaleConverter()
+        DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
+                               Sub(c)
+                                   c.Text = "abc"
+                                   DialogDriver.Press("_comandi_0")
+                               End Sub)
+        Dim value As Double = 5
+        Dim cancelled As Boolean
+        Using owner As New Form
+            CalibrationGrid2.CalibrationGridModule.EditCalibrationBitValue(owner, value, 3, "mode", mode, "MODE", "0", "", mode.riga(2).Scaling, 1, 7, False, cancelled)
+        End Using
+        Assert.True(cancelled)
+        Assert.Equal(5.0, value)
+    End Sub
 End Class
