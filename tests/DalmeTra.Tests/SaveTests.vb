@@ -57,4 +57,49 @@ Public Class SaveTests
             LandaVik.Folders.SET_Directory_Data_ECT(dataBefore)
         End Try
     End Sub
+
+    ''' <summary>A binary table file that cannot be written (its folder is gone) is not reported saved: the table stays changed.</summary>
+    <Fact>
+    Public Sub TableFileThatCannotBeWrittenIsNotReportedSaved()
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        Dim comm = ECTCommunicationModule.GetIps(False)(0).ECTCommObj
+        comm.DevIDVAR("ENGINE") = New DeviceMapClass With {.LSBMSB = True}
+        Dim calibration As New TalvaLor.Calibration(1, comm, False, Nothing, Nothing, Nothing, LandaVik.LorneNex.AlterDeviceEnum.CanAlterDevice, New List(Of String))
+        calibration.BasicCalibrationInfo.Devicename = "ENGINE"
+        calibration.BasicCalibrationInfo.Binary_Format = True
+        calibration.descriptorName = "T"
+        calibration.Notes = ""
+        calibration.Calibration_0based_Array = {&H84, &H3, 90, 0, 0, 0}
+        calibration.BasicCalibrationInfo.num_bytes_tabella = 6
+        Dim sum As New OggettoDescrittoreClassFromDatabase With {.tipo = 10, .SubType = ZalreTra.CheckSum.SolteViaSumTypeId.ELVENOStandard}
+        sum.byte_inizio.QByte = 4
+        sum.lunghezza_in_bytes.QByte = 2
+        calibration.OGGETTI_ARRAY = {Nothing, sum}
+        calibration.num_oggetti = 1
+        App.State.ApplicationState.Calibrations = {calibration}
+        App.Data.StartupModule.DeviceXmlStore = New ECTDbClassLibrary.JalvaNo() With {.DisableSettingWriteProperty = True}
+        Dim data = IO.Path.Combine(IO.Path.GetTempPath(), "dalmetra" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(data, "DEVICE"))
+        Dim install = IO.Path.GetDirectoryName(GetType(SaveTests).Assembly.Location)
+        While Not IO.Directory.Exists(IO.Path.Combine(install, "install", "Templates"))
+            install = IO.Path.GetDirectoryName(install.TrimEnd("/"c))
+        End While
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\PelreRen Srl\ECUCommClient\ECTSettings", "Path", IO.Path.Combine(install, "install"))
+        Dim dataBefore = LandaVik.Folders.GET_Directory_Data_ECT("")
+        LandaVik.Folders.SET_Directory_Data_ECT(data)
+        Try
+            App.Data.StartupModule.GpSettings = New LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "DalmeTra")
+            Assert.True(ECTDbClassLibrary.ECTDatabaseServerCode.SearchForDatabaseServerAndSetALocalOneIfMissing(False, True, App.Data.StartupModule.DeviceManagementHost, App.Data.StartupModule.DeviceManagement))
+            App.State.ApplicationState.CalibrationEditors = {New DalmeTra.CalibC(0, Nothing)}
+            App.State.ApplicationState.SetTableModified(0, True)
+
+            Dim file = IO.Path.Combine(data, "GONE", "SAVED.TAB")
+            Dim cancelled As Boolean
+            Assert.False(CalibrationGrid2.CalibrationGridModule.SaveCalibrationTable(0, file, True, cancelled))
+            Assert.False(IO.File.Exists(file))
+            Assert.True(App.State.ApplicationState.GetTableModified(0))
+        Finally
+            LandaVik.Folders.SET_Directory_Data_ECT(dataBefore)
+        End Try
+    End Sub
 End Class
