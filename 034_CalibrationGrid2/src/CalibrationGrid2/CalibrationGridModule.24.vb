@@ -24,7 +24,6 @@ Partial Module CalibrationGridModule
 
         Dim riga1 As String
         Dim k As Integer
-        Dim out As Byte
         Dim ValVarD As Double
         Dim LL2idrif_of As Integer
         Dim vero As Boolean = True
@@ -90,18 +89,18 @@ Partial Module CalibrationGridModule
             Next
 
             LL2idrif_of = 0
-            ' Row 1 (values) reads one byte per point from the main object's own start offset,
-            ' with LL2idrif_of fixed at 0.
+            ' Row 1 (values) reads one value every BytesSingolaVar bytes from the main object's
+            ' own start offset, with LL2idrif_of fixed at 0.
             For k = 0 To .Bp1Count - 1
                 Try
-                    out = Calibrations(device).Calibration_0based_Array(.byte_inizio.QByte + k + LL2idrif_of)
+                    If Not ReadValueFromBytes(device, item1, .byte_inizio.QByte + k * .BytesSingolaVar + LL2idrif_of, Calibrations(device).BasicCalibrationInfo.Devicename, Calibrations(device).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), rawValue, vero) Then rawValue = 0
                 Catch ex As Exception
                     CommonModuleAC.SuperDebugPrint(ex.Message)
-                    out = 0
+                    rawValue = 0
                 End Try
-                ValVarD = ScaleRawValue(out, .riga(2), .BytesSingolaVar, .Signed)
-                StartupModule.ContentArray.Vettore_visualizzato(device, 1, k + 1) = CInt(out)
-                StartupModule.ContentArray.Vettore_default(device, 1, k + 1) = CInt(out)
+                ValVarD = ScaleRawValue(rawValue, .riga(2), .BytesSingolaVar, .Signed)
+                StartupModule.ContentArray.Vettore_visualizzato(device, 1, k + 1) = RawToInt32(rawValue)
+                StartupModule.ContentArray.Vettore_default(device, 1, k + 1) = RawToInt32(rawValue)
                 WriteCellValue(device, 1, k + 1, ValVarD, MemoPannelloSelezionato, 2)
             Next
 
