@@ -95,8 +95,8 @@ Partial Module CalibrationGridModule
                 scale_factor = ScaleRawValue(campo1_byte, .riga(3), .BytesSingolaVar, .Signed)
                 ' The raw value is stored both as displayed and as default, so a freshly loaded
                 ' table starts with no differences.
-                StartupModule.ContentArray.Vettore_visualizzato(e, 0, i + 1) = CInt(campo1_byte)
-                StartupModule.ContentArray.Vettore_default(e, 0, i + 1) = CInt(campo1_byte)
+                StartupModule.ContentArray.Vettore_visualizzato(e, 0, i + 1) = RawToInt32(campo1_byte)
+                StartupModule.ContentArray.Vettore_default(e, 0, i + 1) = RawToInt32(campo1_byte)
                 WriteCellValue(e, 0, i + 1, scale_factor, m, 3)
 
             Next i
@@ -112,8 +112,8 @@ Partial Module CalibrationGridModule
                 End If
 
                 scale_factor = ScaleRawValue(campo1_byte, .riga(4), .BytesSingolaVar, .Signed)
-                StartupModule.ContentArray.Vettore_visualizzato(e, i + 1, 0) = CInt(campo1_byte)
-                StartupModule.ContentArray.Vettore_default(e, i + 1, 0) = CInt(campo1_byte)
+                StartupModule.ContentArray.Vettore_visualizzato(e, i + 1, 0) = RawToInt32(campo1_byte)
+                StartupModule.ContentArray.Vettore_default(e, i + 1, 0) = RawToInt32(campo1_byte)
                 WriteCellValue(e, i + 1, 0, scale_factor, m, 4)
 
             Next i
@@ -121,22 +121,22 @@ Partial Module CalibrationGridModule
             For i = 1 To .Bp2Count
                 For k = 1 To .Bp1Count
                     ' byte_da_prelevare is still 0 here. Entries are row-major with Bp1Count per
-                    ' row, so with Bp1Count = 8, row 3 and column 2 give start + 16 + 1 = start +
-                    ' 17.
+                    ' row, BytesSingolaVar bytes each, so with Bp1Count = 8 and 2-byte entries, row
+                    ' 3 and column 2 give start + (16 + 1) * 2 = start + 34.
                     vettore_index = .byte_inizio.QByte + byte_da_prelevare
-                    vettore_index += (i - 1) * .Bp1Count
-                    vettore_index += (k - 1)
+                    vettore_index += (i - 1) * .Bp1Count * .BytesSingolaVar
+                    vettore_index += (k - 1) * .BytesSingolaVar
                     Try
-                        campo1_byte = ApplicationState.Calibrations(e).Calibration_0based_Array(vettore_index)
+                        If Not ReadValueFromBytes(e, oggetto_descrittore, vettore_index, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), campo1_byte, Vettore_Monodimensionale) Then campo1_byte = 0
                     Catch ex As Exception
                         SuperDebugPrint(ex.Message)
                         campo1_byte = 0
                     End Try
                     scale_factor = ScaleRawValue(campo1_byte, .riga(2), .BytesSingolaVar, .Signed)
 
-                    StartupModule.ContentArray.Vettore_visualizzato(e, i, k) = CInt(campo1_byte)
+                    StartupModule.ContentArray.Vettore_visualizzato(e, i, k) = RawToInt32(campo1_byte)
 
-                    StartupModule.ContentArray.Vettore_default(e, i, k) = CInt(campo1_byte)
+                    StartupModule.ContentArray.Vettore_default(e, i, k) = RawToInt32(campo1_byte)
                     WriteCellValue(e, i, k, scale_factor, m, 2)
                 Next
             Next
