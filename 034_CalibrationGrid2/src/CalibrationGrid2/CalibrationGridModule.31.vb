@@ -88,9 +88,9 @@ Partial Module CalibrationGridModule
             ivValore = ScaleRawValue(AxisValue, ObjAxis1.riga(3), ObjAxis1.BytesSingolaVar, ObjAxis1.Signed)
 
             ' Memorizza valore in ContentArray.Vettore_visualizzato
-            StartupModule.ContentArray.Vettore_visualizzato(e, 0, i + 1) = CInt(AxisValue)
+            StartupModule.ContentArray.Vettore_visualizzato(e, 0, i + 1) = RawToInt32(AxisValue)
             ' Memorizza valore in ContentArray.Vettore_default
-            StartupModule.ContentArray.Vettore_default(e, 0, i + 1) = CInt(AxisValue)
+            StartupModule.ContentArray.Vettore_default(e, 0, i + 1) = RawToInt32(AxisValue)
 
             WriteCellValue(e, 0, i + 1, ivValore, m, 3)
 
@@ -109,9 +109,9 @@ Partial Module CalibrationGridModule
             ivValore = ScaleRawValue(AxisValue, ObjAxis2.riga(3), ObjAxis2.BytesSingolaVar, ObjAxis2.Signed)
 
             ' Memorizza valore in ContentArray.Vettore_visualizzato
-            StartupModule.ContentArray.Vettore_visualizzato(e, i + 1, 0) = CInt(AxisValue)
+            StartupModule.ContentArray.Vettore_visualizzato(e, i + 1, 0) = RawToInt32(AxisValue)
             ' Memorizza valore in ContentArray.Vettore_default
-            StartupModule.ContentArray.Vettore_default(e, i + 1, 0) = CInt(AxisValue)
+            StartupModule.ContentArray.Vettore_default(e, i + 1, 0) = RawToInt32(AxisValue)
 
             WriteCellValue(e, i + 1, 0, ivValore, m, 4)
 
@@ -147,10 +147,10 @@ Partial Module CalibrationGridModule
 
                 ivValore = ScaleRawValue(x, MyObj.riga(2), MyObj.BytesSingolaVar, MyObj.Signed)
 
-                ' CInt throws OverflowException for a raw ULong above Integer.MaxValue. The
-                ' displayed and default copies start out identical.
-                StartupModule.ContentArray.Vettore_visualizzato(e, Bp2Row, Bp1Col) = CInt(x)
-                StartupModule.ContentArray.Vettore_default(e, Bp2Row, Bp1Col) = CInt(x)
+                ' A raw ULong above Integer.MaxValue keeps its bit pattern. The displayed and
+                ' default copies start out identical.
+                StartupModule.ContentArray.Vettore_visualizzato(e, Bp2Row, Bp1Col) = RawToInt32(x)
+                StartupModule.ContentArray.Vettore_default(e, Bp2Row, Bp1Col) = RawToInt32(x)
 
                 WriteCellValue(e, Bp2Row, Bp1Col, ivValore, m, 2)
 
