@@ -92,6 +92,7 @@ Partial Module CalibrationGridModule
                 If Not ReadValueFromBytes(e, OoggXas_varSorgY, OoggXas_varSorgY.byte_inizio.QByte + (indice_ciclo * OoggXas_varSorgY.BytesSingolaVar), _
                                                       ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, _
                                                       ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), valore_intero_asse, blocco_set_colori) Then
+                    valore_intero_asse = 0
                 End If
 
                 valore_float = ScaleRawValue(valore_intero_asse, OoggXas_varSorgY.riga(3), OoggXas_varSorgY.BytesSingolaVar, OoggXas_varSorgY.Signed)
@@ -114,7 +115,7 @@ Partial Module CalibrationGridModule
                 If Not ReadValueFromBytes(e, oOggXas_selez, .byte_inizio.QByte + ((indice_ciclo + colonna_prec) * .BytesSingolaVar), _
                                                       ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, _
                                                       ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), valore_intero, blocco_set_colori) Then
-
+                    valore_intero = 0
                 End If
                 valore_float = ScaleRawValue(valore_intero, .riga(2), .BytesSingolaVar, .Signed)
                 StartupModule.ContentArray.Vettore_visualizzato(e, 1, CInt(indice_ciclo + 1)) = CInt(valore_intero) 'memoria del vettore visualizzato
