@@ -67,7 +67,7 @@ Namespace CalibrationGrid2
 				For IndexBp2 = 0 To .Bp1Count - 1
 					' Each element is read at a BytesSingolaVar stride from QByte. This row is scaled
 					' with the riga(3) settings, the ones named in cell (0,0).
-					ReadValueFromBytes(deviceIndex, ApplicationState.Calibrations(deviceIndex).OGGETTI_ARRAY(ObjIndex), .byte_inizio.QByte + IndexBp2 * .BytesSingolaVar, ApplicationState.Calibrations(deviceIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(deviceIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), Default_VAr_value, LeggiQuestaVar)
+					If Not ReadValueFromBytes(deviceIndex, ApplicationState.Calibrations(deviceIndex).OGGETTI_ARRAY(ObjIndex), .byte_inizio.QByte + IndexBp2 * .BytesSingolaVar, ApplicationState.Calibrations(deviceIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(deviceIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), Default_VAr_value, LeggiQuestaVar) Then Default_VAr_value = 0
 					effective_value = ScaleRawValue(Default_VAr_value, .riga(3), .BytesSingolaVar, .Signed)
 					' CInt raises an OverflowException when the raw UInt64 is above
 					' Int32.MaxValue.
@@ -84,7 +84,7 @@ Namespace CalibrationGrid2
 					' The axis row follows the value row in the image. Example: with Bp1Count = 8,
 					' 2-byte elements and QByte = 100, values are read from 100 to 114 and the
 					' axis from 116 to 130.
-					ReadValueFromBytes(deviceIndex, ApplicationState.Calibrations(deviceIndex).OGGETTI_ARRAY(ObjIndex), .byte_inizio.QByte + (IndexBp2 + totale_elementi_vettore) * .BytesSingolaVar, ApplicationState.Calibrations(deviceIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(deviceIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), Default_VAr_value, LeggiQuestaVar)
+					If Not ReadValueFromBytes(deviceIndex, ApplicationState.Calibrations(deviceIndex).OGGETTI_ARRAY(ObjIndex), .byte_inizio.QByte + (IndexBp2 + totale_elementi_vettore) * .BytesSingolaVar, ApplicationState.Calibrations(deviceIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(deviceIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), Default_VAr_value, LeggiQuestaVar) Then Default_VAr_value = 0
 					' This row uses the riga(2) settings, the X axis named in cell (1,0).
 					effective_value = ScaleRawValue(Default_VAr_value, .riga(2), .BytesSingolaVar, .Signed)
 					StartupModule.ContentArray.Vettore_visualizzato(deviceIndex, 1, IndexBp2 + 1) = CInt(Default_VAr_value)
