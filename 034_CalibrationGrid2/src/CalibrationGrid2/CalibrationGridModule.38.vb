@@ -104,6 +104,7 @@ Partial Module CalibrationGridModule
                     ' Bp1Count = 8, j = 3 and i = 5, offset = 2*8 + 4 = 20, so with two-byte cells the
                     ' read starts 40 bytes past the table start.
                     risp = ReadValueFromBytes(e, ApplicationState.Calibrations(e).OGGETTI_ARRAY(m), .byte_inizio.QByte + offset * .BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), valore, ActAddr)
+                    If Not risp Then valore = 0
                     rValue = ScaleRawValue(valore, .riga(2), .BytesSingolaVar, .Signed)
                     ' The raw value goes into both the displayed and default arrays so they begin
                     ' identical. Only the cell text gets the value scaled by ScaleRawValue.
