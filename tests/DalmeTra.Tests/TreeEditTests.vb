@@ -23,4 +23,15 @@ Public Class TreeEditTests
             Assert.Equal(New Byte() {&H4C, &H4}, window.Calibration.Calibration_0based_Array.Take(2).ToArray())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub NegativeValueOfASignedObjectIsReadForTheFormulas()
+        ' IDLE_SPEED held as a signed word, -1 (FF FF): the values the formulas use are read from the table as the
+        ' editor does after an edit (ReadCalibrationValues), the window's device store set as its load sets it.
+        Using window As New EngineWindow({&HFF, &HFF, 90, 0, 225, 0})
+            window.Calibration.CalibJalvaNoObj = App.Data.StartupModule.DeviceXmlStore
+            window.Calibration.OGGETTI_ARRAY(window.Calibration.FactoryNameDictionary("IDLE_SPEED")).Signed = True
+            Assert.False(CalibrationGrid2.CalibrationGridModule.ReadCalibrationValues(0))
+        End Using
+    End Sub
 End Class
