@@ -568,16 +568,16 @@ Partial Module CalibrationGridModule
                             stratima = stratima + 1
                             xmlInstances.Append(Tabbi(stratima) & "<CATEGORY>COM_AXIS</CATEGORY>" & System.Environment.NewLine)
                             xmlInstances.Append(Tabbi(stratima) & "<UNIT-DISPLAY-NAME xml:space=" & Virgolette() & " preserve" & Virgolette() & ">" & PULISCI_STRINGA_PER_XML(Convert.ToString(CalibrationRow("BreakPoint1_Unit"))) & "</UNIT-DISPLAY-NAME>" & System.Environment.NewLine)
-                            xmlInstances.Append(Tabbi(stratima) & "<SW-INSTANCE-REF>" & Convert.ToString(CalibrationRow("BreakPoint1_FactoryName")) & "</SW-INSTANCE-REF>" & System.Environment.NewLine)
+                            xmlInstances.Append(Tabbi(stratima) & "<SW-INSTANCE-REF>" & SharedAxisKeyName(ds, Convert.ToString(CalibrationRow("BreakPoint1_FactoryName"))) & "</SW-INSTANCE-REF>" & System.Environment.NewLine)
                             stratima = stratima - 1
                             xmlInstances.Append(Tabbi(stratima) & "</SW-AXIS-CONT>" & System.Environment.NewLine)
 
-                            ' The second shared axis is referenced by BreakPoint2_FactoryName.
+                            ' The second shared axis is the one named by BreakPoint2_FactoryName.
                             xmlInstances.Append(Tabbi(stratima) & "<SW-AXIS-CONT>" & System.Environment.NewLine)
                             stratima = stratima + 1
                             xmlInstances.Append(Tabbi(stratima) & "<CATEGORY>COM_AXIS</CATEGORY>" & System.Environment.NewLine)
                             xmlInstances.Append(Tabbi(stratima) & "<UNIT-DISPLAY-NAME xml:space=" & Virgolette() & " preserve" & Virgolette() & ">" & PULISCI_STRINGA_PER_XML(Convert.ToString(CalibrationRow("BreakPoint2_Unit"))) & "</UNIT-DISPLAY-NAME>" & System.Environment.NewLine)
-                            xmlInstances.Append(Tabbi(stratima) & "<SW-INSTANCE-REF>" & Convert.ToString(CalibrationRow("BreakPoint2_FactoryName")) & "</SW-INSTANCE-REF>" & System.Environment.NewLine)
+                            xmlInstances.Append(Tabbi(stratima) & "<SW-INSTANCE-REF>" & SharedAxisKeyName(ds, Convert.ToString(CalibrationRow("BreakPoint2_FactoryName"))) & "</SW-INSTANCE-REF>" & System.Environment.NewLine)
                             stratima = stratima - 1
                             xmlInstances.Append(Tabbi(stratima) & "</SW-AXIS-CONT>" & System.Environment.NewLine)
                             stratima = stratima - 1
