@@ -218,6 +218,7 @@ Partial Public Class CalibC
 #End Region
         Dim livello As Integer = startnode.Level
         Dim variabiliScansionate As Integer = 0
+        Dim scansionatiAlGiro As Integer = -1
         ' Bounded by the count of visible variables scanned, as in the index search.
         Do While Not RicercaRicorsivaPerNome(RicercaUpperCase, startnode, startindex, variabiliScansionate)
             If variabiliScansionate > ApplicationState.Calibrations(myWindowIndex).numero_variabili_in_albero Then
@@ -266,6 +267,10 @@ Partial Public Class CalibC
                         startindex = 0
                     End If
                 End If
+            End If
+            If startnode.Equals(ElencoGruppiEOggettiTreeDEV.Nodes.Item(0).Nodes.Item(0)) AndAlso startindex = 0 Then
+                If variabiliScansionate = scansionatiAlGiro Then Exit Sub
+                scansionatiAlGiro = variabiliScansionate
             End If
             If variabiliScansionate > ApplicationState.Calibrations(myWindowIndex).numero_variabili_in_albero Then
                 Exit Sub
