@@ -414,7 +414,7 @@ Public Class GridFilter
     Public Sub SetBp1ForeColor(ByVal IndiceBp1 As Integer, ByVal Colore As Color)
         Try
             If protonicRev Then
-                If IndiceBp1 > 0 And Grid.Rows.Count > IndiceBp1 Then
+                If IndiceBp1 > 0 And Grid.Rows.Count >= IndiceBp1 Then
                     Try
                         If Grid.Rows(IndiceBp1 - 1).DefaultCellStyle.ForeColor <> Colore Then Grid.Rows(IndiceBp1 - 1).DefaultCellStyle.ForeColor = Colore
                     Catch ex As Exception
@@ -422,7 +422,7 @@ Public Class GridFilter
                     End Try
                 End If
             Else
-                If IndiceBp1 > 0 And Grid.ColumnCount > IndiceBp1 Then
+                If IndiceBp1 > 0 And Grid.ColumnCount >= IndiceBp1 Then
                     Try
                         If Grid.Columns(IndiceBp1 - 1).DefaultCellStyle.ForeColor <> Colore Then Grid.Columns(IndiceBp1 - 1).DefaultCellStyle.ForeColor = Colore
                     Catch ex As Exception
