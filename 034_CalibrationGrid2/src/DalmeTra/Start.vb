@@ -84,6 +84,7 @@ Public Class Start
             Dim OpenerDialog As New Opener(CalibrationIndex)
             ' Modal over the main form; this call returns only when the dialog closes.
             OpenerDialog.ShowDialog(CType(My.Forms.MainForm, IWin32Window))
+            OpenerDialog.Dispose()
         End If
     End Sub
 
@@ -100,6 +101,7 @@ Public Class Start
         If CalibrationIndex > -1 Then
             Dim OpenerDialog As New Opener(CalibrationIndex)
             OpenerDialog.ShowDialog(CType(My.Forms.MainForm, IWin32Window))
+            OpenerDialog.Dispose()
         End If
     End Sub
 
@@ -116,6 +118,7 @@ Public Class Start
         If CalibrationIndex > -1 Then
             Dim OpenerDialog As New Opener(CalibrationIndex)
             OpenerDialog.ShowDialog(CType(My.Forms.MainForm, IWin32Window))
+            OpenerDialog.Dispose()
         End If
     End Sub
 
@@ -132,6 +135,7 @@ Public Class Start
         If CalibrationIndex > -1 Then
             Dim OpenerDialog As New Opener(CalibrationIndex)
             OpenerDialog.ShowDialog(CType(My.Forms.MainForm, IWin32Window))
+            OpenerDialog.Dispose()
         End If
     End Sub
     '******************************************************************************
