@@ -66,10 +66,10 @@ Friend Class GraphPropertiesForm
     ''' </summary>
     Private Sub spessore_TextChanged(sender As Object, e As System.EventArgs) Handles spessore.TextChanged
 
-        ' Only values above 0 and below 10 are kept. Val reads the leading number: "3abc" stores
+        ' Only values above 0.5 and below 10 are kept. Val reads the leading number: "3abc" stores
         ' 3, while "12", "0" or an empty box reverts at once. Because of this the operator cannot
         ' clear the box; they have to type over the digit.
-        If Val(spessore.Text) > 0 And Val(spessore.Text) < 10 Then
+        If Val(spessore.Text) > 0.5 And Val(spessore.Text) < 10 Then
             ChartColorSettings.EDIT_Graph_STRUCT.HLineThickness = Val(spessore.Text)
         Else
             ' Writing Text here raises TextChanged again with the stored value.
