@@ -208,13 +208,13 @@ Public Module FormAndControlModule
         frm.Left = appareatotaleutilizzabile.Left
 
         ' When the working area already starts below ceiling_value, the form fills it unchanged.
-        ' Otherwise the top moves to ceiling_value and the whole of ceiling_value is taken off the
+        ' Otherwise the top moves to ceiling_value and the distance it moved is taken off the
         ' height. For example, an area of 0,0,1920x1040 with ceiling 60 gives Y 60 and height 980.
         If appareatotaleutilizzabile.Top > ceiling_value Then
             accumulatore.Y = appareatotaleutilizzabile.Top
         Else
             accumulatore.Y = ceiling_value
-            accumulatore.Height = accumulatore.Height - ceiling_value
+            accumulatore.Height = accumulatore.Height - (ceiling_value - appareatotaleutilizzabile.Top)
         End If
 
         frm.Size = New System.Drawing.Size(accumulatore.Width, accumulatore.Height)
@@ -294,7 +294,7 @@ Public Module FormAndControlModule
         ' The loop stops at the first row whose cell text equals Elemento. Earlier selections are
         ' not cleared and CurrentCell does not move. With no match the selection stays as it was.
         For i = 0 To Griglia.Rows.Count - 1
-            If CStr(Griglia.Rows(i).Cells(NomeColonna).Value) = Elemento Then
+            If Not IsDBNull(Griglia.Rows(i).Cells(NomeColonna).Value) AndAlso CStr(Griglia.Rows(i).Cells(NomeColonna).Value) = Elemento Then
                 Griglia.Rows(i).Selected = True
                 Exit Sub
             End If
@@ -383,46 +383,51 @@ Public Module FormAndControlModule
                 End If
             Next
         End If
+        gr1.Dispose()
     End Sub
 
     ' Funzione che mi permette di convertire i valori scalari da twips
-    ' a pixel, in pratica moltiplica per 15, ma questo per sicurezza l'ho fatto.
+    ' a pixel, in pratica divide per 15, ma questo per sicurezza l'ho fatto.
     Public Function TwipsToPixelsX(ByVal ctrl As System.Windows.Forms.Control, ByVal valore As Integer) As Integer
         Dim g As System.Drawing.Graphics
 
         g = ctrl.CreateGraphics
         ' The factor is 1440 twips per inch divided by the DPI, rounded to an integer before
-        ' multiplying. At 96 DPI the factor is 15, so 10 returns 150; at 144 DPI it is 10.
-        TwipsToPixelsX = CInt(1440 / (g.DpiX)) * valore
+        ' dividing. At 96 DPI the factor is 15, so 150 returns 10; at 144 DPI it is 10.
+        TwipsToPixelsX = CInt(valore / CInt(1440 / (g.DpiX)))
+        g.Dispose()
     End Function
 
     ' Funzione che mi permette di convertire i valori scalari da twips 
-    ' a pixel, in pratica moltiplica per 15, ma questo per sicurezza l'ho fatto.
+    ' a pixel, in pratica divide per 15, ma questo per sicurezza l'ho fatto.
     Public Function TwipsToPixelsY(ByVal ctrl As System.Windows.Forms.Control, ByVal valore As Integer) As Integer
         Dim g As System.Drawing.Graphics
 
         g = ctrl.CreateGraphics()
-        TwipsToPixelsY = CInt(1440 / (g.DpiY)) * valore
+        TwipsToPixelsY = CInt(valore / CInt(1440 / (g.DpiY)))
+        g.Dispose()
     End Function
 
     ' Funzione che mi permette di convertire i valori scalari da pixel
-    ' a twips, in pratica divide per 15, ma questo per sicurezza l'ho fatto.
+    ' a twips, in pratica moltiplica per 15, ma questo per sicurezza l'ho fatto.
     Public Function PixelsToTwipsX(ByVal ctrl As System.Windows.Forms.Control, ByVal valore As Integer) As Integer
         Dim g As System.Drawing.Graphics
 
         g = ctrl.CreateGraphics()
-        ' The X version rounds the divisor first and the Y version does not. At 110 DPI, 1000
-        ' gives 77 here (1000/13) but 76 in the Y version (1000/13.09).
-        PixelsToTwipsX = CInt(valore / (CInt(1440 / (g.DpiX))))
+        ' The X version rounds the multiplier first and the Y version does not. At 110 DPI, 1000
+        ' gives 13000 here (1000*13) but 13091 in the Y version (1000*13.09).
+        PixelsToTwipsX = CInt(valore * (CInt(1440 / (g.DpiX))))
+        g.Dispose()
     End Function
 
     ' Funzione che mi permette di convertire i valori scalari da pixel
-    ' a twips, in pratica divide per 15, ma questo per sicurezza l'ho fatto.
+    ' a twips, in pratica moltiplica per 15, ma questo per sicurezza l'ho fatto.
     Public Function PixelsToTwipsY(ByVal ctrl As System.Windows.Forms.Control, ByVal valore As Integer) As Integer
         Dim g As System.Drawing.Graphics
 
         g = ctrl.CreateGraphics()
-        PixelsToTwipsY = CInt(valore / (1440 / (g.DpiY)))
+        PixelsToTwipsY = CInt(valore * (1440 / (g.DpiY)))
+        g.Dispose()
 
     End Function
 
@@ -1092,8 +1097,8 @@ Public Module FormAndControlModule
 
                 msg_result = MessageBox.Show(New TorriRix.WindowWrapper(hidden_window.Handle), MessageContent, Title, the_buttons, the_icon, the_default_button)
 
-                ' Yes, No, OK, Cancel and Retry map through directly. Abort, Ignore and any other
-                ' result come back as Cancel.
+                ' Yes, No, OK, Cancel, Retry, Abort and Ignore map through directly. Any other
+                ' result comes back as Cancel.
                 Select Case msg_result
 
                     Case DialogResult.Cancel
@@ -1110,6 +1115,12 @@ Public Module FormAndControlModule
 
                     Case DialogResult.Retry
                         ShowCenteredMessageBox = MsgBoxResult.Retry
+
+                    Case DialogResult.Abort
+                        ShowCenteredMessageBox = MsgBoxResult.Abort
+
+                    Case DialogResult.Ignore
+                        ShowCenteredMessageBox = MsgBoxResult.Ignore
 
                     Case Else
                         ShowCenteredMessageBox = MsgBoxResult.Cancel
