@@ -138,7 +138,7 @@ Namespace TalvaLor
 														ctrlWin.VarAddressAndSize.VarSource.VariableDesignedSize(UseExtendedAddressing), readCount, readValue, readData)
 					' The device confirms the reset by echoing the command plus 128 in the third
 					' byte it reads back (0x10 + 128 = 144).
-					If readData(2) = resetCommand + 128 Then
+					If readData IsNot Nothing AndAlso readData.Length > 2 AndAlso readData(2) = resetCommand + 128 Then
 						If Not silent Then
 							Call Filtered_Gestione_MsgBox(owner, _commonMenu,
 														  _commonMenu, LanguageCode, MsgBoxStyle.OkOnly, ECTLingue.ID.RESET_DONE, Nothing)
