@@ -97,6 +97,34 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub BinaryInputWithoutSortOrderReadsTheBitsHighestFirst()
+        Dim cancel As Boolean
+        WhenShown(Function(c) TypeOf c Is SuperGridControl AndAlso CType(c, SuperGridControl).PrimaryGrid.Rows.Count = 4,
+                  Sub(c)
+                      Dim grid = CType(c, SuperGridControl).PrimaryGrid
+                      grid.Rows.Cast(Of GridRow).Single(Function(r) CInt(r.Cells("Bit").Value) = 0).Cells("Value").Value = "1"
+                      AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Name = "_comandi_0").PerformClick()
+                  End Sub)
+        Dim result = CustomInputBox(Nothing, Nothing, "L1", "Bits", "Title", "", "0110b", cancel, binaryMode:=True, binaryModeSortMode:=CInt(SortDirection.None))
+        Assert.Equal("0111b", result)
+    End Sub
+
+    <Fact>
+    Public Sub OverlayMessageBoxShowsTheRequestedButtonsAndReturnsThePressedOne()
+        Dim shown As String() = Nothing
+        WhenShown(Function(c) TypeOf c Is Button AndAlso c.FindForm() IsNot Nothing AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
+                  Sub(c)
+                      Dim buttons = AllControls(c.FindForm()).OfType(Of Button).ToArray()
+                      shown = buttons.Select(Function(b) b.Text).OrderBy(Function(s) s).ToArray()
+                      If buttons.Any(Function(b) b.Text = "Retry") Then buttons.First(Function(b) b.Text = "Retry").PerformClick() Else buttons.First().PerformClick()
+                  End Sub)
+        Using owner As New Form
+            Assert.Equal(MsgBoxResult.Retry, Dialogs.Gestione_MsgBox(owner, "ECT", "Try again?", MsgBoxStyle.RetryCancel, MessageBoxIcon.None))
+        End Using
+        Assert.Equal({"Cancel", "Retry"}, shown)
+    End Sub
+
+    <Fact>
     Public Sub ProgressBarTakesOnlyValuesWithinItsMaximum()
         Using bar As New BarForm("Working")
             bar.Show()
