@@ -97,6 +97,21 @@ Public Class MenuTests
     End Sub
 
     <Fact>
+    Public Sub EditPacketWithoutChangedBytesStillReachesTheMenu()
+        Dim handler As New ECTMainMenu.ClsWindowMessaging
+        Try
+            CalibrationEditing.CalibrationEditRegistry.ChangeBatches.Clear()
+            SendEditPacket(handler, 1303, {})
+            Dim batch = CalibrationEditing.CalibrationEditRegistry.ChangeBatches.Single()
+            Assert.Equal(CalibrationEditing.CalibrationEditRegistry.PacketKind.RecordEdit, batch.Kind)
+            Assert.Equal("MAP1", New String(batch.EditData.CalibrationDescriptor).Trim())
+        Finally
+            CalibrationEditing.CalibrationEditRegistry.ChangeBatches.Clear()
+            handler.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BarSpansTheWidthOfItsScreen()
         Using bar As New MainMenu.MainMenuForm
             bar.Show()
