@@ -208,11 +208,10 @@ Partial Public Class Calibration
             step1 = 1
             start1 = 0
             stop1 = 0
-            ' For 1-byte variables the second value's byte lands in index 1. Callers computing
-            ' valore2(1) * 256 + valore2(0) therefore get that byte times 256, while valore2(0)
-            ' stays 0 from the clear.
-            start2 = 1
-            stop2 = 1
+            ' For 1-byte variables each value's byte lands in index 0, and index 1 stays 0 from
+            ' the clear.
+            start2 = 0
+            stop2 = 0
         End If
         Array.Clear(valore1, 0, valore1.Length)
         L_IND = -1
