@@ -113,11 +113,11 @@ jmp:        ReadDescriptorBytes = success
                 End If
             Else
                 ' At any other width, the first value's byte goes to firstBytes(0) and the second
-                ' value's byte goes to secondBytes(1).
+                ' value's byte goes to secondBytes(0).
                 secondOffset = 1
                 stepValue = 1
                 firstStart = 0 : firstEnd = 0
-                secondStart = 1 : secondEnd = 1
+                secondStart = 0 : secondEnd = 0
             End If
 
             Array.Clear(firstBytes, 0, firstBytes.Length)
@@ -370,13 +370,12 @@ jmp:        UpdateRowScaling = result
                     secondValue = CDbl(CDbl(secondBytes(1)) * 256 + CDbl(secondBytes(0)))
                     baseValue = firstValue
                     countValue = secondValue
-                    ' Both raw values at zero mean no data, and the result is 0.
-                    If baseValue = 0 And countValue = 0 Then
+                    ' A base of zero means no data, and the result is 0.
+                    If baseValue = 0 Then
                         result = 0
                     Else
                         divider = CurrentDevice.Calibration(setIndex).OGGETTI_ARRAY(objectIndex).riga(4).ZN2
-                        ' A ZN2 of 0 is treated as 1. A base of 0 with a nonzero count yields
-                        ' infinity, because this is Double division.
+                        ' A ZN2 of 0 is treated as 1.
                         If divider = 0 Then divider = 1
                         ' Example: base 1000, count 2000, ZN1 1 and divider 1 give 15000000 * 2000
                         ' / 2000 = 15,000,000.
@@ -388,7 +387,7 @@ jmp:        UpdateRowScaling = result
                     secondValue = CDbl(CDbl(secondBytes(1)) * 256 + CDbl(secondBytes(0)))
                     baseValue = firstValue
                     countValue = secondValue
-                    If baseValue = 0 And countValue = 0 Then
+                    If baseValue = 0 Then
                         result = 0
                     Else
                         divider = CurrentDevice.Calibration(setIndex).OGGETTI_ARRAY(objectIndex).riga(4).ZN2
