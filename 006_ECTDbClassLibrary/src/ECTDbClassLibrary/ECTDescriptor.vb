@@ -2758,20 +2758,18 @@ GETFILEAGAIN:
                                             divisore = CDbl(r("ZN2"))
                                             If divisore = 0 Then divisore = 1
 
-                                            ' Two zero words give 0 for both limits. With words
+                                            ' A zero first word gives 0 for both limits. With words
                                             ' 1000 and 500, exponent 0 and divisor 1: min =
                                             ' 15000000 x 500 / 1000 = 7500000 and max = 7500000 +
-                                            ' 3840000000 / 1000 = 11340000. A zero first word with
-                                            ' a non-zero second word divides by zero in Double and
-                                            ' gives an infinite value.
-                                            If valore_alto = 0 And valore_basso = 0 Then
+                                            ' 3840000000 / 1000 = 11340000.
+                                            If valore_alto = 0 Then
                                                 limite_min = 0
                                             Else
                                                 limite_min = 15000000.0 * valore_basso / (valore_alto * 2 ^ esponente * divisore)
                                             End If
 
                                             Dim limite_max As Double
-                                            If valore_alto = 0 And valore_basso = 0 Then
+                                            If valore_alto = 0 Then
                                                 limite_max = 0
                                             Else
                                                 limite_max = limite_min + 3840000000.0 / (valore_alto * 2 ^ esponente * divisore)
