@@ -35,4 +35,29 @@ Public Class CalibrationFileTests
             Assert.Equal(map.Concat(Enumerable.Repeat(CByte(&HFF), 100)).ToArray(), image)
         Next
     End Sub
+
+    <Fact>
+    Public Sub HexSavedAcrossA64KPageKeepsEachByteAtItsAddress()
+        Dim map(39) As Byte
+        Call New Random(11).NextBytes(map)
+        Dim file = Path.Combine(Path.GetTempPath(), "map" & Guid.NewGuid().ToString("N") & ".HEX")
+        Dim message = ""
+        ' Start not 16-byte aligned, 8 bytes below the page boundary at &H10000.
+        Assert.True(CalibrationModule.SalvaBuffer(&HFFF8UL, file, map, 0, False, "ECU.XML", "MAP", "", message))
+
+        ' Intel HEX read back: type 04 gives the upper 16 address bits, type 00 carries the data.
+        Dim image As New Dictionary(Of ULong, Byte)
+        Dim upper As ULong = 0
+        For Each line In IO.File.ReadAllLines(file)
+            Dim record = Enumerable.Range(0, (line.Length - 1) \ 2).Select(Function(k) Convert.ToByte(line.Substring(1 + 2 * k, 2), 16)).ToArray()
+            If record(3) = 4 Then upper = (CULng(record(4)) << 24) Or (CULng(record(5)) << 16)
+            If record(3) = 0 Then
+                For k = 0 To record(0) - 1
+                    image.Add(upper + CULng(record(1)) * 256UL + record(2) + CULng(k), record(4 + k))
+                Next
+            End If
+        Next
+        Assert.Equal(Enumerable.Range(0, 40).Select(Function(k) &HFFF8UL + CULng(k)).ToArray(), image.Keys.OrderBy(Function(a) a).ToArray())
+        Assert.Equal(map, image.OrderBy(Function(p) p.Key).Select(Function(p) p.Value).ToArray())
+    End Sub
 End Class
