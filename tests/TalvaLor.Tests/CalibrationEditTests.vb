@@ -146,4 +146,19 @@ Public Class CalibrationEditTests
         Assert.True(Edit(modifier, 1, {(1, 1), (1, 2), (1, 3)}, bp1:={10, 20, 40}))
         Assert.Equal({1, 11, 31}, {1, 2, 3}.Select(Function(c) content.Vettore_visualizzato(0, 1, c)).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub LimitFormulaNamingAnUnknownVariableIsRefused()
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        Dim comm = ECTCommunicationModule.GetIps(False)(0).ECTCommObj
+        Dim calibration As New Calibration(1, comm, False, Nothing, Nothing, Nothing, LandaVik.LorneNex.AlterDeviceEnum.CanAlterDevice, New List(Of String))
+        Dim value As New OggettoDescrittoreClassFromDatabase With {.tipo = 1, .BytesSingolaVar = 2}
+        value.riga(2).indice_correlato = -1
+        value.riga(2).dtbFormula = "{GAIN} * #B"
+        calibration.OGGETTI_ARRAY = {Nothing, value}
+        ' The descriptor holds no variable GAIN: the conversion is refused, and returns.
+        Dim conversion = Threading.Tasks.Task.Run(Function() calibration.Calcola_conv_da_padre(0, 1, 2, New Dictionary(Of String, CalibrationValueStructureAndContent)))
+        Assert.True(conversion.Wait(TimeSpan.FromSeconds(20)))
+        Assert.False(conversion.Result)
+    End Sub
 End Class
