@@ -144,10 +144,10 @@ Module DeviceSettingsLoader
                 save_bitrate_Program_matched = True
                 If SavedDefinitionFile.Tables("PrgProgrammerHeader").Columns.Contains("KernelID") Then
                     ' KernelID + 80 (decimal) gives the kernel request id, and the answer id
-                    ' becomes "0x7a" followed by the KernelID in hex. For example, KernelID 3
-                    ' gives 83 ("0x53") and "0x7a3".
+                    ' is 0x7A0 plus KernelID, in hex. For example, KernelID 3 gives 83 ("0x53")
+                    ' and "0x7A3"; KernelID 16 gives "0x7B0".
                     CanAdrProg_value = CInt(Val(SavedDefinitionFile.Tables("PrgProgrammerHeader").Rows(0).Item("KernelID"))) + 80
-                    can_kernel_value = "0x7a" + Hex(SavedDefinitionFile.Tables("PrgProgrammerHeader").Rows(0).Item("KernelID"))
+                    can_kernel_value = "0x" + Hex(&H7A0 + CInt(Val(SavedDefinitionFile.Tables("PrgProgrammerHeader").Rows(0).Item("KernelID"))))
                 End If
             Else
                 save_bitrate_Program_matched = False
