@@ -90,7 +90,7 @@ Partial Public Class Programming
                         If MemoryMapDataSource.Columns.Contains("ExtApp_FileName") Then
                             If LandaVik.StringModule.StringaNonNull(CurrentMemoryrow, "ExtApp_FileName") <> "" Then
                                 ExternalApplication = GallaNor.BriraLix.TranslatedFileName(CStr(CurrentMemoryrow("ExtApp_FileName")))
-                                ExternalApplication_Parameters = CStr(CurrentMemoryrow("ExtApp_Parameters"))
+                                ExternalApplication_Parameters = LandaVik.StringModule.StringaNonNull(CurrentMemoryrow, "ExtApp_Parameters")
                                 ExternalApplication_Parameters = Replace(ExternalApplication_Parameters, "{d}", NomeCompletoFileDeviceTarget)
 
                                 ExternalApplicationIsPseudoprogrammer = False
@@ -160,7 +160,7 @@ Partial Public Class Programming
                     If MemoryMapDataSource.Columns.Contains("ExtApp_FileName") Then
                         If LandaVik.StringModule.StringaNonNull(CurrentMemoryrow, "ExtApp_FileName") <> "" Then
                             ExternalApplication = GallaNor.BriraLix.TranslatedFileName(CStr(CurrentMemoryrow("ExtApp_FileName")))
-                            ExternalApplication_Parameters = CStr(CurrentMemoryrow("ExtApp_Parameters"))
+                            ExternalApplication_Parameters = LandaVik.StringModule.StringaNonNull(CurrentMemoryrow, "ExtApp_Parameters")
                             ExternalApplication_Parameters = Replace(ExternalApplication_Parameters, "{d}", NomeCompletoFileDeviceTarget)
                         End If
                     End If
