@@ -1922,16 +1922,16 @@ Friend Class MainMenuForm
                 Dim cifratore As New GallaNor.Triple(passwd)
 
                 ' Archive path: the file is decrypted to CurrentProfile.xip in the temp ELVENO
-                ' folder, imported only on Yes or Ok, then deleted. Any exception is swallowed,
-                ' and a throw before the delete leaves the decrypted file behind.
+                ' folder, imported only on Yes or Ok, then deleted, also after a throw. Any
+                ' exception is swallowed.
                 If IsValidEncryptedArchive(cifratore, filepath(0)) Then
 
+                    Dim FileDecifrato As String = ""
                     Try
 
                         Dim contents As Byte() = System.IO.File.ReadAllBytes(filepath(0))
                         ' Decrypt the file.
                         Dim decrypted As Byte() = cifratore.DecryptBuffer(contents)
-                        Dim FileDecifrato As String
 
                         FileDecifrato = LandaVik.FileModule.GetTemporaryDirectory & "ELVENO\" & "CurrentProfile.xip"
                         My.Computer.FileSystem.WriteAllBytes(FileDecifrato, decrypted, False)
@@ -1943,9 +1943,9 @@ Friend Class MainMenuForm
                             MainMenuStartup.ImportProfileArchive(FileDecifrato, False, False)
                         End If
 
-                        System.IO.File.Delete(FileDecifrato)
-
                     Catch
+                    Finally
+                        If FileDecifrato <> "" Then LandaVik.FileModule.SafeKill(FileDecifrato)
                     End Try
 
                 Else
