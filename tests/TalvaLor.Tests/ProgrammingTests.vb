@@ -97,6 +97,25 @@ Public Class ProgrammingTests
         Assert.Empty(output)
         Assert.Contains("Image larger than the flash code area", errors.Last())
     End Sub
+
+    <Fact>
+    Public Sub PackageOfOneBlockIsCheckedAgainstItsChecksum()
+        ' A package index of one block (at 12, 4 bytes long) and the 16-bit byte sum of everything before it.
+        Dim package As Byte() = {1, 0, 0, 0, 12, 0, 0, 0, 4, 0, 0, 0, 9, 8, 7, 6, 47, 0}
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".hdp")
+        IO.File.WriteAllBytes(file, package)
+        Dim prog = NewProgramming()
+        Assert.True(prog.HDP_Or_CRP_IsWellFormed(file))
+
+        ' One byte of the block changed: the stored sum no longer matches.
+        package(13) = 0
+        IO.File.WriteAllBytes(file, package)
+        Assert.False(prog.HDP_Or_CRP_IsWellFormed(file))
+
+        ' Cut to two bytes, the block count reads as zero.
+        IO.File.WriteAllBytes(file, package.Take(2).ToArray())
+        Assert.False(prog.HDP_Or_CRP_IsWellFormed(file))
+    End Sub
     ' A device database with one learn-map area: 256 bytes at &H5000 of the ECU, written in pages of 16.
     Private Function WriteDevice() As String
         Dim ds As New DataSet("PRGECU")
