@@ -158,10 +158,12 @@ Partial Friend Class ChannelLinksForm
         ' Mostra il testo
         Dim point As System.Drawing.Point = MappaCollegamentiCanali.PointToClient(New System.Drawing.Point(e.X, e.Y))
         ' Turns the drop point into the row under it, taking scrolling into account. A drop
-        ' outside any row is ignored.
+        ' outside any row, or of text that is not one of that row's items, is ignored.
         Dim i As Integer = MappaCollegamentiCanali.HitTest(point.X, point.Y).RowIndex
         If i < 0 Then Exit Sub
-        MappaCollegamentiCanali.Rows(i).Cells(1).Value = e.Data.GetData(DataFormats.Text).ToString()
+        Dim Testo As String = e.Data.GetData(DataFormats.Text).ToString()
+        Dim Cella As DataGridViewComboBoxCell = TryCast(MappaCollegamentiCanali.Rows(i).Cells(1), DataGridViewComboBoxCell)
+        If Cella Is Nothing OrElse Cella.Items.Contains(Testo) Then MappaCollegamentiCanali.Rows(i).Cells(1).Value = Testo
     End Sub
 
 
