@@ -1299,10 +1299,9 @@ Namespace AppOptions
          ' reset.
          UpdateSizeLabels(calEditorIndex)
          ApplicationState.Calibrations(calEditorIndex).AlberoDescrittoreCaricato = False
-         ' The nodes are disposed and then cleared, so no node of the previous descriptor stays
+         ' The nodes are disposed and cleared, so no node of the previous descriptor stays
          ' alive.
          ApplicationState.CalibrationEditors(calEditorIndex).ElencoGruppiEOggettiTreeDEV.ClearAndDisposeAllNodes()
-         If ApplicationState.CalibrationEditors(calEditorIndex).ElencoGruppiEOggettiTreeDEV.Nodes.Count > 0 Then ApplicationState.CalibrationEditors(calEditorIndex).ElencoGruppiEOggettiTreeDEV.Nodes.Clear()
          ApplicationState.CalibrationEditors(calEditorIndex).ElencoGruppiEOggettiTreeDEV.Visible = False
          ApplicationState.CalibrationEditors(calEditorIndex).MainSplitContainer1.Panel2Collapsed = True
          ApplicationState.CalibrationEditors(calEditorIndex).SplitGridE2D.Panel2Collapsed = True

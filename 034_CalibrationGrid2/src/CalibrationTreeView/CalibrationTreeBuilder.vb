@@ -359,7 +359,6 @@ Namespace CalibrationTreeView
 				sortedTable = groupTable.DefaultView.ToTable()
 				groupTable.Dispose()
 				ApplicationState.CalibrationEditors(deviceIndex).ElencoGruppiEOggettiTreeDEV.ClearAndDisposeAllNodes()
-				If ApplicationState.CalibrationEditors(deviceIndex).ElencoGruppiEOggettiTreeDEV.Nodes.Count > 0 Then ApplicationState.CalibrationEditors(deviceIndex).ElencoGruppiEOggettiTreeDEV.Nodes.Clear()
 				rootNode = New DevComponents.AdvTree.Node(MenuTextHelper.GetMenuItemText("frmWinEditor", "ALL", Nothing)) With {
 					.Style = New DevComponents.DotNetBar.ElementStyle() With {
 					.Font = New Font(ApplicationState.CalibrationEditors(deviceIndex).ElencoGruppiEOggettiTreeDEV.Font.FontFamily, GallaNor.FontModule.GetCustomFontSize(ApplicationState.FontSize))}}
