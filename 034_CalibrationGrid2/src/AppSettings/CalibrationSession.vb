@@ -21,7 +21,6 @@ Imports IxneLor
 Imports FocusHelpers
 Imports ReportServices
 Imports StatusBarUpdates
-Imports TJDW1rqDmNK9v1rddAR
 
 Namespace CalibrationEditorCore
 Module CalibrationSession

@@ -1679,15 +1679,15 @@ Public Class Opener
 
             ListaDescrittori.Items.Clear()
             ApplicationState.Calibrations(finestra).DescriptorList.Clear()
-            Dim rowsNiFepT5jEs() As DataRow
-            ReDim rowsNiFepT5jEs(-1)
+            Dim descriptorRows() As DataRow
+            ReDim descriptorRows(-1)
 
             ' Keeps only rows whose Category equals the requested category. Example: category 2
             ' gives the filter "Category=2".
-            rowsNiFepT5jEs = dbdevice.Tables("CalibrationTypes").Select("Category=" & CStr(CInt(ApplicationState.Calibrations(windowIndex).Requested_Calibration_Category)))
+            descriptorRows = dbdevice.Tables("CalibrationTypes").Select("Category=" & CStr(CInt(ApplicationState.Calibrations(windowIndex).Requested_Calibration_Category)))
 
-            For i As Integer = 0 To rowsNiFepT5jEs.Length - 1
-                Dim newrow As DataRow = rowsNiFepT5jEs(i)
+            For i As Integer = 0 To descriptorRows.Length - 1
+                Dim newrow As DataRow = descriptorRows(i)
                 ListaDescrittori.Items.Add(newrow.Item("ID"))
                 ApplicationState.Calibrations(finestra).DescriptorList.Add(newrow.Item("ID").ToString)
             Next
