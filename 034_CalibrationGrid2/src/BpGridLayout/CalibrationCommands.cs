@@ -1,10 +1,10 @@
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 
-namespace pnKHLrMLkL1Wd3UYDQP
+namespace BpGridLayout
 {
     [StandardModule]
-    internal sealed partial class NDmiFiMxyEVjeLOBbJs
+    internal sealed partial class CalibrationCommands
     {
         private static int lastIndex;
         private static System.Windows.Forms.Control lastControl;
@@ -15,11 +15,11 @@ namespace pnKHLrMLkL1Wd3UYDQP
         private static long thirdValue;
         private static long fourthValue;
 
-        static NDmiFiMxyEVjeLOBbJs()
+        static CalibrationCommands()
         {
             HcnVRQBIVDoKL6u9ZLtQ.fWepGuBItMUBKRTvL6al.H8kBbayq0Ms();
-            NDmiFiMxyEVjeLOBbJs.lastIndex = -1;
-            NDmiFiMxyEVjeLOBbJs.lastControl = null;
+            CalibrationCommands.lastIndex = -1;
+            CalibrationCommands.lastControl = null;
         }
 
         /// <summary>
@@ -28,24 +28,24 @@ namespace pnKHLrMLkL1Wd3UYDQP
         /// </summary>
         public static void EnsureBp1Displayed(int e, int m)
         {
-            if (!l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.GetBp1IsDisplayed(m))
+            if (!App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.GetBp1IsDisplayed(m))
             {
                 // Rows below the view are reached one row at a time, re-checking visibility after
                 // each step, since the number of rows the view holds is not known here.
-                if (m > l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.GetFirstDisplayedBp1())
+                if (m > App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.GetFirstDisplayedBp1())
                 {
                     int attempts = 0;
                     do
                     {
-                        l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.SetFirstDisplayedBp1(checked(l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.GetFirstDisplayedBp1() + 1));
+                        App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.SetFirstDisplayedBp1(checked(App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.GetFirstDisplayedBp1() + 1));
                         attempts = checked(attempts + 1);
                     }
-                    while (!l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.GetBp1IsDisplayed(m) & attempts < 100);
+                    while (!App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.GetBp1IsDisplayed(m) & attempts < 100);
                 }
                 else
                 {
                     // A row above the view is made the first displayed row in one jump.
-                    l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.SetFirstDisplayedBp1(m);
+                    App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.SetFirstDisplayedBp1(m);
                 }
             }
         }
@@ -55,21 +55,21 @@ namespace pnKHLrMLkL1Wd3UYDQP
         /// </summary>
         public static void EnsureBp2Displayed(int e, int m)
         {
-            if (!l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.GetBp2IsDisplayed(m))
+            if (!App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.GetBp2IsDisplayed(m))
             {
-                if (m > l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.GetFirstDisplayedBp2())
+                if (m > App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.GetFirstDisplayedBp2())
                 {
                     int attempts = 0;
                     do
                     {
-                        l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.SetFirstDisplayedBp2(checked(l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.GetFirstDisplayedBp2() + 1));
+                        App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.SetFirstDisplayedBp2(checked(App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.GetFirstDisplayedBp2() + 1));
                         attempts = checked(attempts + 1);
                     }
-                    while (!l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.GetBp2IsDisplayed(m) & attempts < 100);
+                    while (!App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.GetBp2IsDisplayed(m) & attempts < 100);
                 }
                 else
                 {
-                    l20VV0LY3YrgHXWbb3m.eGfyerL2ou14b62y5Wb.tPfL9ZcQ4L[e].Grid_Filter.SetFirstDisplayedBp2(m);
+                    App.State.ApplicationState.CalibrationEditors[e].Grid_Filter.SetFirstDisplayedBp2(m);
                 }
             }
         }
