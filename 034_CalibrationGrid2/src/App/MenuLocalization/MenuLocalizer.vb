@@ -292,7 +292,7 @@ Module MenuLocalizer
 
                     ' Editors are translated before UpdateCalibrationMenus runs below, which then
                     ' sets visibility on the translated items. Their rows are in frmWinEditor, as
-                    ' when an editor is made (CalibC.8.vb).
+                    ' when an editor is made (CalibC.Construction.vb).
                     Call FormAndControlModule.Carico_lingua_form(SettingsDataSet, LanguageCode, CalibrationEditors(Indice), "frmWinEditor", False)
 
 
