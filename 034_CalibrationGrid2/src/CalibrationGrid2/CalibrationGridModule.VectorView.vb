@@ -195,7 +195,7 @@ Partial Module CalibrationGridModule
 			   CalibrationEditors(idx_Progetto).ToolStripVettore.Items("BUTTON40"), False)  'pagS------------------------------------
 
 		Dim StrReferenceChannel As String
-		StrReferenceChannel = CType(CType(oggetto.riga(3), RigaClass).ReferenceChannelStatTabOFactoryName, String)
+		StrReferenceChannel = oggetto.riga(3).ReferenceChannelStatTabOFactoryName
 
 		Calibrations(idx_Progetto).extern_animation_referenceOK = False
 
