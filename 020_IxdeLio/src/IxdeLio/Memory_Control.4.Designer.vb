@@ -1,6 +1,0 @@
-Namespace IxdeLio
-Partial Class Memory_Control
-    Inherits System.Windows.Forms.UserControl
-
-End Class
-End Namespace
