@@ -91,37 +91,37 @@ Partial Friend Class DeviceEditorForm
 
     ' The binding sources of the editors, as the refreshes dispose them.
     Friend Function GetValuesEditor() As BindingSource
-        Return GetMainSource()
+        Return GetValuesSource()
     End Function
     Friend Function GetTypesEditor() As BindingSource
-        Return GetSecondSource()
+        Return GetTypesSource()
     End Function
     Friend Function GetScalingsEditor() As BindingSource
-        Return GetThirdSource()
+        Return GetScalingsSource()
     End Function
     Friend Function GetIncrementsEditor() As BindingSource
-        Return GetFourthSource()
+        Return GetIncrementsSource()
     End Function
     Friend Function GetGroupsEditor() As BindingSource
-        Return GetFifthSource()
+        Return GetGroupsSource()
     End Function
     Friend Function GetLimitsEditor() As BindingSource
-        Return GetSixthSource()
+        Return GetLimitsSource()
     End Function
     Friend Function GetFormulasEditor() As BindingSource
-        Return GetSeventhSource()
+        Return GetFormulasSource()
     End Function
     Friend Function GetCurvesEditor() As BindingSource
-        Return GetEighthSource()
+        Return GetCurvesSource()
     End Function
     Friend Function GetMapsEditor() As BindingSource
-        Return GetNinthSource()
+        Return GetMapsSource()
     End Function
     Friend Function GetCuboidsEditor() As BindingSource
-        Return GetTenthSource()
+        Return GetCuboidsSource()
     End Function
     Friend Function GetMemoryMapEditor() As BindingSource
-        Return GetTwelfthSource()
+        Return GetMemoryMapSource()
     End Function
     Friend Function GetSharedAxesEditor() As BindingSource
         Return GetCalibrationBindingSource()

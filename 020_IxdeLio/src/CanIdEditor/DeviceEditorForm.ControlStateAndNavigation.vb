@@ -122,7 +122,7 @@ Partial Friend Class DeviceEditorForm
 
         ' And evaluates both sides, so the binding source is queried even when the navigator is
         ' disabled. The record is loaded only when Position + 1 does not exceed the list count.
-        If ControlRegistry.GetValues().Values_Navigator.Enabled = True And GetMainSource().List.Count >= GetMainSource().Position + 1 Then
+        If ControlRegistry.GetValues().Values_Navigator.Enabled = True And GetValuesSource().List.Count >= GetValuesSource().Position + 1 Then
 
             ControlRegistry.GetValues().LoadDataOfCurrentCalibrationValueRecord()
 
@@ -140,7 +140,7 @@ Partial Friend Class DeviceEditorForm
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 
 
-        If ControlRegistry.GetCurvesMain().MyNavigator.Enabled = True And GetEighthSource().List.Count >= GetEighthSource().Position + 1 Then
+        If ControlRegistry.GetCurvesMain().MyNavigator.Enabled = True And GetCurvesSource().List.Count >= GetCurvesSource().Position + 1 Then
 
             ControlRegistry.GetCurvesMain().LoadDataOfCurrentCalibrationArrayRecord()
 
@@ -155,7 +155,7 @@ Partial Friend Class DeviceEditorForm
 
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 
-        If ControlRegistry.GetMapsMain().MyNavigator.Enabled = True And GetNinthSource().List.Count >= GetNinthSource().Position + 1 Then
+        If ControlRegistry.GetMapsMain().MyNavigator.Enabled = True And GetMapsSource().List.Count >= GetMapsSource().Position + 1 Then
 
             ControlRegistry.GetMapsMain().LoadDataOfCurrentCalibrationArrayRecord()
 
@@ -171,7 +171,7 @@ Partial Friend Class DeviceEditorForm
         If CalibrationImporter.ShowDetails = True Then Exit Sub
 
 
-        If ControlRegistry.GetCuboidsMain().MyNavigator.Enabled = True And GetTenthSource().List.Count >= GetTenthSource().Position + 1 Then
+        If ControlRegistry.GetCuboidsMain().MyNavigator.Enabled = True And GetCuboidsSource().List.Count >= GetCuboidsSource().Position + 1 Then
 
             ControlRegistry.GetCuboidsMain().LoadDataOfCurrentCalibrationArrayRecord()
 

@@ -8,12 +8,12 @@ Partial Class DeviceEditorForm
     Public DeviceEditorFontDialog As System.Windows.Forms.FontDialog
     Friend WithEvents salvaToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents BackToDeviceList As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _mainSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _valuesSource As System.Windows.Forms.BindingSource
     Friend WithEvents _typesSource As System.Windows.Forms.BindingSource
-    Friend WithEvents _thirdSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _scalingsSource As System.Windows.Forms.BindingSource
     Friend WithEvents _incrementsSource As System.Windows.Forms.BindingSource
     Friend WithEvents _groupsSource As System.Windows.Forms.BindingSource
-    Friend WithEvents _sixthSource As System.Windows.Forms.BindingSource
+    Friend WithEvents _limitsSource As System.Windows.Forms.BindingSource
     Friend WithEvents _formulasSource As System.Windows.Forms.BindingSource
     Friend WithEvents _curvesSource As System.Windows.Forms.BindingSource
     Friend WithEvents _mapsSource As System.Windows.Forms.BindingSource

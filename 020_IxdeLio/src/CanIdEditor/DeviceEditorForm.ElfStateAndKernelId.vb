@@ -212,7 +212,7 @@ Partial Friend Class DeviceEditorForm
         If ControlRegistry.GetChannels() Is Nothing Then Exit Sub
         If CalibrationImporter.ShowDetails Then Exit Sub
         ' Count >= Position + 1 keeps Position below Count; with 5 items positions 0 to 4 pass.
-        If ControlRegistry.GetChannels().ChannelsNavigator.Enabled And GetEleventhSource().List.Count >= GetEleventhSource().Position + 1 Then
+        If ControlRegistry.GetChannels().ChannelsNavigator.Enabled And GetChannelsSource().List.Count >= GetChannelsSource().Position + 1 Then
             CalibrationImporter.LoadChannelDetails()
         End If
     End Sub

@@ -147,19 +147,19 @@ Partial Friend Class DeviceEditorForm
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetMapsMain() Is Nothing Then Exit Sub
 		' The pane is shown only while its source has items.
-		ControlRegistry.GetMapsMain().ArraysMainSplitterContainer.Visible = GetNinthSource().List.Count > 0
+		ControlRegistry.GetMapsMain().ArraysMainSplitterContainer.Visible = GetMapsSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateSecondArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetCuboidsMain() Is Nothing Then Exit Sub
-		ControlRegistry.GetCuboidsMain().ArraysMainSplitterContainer.Visible = GetTenthSource().List.Count > 0
+		ControlRegistry.GetCuboidsMain().ArraysMainSplitterContainer.Visible = GetCuboidsSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateThirdArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetCurvesMain() Is Nothing Then Exit Sub
-		ControlRegistry.GetCurvesMain().ArraysMainSplitterContainer.Visible = GetEighthSource().List.Count > 0
+		ControlRegistry.GetCurvesMain().ArraysMainSplitterContainer.Visible = GetCurvesSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateFourthArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles CalibrationBindingSource.CurrentChanged
@@ -171,13 +171,13 @@ Partial Friend Class DeviceEditorForm
 	Private Sub UpdateValuesSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetValues() Is Nothing Then Exit Sub
-		ControlRegistry.GetValues().ValuesMainSplitContainer.Visible = GetMainSource().List.Count > 0
+		ControlRegistry.GetValues().ValuesMainSplitContainer.Visible = GetValuesSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetChannels() Is Nothing Then Exit Sub
-		ControlRegistry.GetChannels().ChannelsMainSplitContainer.Visible = GetEleventhSource().List.Count > 0
+		ControlRegistry.GetChannels().ChannelsMainSplitContainer.Visible = GetChannelsSource().List.Count > 0
 	End Sub
 
 	Private Sub UpdateVirtualChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles IdListBindingSource.CurrentChanged

@@ -2,8 +2,8 @@ Namespace CanIdEditor
 Partial Class DeviceEditorForm
     Inherits System.Windows.Forms.Form
 
-    Friend Overridable Function GetMainSource() As System.Windows.Forms.BindingSource
-        Return _mainSource
+    Friend Overridable Function GetValuesSource() As System.Windows.Forms.BindingSource
+        Return _valuesSource
     End Function
 
     ''' <summary>
@@ -11,7 +11,7 @@ Partial Class DeviceEditorForm
     ''' at a time. The getters take no lock.
     ''' </summary>
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetMainSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetValuesSource(value As System.Windows.Forms.BindingSource)
         ' New delegates are built on every call. RemoveHandler still detaches the earlier
         ' subscription because .NET delegates compare equal when they share the same target and
         ' method.
@@ -19,89 +19,89 @@ Partial Class DeviceEditorForm
         Dim currentHandler As New System.EventHandler(AddressOf UpdateValuesSplitterVisibility)
         ' Detach from the old source before overwriting the field. Otherwise it would keep raising
         ' into this form and keep the form referenced after it is replaced.
-        Dim source As System.Windows.Forms.BindingSource = _mainSource
+        Dim source As System.Windows.Forms.BindingSource = _valuesSource
         If source IsNot Nothing Then
             RemoveHandler source.PositionChanged, positionHandler
             RemoveHandler source.CurrentChanged, currentHandler
         End If
         ' Assigning the same source again removes and then re-adds the handlers, so they are never
         ' subscribed twice. Assigning Nothing only detaches.
-        _mainSource = value
-        source = _mainSource
+        _valuesSource = value
+        source = _valuesSource
         If source IsNot Nothing Then
             AddHandler source.PositionChanged, positionHandler
             AddHandler source.CurrentChanged, currentHandler
         End If
     End Sub
 
-    Friend Overridable Function GetSecondSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetTypesSource() As System.Windows.Forms.BindingSource
         Return _typesSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetSecondSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetTypesSource(value As System.Windows.Forms.BindingSource)
         ' No events are wired to this source, so replacing it only overwrites the field and leaves
         ' any previous source untouched.
         _typesSource = value
     End Sub
 
-    Friend Overridable Function GetThirdSource() As System.Windows.Forms.BindingSource
-        Return _thirdSource
+    Friend Overridable Function GetScalingsSource() As System.Windows.Forms.BindingSource
+        Return _scalingsSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetThirdSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetScalingsSource(value As System.Windows.Forms.BindingSource)
         ' No events are wired here, so a new source simply overwrites the field.
-        _thirdSource = value
+        _scalingsSource = value
     End Sub
 
-    Friend Overridable Function GetFourthSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetIncrementsSource() As System.Windows.Forms.BindingSource
         Return _incrementsSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetFourthSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetIncrementsSource(value As System.Windows.Forms.BindingSource)
         ' No events are wired here, so a new source simply overwrites the field.
         _incrementsSource = value
     End Sub
 
-    Friend Overridable Function GetFifthSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetGroupsSource() As System.Windows.Forms.BindingSource
         Return _groupsSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetFifthSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetGroupsSource(value As System.Windows.Forms.BindingSource)
         ' No events are wired here, so a new source simply overwrites the field.
         _groupsSource = value
     End Sub
 
-    Friend Overridable Function GetSixthSource() As System.Windows.Forms.BindingSource
-        Return _sixthSource
+    Friend Overridable Function GetLimitsSource() As System.Windows.Forms.BindingSource
+        Return _limitsSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetSixthSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetLimitsSource(value As System.Windows.Forms.BindingSource)
         ' No events are wired here, so a new source simply overwrites the field.
-        _sixthSource = value
+        _limitsSource = value
     End Sub
 
-    Friend Overridable Function GetSeventhSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetFormulasSource() As System.Windows.Forms.BindingSource
         Return _formulasSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetSeventhSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetFormulasSource(value As System.Windows.Forms.BindingSource)
         ' No events are wired here, so a new source simply overwrites the field.
         _formulasSource = value
     End Sub
 
-    Friend Overridable Function GetEighthSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetCurvesSource() As System.Windows.Forms.BindingSource
         Return _curvesSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetEighthSource(value As System.Windows.Forms.BindingSource)
-        ' Same detach-then-attach order as the main source. Position changes drive array
+    Friend Overridable Sub SetCurvesSource(value As System.Windows.Forms.BindingSource)
+        ' Same detach-then-attach order as the values source. Position changes drive array
         ' navigation, and current-item changes drive the third arrays splitter.
         Dim positionHandler As New System.EventHandler(AddressOf OnCalibrationArrayNavigation)
         Dim currentHandler As New System.EventHandler(AddressOf UpdateThirdArraysSplitterVisibility)
@@ -118,12 +118,12 @@ Partial Class DeviceEditorForm
         End If
     End Sub
 
-    Friend Overridable Function GetNinthSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetMapsSource() As System.Windows.Forms.BindingSource
         Return _mapsSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetNinthSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetMapsSource(value As System.Windows.Forms.BindingSource)
         ' Unlike the other wired sources, this one listens to DataSourceChanged, not
         ' CurrentChanged. Splitter visibility is refreshed when the list behind the source is
         ' replaced, not when the current map moves.
@@ -142,12 +142,12 @@ Partial Class DeviceEditorForm
         End If
     End Sub
 
-    Friend Overridable Function GetTenthSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetCuboidsSource() As System.Windows.Forms.BindingSource
         Return _cuboidsSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetTenthSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetCuboidsSource(value As System.Windows.Forms.BindingSource)
         ' Same detach-then-attach order. Position changes drive cuboid navigation, and
         ' current-item changes drive the second arrays splitter.
         Dim positionHandler As New System.EventHandler(AddressOf OnCalibrationCuboidNavigation)
@@ -165,12 +165,12 @@ Partial Class DeviceEditorForm
         End If
     End Sub
 
-    Friend Overridable Function GetEleventhSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetChannelsSource() As System.Windows.Forms.BindingSource
         Return _channelsSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetEleventhSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetChannelsSource(value As System.Windows.Forms.BindingSource)
         ' Same detach-then-attach order. Position changes go to OnChannelsNavigatorMoveNext, and
         ' current-item changes drive the channels splitter.
         Dim positionHandler As New System.EventHandler(AddressOf OnChannelsNavigatorMoveNext)
@@ -188,12 +188,12 @@ Partial Class DeviceEditorForm
         End If
     End Sub
 
-    Friend Overridable Function GetTwelfthSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetMemoryMapSource() As System.Windows.Forms.BindingSource
         Return _memoryMapSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetTwelfthSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetMemoryMapSource(value As System.Windows.Forms.BindingSource)
         ' No events are wired here, so a new source simply overwrites the field.
         _memoryMapSource = value
     End Sub
@@ -208,12 +208,12 @@ Partial Class DeviceEditorForm
         _helpTips = value
     End Sub
 
-    Friend Overridable Function GetThirteenthSource() As System.Windows.Forms.BindingSource
+    Friend Overridable Function GetMemoryDownloadSource() As System.Windows.Forms.BindingSource
         Return _memoryDownloadSource
     End Function
 
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
-    Friend Overridable Sub SetThirteenthSource(value As System.Windows.Forms.BindingSource)
+    Friend Overridable Sub SetMemoryDownloadSource(value As System.Windows.Forms.BindingSource)
         ' No events are wired here, so a new source simply overwrites the field.
         _memoryDownloadSource = value
     End Sub

@@ -42,13 +42,13 @@ Partial Module CalibrationImporter
             Dim mapsSource As New BindingSource()
             mapsSource.DataSource = mapsView
             ' Each call creates a new BindingSource that replaces the previous one. It must be
-            ' stored here before the navigator and grid read it back through GetNinthSource below.
-            editorForm.SetNinthSource(mapsSource)
+            ' stored here before the navigator and grid read it back through GetMapsSource below.
+            editorForm.SetMapsSource(mapsSource)
 
             'imposto la datasource per il navigator
-            ControlRegistry.GetMapsMain().MyNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetNinthSource()
+            ControlRegistry.GetMapsMain().MyNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetMapsSource()
             ControlRegistry.GetMapsMain().MyNavigator.Refresh()
-            BindArrayTypeControl(ControlRegistry.GetMapsMain(), EditorStartup.CurrentDescriptor.GetNinthSource(), ControlRegistry.GetMapsMain().MyNavigator)
+            BindArrayTypeControl(ControlRegistry.GetMapsMain(), EditorStartup.CurrentDescriptor.GetMapsSource(), ControlRegistry.GetMapsMain().MyNavigator)
 
             'imposto la proprieta' enable del button per eliminare i link ad un gruppo
             ControlRegistry.GetMapsMain().eliminaLinkAGruppo.Enabled = (ControlRegistry.GetMapsMain().Groups.SelectedRows.Count > 0)
@@ -84,7 +84,7 @@ Partial Module CalibrationImporter
 
     ''' <summary>
     ''' Same sequence as LoadMaps, here for CalibrationCurves with one breakpoint editor. The
-    ''' binding source is kept through SetEighthSource.
+    ''' binding source is kept through SetCurvesSource.
     ''' </summary>
     Public Sub LoadCurves()
         ControlRegistry.EditorFlag17 = False
@@ -102,12 +102,12 @@ Partial Module CalibrationImporter
             Dim editorForm As DeviceEditorForm = EditorStartup.CurrentDescriptor
             Dim curvesSource As New BindingSource()
             curvesSource.DataSource = curvesView
-            editorForm.SetEighthSource(curvesSource)
+            editorForm.SetCurvesSource(curvesSource)
 
             'imposto la datasource per il navigator
-            ControlRegistry.GetCurvesMain().MyNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetEighthSource()
+            ControlRegistry.GetCurvesMain().MyNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetCurvesSource()
             ControlRegistry.GetCurvesMain().MyNavigator.Refresh()
-            BindArrayTypeControl(ControlRegistry.GetCurvesMain(), EditorStartup.CurrentDescriptor.GetEighthSource(), ControlRegistry.GetCurvesMain().MyNavigator)
+            BindArrayTypeControl(ControlRegistry.GetCurvesMain(), EditorStartup.CurrentDescriptor.GetCurvesSource(), ControlRegistry.GetCurvesMain().MyNavigator)
 
             'imposto la proprieta' enable del button per eliminare i link ad un gruppo
             ControlRegistry.GetCurvesMain().eliminaLinkAGruppo.Enabled = (ControlRegistry.GetCurvesMain().Groups.SelectedRows.Count > 0)
@@ -301,10 +301,10 @@ Partial Module CalibrationImporter
             Dim editorForm As DeviceEditorForm = EditorStartup.CurrentDescriptor
             Dim valuesSource As New BindingSource()
             valuesSource.DataSource = valuesView
-            editorForm.SetMainSource(valuesSource)
+            editorForm.SetValuesSource(valuesSource)
 
             'imposto il binding source per il nuovo navigator
-            ControlRegistry.GetValues().Values_Navigator.BindingSource = EditorStartup.CurrentDescriptor.GetMainSource()
+            ControlRegistry.GetValues().Values_Navigator.BindingSource = EditorStartup.CurrentDescriptor.GetValuesSource()
             ControlRegistry.GetValues().Values_Navigator.Refresh()
 
             ' Unlike the array loaders, EditorFlag16 goes True before BindSuperGrid and before the
@@ -312,7 +312,7 @@ Partial Module CalibrationImporter
             ControlRegistry.EditorFlag16 = True
 
             'aggiorno il database wizard del column supergrid
-            BindSuperGrid(ControlRegistry.GetValues().VALUES_ALL, EditorStartup.CurrentDescriptor.GetMainSource())
+            BindSuperGrid(ControlRegistry.GetValues().VALUES_ALL, EditorStartup.CurrentDescriptor.GetValuesSource())
 
             EditorStartup.CurrentDescriptor.Values_Sfondo.Visible = True
 

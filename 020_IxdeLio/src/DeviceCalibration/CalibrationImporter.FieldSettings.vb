@@ -32,10 +32,10 @@ Partial Module CalibrationImporter
             ' control bound to the table's DefaultView.
             ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationCuboids").DefaultView.RowFilter = "CalibrationTypeID='" & Replace(ActiveDevice.CurrentDevice.NomeDesAttivo, "'", "''") & "'"
             Dim MyCalibrationDataView As DataView = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationCuboids").DefaultView
-            EditorStartup.CurrentDescriptor.SetTenthSource(New BindingSource With {.DataSource = MyCalibrationDataView})
-            ControlRegistry.GetCuboidsMain().MyNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetTenthSource()
+            EditorStartup.CurrentDescriptor.SetCuboidsSource(New BindingSource With {.DataSource = MyCalibrationDataView})
+            ControlRegistry.GetCuboidsMain().MyNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetCuboidsSource()
             ControlRegistry.GetCuboidsMain().MyNavigator.Refresh()
-            BindArrayTypeControl(ControlRegistry.GetCuboidsMain(), EditorStartup.CurrentDescriptor.GetTenthSource(), ControlRegistry.GetCuboidsMain().MyNavigator)
+            BindArrayTypeControl(ControlRegistry.GetCuboidsMain(), EditorStartup.CurrentDescriptor.GetCuboidsSource(), ControlRegistry.GetCuboidsMain().MyNavigator)
             ControlRegistry.GetCuboidsMain().eliminaLinkAGruppo.Enabled = (ControlRegistry.GetCuboidsMain().Groups.SelectedRows.Count > 0)
             ControlRegistry.GetCuboidsMain().AggiornaVariabiliModificabiliBpArray(ControlRegistry.GetCuboidsVar(), "Var_")
             ControlRegistry.GetCuboidsMain().AggiornaVariabiliModificabiliBpArray(ControlRegistry.GetCuboidsBp1(), "BreakPoint1_")

@@ -290,8 +290,8 @@ Partial Module CalibrationImporter
         ' return value is always 0.
         Dim bs As New BindingSource
         bs.DataSource = dTb.DefaultView
-        DeviceEditorHost.EditorStartup.CurrentDescriptor.SetMainSource(bs)
-        lbl.Visible = (DeviceEditorHost.EditorStartup.CurrentDescriptor.GetMainSource().List.Count > 0)
+        DeviceEditorHost.EditorStartup.CurrentDescriptor.SetValuesSource(bs)
+        lbl.Visible = (DeviceEditorHost.EditorStartup.CurrentDescriptor.GetValuesSource().List.Count > 0)
         Return 0
     End Function
 

@@ -242,8 +242,8 @@ Partial Module CalibrationImporter
         ' set.
         Dim NewBindingSource As New BindingSource()
         NewBindingSource.DataSource = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("TabDownloadAddresses")
-        EditorStartup.CurrentDescriptor.SetThirteenthSource(NewBindingSource)
-        MemoryDownloadControl.MemoryDownloadNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetThirteenthSource()
+        EditorStartup.CurrentDescriptor.SetMemoryDownloadSource(NewBindingSource)
+        MemoryDownloadControl.MemoryDownloadNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetMemoryDownloadSource()
         MemoryDownloadControl.MemoryDownloadNavigator.Refresh()
         ControlRegistry.EditorFlag07 = True
 

@@ -42,23 +42,23 @@ Partial Module CalibrationImporter
                 Dim m_DataRow As System.Data.DataRow
                 Dim m_SrcBindingSource As New BindingSource
                 m_SrcBindingSource.DataSource = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationTypes")
-                EditorStartup.CurrentDescriptor.SetSecondSource(m_SrcBindingSource)
+                EditorStartup.CurrentDescriptor.SetTypesSource(m_SrcBindingSource)
 
-                ControlRegistry.GetTypes().TypesNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetSecondSource()
+                ControlRegistry.GetTypes().TypesNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetTypesSource()
                 ' Forza la creazione del bindingmanagerbase
                 ControlRegistry.GetTypes().TypesNavigator.Refresh()
 
                 ControlRegistry.GetTypes().TYPE_CODE.DataBindings.Clear()
-                ControlRegistry.GetTypes().TYPE_CODE.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSecondSource(), "ID")
+                ControlRegistry.GetTypes().TYPE_CODE.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetTypesSource(), "ID")
 
                 ControlRegistry.GetTypes().TYPE_ADDRESS.DataBindings.Clear()
-                ControlRegistry.GetTypes().TYPE_ADDRESS.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSecondSource(), "Address")
+                ControlRegistry.GetTypes().TYPE_ADDRESS.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetTypesSource(), "Address")
 
                 ControlRegistry.GetTypes().TYPE_VARIABLENAME.DataBindings.Clear()
-                ControlRegistry.GetTypes().TYPE_VARIABLENAME.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSecondSource(), "FactoryName")
+                ControlRegistry.GetTypes().TYPE_VARIABLENAME.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetTypesSource(), "FactoryName")
 
                 ControlRegistry.GetTypes().TYPE_CATEGORY.DataBindings.Clear()
-                ControlRegistry.GetTypes().TYPE_CATEGORY.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSecondSource(), "Category")
+                ControlRegistry.GetTypes().TYPE_CATEGORY.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetTypesSource(), "Category")
 
                 ' Only the column name is stored in Tag; no data binding is added for this field
                 ' here.
@@ -66,7 +66,7 @@ Partial Module CalibrationImporter
 
 
                 ControlRegistry.GetTypes().TYPE_NOTES.DataBindings.Clear()
-                ControlRegistry.GetTypes().TYPE_NOTES.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSecondSource(), "Notes")
+                ControlRegistry.GetTypes().TYPE_NOTES.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetTypesSource(), "Notes")
                 ControlRegistry.GetTypes().TYPE_NOTES.Tag = "Notes"
 
                 ControlRegistry.GetTypes().TYPE_RELATEDEXTENSION.Tag = "CustomDescriptorCalibrationExtension"
@@ -91,8 +91,8 @@ Partial Module CalibrationImporter
                 ' With an empty table the navigator gets an empty source so it shows no records.
                 ' NomeDesAttivo and CategoriaDesAttivo are not touched here and keep their
                 ' previous values.
-                EditorStartup.CurrentDescriptor.SetSecondSource(New BindingSource)
-                ControlRegistry.GetTypes().TypesNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetSecondSource()
+                EditorStartup.CurrentDescriptor.SetTypesSource(New BindingSource)
+                ControlRegistry.GetTypes().TypesNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetTypesSource()
                 ControlRegistry.GetTypes().TypesNavigator.Refresh()
             End If
         End If
@@ -150,10 +150,10 @@ Partial Module CalibrationImporter
             Dim m_SrcBindingSource As New BindingSource
             m_SrcBindingSource.DataSource = aSourceView
 
-            EditorStartup.CurrentDescriptor.SetSixthSource(m_SrcBindingSource)
+            EditorStartup.CurrentDescriptor.SetLimitsSource(m_SrcBindingSource)
 
             ' In questo modo funzionano le cose
-            ControlRegistry.GetLimits().Limits_Navigator.BindingSource = EditorStartup.CurrentDescriptor.GetSixthSource()
+            ControlRegistry.GetLimits().Limits_Navigator.BindingSource = EditorStartup.CurrentDescriptor.GetLimitsSource()
             ControlRegistry.GetLimits().Limits_Navigator.Refresh()
 
             ControlRegistry.EditorFlag14 = True
@@ -162,31 +162,31 @@ Partial Module CalibrationImporter
             ' ********************************
 
             ControlRegistry.GetLimits().LIMITS_FACTORYNAME.DataBindings.Clear()
-            ControlRegistry.GetLimits().LIMITS_FACTORYNAME.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSixthSource(), "FactoryName")
+            ControlRegistry.GetLimits().LIMITS_FACTORYNAME.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetLimitsSource(), "FactoryName")
 
             ControlRegistry.GetLimits().LIMITS_ADDRESS.DataBindings.Clear()
-            ControlRegistry.GetLimits().LIMITS_ADDRESS.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSixthSource(), "Address")
+            ControlRegistry.GetLimits().LIMITS_ADDRESS.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetLimitsSource(), "Address")
 
             ControlRegistry.GetLimits().LIMITS_NBYTE.DataBindings.Clear()
-            ControlRegistry.GetLimits().LIMITS_NBYTE.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSixthSource(), "NByte")
+            ControlRegistry.GetLimits().LIMITS_NBYTE.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetLimitsSource(), "NByte")
 
             ControlRegistry.GetLimits().LIMITS_OFFSETBYTES.DataBindings.Clear()
-            ControlRegistry.GetLimits().LIMITS_OFFSETBYTES.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSixthSource(), "OffsetByte")
+            ControlRegistry.GetLimits().LIMITS_OFFSETBYTES.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetLimitsSource(), "OffsetByte")
 
             ControlRegistry.GetLimits().LIMITS_XDEN1.DataBindings.Clear()
-            ControlRegistry.GetLimits().LIMITS_XDEN1.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSixthSource(), "XD1")
+            ControlRegistry.GetLimits().LIMITS_XDEN1.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetLimitsSource(), "XD1")
 
             ControlRegistry.GetLimits().LIMITS_XDEN2.DataBindings.Clear()
-            ControlRegistry.GetLimits().LIMITS_XDEN2.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSixthSource(), "XD2")
+            ControlRegistry.GetLimits().LIMITS_XDEN2.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetLimitsSource(), "XD2")
 
             ControlRegistry.GetLimits().LIMITS_ZNUM1.DataBindings.Clear()
-            ControlRegistry.GetLimits().LIMITS_ZNUM1.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSixthSource(), "ZN1")
+            ControlRegistry.GetLimits().LIMITS_ZNUM1.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetLimitsSource(), "ZN1")
 
             ControlRegistry.GetLimits().LIMITS_ZNUM2.DataBindings.Clear()
-            ControlRegistry.GetLimits().LIMITS_ZNUM2.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSixthSource(), "ZN2")
+            ControlRegistry.GetLimits().LIMITS_ZNUM2.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetLimitsSource(), "ZN2")
 
             ControlRegistry.GetLimits().OpenVariable.DataBindings.Clear()
-            ControlRegistry.GetLimits().OpenVariable.DataBindings.Add("Checked", EditorStartup.CurrentDescriptor.GetSixthSource(), "Open")
+            ControlRegistry.GetLimits().OpenVariable.DataBindings.Add("Checked", EditorStartup.CurrentDescriptor.GetLimitsSource(), "Open")
 
             ' The Tag holds a per-language column name, built by appending the selected language
             ' to the prefix.
@@ -194,12 +194,12 @@ Partial Module CalibrationImporter
             ControlRegistry.GetLimits().LIMITS_DESCRIPTION.Tag = "DescL" & IxdeLio.Generico.SharedVars.extern_Selected_Language
 
             ' Carica la seconda griglia
-            LoadLimitsGrid(ControlRegistry.GetLimits().LIMITS_ALL, EditorStartup.CurrentDescriptor.GetSixthSource(), ControlRegistry.GetLimits())
+            LoadLimitsGrid(ControlRegistry.GetLimits().LIMITS_ALL, EditorStartup.CurrentDescriptor.GetLimitsSource(), ControlRegistry.GetLimits())
 
             ControlRegistry.GetLimits().LIMITS_ALL.Columns("Open").Visible = False
 
             ' in funzione del conto dei records, rendo visibile lo sfondo limits
-            EditorStartup.CurrentDescriptor.Limits_Sfondo.Visible = EditorStartup.CurrentDescriptor.GetSixthSource().List.Count > 0
+            EditorStartup.CurrentDescriptor.Limits_Sfondo.Visible = EditorStartup.CurrentDescriptor.GetLimitsSource().List.Count > 0
 
             EditorStartup.CurrentDescriptor.TabPageCalibrationLimits.Enabled = True
 
@@ -238,16 +238,16 @@ Partial Module CalibrationImporter
             Dim m_SrcBindingSource As New BindingSource
             m_SrcBindingSource.DataSource = aSourceView
 
-            EditorStartup.CurrentDescriptor.SetSeventhSource(m_SrcBindingSource)
+            EditorStartup.CurrentDescriptor.SetFormulasSource(m_SrcBindingSource)
 
             ' In questo modo funzionano le cose
-            ControlRegistry.GetFormulas().Formulas_Navigator.BindingSource = EditorStartup.CurrentDescriptor.GetSeventhSource()
+            ControlRegistry.GetFormulas().Formulas_Navigator.BindingSource = EditorStartup.CurrentDescriptor.GetFormulasSource()
             ControlRegistry.GetFormulas().Formulas_Navigator.Refresh()
 
             ControlRegistry.EditorFlag15 = True
 
             ControlRegistry.GetFormulas().FORMULA_ID.DataBindings.Clear()
-            ControlRegistry.GetFormulas().FORMULA_ID.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetSeventhSource(), "ID")
+            ControlRegistry.GetFormulas().FORMULA_ID.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetFormulasSource(), "ID")
 
             With ControlRegistry.GetFormulas().Formula_DATAGRID
                 ' Auto-generation is turned off before DataSource is assigned, so only the four

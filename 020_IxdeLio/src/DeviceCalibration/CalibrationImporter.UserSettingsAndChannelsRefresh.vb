@@ -228,15 +228,15 @@ Partial Module CalibrationImporter
 
         Dim myBindingSourcePickerChannels As New BindingSource
         myBindingSourcePickerChannels.DataSource = CHANNELS_VIEW
-        EditorStartup.CurrentDescriptor.SetEleventhSource(myBindingSourcePickerChannels)
+        EditorStartup.CurrentDescriptor.SetChannelsSource(myBindingSourcePickerChannels)
 
-        ControlRegistry.GetChannels().ChannelsNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetEleventhSource()
+        ControlRegistry.GetChannels().ChannelsNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetChannelsSource()
 
         ControlRegistry.GetChannels().ChannelsNavigator.Enabled = True
 
         ' The grid is bound only after the navigator has its source, and column sorting is cleared
         ' after the grid is bound.
-        BindSuperGrid(ControlRegistry.GetChannels().CHANNELS_ALL, EditorStartup.CurrentDescriptor.GetEleventhSource())
+        BindSuperGrid(ControlRegistry.GetChannels().CHANNELS_ALL, EditorStartup.CurrentDescriptor.GetChannelsSource())
 
         ResetSuperGridColumnSort(ControlRegistry.GetChannels().CHANNELS_ALL)
 
