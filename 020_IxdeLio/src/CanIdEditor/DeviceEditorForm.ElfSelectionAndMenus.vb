@@ -222,7 +222,7 @@ eldev_skipcheck:
     End Sub
 
 
-    Private Sub OnHelpButtonClick(sender As Object, e As EventArgs) Handles salvaToolStripMenuItem.Click
+    Private Sub OnSaveMenuItemClick(sender As Object, e As EventArgs) Handles salvaToolStripMenuItem.Click
 
         CalibrationImporter.SaveDeviceDatabase()
 
@@ -232,49 +232,49 @@ eldev_skipcheck:
     ''' Typing and list selection on each bit-rate field both run the same sync, followed by the
     ''' difference highlight.
     ''' </summary>
-    Private Sub OnFirstMenuItemClick(sender As Object, e As EventArgs) Handles BitRate_Kernel.TextChanged
+    Private Sub BitRate_Kernel_TextChanged(sender As Object, e As EventArgs) Handles BitRate_Kernel.TextChanged
 
         SyncKernelBitRates()
         HighlightDifferingRates()
 
     End Sub
 
-    Private Sub OnSecondMenuItemClick(sender As Object, e As EventArgs) Handles BitRate_Kernel.SelectedIndexChanged
+    Private Sub BitRate_Kernel_SelectedIndexChanged(sender As Object, e As EventArgs) Handles BitRate_Kernel.SelectedIndexChanged
 
         SyncKernelBitRates()
         HighlightDifferingRates()
 
     End Sub
 
-    Private Sub OnThirdMenuItemClick(sender As Object, e As EventArgs) Handles DataBitRate_Kernel.TextChanged
+    Private Sub DataBitRate_Kernel_TextChanged(sender As Object, e As EventArgs) Handles DataBitRate_Kernel.TextChanged
 
         SyncKernelDataBitRate()
         HighlightDifferingRates()
 
     End Sub
 
-    Private Sub OnFourthMenuItemClick(sender As Object, e As EventArgs) Handles DataBitRate_Kernel.SelectedIndexChanged
+    Private Sub DataBitRate_Kernel_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DataBitRate_Kernel.SelectedIndexChanged
 
         SyncKernelDataBitRate()
         HighlightDifferingRates()
 
     End Sub
 
-    Private Sub OnFifthMenuItemClick(sender As Object, e As EventArgs) Handles BitRate_App.TextChanged
+    Private Sub BitRate_App_TextChanged(sender As Object, e As EventArgs) Handles BitRate_App.TextChanged
 
         ApplyLineBitRates()
         HighlightDifferingRates()
 
     End Sub
 
-    Private Sub OnSixthMenuItemClick(sender As Object, e As EventArgs) Handles BitRate_App.SelectedIndexChanged
+    Private Sub BitRate_App_SelectedIndexChanged(sender As Object, e As EventArgs) Handles BitRate_App.SelectedIndexChanged
 
         ApplyLineBitRates()
         HighlightDifferingRates()
 
     End Sub
 
-    Private Sub OnSeventhMenuItemClick(sender As Object, e As EventArgs) Handles DataBitRate_App.TextChanged
+    Private Sub DataBitRate_App_TextChanged(sender As Object, e As EventArgs) Handles DataBitRate_App.TextChanged
 
         ApplyDataBitRate()
         HighlightDifferingRates()
