@@ -18,11 +18,11 @@ Partial Public Class Memory_Control
 
 #Region "Handlers di conversione indirizzo in SrecordPureAddress"
 
-    Private Sub OnAddressKeyDown(e As Object, m As KeyEventArgs)
+    Private Sub SRecordFill_KeyDown(e As Object, m As KeyEventArgs)
         ProcessTextBoxKeyDown(e, m)
     End Sub
 
-    Private Sub OnAddressTextLeave(e As Object, m As EventArgs)
+    Private Sub OnAddressDoubleClick(e As Object, m As EventArgs)
         ' Like every editing handler here, this does nothing while the device database is not open
         ' and checked, or while the calibration importer reports IsValidated.
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
@@ -65,7 +65,7 @@ Partial Public Class Memory_Control
         End If
     End Sub
 
-    Private Sub OnMemoryMapTextLeave(e As Object, m As EventArgs)
+    Private Sub OnAddressFieldLostFocus(e As Object, m As EventArgs)
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
 
         If DeviceCalibration.CalibrationImporter.IsValidated Then
@@ -80,11 +80,11 @@ Partial Public Class Memory_Control
         ResetMemoryAreaState()
     End Sub
 
-    Private Sub OnAddressEnter(e As Object, m As EventArgs)
+    Private Sub SRecordMaxSize_LostFocus(e As Object, m As EventArgs)
         ValidateTextBoxInput(e)
     End Sub
 
-    Private Sub OnAddressClick(e As Object, m As EventArgs)
+    Private Sub SRecordFill_LostFocus(e As Object, m As EventArgs)
         ValidateTextBoxInput(e)
     End Sub
 
@@ -170,11 +170,11 @@ Partial Public Class Memory_Control
     ''' each box, KeyDown goes to ProcessTextBoxKeyDown, LostFocus to ValidateTextBoxInput and
     ''' TextChanged to HandleTextBoxValidated.
     ''' </summary>
-    Private Sub OnStartAddressKeyDown(e As Object, m As KeyEventArgs) Handles MaxShutDownTime.KeyDown
+    Private Sub MaxShutDownTime_KeyDown(e As Object, m As KeyEventArgs) Handles MaxShutDownTime.KeyDown
         ProcessTextBoxKeyDown(e, m)
     End Sub
 
-    Private Sub OnFlashEnter(e As Object, m As EventArgs) Handles MaxShutDownTime.LostFocus
+    Private Sub MaxShutDownTime_LostFocus(e As Object, m As EventArgs) Handles MaxShutDownTime.LostFocus
         ValidateTextBoxInput(e)
     End Sub
 
@@ -182,11 +182,11 @@ Partial Public Class Memory_Control
     ''' Runs on every TextChanged, so each keystroke reaches HandleTextBoxValidated, not just the
     ''' final value.
     ''' </summary>
-    Private Sub OnFlashLeave(e As Object, m As EventArgs) Handles MaxShutDownTime.TextChanged
+    Private Sub MaxShutDownTime_TextChanged(e As Object, m As EventArgs) Handles MaxShutDownTime.TextChanged
         HandleTextBoxValidated(e)
     End Sub
 
-    Private Sub OnSizeBoxKeyDown(e As Object, m As KeyEventArgs) Handles G1ScalingShutDownTime.KeyDown
+    Private Sub G1ScalingShutDownTime_KeyDown(e As Object, m As KeyEventArgs) Handles G1ScalingShutDownTime.KeyDown
         ProcessTextBoxKeyDown(e, m)
     End Sub
 
@@ -194,19 +194,19 @@ Partial Public Class Memory_Control
         ValidateTextBoxInput(e)
     End Sub
 
-    Private Sub OnFlashRelease(e As Object, m As EventArgs) Handles G1ScalingShutDownTime.TextChanged
+    Private Sub G1ScalingShutDownTime_TextChanged(e As Object, m As EventArgs) Handles G1ScalingShutDownTime.TextChanged
         HandleTextBoxValidated(e)
     End Sub
 
-    Private Sub OnPageSizeKeyDown(e As Object, m As KeyEventArgs) Handles G2ScalingShutDownTime.KeyDown
+    Private Sub G2ScalingShutDownTime_KeyDown(e As Object, m As KeyEventArgs) Handles G2ScalingShutDownTime.KeyDown
         ProcessTextBoxKeyDown(e, m)
     End Sub
 
-    Private Sub OnMemoryMapEnter(e As Object, m As EventArgs) Handles G2ScalingShutDownTime.LostFocus
+    Private Sub G2ScalingShutDownTime_LostFocus(e As Object, m As EventArgs) Handles G2ScalingShutDownTime.LostFocus
         ValidateTextBoxInput(e)
     End Sub
 
-    Private Sub OnSRecordLeave(e As Object, m As EventArgs) Handles G2ScalingShutDownTime.TextChanged
+    Private Sub G2ScalingShutDownTime_TextChanged(e As Object, m As EventArgs) Handles G2ScalingShutDownTime.TextChanged
         HandleTextBoxValidated(e)
     End Sub
 
@@ -214,7 +214,7 @@ Partial Public Class Memory_Control
         ProcessTextBoxKeyDown(e, m)
     End Sub
 
-    Private Sub OnMemoryMapClick(e As Object, m As EventArgs) Handles O1ScalingShutDownTime.LostFocus
+    Private Sub O1ScalingShutDownTime_LostFocus(e As Object, m As EventArgs) Handles O1ScalingShutDownTime.LostFocus
         ValidateTextBoxInput(e)
     End Sub
 
@@ -222,15 +222,15 @@ Partial Public Class Memory_Control
         HandleTextBoxValidated(e)
     End Sub
 
-    Private Sub OnAmmStopKeyDown(e As Object, m As KeyEventArgs) Handles O2ScalingShutDownTime.KeyDown
+    Private Sub O2ScalingShutDownTime_KeyDown(e As Object, m As KeyEventArgs) Handles O2ScalingShutDownTime.KeyDown
         ProcessTextBoxKeyDown(e, m)
     End Sub
 
-    Private Sub OnCalibrationEnter(e As Object, m As EventArgs) Handles O2ScalingShutDownTime.LostFocus
+    Private Sub O2ScalingShutDownTime_LostFocus(e As Object, m As EventArgs) Handles O2ScalingShutDownTime.LostFocus
         ValidateTextBoxInput(e)
     End Sub
 
-    Private Sub OnAmmLeave(e As Object, m As EventArgs) Handles O2ScalingShutDownTime.TextChanged
+    Private Sub O2ScalingShutDownTime_TextChanged(e As Object, m As EventArgs) Handles O2ScalingShutDownTime.TextChanged
         HandleTextBoxValidated(e)
     End Sub
 
@@ -385,11 +385,11 @@ Partial Public Class Memory_Control
 
 #Region "Funzioni relative ad entrambe le sezioni Calibration e SRecord"
 
-    Private Sub OnAlternateKeyDown(e As Object, m As KeyEventArgs) Handles ExternalApplicationFileName.KeyDown
+    Private Sub ExternalApplicationFileName_KeyDown(e As Object, m As KeyEventArgs) Handles ExternalApplicationFileName.KeyDown
         ProcessTextBoxKeyDown(e, m)
     End Sub
 
-    Private Sub OnCalibrationClick(e As Object, m As EventArgs) Handles ExternalApplicationFileName.LostFocus
+    Private Sub ExternalApplicationFileName_LostFocus(e As Object, m As EventArgs) Handles ExternalApplicationFileName.LostFocus
         ValidateTextBoxInput(e)
     End Sub
 
@@ -397,7 +397,7 @@ Partial Public Class Memory_Control
     ''' Fires on every TextChanged, so each keystroke re-runs the row update, the layout for the
     ''' row's CalibrationType and the state reset.
     ''' </summary>
-    Private Sub OnCalibrationTextLeave(e As Object, m As EventArgs) Handles ExternalApplicationFileName.TextChanged
+    Private Sub ExternalApplicationFileName_TextChanged(e As Object, m As EventArgs) Handles ExternalApplicationFileName.TextChanged
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
 
         If DeviceCalibration.CalibrationImporter.IsValidated Then
@@ -412,7 +412,7 @@ Partial Public Class Memory_Control
         ResetMemoryAreaState()
     End Sub
 
-    Private Sub OnSRecordKeyDown(e As Object, m As KeyEventArgs) Handles ExternalApplicationParameters.KeyDown
+    Private Sub ExternalApplicationParameters_KeyDown(e As Object, m As KeyEventArgs) Handles ExternalApplicationParameters.KeyDown
         ProcessTextBoxKeyDown(e, m)
     End Sub
 
@@ -420,19 +420,19 @@ Partial Public Class Memory_Control
         ValidateTextBoxInput(e)
     End Sub
 
-    Private Sub OnAmmRelease(e As Object, m As EventArgs) Handles ExternalApplicationParameters.TextChanged
+    Private Sub ExternalApplicationParameters_TextChanged(e As Object, m As EventArgs) Handles ExternalApplicationParameters.TextChanged
         HandleTextBoxValidated(e)
     End Sub
 
-    Private Sub OnCalibrationKeyDown(e As Object, m As KeyEventArgs) Handles ExternalApplicationPositiveReturnValues.KeyDown
+    Private Sub ExternalApplicationPositiveReturnValues_KeyDown(e As Object, m As KeyEventArgs) Handles ExternalApplicationPositiveReturnValues.KeyDown
         ProcessTextBoxKeyDown(e, m)
     End Sub
 
-    Private Sub OnCalibrationDoubleClick(e As Object, m As EventArgs) Handles ExternalApplicationPositiveReturnValues.LostFocus
+    Private Sub ExternalApplicationPositiveReturnValues_LostFocus(e As Object, m As EventArgs) Handles ExternalApplicationPositiveReturnValues.LostFocus
         ValidateTextBoxInput(e)
     End Sub
 
-    Private Sub OnDeviceLeave(e As Object, m As EventArgs) Handles ExternalApplicationPositiveReturnValues.TextChanged
+    Private Sub ExternalApplicationPositiveReturnValues_TextChanged(e As Object, m As EventArgs) Handles ExternalApplicationPositiveReturnValues.TextChanged
         HandleTextBoxValidated(e)
     End Sub
 
@@ -583,10 +583,10 @@ Partial Public Class Memory_Control
 
     End Sub
 
-    Private Sub OnEmptyHandlerA(sender As Object, e As EventArgs) Handles ID_Extension.EnabledChanged
+    Private Sub ID_Extension_EnabledChanged(sender As Object, e As EventArgs) Handles ID_Extension.EnabledChanged
     End Sub
 
-    Private Sub OnEmptyHandlerB(sender As Object, e As EventArgs) Handles ToDeviceViaComboBox.EnabledChanged
+    Private Sub ToDeviceViaComboBox_EnabledChanged(sender As Object, e As EventArgs) Handles ToDeviceViaComboBox.EnabledChanged
     End Sub
 
     ''' <summary>

@@ -62,7 +62,7 @@ Namespace IxdeLio
             CheckAddAndDeleteCommandVisibility()
         End Sub
 
-        Private Sub OnMemoryMapCellClick(sender As Object, e As DataGridViewCellEventArgs) Handles MemoryMapDataGrid.CellDoubleClick
+        Private Sub OnMemoryMapCellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles MemoryMapDataGrid.CellDoubleClick
             If Not DeviceEditorControlRegistry.ControlRegistry.IsEditingAllowed Then Exit Sub
             ' Header cells report -1 for the row or column and are ignored.
             If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub

@@ -87,27 +87,27 @@ Partial Public Class Memory_Control
     End Sub
 
 
-    Private Sub OnKeyDownValidation2(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mSecPauseAfterACK.KeyDown
+    Private Sub mSecPauseAfterACK_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mSecPauseAfterACK.KeyDown
         ProcessTextBoxKeyDown(sender, e)
     End Sub
-    Private Sub OnSenderValidation1(ByVal sender As Object, ByVal e As System.EventArgs) Handles mSecPauseAfterACK.LostFocus
+    Private Sub mSecPauseAfterACK_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles mSecPauseAfterACK.LostFocus
         ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub OnSenderTextCheck1(ByVal sender As Object, ByVal e As System.EventArgs) Handles mSecPauseAfterACK.TextChanged
+    Private Sub mSecPauseAfterACK_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles mSecPauseAfterACK.TextChanged
         HandleTextBoxValidated(sender)
     End Sub
 
 
-    Private Sub OnKeyDownValidation1(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ID_Extension.KeyDown
+    Private Sub ID_Extension_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ID_Extension.KeyDown
         ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub OnSenderValidation2(ByVal sender As Object, ByVal e As System.EventArgs) Handles ID_Extension.LostFocus
+    Private Sub ID_Extension_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ID_Extension.LostFocus
         ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub OnSenderTextCheck2(ByVal sender As Object, ByVal e As System.EventArgs) Handles ID_Extension.TextChanged
+    Private Sub ID_Extension_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ID_Extension.TextChanged
         HandleTextBoxValidated(sender)
     End Sub
 
@@ -124,15 +124,15 @@ Partial Public Class Memory_Control
         If ValidateTextBoxInput(sender) Then InitializeMemoryMapControlDataAndMainGrid(False)
     End Sub
 
-    Private Sub OnSenderTextCheck3(ByVal sender As Object, ByVal e As System.EventArgs) Handles MemoryItemDescription.TextChanged
+    Private Sub MemoryItemDescription_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MemoryItemDescription.TextChanged
         HandleTextBoxValidated(sender)
     End Sub
 
-    Private Sub OnKeyDownValidation3(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToDeviceViaBox.KeyDown
+    Private Sub ToDeviceViaBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToDeviceViaBox.KeyDown
         ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub OnSenderValidation3(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToDeviceViaBox.LostFocus
+    Private Sub ToDeviceViaBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToDeviceViaBox.LostFocus
         ValidateTextBoxInput(sender)
     End Sub
 
@@ -140,129 +140,129 @@ Partial Public Class Memory_Control
     ''' Unlike the other boxes, the full validation runs here on every text change, not only when
     ''' focus is lost.
     ''' </summary>
-    Private Sub OnSenderValidation4(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToDeviceViaBox.TextChanged
+    Private Sub ToDeviceViaBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToDeviceViaBox.TextChanged
         ValidateTextBoxInput(sender)
     End Sub
 
 
-    Private Sub OnKeyDownValidation4(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles PacketPacketuSecInterval.KeyDown
+    Private Sub PacketPacketuSecInterval_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles PacketPacketuSecInterval.KeyDown
         ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub OnSenderValidation5(ByVal sender As Object, ByVal e As System.EventArgs) Handles PacketPacketuSecInterval.LostFocus
+    Private Sub PacketPacketuSecInterval_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles PacketPacketuSecInterval.LostFocus
         ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub OnSenderTextCheck4(ByVal sender As Object, ByVal e As System.EventArgs) Handles PacketPacketuSecInterval.TextChanged
+    Private Sub PacketPacketuSecInterval_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PacketPacketuSecInterval.TextChanged
         HandleTextBoxValidated(sender)
     End Sub
 
 
-    Private Sub OnKeyDownValidation5(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TimeOutToCheckSum.KeyDown
+    Private Sub TimeOutToCheckSum_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TimeOutToCheckSum.KeyDown
         ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub OnSenderValidation6(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimeOutToCheckSum.LostFocus
+    Private Sub TimeOutToCheckSum_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimeOutToCheckSum.LostFocus
         ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub OnSenderTextCheck5(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimeOutToCheckSum.TextChanged
+    Private Sub TimeOutToCheckSum_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimeOutToCheckSum.TextChanged
         HandleTextBoxValidated(sender)
     End Sub
 
-    Private Sub OnKeyDownValidation6(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MaxSize.KeyDown
+    Private Sub MaxSize_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MaxSize.KeyDown
         ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub OnSenderValidation7(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaxSize.LostFocus
+    Private Sub MaxSize_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaxSize.LostFocus
         ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub OnSenderTextCheck6(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaxSize.TextChanged
-        HandleTextBoxValidated(sender)
-    End Sub
-
-
-    Private Sub OnKeyDownValidation7(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TogetherWith.KeyDown
-        ProcessTextBoxKeyDown(sender, e)
-    End Sub
-
-    Private Sub OnSenderValidation8(ByVal sender As Object, ByVal e As System.EventArgs) Handles TogetherWith.LostFocus
-        ValidateTextBoxInput(sender)
-    End Sub
-
-    Private Sub OnSenderTextCheck7(ByVal sender As Object, ByVal e As System.EventArgs) Handles TogetherWith.TextChanged
-        HandleTextBoxValidated(sender)
-    End Sub
-
-    Private Sub OnKeyDownValidation8(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles FlashCodeStart.KeyDown
-        ProcessTextBoxKeyDown(sender, e)
-    End Sub
-
-    Private Sub OnSenderValidation9(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashCodeStart.LostFocus
-        ValidateTextBoxInput(sender)
-    End Sub
-
-    Private Sub OnSenderTextCheck8(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashCodeStart.TextChanged
-        HandleTextBoxValidated(sender)
-    End Sub
-
-    Private Sub OnKeyDownValidation9(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles FlashCodeSize.KeyDown
-        ProcessTextBoxKeyDown(sender, e)
-    End Sub
-
-    Private Sub OnSenderValidation10(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashCodeSize.LostFocus
-        ValidateTextBoxInput(sender)
-    End Sub
-
-    Private Sub OnSenderTextCheck9(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashCodeSize.TextChanged
+    Private Sub MaxSize_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaxSize.TextChanged
         HandleTextBoxValidated(sender)
     End Sub
 
 
-    Private Sub OnKeyDownValidation10(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ByteUpdateDelay.KeyDown
+    Private Sub TogetherWith_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TogetherWith.KeyDown
         ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub OnSenderValidation11(ByVal sender As Object, ByVal e As System.EventArgs) Handles ByteUpdateDelay.LostFocus
+    Private Sub TogetherWith_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TogetherWith.LostFocus
         ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub OnSenderTextCheck10(ByVal sender As Object, ByVal e As System.EventArgs) Handles ByteUpdateDelay.TextChanged
-        HandleTextBoxValidated(sender)
-    End Sub
-    Private Sub OnKeyDownValidation11(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ByteUpdateDelay_PermanentWrite.KeyDown
-        ProcessTextBoxKeyDown(sender, e)
-    End Sub
-
-    Private Sub OnSenderValidation12(ByVal sender As Object, ByVal e As System.EventArgs) Handles ByteUpdateDelay_PermanentWrite.LostFocus
-        ValidateTextBoxInput(sender)
-    End Sub
-
-    Private Sub OnSenderTextCheck11(ByVal sender As Object, ByVal e As System.EventArgs) Handles ByteUpdateDelay_PermanentWrite.TextChanged
+    Private Sub TogetherWith_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TogetherWith.TextChanged
         HandleTextBoxValidated(sender)
     End Sub
 
-    Private Sub OnKeyDownValidation12(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MaxDownloadBuffer.KeyDown
+    Private Sub FlashCodeStart_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles FlashCodeStart.KeyDown
         ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub OnSenderValidation13(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaxDownloadBuffer.LostFocus
+    Private Sub FlashCodeStart_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashCodeStart.LostFocus
         ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub OnSenderTextCheck12(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaxDownloadBuffer.TextChanged
+    Private Sub FlashCodeStart_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashCodeStart.TextChanged
         HandleTextBoxValidated(sender)
     End Sub
-    Private Sub OnKeyDownValidation13(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles OutputMode.KeyDown
+
+    Private Sub FlashCodeSize_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles FlashCodeSize.KeyDown
         ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub OnSenderValidation14(ByVal sender As Object, ByVal e As System.EventArgs) Handles OutputMode.LostFocus
+    Private Sub FlashCodeSize_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashCodeSize.LostFocus
         ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub OnSenderTextCheck13(ByVal sender As Object, ByVal e As System.EventArgs) Handles OutputMode.TextChanged
+    Private Sub FlashCodeSize_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashCodeSize.TextChanged
+        HandleTextBoxValidated(sender)
+    End Sub
+
+
+    Private Sub ByteUpdateDelay_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ByteUpdateDelay.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
+    End Sub
+
+    Private Sub ByteUpdateDelay_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ByteUpdateDelay.LostFocus
+        ValidateTextBoxInput(sender)
+    End Sub
+
+    Private Sub ByteUpdateDelay_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ByteUpdateDelay.TextChanged
+        HandleTextBoxValidated(sender)
+    End Sub
+    Private Sub ByteUpdateDelay_PermanentWrite_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ByteUpdateDelay_PermanentWrite.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
+    End Sub
+
+    Private Sub ByteUpdateDelay_PermanentWrite_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ByteUpdateDelay_PermanentWrite.LostFocus
+        ValidateTextBoxInput(sender)
+    End Sub
+
+    Private Sub ByteUpdateDelay_PermanentWrite_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ByteUpdateDelay_PermanentWrite.TextChanged
+        HandleTextBoxValidated(sender)
+    End Sub
+
+    Private Sub MaxDownloadBuffer_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MaxDownloadBuffer.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
+    End Sub
+
+    Private Sub MaxDownloadBuffer_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaxDownloadBuffer.LostFocus
+        ValidateTextBoxInput(sender)
+    End Sub
+
+    Private Sub MaxDownloadBuffer_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaxDownloadBuffer.TextChanged
+        HandleTextBoxValidated(sender)
+    End Sub
+    Private Sub OutputMode_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles OutputMode.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
+    End Sub
+
+    Private Sub OutputMode_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles OutputMode.LostFocus
+        ValidateTextBoxInput(sender)
+    End Sub
+
+    Private Sub OutputMode_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OutputMode.TextChanged
         HandleTextBoxValidated(sender)
     End Sub
 
@@ -410,7 +410,7 @@ Partial Public Class Memory_Control
         End Try
 
     End Sub
-    Private Sub OnAddressFieldLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnAddressFieldTextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         VerificaCorrettezzaIndirizzo(sender)
         UpdateValidatedColumn()
     End Sub
@@ -519,7 +519,7 @@ Partial Public Class Memory_Control
             ResetMemoryAreaState()
         End If
     End Sub
-    Private Sub OnSRecordKeyDown2(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub OnAddressFieldKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked = False Then Exit Sub
         If DeviceCalibration.CalibrationImporter.IsValidated = True Then Exit Sub
         ' Both sets of start-address checks and ResetMemoryAreaState run on every key press, not
@@ -530,7 +530,7 @@ Partial Public Class Memory_Control
         ResetMemoryAreaState()
     End Sub
 
-    Private Sub OnKeyDownValidation14(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub SRecordMaxSize_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ProcessTextBoxKeyDown(sender, e)
     End Sub
 

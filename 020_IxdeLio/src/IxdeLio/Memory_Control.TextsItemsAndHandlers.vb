@@ -133,75 +133,75 @@ Namespace IxdeLio
 
 			' These handlers run on every keystroke, not only when the field is left. LostFocus
 			' below wires a second handler for leaving.
-			AddHandler XA_FlashStartAddress.TextChanged, AddressOf OnAddressFieldLeave
-			AddHandler XA_ResetECUAddress.TextChanged, AddressOf OnAddressFieldLeave
-			AddHandler XA_AMMStopAddress.TextChanged, AddressOf OnAddressFieldLeave
-			AddHandler XA_AMMStartAddress.TextChanged, AddressOf OnAddressFieldLeave
-			AddHandler XAV_SizeBox.TextChanged, AddressOf OnAddressFieldLeave
-			AddHandler XAV_PageSizeValue.TextChanged, AddressOf OnAddressFieldLeave
+			AddHandler XA_FlashStartAddress.TextChanged, AddressOf OnAddressFieldTextChanged
+			AddHandler XA_ResetECUAddress.TextChanged, AddressOf OnAddressFieldTextChanged
+			AddHandler XA_AMMStopAddress.TextChanged, AddressOf OnAddressFieldTextChanged
+			AddHandler XA_AMMStartAddress.TextChanged, AddressOf OnAddressFieldTextChanged
+			AddHandler XAV_SizeBox.TextChanged, AddressOf OnAddressFieldTextChanged
+			AddHandler XAV_PageSizeValue.TextChanged, AddressOf OnAddressFieldTextChanged
 
-			AddHandler XA_AMMStopAddress_PermanentWrite.TextChanged, AddressOf OnAddressFieldLeave
-			AddHandler XA_AMMStartAddress_PermanentWrite.TextChanged, AddressOf OnAddressFieldLeave
-			AddHandler XAV_SizeBox_PermanentWrite.TextChanged, AddressOf OnAddressFieldLeave
-			AddHandler XAV_PageSizeValue_PermanentWrite.TextChanged, AddressOf OnAddressFieldLeave
-			AddHandler XA_ShutDownTimeAddressBox.TextChanged, AddressOf OnAddressFieldLeave
+			AddHandler XA_AMMStopAddress_PermanentWrite.TextChanged, AddressOf OnAddressFieldTextChanged
+			AddHandler XA_AMMStartAddress_PermanentWrite.TextChanged, AddressOf OnAddressFieldTextChanged
+			AddHandler XAV_SizeBox_PermanentWrite.TextChanged, AddressOf OnAddressFieldTextChanged
+			AddHandler XAV_PageSizeValue_PermanentWrite.TextChanged, AddressOf OnAddressFieldTextChanged
+			AddHandler XA_ShutDownTimeAddressBox.TextChanged, AddressOf OnAddressFieldTextChanged
 
 			AddHandler SRecordStartAddress.TextChanged, AddressOf OnSRecordStartAddressValidate
 			AddHandler SRecordMaxSize.TextChanged, AddressOf OnSRecordSizeValidate
 			AddHandler SRecordFill.TextChanged, AddressOf OnSRecordFillValidate
 
-			AddHandler XA_FlashStartAddress.LostFocus, AddressOf OnMemoryMapTextLeave
-			AddHandler XA_ResetECUAddress.LostFocus, AddressOf OnMemoryMapTextLeave
-			AddHandler XA_AMMStopAddress.LostFocus, AddressOf OnMemoryMapTextLeave
-			AddHandler XA_AMMStartAddress.LostFocus, AddressOf OnMemoryMapTextLeave
-			AddHandler XAV_SizeBox.LostFocus, AddressOf OnMemoryMapTextLeave
-			AddHandler XAV_PageSizeValue.LostFocus, AddressOf OnMemoryMapTextLeave
+			AddHandler XA_FlashStartAddress.LostFocus, AddressOf OnAddressFieldLostFocus
+			AddHandler XA_ResetECUAddress.LostFocus, AddressOf OnAddressFieldLostFocus
+			AddHandler XA_AMMStopAddress.LostFocus, AddressOf OnAddressFieldLostFocus
+			AddHandler XA_AMMStartAddress.LostFocus, AddressOf OnAddressFieldLostFocus
+			AddHandler XAV_SizeBox.LostFocus, AddressOf OnAddressFieldLostFocus
+			AddHandler XAV_PageSizeValue.LostFocus, AddressOf OnAddressFieldLostFocus
 
-			AddHandler XA_AMMStopAddress_PermanentWrite.LostFocus, AddressOf OnMemoryMapTextLeave
-			AddHandler XA_AMMStartAddress_PermanentWrite.LostFocus, AddressOf OnMemoryMapTextLeave
-			AddHandler XAV_SizeBox_PermanentWrite.LostFocus, AddressOf OnMemoryMapTextLeave
-			AddHandler XAV_PageSizeValue_PermanentWrite.LostFocus, AddressOf OnMemoryMapTextLeave
-			AddHandler XA_ShutDownTimeAddressBox.LostFocus, AddressOf OnMemoryMapTextLeave
+			AddHandler XA_AMMStopAddress_PermanentWrite.LostFocus, AddressOf OnAddressFieldLostFocus
+			AddHandler XA_AMMStartAddress_PermanentWrite.LostFocus, AddressOf OnAddressFieldLostFocus
+			AddHandler XAV_SizeBox_PermanentWrite.LostFocus, AddressOf OnAddressFieldLostFocus
+			AddHandler XAV_PageSizeValue_PermanentWrite.LostFocus, AddressOf OnAddressFieldLostFocus
+			AddHandler XA_ShutDownTimeAddressBox.LostFocus, AddressOf OnAddressFieldLostFocus
 
-			AddHandler SRecordStartAddress.LostFocus, AddressOf OnMemoryMapTextLeave
+			AddHandler SRecordStartAddress.LostFocus, AddressOf OnAddressFieldLostFocus
 			' SRecordMaxSize and SRecordFill use different LostFocus handlers from the other
 			' address fields.
-			AddHandler SRecordMaxSize.LostFocus, AddressOf OnAddressEnter
-			AddHandler SRecordFill.LostFocus, AddressOf OnAddressClick
+			AddHandler SRecordMaxSize.LostFocus, AddressOf SRecordMaxSize_LostFocus
+			AddHandler SRecordFill.LostFocus, AddressOf SRecordFill_LostFocus
 
 
 			' The page-size fields, SRecordMaxSize and SRecordFill get no DoubleClick handler.
-			AddHandler XA_FlashStartAddress.DoubleClick, AddressOf OnAddressTextLeave
-			AddHandler XA_ResetECUAddress.DoubleClick, AddressOf OnAddressTextLeave
-			AddHandler XA_AMMStopAddress.DoubleClick, AddressOf OnAddressTextLeave
-			AddHandler XA_AMMStartAddress.DoubleClick, AddressOf OnAddressTextLeave
-			AddHandler XAV_SizeBox.DoubleClick, AddressOf OnAddressTextLeave
+			AddHandler XA_FlashStartAddress.DoubleClick, AddressOf OnAddressDoubleClick
+			AddHandler XA_ResetECUAddress.DoubleClick, AddressOf OnAddressDoubleClick
+			AddHandler XA_AMMStopAddress.DoubleClick, AddressOf OnAddressDoubleClick
+			AddHandler XA_AMMStartAddress.DoubleClick, AddressOf OnAddressDoubleClick
+			AddHandler XAV_SizeBox.DoubleClick, AddressOf OnAddressDoubleClick
 
-			AddHandler XA_AMMStopAddress_PermanentWrite.DoubleClick, AddressOf OnAddressTextLeave
-			AddHandler XA_AMMStartAddress_PermanentWrite.DoubleClick, AddressOf OnAddressTextLeave
-			AddHandler XAV_SizeBox_PermanentWrite.DoubleClick, AddressOf OnAddressTextLeave
-			AddHandler XA_ShutDownTimeAddressBox.DoubleClick, AddressOf OnAddressTextLeave
+			AddHandler XA_AMMStopAddress_PermanentWrite.DoubleClick, AddressOf OnAddressDoubleClick
+			AddHandler XA_AMMStartAddress_PermanentWrite.DoubleClick, AddressOf OnAddressDoubleClick
+			AddHandler XAV_SizeBox_PermanentWrite.DoubleClick, AddressOf OnAddressDoubleClick
+			AddHandler XA_ShutDownTimeAddressBox.DoubleClick, AddressOf OnAddressDoubleClick
 
-			AddHandler SRecordStartAddress.DoubleClick, AddressOf OnAddressTextLeave
+			AddHandler SRecordStartAddress.DoubleClick, AddressOf OnAddressDoubleClick
 
-			AddHandler XA_FlashStartAddress.KeyDown, AddressOf OnSRecordKeyDown2
-			AddHandler XA_ResetECUAddress.KeyDown, AddressOf OnSRecordKeyDown2
-			AddHandler XA_AMMStopAddress.KeyDown, AddressOf OnSRecordKeyDown2
-			AddHandler XA_AMMStartAddress.KeyDown, AddressOf OnSRecordKeyDown2
-			AddHandler XAV_SizeBox.KeyDown, AddressOf OnSRecordKeyDown2
-			AddHandler XAV_PageSizeValue.KeyDown, AddressOf OnSRecordKeyDown2
+			AddHandler XA_FlashStartAddress.KeyDown, AddressOf OnAddressFieldKeyDown
+			AddHandler XA_ResetECUAddress.KeyDown, AddressOf OnAddressFieldKeyDown
+			AddHandler XA_AMMStopAddress.KeyDown, AddressOf OnAddressFieldKeyDown
+			AddHandler XA_AMMStartAddress.KeyDown, AddressOf OnAddressFieldKeyDown
+			AddHandler XAV_SizeBox.KeyDown, AddressOf OnAddressFieldKeyDown
+			AddHandler XAV_PageSizeValue.KeyDown, AddressOf OnAddressFieldKeyDown
 
-			AddHandler XA_AMMStopAddress_PermanentWrite.KeyDown, AddressOf OnSRecordKeyDown2
-			AddHandler XA_AMMStartAddress_PermanentWrite.KeyDown, AddressOf OnSRecordKeyDown2
-			AddHandler XAV_SizeBox_PermanentWrite.KeyDown, AddressOf OnSRecordKeyDown2
-			AddHandler XAV_PageSizeValue_PermanentWrite.KeyDown, AddressOf OnSRecordKeyDown2
-			AddHandler XA_ShutDownTimeAddressBox.KeyDown, AddressOf OnSRecordKeyDown2
+			AddHandler XA_AMMStopAddress_PermanentWrite.KeyDown, AddressOf OnAddressFieldKeyDown
+			AddHandler XA_AMMStartAddress_PermanentWrite.KeyDown, AddressOf OnAddressFieldKeyDown
+			AddHandler XAV_SizeBox_PermanentWrite.KeyDown, AddressOf OnAddressFieldKeyDown
+			AddHandler XAV_PageSizeValue_PermanentWrite.KeyDown, AddressOf OnAddressFieldKeyDown
+			AddHandler XA_ShutDownTimeAddressBox.KeyDown, AddressOf OnAddressFieldKeyDown
 
-			AddHandler SRecordStartAddress.KeyDown, AddressOf OnSRecordKeyDown2
+			AddHandler SRecordStartAddress.KeyDown, AddressOf OnAddressFieldKeyDown
 			' SRecordMaxSize and SRecordFill use their own KeyDown handlers. All other address
-			' fields share OnSRecordKeyDown2.
-			AddHandler SRecordMaxSize.KeyDown, AddressOf OnKeyDownValidation14
-			AddHandler SRecordFill.KeyDown, AddressOf OnAddressKeyDown
+			' fields share OnAddressFieldKeyDown.
+			AddHandler SRecordMaxSize.KeyDown, AddressOf SRecordMaxSize_KeyDown
+			AddHandler SRecordFill.KeyDown, AddressOf SRecordFill_KeyDown
 
 			' FlashCodeStart, FlashCodeSize and ID_Extension only get tooltip handlers in this
 			' method. SRecordFill gets none.
