@@ -40,13 +40,13 @@ Public Class CommunicationSettingsTests
         Using form = EditorForm.Open()
             form.ExpertMode.PerformClick()
             form.CanIDBaseToPC_App.Text = "0x7f0"
-            EditorForm.Call(form, "OnCanIdKeyDown", form.CanIDBaseToPC_App, New KeyEventArgs(Keys.Return))
+            EditorForm.Call(form, "CanIDBaseToPC_App_KeyDown", form.CanIDBaseToPC_App, New KeyEventArgs(Keys.Return))
             Assert.Equal("0x7f0", Table("CAN_Id").Rows(0)("App_CAN_Id"))
             Assert.True(form.salvaToolStripMenuItem.Enabled)
             ' not a number: the box turns red and goes back to the stored id
             form.CanIDBaseToPC_App.Text = "0xZZ"
             Assert.NotEqual(Drawing.Color.White, form.CanIDBaseToPC_App.BackColor)
-            EditorForm.Call(form, "OnCanIdKeyDown", form.CanIDBaseToPC_App, New KeyEventArgs(Keys.Return))
+            EditorForm.Call(form, "CanIDBaseToPC_App_KeyDown", form.CanIDBaseToPC_App, New KeyEventArgs(Keys.Return))
             Assert.Equal("0x7f0", Table("CAN_Id").Rows(0)("App_CAN_Id"))
             Assert.Equal("0x7f0", form.CanIDBaseToPC_App.Text)
         End Using

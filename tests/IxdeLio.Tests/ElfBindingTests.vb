@@ -33,7 +33,7 @@ Public Class ElfBindingTests
                                                           End Sub)
                                    AllControls(c.FindForm()).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
                                End Sub)
-        If byButton Then EditorForm.Call(form, "OnDeleteElfClick", form.ButtonElfOriented, EventArgs.Empty) Else Assert.True(form.SelectAndValidateElf(True))
+        If byButton Then EditorForm.Call(form, "ButtonElfOriented_Click", form.ButtonElfOriented, EventArgs.Empty) Else Assert.True(form.SelectAndValidateElf(True))
     End Sub
 
     <Fact>

@@ -62,7 +62,7 @@ Partial Class ExportForm
 
 
 #Region "TIMER"
-    Private Sub OnActivatedRunChecks(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateTimer.Tick
+    Private Sub UpdateTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateTimer.Tick
         ' Checks run only after more than 1000 ms have passed since StartTickCount, and only once
         ' the form is loaded and visible.
         If (Environment.TickCount - StartTickCount) <= 1000 Then Exit Sub
@@ -127,7 +127,7 @@ Partial Class ExportForm
     End Sub
 
 
-    Private Sub OnNoOpEvent(sender As Object, e As EventArgs) Handles CHECK_NEW_DLL.CheckedChanged
+    Private Sub CHECK_NEW_DLL_CheckedChanged(sender As Object, e As EventArgs) Handles CHECK_NEW_DLL.CheckedChanged
 
 
     End Sub
@@ -180,7 +180,7 @@ Partial Class ExportForm
         RaiseEvent SaveFEOKForm()
     End Sub
 
-    Private Sub OnCloseRequested(sender As Object, e As EventArgs) Handles RefreshTimer.Tick
+    Private Sub RefreshTimer_Tick(sender As Object, e As EventArgs) Handles RefreshTimer.Tick
         ' Closing is done only when SUPERVISOR is set, and any error from Close is ignored.
         If WindowMessaging.WindowMessageStateModule._closeRequested = True Then
             Try

@@ -363,7 +363,7 @@ Namespace Asap2ExportForms
 		''' new list needs both a push and a matching pop. Only the channels' page is always built:
 		''' a device without one of the calibration tables has no page (and no list) for it.
 		''' </summary>
-		Private Sub LoadSymbolNames(ByVal sender As Object, ByVal e As EventArgs) Handles COMMAND_save.Click
+		Private Sub COMMAND_save_Click(ByVal sender As Object, ByVal e As EventArgs) Handles COMMAND_save.Click
 			CalibrationImporter.PushGridState(ChannelNameFormat.SymbolNames)
 			CalibrationImporter.PushGridState(SymbolFormatSecondary?.SymbolNames)
 			CalibrationImporter.PushGridState(CurveNameFormat?.SymbolNames)

@@ -168,7 +168,7 @@ Partial Friend Class DeviceEditorForm
 
     End Sub
 
-    Private Sub OnNewDeviceVersionClick(sender As Object, e As EventArgs) Handles ButtonLoadElf.Click
+    Private Sub ButtonLoadElf_Click(sender As Object, e As EventArgs) Handles ButtonLoadElf.Click
         ApplyDatabaseFileNames(True)
         ' The registry flag is set whether or not a new image was accepted.
         SetECTClientSettingRegistryValue("IxdeLioNewDeviceVersion", True)

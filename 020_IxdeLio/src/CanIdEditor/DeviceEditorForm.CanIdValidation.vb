@@ -156,9 +156,9 @@ Partial Class DeviceEditorForm
 
     ''' <summary>
     ''' Runs when the PC base ID box loses focus; pressing Enter in the same box does the same
-    ''' through OnCanIdKeyDown.
+    ''' through CanIDBaseToPC_App_KeyDown.
     ''' </summary>
-    Private Sub OnFormActivated(sender As Object, e As EventArgs) Handles CanIDBaseToPC_App.LostFocus
+    Private Sub CanIDBaseToPC_App_LostFocus(sender As Object, e As EventArgs) Handles CanIDBaseToPC_App.LostFocus
 
         ' Nothing is written while the database is closed, unchecked or reloading, or before the
         ' form is initialised.
@@ -169,7 +169,7 @@ Partial Class DeviceEditorForm
         End If
     End Sub
 
-    Private Sub OnCanIdKeyDown(sender As Object, e As KeyEventArgs) Handles CanIDBaseToPC_App.KeyDown
+    Private Sub CanIDBaseToPC_App_KeyDown(sender As Object, e As KeyEventArgs) Handles CanIDBaseToPC_App.KeyDown
 
         If DeviceDatabase.TheDeviceDatabaseFileIsOpenAndChecked And _isInitialized Then
 
@@ -231,7 +231,7 @@ Partial Class DeviceEditorForm
     ''' Converts an ELF-bound device into a standalone database definition, or clears the ELF ID
     ''' name for a blank device, then reloads every view.
     ''' </summary>
-    Private Sub OnDeleteElfClick(sender As Object, e As EventArgs) Handles ButtonElfOriented.Click
+    Private Sub ButtonElfOriented_Click(sender As Object, e As EventArgs) Handles ButtonElfOriented.Click
 
         If DeviceDatabase.ElfOriented Then
             Dim DeviceParent As Integer = SharedVars.JalvaNoObj.GetDevice_BaseIndex_FromDeviceIndex(DeviceDatabase.IndiceDevice)

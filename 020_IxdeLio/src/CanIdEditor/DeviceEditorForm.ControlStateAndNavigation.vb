@@ -410,7 +410,7 @@ Partial Friend Class DeviceEditorForm
     ''' Kernel line changes, whether selected or typed, refresh the kernel settings before the line
     ''' highlighting is recomputed.
     ''' </summary>
-    Private Sub OnLayoutRefreshClicked(ByVal sender As Object, ByVal e As EventArgs) Handles Line_Kernel.SelectedIndexChanged
+    Private Sub Line_Kernel_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Line_Kernel.SelectedIndexChanged
         UpdateKernelLineSettings()
         Me.HighlightDifferingLines()
     End Sub

@@ -351,14 +351,14 @@ Partial Friend Class DeviceEditorForm
 
 
 
-    Private Sub HandleEmptyEvent(ByVal sender As Object, ByVal e As System.EventArgs) Handles MSBLSB.CheckedChanged
+    Private Sub MSBLSB_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MSBLSB.CheckedChanged
     End Sub
 
-    Private Sub OnEcuTextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CANFRAMEFORMATLIST_APP.SelectedIndexChanged
+    Private Sub CANFRAMEFORMATLIST_APP_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CANFRAMEFORMATLIST_APP.SelectedIndexChanged
         UpdateAppExtendedIdFormat()
     End Sub
 
-    Private Sub OnPcTextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CANFRAMEFORMATLIST_KER.SelectedIndexChanged
+    Private Sub CANFRAMEFORMATLIST_KER_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CANFRAMEFORMATLIST_KER.SelectedIndexChanged
         ApplyKernelCanFrameFormat()
     End Sub
 
@@ -367,7 +367,7 @@ Partial Friend Class DeviceEditorForm
     ''' three messages (86, 87, 88) list the duplicate subgroups whose referenced variable lists,
     ''' descendants or labels differ.
     ''' </summary>
-    Private Sub OnCheckSubGroupUniqueness(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ASAP2ToolStripMenuItem.Click
+    Private Sub ASAP2ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ASAP2ToolStripMenuItem.Click
 
         Dim SubGroupsWithDuplicateName As New List(Of IncompatibleDuplicateSubGroupIDClass)
         If CheckIfSubGroupsNamesAreUnique(SharedVars.extern_UltimoIndicelingua, CurrentDevice, SubGroupsWithDuplicateName) = False Then
@@ -419,7 +419,7 @@ Partial Friend Class DeviceEditorForm
 
     End Sub
 
-    Private Sub OnShowSecondaryDialog(sender As Object, e As EventArgs) Handles HTMLToolStripMenuItem.Click
+    Private Sub HTMLToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles HTMLToolStripMenuItem.Click
 
         Me.Enabled = False
         Me.Visible = False

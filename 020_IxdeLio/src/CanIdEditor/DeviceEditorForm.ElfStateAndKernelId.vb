@@ -191,7 +191,7 @@ Partial Friend Class DeviceEditorForm
     ''' <summary>
     ''' Runs on a CambiaVariabileID click: a new ELF variable is picked, then the panel is rebuilt.
     ''' </summary>
-    Private Sub OnFormLoad(sender As Object, e As EventArgs) Handles CambiaVariabileID.Click
+    Private Sub CambiaVariabileID_Click(sender As Object, e As EventArgs) Handles CambiaVariabileID.Click
         CalibrationImporter.SelectElfVariable("", False)
         RefreshElfState()
     End Sub

@@ -217,7 +217,7 @@ Partial Friend Class DeviceEditorForm
     End Sub
 
 
-    Private Sub OnKernelPcCanIdValidating(sender As Object, e As EventArgs) Handles CanIDBaseToPC_Kernel.TextChanged
+    Private Sub CanIDBaseToPC_Kernel_TextChanged(sender As Object, e As EventArgs) Handles CanIDBaseToPC_Kernel.TextChanged
         If Not (DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked And _isInitialized) Then Return
 
         'VALUTO SE CI SONO MODIFICHE TEMPORANEE RISPETTO AL DB
@@ -330,7 +330,7 @@ Partial Friend Class DeviceEditorForm
     ''' <summary>
     ''' Only recolours; nothing is saved from this event.
     ''' </summary>
-    Private Sub CanIDBaseToApp_Kernel_TextChanged(sender As Object, e As EventArgs) Handles CanIDBaseToPC_App.TextChanged
+    Private Sub CanIDBaseToPC_App_TextChanged(sender As Object, e As EventArgs) Handles CanIDBaseToPC_App.TextChanged
         If Not (DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked And _isInitialized) Then Return
 
         ValidateCanIdFields(True)

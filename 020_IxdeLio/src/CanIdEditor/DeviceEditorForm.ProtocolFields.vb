@@ -303,7 +303,7 @@ Partial Friend Class DeviceEditorForm
 	''' <summary>
 	''' Begin handling of CAN-BUS IDs
 	''' </summary>
-	Private Sub RefreshCanIdsOnActivate(sender As Object, e As System.EventArgs) Handles CanIDBaseToEcu_App.TextChanged
+	Private Sub CanIDBaseToEcu_App_TextChanged(sender As Object, e As System.EventArgs) Handles CanIDBaseToEcu_App.TextChanged
 		' Both checks must pass, and And evaluates both sides.
 		If ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked And _isInitialized Then
 			Call ValidateCanIds(True)

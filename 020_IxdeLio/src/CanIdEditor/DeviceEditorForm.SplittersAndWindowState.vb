@@ -140,7 +140,7 @@ Partial Friend Class DeviceEditorForm
 	Private Sub OnFormClosing(ByVal e As Object, ByVal m As ComponentModel.CancelEventArgs)
 	End Sub
 
-	Private Sub OnNoOpEvent(ByVal e As Object, ByVal m As System.EventArgs) Handles TabCalibrationsObjects.SelectedIndexChanged
+	Private Sub TabCalibrationsObjects_SelectedIndexChanged(ByVal e As Object, ByVal m As System.EventArgs) Handles TabCalibrationsObjects.SelectedIndexChanged
 	End Sub
 
 	Private Sub UpdateArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)

@@ -349,7 +349,7 @@ Partial Public Class ArrayContainerControl
     ''' refresh happens both on becoming visible and on switching tabs. The sender must be a
     ''' DotNetBar TabControl.
     ''' </summary>
-    Private Sub OnTabSelectionChanged(ByVal e As Object, ByVal m As EventArgs) Handles ArrayTabControl.VisibleChanged
+    Private Sub ArrayTabControl_VisibleChanged(ByVal e As Object, ByVal m As EventArgs) Handles ArrayTabControl.VisibleChanged
         If (CType(e, DevComponents.DotNetBar.TabControl)).SelectedTab Is Nothing Then Exit Sub
         If (CType(e, DevComponents.DotNetBar.TabControl)).SelectedTab.Name Is Nothing Then Exit Sub
         Select Case (CType(e, DevComponents.DotNetBar.TabControl)).SelectedTab.Name

@@ -233,7 +233,7 @@ Partial Public Class ArrayContainerControl
 
 #Region "Gestione Array"
 
-    Private Sub OnRefreshClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Array_pulsante_eredita.Click
+    Private Sub Array_pulsante_eredita_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Array_pulsante_eredita.Click
 
         If CalibrationImporter.ShowDetails Then
             Exit Sub
@@ -246,7 +246,7 @@ Partial Public Class ArrayContainerControl
 
     End Sub
 
-    Private Sub OnSecondaryActionClick(sender As Object, e As EventArgs) Handles Array_Navigator_Aggiungi.Click
+    Private Sub Array_Navigator_Aggiungi_Click(sender As Object, e As EventArgs) Handles Array_Navigator_Aggiungi.Click
         If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
@@ -322,7 +322,7 @@ Partial Public Class ArrayContainerControl
 
     End Sub
 
-    Private Sub OnRefreshTableClick(sender As Object, e As EventArgs) Handles Array_Pulsante_CompleteWithDevice.Click
+    Private Sub Array_Pulsante_CompleteWithDevice_Click(sender As Object, e As EventArgs) Handles Array_Pulsante_CompleteWithDevice.Click
         If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
@@ -380,7 +380,7 @@ Partial Public Class ArrayContainerControl
 #End Region
 
 
-    Private Sub OnNavigatorAction(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Array_pulsante_Esporta.Click
+    Private Sub Array_pulsante_Esporta_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Array_pulsante_Esporta.Click
         If CalibrationImporter.ShowDetails Then Exit Sub
 
         CalibrationImporter.ImportTargetDescriptors(Me.NomeTabella, Me.ARRAY_ALL, Me.MyNavigator)

@@ -83,7 +83,7 @@ Partial Public Class ArrayContainerControl
 
     End Sub
 
-    Private Sub OnGridMouseEvent(sender As Object, e As MouseEventArgs) Handles ARRAY_ALL.MouseClick
+    Private Sub ARRAY_ALL_MouseClick(sender As Object, e As MouseEventArgs) Handles ARRAY_ALL.MouseClick
         'scambiato con mousedown per iniziare a editare senza click(un click in un campo che debba essere editato dovrebbe iniziare l'edit senza passare per la selezione del campo
     End Sub
 
@@ -183,7 +183,7 @@ Partial Public Class ArrayContainerControl
 
     End Sub
 
-    Private Sub OnNavigatorRefresh(sender As Object, e As System.EventArgs) Handles Navigator_text.TextChanged
+    Private Sub Navigator_text_TextChanged(sender As Object, e As System.EventArgs) Handles Navigator_text.TextChanged
 
         If ShowDetails Then Exit Sub
         If Navigator_inizializzato = False Then Exit Sub
@@ -194,7 +194,7 @@ Partial Public Class ArrayContainerControl
     ''' <summary>
     ''' Column widths are copied to the main grid of the same array kind.
     ''' </summary>
-    Private Sub OnColumnSectionChanged(sender As Object, e As GridColumnEventArgs) Handles ARRAY_ALL.ColumnResized
+    Private Sub ARRAY_ALL_ColumnResized(sender As Object, e As GridColumnEventArgs) Handles ARRAY_ALL.ColumnResized
         If ShowDetails Then Exit Sub
         Select Case _arrayKind
             Case 1
@@ -210,7 +210,7 @@ Partial Public Class ArrayContainerControl
 
     End Sub
 
-    Private Sub OnAuxiliaryEvent(sender As Object, e As EventArgs) Handles MyNavigator.RefreshItems
+    Private Sub MyNavigator_RefreshItems(sender As Object, e As EventArgs) Handles MyNavigator.RefreshItems
 
     End Sub
 

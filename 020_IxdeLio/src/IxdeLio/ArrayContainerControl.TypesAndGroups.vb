@@ -137,7 +137,7 @@ Partial Public Class ArrayContainerControl
         End If
     End Sub
 
-    Private Sub OnGroupsRowSelected(ByVal sender As Object, ByVal e As EventArgs) Handles eliminaLinkAGruppo.Click
+    Private Sub eliminaLinkAGruppo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles eliminaLinkAGruppo.Click
         If DeviceCalibration.CalibrationImporter.ShowDetails = True Then
             Exit Sub
         End If
@@ -153,7 +153,7 @@ Partial Public Class ArrayContainerControl
         End If
     End Sub
 
-    Private Sub OnAvailableGroupSelected(ByVal sender As Object, ByVal e As EventArgs) Handles AggiungiLinkAGruppo.Click
+    Private Sub AggiungiLinkAGruppo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AggiungiLinkAGruppo.Click
         If DeviceCalibration.CalibrationImporter.ShowDetails = True Then
             Exit Sub
         End If
@@ -184,7 +184,7 @@ Partial Public Class ArrayContainerControl
         End If
     End Sub
 
-    Private Sub OnRefreshArrayClick(ByVal sender As Object, ByVal e As EventArgs) Handles Validazione.Click
+    Private Sub Validazione_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Validazione.Click
         If DeviceCalibration.CalibrationImporter.ShowDetails = True Then
             Exit Sub
         End If

@@ -17,7 +17,7 @@ Namespace IxdeLio
 Partial Public Class ChannelsControl
     Inherits UserControl
 
-    Private Sub OnOpenSymbolDialogClick(sender As Object, e As EventArgs) Handles ChannelsNavigator_Links.Click
+    Private Sub ChannelsNavigator_Links_Click(sender As Object, e As EventArgs) Handles ChannelsNavigator_Links.Click
         ActiveDevice.CurrentDevice.CreazioneListaSimboliUtilizzati(True, False)
         Dim Form As New ChannelLinksForm()
         Form.ShowDialog()
@@ -113,10 +113,10 @@ Partial Public Class ChannelsControl
     ''' <summary>
     ''' Starting an edit clears the grid selection first.
     ''' </summary>
-    Private Sub OnChannelsGridEdit(ByVal sender As System.Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles CHANNELS_ALL.BeginEdit
+    Private Sub CHANNELS_ALL_BeginEdit(ByVal sender As System.Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles CHANNELS_ALL.BeginEdit
         CalibrationImporter.ClearSuperGridSelection(CHANNELS_ALL)
     End Sub
-    Private Sub OnChannelsGridValueChanged(ByVal sender As System.Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles CHANNELS_ALL.EndEdit
+    Private Sub CHANNELS_ALL_EndEdit(ByVal sender As System.Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles CHANNELS_ALL.EndEdit
 
         If Not ControlRegistry.EditorFlag08 Then Exit Sub
 
@@ -149,7 +149,7 @@ Partial Public Class ChannelsControl
         If Not ControlRegistry.EditorFlag08 Then Exit Sub
         CalibrationImporter.HandleSuperGridClipboardKey(CHANNELS_ALL, e)
     End Sub
-    Private Sub OnChannelsVisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CHANNELS_ALL.VisibleChanged
+    Private Sub CHANNELS_ALL_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CHANNELS_ALL.VisibleChanged
         If Not ControlRegistry.EditorFlag08 Then Exit Sub
         If Me.Visible Then
             If Not CHANNELS_ALL.ActiveRow Is Nothing Then
@@ -218,7 +218,7 @@ Partial Public Class ChannelsControl
         CalibrationImporter.HighlightGridCell(sender, e.GridCell, "")
     End Sub
 
-    Private Sub OnChannelsMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CHANNELS_ALL.MouseClick
+    Private Sub CHANNELS_ALL_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CHANNELS_ALL.MouseClick
 
     End Sub
     Private Sub OnChannelsCellMouseDown(sender As Object, e As GridCellMouseEventArgs) Handles CHANNELS_ALL.CellMouseDown
@@ -227,7 +227,7 @@ Partial Public Class ChannelsControl
     ''' <summary>
     ''' Wired to CellMouseUp, so this runs on button release.
     ''' </summary>
-    Private Sub OnChannelsCellMouseClick(sender As Object, e As GridCellMouseEventArgs) Handles CHANNELS_ALL.CellMouseUp
+    Private Sub CHANNELS_ALL_CellMouseUp(sender As Object, e As GridCellMouseEventArgs) Handles CHANNELS_ALL.CellMouseUp
         CalibrationImporter.OnCellMouseDown(sender, e)
     End Sub
 
@@ -280,7 +280,7 @@ Partial Public Class ChannelsControl
 
     End Sub
 
-    Private Sub OnFilterKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Filtrato.KeyUp
+    Private Sub Filtrato_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Filtrato.KeyUp
         ApplyChannelFilter()
     End Sub
     Private Sub ApplyChannelFilter()
@@ -295,7 +295,7 @@ Partial Public Class ChannelsControl
     ''' Filtering runs on KeyUp of Filtrato, not on text change. After the text is cleared, the
     ''' filter is applied explicitly.
     ''' </summary>
-    Private Sub OnFilterKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles BindingNavigatorPositionItem.KeyPress
+    Private Sub BindingNavigatorPositionItem_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles BindingNavigatorPositionItem.KeyPress
         CalibrationImporter.ShowDetails = True
         Filtrato.Text = ""
         CalibrationImporter.ShowDetails = False
@@ -304,7 +304,7 @@ Partial Public Class ChannelsControl
 
     Private Sub MoveFirstItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BindingNavigatorMoveFirstItem.Click, BindingNavigatorMovePreviousItem.Click, BindingNavigatorMoveNextItem.Click, BindingNavigatorMoveLastItem.Click
     End Sub
-    Private Sub OnChannelsResize(sender As Object, e As EventArgs) Handles BindingNavigatorPositionItem.Click
+    Private Sub BindingNavigatorPositionItem_Click(sender As Object, e As EventArgs) Handles BindingNavigatorPositionItem.Click
     End Sub
     Private Sub OnChannelsGridScroll(sender As Object, e As GridScrollEventArgs) Handles CHANNELS_ALL.Scroll
 
@@ -312,11 +312,11 @@ Partial Public Class ChannelsControl
     ''' <summary>
     ''' Only widths changed while ShowDetails is False are stored.
     ''' </summary>
-    Private Sub OnChannelsColumnChanged(sender As Object, e As GridColumnEventArgs) Handles CHANNELS_ALL.ColumnResized
+    Private Sub CHANNELS_ALL_ColumnResized(sender As Object, e As GridColumnEventArgs) Handles CHANNELS_ALL.ColumnResized
         If CalibrationImporter.ShowDetails Then Exit Sub
         CalibrationImporter.StoreColumnWidths("Channels", ControlRegistry.GetChannels().CHANNELS_ALL)
     End Sub
-    Private Sub OnChannelsActivated(sender As Object, e As EventArgs) Handles ChannelsNavigator.RefreshItems
+    Private Sub ChannelsNavigator_RefreshItems(sender As Object, e As EventArgs) Handles ChannelsNavigator.RefreshItems
 
     End Sub
 End Class

@@ -222,7 +222,7 @@ Partial Public Class ChannelsControl
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub OnChannelsTabShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChannelsNavigator_GestioneVariabiliELF.Click
+    Private Sub ChannelsNavigator_GestioneVariabiliELF_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChannelsNavigator_GestioneVariabiliELF.Click
 
         ' This handler only ever turns automatic validation on; the descriptor check box is set to
         ' mirror the flag.
@@ -260,7 +260,7 @@ Partial Public Class ChannelsControl
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub OnRefreshClick(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsNavigator_AddNewItem.Click
+    Private Sub ChannelsNavigator_AddNewItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsNavigator_AddNewItem.Click
         AddChannels()
     End Sub
 
@@ -269,11 +269,11 @@ Partial Public Class ChannelsControl
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub OnCompleteChannelsClick(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsNavigator_DeleteItem.Click
+    Private Sub ChannelsNavigator_DeleteItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsNavigator_DeleteItem.Click
         DeleteSelectedChannels()
     End Sub
 
-    Private Sub OnResetClick(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsNavigator_Inherits.Click
+    Private Sub ChannelsNavigator_Inherits_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ChannelsNavigator_Inherits.Click
         RefreshChannelsView()
     End Sub
 
@@ -408,19 +408,19 @@ trovatobwd_1:
 
     End Sub
 
-    Private Sub OnScaleKeyDown(sender As Object, e As KeyEventArgs) Handles CanDatiDefault.KeyDown
+    Private Sub CanDatiDefault_KeyDown(sender As Object, e As KeyEventArgs) Handles CanDatiDefault.KeyDown
         ' Each key down is passed to BindElementOfTextboxControlToDataRow together with its
         ' KeyEventArgs, unless EditorFlag03 is set.
         If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then DeviceCalibration.CalibrationImporter.BindElementOfTextboxControlToDataRow(CType(sender, TextBox), e, DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
     End Sub
 
-    Private Sub OnScaleLeave(sender As Object, e As EventArgs) Handles CanDatiDefault.LostFocus
+    Private Sub CanDatiDefault_LostFocus(sender As Object, e As EventArgs) Handles CanDatiDefault.LostFocus
         If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
             DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBox(CType(sender, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
         End If
     End Sub
 
-    Private Sub OnScaleEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles CanDatiDefault.TextChanged
+    Private Sub CanDatiDefault_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CanDatiDefault.TextChanged
         If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
             ' This runs on every text change of CanDatiDefault, reapplying the current row's value
             ' to the box unless EditorFlag03 is set.

@@ -135,7 +135,7 @@ Partial Public Class ChannelsControl
 
     End Sub
 
-    Private Sub RefreshChannelsPosition(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChannelsNavigator_TSSizeChecker.Click
+    Private Sub ChannelsNavigator_TSSizeChecker_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChannelsNavigator_TSSizeChecker.Click
 
         Dim CurrRow As Integer
         ' The row index is taken before the sizes are updated, because the update can change the

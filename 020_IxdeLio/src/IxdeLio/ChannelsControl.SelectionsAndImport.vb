@@ -619,7 +619,7 @@ Partial Public Class ChannelsControl
     ''' <summary>
     ''' Acts only when EditorFlag08 is True and the control has just become visible.
     ''' </summary>
-    Private Sub OnChannelsVisibleChanged2(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
+    Private Sub ChannelsControl_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
         If ControlRegistry.EditorFlag08 = True Then
             If CType(sender, ChannelsControl).Visible = True Then
                 If ControlRegistry.EditorFlag03 = True Then
@@ -639,7 +639,7 @@ Partial Public Class ChannelsControl
     End Sub
 
 
-    Private Sub OnAppStateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles RICERCATO_Channel.Click
+    Private Sub RICERCATO_Channel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RICERCATO_Channel.Click
 
     End Sub
 

@@ -92,7 +92,7 @@ Partial Public Class FrmELFSymbolsCheck
 
     End Sub
 
-    Private Sub OnTableCellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles CurrentTableGrid.CellEnter
+    Private Sub CurrentTableGrid_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles CurrentTableGrid.CellEnter
         ' The grid is disabled while rows are added, deleted or rebound, so no UI refresh runs
         ' against a half-updated table.
         If CurrentTableGrid.Enabled Then
@@ -101,14 +101,14 @@ Partial Public Class FrmELFSymbolsCheck
         End If
     End Sub
 
-    Private Sub OnTableRefreshRequested(ByVal sender As Object, ByVal e As System.EventArgs) Handles CurrentTableGrid.Click
+    Private Sub CurrentTableGrid_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CurrentTableGrid.Click
         If CurrentTableGrid.Enabled Then
             'Aggiorno i valori Database - Form e tutto quello che serve...
             AggiornaUIDaDatabase(False)
         End If
     End Sub
 
-    Private Sub OnFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Aggiungi.Click
+    Private Sub Aggiungi_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Aggiungi.Click
 
         'Disabilito la lista-tabella...
         CurrentTableGrid.Enabled = False

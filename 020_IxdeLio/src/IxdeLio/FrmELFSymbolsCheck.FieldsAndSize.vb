@@ -308,7 +308,7 @@ Partial Public Class FrmELFSymbolsCheck
         Return Not _columnNames.Contains(ColumnName)
     End Function
 
-    Private Sub HandleFormLoad(sender As Object, e As EventArgs) Handles MainTimerAsTimersTimer.Tick
+    Private Sub MainTimerAsTimersTimer_Tick(sender As Object, e As EventArgs) Handles MainTimerAsTimersTimer.Tick
         Try
             ' Errors from this check are only logged, so the form stays open when it throws.
             If WindowMessaging.WindowMessageStateModule._closeRequested Then Close()

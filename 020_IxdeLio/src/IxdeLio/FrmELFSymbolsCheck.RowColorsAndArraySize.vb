@@ -253,7 +253,7 @@ TrovatoSuccessivo:
 
     End Sub
 
-    Private Sub SelectErrorRowFromBar(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BarErrori.GotFocus
+    Private Sub BarErrori_GotFocus(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BarErrori.GotFocus
 
         Dim CursorRow As Integer
 
@@ -411,7 +411,7 @@ TrovatoSuccessivo:
 
     End Sub
 
-    Private Sub OnRefreshRowColorsRequested(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CurrentTableGrid.Sorted
+    Private Sub CurrentTableGrid_Sorted(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CurrentTableGrid.Sorted
 
         ' Sorting reorders the rows, so statuses are recomputed for the new positions.
         ReDim _appliedRowStatus(DeviceContext.ActiveDevice.CurrentDevice.ELFCheck_Table.Rows.Count - 1)
@@ -448,7 +448,7 @@ TrovatoSuccessivo:
 
     End Sub
 
-    Private Sub OnGridVisibleRefresh(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CurrentTableGrid.VisibleChanged
+    Private Sub CurrentTableGrid_VisibleChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CurrentTableGrid.VisibleChanged
 
         If CurrentTableGrid.Visible Then
             ' Cell styles are reapplied only when the grid becomes visible, because it is hidden
@@ -458,7 +458,7 @@ TrovatoSuccessivo:
 
     End Sub
 
-    Private Sub OnFormLoaded(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles aggiungi_selezione_variabili_elf.Click
+    Private Sub aggiungi_selezione_variabili_elf_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles aggiungi_selezione_variabili_elf.Click
 
         CaricaMulti()
         NameSearchGroupVisibility()

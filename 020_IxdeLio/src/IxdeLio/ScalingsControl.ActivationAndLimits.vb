@@ -135,7 +135,7 @@ Partial Public Class ScalingsControl
         If e.KeyCode = Keys.Enter Then AttivaOggetto()
     End Sub
 
-    Private Sub RefreshScalings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Scalings_Navigator_EliminaInutilizzati.Click
+    Private Sub Scalings_Navigator_EliminaInutilizzati_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Scalings_Navigator_EliminaInutilizzati.Click
         ' The whole descriptor is disabled during the purge, so no other edit can touch the
         ' dataset while rows are being removed.
         EditorStartup.CurrentDescriptor.Enabled = False

@@ -355,7 +355,7 @@ l1:
     End Sub
 
     'Per evitare di entrare nel filtraggio devo bloccare la velocità di caricamento e distanziare il cambio TAB dal selezionatore della 
-    Private Sub OnLoadScalings(sender As Object, e As EventArgs) Handles SCALING_ID.TextChanged
+    Private Sub SCALING_ID_TextChanged(sender As Object, e As EventArgs) Handles SCALING_ID.TextChanged
         ' Loading is skipped while _isLoading is set, so ID changes made during a bulk load do not
         ' reload the panel each time.
         If Me._isLoading = True Then
@@ -429,7 +429,7 @@ l1:
         End If
     End Sub
 
-    Private Sub OnNavigatorBindingChanged(sender As Object, e As EventArgs) Handles Scalings_Navigator_text.TextChanged
+    Private Sub Scalings_Navigator_text_TextChanged(sender As Object, e As EventArgs) Handles Scalings_Navigator_text.TextChanged
         If ScalingsNavigator.BindingSource Is Nothing Then
         Else
         End If

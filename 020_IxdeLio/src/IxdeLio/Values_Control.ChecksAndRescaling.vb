@@ -357,7 +357,7 @@ Partial Public Class Values_Control
     End Sub
 
 
-    Private Sub OpenCalibrationValuesHelp(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_Pulsante_CompleteWithDevice.Click
+    Private Sub Values_Pulsante_CompleteWithDevice_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_Pulsante_CompleteWithDevice.Click
 
         ' While details are shown, the click is ignored.
         If DeviceCalibration.CalibrationImporter.ShowDetails Then
@@ -570,7 +570,7 @@ Partial Public Class Values_Control
     ''' Wired to BeginEdit. Unless details are shown, it clears the grid selection when an edit
     ''' starts.
     ''' </summary>
-    Private Sub HandleGridEditEnded(sender As Object, e As GridEditEventArgs) Handles VALUES_ALL.BeginEdit
+    Private Sub VALUES_ALL_BeginEdit(sender As Object, e As GridEditEventArgs) Handles VALUES_ALL.BeginEdit
 
         If DeviceCalibration.CalibrationImporter.ShowDetails Then
 
@@ -586,7 +586,7 @@ Partial Public Class Values_Control
     ''' Wired to EndEdit. Every finished edit marks the device changed before the refresh path is
     ''' chosen.
     ''' </summary>
-    Private Sub HandleGridCellValueChanged(sender As Object, e As GridEditEventArgs) Handles VALUES_ALL.EndEdit
+    Private Sub VALUES_ALL_EndEdit(sender As Object, e As GridEditEventArgs) Handles VALUES_ALL.EndEdit
 
         DeviceCalibration.CalibrationImporter.PulisciSelezioneMultiCell(VALUES_ALL)
 

@@ -116,7 +116,7 @@ Partial Public Class Values_Control
 
     End Sub
 
-    Private Sub OnGridMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles VALUES_ALL.MouseClick
+    Private Sub VALUES_ALL_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles VALUES_ALL.MouseClick
 
     End Sub
 
@@ -185,11 +185,11 @@ Partial Public Class Values_Control
 
     End Sub
 
-    Private Sub OnFilterTextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_Navigator_Text.Click
+    Private Sub Values_Navigator_Text_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_Navigator_Text.Click
 
     End Sub
 
-    Private Sub OnFilterKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Values_Navigator_Text.KeyPress
+    Private Sub Values_Navigator_Text_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Values_Navigator_Text.KeyPress
 
         CalibrationImporter.SetTextCursorPosition(Filtrato)
 
@@ -200,7 +200,7 @@ Partial Public Class Values_Control
 
     End Sub
 
-    Private Sub OnValuesGridRefresh(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_Navigator_Text.TextChanged
+    Private Sub Values_Navigator_Text_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_Navigator_Text.TextChanged
 
         If CalibrationImporter.ShowDetails Then
             Exit Sub
@@ -213,7 +213,7 @@ Partial Public Class Values_Control
 
     End Sub
 
-    Private Sub OnGridColumnStateChanged(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridColumnEventArgs) Handles VALUES_ALL.ColumnResized
+    Private Sub VALUES_ALL_ColumnResized(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridColumnEventArgs) Handles VALUES_ALL.ColumnResized
 
         If CalibrationImporter.ShowDetails Then
             Exit Sub
@@ -225,7 +225,7 @@ Partial Public Class Values_Control
 
     End Sub
 
-    Private Sub OnValuesControlLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles Filtrato.Click
+    Private Sub Filtrato_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Filtrato.Click
 
     End Sub
 

@@ -323,7 +323,7 @@ Partial Public Class Values_Control
     ''' selected cell; the empty string is the "no group to add" argument. Does nothing when the
     ''' grid is empty or nothing is selected.
     ''' </summary>
-    Private Sub OnValuesGroupsSelectionChanged(sender As Object, e As EventArgs) Handles VALUES_eliminaLinkAGruppo.Click
+    Private Sub VALUES_eliminaLinkAGruppo_Click(sender As Object, e As EventArgs) Handles VALUES_eliminaLinkAGruppo.Click
         If Values_Groups.Rows.Count > 0 Then
             If Values_Groups.SelectedCells.Count > 0 Then
                 CalibrationImporter.SaveSuperGridState(VALUES_ALL)
@@ -339,7 +339,7 @@ Partial Public Class Values_Control
     ''' Links exactly one selected available group. Nothing happens with zero or several selected,
     ''' or when its ID is already in the linked groups grid.
     ''' </summary>
-    Private Sub OnAvailableGroupSelectionChanged(sender As Object, e As EventArgs) Handles VALUES_AggiungiLinkAGruppo.Click
+    Private Sub VALUES_AggiungiLinkAGruppo_Click(sender As Object, e As EventArgs) Handles VALUES_AggiungiLinkAGruppo.Click
         Dim groupId As String
         Dim alreadyLinked As Boolean
         If VALUES_AvailableGroups.Rows.Count > 0 Then

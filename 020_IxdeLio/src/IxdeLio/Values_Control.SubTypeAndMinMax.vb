@@ -316,7 +316,7 @@ Partial Public Class Values_Control
             CalibrationImporter.NavigateToMatchingRow(RICERCATO_Value.Text, Values_Navigator)
         End If
     End Sub
-    Private Sub OnValuesRefreshed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_pulsante_eredita.Click
+    Private Sub Values_pulsante_eredita_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_pulsante_eredita.Click
         ' The grid is saved before the current record's fields are reloaded, so the reload reads
         ' the saved grid contents.
         CalibrationImporter.SaveSuperGrid("CalibrationValues", VALUES_ALL)
@@ -326,7 +326,7 @@ Partial Public Class Values_Control
 
 
     End Sub
-    Private Sub OnCalibrationValuesDeleted(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_Pulsante_Aggiungi.Click
+    Private Sub Values_Pulsante_Aggiungi_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Values_Pulsante_Aggiungi.Click
 
         CalibrationImporter.AddCalibrationItem("CalibrationValues")
 
