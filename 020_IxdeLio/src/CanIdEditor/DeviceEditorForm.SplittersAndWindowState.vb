@@ -143,26 +143,26 @@ Partial Friend Class DeviceEditorForm
 	Private Sub TabCalibrationsObjects_SelectedIndexChanged(ByVal e As Object, ByVal m As System.EventArgs) Handles TabCalibrationsObjects.SelectedIndexChanged
 	End Sub
 
-	Private Sub UpdateArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateMapsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetMapsMain() Is Nothing Then Exit Sub
 		' The pane is shown only while its source has items.
 		ControlRegistry.GetMapsMain().ArraysMainSplitterContainer.Visible = GetMapsSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateSecondArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateCuboidsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetCuboidsMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetCuboidsMain().ArraysMainSplitterContainer.Visible = GetCuboidsSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateThirdArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateCurvesSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetCurvesMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetCurvesMain().ArraysMainSplitterContainer.Visible = GetCurvesSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateFourthArraysSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles CalibrationBindingSource.CurrentChanged
+	Private Sub UpdateSharedAxesSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles CalibrationBindingSource.CurrentChanged
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetSharedAxesMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetSharedAxesMain().ArraysMainSplitterContainer.Visible = GetCalibrationBindingSource().List.Count > 0

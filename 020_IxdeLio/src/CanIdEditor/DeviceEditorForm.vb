@@ -102,9 +102,9 @@ Partial Class DeviceEditorForm
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
     Friend Overridable Sub SetCurvesSource(value As System.Windows.Forms.BindingSource)
         ' Same detach-then-attach order as the values source. Position changes drive array
-        ' navigation, and current-item changes drive the third arrays splitter.
+        ' navigation, and current-item changes drive the curves splitter.
         Dim positionHandler As New System.EventHandler(AddressOf OnCalibrationArrayNavigation)
-        Dim currentHandler As New System.EventHandler(AddressOf UpdateThirdArraysSplitterVisibility)
+        Dim currentHandler As New System.EventHandler(AddressOf UpdateCurvesSplitterVisibility)
         Dim source As System.Windows.Forms.BindingSource = _curvesSource
         If source IsNot Nothing Then
             RemoveHandler source.PositionChanged, positionHandler
@@ -128,7 +128,7 @@ Partial Class DeviceEditorForm
         ' CurrentChanged. Splitter visibility is refreshed when the list behind the source is
         ' replaced, not when the current map moves.
         Dim positionHandler As New System.EventHandler(AddressOf OnCalibrationMapNavigation)
-        Dim dataSourceHandler As New System.EventHandler(AddressOf UpdateArraysSplitterVisibility)
+        Dim dataSourceHandler As New System.EventHandler(AddressOf UpdateMapsSplitterVisibility)
         Dim source As System.Windows.Forms.BindingSource = _mapsSource
         If source IsNot Nothing Then
             RemoveHandler source.PositionChanged, positionHandler
@@ -149,9 +149,9 @@ Partial Class DeviceEditorForm
     <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)>
     Friend Overridable Sub SetCuboidsSource(value As System.Windows.Forms.BindingSource)
         ' Same detach-then-attach order. Position changes drive cuboid navigation, and
-        ' current-item changes drive the second arrays splitter.
+        ' current-item changes drive the cuboids splitter.
         Dim positionHandler As New System.EventHandler(AddressOf OnCalibrationCuboidNavigation)
-        Dim currentHandler As New System.EventHandler(AddressOf UpdateSecondArraysSplitterVisibility)
+        Dim currentHandler As New System.EventHandler(AddressOf UpdateCuboidsSplitterVisibility)
         Dim source As System.Windows.Forms.BindingSource = _cuboidsSource
         If source IsNot Nothing Then
             RemoveHandler source.PositionChanged, positionHandler
