@@ -13,7 +13,7 @@ Public Class ScalingEditTests
         scaling("ID") = "S1" : scaling("Type") = 1 : scaling("G1") = 1.0 : scaling("O1") = 0.0 : scaling("G2") = 0.0 : scaling("O2") = 1.0
         ' as the Edit button hands it over, the device open and checked and the scalings bound
         device.TheDeviceDatabaseFileIsOpenAndChecked = True
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag11 = True
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagScalingsBound = True
         CalibrationImporter.CurrentMode.Row = scaling
         Using form As New IxdeLio.FrmScalingEdit
             form.Inizializza()
@@ -37,7 +37,7 @@ Public Class ScalingEditTests
         Dim scaling = device.DeviceDataSet.Tables("CalibrationScalings").NewRow
         scaling("ID") = "S1" : scaling("Type") = 1 : scaling("G1") = 1.0 : scaling("O1") = 0.0 : scaling("G2") = 0.0 : scaling("O2") = 1.0
         device.TheDeviceDatabaseFileIsOpenAndChecked = True
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag11 = True
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagScalingsBound = True
         CalibrationImporter.CurrentMode.Row = scaling
         Using form As New IxdeLio.FrmScalingEdit
             form.Inizializza()

@@ -18,9 +18,9 @@ Partial Friend Class ExportForm
         If IsInitializing Then Return
         Try
 
-            ' EditorFlag04 and the tab control stay off for the whole build and are switched back
+            ' EditorFlagExportPagesReady and the tab control stay off for the whole build and are switched back
             ' on only after the last step. After an exception both keep the values set here.
-            ControlRegistry.EditorFlag04 = False
+            ControlRegistry.EditorFlagExportPagesReady = False
             Me.TABS_namesformat.Visible = False
 
             'Check names page 
@@ -482,7 +482,7 @@ Partial Friend Class ExportForm
             UpdateValidationImages()
             ' The tabs are shown only when every page is loaded and checked.
             Me.TABS_namesformat.Visible = True
-            ControlRegistry.EditorFlag04 = True
+            ControlRegistry.EditorFlagExportPagesReady = True
         Catch ex As Exception
             ' Only the message is logged and the exception is not rethrown. The caller cannot tell
             ' that the build stopped, and pages built before the failure stay as they are.

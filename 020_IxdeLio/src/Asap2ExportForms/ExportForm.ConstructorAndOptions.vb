@@ -34,7 +34,7 @@ Partial Class ExportForm
         myCheckNameUserInterface = Nothing
         SelectedFormat = e
         ' This is a shared flag, so creating the form resets it for every user of ControlRegistry.
-        ControlRegistry.EditorFlag04 = False
+        ControlRegistry.EditorFlagExportPagesReady = False
 
         _firstShowPending = True
     End Sub
@@ -100,14 +100,14 @@ Partial Class ExportForm
 
     Private Sub OnOpenHtmlOnlyChanged(sender As Object, e As EventArgs) Handles CHECK_HTML_OPEN_ONLY.CheckedChanged
         FlagHtmlOpenOnlyOnDevice = CHECK_HTML_OPEN_ONLY.Checked
-        ' DeviceTabEditor always sets EditorFlag05 to True whatever the checkbox says; other kinds
+        ' DeviceTabEditor always sets EditorFlagIgnoreUnexportedNames to True whatever the checkbox says; other kinds
         ' leave it unchanged.
         Select Case SelectedFormat
             Case ControlRegistry.DialogKind.DeviceWindowsEditor
-                ControlRegistry.EditorFlag05 = FlagHtmlOpenOnlyOnDevice
+                ControlRegistry.EditorFlagIgnoreUnexportedNames = FlagHtmlOpenOnlyOnDevice
 
             Case ControlRegistry.DialogKind.DeviceTabEditor
-                ControlRegistry.EditorFlag05 = True
+                ControlRegistry.EditorFlagIgnoreUnexportedNames = True
 
         End Select
 

@@ -62,7 +62,7 @@ Partial Friend Class ExportForm
                 A2_optionsLayout.Dock = DockStyle.Fill
                 A2_optionsLayout.Visible = True
 
-                ControlRegistry.EditorFlag05 = True
+                ControlRegistry.EditorFlagIgnoreUnexportedNames = True
 
                 replaceRelatedChannelWithLabelIfMissing.Visible = True
 
@@ -92,7 +92,7 @@ Partial Friend Class ExportForm
 
                 ' In HTML mode the flag follows the open-only setting; in ASAP2 mode it is always
                 ' True.
-                ControlRegistry.EditorFlag05 = HtmlOpenOnly
+                ControlRegistry.EditorFlagIgnoreUnexportedNames = HtmlOpenOnly
                 replaceRelatedChannelWithLabelIfMissing.Visible = False
 
                 idoptionslayout.RowStyles(2).Height = 0
@@ -260,7 +260,7 @@ Partial Friend Class ExportForm
 
         BuildCalibrationPages()
 
-        ControlRegistry.EditorFlag04 = True
+        ControlRegistry.EditorFlagExportPagesReady = True
 
         IsLoaded = True
         ' The form is left disabled at the end of loading. StartTickCount and the two timers are
@@ -468,12 +468,12 @@ Partial Friend Class ExportForm
 
         'rimesso tutto sincrono. Così non cambio formato ad altro TAB senza che in quello attuale siano tutti gli elementi corretti
 
-        ControlRegistry.EditorFlag04 = False
+        ControlRegistry.EditorFlagExportPagesReady = False
 
-        ' EditorFlag04 is set back to True only after ShowTabErrors returns.
+        ' EditorFlagExportPagesReady is set back to True only after ShowTabErrors returns.
         Call ShowTabErrors(DirectCast(e, TabControl).SelectedIndex)
 
-        ControlRegistry.EditorFlag04 = True
+        ControlRegistry.EditorFlagExportPagesReady = True
 
     End Sub
 

@@ -318,11 +318,11 @@ eldev_skipcheck:
 
 
         ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = False
-        ControlRegistry.EditorFlag08 = False
+        ControlRegistry.EditorFlagChannelsBound = False
 
         CalibrationImporter.ResetInitFlags()
         CalibrationImporter.RefreshAllNavigators()
-        CalibrationImporter.ResetFirstFlag()
+        CalibrationImporter.ResetScalingsBound()
         CalibrationImporter.RefreshScalings()
         CalibrationImporter.RefreshIncrements()
         CalibrationImporter.RefreshValueList()

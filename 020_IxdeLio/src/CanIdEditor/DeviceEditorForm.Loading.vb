@@ -448,7 +448,7 @@ Partial Friend Class DeviceEditorForm
         CalibrationImporter.IsValidated = False
 
 
-        ControlRegistry.EditorFlag02 = False
+        ControlRegistry.EditorFlagUpdatingRows = False
         ControlRegistry.CanBusGroupFlag = False
     End Sub
     Private Sub PopulateCanIdFields()

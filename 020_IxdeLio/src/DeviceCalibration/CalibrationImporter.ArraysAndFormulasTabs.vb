@@ -21,7 +21,7 @@ Partial Module CalibrationImporter
         ' The flag and the four Navigator_inizializzato markers go False first and come back to
         ' True only after the whole rebinding has run. When the If below fails they stay False and
         ' the editor stays hidden.
-        ControlRegistry.EditorFlag19 = False
+        ControlRegistry.EditorFlagMapsBound = False
         ControlRegistry.GetMapsMain().Navigator_inizializzato = False
         ControlRegistry.GetMapsVar().Navigator_inizializzato = False
         ControlRegistry.GetMapsBp1().Navigator_inizializzato = False
@@ -66,7 +66,7 @@ Partial Module CalibrationImporter
             'chiamo la funzione che carica i dati nella super grid
             UpdateArraySize(ControlRegistry.GetMapsMain().MyNavigator, "CalibrationMaps", ControlRegistry.GetMapsMain())
 
-            ControlRegistry.EditorFlag19 = True
+            ControlRegistry.EditorFlagMapsBound = True
             ControlRegistry.GetMapsMain().Navigator_inizializzato = True
             ControlRegistry.GetMapsVar().Navigator_inizializzato = True
             ControlRegistry.GetMapsBp1().Navigator_inizializzato = True
@@ -87,7 +87,7 @@ Partial Module CalibrationImporter
     ''' binding source is kept through SetCurvesSource.
     ''' </summary>
     Public Sub LoadCurves()
-        ControlRegistry.EditorFlag17 = False
+        ControlRegistry.EditorFlagCurvesBound = False
         ControlRegistry.GetCurvesMain().Navigator_inizializzato = False
         ControlRegistry.GetCurvesVar().Navigator_inizializzato = False
         ControlRegistry.GetCurvesBp1().Navigator_inizializzato = False
@@ -121,7 +121,7 @@ Partial Module CalibrationImporter
             'chiamo la funzione che carica i dati nella super grid
             UpdateArraySize(ControlRegistry.GetCurvesMain().MyNavigator, "CalibrationCurves", ControlRegistry.GetCurvesMain())
 
-            ControlRegistry.EditorFlag17 = True
+            ControlRegistry.EditorFlagCurvesBound = True
             ControlRegistry.GetCurvesMain().Navigator_inizializzato = True
             ControlRegistry.GetCurvesVar().Navigator_inizializzato = True
             ControlRegistry.GetCurvesBp1().Navigator_inizializzato = True
@@ -138,7 +138,7 @@ Partial Module CalibrationImporter
     ''' is kept through SetCalibrationBindingSource.
     ''' </summary>
     Public Sub LoadSharedAxes()
-        ControlRegistry.EditorFlag18 = False
+        ControlRegistry.EditorFlagSharedAxesBound = False
         ControlRegistry.GetSharedAxesMain().Navigator_inizializzato = False
         ControlRegistry.GetSharedAxesBp1().Navigator_inizializzato = False
         ControlRegistry.GetSharedAxesMain().Visible = False
@@ -172,7 +172,7 @@ Partial Module CalibrationImporter
             'chiamo la funzione che carica i dati nella super grid
             UpdateArraySize(ControlRegistry.GetSharedAxesMain().MyNavigator, "CalibrationSharedAxes", ControlRegistry.GetSharedAxesMain())
 
-            ControlRegistry.EditorFlag18 = True
+            ControlRegistry.EditorFlagSharedAxesBound = True
             ControlRegistry.GetSharedAxesMain().Navigator_inizializzato = True
             ControlRegistry.GetSharedAxesBp1().Navigator_inizializzato = True
 
@@ -287,7 +287,7 @@ Partial Module CalibrationImporter
     ''' disabled and the panel hidden unless a valid type row and a CalibrationValues table exist.
     ''' </summary>
     Public Sub ShowCalibrationValues()
-        ControlRegistry.EditorFlag16 = False
+        ControlRegistry.EditorFlagValuesBound = False
 
         EditorStartup.CurrentDescriptor.TabPageCalibrationValues.Enabled = False
         EditorStartup.CurrentDescriptor.Values_Sfondo.Visible = False
@@ -307,9 +307,9 @@ Partial Module CalibrationImporter
             ControlRegistry.GetValues().Values_Navigator.BindingSource = EditorStartup.CurrentDescriptor.GetValuesSource()
             ControlRegistry.GetValues().Values_Navigator.Refresh()
 
-            ' Unlike the array loaders, EditorFlag16 goes True before BindSuperGrid and before the
+            ' Unlike the array loaders, EditorFlagValuesBound goes True before BindSuperGrid and before the
             ' panel is shown, not at the very end.
-            ControlRegistry.EditorFlag16 = True
+            ControlRegistry.EditorFlagValuesBound = True
 
             'aggiorno il database wizard del column supergrid
             BindSuperGrid(ControlRegistry.GetValues().VALUES_ALL, EditorStartup.CurrentDescriptor.GetValuesSource())

@@ -97,11 +97,11 @@ Partial Friend Module CalibrationImporter
 
         ResetInitFlags()
 
-        ResetFirstFlag()
+        ResetScalingsBound()
 
-        ResetSecondFlag()
+        ResetGroupsBound()
 
-        ResetThirdFlag()
+        ResetIncrementsBound()
 
 
         If ControlRegistry.GetCuboidsBp1() IsNot Nothing Then

@@ -112,8 +112,8 @@ Partial Module CalibrationImporter
         EndGridEdit(grid)
     End Sub
 
-    Public Sub ResetThirdFlag()
-        ControlRegistry.EditorFlag13 = False
+    Public Sub ResetIncrementsBound()
+        ControlRegistry.EditorFlagIncrementsBound = False
     End Sub
 
     Public Sub EnableValuesViewButtons()

@@ -23,10 +23,10 @@ Partial Module CalibrationImporter
     ''' </summary>
     Sub LoadChannelDetails()
 
-        ' Returns without touching the panel when EditorFlag08 is False or EditorFlag03 is True.
-        If ControlRegistry.EditorFlag08 = False Then Return
+        ' Returns without touching the panel when EditorFlagChannelsBound is False or EditorFlagFillingControls is True.
+        If ControlRegistry.EditorFlagChannelsBound = False Then Return
 
-        If ControlRegistry.EditorFlag03 = True Then Return
+        If ControlRegistry.EditorFlagFillingControls = True Then Return
 
         If ControlRegistry.GetChannels().ChannelsNavigator.BindingSource Is Nothing Then Return
 

@@ -31,10 +31,10 @@ Partial Module CalibrationImporter
             Exit Function
         End If
 
-        If ControlRegistry.EditorFlag03 = True Then
+        If ControlRegistry.EditorFlagFillingControls = True Then
             Exit Function
         End If
-        If ControlRegistry.EditorFlag02 = True Then
+        If ControlRegistry.EditorFlagUpdatingRows = True Then
             Exit Function
         End If
 
@@ -277,10 +277,10 @@ Partial Module CalibrationImporter
             Exit Function
         End If
 
-        If ControlRegistry.EditorFlag03 = True Then
+        If ControlRegistry.EditorFlagFillingControls = True Then
             Exit Function
         End If
-        If ControlRegistry.EditorFlag02 = True Then
+        If ControlRegistry.EditorFlagUpdatingRows = True Then
             Exit Function
         End If
 
@@ -393,10 +393,10 @@ Partial Module CalibrationImporter
             Exit Function
         End If
 
-        If ControlRegistry.EditorFlag03 = True Then
+        If ControlRegistry.EditorFlagFillingControls = True Then
             Exit Function
         End If
-        If ControlRegistry.EditorFlag02 = True Then
+        If ControlRegistry.EditorFlagUpdatingRows = True Then
             Exit Function
         End If
 
@@ -496,10 +496,10 @@ Partial Module CalibrationImporter
             Exit Function
         End If
 
-        If ControlRegistry.EditorFlag03 = True Then
+        If ControlRegistry.EditorFlagFillingControls = True Then
             Exit Function
         End If
-        If ControlRegistry.EditorFlag02 = True Then
+        If ControlRegistry.EditorFlagUpdatingRows = True Then
             Exit Function
         End If
 

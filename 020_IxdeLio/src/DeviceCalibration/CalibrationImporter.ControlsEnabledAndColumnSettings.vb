@@ -13,7 +13,7 @@ Namespace DeviceCalibration
 
 
             '-----------------------------------------------
-            ControlRegistry.EditorFlag06 = False
+            ControlRegistry.EditorFlagMemoryMapLoaded = False
             'OBSOLETA 
             '-----------------------------------------------
 

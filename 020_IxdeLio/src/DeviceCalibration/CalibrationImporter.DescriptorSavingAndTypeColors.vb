@@ -33,7 +33,7 @@ Partial Module CalibrationImporter
         DeviceEditorControlRegistry.ControlRegistry.GetCuboidsMain().Visible = False
         UpdateGroupButtons()
         ' Set the selector fields
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 = True Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound = True Then
             ' With an empty list, Position is -1 and List(-1) would throw, so exit first. The four
             ' editor panels stay hidden and the active type stays cleared.
             If DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.List.Count = 0 Then Exit Sub
@@ -235,7 +235,7 @@ Partial Module CalibrationImporter
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 = True Then Return False
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound = True Then Return False
         If DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.List.Count = 0 Then Return False
         Dim rowView = CType(DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.List(DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.Position), DataRowView)
         Dim row As DataRow = rowView.Row

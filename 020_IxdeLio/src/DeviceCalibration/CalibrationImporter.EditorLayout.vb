@@ -21,15 +21,15 @@ Partial Module CalibrationImporter
         InitStep += 1
         ' These flags are cleared before any control is created, so the new controls start from
         ' False whatever an earlier build left in them.
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 = False
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag11 = False
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag14 = False
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag16 = False
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag17 = False
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag18 = False
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag19 = False
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag20 = False
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag15 = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagScalingsBound = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagLimitsBound = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagValuesBound = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagCurvesBound = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagSharedAxesBound = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagMapsBound = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagCuboidsBound = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagFormulasBound = False
 
         DeviceEditorControlRegistry.ControlRegistry.SetTypes(New IxdeLio.TypesControl)
         ' The control is added to its host panel before Dock is set, so DockStyle.Fill sizes it to

@@ -176,8 +176,8 @@ Partial Module CalibrationImporter
         Dim rit_Valore As System.Boolean
         ' This returns the value held before the swap, so a caller can pass it back later to
         ' restore the earlier state.
-        rit_Valore = DeviceEditorControlRegistry.ControlRegistry.EditorFlag03
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 = newValue
+        rit_Valore = DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls = newValue
         Return rit_Valore
     End Function
 

@@ -14,7 +14,7 @@ Partial Module CalibrationImporter
     ''' hidden.
     ''' </summary>
     Public Sub RefreshCalibrationView()
-        ControlRegistry.EditorFlag20 = False
+        ControlRegistry.EditorFlagCuboidsBound = False
         ControlRegistry.GetCuboidsMain().Navigator_inizializzato = False
         ControlRegistry.GetCuboidsVar().Navigator_inizializzato = False
         ControlRegistry.GetCuboidsBp1().Navigator_inizializzato = False
@@ -43,7 +43,7 @@ Partial Module CalibrationImporter
             ControlRegistry.GetCuboidsMain().AggiornaVariabiliModificabiliBpArray(ControlRegistry.GetCuboidsBp3(), "BreakPoint3_")
             UpdateAddressStatus(ControlRegistry.GetCuboidsMain().MyNavigator, ControlRegistry.GetCuboidsMain())
             UpdateArraySize(ControlRegistry.GetCuboidsMain().MyNavigator, "CalibrationCuboids", ControlRegistry.GetCuboidsMain())
-            ControlRegistry.EditorFlag20 = True
+            ControlRegistry.EditorFlagCuboidsBound = True
             ControlRegistry.GetCuboidsMain().Navigator_inizializzato = True
             ControlRegistry.GetCuboidsVar().Navigator_inizializzato = True
             ControlRegistry.GetCuboidsBp1().Navigator_inizializzato = True

@@ -10,12 +10,12 @@ Imports IxdeLio.Generico
 Namespace DeviceCalibration
 Partial Module CalibrationImporter
     Public Sub ImportInheritedObjects(ByVal tableName As String, ByVal grid As Object, ByVal context As CalibrationContext)
-        ' Both early exits come before EditorFlag02 is set, so an empty table or an empty
+        ' Both early exits come before EditorFlagUpdatingRows is set, so an empty table or an empty
         ' selection leaves the flag untouched.
         If DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables(tableName).Rows.Count = 0 Then Exit Sub
         If context._lists.Indexes.Count = 0 Then Exit Sub
         ' Stays True while the import runs and is set back to False at the end of the method.
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = True
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = True
 
         '£««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««««
         '£«  Creo l'istanza della finestra di dialogo di selezione e migliori oggetti
@@ -240,7 +240,7 @@ Partial Module CalibrationImporter
         If FrmListaOggettiDaEreditare.My_List.Rows.Count = 0 Then
             FrmListaOggettiDaEreditare.Dispose()
             UpdateChangeFlagAndRefresh()
-            DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False
+            DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = False
             Exit Sub
         End If
         FrmListaOggettiDaEreditare.My_ColumnNameToSort = "OffsetByte"
@@ -371,7 +371,7 @@ Partial Module CalibrationImporter
         FrmListaOggettiDaEreditare.Dispose()
         ' Runs whether or not any value was imported.
         UpdateChangeFlagAndRefresh()
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = False
     End Sub
 
     ''' <summary>

@@ -245,7 +245,7 @@ Partial Module CalibrationImporter
         EditorStartup.CurrentDescriptor.SetMemoryDownloadSource(NewBindingSource)
         MemoryDownloadControl.MemoryDownloadNavigator.BindingSource = EditorStartup.CurrentDescriptor.GetMemoryDownloadSource()
         MemoryDownloadControl.MemoryDownloadNavigator.Refresh()
-        ControlRegistry.EditorFlag07 = True
+        ControlRegistry.EditorFlagMemoryDownloadBound = True
 
 
         ' Record values are read only after the navigator has its binding source.

@@ -25,8 +25,8 @@ Partial Module CalibrationImporter
         If CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked = False Then Exit Function
 
 
-        If ControlRegistry.EditorFlag03 = True Then Exit Function
-        If ControlRegistry.EditorFlag02 = True Then Exit Function
+        If ControlRegistry.EditorFlagFillingControls = True Then Exit Function
+        If ControlRegistry.EditorFlagUpdatingRows = True Then Exit Function
 
 
         If columnName = "" Then Exit Function

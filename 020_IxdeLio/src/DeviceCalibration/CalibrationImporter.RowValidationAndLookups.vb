@@ -252,12 +252,12 @@ Partial Module CalibrationImporter
         Box.Enabled = True
     End Sub
 
-    Public Sub ResetFirstFlag()
-        ControlRegistry.EditorFlag11 = False
+    Public Sub ResetScalingsBound()
+        ControlRegistry.EditorFlagScalingsBound = False
     End Sub
 
-    Public Sub ResetSecondFlag()
-        ControlRegistry.EditorFlag12 = False
+    Public Sub ResetGroupsBound()
+        ControlRegistry.EditorFlagGroupsBound = False
     End Sub
 
     'SCALING
@@ -282,18 +282,18 @@ Partial Module CalibrationImporter
     End Sub
 
     ''' <summary>
-    ''' Resets these eight editor flags together. EditorFlag11, EditorFlag12 and EditorFlag06 have
+    ''' Resets these eight editor flags together. EditorFlagScalingsBound, EditorFlagGroupsBound and EditorFlagMemoryMapLoaded have
     ''' their own reset methods.
     ''' </summary>
     Public Sub ResetInitFlags()
-        ControlRegistry.EditorFlag10 = False
-        ControlRegistry.EditorFlag14 = False
-        ControlRegistry.EditorFlag16 = False
-        ControlRegistry.EditorFlag17 = False
-        ControlRegistry.EditorFlag18 = False
-        ControlRegistry.EditorFlag19 = False
-        ControlRegistry.EditorFlag20 = False
-        ControlRegistry.EditorFlag15 = False
+        ControlRegistry.EditorFlagTypesBound = False
+        ControlRegistry.EditorFlagLimitsBound = False
+        ControlRegistry.EditorFlagValuesBound = False
+        ControlRegistry.EditorFlagCurvesBound = False
+        ControlRegistry.EditorFlagSharedAxesBound = False
+        ControlRegistry.EditorFlagMapsBound = False
+        ControlRegistry.EditorFlagCuboidsBound = False
+        ControlRegistry.EditorFlagFormulasBound = False
     End Sub
 
     '******** Variables
@@ -364,7 +364,7 @@ Partial Module CalibrationImporter
 
     'Metodo di inizializzazione variabile booleana che vale true se è la prima volta che viene stata premuta la tabpage di scelta sorgente valori
     Public Sub InitializeCalibrationVariablesResource()
-        ControlRegistry.EditorFlag06 = False
+        ControlRegistry.EditorFlagMemoryMapLoaded = False
     End Sub
 
     ''' <summary>

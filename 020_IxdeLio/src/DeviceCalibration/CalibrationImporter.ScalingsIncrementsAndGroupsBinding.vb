@@ -38,7 +38,7 @@ Partial Module CalibrationImporter
     End Sub
 
     Public Sub BindScalings()
-        ControlRegistry.EditorFlag11 = False
+        ControlRegistry.EditorFlagScalingsBound = False
         ControlRegistry.GetScalings().Enabled = False
         EditorStartup.CurrentDescriptor.TabPageScalings.Enabled = False
 
@@ -56,7 +56,7 @@ Partial Module CalibrationImporter
             ' The flag goes true only after the navigator has its binding source, so code testing
             ' it can rely on ScalingsNavigator being bound. If the table is missing, the flag, the
             ' control and the tab all stay off.
-            ControlRegistry.EditorFlag11 = True
+            ControlRegistry.EditorFlagScalingsBound = True
 
             ' Adding a second binding to the same "Text" property throws, so old bindings are
             ' cleared before each rebind.
@@ -77,7 +77,7 @@ Partial Module CalibrationImporter
     End Sub
 
     Public Sub BindIncrements()
-        ControlRegistry.EditorFlag13 = False
+        ControlRegistry.EditorFlagIncrementsBound = False
         ControlRegistry.GetIncrements().Enabled = False
         EditorStartup.CurrentDescriptor.TabPageIncrements.Enabled = False
 
@@ -91,7 +91,7 @@ Partial Module CalibrationImporter
             ControlRegistry.GetIncrements().IncrementsNavigator.BindingSource = IncrementsBindingSource
             ControlRegistry.GetIncrements().IncrementsNavigator.Refresh()
             ' As with the scalings, this flag is set only once IncrementsNavigator is bound.
-            ControlRegistry.EditorFlag13 = True
+            ControlRegistry.EditorFlagIncrementsBound = True
 
             ControlRegistry.GetIncrements().INCREMENT_TYPE.DataBindings.Clear()
             ControlRegistry.GetIncrements().INCREMENT_TYPE.DataBindings.Add("Text", IncrementsBindingSource, "Type")
@@ -108,7 +108,7 @@ Partial Module CalibrationImporter
     End Sub
 
     Public Sub BindGroups()
-        ControlRegistry.EditorFlag12 = False
+        ControlRegistry.EditorFlagGroupsBound = False
         EditorStartup.CurrentDescriptor.TabPageGroups.Enabled = False
         ' The buttons are updated here while the flag is false, and again below after the
         ' linked-object lists are rebuilt.
@@ -122,7 +122,7 @@ Partial Module CalibrationImporter
             ControlRegistry.GetGroups().GroupsNavigator.BindingSource = GroupsBindingSource
             ControlRegistry.GetGroups().GroupsNavigator.Refresh()
             ' Set as soon as GroupsNavigator is bound.
-            ControlRegistry.EditorFlag12 = True
+            ControlRegistry.EditorFlagGroupsBound = True
 
             ControlRegistry.GetGroups().GROUP_ID.DataBindings.Clear()
             ControlRegistry.GetGroups().GROUP_ID.DataBindings.Add("Text", GroupsBindingSource, "ID")
@@ -289,37 +289,37 @@ Partial Module CalibrationImporter
 
         ' Each object editor's group columns are rebound only when that editor's flag is set. Its
         ' remove-link button is enabled only while at least one group row is selected.
-        If ControlRegistry.EditorFlag08 = True Then
+        If ControlRegistry.EditorFlagChannelsBound = True Then
             BindGroupColumns(ControlRegistry.GetChannels().ChannelsNavigator, ControlRegistry.GetChannels().CHANNELS_Groups)
             ControlRegistry.GetChannels().CHANNELS_eliminaLinkAGruppo.Enabled = (ControlRegistry.GetChannels().CHANNELS_Groups.SelectedRows.Count > 0)
         End If
         If ActiveDevice.CurrentDevice.DeviceDataSet.Tables.Contains("VirtualChannels") = True Then
-            If ControlRegistry.EditorFlag09 = True Then
+            If ControlRegistry.EditorFlagVirtualChannelsBound = True Then
                 BindGroupColumns(ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator, ControlRegistry.GetVirtualChannels().VIRTUALCHANNELS_Groups)
                 ControlRegistry.GetVirtualChannels().VIRTUALCHANNELS_eliminaLinkAGruppo.Enabled = (ControlRegistry.GetVirtualChannels().VIRTUALCHANNELS_Groups.SelectedRows.Count > 0)
             End If
         End If
-        If ControlRegistry.EditorFlag16 = True Then
+        If ControlRegistry.EditorFlagValuesBound = True Then
             BindGroupColumns(ControlRegistry.GetValues().Values_Navigator, ControlRegistry.GetValues().Values_Groups)
             ControlRegistry.GetValues().VALUES_eliminaLinkAGruppo.Enabled = (ControlRegistry.GetValues().Values_Groups.SelectedRows.Count > 0)
         End If
-        If ControlRegistry.EditorFlag14 = True Then
+        If ControlRegistry.EditorFlagLimitsBound = True Then
             BindGroupColumns(ControlRegistry.GetLimits().Limits_Navigator, ControlRegistry.GetLimits().Limits_Groups)
             ControlRegistry.GetLimits().LIMITS_EliminaLinkAGruppo.Enabled = (ControlRegistry.GetLimits().Limits_Groups.SelectedRows.Count > 0)
         End If
-        If ControlRegistry.EditorFlag17 = True Then
+        If ControlRegistry.EditorFlagCurvesBound = True Then
             BindGroupColumns(ControlRegistry.GetCurvesMain().MyNavigator, ControlRegistry.GetCurvesMain().Groups)
             ControlRegistry.GetCurvesMain().eliminaLinkAGruppo.Enabled = (ControlRegistry.GetCurvesMain().Groups.SelectedRows.Count > 0)
         End If
-        If ControlRegistry.EditorFlag18 = True Then
+        If ControlRegistry.EditorFlagSharedAxesBound = True Then
             BindGroupColumns(ControlRegistry.GetSharedAxesMain().MyNavigator, ControlRegistry.GetSharedAxesMain().Groups)
             ControlRegistry.GetSharedAxesMain().eliminaLinkAGruppo.Enabled = (ControlRegistry.GetSharedAxesMain().Groups.SelectedRows.Count > 0)
         End If
-        If ControlRegistry.EditorFlag19 = True Then
+        If ControlRegistry.EditorFlagMapsBound = True Then
             BindGroupColumns(ControlRegistry.GetMapsMain().MyNavigator, ControlRegistry.GetMapsMain().Groups)
             ControlRegistry.GetMapsMain().eliminaLinkAGruppo.Enabled = (ControlRegistry.GetMapsMain().Groups.SelectedRows.Count > 0)
         End If
-        If ControlRegistry.EditorFlag20 = True Then
+        If ControlRegistry.EditorFlagCuboidsBound = True Then
             BindGroupColumns(ControlRegistry.GetCuboidsMain().MyNavigator, ControlRegistry.GetCuboidsMain().Groups)
             ControlRegistry.GetCuboidsMain().eliminaLinkAGruppo.Enabled = (ControlRegistry.GetCuboidsMain().Groups.SelectedRows.Count > 0)
         End If

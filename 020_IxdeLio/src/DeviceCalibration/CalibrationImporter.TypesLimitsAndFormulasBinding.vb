@@ -85,7 +85,7 @@ Partial Module CalibrationImporter
                 ControlRegistry.GetTypes().DescriptorValidationStatusGroup.Visible = ActiveDevice.CurrentDevice.ElfOriented
                 ' This is set only on the path with rows, and this method never sets it back to
                 ' False.
-                ControlRegistry.EditorFlag10 = True
+                ControlRegistry.EditorFlagTypesBound = True
             Else
                 ControlRegistry.GetTypes().DescriptorValidationStatusGroup.Visible = False
                 ' With an empty table the navigator gets an empty source so it shows no records.
@@ -122,7 +122,7 @@ Partial Module CalibrationImporter
     ''' </summary>
     Public Sub BindCalibrationLimits(ByVal e As Boolean)
         ' This stays False unless the navigator below is actually rebound.
-        ControlRegistry.EditorFlag14 = False
+        ControlRegistry.EditorFlagLimitsBound = False
 
 
         ' ***************** Limits TAB *****************
@@ -156,7 +156,7 @@ Partial Module CalibrationImporter
             ControlRegistry.GetLimits().Limits_Navigator.BindingSource = EditorStartup.CurrentDescriptor.GetLimitsSource()
             ControlRegistry.GetLimits().Limits_Navigator.Refresh()
 
-            ControlRegistry.EditorFlag14 = True
+            ControlRegistry.EditorFlagLimitsBound = True
 
             ' Bindings della sezione Type_vars
             ' ********************************
@@ -225,7 +225,7 @@ Partial Module CalibrationImporter
     ''' </summary>
     Public Sub BindCalibrationFormulas()
         ' ***************** Formulas TAB *****************
-        ControlRegistry.EditorFlag15 = False
+        ControlRegistry.EditorFlagFormulasBound = False
         EditorStartup.CurrentDescriptor.TabPageCalibrationFormulas.Enabled = False
         Dim aDeviceEnableLimits As Boolean = HasValidCurrentTypeRow()
 
@@ -244,7 +244,7 @@ Partial Module CalibrationImporter
             ControlRegistry.GetFormulas().Formulas_Navigator.BindingSource = EditorStartup.CurrentDescriptor.GetFormulasSource()
             ControlRegistry.GetFormulas().Formulas_Navigator.Refresh()
 
-            ControlRegistry.EditorFlag15 = True
+            ControlRegistry.EditorFlagFormulasBound = True
 
             ControlRegistry.GetFormulas().FORMULA_ID.DataBindings.Clear()
             ControlRegistry.GetFormulas().FORMULA_ID.DataBindings.Add("Text", EditorStartup.CurrentDescriptor.GetFormulasSource(), "ID")

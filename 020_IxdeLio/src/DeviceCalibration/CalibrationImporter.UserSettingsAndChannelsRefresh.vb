@@ -202,7 +202,7 @@ Partial Module CalibrationImporter
     End Sub
 
     ''' <summary>
-    ''' Details load only when the bound view has rows. EditorFlag02 is True just for that load and
+    ''' Details load only when the bound view has rows. EditorFlagUpdatingRows is True just for that load and
     ''' is always reset after it.
     ''' </summary>
     Public Sub RefreshChannels()
@@ -212,11 +212,11 @@ Partial Module CalibrationImporter
         BindChannelsData()
         RefreshChannelsGroups()
 
-        ControlRegistry.EditorFlag02 = True
+        ControlRegistry.EditorFlagUpdatingRows = True
 
         If ControlRegistry.GetChannels().ChannelsNavigator.BindingSource.List.Count > 0 Then LoadChannelDetails()
 
-        ControlRegistry.EditorFlag02 = False
+        ControlRegistry.EditorFlagUpdatingRows = False
 
     End Sub
 
@@ -240,7 +240,7 @@ Partial Module CalibrationImporter
 
         ResetSuperGridColumnSort(ControlRegistry.GetChannels().CHANNELS_ALL)
 
-        ControlRegistry.EditorFlag08 = True
+        ControlRegistry.EditorFlagChannelsBound = True
 
     End Sub
 
@@ -273,11 +273,11 @@ Partial Module CalibrationImporter
         Settings_Load_Virtual_Channels()
         BindVirtualChannelsData()
 
-        ControlRegistry.EditorFlag02 = True
+        ControlRegistry.EditorFlagUpdatingRows = True
 
         If ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator.BindingSource.List.Count > 0 Then ShowVirtualChannelDetails()
 
-        ControlRegistry.EditorFlag02 = False
+        ControlRegistry.EditorFlagUpdatingRows = False
 
     End Sub
 
@@ -300,7 +300,7 @@ Partial Module CalibrationImporter
 
         ResetSuperGridColumnSort(ControlRegistry.GetVirtualChannels().VIRTUALCHANNELS_ALL)
 
-        ControlRegistry.EditorFlag09 = True
+        ControlRegistry.EditorFlagVirtualChannelsBound = True
 
     End Sub
 #End Region

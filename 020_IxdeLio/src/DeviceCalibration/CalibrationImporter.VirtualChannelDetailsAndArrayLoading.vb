@@ -11,8 +11,8 @@ Namespace DeviceCalibration
 Partial Module CalibrationImporter
 
     Public Sub ShowVirtualChannelDetails()
-        If ControlRegistry.EditorFlag09 = False Then Exit Sub
-        If ControlRegistry.EditorFlag03 = True Then Exit Sub
+        If ControlRegistry.EditorFlagVirtualChannelsBound = False Then Exit Sub
+        If ControlRegistry.EditorFlagFillingControls = True Then Exit Sub
 
         If ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator.BindingSource Is Nothing Then Exit Sub
         If ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator.BindingSource.List.Count = 0 Then Exit Sub

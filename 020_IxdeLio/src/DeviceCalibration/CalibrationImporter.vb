@@ -392,13 +392,13 @@ Partial Module CalibrationImporter
     ''' when the list is empty, so callers must check before use.
     ''' </summary>
     Public Function GetCurrentChannelRow() As DataRow
-        If Not ControlRegistry.EditorFlag08 Then Return Nothing
+        If Not ControlRegistry.EditorFlagChannelsBound Then Return Nothing
         If ControlRegistry.GetChannels().ChannelsNavigator.BindingSource Is Nothing Then Return Nothing
         If ControlRegistry.GetChannels().ChannelsNavigator.BindingSource.List.Count = 0 Then Return Nothing
         Return CType(ControlRegistry.GetChannels().ChannelsNavigator.BindingSource.Current, DataRowView).Row
     End Function
     Public Function GetCurrentVirtualChannelRow() As DataRow
-        If Not ControlRegistry.EditorFlag09 Then Return Nothing
+        If Not ControlRegistry.EditorFlagVirtualChannelsBound Then Return Nothing
         If ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator.BindingSource Is Nothing Then Return Nothing
         If ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator.BindingSource.List.Count = 0 Then Return Nothing
         Return CType(ControlRegistry.GetVirtualChannels().VirtualChannelsNavigator.BindingSource.Current, DataRowView).Row

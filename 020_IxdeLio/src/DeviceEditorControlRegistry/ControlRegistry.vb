@@ -59,7 +59,7 @@ Module ControlRegistry
 #End Region
 
 #Region "Bools und Strings"
-    Public EditorFlag01, EditorFlag02, EditorFlag03 As Boolean
+    Public EditorFlag01, EditorFlagUpdatingRows, EditorFlagFillingControls As Boolean
     ''' <summary>
     ''' This stays Nothing until it is assigned, as does BackupData.
     ''' </summary>
@@ -69,7 +69,7 @@ Module ControlRegistry
     ''' </summary>
     Public ScaleFactor As Double = 1
     Public RowCount, ColumnCount, SelectedIndex, RetryCount As Integer
-    Public EditorFlag04, EditorFlag05 As Boolean
+    Public EditorFlagExportPagesReady, EditorFlagIgnoreUnexportedNames As Boolean
 
     ''' <summary>
     ''' VB array bounds are upper bounds, so this holds six entries, indices 0 through 5. Index 6
@@ -77,9 +77,9 @@ Module ControlRegistry
     ''' </summary>
     Public VarIdentString(5) As String
 
-    Public EditorFlag06, EditorFlag07, EditorFlag08, EditorFlag09, EditorFlag10 As Boolean
-    Public EditorFlag11, EditorFlag12, EditorFlag13, EditorFlag14, EditorFlag15 As Boolean
-    Public EditorFlag16, EditorFlag17, EditorFlag18, EditorFlag19, EditorFlag20 As Boolean
+    Public EditorFlagMemoryMapLoaded, EditorFlagMemoryDownloadBound, EditorFlagChannelsBound, EditorFlagVirtualChannelsBound, EditorFlagTypesBound As Boolean
+    Public EditorFlagScalingsBound, EditorFlagGroupsBound, EditorFlagIncrementsBound, EditorFlagLimitsBound, EditorFlagFormulasBound As Boolean
+    Public EditorFlagValuesBound, EditorFlagCurvesBound, EditorFlagSharedAxesBound, EditorFlagMapsBound, EditorFlagCuboidsBound As Boolean
 
     Public BackupData As DataSet
     Public BackupStamp As Long

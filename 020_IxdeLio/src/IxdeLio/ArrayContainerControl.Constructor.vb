@@ -108,8 +108,8 @@ Partial Public Class ArrayContainerControl
         Dim fore As Color = SystemColors.WindowText
         Dim toEdit As Boolean = False, recordUpdated As Boolean = False
 
-        If Not ControlRegistry.EditorFlag03 Then
-            If ControlRegistry.EditorFlag16 Then
+        If Not ControlRegistry.EditorFlagFillingControls Then
+            If ControlRegistry.EditorFlagValuesBound Then
                 ' Only named, enabled items are saved. Both conditions are evaluated, so eitem
                 ' must not be Nothing here.
                 If eitem.Name <> "" And eitem.Enabled Then

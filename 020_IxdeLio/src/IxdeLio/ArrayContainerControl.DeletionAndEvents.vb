@@ -278,7 +278,7 @@ Partial Public Class ArrayContainerControl
         End If
 
         If Me.Visible Then
-            If ControlRegistry.EditorFlag03 Then
+            If ControlRegistry.EditorFlagFillingControls Then
                 CalibrationImporter.ExchangeFlagValue(False)
             End If
 

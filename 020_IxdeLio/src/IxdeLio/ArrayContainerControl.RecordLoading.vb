@@ -25,7 +25,7 @@ Partial Public Class ArrayContainerControl
         ' ShowDetails stays True from the start of the property fill until it is reset below, so a
         ' call that arrives during the fill exits here instead of refreshing again.
         If CalibrationImporter.ShowDetails Then Exit Sub
-        If ControlRegistry.EditorFlag03 Then Exit Sub
+        If ControlRegistry.EditorFlagFillingControls Then Exit Sub
 
         If Not EditorStartup.CurrentDescriptor.Enabled Then Exit Sub
         ' The caller must set this flag before any refresh takes effect.

@@ -220,7 +220,7 @@ Public Class BpControl
     End Sub
 
     ''' <summary>
-    ''' Handles every edit and button event of BpBar. Work is done only when EditorFlag03 is off,
+    ''' Handles every edit and button event of BpBar. Work is done only when EditorFlagFillingControls is off,
     ''' the navigator is initialised, ShowDetails is off, a current record exists, and the item has
     ''' a name and is enabled.
     ''' </summary>
@@ -246,7 +246,7 @@ Public Class BpControl
         Dim Updatevar As Boolean = False
         Dim MaxMinEditUpdate As Boolean = False
 
-        If Not ControlRegistry.EditorFlag03 Then
+        If Not ControlRegistry.EditorFlagFillingControls Then
             If Navigator_inizializzato Then
                 If Not CalibrationImporter.ShowDetails Then
                     If GetBindingSource() IsNot Nothing Then
@@ -757,8 +757,8 @@ Public Class BpControl
         End If
         ReferenceChannelBoxText = valore
 
-        ' When EditorFlag03 is set, the value is only returned and not written to the row.
-        If Not ControlRegistry.EditorFlag03 Then
+        ' When EditorFlagFillingControls is set, the value is only returned and not written to the row.
+        If Not ControlRegistry.EditorFlagFillingControls Then
             Select Case _bpKind
                 Case 0
                     If ControlRegistry.GetSharedAxesMain().MyNavigator.BindingSource.Current IsNot Nothing Then
@@ -803,7 +803,7 @@ Public Class BpControl
 
         ReferenceChannelBoxText = ""   'e non esco anche se è vuoto perchè devo chiudere la lista delle limit lines
 
-        If Not ControlRegistry.EditorFlag03 Then
+        If Not ControlRegistry.EditorFlagFillingControls Then
             Select Case _bpKind
                 Case 0
                     If ControlRegistry.GetSharedAxesMain().MyNavigator.BindingSource.Current IsNot Nothing Then
@@ -938,7 +938,7 @@ Public Class BpControl
             If Not BPAsseCondiviso Then
                 If Navigator_inizializzato Then
                     If DirectCast(sender, TextBox).Enabled Then
-                        If Not ControlRegistry.EditorFlag03 Then
+                        If Not ControlRegistry.EditorFlagFillingControls Then
                             Select Case _bpKind
                                 Case 0
                                     If ControlRegistry.GetSharedAxesMain().MyNavigator.BindingSource.Current IsNot Nothing Then
@@ -1571,7 +1571,7 @@ Public Class BpControl
 
         ' Only curves and maps are written; for shared axes and cuboids the value is only
         ' returned.
-        If Not ControlRegistry.EditorFlag03 Then
+        If Not ControlRegistry.EditorFlagFillingControls Then
             Select Case _bpKind
                 Case 1
                     If ControlRegistry.GetCurvesMain().MyNavigator.BindingSource.Current IsNot Nothing Then

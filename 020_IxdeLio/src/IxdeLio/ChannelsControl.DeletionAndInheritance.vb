@@ -23,7 +23,7 @@ Partial Public Class ChannelsControl
         If Not ActiveDevice.CurrentDevice.ElfOriented Then
             ' Outside ELF mode, only the last channel in the list can be deleted; for any other
             ' position the user gets message 29 and nothing changes. This check runs before
-            ' EditorFlag02 is set, so returning here leaves that flag untouched.
+            ' EditorFlagUpdatingRows is set, so returning here leaves that flag untouched.
             If Not ControlRegistry.GetChannels().ChannelsNavigator.BindingSource.Position = ControlRegistry.GetChannels().ChannelsNavigator.BindingSource.List.Count - 1 Then
                 'messaggio
                 Dim s() As String = {""}
@@ -31,7 +31,7 @@ Partial Public Class ChannelsControl
                 Return
             End If
         End If
-        ControlRegistry.EditorFlag02 = True
+        ControlRegistry.EditorFlagUpdatingRows = True
         CalibrationImporter.EndGridEdit(CHANNELS_ALL)
         CurrentRowPosition = ControlRegistry.GetChannels().ChannelsNavigator.BindingSource.Position
         If Not ActiveDevice.CurrentDevice.ElfOriented Then
@@ -105,7 +105,7 @@ Partial Public Class ChannelsControl
         If ActiveDevice.CurrentDevice.ElfOriented Then CalibrationValidationUi.UpdateValidationTabIcons()
         ControlRegistry.GetChannels().Visible = True
         Me.Focus()
-        ControlRegistry.EditorFlag02 = False
+        ControlRegistry.EditorFlagUpdatingRows = False
     End Sub
 #End Region
 
@@ -124,7 +124,7 @@ Partial Public Class ChannelsControl
                 Dim CHRow As DataRow = RV.Row
                 If Not myTabAndWidth.ContainsKey(CInt(RV.Item("TabAdr"))) Then myTabAndWidth.Add(CInt(RV.Item("TabAdr")), CHRow)
             Next
-            ControlRegistry.EditorFlag02 = True
+            ControlRegistry.EditorFlagUpdatingRows = True
 
             Dim VariableDataRow(-1) As DataRow
 
@@ -258,7 +258,7 @@ Partial Public Class ChannelsControl
             ' When no other channel qualifies as a source, the dialog is never shown.
             If TheFrmListaOggettiDaEreditare.My_List.Rows.Count = 0 Then
                 TheFrmListaOggettiDaEreditare.Dispose()
-                ControlRegistry.EditorFlag02 = False
+                ControlRegistry.EditorFlagUpdatingRows = False
                 Return
             End If
             TheFrmListaOggettiDaEreditare.My_ColumnNameToSort = "FactoryName"
@@ -345,7 +345,7 @@ Partial Public Class ChannelsControl
             End If
             TheFrmListaOggettiDaEreditare.Dispose()
             CalibrationImporter.UpdateChangeFlagAndRefresh()
-            ControlRegistry.EditorFlag02 = False
+            ControlRegistry.EditorFlagUpdatingRows = False
         End With
 
     End Sub

@@ -118,7 +118,7 @@ Partial Public Class ChannelsControl
     End Sub
     Private Sub CHANNELS_ALL_EndEdit(ByVal sender As System.Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles CHANNELS_ALL.EndEdit
 
-        If Not ControlRegistry.EditorFlag08 Then Exit Sub
+        If Not ControlRegistry.EditorFlagChannelsBound Then Exit Sub
 
         CalibrationImporter.DataGridView_EndEdit(CHANNELS_ALL)
 
@@ -146,11 +146,11 @@ Partial Public Class ChannelsControl
 
     End Sub
     Private Sub OnChannelsGridKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CHANNELS_ALL.KeyDown
-        If Not ControlRegistry.EditorFlag08 Then Exit Sub
+        If Not ControlRegistry.EditorFlagChannelsBound Then Exit Sub
         CalibrationImporter.HandleSuperGridClipboardKey(CHANNELS_ALL, e)
     End Sub
     Private Sub CHANNELS_ALL_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CHANNELS_ALL.VisibleChanged
-        If Not ControlRegistry.EditorFlag08 Then Exit Sub
+        If Not ControlRegistry.EditorFlagChannelsBound Then Exit Sub
         If Me.Visible Then
             If Not CHANNELS_ALL.ActiveRow Is Nothing Then
                 ' CellActivated updates the delete button only while the grid is visible, so the
@@ -214,7 +214,7 @@ Partial Public Class ChannelsControl
 
     Private Sub OnChannelsPreRenderCell(sender As Object, e As GridPreRenderCellEventArgs) Handles CHANNELS_ALL.PreRenderCell
         If CalibrationImporter.ShowDetails Then Exit Sub
-        If Not ControlRegistry.EditorFlag08 Then Exit Sub
+        If Not ControlRegistry.EditorFlagChannelsBound Then Exit Sub
         CalibrationImporter.HighlightGridCell(sender, e.GridCell, "")
     End Sub
 
@@ -234,7 +234,7 @@ Partial Public Class ChannelsControl
     Private Sub OnChannelsCellActivated(sender As Object, e As GridCellActivatedEventArgs) Handles CHANNELS_ALL.CellActivated
         If CalibrationImporter.ShowDetails Then Exit Sub
         If CHANNELS_ALL.Visible Then
-            If Not ControlRegistry.EditorFlag08 Then Exit Sub
+            If Not ControlRegistry.EditorFlagChannelsBound Then Exit Sub
             UpdateDeleteButtonState(e.NewActiveCell.RowIndex)
         End If
     End Sub

@@ -134,9 +134,9 @@ Partial Public Class ChannelsControl
                         Call DeviceCalibration.CalibrationImporter.RestoreSuperGridState(CHANNELS_ALL)
                     End If
             End Select
-            ' While EditorFlag03 is set, the error state, defaults and min/max recalculation are
+            ' While EditorFlagFillingControls is set, the error state, defaults and min/max recalculation are
             ' skipped for this edit.
-            If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+            If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
                 ' A Position below zero means the navigator has no current row, so there is
                 ' nothing to recalculate.
                 If Not Me.ChannelsNavigator.BindingSource.Position < 0 Then
@@ -376,7 +376,7 @@ trovatobwd_1:
     Public Sub PersoScala(ByVal ctrl As System.Windows.Forms.TextBox)
         Dim aTmpRow As DataRow
         Dim FlagReevaluation As Boolean
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
             aTmpRow = DeviceCalibration.CalibrationImporter.GetCurrentChannelRow()
             If aTmpRow Is Nothing Then Exit Sub
             ' The box is reloaded from the row before min and max are recalculated; details are
@@ -388,7 +388,7 @@ trovatobwd_1:
     End Sub
 
     Public Sub TastoScala(ByVal ctrl As TextBox, ByVal e As KeyEventArgs)
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
             ' Only Return commits the box to the current channel row; other keys are ignored here.
             If e.KeyCode = System.Windows.Forms.Keys.Return Then
                 Call DeviceCalibration.CalibrationImporter.BindElementOfTextboxControlToDataRow(ctrl, e, DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
@@ -410,20 +410,20 @@ trovatobwd_1:
 
     Private Sub CanDatiDefault_KeyDown(sender As Object, e As KeyEventArgs) Handles CanDatiDefault.KeyDown
         ' Each key down is passed to BindElementOfTextboxControlToDataRow together with its
-        ' KeyEventArgs, unless EditorFlag03 is set.
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then DeviceCalibration.CalibrationImporter.BindElementOfTextboxControlToDataRow(CType(sender, TextBox), e, DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
+        ' KeyEventArgs, unless EditorFlagFillingControls is set.
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.BindElementOfTextboxControlToDataRow(CType(sender, TextBox), e, DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
     End Sub
 
     Private Sub CanDatiDefault_LostFocus(sender As Object, e As EventArgs) Handles CanDatiDefault.LostFocus
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
             DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBox(CType(sender, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
         End If
     End Sub
 
     Private Sub CanDatiDefault_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CanDatiDefault.TextChanged
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
             ' This runs on every text change of CanDatiDefault, reapplying the current row's value
-            ' to the box unless EditorFlag03 is set.
+            ' to the box unless EditorFlagFillingControls is set.
             Call DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBox(CType(sender, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
         End If
 
@@ -431,12 +431,12 @@ trovatobwd_1:
 
     Private Sub OnScaleValidate(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBoxWithFlag(CType(sender, Windows.Forms.TextBox), DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBoxWithFlag(CType(sender, Windows.Forms.TextBox), DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
 
     End Sub
 
     Private Sub OnScaleKeyUp(sender As Object, e As KeyEventArgs)
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then DeviceCalibration.CalibrationImporter.BindElementOfTextboxControlToDataRow(CType(sender, TextBox), e, DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.BindElementOfTextboxControlToDataRow(CType(sender, TextBox), e, DeviceCalibration.CalibrationImporter.GetCurrentChannelRow())
     End Sub
 
     Private Sub OnLoggerNBytesChanged(sender As Object, e As EventArgs) Handles CanDatiLoggerNBytes.TextChanged

@@ -15,7 +15,7 @@ Partial Public Class ChannelsControl
 
     Public Sub Edit_Scaling_Code()
 
-        If ControlRegistry.EditorFlag08 Then
+        If ControlRegistry.EditorFlagChannelsBound Then
 
             Dim Project_channel As DataRow       'canale selezionato Project file side
             Dim work_String As String
@@ -59,7 +59,7 @@ Partial Public Class ChannelsControl
         Dim OverFlowFlag As Boolean
         Dim t_output As String
 
-        If Not ControlRegistry.EditorFlag03 Then
+        If Not ControlRegistry.EditorFlagFillingControls Then
             Project_channel = CalibrationImporter.GetCurrentChannelRow()
 
             If (Project_channel IsNot Nothing) Then
@@ -328,9 +328,9 @@ Partial Public Class ChannelsControl
     End Sub
 
     Private Sub AddChannels()
-        ' EditorFlag02 stays True while channels are being added and is cleared both on cancel and
+        ' EditorFlagUpdatingRows stays True while channels are being added and is cleared both on cancel and
         ' at the end.
-        ControlRegistry.EditorFlag02 = True
+        ControlRegistry.EditorFlagUpdatingRows = True
         CalibrationImporter.ClearGridSelection(CHANNELS_ALL)
 
         Dim errorcon As Integer
@@ -343,7 +343,7 @@ Partial Public Class ChannelsControl
             recordnumbers = IxdeLioSharedFunctionsModule.Filtered_Gestione_InputBox(Generico.SharedVars, Generico.SharedVars.ApplicationMenu, Generico.SharedVars.CommonMenu, Generico.SharedVars.Extern_LinguaSel, 1S, GruppoMessaggio, "1", "0123456789", dommystcmd, False)
 
             If dommystcmd Then
-                ControlRegistry.EditorFlag02 = False
+                ControlRegistry.EditorFlagUpdatingRows = False
                 Exit Sub
             End If
         Loop While Val(recordnumbers) = 0 Or Val(recordnumbers) > 100
@@ -397,7 +397,7 @@ Partial Public Class ChannelsControl
         CalibrationImporter.UpdateChangeFlagAndRefresh()
         ControlRegistry.GetChannels().Visible = True
 
-        ControlRegistry.EditorFlag02 = False
+        ControlRegistry.EditorFlagUpdatingRows = False
     End Sub
 
 End Class

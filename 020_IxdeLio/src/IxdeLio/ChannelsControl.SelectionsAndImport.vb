@@ -61,9 +61,9 @@ Partial Public Class ChannelsControl
             CalibrationImporter.SetChannelErrorState(ActiveDevice.CurrentDevice.GetRepresentationIndex_WITHOUTPOTFLAG(ActualRow, "Type"))
             CalibrationImporter.RefreshChannelDefaults()
 
-            ' Format and min/max are recalculated only when EditorFlag03 is False. The change flag
+            ' Format and min/max are recalculated only when EditorFlagFillingControls is False. The change flag
             ' and dependent items are refreshed only if that recalculation altered the row.
-            If ControlRegistry.EditorFlag03 = False Then
+            If ControlRegistry.EditorFlagFillingControls = False Then
                 ActiveDevice.CurrentDevice.RicalcolaFormatoInRigaCanale(ActiveDevice.CurrentDevice.ElfOriented, ActualRow, TheRecalculatedRowHasChanged, False)
                 ActiveDevice.CurrentDevice.RicalcolaMinEMaxInRigaCanale(ActiveDevice.CurrentDevice.ElfOriented, ActualRow, ActiveDevice.CurrentDevice.DeviceDataSet, TheRecalculatedRowHasChanged)
                 If TheRecalculatedRowHasChanged = True Then
@@ -617,12 +617,12 @@ Partial Public Class ChannelsControl
 
 
     ''' <summary>
-    ''' Acts only when EditorFlag08 is True and the control has just become visible.
+    ''' Acts only when EditorFlagChannelsBound is True and the control has just become visible.
     ''' </summary>
     Private Sub ChannelsControl_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
-        If ControlRegistry.EditorFlag08 = True Then
+        If ControlRegistry.EditorFlagChannelsBound = True Then
             If CType(sender, ChannelsControl).Visible = True Then
-                If ControlRegistry.EditorFlag03 = True Then
+                If ControlRegistry.EditorFlagFillingControls = True Then
                     CalibrationImporter.ExchangeFlagValue(False)
                 End If
                 ' Column widths are applied once after a pending refresh, then the flag is
@@ -649,7 +649,7 @@ Partial Public Class ChannelsControl
     ''' </summary>
     Public Sub Search_Scaling_Code(ByRef value As String)
 
-        If ControlRegistry.EditorFlag08 = True Then
+        If ControlRegistry.EditorFlagChannelsBound = True Then
             Dim NewValue As String
 
             NewValue = value

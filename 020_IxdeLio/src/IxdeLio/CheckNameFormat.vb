@@ -319,8 +319,8 @@ Public Class CheckNameFormat
             Dim NomeSbagliato As Boolean = False
 
             ' Any one of these conditions accepts the cell: NomeErrato returns False, an empty
-            ' name where empty is allowed, or an unexported row while EditorFlag05 is set.
-            If Not NomeErrato(NomeSimbolo) Or (NomeSimbolo = "" And isEmptyAllowed) Or (Not currentExportable And ControlRegistry.EditorFlag05) Then
+            ' name where empty is allowed, or an unexported row while EditorFlagIgnoreUnexportedNames is set.
+            If Not NomeErrato(NomeSimbolo) Or (NomeSimbolo = "" And isEmptyAllowed) Or (Not currentExportable And ControlRegistry.EditorFlagIgnoreUnexportedNames) Then
                 NomeSbagliato = True
             Else
                 If MasterColumnIndex > -1 Then
@@ -502,7 +502,7 @@ Public Class CheckNameFormat
     ''' CellValueChanged fire at the moment of the click.
     ''' </summary>
     Private Sub SymbolNames_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs)
-        If ControlRegistry.EditorFlag04 Then
+        If ControlRegistry.EditorFlagExportPagesReady Then
             If Not InFaseDiCaricamento And Not m_bAlreadyFindingErrors Then
                 If SymbolNames.Columns(SymbolNames.CurrentCell.ColumnIndex).Name = "Exportable" Or SymbolNames.Columns(SymbolNames.CurrentCell.ColumnIndex).Name = "Open" Then
                     If SymbolNames.IsCurrentCellDirty Then
@@ -513,7 +513,7 @@ Public Class CheckNameFormat
         End If
     End Sub
     Private Sub SymbolNames_CellValueChanged(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs)
-        If ControlRegistry.EditorFlag04 Then
+        If ControlRegistry.EditorFlagExportPagesReady Then
             If Not InFaseDiCaricamento And Not m_bAlreadyFindingErrors Then
                 ' Only Exportable and Open trigger a re-check here. Edits to names are re-checked
                 ' in CellValidated.
@@ -529,7 +529,7 @@ Public Class CheckNameFormat
     ''' shows "3/N".
     ''' </summary>
     Private Sub SymbolNames_CellEnter(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs)
-        If ControlRegistry.EditorFlag04 Then
+        If ControlRegistry.EditorFlagExportPagesReady Then
             If Not InFaseDiCaricamento And Not m_bAlreadyFindingErrors Then
                 Dim index As Integer
                 Dim quantiRecord As Integer
@@ -562,7 +562,7 @@ Public Class CheckNameFormat
         End If
     End Sub
     Private Sub SymbolNames_CellValidated(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs)
-        If ControlRegistry.EditorFlag04 Then
+        If ControlRegistry.EditorFlagExportPagesReady Then
             If Not InFaseDiCaricamento And Not m_bAlreadyFindingErrors Then
                 Try
                     GridErrorChecker()
@@ -592,7 +592,7 @@ Public Class CheckNameFormat
     ''' Each time the control's visibility changes, the column setup and the whole scan are rebuilt.
     ''' </summary>
     Private Sub CheckNameFormat_VisibleChanged(sender As Object, e As System.EventArgs)
-        If ControlRegistry.EditorFlag04 Then
+        If ControlRegistry.EditorFlagExportPagesReady Then
             If Not InFaseDiCaricamento And Not m_bAlreadyFindingErrors Then
                 SetColumnProperties()
                 GridErrorChecker()

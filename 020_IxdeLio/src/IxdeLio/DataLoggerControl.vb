@@ -7,7 +7,7 @@ Namespace IxdeLio
 ''' <summary>
 ''' The data-logger tab: one box per field of the first row of TabDatalogger, each named
 ''' Value_ and the column it shows. A typed value goes back into that column, unless the editor is
-''' filling the boxes (EditorFlag03).
+''' filling the boxes (EditorFlagFillingControls).
 ''' </summary>
 Public Class DataLoggerControl
     Inherits System.Windows.Forms.UserControl
@@ -55,7 +55,7 @@ Public Class DataLoggerControl
     End Sub
 
     Private Sub OnValueChanged(sender As Object, e As EventArgs)
-        If ControlRegistry.EditorFlag03 Then Exit Sub
+        If ControlRegistry.EditorFlagFillingControls Then Exit Sub
         Dim box As TextBox = CType(sender, TextBox)
         Dim table As DataTable = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("TabDatalogger")
         If table Is Nothing OrElse table.Rows.Count = 0 OrElse Not table.Columns.Contains(CStr(box.Tag)) Then Exit Sub

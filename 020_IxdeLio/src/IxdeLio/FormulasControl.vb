@@ -329,7 +329,7 @@ Public Class FormulasControl
 
         FormulaRelatedObjectsList.Visible = False
         FormulaRelatedObjectsList.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag11 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagScalingsBound Then
             Try
                 If Formulas_Navigator.BindingSource IsNot Nothing Then
                     If Formulas_Navigator.BindingSource.Current IsNot Nothing Then
@@ -497,7 +497,7 @@ Public Class FormulasControl
         ' The previous flag value is kept here and restored after loading, so nested calls leave
         ' it as they found it.
         Dim MeMentre As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag15 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFormulasBound Then
             If Formulas_Navigator.BindingSource IsNot Nothing Then
                 If Formulas_Navigator.BindingSource.List.Count > 0 Then
                     DeviceEditorControlRegistry.ControlRegistry.GetFormulas().FORMULA_CONTENT.Text = StringaNonNull(CType(Formulas_Navigator.BindingSource.Current, DataRowView).Row, "Formula")

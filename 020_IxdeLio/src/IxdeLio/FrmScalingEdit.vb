@@ -278,7 +278,7 @@ Partial Public Class FrmScalingEdit
         ' While the form is disabled for bulk updates, the preview is skipped and is recalculated
         ' explicitly once Enabled is restored.
         If Not Me.Enabled Then Exit Sub
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag11 Then Exit Sub
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagScalingsBound Then Exit Sub
 
 
         ' Check scaling minima e masssima libere o fisse

@@ -124,7 +124,7 @@ Public Class GroupsControl
         Dim maps As String = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "TAB_MAPS", Nothing)
         Dim cuboids As String = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "TAB_CUBOIDS", Nothing)
 
-        If ControlRegistry.EditorFlag12 Then
+        If ControlRegistry.EditorFlagGroupsBound Then
             If GroupsNavigator IsNot Nothing Then
                 If GroupsNavigator.BindingSource IsNot Nothing Then
                     If GroupsNavigator.BindingSource.Current IsNot Nothing Then
@@ -207,7 +207,7 @@ Public Class GroupsControl
     End Sub
 
     Public Sub Aggiorna_Note()
-        If ControlRegistry.EditorFlag12 Then
+        If ControlRegistry.EditorFlagGroupsBound Then
             If GroupsNavigator IsNot Nothing Then
                 If GroupsNavigator.BindingSource IsNot Nothing Then
                     If GroupsNavigator.BindingSource.Current IsNot Nothing Then
@@ -247,7 +247,7 @@ Public Class GroupsControl
 
         Dim UnusedFate As New List(Of ECTDevice.Fata)
         Dim k As Integer = -1
-        If ControlRegistry.EditorFlag12 Then
+        If ControlRegistry.EditorFlagGroupsBound Then
 
             If GroupsNavigator IsNot Nothing Then
                 If GroupsNavigator.BindingSource IsNot Nothing Then
@@ -948,7 +948,7 @@ Public Class GroupsControl
 
     Private Sub GroupRelatedObjectsList_MouseDown(e As Object, m As MouseEventArgs) Handles GroupRelatedObjectsList.MouseDown
         If m.Button = MouseButtons.Right Then
-            If ControlRegistry.EditorFlag12 Then
+            If ControlRegistry.EditorFlagGroupsBound Then
                 If GroupsNavigator IsNot Nothing Then
                     If GroupsNavigator.BindingSource IsNot Nothing Then
                         If GroupRelatedObjectsList.SelectedCells.Count > 0 Then
@@ -1305,7 +1305,7 @@ Public Class GroupsControl
     Private Sub GroupFreeObjectsList_MouseDown(ByVal e As System.Object, ByVal m As System.Windows.Forms.MouseEventArgs) Handles GroupFreeObjectsList.MouseDown
 
         If m.Button = MouseButtons.Right Then
-            If ControlRegistry.EditorFlag12 Then
+            If ControlRegistry.EditorFlagGroupsBound Then
                 If GroupsNavigator IsNot Nothing Then
                     If GroupsNavigator.BindingSource IsNot Nothing Then
                         If GroupFreeObjectsList.SelectedCells.Count > 0 Then
@@ -1337,13 +1337,13 @@ Public Class GroupsControl
 
     Private Sub NotesControl_LostFocus(sender As Object, e As EventArgs) Handles NotesControl.LostFocus
 
-        If ControlRegistry.EditorFlag12 Then
-            If Not ControlRegistry.EditorFlag03 Then
+        If ControlRegistry.EditorFlagGroupsBound Then
+            If Not ControlRegistry.EditorFlagFillingControls Then
                 If CType(sender, TextBox).Enabled Then
                     Dim ricordo As DataRow = CType(GroupsNavigator.BindingSource.Current, DataRowView).Row
                     Dim text As TextBox = sender
                     ' LostFocus and Enter commit with the fifth argument False, and TextChanged
-                    ' with True. KeyDown is not gated by EditorFlag03.
+                    ' with True. KeyDown is not gated by EditorFlagFillingControls.
                     CalibrationImporter.BindTextBoxValue(ricordo, text, False, "", False, False)
                 End If
             End If
@@ -1353,8 +1353,8 @@ Public Class GroupsControl
 
     Private Sub NotesControl_TextChanged(sender As Object, e As EventArgs) Handles NotesControl.TextChanged
 
-        If ControlRegistry.EditorFlag12 Then
-            If Not ControlRegistry.EditorFlag03 Then
+        If ControlRegistry.EditorFlagGroupsBound Then
+            If Not ControlRegistry.EditorFlagFillingControls Then
                 If CType(sender, TextBox).Enabled Then
                     Dim ricordo As DataRow = CType(GroupsNavigator.BindingSource.Current, DataRowView).Row
                     Dim text As TextBox = sender
@@ -1367,7 +1367,7 @@ Public Class GroupsControl
 
     Private Sub NotesControl_KeyDown(sender As Object, e As KeyEventArgs) Handles NotesControl.KeyDown
 
-        If ControlRegistry.EditorFlag12 Then
+        If ControlRegistry.EditorFlagGroupsBound Then
             If CType(sender, TextBox).Enabled Then
                 If e.KeyCode = Keys.Enter Then
 

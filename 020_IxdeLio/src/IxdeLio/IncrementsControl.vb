@@ -217,7 +217,7 @@ Public Class IncrementsControl
         IncrementRelatedObjectsList.Visible = False
         IncrementRelatedObjectsList.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
 
-        If ControlRegistry.EditorFlag13 Then
+        If ControlRegistry.EditorFlagIncrementsBound Then
             Try
                 ' Prende il record corrente della tabella Increments
                 If IncrementsNavigator.BindingSource.Current IsNot Nothing Then
@@ -336,7 +336,7 @@ Public Class IncrementsControl
     Public Sub CaricaDatiIncremento()
         RegolaLayoutIncrementi()
 
-        If ControlRegistry.EditorFlag13 Then
+        If ControlRegistry.EditorFlagIncrementsBound Then
             If IncrementsNavigator.BindingSource.Current IsNot Nothing Then
 
                 AlgebraicIncrement.Enabled = True
@@ -360,7 +360,7 @@ Public Class IncrementsControl
     ''' matching Type and writes nothing, so loading does not mark the device changed.
     ''' </summary>
     Public Sub AssegnaTipoIncremento()
-        If ControlRegistry.EditorFlag13 Then
+        If ControlRegistry.EditorFlagIncrementsBound Then
             If (ControlRegistry.GetIncrements().IncrementsNavigator.BindingSource.List.Count > 0) Then
                 Dim tmpRow As DataRow
                 tmpRow = CType(ControlRegistry.GetIncrements().IncrementsNavigator.BindingSource.List(ControlRegistry.GetIncrements().IncrementsNavigator.BindingSource.Position), DataRowView).Row
@@ -378,7 +378,7 @@ Public Class IncrementsControl
     End Sub
 
     Public Sub AssegnaTestiIncrement()
-        If ControlRegistry.EditorFlag13 Then
+        If ControlRegistry.EditorFlagIncrementsBound Then
             If IncrementsNavigator.BindingSource.Current IsNot Nothing Then
 
                 ' The previous flag value is kept and put back after the four texts are set.
@@ -732,7 +732,7 @@ Public Class IncrementsControl
     Private Sub IncrementRelatedObjectsList_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles IncrementRelatedObjectsList.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
 
-            If ControlRegistry.EditorFlag13 Then
+            If ControlRegistry.EditorFlagIncrementsBound Then
                 If IncrementsNavigator IsNot Nothing Then
                     If IncrementsNavigator.BindingSource IsNot Nothing Then
                         If IncrementRelatedObjectsList.SelectedCells.Count > 0 Then
@@ -893,14 +893,14 @@ Public Class IncrementsControl
     ''' <summary>
     ''' Enter commits the box's text to the current Increments row; each box's Tag names its column.
     ''' The panel reloads and the change flag is set only when BindTextBoxValue returns True.
-    ''' Disabled boxes and the ShowDetails and EditorFlag03 modes are ignored.
+    ''' Disabled boxes and the ShowDetails and EditorFlagFillingControls modes are ignored.
     ''' </summary>
     Private Sub Increment_PLI_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Increment_PLI.KeyDown, Increment_ALI.KeyDown, Increment_ASI.KeyDown, Increment_PSI.KeyDown
         If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
-        If ControlRegistry.EditorFlag13 = False Then Exit Sub
-        If ControlRegistry.EditorFlag03 Then Exit Sub
+        If ControlRegistry.EditorFlagIncrementsBound = False Then Exit Sub
+        If ControlRegistry.EditorFlagFillingControls Then Exit Sub
 
         If e.KeyCode = Keys.Enter Then
             If Not CType(sender, TextBox).Enabled Then
@@ -930,8 +930,8 @@ Public Class IncrementsControl
         If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
-        If ControlRegistry.EditorFlag13 = False Then Exit Sub
-        If ControlRegistry.EditorFlag03 Then Exit Sub
+        If ControlRegistry.EditorFlagIncrementsBound = False Then Exit Sub
+        If ControlRegistry.EditorFlagFillingControls Then Exit Sub
 
         If Not CType(sender, TextBox).Enabled Then
             Return
@@ -959,8 +959,8 @@ Public Class IncrementsControl
         If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
-        If ControlRegistry.EditorFlag13 = False Then Exit Sub
-        If ControlRegistry.EditorFlag03 Then Exit Sub
+        If ControlRegistry.EditorFlagIncrementsBound = False Then Exit Sub
+        If ControlRegistry.EditorFlagFillingControls Then Exit Sub
 
         If Not CType(sender, TextBox).Enabled Then
             Return
@@ -989,8 +989,8 @@ Public Class IncrementsControl
     ''' </summary>
     Public Sub Cambiatipo()
         If CalibrationImporter.ShowDetails Then Exit Sub
-        If ControlRegistry.EditorFlag13 = False Then Exit Sub
-        If ControlRegistry.EditorFlag03 Then Exit Sub
+        If ControlRegistry.EditorFlagIncrementsBound = False Then Exit Sub
+        If ControlRegistry.EditorFlagFillingControls Then Exit Sub
         If ControlRegistry.GetIncrements().IncrementsNavigator.BindingSource Is Nothing Then Exit Sub
 
         If ControlRegistry.GetIncrements().IncrementsNavigator.BindingSource.Count <= 0 Then Exit Sub

@@ -40,7 +40,7 @@ Public Class LimitsControl
     End Sub
 
     Private Sub LIMITS_TYPES_LIST_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LIMITS_TYPES_LIST.SelectedIndexChanged
-        If ControlRegistry.EditorFlag14 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
             ' The combo is disabled while writing, so a selection change raised during the update
             ' is ignored. It is re-enabled after the Try, even when the write fails.
             If LIMITS_TYPES_LIST.Enabled Then
@@ -73,7 +73,7 @@ Public Class LimitsControl
     End Sub
 
     Private Sub Limits_navigator_text_TextChanged(sender As Object, e As EventArgs) Handles Limits_navigator_text.TextChanged
-        If ControlRegistry.EditorFlag14 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
             CambiaRecordSecco()
         End If
     End Sub
@@ -86,7 +86,7 @@ Public Class LimitsControl
         ' the swap, so it has nothing to restore.
         Dim aa As Boolean = CalibrationImporter.ExchangeFlagValue(True)
 
-        If ControlRegistry.EditorFlag14 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
 
             ' With an empty list BindingSource.Current has no row, so the whole load is skipped.
             If Limits_Navigator.BindingSource.List.Count > 0 Then
@@ -170,7 +170,7 @@ Public Class LimitsControl
     End Sub
 
     Private Sub CaricaValoriVisualizzazione()
-        If ControlRegistry.EditorFlag14 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
             Dim aa As Boolean = CalibrationImporter.ExchangeFlagValue(True)
             ' Both values are rendered with "." as the separator, matching what
             ' VerificaMinimoMassimoLimite parses.
@@ -189,13 +189,13 @@ Public Class LimitsControl
     ''' This fires on every keystroke and also when a record load sets the text.
     ''' </summary>
     Private Sub LIMITS_FORMAT_TextChanged(sender As Object, e As EventArgs) Handles LIMITS_FORMAT.TextChanged
-        If ControlRegistry.EditorFlag14 AndAlso Limits_Navigator.BindingSource.Current IsNot Nothing Then
+        If ControlRegistry.EditorFlagLimitsBound AndAlso Limits_Navigator.BindingSource.Current IsNot Nothing Then
             CalibrationImporter.BindTextBoxValue(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row, LIMITS_FORMAT, False, "", False, False)
         End If
     End Sub
 
     Private Sub LIMITS_UNIT_TextChanged(sender As Object, e As EventArgs) Handles LIMITS_UNIT.TextChanged
-        If ControlRegistry.EditorFlag14 AndAlso Limits_Navigator.BindingSource.Current IsNot Nothing Then
+        If ControlRegistry.EditorFlagLimitsBound AndAlso Limits_Navigator.BindingSource.Current IsNot Nothing Then
             CalibrationImporter.BindTextBoxValue(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row, LIMITS_UNIT, False, "", False, False)
         End If
     End Sub
@@ -216,7 +216,7 @@ Public Class LimitsControl
 
             ' AcceptChanges clears the row states after the delete, so the device is marked
             ' changed through its own flag on the next line.
-            ControlRegistry.EditorFlag14 = False
+            ControlRegistry.EditorFlagLimitsBound = False
             ActiveDevice.CurrentDevice.DeviceDataSet.AcceptChanges()
             ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
 
@@ -250,7 +250,7 @@ Public Class LimitsControl
 #End Region
 
     Private Sub LIMITS_NAME_LostFocus(sender As Object, e As EventArgs) Handles LIMITS_NAME.LostFocus
-        If ControlRegistry.EditorFlag14 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
             ' Spaces in names become underscores before saving, so "max temp" is stored as
             ' "max_temp".
             LIMITS_NAME.Text = LIMITS_NAME.Text.Replace(" ", "_")
@@ -260,7 +260,7 @@ Public Class LimitsControl
     End Sub
 
     Private Sub LIMITS_DESCRIPTION_LostFocus(sender As Object, e As EventArgs) Handles LIMITS_DESCRIPTION.LostFocus
-        If ControlRegistry.EditorFlag14 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
             CalibrationImporter.BindTextBoxValue(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row, LIMITS_DESCRIPTION, False, "", False, False)
         End If
     End Sub
@@ -293,17 +293,17 @@ Public Class LimitsControl
     End Sub
 
     Private Sub LIMITS_MINEDIT_LostFocus(sender As Object, e As EventArgs) Handles LIMITS_MINEDIT.LostFocus
-        If ControlRegistry.EditorFlag14 Then
-            If Not ControlRegistry.EditorFlag03 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
+            If Not ControlRegistry.EditorFlagFillingControls Then
                 VerificaMinimoMassimoLimite(LIMITS_MINEDIT, LIMITS_MAXEDIT)
             End If
         End If
     End Sub
 
     Private Sub LIMITS_MAXEDIT_LostFocus(sender As Object, e As EventArgs) Handles LIMITS_MAXEDIT.LostFocus
-        If ControlRegistry.EditorFlag14 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
 
-            If Not ControlRegistry.EditorFlag03 Then
+            If Not ControlRegistry.EditorFlagFillingControls Then
                 VerificaMinimoMassimoLimite(LIMITS_MINEDIT, LIMITS_MAXEDIT)
             End If
         End If
@@ -338,7 +338,7 @@ Public Class LimitsControl
     End Sub
 
     Private Sub LIMITS_DESCRIPTION_TextChanged(sender As Object, e As EventArgs) Handles LIMITS_DESCRIPTION.TextChanged
-        If ControlRegistry.EditorFlag14 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
             ' An empty description is shown in red only while editing is active.
             If LIMITS_DESCRIPTION.Text = "" Then
                 LIMITS_DESCRIPTION.BackColor = Color.Red
@@ -352,7 +352,7 @@ Public Class LimitsControl
 
     Private Sub LimitsControl_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If Me.Visible Then
-            If ControlRegistry.EditorFlag03 Then CalibrationImporter.ExchangeFlagValue(False)
+            If ControlRegistry.EditorFlagFillingControls Then CalibrationImporter.ExchangeFlagValue(False)
 
             ' Column widths are applied once per device open. The flag is cleared so later
             ' showings keep the user's widths.
@@ -381,8 +381,8 @@ Public Class LimitsControl
     End Sub
 
     Private Sub OpenVariable_CheckedChanged(sender As Object, e As EventArgs) Handles OpenVariable.CheckedChanged
-        If ControlRegistry.EditorFlag14 Then
-            If Not ControlRegistry.EditorFlag03 Then
+        If ControlRegistry.EditorFlagLimitsBound Then
+            If Not ControlRegistry.EditorFlagFillingControls Then
                 ' Only a change on an enabled checkbox is saved to the row.
                 If CType(sender, CheckBox).Enabled Then
                     Call CalibrationImporter.SaveCheckBoxValue(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row, CType(sender, CheckBox), "", False, False)

@@ -33,7 +33,7 @@ Public Class MemoryDownloadControl
     Public Sub LeggiValoriRecordMemoryDownload()
 
         'A volte leggi non trova la corrispondenza in tabella
-        If Not ControlRegistry.EditorFlag07 Then Exit Sub
+        If Not ControlRegistry.EditorFlagMemoryDownloadBound Then Exit Sub
 
         If MemoryDownloadNavigator.BindingSource Is Nothing Then Exit Sub
 
@@ -191,7 +191,7 @@ Public Class MemoryDownloadControl
 
     Private Sub MemoryDownloadNavigatorPositionItem_TextChanged(sender As Object, e As EventArgs) Handles MemoryDownloadNavigatorPositionItem.TextChanged
 
-        If ControlRegistry.EditorFlag07 = True Then
+        If ControlRegistry.EditorFlagMemoryDownloadBound = True Then
             Try
                 ' The position box is 1-based, so "3" selects Position 2; non-numeric text makes
                 ' CInt throw, and the record is still re-read below.

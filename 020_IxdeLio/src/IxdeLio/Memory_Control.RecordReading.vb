@@ -10,10 +10,10 @@ Partial Public Class Memory_Control
 
     ''' <summary>
     ''' Loads the selected memory area's record into the edit fields and sets their tooltips. It
-    ''' then rebuilds the single-row learn grid. It does nothing at all while EditorFlag06 is off.
+    ''' then rebuilds the single-row learn grid. It does nothing at all while EditorFlagMemoryMapLoaded is off.
     ''' </summary>
     Public Sub LeggiValoriRecordMemoryMap()
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag06 Then Exit Sub
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagMemoryMapLoaded Then Exit Sub
         ' The value returned here is kept and passed back at the end of the method. That call sits
         ' after the Try block, so it still runs when loading the record throws.
         Dim LocalScreenUpdating As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)

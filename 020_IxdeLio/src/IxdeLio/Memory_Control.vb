@@ -34,7 +34,7 @@ Partial Public Class Memory_Control
         ' Il ciclo infinito è legato al fatto che quando si cambia un valore all'interno della griglia, 
         ' il valore cambiato viene applicato all'oggetto, che analizzando l'overlap 
         ' puo' ricambiare dei valori all'interno della griglia.
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag06 = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagMemoryMapLoaded = False
 
         ' The manager is rebuilt from the live MemoryMap table on every call, so it matches the
         ' device data rather than the grid copy.
@@ -47,7 +47,7 @@ Partial Public Class Memory_Control
 
         ' The flag is turned back on before the grid is bound, so events raised by the binding
         ' below run with it set.
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag06 = True
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagMemoryMapLoaded = True
 
         BindMemoryMapGrid(moveToTheLastRow)
 

@@ -223,7 +223,7 @@ Partial Public Class ScalingsControl
         ' The layout is refreshed even when the limit lists are not filled below.
         RegolaLayoutScalature()
 
-        If Not ControlRegistry.EditorFlag11 Then Exit Sub
+        If Not ControlRegistry.EditorFlagScalingsBound Then Exit Sub
         If ControlRegistry.GetScalings().ScalingsNavigator.BindingSource.Current Is Nothing Then Exit Sub
 
         ' Reads the same row as BindingSource.Current, by its position.

@@ -40,7 +40,7 @@ Partial Public Class ScalingsControl
     Private Sub ShowScalingContextMenu(ByVal e As Object, ByVal m As MouseEventArgs) Handles ScalingRelatedObjectsList.MouseDown
         Select Case m.Button
             Case System.Windows.Forms.MouseButtons.Right
-                If DeviceEditorControlRegistry.ControlRegistry.EditorFlag11 Then
+                If DeviceEditorControlRegistry.ControlRegistry.EditorFlagScalingsBound Then
                     If Me.ScalingsNavigator IsNot Nothing Then
                         If Me.ScalingsNavigator.BindingSource IsNot Nothing Then
                             If ScalingRelatedObjectsList.SelectedCells.Count > 0 Then

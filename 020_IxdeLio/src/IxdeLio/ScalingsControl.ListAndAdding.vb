@@ -62,7 +62,7 @@ Partial Public Class ScalingsControl
         TabellaMostro.Columns.Add("Offset", Type.GetType("System.Int32"))
 
         Indice = -1
-        If ControlRegistry.EditorFlag11 Then
+        If ControlRegistry.EditorFlagScalingsBound Then
             Try
                 If Not ScalingsNavigator.BindingSource.Current Is Nothing Then
                     MiaRiga = CType(ScalingsNavigator.BindingSource.Current, DataRowView).Row
@@ -190,7 +190,7 @@ Partial Public Class ScalingsControl
         ' The layout is adjusted even when the flag is off. The data loading below is skipped in
         ' that case.
         Call RegolaLayoutScalature()
-        If ControlRegistry.EditorFlag11 = True Then
+        If ControlRegistry.EditorFlagScalingsBound = True Then
             Call AssegnaTestiScaling()
             Call AssegnaTipoScalatura()
             Call VerificaLimiti()
@@ -198,7 +198,7 @@ Partial Public Class ScalingsControl
         End If
     End Sub
     Public Sub AssegnaTipoScalatura()
-        If ControlRegistry.EditorFlag11 = True Then
+        If ControlRegistry.EditorFlagScalingsBound = True Then
             If ControlRegistry.GetEditorForm().ScalingsNavigator.BindingSource.List.Count > 0 Then
                 Dim MiaRiga As DataRow
                 ' This reads the editor form's navigator at its Position, not Current. The Count
@@ -221,7 +221,7 @@ Partial Public Class ScalingsControl
     End Sub
 
     Public Sub AssegnaTestiScaling()
-        If ControlRegistry.EditorFlag11 = True Then
+        If ControlRegistry.EditorFlagScalingsBound = True Then
             If Not ScalingsNavigator.BindingSource.Current Is Nothing Then
                 Dim Bloccato As Boolean
                 ' The flag is set to True for the block, and the value returned is passed back at

@@ -76,7 +76,7 @@ Partial Public Class ScalingsControl
     ''' not matter.
     ''' </summary>
     Private Sub OnType2CheckedChanged(eventSender As Object, e As EventArgs) Handles SCALINGTYPE_2.CheckedChanged
-        If ControlRegistry.EditorFlag11 Then
+        If ControlRegistry.EditorFlagScalingsBound Then
             Dim row As DataRow
             row = CType(Me.ScalingsNavigator.BindingSource.Current, DataRowView).Row
             If SCALINGTYPE_2.Checked Then
@@ -112,7 +112,7 @@ Partial Public Class ScalingsControl
     ''' group.
     ''' </summary>
     Private Sub OnType1CheckedChanged(eventSender As Object, e As EventArgs) Handles SCALINGTYPE_1.CheckedChanged
-        If ControlRegistry.EditorFlag11 Then
+        If ControlRegistry.EditorFlagScalingsBound Then
             Dim row As DataRow
             row = CType(Me.ScalingsNavigator.BindingSource.Current, DataRowView).Row
             If SCALINGTYPE_1.Checked Then

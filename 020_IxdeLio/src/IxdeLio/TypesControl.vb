@@ -18,7 +18,7 @@ Imports ECTDbClassLibrary.ECTDeviceValidationModule
 Namespace IxdeLio
 ''' <summary>
 ''' This control edits the CalibrationTypes row at the navigator's current position. Most handlers
-''' do nothing until the device database is open and checked, and until EditorFlag10 is set.
+''' do nothing until the device database is open and checked, and until EditorFlagTypesBound is set.
 ''' </summary>
 Public Class TypesControl
 
@@ -215,7 +215,7 @@ Public Class TypesControl
 
     Private Sub Types_Navigator_Text_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Types_Navigator_Text.TextChanged
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             Try
                 If TypesNavigator.BindingSource IsNot Nothing Then
                     ' The navigator text box is 1-based and the binding position is 0-based, so
@@ -235,7 +235,7 @@ Public Class TypesControl
     ''' </summary>
     Private Sub TYPE_MAXSIZE_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TYPE_MAXSIZE.KeyDown
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If e.KeyCode = Keys.Enter Then
                 If TYPE_MAXSIZE.Enabled And Not TYPE_MAXSIZE.ReadOnly Then TYPE_MAXSIZE_ApplyChanges()
             End If
@@ -277,14 +277,14 @@ Public Class TypesControl
     
     Private Sub TYPE_MAXSIZE_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles TYPE_MAXSIZE.LostFocus
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If TYPE_MAXSIZE.Enabled And Not TYPE_MAXSIZE.ReadOnly Then TYPE_MAXSIZE_ApplyChanges()
         End If
     End Sub
 
     Private Sub TYPE_MAXSIZE_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TYPE_MAXSIZE.TextChanged
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If TYPE_MAXSIZE.Enabled And Not TYPE_MAXSIZE.ReadOnly Then
                 Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
 
@@ -304,7 +304,7 @@ Public Class TypesControl
     
     Private Sub TYPE_ADDRESS_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TYPE_ADDRESS.TextChanged
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
             DeviceCalibration.CalibrationImporter.ApplyTypeValidationColors(thisRow)
 
@@ -345,7 +345,7 @@ Public Class TypesControl
         If DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource IsNot Nothing Then
             If DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.List.Count > 0 Then
                 If DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.Position >= 0 Then
-                    If DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then DeviceCalibration.CalibrationImporter.ExchangeFlagValue(False)
+                    If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.ExchangeFlagValue(False)
                     Dim thisRow As DataRow = CType(DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.List(DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.Position), DataRowView).Row
                     DeviceCalibration.CalibrationImporter.ApplyTypeValidationColors(thisRow)
 
@@ -490,7 +490,7 @@ Public Class TypesControl
     End Sub
 
     Private Sub TYPE_NOTES_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TYPE_NOTES.TextChanged
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If TYPE_NOTES.Enabled Then
                 Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
 
@@ -503,7 +503,7 @@ Public Class TypesControl
     End Sub
 
     Private Sub TYPE_RELATEDEXTENSION_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TYPE_RELATEDEXTENSION.TextChanged
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If TYPE_RELATEDEXTENSION.Enabled Then
                 Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
 
@@ -523,7 +523,7 @@ Public Class TypesControl
     Private Sub TextSelectorAddress_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TextSelectorAddress.TextChanged
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
         If DeviceCalibration.CalibrationImporter.IsValidated Then Exit Sub
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If TextSelectorAddress.Enabled Then
                 Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
 
@@ -542,7 +542,7 @@ Public Class TypesControl
     Private Sub TextSelectorValue_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TextSelectorValue.ValueChanged
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
         If DeviceCalibration.CalibrationImporter.IsValidated Then Exit Sub
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If TextSelectorValue.Enabled Then
                 Dim thisRow As DataRow = DirectCast(TypesNavigator.BindingSource.Current, DataRowView).Row
                 
@@ -639,10 +639,10 @@ Public Class TypesControl
 
     ''' <summary>
     ''' This returns True when no descriptor in the current category has a selector offset, and also
-    ''' when EditorFlag10 is off or the column is absent. The current row is part of the scan.
+    ''' when EditorFlagTypesBound is off or the column is absent. The current row is part of the scan.
     ''' </summary>
     Public Function TuttaLaCategoriaIsVuota() As Boolean
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationTypes").Columns.Contains("SelectorVariableOffset") Then
                 Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
                 Dim nomecat As SoftwareCategory = CType(thisRow("Category"), Byte)
@@ -662,7 +662,7 @@ Public Class TypesControl
     ''' selector, the result is always False.
     ''' </summary>
     Function DescrittoreCorrenteHaSelettoreConSizeDiversaDaomologo() As Boolean
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationTypes").Columns.Contains("SelectorVariableOffset") Then
                 If Not TuttaLaCategoriaIsVuota() Then
                     Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
@@ -689,7 +689,7 @@ Public Class TypesControl
     ''' different.
     ''' </summary>
     Function DescrittoreCorrenteHaSelettoreConOffsetDiversoDaomologo() As Boolean
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationTypes").Columns.Contains("SelectorVariableOffset") Then
                 If Not TuttaLaCategoriaIsVuota() Then
                     Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
@@ -715,7 +715,7 @@ Public Class TypesControl
     ''' with itself.
     ''' </summary>
     Function DescrittoreCorrenteHaSelettoreConValoreUgualeAOmologo() As Boolean
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationTypes").Columns.Contains("SelectorVariableOffset") Then
                 If Not TuttaLaCategoriaIsVuota() Then
                     Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
@@ -890,7 +890,7 @@ Public Class TypesControl
     Private Sub TextSelectorSize_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TextSelectorSize.SelectedIndexChanged
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
         If DeviceCalibration.CalibrationImporter.IsValidated Then Exit Sub
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             If TextSelectorSize.Enabled Then
                 Dim thisRow As DataRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
                 If TextSelectorSize.SelectedItem IsNot Nothing Then
@@ -909,7 +909,7 @@ Public Class TypesControl
         If DeviceCalibration.CalibrationImporter.IsValidated Then Exit Sub
         Dim thisRow As DataRow
         Dim mysize As Int64
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then
             thisRow = CType(TypesNavigator.BindingSource.Current, DataRowView).Row
 
             If DeviceCalibration.CalibrationImporter.ExpandSizeCalculation(thisRow, mysize) Then
@@ -1158,7 +1158,7 @@ Public Class TypesControl
     End Sub
 
     Sub Descriptors_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Descriptors.SelectionChanged
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag10 Then Exit Sub
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagTypesBound Then Exit Sub
 
         If Descriptors.CurrentRow Is Nothing Then Exit Sub
         If Descriptors.CurrentRow.Index < 0 Then Exit Sub

@@ -273,7 +273,7 @@ Partial Public Class Values_Control
 
         ' Only the change to visible does any work. Hiding the control does nothing.
         If Me.Visible = True Then
-            If DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+            If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
                 DeviceCalibration.CalibrationImporter.ExchangeFlagValue(False)
             End If
 
@@ -319,8 +319,8 @@ Partial Public Class Values_Control
         Dim FormulaIndex As Integer
 
         Dim rossoTemp As DataRow
-        ' Nothing happens unless EditorFlag16 is set.
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag16 Then
+        ' Nothing happens unless EditorFlagValuesBound is set.
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagValuesBound Then
             rossoTemp = CType(Values_Navigator.BindingSource.Current(), DataRowView).Row
 
 

@@ -18,14 +18,14 @@ Partial Public Class Values_Control
 
     ''' <summary>
     ''' Asks before sorting the values by the clicked column. It does nothing while a rebuild is
-    ''' running (ShowDetails), while EditorFlag16 is off, or when the grid has no rows.
+    ''' running (ShowDetails), while EditorFlagValuesBound is off, or when the grid has no rows.
     ''' </summary>
     Sub VALUES_ALL_ColumnHeaderMouseClick_Code(ByVal columnindex As Integer)
         If CalibrationImporter.ShowDetails Then
             Exit Sub
         End If
 
-        If ControlRegistry.EditorFlag16 = False Then
+        If ControlRegistry.EditorFlagValuesBound = False Then
             Exit Sub
         End If
 
@@ -206,7 +206,7 @@ Partial Public Class Values_Control
             Exit Sub
         End If
 
-        If ControlRegistry.EditorFlag16 Then
+        If ControlRegistry.EditorFlagValuesBound Then
             Call LoadDataOfCurrentCalibrationValueRecord()
 
         End If

@@ -24,7 +24,7 @@ Partial Public Class Values_Control
 
     ''' <summary>
     ''' Applies one property-panel edit to the current calibration value row. Nothing happens while
-    ''' EditorFlag03 is set, when EditorFlag16 is clear, or when the item has no name or is
+    ''' EditorFlagFillingControls is set, when EditorFlagValuesBound is clear, or when the item has no name or is
     ''' disabled. Any accepted change triggers the shared re-checks and a panel reload at the end.
     ''' </summary>
     Private Sub HandlePropertyItemChanged(sender As Object, e As EventArgs)
@@ -42,8 +42,8 @@ Partial Public Class Values_Control
         Dim valueError As Boolean = False
         Dim changed As Boolean = False
 
-        If Not ControlRegistry.EditorFlag03 Then
-            If ControlRegistry.EditorFlag16 Then
+        If Not ControlRegistry.EditorFlagFillingControls Then
+            If ControlRegistry.EditorFlagValuesBound Then
                 If item.Name <> "" And item.Enabled Then
                     Select Case item.PropertyItemType
                         Case Types.PROPERTYCONTROL_ITEMTYPE.ButtonEdit
@@ -258,11 +258,11 @@ Partial Public Class Values_Control
     ''' <summary>
     ''' Sets acceptedTypeCodeNumber to the type actually kept. It starts equal to the request and is
     ''' reset to the row's current Type when a uniqueness rule rejects the request. Nothing happens
-    ''' unless EditorFlag16 is set, the request is above zero and it differs from the row's Type.
+    ''' unless EditorFlagValuesBound is set, the request is above zero and it differs from the row's Type.
     ''' </summary>
     Public Sub VALUES_TYPES_LIST_SelectedIndexChanged_code(requestedTypeCodeNumber As Integer, ByRef acceptedTypeCodeNumber As Integer, ByRef newToolTip As String)
         acceptedTypeCodeNumber = requestedTypeCodeNumber
-        If ControlRegistry.EditorFlag16 Then
+        If ControlRegistry.EditorFlagValuesBound Then
             Try
                 If requestedTypeCodeNumber > 0 Then
                     ' Reads the row at the binding position rather than through Current.

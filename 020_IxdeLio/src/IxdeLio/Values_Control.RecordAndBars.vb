@@ -216,7 +216,7 @@ Partial Public Class Values_Control
 
     Private Sub UpdateValuesBar()
 
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag16 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagValuesBound Then
 
             ' While the bar is filled, refresh blocking is on. The previous value is restored at
             ' the end of this block.
@@ -493,11 +493,11 @@ Partial Public Class Values_Control
 
     Public Sub LoadDataOfCurrentCalibrationValueRecord()
 
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then Exit Sub
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then Exit Sub
 
         If Not DeviceEditorHost.EditorStartup.CurrentDescriptor.Enabled Then Exit Sub
 
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag16 Then Exit Sub
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagValuesBound Then Exit Sub
 
         ' Reloads are suppressed while DeleteCalibrationValueCode removes rows.
         If _isBulkUpdating Then Exit Sub

@@ -200,10 +200,10 @@ Partial Public Class VirtualChannelsControl
                                     End Select
                             End Select
                     End Select
-                    ' Revalidation runs only while EditorFlag03 is False and a current position
+                    ' Revalidation runs only while EditorFlagFillingControls is False and a current position
                     ' exists. Grid and property refreshes follow only if the revalidation reports
                     ' a change.
-                    If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+                    If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
                         If pointdigit > -1 Then
                             DeviceContext.ActiveDevice.CurrentDevice.RiesaminaContenutoCampiVirtualChannelsPerUnaRiga(DeviceContext.ActiveDevice.CurrentDevice.ElfOriented, row, ch_recommanded)
                             DeviceContext.ActiveDevice.CurrentDevice.RicalcolaMinEMaxInRigaCanaleVirtuale(DeviceContext.ActiveDevice.CurrentDevice.ElfOriented, row, DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet, ch_recommanded)
@@ -223,7 +223,7 @@ Partial Public Class VirtualChannelsControl
     End Sub
 
     Public Sub Search_Scaling_Code(ByRef value As String)
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag09 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
             ' Property item 20, the scaling row, is updated only when the selection dialog returns
             ' True.
             If DeviceCalibration.CalibrationImporter.SelectCalibrationScaling(value) Then
@@ -235,7 +235,7 @@ Partial Public Class VirtualChannelsControl
 
     Public Sub Edit_Scaling_Code()
         Dim row As DataRow, i As Integer
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag09 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
             row = DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow()
             If row Is Nothing Then Exit Sub
             DeviceEditorHost.EditorStartup.CurrentDescriptor.MainTabs.SelectedTab = DeviceEditorHost.EditorStartup.CurrentDescriptor.MainTabs.TabPages("TabPageScalings")
@@ -367,7 +367,7 @@ ViSposti:
     End Sub
     Public Sub PersoScala(ByVal ctrl As TextBox)
         Dim row As DataRow, affected As Boolean
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
             row = DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow()
             If row Is Nothing Then Exit Sub
             DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBox(ctrl, row)
@@ -383,8 +383,8 @@ ViSposti:
     End Sub
     Public Sub TastoScala(ByVal ctrl As TextBox, ByVal e As System.Windows.Forms.KeyEventArgs)
         Dim row As DataRow, affected As Boolean
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
-            ' The commit and recomputation happen only on Enter, and only while EditorFlag03 is
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
+            ' The commit and recomputation happen only on Enter, and only while EditorFlagFillingControls is
             ' False.
             If e.KeyCode = Keys.Enter Then
                 row = DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow()
@@ -401,17 +401,17 @@ ViSposti:
     End Sub
 
     Private Sub TextBox_KeyDown(ByVal e As System.Object, ByVal m As System.Windows.Forms.KeyEventArgs)
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
             DeviceCalibration.CalibrationImporter.ApplyTextBoxKeyToDataRow(CType(e, TextBox), m, DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
         End If
     End Sub
     Private Sub TextBox_LostFocus(ByVal e As System.Object, ByVal m As System.EventArgs)
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
             DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBox(CType(e, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
         End If
     End Sub
     Private Sub FlagTextBox_LostFocus(ByVal e As System.Object, ByVal m As System.EventArgs)
-        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then
+        If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
             DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBoxWithFlag(CType(e, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
         End If
     End Sub
@@ -681,18 +681,18 @@ ViSposti:
     End Sub
 
     Private Sub VirtualChannelsControl_VisibleChanged(ByVal e As System.Object, ByVal m As System.EventArgs) Handles Me.VisibleChanged
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag09 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
             If CType(e, VirtualChannelsControl).Visible Then
                 ' When the control becomes visible, the flag is forced to False before the details
-                ' are redrawn, if EditorFlag03 is set.
-                If DeviceEditorControlRegistry.ControlRegistry.EditorFlag03 Then DeviceCalibration.CalibrationImporter.ExchangeFlagValue(False)
+                ' are redrawn, if EditorFlagFillingControls is set.
+                If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.ExchangeFlagValue(False)
                 DeviceCalibration.CalibrationImporter.ShowVirtualChannelDetails()
             End If
         End If
     End Sub
 
     Private Sub RICERCATO_VirtualChannel_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles RICERCATO_VirtualChannel.Click
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag09 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
         End If
     End Sub
 
@@ -760,9 +760,9 @@ ViSposti:
     End Sub
 
     Private Sub AppendVirtualChannels()
-        ' EditorFlag02 is held True for the whole append and is cleared on both the cancel path
+        ' EditorFlagUpdatingRows is held True for the whole append and is cleared on both the cancel path
         ' and the normal path.
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = True
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = True
         DeviceCalibration.CalibrationImporter.SaveSuperGridState(VIRTUALCHANNELS_ALL)
         Dim buffer As String
         Dim annTy As Boolean
@@ -770,9 +770,9 @@ ViSposti:
         Do
             ReDim ds_xx(-1)
             buffer = Filtered_Gestione_InputBox(Generico.SharedVars, Generico.SharedVars.ApplicationMenu, Generico.SharedVars.CommonMenu, Generico.SharedVars.Extern_LinguaSel, 1, ds_xx, "1", "0123456789", annTy, False)
-            ' If the user cancels, EditorFlag02 is cleared here, because the normal reset at the
+            ' If the user cancels, EditorFlagUpdatingRows is cleared here, because the normal reset at the
             ' end of the method is skipped.
-            If annTy Then DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False : Exit Sub
+            If annTy Then DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = False : Exit Sub
         Loop While Val(buffer) = 0 Or Val(buffer) > 100
         Me.Visible = False
         Dim previousruleCountata As Integer
@@ -805,7 +805,7 @@ ViSposti:
         ' grid has rebound to the grown table.
         scrollToBottomPending = True
         Me.Visible = True
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = False
     End Sub
     Private Sub DeleteVirtualChannels()
         Dim Position As Integer
@@ -820,7 +820,7 @@ ViSposti:
                     Exit Sub
                 End If
             End If
-            DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = True
+            DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = True
             DeviceCalibration.CalibrationImporter.SaveSuperGridState(VIRTUALCHANNELS_ALL)
             Dim newPosition As Integer
             newPosition = Position
@@ -871,7 +871,7 @@ ViSposti:
             If DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("VirtualChannels").Rows.Count = rowsBefore Then
                 Me.pendingPosition = -1
                 DeviceCalibration.CalibrationImporter.RestoreSuperGridState(VIRTUALCHANNELS_ALL)
-                DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False
+                DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = False
                 Exit Sub
             End If
             Me.Visible = False
@@ -889,7 +889,7 @@ ViSposti:
             Me.Visible = True
             DeviceCalibration.CalibrationImporter.RestoreSuperGridState(VIRTUALCHANNELS_ALL)
         End If
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = False
     End Sub
     ''' <summary>
     ''' Delete is enabled for any row in ELF-oriented mode and only on the last row otherwise. It is
@@ -927,7 +927,7 @@ ViSposti:
             End If
         Next
         If selectedrows.Count = 0 Then Exit Sub
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = True
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = True
         Dim frmH4 As New FrmListaOggettiDaEreditare
         Carico_lingua_form(Generico.SharedVars.ApplicationMenu, Generico.SharedVars.Extern_LinguaSel, frmH4, "frmListaStringhePlain", True)
         frmH4.Text = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "LISTTITLE_SOURCE")
@@ -973,7 +973,7 @@ ViSposti:
         frmH4.My_List = DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("VirtualChannels").Copy()
         DataSetUtilitiesModule.DataTableSelect(frmH4.My_List, listfilter)
         frmH4.My_List.AcceptChanges()
-        If frmH4.My_List.Rows.Count = 0 Then frmH4.Dispose() : DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False : Exit Sub
+        If frmH4.My_List.Rows.Count = 0 Then frmH4.Dispose() : DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = False : Exit Sub
         frmH4.My_ColumnNameToSort = "ID"
         frmH4.My_ColumnNamesToShowInTheVariableList = New String(0, 1) {}
         frmH4.My_ColumnNamesToShowInTheVariableList(0, 0) = "ID"
@@ -1033,7 +1033,7 @@ ViSposti:
         frmH4.Dispose()
 
         DeviceCalibration.CalibrationImporter.UpdateChangeFlagAndRefresh()
-        DeviceEditorControlRegistry.ControlRegistry.EditorFlag02 = False
+        DeviceEditorControlRegistry.ControlRegistry.EditorFlagUpdatingRows = False
     End Sub
     Private Sub RefreshFormatItem()
         Dim row As DataRow
@@ -1092,7 +1092,7 @@ ViSposti:
         DeviceCalibration.CalibrationImporter.ClearSuperGridSelection(VIRTUALCHANNELS_ALL)
     End Sub
     Private Sub VIRTUALCHANNELS_ALL_EndEdit(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles VIRTUALCHANNELS_ALL.EndEdit
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag09 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
             DeviceCalibration.CalibrationImporter.SaveSuperGridState(VIRTUALCHANNELS_ALL)
             DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
             Dim superGridControl1 As DevComponents.DotNetBar.SuperGrid.SuperGridControl = CType(e, DevComponents.DotNetBar.SuperGrid.SuperGridControl)
@@ -1111,20 +1111,20 @@ ViSposti:
         End If
     End Sub
     Private Sub VIRTUALCHANNELS_ALL_KeyDown(ByVal e As System.Object, ByVal m As System.Windows.Forms.KeyEventArgs) Handles VIRTUALCHANNELS_ALL.KeyDown
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag09 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
             DeviceCalibration.CalibrationImporter.HandleSuperGridClipboardKey(VIRTUALCHANNELS_ALL, m)
         End If
     End Sub
     Private Sub VIRTUALCHANNELS_ALL_CellActivated(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridCellActivatedEventArgs) Handles VIRTUALCHANNELS_ALL.CellActivated
         If DeviceCalibration.CalibrationImporter.ShowDetails Then Exit Sub
         If (VIRTUALCHANNELS_ALL.Visible) Then
-            If DeviceEditorControlRegistry.ControlRegistry.EditorFlag09 Then
+            If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
                 UpdateDeleteButtonState(m.NewActiveCell.RowIndex)
             End If
         End If
     End Sub
     Private Sub VIRTUALCHANNELS_ALL_VisibleChanged(ByVal e As System.Object, ByVal m As System.EventArgs) Handles VIRTUALCHANNELS_ALL.VisibleChanged
-        If DeviceEditorControlRegistry.ControlRegistry.EditorFlag09 Then
+        If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
             If Me.Visible Then
                 If VIRTUALCHANNELS_ALL.PrimaryGrid.ActiveCell IsNot Nothing Then
                     UpdateDeleteButtonState(VIRTUALCHANNELS_ALL.PrimaryGrid.ActiveCell.RowIndex)
