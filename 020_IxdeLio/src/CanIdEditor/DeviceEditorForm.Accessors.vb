@@ -3,7 +3,7 @@ Partial Friend Class DeviceEditorForm
     Inherits System.Windows.Forms.Form
 
     ' The tabs the editor adds at run time: data logger, oscilloscope (ScriptTab), memory download,
-    ' interface colours and device information; SideTabPage1 to 5 are the same pages in that order.
+    ' interface colours and device information; DataLoggerPage to DeviceInfoPage are the same pages in that order.
     Public DataLoggerTabPage As TabPage
     Public MemoryDownloadTab As TabPage
     Public InterfaceTabPage As TabPage
@@ -11,31 +11,31 @@ Partial Friend Class DeviceEditorForm
 
     Private _mainTimer As System.Windows.Forms.Timer
 
-    Public ReadOnly Property SideTabPage1 As TabPage
+    Public ReadOnly Property DataLoggerPage As TabPage
         Get
             Return DataLoggerTabPage
         End Get
     End Property
 
-    Public ReadOnly Property SideTabPage2 As TabPage
+    Public ReadOnly Property OscilloscopePage As TabPage
         Get
             Return ScriptTab
         End Get
     End Property
 
-    Public ReadOnly Property SideTabPage3 As TabPage
+    Public ReadOnly Property MemoryDownloadPage As TabPage
         Get
             Return MemoryDownloadTab
         End Get
     End Property
 
-    Public ReadOnly Property SideTabPage4 As TabPage
+    Public ReadOnly Property InterfacePage As TabPage
         Get
             Return InterfaceTabPage
         End Get
     End Property
 
-    Public ReadOnly Property SideTabPage5 As TabPage
+    Public ReadOnly Property DeviceInfoPage As TabPage
         Get
             Return DeviceInfoTabPage
         End Get

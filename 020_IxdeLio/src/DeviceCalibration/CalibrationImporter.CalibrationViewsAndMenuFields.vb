@@ -238,31 +238,31 @@ Partial Friend Module CalibrationImporter
 
 #Region "Rilascio sotteschede laterali"
 
-        If EditorStartup.CurrentDescriptor.SideTabPage1 IsNot Nothing Then
+        If EditorStartup.CurrentDescriptor.DataLoggerPage IsNot Nothing Then
             ' Only pages still hosted in MainTabs are removed. A page that was never added or was
             ' already removed is skipped.
-            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.SideTabPage1) Then
-                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.SideTabPage1)
+            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.DataLoggerPage) Then
+                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.DataLoggerPage)
             End If
         End If
-        If EditorStartup.CurrentDescriptor.SideTabPage2 IsNot Nothing Then
-            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.SideTabPage2) Then
-                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.SideTabPage2)
+        If EditorStartup.CurrentDescriptor.OscilloscopePage IsNot Nothing Then
+            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.OscilloscopePage) Then
+                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.OscilloscopePage)
             End If
         End If
-        If EditorStartup.CurrentDescriptor.SideTabPage3 IsNot Nothing Then
-            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.SideTabPage3) Then
-                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.SideTabPage3)
+        If EditorStartup.CurrentDescriptor.MemoryDownloadPage IsNot Nothing Then
+            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.MemoryDownloadPage) Then
+                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.MemoryDownloadPage)
             End If
         End If
-        If EditorStartup.CurrentDescriptor.SideTabPage4 IsNot Nothing Then
-            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.SideTabPage4) Then
-                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.SideTabPage4)
+        If EditorStartup.CurrentDescriptor.InterfacePage IsNot Nothing Then
+            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.InterfacePage) Then
+                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.InterfacePage)
             End If
         End If
-        If EditorStartup.CurrentDescriptor.SideTabPage5 IsNot Nothing Then
-            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.SideTabPage5) Then
-                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.SideTabPage5)
+        If EditorStartup.CurrentDescriptor.DeviceInfoPage IsNot Nothing Then
+            If EditorStartup.CurrentDescriptor.MainTabs.TabPages.Contains(EditorStartup.CurrentDescriptor.DeviceInfoPage) Then
+                EditorStartup.CurrentDescriptor.MainTabs.TabPages.Remove(EditorStartup.CurrentDescriptor.DeviceInfoPage)
             End If
         End If
 

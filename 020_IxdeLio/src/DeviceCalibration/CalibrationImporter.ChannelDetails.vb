@@ -48,7 +48,7 @@ Partial Module CalibrationImporter
 
         ' The previous flag value is kept here and handed back at the end of the method, so any
         ' Return added between this line and that restore must restore it as well.
-        tutto_cambiato = ExchangeFlagValue(True)
+        tutto_cambiato = ExchangeFillingControlsFlag(True)
 
         ' Item 20 gets False in this position before the panel is filled, and gets True again once
         ' everything has been loaded.
@@ -532,7 +532,7 @@ Partial Module CalibrationImporter
         End If
 
         ' Puts back the flag value saved before the panel was filled.
-        ExchangeFlagValue(tutto_cambiato)
+        ExchangeFillingControlsFlag(tutto_cambiato)
 
         ' Refreshes the property control once, after all the items above have been changed.
         ControlRegistry.GetChannels().ChannelsBar.PropertyControlRefresh()

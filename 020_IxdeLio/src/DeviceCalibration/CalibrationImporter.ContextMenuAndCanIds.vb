@@ -223,10 +223,10 @@ Partial Module CalibrationImporter
         ' The grid state is saved before the dialog and restored after it, because rows may be
         ' added to the bound table in between.
         SaveGridState(sender)
-        Call CreateGroupIdPropertiesForm2(tablename, bindingnav, actc)
+        Call CopyRowsToChosenDescriptor(tablename, bindingnav, actc)
         RestoreGridState(sender)
     End Sub
-    Public Sub CreateGroupIdPropertiesForm2(tablename As String, bindingnav As BindingNavigator, actc As CalibrationContext)
+    Public Sub CopyRowsToChosenDescriptor(tablename As String, bindingnav As BindingNavigator, actc As CalibrationContext)
         Dim blist() As String = {""}
         Dim form As IxneLor.FrmListaStringhePlain
         Dim row As DataRow
@@ -270,7 +270,7 @@ Partial Module CalibrationImporter
             If Not form.My_Record Is Nothing Then
 
                 'IL 2080 non vuole piu nomi duplicati quindi niente piu valori multipli
-                Dim oldFlag As Boolean = ExchangeFlagValue(True)
+                Dim oldFlag As Boolean = ExchangeFillingControlsFlag(True)
                 Dim addeddesc As Integer = 0
                 actc._lists.Indexes.Sort()
                 ' The selected indexes are sorted first and then walked from last to first,
@@ -312,7 +312,7 @@ Partial Module CalibrationImporter
                     End If
                 Next
                 DoNothing()
-                ExchangeFlagValue(oldFlag)
+                ExchangeFillingControlsFlag(oldFlag)
                 ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
                 UpdateChangeFlagAndRefresh()
                 ' The value controls stay enabled only while the active descriptor still has rows

@@ -107,7 +107,7 @@ Partial Module CalibrationImporter
     ''' </summary>
     Public Sub SaveDeviceDatabase()
         Dim l As Boolean
-        l = ExchangeFlagValue(True)
+        l = ExchangeFillingControlsFlag(True)
         ' ELF-oriented devices reload their properties and revalidate the ELF before anything is
         ' written.
         If (DeviceContext.ActiveDevice.CurrentDevice.ElfOriented = True) Then
@@ -122,7 +122,7 @@ Partial Module CalibrationImporter
         DeviceContext.ActiveDevice.CurrentDevice.SimpleDeviceDatabaseSave(False, IxdeLio.Generico.SharedVars.extern_TraslationsAreCollapsed)
         UpdateChangeFlagAndRefresh()
         ResetSelectedTabGrids()
-        ExchangeFlagValue(l)
+        ExchangeFillingControlsFlag(l)
     End Sub
     ''' <summary>
     ''' Looks up the Inheritable flag of field LNom in the table "&lt;cso&gt;_FieldSettings". For
@@ -362,14 +362,14 @@ Partial Module CalibrationImporter
                 ' again.
                 s.Enabled = False
                 Dim previousFlag As Boolean
-                previousFlag = ExchangeFlagValue(True)
+                previousFlag = ExchangeFillingControlsFlag(True)
                 FillDataLoggerFields(s)
                 DeviceEditorHost.EditorStartup.CurrentDescriptor.DataLoggerTabPage = New System.Windows.Forms.TabPage
                 DeviceEditorHost.EditorStartup.CurrentDescriptor.DataLoggerTabPage.BackColor = Color.White
                 DeviceEditorHost.EditorStartup.CurrentDescriptor.DataLoggerTabPage.Text = VoceDiDatabaseMenu(IxdeLio.Generico.SharedVars, "frmDeviceEditor", "TAB_DATALOGGER", Nothing)
                 DeviceEditorHost.EditorStartup.CurrentDescriptor.DataLoggerTabPage.Controls.Add(s)
                 DeviceEditorHost.EditorStartup.CurrentDescriptor.MainTabs.TabPages.Add(DeviceEditorHost.EditorStartup.CurrentDescriptor.DataLoggerTabPage)
-                ExchangeFlagValue(previousFlag)
+                ExchangeFillingControlsFlag(previousFlag)
 
                 s.Enabled = True
             Else

@@ -172,7 +172,7 @@ Partial Module CalibrationImporter
     End Sub
 
 
-    Public Function ExchangeFlagValue(ByVal newValue As System.Boolean) As System.Boolean
+    Public Function ExchangeFillingControlsFlag(ByVal newValue As System.Boolean) As System.Boolean
         Dim rit_Valore As System.Boolean
         ' This returns the value held before the swap, so a caller can pass it back later to
         ' restore the earlier state.

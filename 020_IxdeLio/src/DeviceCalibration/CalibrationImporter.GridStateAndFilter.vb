@@ -136,9 +136,9 @@ Partial Module CalibrationImporter
                             If dgv.Columns(colIndex).Visible Then
                                 ' The first call returns the previous flag value, which is passed
                                 ' back afterwards, so nested calls keep the outer state.
-                                Dim recursivecell As Boolean = ExchangeFlagValue(True)
+                                Dim recursivecell As Boolean = ExchangeFillingControlsFlag(True)
                                 dgv.CurrentCell = dgv.Rows(rowIndex).Cells(colIndex)
-                                ExchangeFlagValue(recursivecell)
+                                ExchangeFillingControlsFlag(recursivecell)
                             End If
                         End If
                     End If

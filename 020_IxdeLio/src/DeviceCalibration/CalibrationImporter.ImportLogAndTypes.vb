@@ -192,11 +192,11 @@ Partial Module CalibrationImporter
             ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
             ' The previous flag value is saved and put back after AcceptChanges, so the True value
             ' holds only for that call.
-            mystate2 = ExchangeFlagValue(True)
+            mystate2 = ExchangeFillingControlsFlag(True)
             ' Commits every pending row state, so inserted rows no longer show as Added after this
             ' point.
             ActiveDevice.CurrentDevice.DeviceDataSet.AcceptChanges()
-            ExchangeFlagValue(mystate2)
+            ExchangeFillingControlsFlag(mystate2)
 
             If ActiveDevice.CurrentDevice.DeviceDataSet.Tables(ThisTable).Rows.Count > 0 Then
                 ' Moves the navigator to the last row in the binding list before its details are

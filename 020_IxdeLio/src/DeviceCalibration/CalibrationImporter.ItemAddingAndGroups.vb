@@ -114,16 +114,16 @@ Partial Module CalibrationImporter
                 ' longer marks the table as changed.
                 DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
 
-                ' ExchangeFlagValue(True) returns the previous value, and the call two lines down
+                ' ExchangeFillingControlsFlag(True) returns the previous value, and the call two lines down
                 ' puts it back, so the flag is True only while AcceptChanges runs. Keep the two
                 ' calls paired around it.
-                Dim previousFlag As Boolean = ExchangeFlagValue(True)
+                Dim previousFlag As Boolean = ExchangeFillingControlsFlag(True)
                 ' AcceptChanges commits every pending change in the whole DataSet, not just this
                 ' table, so afterwards no row shows as Added or Modified. The unsaved state has to
                 ' survive through LogicallyDeclaredChangeFlag instead, which is why it is set
                 ' before this call.
                 DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.AcceptChanges()
-                ExchangeFlagValue(previousFlag)
+                ExchangeFillingControlsFlag(previousFlag)
 
                 UpdateChangeFlagAndRefresh()
                 ShowCalibrationValues()
@@ -154,9 +154,9 @@ Partial Module CalibrationImporter
                 DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables(tableName).Rows.Add(newRow)
                 DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
 
-                Dim previousFlag As Boolean = ExchangeFlagValue(True)
+                Dim previousFlag As Boolean = ExchangeFillingControlsFlag(True)
                 DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.AcceptChanges()
-                ExchangeFlagValue(previousFlag)
+                ExchangeFillingControlsFlag(previousFlag)
 
                 UpdateChangeFlagAndRefresh()
                 LoadCurves()
@@ -188,9 +188,9 @@ Partial Module CalibrationImporter
                 DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables(tableName).Rows.Add(newRow)
                 DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
 
-                Dim previousFlag As Boolean = ExchangeFlagValue(True)
+                Dim previousFlag As Boolean = ExchangeFillingControlsFlag(True)
                 DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.AcceptChanges()
-                ExchangeFlagValue(previousFlag)
+                ExchangeFillingControlsFlag(previousFlag)
 
                 UpdateChangeFlagAndRefresh()
                 ' The tab is set up from ElfOriented before the axes are loaded into it.
@@ -225,9 +225,9 @@ Partial Module CalibrationImporter
                 DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables(tableName).Rows.Add(newRow)
                 DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
 
-                Dim previousFlag As Boolean = ExchangeFlagValue(True)
+                Dim previousFlag As Boolean = ExchangeFillingControlsFlag(True)
                 DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.AcceptChanges()
-                ExchangeFlagValue(previousFlag)
+                ExchangeFillingControlsFlag(previousFlag)
 
                 UpdateChangeFlagAndRefresh()
                 LoadMaps()
@@ -259,9 +259,9 @@ Partial Module CalibrationImporter
                 DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables(tableName).Rows.Add(newRow)
                 DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
 
-                Dim previousFlag As Boolean = ExchangeFlagValue(True)
+                Dim previousFlag As Boolean = ExchangeFillingControlsFlag(True)
                 DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.AcceptChanges()
-                ExchangeFlagValue(previousFlag)
+                ExchangeFillingControlsFlag(previousFlag)
 
                 UpdateChangeFlagAndRefresh()
                 RefreshCalibrationView()

@@ -125,9 +125,9 @@ Partial Module CalibrationImporter
                 ' has been added.
                 SpecialFunctionControl.Enabled = False
                 Dim oldStat2 As Boolean
-                ' ExchangeFlagValue returns the previous value, which is handed back once the tab
+                ' ExchangeFillingControlsFlag returns the previous value, which is handed back once the tab
                 ' is in place so the flag ends as it started.
-                oldStat2 = ExchangeFlagValue(True)
+                oldStat2 = ExchangeFillingControlsFlag(True)
 
                 Dim wTABLE As DataTable
                 ' The grid is filled from a copy, so nothing done here writes back to the device
@@ -189,7 +189,7 @@ Partial Module CalibrationImporter
                 EditorStartup.CurrentDescriptor.ScriptTab.Controls.Add(SpecialFunctionControl)
                 EditorStartup.CurrentDescriptor.MainTabs.TabPages.Add(EditorStartup.CurrentDescriptor.ScriptTab)
 
-                oldStat2 = ExchangeFlagValue(oldStat2)
+                oldStat2 = ExchangeFillingControlsFlag(oldStat2)
                 SpecialFunctionControl.Enabled = True
             Else
                 ' Removal happens only when a page was created before.
@@ -230,13 +230,13 @@ Partial Module CalibrationImporter
         MemoryDownloadControl.Dock = System.Windows.Forms.DockStyle.Fill
         MemoryDownloadControl.Enabled = False
         Dim oldStat2 As Boolean
-        oldStat2 = ExchangeFlagValue(True)
+        oldStat2 = ExchangeFillingControlsFlag(True)
         EditorStartup.CurrentDescriptor.MemoryDownloadTab = New TabPage
         EditorStartup.CurrentDescriptor.MemoryDownloadTab.BackColor = System.Drawing.Color.White
         EditorStartup.CurrentDescriptor.MemoryDownloadTab.Text = VoceDiDatabaseMenu(IxdeLio.Generico.SharedVars, "frmDeviceEditor", "TAB_MEMORYDOWNLOAD", Nothing)
         EditorStartup.CurrentDescriptor.MemoryDownloadTab.Controls.Add(MemoryDownloadControl)
         EditorStartup.CurrentDescriptor.MainTabs.TabPages.Add(EditorStartup.CurrentDescriptor.MemoryDownloadTab)
-        oldStat2 = ExchangeFlagValue(oldStat2)
+        oldStat2 = ExchangeFillingControlsFlag(oldStat2)
 
         ' Binds the live table rather than a copy, so edits in the control change the device data
         ' set.

@@ -536,9 +536,9 @@ Finitonovita:
 
         ' DoNothing runs with the exchanged flag forced to True, and the earlier value is put back
         ' right after.
-        previousFlag = ExchangeFlagValue(True)
+        previousFlag = ExchangeFillingControlsFlag(True)
         DoNothing()
-        ExchangeFlagValue(previousFlag)
+        ExchangeFillingControlsFlag(previousFlag)
 
         CurrentDevice.LogicallyDeclaredChangeFlag = True
         UpdateChangeFlagAndRefresh()

@@ -106,18 +106,18 @@ Partial Module CalibrationImporter
 
 
     '***********************************************************************************************
-    'Function:			GetType2
+    'Function:			GetVariableType
     '
     'Description:		Computes and return the Type of the variable
     'Parameters / Returns:
     '		e: IN: Row where to get informations
     '		ReturnValue: OUT Type of the variable
     '***********************************************************************************************
-    Public Function GetType2(ByVal e As DataRow) As Integer
+    Public Function GetVariableType(ByVal e As DataRow) As Integer
         ' Returns 0 for a null row. The "Type" column is read without checking that it exists.
-        GetType2 = 0
+        GetVariableType = 0
         If Not e Is Nothing Then
-            GetType2 = Int32NonNull(e, "Type")
+            GetVariableType = Int32NonNull(e, "Type")
         End If
     End Function
 

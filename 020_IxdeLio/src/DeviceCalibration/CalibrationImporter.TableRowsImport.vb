@@ -593,13 +593,13 @@ Partial Module CalibrationImporter
         ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
         '
         ' Accept changes on DataSet
-        Dim DisableConstraintsObsoleteFlag As Boolean = ExchangeFlagValue(True)
+        Dim DisableConstraintsObsoleteFlag As Boolean = ExchangeFillingControlsFlag(True)
         '
         ' Accept changes on DataSet here.
         ActiveDevice.CurrentDevice.DeviceDataSet.AcceptChanges()
         '
         ' Restore the original status value for the constraints
-        ExchangeFlagValue(DisableConstraintsObsoleteFlag)
+        ExchangeFillingControlsFlag(DisableConstraintsObsoleteFlag)
 
         Call BindScalings()
 

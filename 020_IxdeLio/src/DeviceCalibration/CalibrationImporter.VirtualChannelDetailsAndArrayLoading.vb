@@ -20,10 +20,10 @@ Partial Module CalibrationImporter
         Dim currentRow As DataRow = GetCurrentVirtualChannelRow()
         If currentRow Is Nothing Then Exit Sub
 
-        ' ExchangeFlagValue returns the previous value, which is put back at the end, so an outer
+        ' ExchangeFillingControlsFlag returns the previous value, which is put back at the end, so an outer
         ' caller that already set it keeps its state. The early exits above come before this swap
         ' and need no restore.
-        Dim am_changing As Boolean = ExchangeFlagValue(True)
+        Dim am_changing As Boolean = ExchangeFillingControlsFlag(True)
 
         ' Item 20 stays disabled while the fields are refilled and is re-enabled after the last
         ' one is set.
@@ -111,7 +111,7 @@ Partial Module CalibrationImporter
             End If
         End If
 
-        ExchangeFlagValue(am_changing)
+        ExchangeFillingControlsFlag(am_changing)
 
     End Sub
 
@@ -132,7 +132,7 @@ Partial Module CalibrationImporter
         ' The logical flag is sticky: it is ORed with HasChanges and never cleared here, so it
         ' stays set even after the dataset's changes are accepted.
         ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag Or ActiveDevice.CurrentDevice.DeviceDataSet.HasChanges
-        Dim Ricerca As Boolean = ExchangeFlagValue(True)
+        Dim Ricerca As Boolean = ExchangeFillingControlsFlag(True)
 
         DoNothing()
 
@@ -142,7 +142,7 @@ Partial Module CalibrationImporter
         UpdateAsap2MenuEnabled()
 
 
-        ExchangeFlagValue((Ricerca))
+        ExchangeFillingControlsFlag((Ricerca))
 
     End Sub
     Public Sub RefreshChangeFlags()

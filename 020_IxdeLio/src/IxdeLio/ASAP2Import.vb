@@ -510,10 +510,10 @@ Partial Public Module ASAP2Import
         CalibrationImporter.EnableAutomaticValidation()
 
         ' The flag is True only around DoNothing, and its previous value is restored afterwards.
-        Dim OldGrv As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+        Dim OldGrv As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
 
         CalibrationImporter.DoNothing()
-        CalibrationImporter.ExchangeFlagValue(OldGrv)
+        CalibrationImporter.ExchangeFillingControlsFlag(OldGrv)
 
         ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
 

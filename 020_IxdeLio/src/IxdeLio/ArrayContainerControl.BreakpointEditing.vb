@@ -226,10 +226,10 @@ Partial Public Class ArrayContainerControl
         If DeviceContext.ActiveDevice.CurrentDevice.ElfOriented And riga.Table.Columns.Contains("ELFVarType") Then
             ElfVarType = CByte(riga("ELFVarType"))
         End If
-        ' ExchangeFlagValue(True) returns the previous flag and the last line of this method
+        ' ExchangeFillingControlsFlag(True) returns the previous flag and the last line of this method
         ' restores it. Every path between here and that restore must reach it, so new early
         ' returns belong above this line.
-        Dim initialRowUpdateFlag As Boolean = ExchangeFlagValue(True)
+        Dim initialRowUpdateFlag As Boolean = ExchangeFillingControlsFlag(True)
 
 
         V_Control.BpBar.ChangeItem(20, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, Double.NaN, Double.NaN, Nothing)
@@ -332,7 +332,7 @@ Partial Public Class ArrayContainerControl
         ' These checks run while the flag set above is still True, before it is restored.
         V_Control.CheckReferenceChannelValidity()
         ArrayBPXCOUNTChanged()
-        ExchangeFlagValue(initialRowUpdateFlag)
+        ExchangeFillingControlsFlag(initialRowUpdateFlag)
     End Sub
 
 #End Region

@@ -120,7 +120,7 @@ Partial Public Class ArrayContainerControl
                                     Dim NewType As Integer = GetTypeIdByName(CStr(econtrolValue))
                                     ' Nothing is written when the chosen type equals the type
                                     ' already stored in the current row.
-                                    If NewType <> CalibrationImporter.GetType2(DirectCast(MyNavigator.BindingSource.Current, System.Data.DataRowView).Row) Then
+                                    If NewType <> CalibrationImporter.GetVariableType(DirectCast(MyNavigator.BindingSource.Current, System.Data.DataRowView).Row) Then
                                         Dim SelectedBlockTypeID As Integer = NewType
                                         Dim newString As String = ""
                                         TYPES_LIST_SelectedIndexChanged_Code(SelectedBlockTypeID)

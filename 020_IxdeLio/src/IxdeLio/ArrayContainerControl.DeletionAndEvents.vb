@@ -66,7 +66,7 @@ Partial Public Class ArrayContainerControl
 
             ' The value returned here is passed back after the deletions, so the flag ends up as
             ' it was before.
-            Dim CurrentEventStatus As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+            Dim CurrentEventStatus As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
 
             ' The grid stays hidden through the deletions and the ELF validation, and is shown
             ' again only afterwards.
@@ -91,7 +91,7 @@ Partial Public Class ArrayContainerControl
             ActiveDevice.CurrentDevice.DeviceDataSet.Tables(NomeTabella).AcceptChanges()
             _isInitialized = False
 
-            CalibrationImporter.ExchangeFlagValue(CurrentEventStatus)
+            CalibrationImporter.ExchangeFillingControlsFlag(CurrentEventStatus)
             ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
             CalibrationImporter.UpdateChangeFlagAndRefresh()
 
@@ -279,7 +279,7 @@ Partial Public Class ArrayContainerControl
 
         If Me.Visible Then
             If ControlRegistry.EditorFlagFillingControls Then
-                CalibrationImporter.ExchangeFlagValue(False)
+                CalibrationImporter.ExchangeFillingControlsFlag(False)
             End If
 
             ' Kind 1 is curves, 2 is maps, 3 is cuboids and 0 is shared axes. Column widths are

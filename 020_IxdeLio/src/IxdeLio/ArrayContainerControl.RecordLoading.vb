@@ -50,7 +50,7 @@ Partial Public Class ArrayContainerControl
 
         ' The previous flag value is restored near the end. The early exits above return before
         ' this point, so they never change it.
-        Dim prevstate As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+        Dim prevstate As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
         Try
 
         ' When Navigator_text is disabled, the property fill is skipped, but the range check and
@@ -309,7 +309,7 @@ Partial Public Class ArrayContainerControl
         ' The flag is restored before the non-ELF address and size check, so that check runs with
         ' the caller's original value.
         Finally
-        CalibrationImporter.ExchangeFlagValue(prevstate)
+        CalibrationImporter.ExchangeFillingControlsFlag(prevstate)
         End Try
         ' This runs on every pass that gets past the guards, whether or not the property fill ran.
         VerificaIndirizzoESizePerDatabaseNonELF_array(DirectCast(DirectCast(MyNavigator.BindingSource.Current, System.Data.DataRowView).Row, System.Data.DataRow))

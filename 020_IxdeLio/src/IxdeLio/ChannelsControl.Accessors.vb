@@ -13,7 +13,7 @@ Partial Class ChannelsControl
         Return _toolTip
     End Function
 
-    Friend Sub SetToolTip2(value As ToolTip)
+    Friend Sub SetToolTip(value As ToolTip)
         _toolTip = value
     End Sub
 End Class

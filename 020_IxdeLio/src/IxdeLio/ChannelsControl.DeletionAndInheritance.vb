@@ -75,11 +75,11 @@ Partial Public Class ChannelsControl
         ' shown again at the end.
         ControlRegistry.GetChannels().Visible = False
         If ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels").Columns.Contains("TabAdr") Then
-            ' ExchangeFlagValue(True) returns the previous value, which is restored right after.
+            ' ExchangeFillingControlsFlag(True) returns the previous value, which is restored right after.
             ' Callers that had already set the flag keep their state.
-            EventsState = CalibrationImporter.ExchangeFlagValue(True)
+            EventsState = CalibrationImporter.ExchangeFillingControlsFlag(True)
             ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels").AcceptChanges()
-            CalibrationImporter.ExchangeFlagValue(EventsState)
+            CalibrationImporter.ExchangeFillingControlsFlag(EventsState)
             ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
             ' Every TabAdr is rewritten to its row index, in table order. For example, after
             ' deleting TabAdr 2 from 0..4, the rows that held 3 and 4 become 2 and 3. A value is
@@ -91,9 +91,9 @@ Partial Public Class ChannelsControl
             Next
         End If
         ' This accepts the TabAdr rewrites as well, so no channel row is left in a Modified state.
-        EventsState = CalibrationImporter.ExchangeFlagValue(True)
+        EventsState = CalibrationImporter.ExchangeFillingControlsFlag(True)
         ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels").AcceptChanges()
-        CalibrationImporter.ExchangeFlagValue(EventsState)
+        CalibrationImporter.ExchangeFillingControlsFlag(EventsState)
         ActiveDevice.CurrentDevice.CreaMappaITS()
         CalibrationImporter.RefreshChannelsGroups()
         ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
@@ -339,9 +339,9 @@ Partial Public Class ChannelsControl
                     ActiveDevice.CurrentDevice.ControlloLoggerNBytes(myWidth, RowChanged)
                 Next
                 ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
-                Dim EB As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+                Dim EB As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
                 CalibrationImporter.DoNothing()
-                CalibrationImporter.ExchangeFlagValue(EB)
+                CalibrationImporter.ExchangeFillingControlsFlag(EB)
             End If
             TheFrmListaOggettiDaEreditare.Dispose()
             CalibrationImporter.UpdateChangeFlagAndRefresh()

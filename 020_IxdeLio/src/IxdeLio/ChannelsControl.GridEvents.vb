@@ -95,13 +95,13 @@ Partial Public Class ChannelsControl
                 ' out of range and the last row, position 3, is selected instead.
                 _pendingSelectIndex = ChannelsNavigator.BindingSource.Position
                 ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels").Rows.Remove(ActualChannel)
-                ' ExchangeFlagValue returns the previous value, which is put back right after
+                ' ExchangeFillingControlsFlag returns the previous value, which is put back right after
                 ' AcceptChanges. The flag is therefore True only while AcceptChanges runs.
-                Dim PassThroughFlag As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+                Dim PassThroughFlag As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
                 ' AcceptChanges commits every pending change in the Channels table, not just this
                 ' removal. Other rows also lose their Added or Modified state.
                 ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels").AcceptChanges()
-                CalibrationImporter.ExchangeFlagValue(PassThroughFlag)
+                CalibrationImporter.ExchangeFillingControlsFlag(PassThroughFlag)
                 ActiveDevice.CurrentDevice.CreaMappaITS()
 
                 CalibrationImporter.RefreshChannelsGroups()

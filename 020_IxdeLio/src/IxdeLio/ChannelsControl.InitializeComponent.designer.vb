@@ -63,7 +63,7 @@ Partial Class ChannelsControl
         Me.Filterlabel = New System.Windows.Forms.ToolStripLabel()
         Me.Filtrato = New System.Windows.Forms.ToolStripTextBox()
         Me.SetContextMenuStrip(New System.Windows.Forms.ContextMenuStrip(Me._components))
-        Me.SetToolTip2(New System.Windows.Forms.ToolTip(Me._components))
+        Me.SetToolTip(New System.Windows.Forms.ToolTip(Me._components))
         Me.ContenitoreCanali_EX.SuspendLayout()
         CType(Me.ChannelsMainSplitContainer, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.ChannelsMainSplitContainer.Panel1.SuspendLayout()

@@ -250,7 +250,7 @@ Partial Public Class ChannelsControl
             ' DefaultButton2 makes No the default, so pressing Enter leaves the ranges untouched.
             userOK = CymeTix.Filtered_Gestione_MsgBox(Generico.SharedVars.CurrentForm, Generico.SharedVars.extern_DialogIsActive, Generico.SharedVars.ApplicationMenu, Generico.SharedVars.CommonMenu, Generico.SharedVars.Extern_LinguaSel, MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2, 150S, GruppoMessaggio) = MsgBoxResult.Yes
             If userOK Then
-                Dim RezSavContextGraph As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+                Dim RezSavContextGraph As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
                 CHANNELS_ALL.Visible = False
                 CHANNELS_ALL.Refresh()
                 Dim DoneFlg As Boolean = False
@@ -274,7 +274,7 @@ Partial Public Class ChannelsControl
                     CalibrationImporter.UpdateChangeFlagAndRefresh()
                 End If
 
-                CalibrationImporter.ExchangeFlagValue(RezSavContextGraph)
+                CalibrationImporter.ExchangeFillingControlsFlag(RezSavContextGraph)
                 CHANNELS_ALL.Visible = True
                 CalibrationImporter.RestoreSuperGridState(CHANNELS_ALL)
                 CalibrationImporter.LoadChannelDetails()
@@ -382,9 +382,9 @@ Partial Public Class ChannelsControl
 
         ' The flag is forced to True only around AcceptChanges, and its previous value is put back
         ' right after.
-        Dim oldflag As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+        Dim oldflag As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
         ActiveDevice.CurrentDevice.DeviceDataSet.Tables("Channels").AcceptChanges()
-        CalibrationImporter.ExchangeFlagValue(oldflag)
+        CalibrationImporter.ExchangeFillingControlsFlag(oldflag)
         ActiveDevice.CurrentDevice.CreaMappaITS()
         CalibrationImporter.RefreshChannelsGroups()
         ' AcceptChanges has just marked every row Unchanged, so the edit has to be declared

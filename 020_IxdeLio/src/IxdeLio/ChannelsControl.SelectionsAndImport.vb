@@ -623,7 +623,7 @@ Partial Public Class ChannelsControl
         If ControlRegistry.EditorFlagChannelsBound = True Then
             If CType(sender, ChannelsControl).Visible = True Then
                 If ControlRegistry.EditorFlagFillingControls = True Then
-                    CalibrationImporter.ExchangeFlagValue(False)
+                    CalibrationImporter.ExchangeFillingControlsFlag(False)
                 End If
                 ' Column widths are applied once after a pending refresh, then the flag is
                 ' cleared.

@@ -496,7 +496,7 @@ Public Class FormulasControl
         If DeviceEditorHost.EditorStartup.CurrentDescriptor.Enabled = False Then Exit Sub
         ' The previous flag value is kept here and restored after loading, so nested calls leave
         ' it as they found it.
-        Dim MeMentre As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)
+        Dim MeMentre As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(True)
         If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFormulasBound Then
             If Formulas_Navigator.BindingSource IsNot Nothing Then
                 If Formulas_Navigator.BindingSource.List.Count > 0 Then
@@ -508,7 +508,7 @@ Public Class FormulasControl
             End If
         End If
 
-        DeviceCalibration.CalibrationImporter.ExchangeFlagValue(MeMentre)
+        DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(MeMentre)
 
         ' The related-objects list and the enabled state follow the newly loaded record.
         AggiornaListaFormulaCollegati()

@@ -106,7 +106,7 @@ Partial Public Class FrmELFSymbolsCheck
 
 #Region "Fase di caricamento del Programma"
 
-	Private Sub HandleFormLoad2(sender As Object, e As EventArgs) Handles MyBase.Load
+	Private Sub FrmELFSymbolsCheck_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
 		' This stays True for the whole load and is cleared only after the tabs, grid and lists
 		' are rebuilt.

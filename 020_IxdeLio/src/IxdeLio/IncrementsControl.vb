@@ -382,14 +382,14 @@ Public Class IncrementsControl
             If IncrementsNavigator.BindingSource.Current IsNot Nothing Then
 
                 ' The previous flag value is kept and put back after the four texts are set.
-                Dim StoredDontRecursivelyCall As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+                Dim StoredDontRecursivelyCall As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
                 Increment_ASI.Text = NUM_to_STRINGA_decimali_significativi(CType(CType(IncrementsNavigator.BindingSource.Current, DataRowView).Row.Item("AlgebraicSmallIncrement"), Double), 10, ".")
                 Increment_ALI.Text = NUM_to_STRINGA_decimali_significativi(CType(CType(IncrementsNavigator.BindingSource.Current, DataRowView).Row.Item("AlgebraicLargeIncrement"), Double), 10, ".")
 
                 Increment_PSI.Text = NUM_to_STRINGA_decimali_significativi(CType(CType(IncrementsNavigator.BindingSource.Current, DataRowView).Row.Item("PercentageSmallIncrement"), Double), 10, ".")
                 Increment_PLI.Text = NUM_to_STRINGA_decimali_significativi(CType(CType(IncrementsNavigator.BindingSource.Current, DataRowView).Row.Item("PercentageLargeIncrement"), Double), 10, ".")
 
-                CalibrationImporter.ExchangeFlagValue(StoredDontRecursivelyCall)
+                CalibrationImporter.ExchangeFillingControlsFlag(StoredDontRecursivelyCall)
             End If
         End If
     End Sub

@@ -84,7 +84,7 @@ Public Class LimitsControl
         ' The previous flag value is kept and restored at the end, so nested callers such as
         ' CaricaValoriVisualizzazione get their own value back. The early exit above runs before
         ' the swap, so it has nothing to restore.
-        Dim aa As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+        Dim aa As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
 
         If ControlRegistry.EditorFlagLimitsBound Then
 
@@ -115,7 +115,7 @@ Public Class LimitsControl
             End If
 
         End If
-        Call CalibrationImporter.ExchangeFlagValue(aa)
+        Call CalibrationImporter.ExchangeFillingControlsFlag(aa)
 
     End Sub
 
@@ -171,7 +171,7 @@ Public Class LimitsControl
 
     Private Sub CaricaValoriVisualizzazione()
         If ControlRegistry.EditorFlagLimitsBound Then
-            Dim aa As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+            Dim aa As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
             ' Both values are rendered with "." as the separator, matching what
             ' VerificaMinimoMassimoLimite parses.
             LIMITS_MINEDIT.Text = NUM_to_STRINGA_decimali_significativi(CDbl(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row("MinEdit")), 10, ".")
@@ -181,7 +181,7 @@ Public Class LimitsControl
             VerificaMinimoMassimoLimite(LIMITS_MINEDIT, LIMITS_MAXEDIT)
             LIMITS_FORMAT.Text = CStr(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row("Format"))
             LIMITS_UNIT.Text = CStr(CType(Limits_Navigator.BindingSource.Current, DataRowView).Row("Unit"))
-            Call CalibrationImporter.ExchangeFlagValue(aa)
+            Call CalibrationImporter.ExchangeFillingControlsFlag(aa)
         End If
     End Sub
 
@@ -352,7 +352,7 @@ Public Class LimitsControl
 
     Private Sub LimitsControl_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If Me.Visible Then
-            If ControlRegistry.EditorFlagFillingControls Then CalibrationImporter.ExchangeFlagValue(False)
+            If ControlRegistry.EditorFlagFillingControls Then CalibrationImporter.ExchangeFillingControlsFlag(False)
 
             ' Column widths are applied once per device open. The flag is cleared so later
             ' showings keep the user's widths.

@@ -39,7 +39,7 @@ Public Class MemoryDownloadControl
 
         ' The previous flag value is kept and put back at the end; because the Catch swallows
         ' every exception, that restore always runs.
-        Dim initState As Boolean = CalibrationImporter.ExchangeFlagValue(True)
+        Dim initState As Boolean = CalibrationImporter.ExchangeFillingControlsFlag(True)
 
         Try
 
@@ -87,7 +87,7 @@ Public Class MemoryDownloadControl
             SuperDebugPrint("catch")
         End Try
 
-        CalibrationImporter.ExchangeFlagValue(initState)
+        CalibrationImporter.ExchangeFillingControlsFlag(initState)
 
     End Sub
     Public Sub New()

@@ -306,7 +306,7 @@ Partial Public Class Memory_Control
         End If
     End Sub
 
-    Private Sub OnTestIdDeviceChanged2(ByVal sender As Object, ByVal e As System.EventArgs) Handles TestIdDevice.CheckStateChanged
+    Private Sub TestIdDevice_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TestIdDevice.CheckStateChanged
         If DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked = False Then Exit Sub
         If DeviceCalibration.CalibrationImporter.IsValidated = True Then Exit Sub
         Dim ItemIndex As Integer

@@ -16,7 +16,7 @@ Partial Public Class Memory_Control
         If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagMemoryMapLoaded Then Exit Sub
         ' The value returned here is kept and passed back at the end of the method. That call sits
         ' after the Try block, so it still runs when loading the record throws.
-        Dim LocalScreenUpdating As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)
+        Dim LocalScreenUpdating As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(True)
         Dim ModuleName As String = "frmDeviceEditor"
         Dim drCurrent As DataRow
         Dim FileAddresstype As Int32 = 0
@@ -285,7 +285,7 @@ Partial Public Class Memory_Control
         AdjustParametersBasedOnTransmissionType(FileAddresstype)
 
         ' Restores the value kept at the start.
-        DeviceCalibration.CalibrationImporter.ExchangeFlagValue(LocalScreenUpdating)
+        DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(LocalScreenUpdating)
         UpdateValidatedColumn()
     End Sub
 

@@ -226,7 +226,7 @@ Partial Public Class ScalingsControl
                 Dim Bloccato As Boolean
                 ' The flag is set to True for the block, and the value returned is passed back at
                 ' the end to restore the previous setting. Keep the two calls paired.
-                Bloccato = CalibrationImporter.ExchangeFlagValue(True)
+                Bloccato = CalibrationImporter.ExchangeFillingControlsFlag(True)
                 SCALING_G1.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(CType(CType(ScalingsNavigator.BindingSource.Current, DataRowView).Row.Item("G1"), Double), 10, ".")
                 SCALING_O1.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(CType(CType(ScalingsNavigator.BindingSource.Current, DataRowView).Row.Item("O1"), Double), 10, ".")
                 SCALING_G2.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(CType(CType(ScalingsNavigator.BindingSource.Current, DataRowView).Row.Item("G2"), Double), 10, ".")
@@ -234,7 +234,7 @@ Partial Public Class ScalingsControl
                 SCALING_LIMIT_BPCOUNT.Text = CStr(CType(ScalingsNavigator.BindingSource.Current, DataRowView).Row.Item("EquiSpacedBPCount"))
                 SCALING_LIMIT_BPRANGE.Text = CStr(CType(ScalingsNavigator.BindingSource.Current, DataRowView).Row.Item("RangeCorrectionModeForEquiSpacedBP"))
                 Call CalibrationImporter.MarkInvalidLabelPairs(SCALING_G1, SCALING_O1, SCALING_G2, SCALING_O2, CInt(CType(ScalingsNavigator.BindingSource.Current, DataRowView).Row.Item("Type")))
-                Bloccato = CalibrationImporter.ExchangeFlagValue(Bloccato)
+                Bloccato = CalibrationImporter.ExchangeFillingControlsFlag(Bloccato)
             End If
         End If
     End Sub

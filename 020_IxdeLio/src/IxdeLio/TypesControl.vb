@@ -345,7 +345,7 @@ Public Class TypesControl
         If DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource IsNot Nothing Then
             If DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.List.Count > 0 Then
                 If DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.Position >= 0 Then
-                    If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.ExchangeFlagValue(False)
+                    If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(False)
                     Dim thisRow As DataRow = CType(DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.List(DeviceEditorControlRegistry.ControlRegistry.GetTypes().TypesNavigator.BindingSource.Position), DataRowView).Row
                     DeviceCalibration.CalibrationImporter.ApplyTypeValidationColors(thisRow)
 

@@ -274,7 +274,7 @@ Partial Public Class Values_Control
         ' Only the change to visible does any work. Hiding the control does nothing.
         If Me.Visible = True Then
             If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
-                DeviceCalibration.CalibrationImporter.ExchangeFlagValue(False)
+                DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(False)
             End If
 
             ' Column widths are reapplied once per pending rebuild, and the flag is cleared right
@@ -415,7 +415,7 @@ Partial Public Class Values_Control
             Return
         End If
 
-        Select Case DeviceCalibration.CalibrationImporter.GetType2(dtbRow)
+        Select Case DeviceCalibration.CalibrationImporter.GetVariableType(dtbRow)
 
             ' Types 6, 10 and 50, rows bound to a formula and rows with ELFVarType 3 are never
             ' offered for resizing.
@@ -498,9 +498,9 @@ Partial Public Class Values_Control
                 If Filtered_Gestione_MsgBox(Generico.SharedVars.CurrentForm, Generico.SharedVars.extern_DialogIsActive, Generico.SharedVars.ApplicationMenu, Generico.SharedVars.CommonMenu, Generico.SharedVars.Extern_LinguaSel, MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2, 150, MsgString) = MsgBoxResult.Yes Then
 
 
-                    ' The returned value is passed back to ExchangeFlagValue after the loop,
+                    ' The returned value is passed back to ExchangeFillingControlsFlag after the loop,
                     ' restoring the state held before the reset.
-                    escludiAttivazione = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)
+                    escludiAttivazione = DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(True)
 
                     ' The grid stays hidden for the whole rewrite. It is shown again only after
                     ' the flag is restored, and then its state and the current record are
@@ -546,7 +546,7 @@ Partial Public Class Values_Control
 
                     _isBulkUpdating = False
 
-                    DeviceCalibration.CalibrationImporter.ExchangeFlagValue(escludiAttivazione)
+                    DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(escludiAttivazione)
 
                     VALUES_ALL.Visible = True
 

@@ -93,7 +93,7 @@ Partial Public Class Values_Control
                                     Dim newToolTip As String
                                     Dim acceptedTypeId As Integer
                                     ' Picking the type already stored does nothing.
-                                    If typeId <> CalibrationImporter.GetType2(CType(Values_Navigator.BindingSource.Current, DataRowView).Row) Then
+                                    If typeId <> CalibrationImporter.GetVariableType(CType(Values_Navigator.BindingSource.Current, DataRowView).Row) Then
                                         newToolTip = ""
                                         acceptedTypeId = typeId
                                         VALUES_TYPES_LIST_SelectedIndexChanged_code(typeId, acceptedTypeId, newToolTip)

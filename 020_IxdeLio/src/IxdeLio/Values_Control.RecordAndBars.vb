@@ -131,10 +131,10 @@ Partial Public Class Values_Control
         Dim msgboxResult As MsgBoxResult = CymeTix.Filtered_Gestione_MsgBox(Generico.SharedVars.CurrentForm, Generico.SharedVars.extern_DialogIsActive, Generico.SharedVars.ApplicationMenu, Generico.SharedVars.CommonMenu, Generico.SharedVars.Extern_LinguaSel, MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, 3, msgboxparams1)
         If msgboxResult = MsgBoxResult.Yes Then
 
-            ' ExchangeFlagValue returns the previous flag value. It is put back right after the
+            ' ExchangeFillingControlsFlag returns the previous flag value. It is put back right after the
             ' deletions, so the refresh and validation calls below run with the caller's original
             ' setting.
-            Dim OldRefreshBlockUpdateFlag As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)
+            Dim OldRefreshBlockUpdateFlag As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(True)
 
             VALUES_ALL.Visible = False
             VALUES_ALL.Refresh()
@@ -164,7 +164,7 @@ Partial Public Class Values_Control
             DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("CalibrationValues").AcceptChanges()
 
             Me._isBulkUpdating = False
-            DeviceCalibration.CalibrationImporter.ExchangeFlagValue(OldRefreshBlockUpdateFlag)
+            DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(OldRefreshBlockUpdateFlag)
 
             DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
 
@@ -220,7 +220,7 @@ Partial Public Class Values_Control
 
             ' While the bar is filled, refresh blocking is on. The previous value is restored at
             ' the end of this block.
-            Dim refreshBlockUpdate As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)
+            Dim refreshBlockUpdate As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(True)
 
             Dim RepresentationIndex As Integer = 0
 
@@ -380,7 +380,7 @@ Partial Public Class Values_Control
             ValuesBar.ChangeItem(61, Nothing, CType(CType(Values_Navigator.BindingSource.Current, DataRowView).Row("Open"), Boolean), Nothing, Nothing, Nothing, Nothing, Nothing, Double.NaN, Double.NaN, Nothing)
 
 
-            DeviceCalibration.CalibrationImporter.ExchangeFlagValue(refreshBlockUpdate)
+            DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(refreshBlockUpdate)
         End If
 
     End Sub
@@ -515,7 +515,7 @@ Partial Public Class Values_Control
 
         _currentRecordPosition = Values_Navigator.BindingSource.Position
 
-        Dim refreshBlockUpdate As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)
+        Dim refreshBlockUpdate As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(True)
 
         If Not ValuesMainSplitContainer.Visible Then ValuesMainSplitContainer.Visible = True
 
@@ -551,7 +551,7 @@ Partial Public Class Values_Control
 
         ' The flag is restored before the address checks, so those checks run with the caller's
         ' setting.
-        DeviceCalibration.CalibrationImporter.ExchangeFlagValue(refreshBlockUpdate)
+        DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(refreshBlockUpdate)
 
         Me.VerificaIndirizzoESizePerDatabaseNonELF(CType(Values_Navigator.BindingSource.Current, DataRowView).Row)
 

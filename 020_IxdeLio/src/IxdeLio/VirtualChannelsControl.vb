@@ -652,9 +652,9 @@ ViSposti:
             DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
             ' The flag is forced to True only for the DoNothing call, and its previous value is
             ' restored right after.
-            Dim nks As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)
+            Dim nks As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(True)
             DeviceCalibration.CalibrationImporter.DoNothing()
-            DeviceCalibration.CalibrationImporter.ExchangeFlagValue(nks)
+            DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(nks)
             DeviceCalibration.CalibrationImporter.UpdateChangeFlagAndRefresh()
             If deviceData.Tables(tabella_target).Rows.Count > 0 Then
                 ' This moves to the last row of the bound list.
@@ -685,7 +685,7 @@ ViSposti:
             If CType(e, VirtualChannelsControl).Visible Then
                 ' When the control becomes visible, the flag is forced to False before the details
                 ' are redrawn, if EditorFlagFillingControls is set.
-                If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.ExchangeFlagValue(False)
+                If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(False)
                 DeviceCalibration.CalibrationImporter.ShowVirtualChannelDetails()
             End If
         End If
@@ -876,9 +876,9 @@ ViSposti:
             End If
             Me.Visible = False
             ' The flag is forced to True only around AcceptChanges and then restored.
-            Dim nkso As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True)
+            Dim nkso As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(True)
             DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("VirtualChannels").AcceptChanges()
-            DeviceCalibration.CalibrationImporter.ExchangeFlagValue(nkso)
+            DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(nkso)
             DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
             DeviceCalibration.CalibrationImporter.UpdateChangeFlagAndRefresh()
             DeviceContext.ActiveDevice.CurrentDevice.CreaMappaITS()
@@ -1028,7 +1028,7 @@ ViSposti:
                 DeviceContext.ActiveDevice.CurrentDevice.RiesaminaContenutoCampiVirtualChannelsPerUnaRiga(DeviceContext.ActiveDevice.CurrentDevice.ElfOriented, rowToCheck, ch_recommanded)
             Next
             DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
-            Dim nkso As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFlagValue(True) : DeviceCalibration.CalibrationImporter.DoNothing() : DeviceCalibration.CalibrationImporter.ExchangeFlagValue(nkso)
+            Dim nkso As Boolean = DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(True) : DeviceCalibration.CalibrationImporter.DoNothing() : DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(nkso)
         End If
         frmH4.Dispose()
 
