@@ -292,7 +292,7 @@ eldev_skipcheck:
     Private Sub OnExitButtonClick(sender As Object, e As EventArgs) Handles BackToDeviceList.Click
 
         ' The exit code is set before Close so that it is in place once the form has closed.
-        EditorStartup.ExitCodeAfterClosing = CType(0, IxdeLioExitCode)
+        EditorStartup.ExitCodeAfterClosing = IxdeLioExitCode.Ok
         Me.Close()
 
     End Sub

@@ -269,7 +269,7 @@ Partial Friend Class DeviceEditorForm
         ' checksum is not accepted.
         If Not DidntLoadOk Then
             If Not ActiveDevice.CurrentDevice.ChecksumIsOkOrItHasBeenFixedBySavingDatabaseOrUserDecidedToContinueAnyway(True) Then
-                Environment.Exit(23)
+                Environment.Exit(IxdeLioExitCode.WrongChecksum)
                 End
             End If
         End If

@@ -7,7 +7,7 @@ Imports CanIdEditor
 Namespace DeviceEditorHost
 Module EditorStartup
 
-    Public ApplicationExitCode As IxdeLioExitCode = CType(2, IxdeLioExitCode)
+    Public ApplicationExitCode As IxdeLioExitCode = IxdeLioExitCode.OkAndStop
 
     Public RunMode As Integer = 1
 

@@ -99,7 +99,7 @@ Module StartupModule
         ' An empty registry class means ECServer is not installed. The process exits with code 25.
         If open_Param = "" Then
             MsgBox("Can't find 'ECServer TCP/IP'!" & vbCrLf & "Install ECServer TCP/IP application.", MsgBoxStyle.Critical, "Error")
-            Environment.Exit(25)
+            Environment.Exit(IxdeLioExitCode.UnableToFindECUCOmmServer)
         End If
     End Sub
 
@@ -209,7 +209,7 @@ Module StartupModule
         Next
         If index = -1 Then
             ' Errore in Input
-            Environment.Exit(21) ' Errore in input da parametri
+            Environment.Exit(IxdeLioExitCode.WrongDeviceIndex) ' Errore in input da parametri
         End If
 
         Return index
