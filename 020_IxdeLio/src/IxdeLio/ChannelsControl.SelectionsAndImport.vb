@@ -384,19 +384,19 @@ Partial Public Class ChannelsControl
                             If Not IsDBNull(TableColumn.DefaultValue) Then
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = TableColumn.DefaultValue
                             Else
-                                NewDeviceDataRow.Item(TableColumn.ColumnName) = CStr("")
+                                NewDeviceDataRow.Item(TableColumn.ColumnName) = ""
                             End If
                         ElseIf TableColumn.DataType.Name.Equals("Boolean") = True Then
                             If Not IsDBNull(TableColumn.DefaultValue) Then
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = TableColumn.DefaultValue
                             Else
-                                NewDeviceDataRow.Item(TableColumn.ColumnName) = CBool(False)
+                                NewDeviceDataRow.Item(TableColumn.ColumnName) = False
                             End If
                         Else
                             If Not IsDBNull(TableColumn.DefaultValue) Then
                                 NewDeviceDataRow.Item(TableColumn.ColumnName) = TableColumn.DefaultValue
                             Else
-                                NewDeviceDataRow.Item(TableColumn.ColumnName) = CInt(0)
+                                NewDeviceDataRow.Item(TableColumn.ColumnName) = 0
                             End If
                         End If
                     Next
