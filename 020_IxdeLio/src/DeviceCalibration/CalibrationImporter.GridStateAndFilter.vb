@@ -25,8 +25,7 @@ Partial Module CalibrationImporter
         Next
         ' Columns that are not per-language are looked up under "Fields" with a "Table.Column"
         ' key.
-        Dim e As String = ECTDbClassLibrary.IxdeLioSharedFunctionsModule.VoceDiDatabaseMenu(IxdeLio.Generico.SharedVars, "Fields", TableName & "." & ColName)
-        Return e
+        Return ECTDbClassLibrary.IxdeLioSharedFunctionsModule.VoceDiDatabaseMenu(IxdeLio.Generico.SharedVars, "Fields", TableName & "." & ColName)
     End Function
 #End Region
 
