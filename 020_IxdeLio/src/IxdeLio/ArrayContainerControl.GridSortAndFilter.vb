@@ -160,7 +160,7 @@ Partial Public Class ArrayContainerControl
     ''' This runs on KeyUp, so the text box already contains the typed character when the filter is
     ''' applied.
     ''' </summary>
-    Private Sub OnFilterKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles _
+    Private Sub Filtrato_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles _
         Filtrato.KeyUp
         ApplyFilter()
     End Sub
@@ -172,13 +172,13 @@ Partial Public Class ArrayContainerControl
         ShowDetails = False
     End Sub
 
-    Private Sub OnFilterKeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles _
+    Private Sub Navigator_text_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles _
         Navigator_text.KeyPress
         CheckDecimalDotKeyPressedInGenericTextBox(Filtrato)
         ApplyFilter()
     End Sub
 
-    Private Sub OnArrayEventNoop(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BindingNavigatorMoveFirstItem.Click, _
+    Private Sub NavigatorMove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BindingNavigatorMoveFirstItem.Click, _
         BindingNavigatorMovePreviousItem.Click, BindingNavigatorMoveNextItem.Click, BindingNavigatorMoveLastItem.Click
 
     End Sub
