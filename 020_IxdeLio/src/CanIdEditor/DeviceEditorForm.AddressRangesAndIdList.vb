@@ -14,7 +14,7 @@ Partial Friend Class DeviceEditorForm
 	''' Runs on every keystroke and copies the text into row 0 of ELFData. Nothing is stored unless
 	''' the device database is open and checked.
 	''' </summary>
-	Private Sub ExcludedPrefixesValidated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExcludedPrefixes.TextChanged
+	Private Sub ExcludedPrefixesTextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExcludedPrefixes.TextChanged
 		If DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked = True Then
 			' The column is created on first use. This counts as a logical change, so the change
 			' flag is set.

@@ -9,7 +9,7 @@ Partial Friend Class DeviceEditorForm
 	''' <summary>
 	''' Begin handling of PhysicalLayer/ProtocolType changes.
 	''' </summary>
-	Private Sub ProtocolTypeBoxValidated(sender As Object, e As System.EventArgs) Handles ProtocolTypeBox.TextChanged
+	Private Sub ProtocolTypeBoxTextChanged(sender As Object, e As System.EventArgs) Handles ProtocolTypeBox.TextChanged
 		' Notification User
 		If ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then
 			Dim storedValue As String = ActiveDevice.CurrentDevice.DeviceDataSet.Tables("PrgProgrammerHeader").Rows(0).Item("PhysicalLayer")
@@ -68,7 +68,7 @@ Partial Friend Class DeviceEditorForm
 		ProtocolTypeBox.ForeColor = Color.Black
 		ProtocolTypeBox.Text = ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).ProtocolType
 	End Sub
-	Private Sub FrameDelayBoxValidated(sender As Object, e As System.EventArgs) Handles FrameDelayBox.TextChanged
+	Private Sub FrameDelayBoxTextChanged(sender As Object, e As System.EventArgs) Handles FrameDelayBox.TextChanged
 		' Notifica
 
 		If ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then
@@ -119,7 +119,7 @@ Partial Friend Class DeviceEditorForm
 		FrameDelayBox.ForeColor = Color.Black
 		FrameDelayBox.Text = ActiveDevice.CurrentDevice.DevIDVAR(ActiveDevice.CurrentDevice.DeviceKeyWithOrWithoutMultiDeviceId).FrameDelay
 	End Sub
-	Private Sub EcuInfoBoxValidated(sender As Object, e As System.EventArgs) Handles EcuInfoBox.TextChanged
+	Private Sub EcuInfoBoxTextChanged(sender As Object, e As System.EventArgs) Handles EcuInfoBox.TextChanged
 		Dim storedInfo As String
 		Dim newInfo As String
 

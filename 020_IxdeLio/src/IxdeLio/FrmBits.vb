@@ -170,7 +170,7 @@ Public Class FrmBits
     ''' <summary>
     ''' This runs every 500 ms on the UI thread, so Close can be called directly.
     ''' </summary>
-    Private Sub MainTimerAsTimersTimer_Elapsed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainTimerAsTimersTimer.Tick
+    Private Sub MainTimerAsTimersTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainTimerAsTimersTimer.Tick
         Try
 
             If WindowMessaging.WindowMessageStateModule._closeRequested Then

@@ -62,7 +62,7 @@ Partial Public Class FrmScalingEdit
     End Sub
 
     <System.Reflection.Obfuscation(Exclude:=True)> _
-    Private Sub Form_Start(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         RefreshTimer.Enabled = True
         AddHandler Microsoft.Win32.SystemEvents.PowerModeChanged, AddressOf SystemEvents_PowerModeChanged
     End Sub

@@ -241,7 +241,7 @@ Public Class LimitsControl
 
 #Region "Intestazione tabella"
 
-    Private Sub Limits_box(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub LimitsControl_Load(sender As Object, e As EventArgs) Handles Me.Load
         cerca.ToolTipText = VoceDiDatabaseMenu(Generico.SharedVars, "frmDeviceEditor", "TXT35", Nothing)
     End Sub
 
