@@ -14,7 +14,7 @@ Partial Friend Class ExportForm
     Public HtmlOpenOnly As Boolean
     Private SharedAxesNameFormat As CheckNameFormat
 
-    Private Sub HandleFormLoad(e As Object, m As EventArgs) Handles MyBase.Load
+    Private Sub HandleFormLoad(sender As Object, e As EventArgs) Handles MyBase.Load
 
 
         'lanciato all' apertura della form
@@ -279,8 +279,8 @@ Partial Friend Class ExportForm
     ''' <summary>
     ''' On resume, Stop then Start restarts the refresh timer's interval from zero.
     ''' </summary>
-    Private Sub HandlePowerModeChanged(e As Object, m As Microsoft.Win32.PowerModeChangedEventArgs)
-        If m.Mode = Microsoft.Win32.PowerModes.Resume Then
+    Private Sub HandlePowerModeChanged(sender As Object, e As Microsoft.Win32.PowerModeChangedEventArgs)
+        If e.Mode = Microsoft.Win32.PowerModes.Resume Then
             GetRefreshTimer.Stop()
             GetRefreshTimer.Start()
         End If
@@ -464,14 +464,14 @@ Partial Friend Class ExportForm
 
     End Sub
 
-    Private Sub HandleTabSelected(e As Object, m As EventArgs) Handles TABS_namesformat.SelectedIndexChanged
+    Private Sub HandleTabSelected(sender As Object, e As EventArgs) Handles TABS_namesformat.SelectedIndexChanged
 
         'rimesso tutto sincrono. Così non cambio formato ad altro TAB senza che in quello attuale siano tutti gli elementi corretti
 
         ControlRegistry.EditorFlagExportPagesReady = False
 
         ' EditorFlagExportPagesReady is set back to True only after ShowTabErrors returns.
-        Call ShowTabErrors(DirectCast(e, TabControl).SelectedIndex)
+        Call ShowTabErrors(DirectCast(sender, TabControl).SelectedIndex)
 
         ControlRegistry.EditorFlagExportPagesReady = True
 
@@ -550,7 +550,7 @@ Partial Friend Class ExportForm
 
     End Sub
 
-    Private Sub HandleExportClick(e As Object, m As EventArgs) Handles COMMAND_Export.Click
+    Private Sub HandleExportClick(sender As Object, e As EventArgs) Handles COMMAND_Export.Click
 
         Dim XResult As Integer
 

@@ -12,7 +12,7 @@ Namespace Asap2ExportForms
 Partial Friend Class ExportForm
 	Inherits System.Windows.Forms.Form
 
-    Private Sub OpenSettingsFile(ByVal e As System.Object, ByVal m As System.EventArgs) Handles BrowseSettingsFile.Click
+    Private Sub OpenSettingsFile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseSettingsFile.Click
         Dim InputFiles(0) As String 'input files name
 		Dim SettingFileName As String = ""
 		Dim SettingsFilePath As String = ""
@@ -146,7 +146,7 @@ Partial Friend Class ExportForm
 		
 	End Sub
 	
-    Private Sub SaveOutputFile(ByVal e As System.Object, ByVal m As System.EventArgs) Handles BrowseOutput.Click
+    Private Sub SaveOutputFile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseOutput.Click
 		Dim SettingsFileName As String = ""
 		Dim SettingsFilePath As String = ""
 		Dim SuggestedFileName As String = ""
@@ -288,17 +288,17 @@ Partial Friend Class ExportForm
 	End Sub
 
 	REM Gestisce la chiusura dialog box
-    Private Sub HandleFormClosed(ByVal e As System.Object, ByVal m As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub HandleFormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         Me.Dispose()
 	End Sub
 	
-    Private Sub HandleUnusedEvent(ByVal e As System.Object, ByVal m As System.EventArgs)
+    Private Sub HandleUnusedEvent(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
 
 
     REM permette utilizzo del tasto ESC
-    Private Sub HandleEscapeKey(ByVal e As System.Object, ByVal m As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
-        Dim KeyCode As Short = CShort(m.KeyCode)
+    Private Sub HandleEscapeKey(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+        Dim KeyCode As Short = CShort(e.KeyCode)
         Select Case KeyCode
             Case 27
                 Me.Close()

@@ -15,7 +15,7 @@ Namespace CanIdEditor
 Partial Friend Class DeviceEditorForm
 	Inherits Form
 
-	Private Sub OnTranslationDisabledCheckedChanged(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub OnTranslationDisabledCheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
 		Dim ABChecked As Boolean = TranslationDisabled.Checked
 		'
 		If ABChecked Then
@@ -127,60 +127,60 @@ Partial Friend Class DeviceEditorForm
 		EditorStartup.CurrentDescriptor.TranslationDisabled.Checked = Generico.SharedVars.extern_TraslationsAreCollapsed
 	End Sub
 
-	Private Sub OnResizeProgressBar(ByVal e As Object, ByVal m As System.EventArgs) Handles Info.Resize
+	Private Sub OnResizeProgressBar(ByVal sender As Object, ByVal e As System.EventArgs) Handles Info.Resize
 		GeneralProgressBar.AutoSize = False
 		' This keeps a 40-pixel margin. For example, Info at 440 wide gives a bar 400 wide.
 		GeneralProgressBar.Width = Info.Width - 40
 	End Sub
 
-	Private Sub OnSaveWindowCoordinates(ByVal e As Object, ByVal m As System.EventArgs)
+	Private Sub OnSaveWindowCoordinates(ByVal sender As Object, ByVal e As System.EventArgs)
 		SaveWindowCoordinates()
 	End Sub
 
-	Private Sub OnFormClosing(ByVal e As Object, ByVal m As ComponentModel.CancelEventArgs)
+	Private Sub OnFormClosing(ByVal sender As Object, ByVal e As ComponentModel.CancelEventArgs)
 	End Sub
 
-	Private Sub TabCalibrationsObjects_SelectedIndexChanged(ByVal e As Object, ByVal m As System.EventArgs) Handles TabCalibrationsObjects.SelectedIndexChanged
+	Private Sub TabCalibrationsObjects_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabCalibrationsObjects.SelectedIndexChanged
 	End Sub
 
-	Private Sub UpdateMapsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateMapsSplitterVisibility(ByVal sender As Object, ByVal e As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetMapsMain() Is Nothing Then Exit Sub
 		' The pane is shown only while its source has items.
 		ControlRegistry.GetMapsMain().ArraysMainSplitterContainer.Visible = GetMapsSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateCuboidsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateCuboidsSplitterVisibility(ByVal sender As Object, ByVal e As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetCuboidsMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetCuboidsMain().ArraysMainSplitterContainer.Visible = GetCuboidsSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateCurvesSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateCurvesSplitterVisibility(ByVal sender As Object, ByVal e As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetCurvesMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetCurvesMain().ArraysMainSplitterContainer.Visible = GetCurvesSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateSharedAxesSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles CalibrationBindingSource.CurrentChanged
+	Private Sub UpdateSharedAxesSplitterVisibility(ByVal sender As Object, ByVal e As EventArgs) Handles CalibrationBindingSource.CurrentChanged
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetSharedAxesMain() Is Nothing Then Exit Sub
 		ControlRegistry.GetSharedAxesMain().ArraysMainSplitterContainer.Visible = GetCalibrationBindingSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateValuesSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateValuesSplitterVisibility(ByVal sender As Object, ByVal e As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetValues() Is Nothing Then Exit Sub
 		ControlRegistry.GetValues().ValuesMainSplitContainer.Visible = GetValuesSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs)
+	Private Sub UpdateChannelsSplitterVisibility(ByVal sender As Object, ByVal e As EventArgs)
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetChannels() Is Nothing Then Exit Sub
 		ControlRegistry.GetChannels().ChannelsMainSplitContainer.Visible = GetChannelsSource().List.Count > 0
 	End Sub
 
-	Private Sub UpdateVirtualChannelsSplitterVisibility(ByVal e As Object, ByVal m As EventArgs) Handles IdListBindingSource.CurrentChanged
+	Private Sub UpdateVirtualChannelsSplitterVisibility(ByVal sender As Object, ByVal e As EventArgs) Handles IdListBindingSource.CurrentChanged
 		' Mono's binding sources report a position while the form is being built, before the panels exist.
 		If ControlRegistry.GetVirtualChannels() Is Nothing Then Exit Sub
 		ControlRegistry.GetVirtualChannels().VirtualChannelsMainSplitContainer.Visible = GetVirtualChannelsSource().List.Count > 0
@@ -200,7 +200,7 @@ Partial Friend Class DeviceEditorForm
 		End Try
 	End Sub
 
-	Private Sub OnActivatedCheckPendingActions(ByVal e As Object, ByVal m As EventArgs) Handles MyBase.Activated
+	Private Sub OnActivatedCheckPendingActions(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
 		Try
 			If Me.Enabled Then
 				If Me.Visible Then
@@ -248,7 +248,7 @@ Partial Friend Class DeviceEditorForm
 		End Try
 	End Sub
 
-	Private Sub OnTestButtonClick(ByVal e As Object, ByVal m As EventArgs) Handles TestButton.Click
+	Private Sub OnTestButtonClick(ByVal sender As Object, ByVal e As EventArgs) Handles TestButton.Click
 	End Sub
 
 End Class

@@ -349,38 +349,38 @@ Partial Public Class ArrayContainerControl
     ''' refresh happens both on becoming visible and on switching tabs. The sender must be a
     ''' DotNetBar TabControl.
     ''' </summary>
-    Private Sub ArrayTabControl_VisibleChanged(ByVal e As Object, ByVal m As EventArgs) Handles ArrayTabControl.VisibleChanged
-        If (CType(e, DevComponents.DotNetBar.TabControl)).SelectedTab Is Nothing Then Exit Sub
-        If (CType(e, DevComponents.DotNetBar.TabControl)).SelectedTab.Name Is Nothing Then Exit Sub
-        Select Case (CType(e, DevComponents.DotNetBar.TabControl)).SelectedTab.Name
+    Private Sub ArrayTabControl_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ArrayTabControl.VisibleChanged
+        If (CType(sender, DevComponents.DotNetBar.TabControl)).SelectedTab Is Nothing Then Exit Sub
+        If (CType(sender, DevComponents.DotNetBar.TabControl)).SelectedTab.Name Is Nothing Then Exit Sub
+        Select Case (CType(sender, DevComponents.DotNetBar.TabControl)).SelectedTab.Name
             Case "MainBand"
                 ArrayBar.PropertyControlRefresh()
             Case Else
                 ' A refresh happens only when the first child holds exactly one control, and that
                 ' control is cast to BpControl. Any other control type throws
                 ' InvalidCastException.
-                If CType(e, DevComponents.DotNetBar.TabControl).Controls(0).Controls.Count = 1 Then
-                    DirectCast(CType(e, DevComponents.DotNetBar.TabControl).Controls(0).Controls(0), BpControl).BpBar.PropertyControlRefresh()
+                If CType(sender, DevComponents.DotNetBar.TabControl).Controls(0).Controls.Count = 1 Then
+                    DirectCast(CType(sender, DevComponents.DotNetBar.TabControl).Controls(0).Controls(0), BpControl).BpBar.PropertyControlRefresh()
                 End If
         End Select
     End Sub
 
 
-    Private Sub OnTabStripTabChanged(ByVal e As Object, ByVal m As TabStripTabChangedEventArgs) Handles ArrayTabControl.SelectedTabChanged
-        If (CType(e, DevComponents.DotNetBar.TabControl)).SelectedTab Is Nothing Then Exit Sub
-        If (CType(e, DevComponents.DotNetBar.TabControl)).SelectedTab.Name Is Nothing Then Exit Sub
-        Select Case (CType(e, DevComponents.DotNetBar.TabControl)).SelectedTab.Name
+    Private Sub OnTabStripTabChanged(ByVal sender As Object, ByVal e As TabStripTabChangedEventArgs) Handles ArrayTabControl.SelectedTabChanged
+        If (CType(sender, DevComponents.DotNetBar.TabControl)).SelectedTab Is Nothing Then Exit Sub
+        If (CType(sender, DevComponents.DotNetBar.TabControl)).SelectedTab.Name Is Nothing Then Exit Sub
+        Select Case (CType(sender, DevComponents.DotNetBar.TabControl)).SelectedTab.Name
             Case "MainBand"
                 ArrayBar.PropertyControlRefresh()
             Case Else
-                If CType(e, DevComponents.DotNetBar.TabControl).Controls(0).Controls.Count = 1 Then
-                    DirectCast(CType(e, DevComponents.DotNetBar.TabControl).Controls(0).Controls(0), BpControl).BpBar.PropertyControlRefresh()
+                If CType(sender, DevComponents.DotNetBar.TabControl).Controls(0).Controls.Count = 1 Then
+                    DirectCast(CType(sender, DevComponents.DotNetBar.TabControl).Controls(0).Controls(0), BpControl).BpBar.PropertyControlRefresh()
                 End If
         End Select
     End Sub
 
 
-    Private Sub OnArrayGridBeginEdit(ByVal e As Object, ByVal m As GridEditEventArgs) Handles ARRAY_ALL.BeginEdit
+    Private Sub OnArrayGridBeginEdit(ByVal sender As Object, ByVal e As GridEditEventArgs) Handles ARRAY_ALL.BeginEdit
         ' With ShowDetails set, both BeginEdit and EndEdit return early, so the selection clear
         ' and the lock release stay paired.
         If ShowDetails Then Exit Sub
@@ -388,7 +388,7 @@ Partial Public Class ArrayContainerControl
         ClearSuperGridSelection(ARRAY_ALL)
     End Sub
 
-    Private Sub OnArrayGridCellEditEnded(ByVal e As Object, ByVal m As GridEditEventArgs) Handles ARRAY_ALL.EndEdit
+    Private Sub OnArrayGridCellEditEnded(ByVal sender As Object, ByVal e As GridEditEventArgs) Handles ARRAY_ALL.EndEdit
 
         If ShowDetails Then Exit Sub
         ' The lock released here pairs with the selection cleared at BeginEdit.
@@ -397,12 +397,12 @@ Partial Public Class ArrayContainerControl
         ' controls and the menu, while every other editor, or a cell with no editor type, goes
         ' through UpdateChangeFlagAndRefresh.
         DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
-        Dim Tabella As SuperGridControl = CType(e, DevComponents.DotNetBar.SuperGrid.SuperGridControl)
-        Dim RigaGriglia As DevComponents.DotNetBar.SuperGrid.GridRow = CType(Tabella.PrimaryGrid.Rows(m.GridCell.RowIndex), DevComponents.DotNetBar.SuperGrid.GridRow)
-        If Not (RigaGriglia.Cells(m.GridCell.ColumnIndex).EditorType Is Nothing) Then
+        Dim Tabella As SuperGridControl = CType(sender, DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+        Dim RigaGriglia As DevComponents.DotNetBar.SuperGrid.GridRow = CType(Tabella.PrimaryGrid.Rows(e.GridCell.RowIndex), DevComponents.DotNetBar.SuperGrid.GridRow)
+        If Not (RigaGriglia.Cells(e.GridCell.ColumnIndex).EditorType Is Nothing) Then
             ' The editor is recognised by its type name string, so renaming the editor type
             ' changes which branch runs.
-            If RigaGriglia.Cells(m.GridCell.ColumnIndex).EditorType.Name = "GridCheckBoxXEditControl" Then
+            If RigaGriglia.Cells(e.GridCell.ColumnIndex).EditorType.Name = "GridCheckBoxXEditControl" Then
                 SetSaveControlsEnabled(DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag)
                 UpdateAsap2MenuEnabled()
             Else
@@ -417,16 +417,16 @@ Partial Public Class ArrayContainerControl
         RestoreSuperGridState(ARRAY_ALL)
     End Sub
 
-    Private Sub OnArrayGridKeyDown(ByVal e As Object, ByVal m As System.Windows.Forms.KeyEventArgs) Handles ARRAY_ALL.KeyDown
+    Private Sub OnArrayGridKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ARRAY_ALL.KeyDown
         If ShowDetails Then Exit Sub
 
-        HandleSuperGridClipboardKey(ARRAY_ALL, m)
+        HandleSuperGridClipboardKey(ARRAY_ALL, e)
 
     End Sub
 
 
-    Private Sub OnArrayGridColumnHeaderClick(ByVal e As Object, ByVal m As GridColumnHeaderClickEventArgs) Handles ARRAY_ALL.ColumnHeaderClick
-        ARRAY_ALL_ColumnHeaderMouseClick_Code(m.GridColumn.ColumnIndex)
+    Private Sub OnArrayGridColumnHeaderClick(ByVal sender As Object, ByVal e As GridColumnHeaderClickEventArgs) Handles ARRAY_ALL.ColumnHeaderClick
+        ARRAY_ALL_ColumnHeaderMouseClick_Code(e.GridColumn.ColumnIndex)
     End Sub
 
 

@@ -13,7 +13,7 @@ Partial Public Class FrmELFSymbolsCheck
     '-----------------------------------------
 
 
-    Private Sub SearchModePrefix_CheckedChanged(ByVal e As System.Object, ByVal m As System.EventArgs) Handles SearchModePrefix.CheckedChanged
+    Private Sub SearchModePrefix_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchModePrefix.CheckedChanged
 
         ' Only checking the option rebuilds; unchecking does nothing.
         If SearchModePrefix.Checked Then
@@ -45,7 +45,7 @@ Partial Public Class FrmELFSymbolsCheck
         End If
     End Sub
 
-    Private Sub frmELFSymbolsCheck_UseMaxSize_CheckedChanged(ByVal e As System.Object, ByVal m As System.EventArgs) Handles frmELFSymbolsCheck_UseMaxSize.CheckedChanged
+    Private Sub frmELFSymbolsCheck_UseMaxSize_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles frmELFSymbolsCheck_UseMaxSize.CheckedChanged
 
         ' Without rows there is no CurrentRow to read below.
         If CurrentTableGrid.Rows.Count = 0 Then Exit Sub
@@ -73,7 +73,7 @@ Partial Public Class FrmELFSymbolsCheck
     End Sub
 
 
-    Private Sub OnFormVisibleChanged(ByVal e As System.Object, ByVal m As System.EventArgs) Handles MyBase.VisibleChanged
+    Private Sub OnFormVisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
 
         If Visible Then
             ' Position, size and window state are restored only when _isLoaded is set, and the
@@ -95,7 +95,7 @@ Partial Public Class FrmELFSymbolsCheck
     ''' This runs on every size label change and compares the label with the row's NByte column.
     ''' Non-numeric label text makes CInt throw, and the empty Catch absorbs it.
     ''' </summary>
-    Private Sub SizeLab_TextChanged(ByVal e As System.Object, ByVal m As System.EventArgs) Handles SizeLab.TextChanged
+    Private Sub SizeLab_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SizeLab.TextChanged
 
         Try
             If MyObjectsNavigator.BindingSource Is Nothing Then Exit Sub
@@ -154,11 +154,11 @@ Partial Public Class FrmELFSymbolsCheck
 
     End Sub
 
-    Private Sub BindingNavigatorAddNewItem_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles BindingNavigatorAddNewItem.Click
+    Private Sub BindingNavigatorAddNewItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BindingNavigatorAddNewItem.Click
         NameSearchGroupVisibility()
     End Sub
 
-    Private Sub BindingNavigatorDeleteItem_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles BindingNavigatorDeleteItem.Click
+    Private Sub BindingNavigatorDeleteItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BindingNavigatorDeleteItem.Click
         NameSearchGroupVisibility()
     End Sub
 

@@ -34,7 +34,7 @@ Public Class GroupsControl
         CalibrationImporter.SetNavigatorTooltips(GroupsNavigator)
     End Sub
 
-    Private Sub Groups_Navigator_text_TextChanged(e As Object, m As EventArgs) Handles Groups_Navigator_text.TextChanged
+    Private Sub Groups_Navigator_text_TextChanged(sender As Object, e As EventArgs) Handles Groups_Navigator_text.TextChanged
         ' The position text changes on every navigation, so this is where the dependent panes
         ' follow the selected group.
         If ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then
@@ -46,7 +46,7 @@ Public Class GroupsControl
         End If
     End Sub
 
-    Private Sub Groups_Navigator_text_Click(e As Object, m As EventArgs) Handles Groups_Navigator_text.Click
+    Private Sub Groups_Navigator_text_Click(sender As Object, e As EventArgs) Handles Groups_Navigator_text.Click
 
     End Sub
 
@@ -321,7 +321,7 @@ Public Class GroupsControl
         GroupFreeObjectsList.Visible = True
     End Sub
 
-    Private Sub GROUP_DATAGRID_CellEndEdit(ByVal e As System.Object, ByVal m As System.Windows.Forms.DataGridViewCellEventArgs) Handles GROUP_DATAGRID.CellEndEdit
+    Private Sub GROUP_DATAGRID_CellEndEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles GROUP_DATAGRID.CellEndEdit
         ' The refresh runs between PushGridState and ApplyAndPopGridState, the same pairing used
         ' by every edit in this control.
         CalibrationImporter.PushGridState(GROUP_DATAGRID)
@@ -331,17 +331,17 @@ Public Class GroupsControl
         CalibrationImporter.RefreshGroupGrids()
     End Sub
 
-    Private Sub GROUP_DATAGRID_CellValidated(e As Object, m As Windows.Forms.DataGridViewCellEventArgs) Handles GROUP_DATAGRID.CellValidated
+    Private Sub GROUP_DATAGRID_CellValidated(sender As Object, e As Windows.Forms.DataGridViewCellEventArgs) Handles GROUP_DATAGRID.CellValidated
 
     End Sub
 
-    Private Sub GROUP_DATAGRID_KeyDown(e As Object, m As KeyEventArgs) Handles GROUP_DATAGRID.KeyDown
+    Private Sub GROUP_DATAGRID_KeyDown(sender As Object, e As KeyEventArgs) Handles GROUP_DATAGRID.KeyDown
 
-        CalibrationImporter.MorphedTastoPremutoInDataGridView(GROUP_DATAGRID, m)
+        CalibrationImporter.MorphedTastoPremutoInDataGridView(GROUP_DATAGRID, e)
         CalibrationImporter.RefreshGroupGrids()
     End Sub
 
-    Private Sub GROUP_ID_DoubleClick(e As Object, m As EventArgs) Handles GROUP_ID.DoubleClick
+    Private Sub GROUP_ID_DoubleClick(sender As Object, e As EventArgs) Handles GROUP_ID.DoubleClick
 
     End Sub
 
@@ -431,7 +431,7 @@ Public Class GroupsControl
         m_InsideCambiagruppo = False
     End Sub
 
-    Private Sub NuovoGruppoToolStripButton_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles Groups_Navigator_Aggiungi.Click
+    Private Sub NuovoGruppoToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Groups_Navigator_Aggiungi.Click
         Dim Resp As String
         Dim CancelPresed As Boolean
 
@@ -550,8 +550,8 @@ Public Class GroupsControl
         IxneLor.FormAndControlModule.CorreggiRappresentazioneVerticalScrollBarDataGridView(GROUP_DATAGRID)
     End Sub
 
-    Private Sub RICERCATO_Group_KeyDown(e As Object, m As KeyEventArgs) Handles RICERCATO_Group.KeyDown
-        If m.KeyCode = Keys.Enter Then
+    Private Sub RICERCATO_Group_KeyDown(sender As Object, e As KeyEventArgs) Handles RICERCATO_Group.KeyDown
+        If e.KeyCode = Keys.Enter Then
             CalibrationImporter.NavigateToMatchingRow(RICERCATO_Group.Text, GroupsNavigator)
         End If
     End Sub
@@ -607,7 +607,7 @@ Public Class GroupsControl
         m_InsideCambiagruppo = False
     End Sub
 
-    Private Sub BUTTON_CHANGEGROUPNAME_Click(ByVal e As Object, ByVal m As System.EventArgs) Handles BUTTON_CHANGEGROUPNAME.Click
+    Private Sub BUTTON_CHANGEGROUPNAME_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BUTTON_CHANGEGROUPNAME.Click
         ' necessito analisi di ambiguità qui per l'id di gruppo , letto dal label del campo l'ultimo dato committato nel navigatore dei dati, in caso di sovrapposizioni avviso e reimposto l'id analizzato nel campo del navigatore
         Dim elementi() As String = {}
         Dim CancelPresed As Boolean
@@ -628,7 +628,7 @@ Public Class GroupsControl
         CalibrationImporter.UpdateGroupButtons()
     End Sub
 
-    Private Sub GROUP_DATAGRID_Sorted(e As Object, m As EventArgs) Handles GROUP_DATAGRID.Sorted
+    Private Sub GROUP_DATAGRID_Sorted(sender As Object, e As EventArgs) Handles GROUP_DATAGRID.Sorted
         ' Sorting can change which row is current, so the dependent panes are rebuilt.
         Aggiorna_ListaOggettiCollegatiAQuestoGruppo()
         Aggiorna_ListaOggettiCollegatiANessunGruppo()
@@ -636,7 +636,7 @@ Public Class GroupsControl
         CalibrationImporter.UpdateGroupButtons()
     End Sub
 
-    Private Sub Groups_navigator_Reorganize_Click(e As Object, m As EventArgs) Handles Groups_navigator_Reorganize.Click
+    Private Sub Groups_navigator_Reorganize_Click(sender As Object, e As EventArgs) Handles Groups_navigator_Reorganize.Click
         ' Paired with ApplyAndPopGridState at the end of this handler. Every path through the
         ' handler reaches the pop.
         CalibrationImporter.PushGridState(GROUP_DATAGRID)
@@ -776,7 +776,7 @@ Public Class GroupsControl
         Next
     End Sub
 
-    Private Sub Groups_Navigator_EliminaInutilizzati_Click(e As Object, m As EventArgs) Handles Groups_Navigator_EliminaInutilizzati.Click
+    Private Sub Groups_Navigator_EliminaInutilizzati_Click(sender As Object, e As EventArgs) Handles Groups_Navigator_EliminaInutilizzati.Click
         Cursor = Cursors.WaitCursor
         ' Accepting first turns every pending change into an unchanged row, so each Delete below
         ' removes its row as soon as it is accepted.
@@ -813,7 +813,7 @@ Public Class GroupsControl
 
     Private m_InsideCambiagruppo As Boolean
 
-    Private Sub GroupsControl_VisibleChanged(e As Object, m As EventArgs) Handles Me.VisibleChanged
+    Private Sub GroupsControl_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         ' The panes are rebuilt each time the control is shown, not only when the group changes.
         If Visible Then
             GROUP_DATAGRID.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
@@ -923,31 +923,31 @@ Public Class GroupsControl
     End Sub
 
     ''' <summary>
-    ''' In these handlers e is the sender, the grid itself, and m holds the event arguments.
+    ''' In these handlers the sender is the grid itself.
     ''' </summary>
-    Private Sub GroupFreeObjectsList_DoubleClick(e As Object, m As EventArgs) Handles GroupFreeObjectsList.DoubleClick
-        AttivaOggetto(e)
+    Private Sub GroupFreeObjectsList_DoubleClick(sender As Object, e As EventArgs) Handles GroupFreeObjectsList.DoubleClick
+        AttivaOggetto(sender)
 
     End Sub
 
-    Private Sub GroupFreeObjectsList_KeyDown(e As Object, m As KeyEventArgs) Handles GroupFreeObjectsList.KeyDown
-        If m.KeyCode = Keys.Enter Then
-            AttivaOggetto(e)
+    Private Sub GroupFreeObjectsList_KeyDown(sender As Object, e As KeyEventArgs) Handles GroupFreeObjectsList.KeyDown
+        If e.KeyCode = Keys.Enter Then
+            AttivaOggetto(sender)
         End If
     End Sub
 
-    Private Sub GroupRelatedObjectsList_DoubleClick(e As Object, m As EventArgs) Handles GroupRelatedObjectsList.DoubleClick
-        AttivaOggetto(e)
+    Private Sub GroupRelatedObjectsList_DoubleClick(sender As Object, e As EventArgs) Handles GroupRelatedObjectsList.DoubleClick
+        AttivaOggetto(sender)
     End Sub
 
-    Private Sub GroupRelatedObjectsList_KeyDown(e As Object, m As KeyEventArgs) Handles GroupRelatedObjectsList.KeyDown
-        If m.KeyCode = Keys.Enter Then
-            AttivaOggetto(e)
+    Private Sub GroupRelatedObjectsList_KeyDown(sender As Object, e As KeyEventArgs) Handles GroupRelatedObjectsList.KeyDown
+        If e.KeyCode = Keys.Enter Then
+            AttivaOggetto(sender)
         End If
     End Sub
 
-    Private Sub GroupRelatedObjectsList_MouseDown(e As Object, m As MouseEventArgs) Handles GroupRelatedObjectsList.MouseDown
-        If m.Button = MouseButtons.Right Then
+    Private Sub GroupRelatedObjectsList_MouseDown(sender As Object, e As MouseEventArgs) Handles GroupRelatedObjectsList.MouseDown
+        If e.Button = MouseButtons.Right Then
             If ControlRegistry.EditorFlagGroupsBound Then
                 If GroupsNavigator IsNot Nothing Then
                     If GroupsNavigator.BindingSource IsNot Nothing Then
@@ -970,7 +970,7 @@ Public Class GroupsControl
                             Next
 
                             ' The move handlers act on the rows already selected in the grid.
-                            ContextMenuStrip1.Show(e, m.X, m.Y)
+                            ContextMenuStrip1.Show(sender, e.X, e.Y)
                         End If
                     End If
                 End If
@@ -1241,12 +1241,12 @@ Public Class GroupsControl
 
     End Sub
 
-    Private Sub GROUP_DATAGRID_ColumnHeaderMouseClick(ByVal e As Object, ByVal m As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles GROUP_DATAGRID.ColumnHeaderMouseClick
+    Private Sub GROUP_DATAGRID_ColumnHeaderMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles GROUP_DATAGRID.ColumnHeaderMouseClick
 
         ' TRADUZIONI ALL'ORDINATORE DI DATAGRID
 
         If GROUP_DATAGRID.Rows.Count = 0 Then Exit Sub
-        Dim cc As Integer = m.ColumnIndex
+        Dim cc As Integer = e.ColumnIndex
 
         ' The sort key is the bound column name, not the header text shown in the confirmation.
         Dim prchusu As String = GROUP_DATAGRID.Columns(cc).DataPropertyName
@@ -1302,9 +1302,9 @@ Public Class GroupsControl
 
     End Sub
 
-    Private Sub GroupFreeObjectsList_MouseDown(ByVal e As System.Object, ByVal m As System.Windows.Forms.MouseEventArgs) Handles GroupFreeObjectsList.MouseDown
+    Private Sub GroupFreeObjectsList_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GroupFreeObjectsList.MouseDown
 
-        If m.Button = MouseButtons.Right Then
+        If e.Button = MouseButtons.Right Then
             If ControlRegistry.EditorFlagGroupsBound Then
                 If GroupsNavigator IsNot Nothing Then
                     If GroupsNavigator.BindingSource IsNot Nothing Then
@@ -1325,7 +1325,7 @@ Public Class GroupsControl
 
                             Next
 
-                            ContextMenuStrip1.Show(e, m.X, m.Y)
+                            ContextMenuStrip1.Show(sender, e.X, e.Y)
                         End If
                     End If
                 End If

@@ -18,11 +18,11 @@ Partial Public Class Memory_Control
 
 #Region "Handlers di conversione indirizzo in SrecordPureAddress"
 
-    Private Sub SRecordFill_KeyDown(e As Object, m As KeyEventArgs)
-        ProcessTextBoxKeyDown(e, m)
+    Private Sub SRecordFill_KeyDown(sender As Object, e As KeyEventArgs)
+        ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub OnAddressDoubleClick(e As Object, m As EventArgs)
+    Private Sub OnAddressDoubleClick(sender As Object, e As EventArgs)
         ' Like every editing handler here, this does nothing while the device database is not open
         ' and checked, or while the calibration importer reports IsValidated.
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
@@ -35,10 +35,10 @@ Partial Public Class Memory_Control
         Dim SimboloPulito As String
         Dim IsVariable As Boolean
         If DeviceContext.ActiveDevice.CurrentDevice.ElfOriented Then
-            Simbolo = CType(e, TextBox).Text
+            Simbolo = CType(sender, TextBox).Text
             ' A Tag starting with XAV_ marks a box that holds a variable. Only those boxes get the
             ' v(...) wrapper put back after the lookup.
-            If CStr(CType(e, TextBox).Tag).StartsWith("XAV_") Then IsVariable = True
+            If CStr(CType(sender, TextBox).Tag).StartsWith("XAV_") Then IsVariable = True
             ' "v(" is matched in any case, but only "v(" and "V(" are stripped, and every ")" in
             ' the text is removed. For example, "V(Speed)" becomes "Speed" before the symbol
             ' lookup.
@@ -57,15 +57,15 @@ Partial Public Class Memory_Control
                 ' In a box whose Tag does not start with XAV_, the chosen symbol is written bare
                 ' even if v(...) was typed.
                 If IsVariable Then Simbolo = "v(" & Simbolo & ")"
-                CType(e, TextBox).Text = Simbolo
+                CType(sender, TextBox).Text = Simbolo
                 VerificaAbilitazioneCampiSubordinatiAStartAddress()
                 VerificaAbilitazioneCampiSubordinatiAStartAddress_PermanentWrite()
             End If
-            CType(e, TextBox).Select()
+            CType(sender, TextBox).Select()
         End If
     End Sub
 
-    Private Sub OnAddressFieldLostFocus(e As Object, m As EventArgs)
+    Private Sub OnAddressFieldLostFocus(sender As Object, e As EventArgs)
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
 
         If DeviceCalibration.CalibrationImporter.IsValidated Then
@@ -74,26 +74,26 @@ Partial Public Class Memory_Control
 
         ' The box is applied against the row first, then the dependent fields are re-evaluated,
         ' and the area-state reset comes last.
-        DeviceCalibration.CalibrationImporter.ApplyTableRowToTextBox(CType(e, TextBox), _currentRowIndex, "MemoryMap")
+        DeviceCalibration.CalibrationImporter.ApplyTableRowToTextBox(CType(sender, TextBox), _currentRowIndex, "MemoryMap")
         VerificaAbilitazioneCampiSubordinatiAStartAddress()
         VerificaAbilitazioneCampiSubordinatiAStartAddress_PermanentWrite()
         ResetMemoryAreaState()
     End Sub
 
-    Private Sub SRecordMaxSize_LostFocus(e As Object, m As EventArgs)
-        ValidateTextBoxInput(e)
+    Private Sub SRecordMaxSize_LostFocus(sender As Object, e As EventArgs)
+        ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub SRecordFill_LostFocus(e As Object, m As EventArgs)
-        ValidateTextBoxInput(e)
+    Private Sub SRecordFill_LostFocus(sender As Object, e As EventArgs)
+        ValidateTextBoxInput(sender)
     End Sub
 
 #End Region
 
 #Region "ToolTipManagement"
 
-    Private Sub OnShowToolTip(e As Object, m As EventArgs)
-        Dim TBox As TextBox = CType(e, TextBox)
+    Private Sub OnShowToolTip(sender As Object, e As EventArgs)
+        Dim TBox As TextBox = CType(sender, TextBox)
         Dim Testo As String = _toolTip.GetToolTip(TBox)
         ' The tooltip stays up for 30000 ms, that is 30 seconds, unless OnHideToolTip hides it
         ' sooner. Its text is whatever was set for this box on _toolTip.
@@ -102,8 +102,8 @@ Partial Public Class Memory_Control
         _toolTip.Show(Testo, TBox, 0, TBox.Height, 30000)
     End Sub
 
-    Private Sub OnHideToolTip(e As Object, m As EventArgs)
-        Dim TBox As TextBox = CType(e, TextBox)
+    Private Sub OnHideToolTip(sender As Object, e As EventArgs)
+        Dim TBox As TextBox = CType(sender, TextBox)
         _toolTip.Hide(TBox)
     End Sub
 
@@ -141,7 +141,7 @@ Partial Public Class Memory_Control
 
 #Region "Handlers di cambio riga e di cambio modo"
 
-    Private Sub OnReadableByApplicationChanged(e As Object, m As EventArgs) Handles ReadableByApplicationCheck.CheckedChanged
+    Private Sub OnReadableByApplicationChanged(sender As Object, e As EventArgs) Handles ReadableByApplicationCheck.CheckedChanged
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
 
         If DeviceCalibration.CalibrationImporter.IsValidated Then
@@ -170,68 +170,68 @@ Partial Public Class Memory_Control
     ''' each box, KeyDown goes to ProcessTextBoxKeyDown, LostFocus to ValidateTextBoxInput and
     ''' TextChanged to HandleTextBoxValidated.
     ''' </summary>
-    Private Sub MaxShutDownTime_KeyDown(e As Object, m As KeyEventArgs) Handles MaxShutDownTime.KeyDown
-        ProcessTextBoxKeyDown(e, m)
+    Private Sub MaxShutDownTime_KeyDown(sender As Object, e As KeyEventArgs) Handles MaxShutDownTime.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub MaxShutDownTime_LostFocus(e As Object, m As EventArgs) Handles MaxShutDownTime.LostFocus
-        ValidateTextBoxInput(e)
+    Private Sub MaxShutDownTime_LostFocus(sender As Object, e As EventArgs) Handles MaxShutDownTime.LostFocus
+        ValidateTextBoxInput(sender)
     End Sub
 
     ''' <summary>
     ''' Runs on every TextChanged, so each keystroke reaches HandleTextBoxValidated, not just the
     ''' final value.
     ''' </summary>
-    Private Sub MaxShutDownTime_TextChanged(e As Object, m As EventArgs) Handles MaxShutDownTime.TextChanged
-        HandleTextBoxValidated(e)
+    Private Sub MaxShutDownTime_TextChanged(sender As Object, e As EventArgs) Handles MaxShutDownTime.TextChanged
+        HandleTextBoxValidated(sender)
     End Sub
 
-    Private Sub G1ScalingShutDownTime_KeyDown(e As Object, m As KeyEventArgs) Handles G1ScalingShutDownTime.KeyDown
-        ProcessTextBoxKeyDown(e, m)
+    Private Sub G1ScalingShutDownTime_KeyDown(sender As Object, e As KeyEventArgs) Handles G1ScalingShutDownTime.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub G1ScalingShutDownTime_LostFocus(e As Object, m As EventArgs) Handles G1ScalingShutDownTime.LostFocus
-        ValidateTextBoxInput(e)
+    Private Sub G1ScalingShutDownTime_LostFocus(sender As Object, e As EventArgs) Handles G1ScalingShutDownTime.LostFocus
+        ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub G1ScalingShutDownTime_TextChanged(e As Object, m As EventArgs) Handles G1ScalingShutDownTime.TextChanged
-        HandleTextBoxValidated(e)
+    Private Sub G1ScalingShutDownTime_TextChanged(sender As Object, e As EventArgs) Handles G1ScalingShutDownTime.TextChanged
+        HandleTextBoxValidated(sender)
     End Sub
 
-    Private Sub G2ScalingShutDownTime_KeyDown(e As Object, m As KeyEventArgs) Handles G2ScalingShutDownTime.KeyDown
-        ProcessTextBoxKeyDown(e, m)
+    Private Sub G2ScalingShutDownTime_KeyDown(sender As Object, e As KeyEventArgs) Handles G2ScalingShutDownTime.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub G2ScalingShutDownTime_LostFocus(e As Object, m As EventArgs) Handles G2ScalingShutDownTime.LostFocus
-        ValidateTextBoxInput(e)
+    Private Sub G2ScalingShutDownTime_LostFocus(sender As Object, e As EventArgs) Handles G2ScalingShutDownTime.LostFocus
+        ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub G2ScalingShutDownTime_TextChanged(e As Object, m As EventArgs) Handles G2ScalingShutDownTime.TextChanged
-        HandleTextBoxValidated(e)
+    Private Sub G2ScalingShutDownTime_TextChanged(sender As Object, e As EventArgs) Handles G2ScalingShutDownTime.TextChanged
+        HandleTextBoxValidated(sender)
     End Sub
 
-    Private Sub O1ScalingShutDownTime_KeyDown(e As Object, m As KeyEventArgs) Handles O1ScalingShutDownTime.KeyDown
-        ProcessTextBoxKeyDown(e, m)
+    Private Sub O1ScalingShutDownTime_KeyDown(sender As Object, e As KeyEventArgs) Handles O1ScalingShutDownTime.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub O1ScalingShutDownTime_LostFocus(e As Object, m As EventArgs) Handles O1ScalingShutDownTime.LostFocus
-        ValidateTextBoxInput(e)
+    Private Sub O1ScalingShutDownTime_LostFocus(sender As Object, e As EventArgs) Handles O1ScalingShutDownTime.LostFocus
+        ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub O1ScalingShutDownTime_TextChanged(e As Object, m As EventArgs) Handles O1ScalingShutDownTime.TextChanged
-        HandleTextBoxValidated(e)
+    Private Sub O1ScalingShutDownTime_TextChanged(sender As Object, e As EventArgs) Handles O1ScalingShutDownTime.TextChanged
+        HandleTextBoxValidated(sender)
     End Sub
 
-    Private Sub O2ScalingShutDownTime_KeyDown(e As Object, m As KeyEventArgs) Handles O2ScalingShutDownTime.KeyDown
-        ProcessTextBoxKeyDown(e, m)
+    Private Sub O2ScalingShutDownTime_KeyDown(sender As Object, e As KeyEventArgs) Handles O2ScalingShutDownTime.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub O2ScalingShutDownTime_LostFocus(e As Object, m As EventArgs) Handles O2ScalingShutDownTime.LostFocus
-        ValidateTextBoxInput(e)
+    Private Sub O2ScalingShutDownTime_LostFocus(sender As Object, e As EventArgs) Handles O2ScalingShutDownTime.LostFocus
+        ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub O2ScalingShutDownTime_TextChanged(e As Object, m As EventArgs) Handles O2ScalingShutDownTime.TextChanged
-        HandleTextBoxValidated(e)
+    Private Sub O2ScalingShutDownTime_TextChanged(sender As Object, e As EventArgs) Handles O2ScalingShutDownTime.TextChanged
+        HandleTextBoxValidated(sender)
     End Sub
 
 #End Region
@@ -331,7 +331,7 @@ Partial Public Class Memory_Control
 
 #Region "Gestione della welcome page con la gestione della visibilità in funzione della voce di menu clickata"
 
-    Private Sub OnVisibleChangedRefresh(e As Object, m As EventArgs) Handles Me.VisibleChanged
+    Private Sub OnVisibleChangedRefresh(sender As Object, e As EventArgs) Handles Me.VisibleChanged
 
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
 
@@ -385,26 +385,26 @@ Partial Public Class Memory_Control
 
 #Region "Funzioni relative ad entrambe le sezioni Calibration e SRecord"
 
-    Private Sub ExternalApplicationFileName_KeyDown(e As Object, m As KeyEventArgs) Handles ExternalApplicationFileName.KeyDown
-        ProcessTextBoxKeyDown(e, m)
+    Private Sub ExternalApplicationFileName_KeyDown(sender As Object, e As KeyEventArgs) Handles ExternalApplicationFileName.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub ExternalApplicationFileName_LostFocus(e As Object, m As EventArgs) Handles ExternalApplicationFileName.LostFocus
-        ValidateTextBoxInput(e)
+    Private Sub ExternalApplicationFileName_LostFocus(sender As Object, e As EventArgs) Handles ExternalApplicationFileName.LostFocus
+        ValidateTextBoxInput(sender)
     End Sub
 
     ''' <summary>
     ''' Fires on every TextChanged, so each keystroke re-runs the row update, the layout for the
     ''' row's CalibrationType and the state reset.
     ''' </summary>
-    Private Sub ExternalApplicationFileName_TextChanged(e As Object, m As EventArgs) Handles ExternalApplicationFileName.TextChanged
+    Private Sub ExternalApplicationFileName_TextChanged(sender As Object, e As EventArgs) Handles ExternalApplicationFileName.TextChanged
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
 
         If DeviceCalibration.CalibrationImporter.IsValidated Then
             Exit Sub
         End If
 
-        DeviceCalibration.CalibrationImporter.ApplyTableRowToTextBoxWithFlag(CType(e, TextBox), _currentRowIndex, "MemoryMap")
+        DeviceCalibration.CalibrationImporter.ApplyTableRowToTextBoxWithFlag(CType(sender, TextBox), _currentRowIndex, "MemoryMap")
         Dim Riga As DataRow = _memoryAreaManager.GetCurrentMemoryAreaRecord()
         Dim CalType As Integer = Convert.ToInt32(Riga("CalibrationType"))
         ApplySoftwareCategoryLayout(CalType)
@@ -412,31 +412,31 @@ Partial Public Class Memory_Control
         ResetMemoryAreaState()
     End Sub
 
-    Private Sub ExternalApplicationParameters_KeyDown(e As Object, m As KeyEventArgs) Handles ExternalApplicationParameters.KeyDown
-        ProcessTextBoxKeyDown(e, m)
+    Private Sub ExternalApplicationParameters_KeyDown(sender As Object, e As KeyEventArgs) Handles ExternalApplicationParameters.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub ExternalApplicationParameters_LostFocus(e As Object, m As EventArgs) Handles ExternalApplicationParameters.LostFocus
-        ValidateTextBoxInput(e)
+    Private Sub ExternalApplicationParameters_LostFocus(sender As Object, e As EventArgs) Handles ExternalApplicationParameters.LostFocus
+        ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub ExternalApplicationParameters_TextChanged(e As Object, m As EventArgs) Handles ExternalApplicationParameters.TextChanged
-        HandleTextBoxValidated(e)
+    Private Sub ExternalApplicationParameters_TextChanged(sender As Object, e As EventArgs) Handles ExternalApplicationParameters.TextChanged
+        HandleTextBoxValidated(sender)
     End Sub
 
-    Private Sub ExternalApplicationPositiveReturnValues_KeyDown(e As Object, m As KeyEventArgs) Handles ExternalApplicationPositiveReturnValues.KeyDown
-        ProcessTextBoxKeyDown(e, m)
+    Private Sub ExternalApplicationPositiveReturnValues_KeyDown(sender As Object, e As KeyEventArgs) Handles ExternalApplicationPositiveReturnValues.KeyDown
+        ProcessTextBoxKeyDown(sender, e)
     End Sub
 
-    Private Sub ExternalApplicationPositiveReturnValues_LostFocus(e As Object, m As EventArgs) Handles ExternalApplicationPositiveReturnValues.LostFocus
-        ValidateTextBoxInput(e)
+    Private Sub ExternalApplicationPositiveReturnValues_LostFocus(sender As Object, e As EventArgs) Handles ExternalApplicationPositiveReturnValues.LostFocus
+        ValidateTextBoxInput(sender)
     End Sub
 
-    Private Sub ExternalApplicationPositiveReturnValues_TextChanged(e As Object, m As EventArgs) Handles ExternalApplicationPositiveReturnValues.TextChanged
-        HandleTextBoxValidated(e)
+    Private Sub ExternalApplicationPositiveReturnValues_TextChanged(sender As Object, e As EventArgs) Handles ExternalApplicationPositiveReturnValues.TextChanged
+        HandleTextBoxValidated(sender)
     End Sub
 
-    Private Sub OnExternalApplicationBrowse(e As Object, m As EventArgs) Handles BrowseExternalApplicationFile.Click
+    Private Sub OnExternalApplicationBrowse(sender As Object, e As EventArgs) Handles BrowseExternalApplicationFile.Click
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
 
         If DeviceCalibration.CalibrationImporter.IsValidated Then
@@ -522,7 +522,7 @@ Partial Public Class Memory_Control
 
 #Region "ID extension"
 
-    Private Sub OnIdExtensionDoubleClick(e As Object, m As EventArgs) Handles ID_Extension.DoubleClick
+    Private Sub OnIdExtensionDoubleClick(sender As Object, e As EventArgs) Handles ID_Extension.DoubleClick
 
         If Not DeviceContext.ActiveDevice.CurrentDevice.TheDeviceDatabaseFileIsOpenAndChecked Then Exit Sub
 

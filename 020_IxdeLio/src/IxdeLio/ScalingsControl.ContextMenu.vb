@@ -37,8 +37,8 @@ Partial Public Class ScalingsControl
     ''' Opens the move menu only on a right click, with the editor flag set, a scaling selected in
     ''' the navigator and at least one related object selected. Any other case does nothing.
     ''' </summary>
-    Private Sub ShowScalingContextMenu(ByVal e As Object, ByVal m As MouseEventArgs) Handles ScalingRelatedObjectsList.MouseDown
-        Select Case m.Button
+    Private Sub ShowScalingContextMenu(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ScalingRelatedObjectsList.MouseDown
+        Select Case e.Button
             Case System.Windows.Forms.MouseButtons.Right
                 If DeviceEditorControlRegistry.ControlRegistry.EditorFlagScalingsBound Then
                     If Me.ScalingsNavigator IsNot Nothing Then
@@ -74,7 +74,7 @@ Partial Public Class ScalingsControl
 
                                 ' The menu is shown at the click point, relative to the grid that
                                 ' raised the event.
-                                ContextMenuStrip1.Show(DirectCast(e, Control), m.X, m.Y)
+                                ContextMenuStrip1.Show(DirectCast(sender, Control), e.X, e.Y)
 
                             End If
                         End If

@@ -112,9 +112,9 @@ Partial Public Class VirtualChannelsControl
         VirtualChannelsBar.AddGroups(propertyGroupsTable_VirtualChannels)
         AddHandler VirtualChannelsBar.SomethingHasHappened, AddressOf VirtualChannelsBar_SomethingHasHappened
     End Sub
-    Private Sub VirtualChannelsBar_SomethingHasHappened(ByVal e As Object, ByVal m As System.EventArgs)
+    Private Sub VirtualChannelsBar_SomethingHasHappened(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim PropertiesControl As ValnoTix.PropertyControl
-        PropertiesControl = CType(e, ValnoTix.PropertyControl)
+        PropertiesControl = CType(sender, ValnoTix.PropertyControl)
         Dim currIG As Integer = 0, currIP As Integer = 0, currentItem As String = "", currentButton As String = ""
         Dim currentValue As Object = Nothing, currentCI As propertyGroup = Nothing, currentItemModel As propertyItem = Nothing
         Dim row As DataRow, ch_recommanded As Boolean
@@ -251,7 +251,7 @@ Partial Public Class VirtualChannelsControl
         End If
     End Sub
 
-    Private Sub VirtualChannelsEnableValidation_Click(ByVal e As System.Object, ByVal m As System.EventArgs)
+    Private Sub VirtualChannelsEnableValidation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Automatic validation is switched on for the session once, and the main menu check is
         ' kept in step with the shared flag.
         If Not Generico.SharedVars.AutomaticValidationIsEnabledDuringCurrentSessionFlag Then
@@ -279,24 +279,24 @@ Partial Public Class VirtualChannelsControl
         Me.Visible = True
     End Sub
 
-    Private Sub VirtualChannelsNavigator_AddNewItem_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles VirtualChannelsNavigator_AddNewItem.Click
+    Private Sub VirtualChannelsNavigator_AddNewItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VirtualChannelsNavigator_AddNewItem.Click
         AppendVirtualChannels()
     End Sub
 
-    Private Sub VirtualChannelsNavigator_DeleteItem_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles VirtualChannelsNavigator_DeleteItem.Click
+    Private Sub VirtualChannelsNavigator_DeleteItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VirtualChannelsNavigator_DeleteItem.Click
         DeleteVirtualChannels()
     End Sub
 
-    Private Sub InheritFromChannel_Click(ByVal e As System.Object, ByVal m As System.EventArgs)
+    Private Sub InheritFromChannel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         InheritFromChannel()
     End Sub
 
-    Private Sub VirtualChannelsNavigator_CompleteWithDevice_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles VirtualChannelsNavigator_CompleteWithDevice.Click
+    Private Sub VirtualChannelsNavigator_CompleteWithDevice_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VirtualChannelsNavigator_CompleteWithDevice.Click
         ImportVirtualChannelsFromDevice()
     End Sub
 
-    Private Sub RICERCATO_VirtualChannel_KeyDown(ByVal e As System.Object, ByVal m As System.Windows.Forms.KeyEventArgs) Handles RICERCATO_VirtualChannel.KeyDown
-        Select Case m.KeyCode
+    Private Sub RICERCATO_VirtualChannel_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RICERCATO_VirtualChannel.KeyDown
+        Select Case e.KeyCode
             Case Keys.Enter
                 Dim cerca As String
                 Dim Lista_F_D_Variabile() As String
@@ -356,14 +356,14 @@ ViSposti:
 
     End Sub
 
-    Private Sub ScalingTextBox_LostFocus(ByVal e As System.Object, ByVal m As System.EventArgs)
-        PersoScala(CType(e, TextBox))
+    Private Sub ScalingTextBox_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        PersoScala(CType(sender, TextBox))
     End Sub
-    Private Sub ScalingTextBox_KeyDown(ByVal e As System.Object, ByVal m As System.Windows.Forms.KeyEventArgs)
-        TastoScala(CType(e, TextBox), m)
+    Private Sub ScalingTextBox_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+        TastoScala(CType(sender, TextBox), e)
     End Sub
-    Private Sub FlagTextBox_Leave(ByVal e As System.Object, ByVal m As System.EventArgs)
-        DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBoxWithFlag(CType(e, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
+    Private Sub FlagTextBox_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBoxWithFlag(CType(sender, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
     End Sub
     Public Sub PersoScala(ByVal ctrl As TextBox)
         Dim row As DataRow, affected As Boolean
@@ -400,23 +400,23 @@ ViSposti:
         End If
     End Sub
 
-    Private Sub TextBox_KeyDown(ByVal e As System.Object, ByVal m As System.Windows.Forms.KeyEventArgs)
+    Private Sub TextBox_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
-            DeviceCalibration.CalibrationImporter.ApplyTextBoxKeyToDataRow(CType(e, TextBox), m, DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
+            DeviceCalibration.CalibrationImporter.ApplyTextBoxKeyToDataRow(CType(sender, TextBox), e, DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
         End If
     End Sub
-    Private Sub TextBox_LostFocus(ByVal e As System.Object, ByVal m As System.EventArgs)
+    Private Sub TextBox_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
-            DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBox(CType(e, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
+            DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBox(CType(sender, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
         End If
     End Sub
-    Private Sub FlagTextBox_LostFocus(ByVal e As System.Object, ByVal m As System.EventArgs)
+    Private Sub FlagTextBox_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If Not DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then
-            DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBoxWithFlag(CType(e, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
+            DeviceCalibration.CalibrationImporter.ApplyDataRowToTextBoxWithFlag(CType(sender, TextBox), DeviceCalibration.CalibrationImporter.GetCurrentVirtualChannelRow())
         End If
     End Sub
 
-    Private Sub RefreshChannelBar_Click(ByVal e As System.Object, ByVal m As System.EventArgs)
+    Private Sub RefreshChannelBar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         EcuDeviceSync.DeviceChannelSync.RefreshChannelBar()
     End Sub
 
@@ -680,9 +680,9 @@ ViSposti:
         DeviceCalibration.CalibrationImporter.RestoreSuperGridState(VIRTUALCHANNELS_ALL)
     End Sub
 
-    Private Sub VirtualChannelsControl_VisibleChanged(ByVal e As System.Object, ByVal m As System.EventArgs) Handles Me.VisibleChanged
+    Private Sub VirtualChannelsControl_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
         If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
-            If CType(e, VirtualChannelsControl).Visible Then
+            If CType(sender, VirtualChannelsControl).Visible Then
                 ' When the control becomes visible, the flag is forced to False before the details
                 ' are redrawn, if EditorFlagFillingControls is set.
                 If DeviceEditorControlRegistry.ControlRegistry.EditorFlagFillingControls Then DeviceCalibration.CalibrationImporter.ExchangeFillingControlsFlag(False)
@@ -691,12 +691,12 @@ ViSposti:
         End If
     End Sub
 
-    Private Sub RICERCATO_VirtualChannel_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles RICERCATO_VirtualChannel.Click
+    Private Sub RICERCATO_VirtualChannel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RICERCATO_VirtualChannel.Click
         If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
         End If
     End Sub
 
-    Private Sub UpdateLoggerSizes_Click(ByVal e As System.Object, ByVal m As System.EventArgs)
+    Private Sub UpdateLoggerSizes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim Position As Integer
         Position = DeviceCalibration.CalibrationImporter.GetCurrentPosition()
         DeviceCalibration.CalibrationImporter.SaveSuperGridState(VIRTUALCHANNELS_ALL)
@@ -717,7 +717,7 @@ ViSposti:
         Me.Visible = True
     End Sub
 
-    Private Sub VIRTUALCHANNELS_AggiungiLinkAGruppo_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles VIRTUALCHANNELS_AggiungiLinkAGruppo.Click
+    Private Sub VIRTUALCHANNELS_AggiungiLinkAGruppo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VIRTUALCHANNELS_AggiungiLinkAGruppo.Click
         If VirtualChannelsNavigator.BindingSource.List.Count > 0 Then
             If VIRTUALCHANNELS_AvailableGroups.Rows.Count > 0 Then
                 If VIRTUALCHANNELS_AvailableGroups.SelectedRows.Count = 1 Then
@@ -744,7 +744,7 @@ ViSposti:
         End If
     End Sub
 
-    Private Sub VIRTUALCHANNELS_eliminaLinkAGruppo_Click(ByVal e As System.Object, ByVal m As System.EventArgs) Handles VIRTUALCHANNELS_eliminaLinkAGruppo.Click
+    Private Sub VIRTUALCHANNELS_eliminaLinkAGruppo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VIRTUALCHANNELS_eliminaLinkAGruppo.Click
         If VirtualChannelsNavigator.BindingSource.List.Count > 0 Then
             If VIRTUALCHANNELS_Groups.Rows.Count > 0 Then
                 If VIRTUALCHANNELS_Groups.SelectedCells.Count > 0 Then
@@ -1087,18 +1087,18 @@ ViSposti:
         End If
     End Sub
 
-    Private Sub VIRTUALCHANNELS_ALL_BeginEdit(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles VIRTUALCHANNELS_ALL.BeginEdit
+    Private Sub VIRTUALCHANNELS_ALL_BeginEdit(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles VIRTUALCHANNELS_ALL.BeginEdit
         ' Any grid selection is cleared as soon as a cell edit starts.
         DeviceCalibration.CalibrationImporter.ClearSuperGridSelection(VIRTUALCHANNELS_ALL)
     End Sub
-    Private Sub VIRTUALCHANNELS_ALL_EndEdit(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles VIRTUALCHANNELS_ALL.EndEdit
+    Private Sub VIRTUALCHANNELS_ALL_EndEdit(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridEditEventArgs) Handles VIRTUALCHANNELS_ALL.EndEdit
         If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
             DeviceCalibration.CalibrationImporter.SaveSuperGridState(VIRTUALCHANNELS_ALL)
             DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag = True
-            Dim superGridControl1 As DevComponents.DotNetBar.SuperGrid.SuperGridControl = CType(e, DevComponents.DotNetBar.SuperGrid.SuperGridControl)
-            Dim superGridRow1 As DevComponents.DotNetBar.SuperGrid.GridRow = DirectCast(superGridControl1.PrimaryGrid.Rows(m.GridCell.RowIndex), DevComponents.DotNetBar.SuperGrid.GridRow)
-            If superGridRow1.Cells(m.GridCell.ColumnIndex).EditorType IsNot Nothing Then
-                If superGridRow1.Cells(m.GridCell.ColumnIndex).GetType().Name = "DataGridViewCheckBoxCell" Then
+            Dim superGridControl1 As DevComponents.DotNetBar.SuperGrid.SuperGridControl = CType(sender, DevComponents.DotNetBar.SuperGrid.SuperGridControl)
+            Dim superGridRow1 As DevComponents.DotNetBar.SuperGrid.GridRow = DirectCast(superGridControl1.PrimaryGrid.Rows(e.GridCell.RowIndex), DevComponents.DotNetBar.SuperGrid.GridRow)
+            If superGridRow1.Cells(e.GridCell.ColumnIndex).EditorType IsNot Nothing Then
+                If superGridRow1.Cells(e.GridCell.ColumnIndex).GetType().Name = "DataGridViewCheckBoxCell" Then
                     DeviceCalibration.CalibrationImporter.SetSaveControlsEnabled(DeviceContext.ActiveDevice.CurrentDevice.LogicallyDeclaredChangeFlag)
                     DeviceCalibration.CalibrationImporter.UpdateAsap2MenuEnabled()
                 Else
@@ -1110,20 +1110,20 @@ ViSposti:
             DeviceCalibration.CalibrationImporter.RestoreSuperGridState(VIRTUALCHANNELS_ALL)
         End If
     End Sub
-    Private Sub VIRTUALCHANNELS_ALL_KeyDown(ByVal e As System.Object, ByVal m As System.Windows.Forms.KeyEventArgs) Handles VIRTUALCHANNELS_ALL.KeyDown
+    Private Sub VIRTUALCHANNELS_ALL_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles VIRTUALCHANNELS_ALL.KeyDown
         If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
-            DeviceCalibration.CalibrationImporter.HandleSuperGridClipboardKey(VIRTUALCHANNELS_ALL, m)
+            DeviceCalibration.CalibrationImporter.HandleSuperGridClipboardKey(VIRTUALCHANNELS_ALL, e)
         End If
     End Sub
-    Private Sub VIRTUALCHANNELS_ALL_CellActivated(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridCellActivatedEventArgs) Handles VIRTUALCHANNELS_ALL.CellActivated
+    Private Sub VIRTUALCHANNELS_ALL_CellActivated(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridCellActivatedEventArgs) Handles VIRTUALCHANNELS_ALL.CellActivated
         If DeviceCalibration.CalibrationImporter.ShowDetails Then Exit Sub
         If (VIRTUALCHANNELS_ALL.Visible) Then
             If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
-                UpdateDeleteButtonState(m.NewActiveCell.RowIndex)
+                UpdateDeleteButtonState(e.NewActiveCell.RowIndex)
             End If
         End If
     End Sub
-    Private Sub VIRTUALCHANNELS_ALL_VisibleChanged(ByVal e As System.Object, ByVal m As System.EventArgs) Handles VIRTUALCHANNELS_ALL.VisibleChanged
+    Private Sub VIRTUALCHANNELS_ALL_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VIRTUALCHANNELS_ALL.VisibleChanged
         If DeviceEditorControlRegistry.ControlRegistry.EditorFlagVirtualChannelsBound Then
             If Me.Visible Then
                 If VIRTUALCHANNELS_ALL.PrimaryGrid.ActiveCell IsNot Nothing Then
@@ -1133,10 +1133,10 @@ ViSposti:
         End If
     End Sub
 
-    Private Sub VIRTUALCHANNELS_ALL_ColumnHeaderClick(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridColumnHeaderClickEventArgs) Handles VIRTUALCHANNELS_ALL.ColumnHeaderClick
+    Private Sub VIRTUALCHANNELS_ALL_ColumnHeaderClick(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridColumnHeaderClickEventArgs) Handles VIRTUALCHANNELS_ALL.ColumnHeaderClick
         If VIRTUALCHANNELS_ALL.PrimaryGrid.Rows.Count = 0 Then Exit Sub
         Dim indexX As Integer
-        indexX = m.GridColumn.ColumnIndex
+        indexX = e.GridColumn.ColumnIndex
         Dim nomeColonna As String
         nomeColonna = VIRTUALCHANNELS_ALL.PrimaryGrid.Columns(indexX).DataPropertyName
         Dim ts() As String = {VIRTUALCHANNELS_ALL.PrimaryGrid.Columns(indexX).HeaderText}
@@ -1170,21 +1170,21 @@ ViSposti:
         DeviceCalibration.CalibrationImporter.DoNothing()
         DeviceCalibration.CalibrationImporter.UpdateChangeFlagAndRefresh()
     End Sub
-    Private Sub VIRTUALCHANNELS_ALL_PostRenderCell(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridPostRenderCellEventArgs) Handles VIRTUALCHANNELS_ALL.PostRenderCell
+    Private Sub VIRTUALCHANNELS_ALL_PostRenderCell(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridPostRenderCellEventArgs) Handles VIRTUALCHANNELS_ALL.PostRenderCell
         If DeviceCalibration.CalibrationImporter.ShowDetails Then Exit Sub
-        DeviceCalibration.CalibrationImporter.HighlightGridCell(CType(e, DevComponents.DotNetBar.SuperGrid.SuperGridControl), m.GridCell, "")
+        DeviceCalibration.CalibrationImporter.HighlightGridCell(CType(sender, DevComponents.DotNetBar.SuperGrid.SuperGridControl), e.GridCell, "")
     End Sub
-    Private Sub VIRTUALCHANNELS_ALL_MouseClick(ByVal e As Object, ByVal m As MouseEventArgs) Handles VIRTUALCHANNELS_ALL.MouseClick
+    Private Sub VIRTUALCHANNELS_ALL_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles VIRTUALCHANNELS_ALL.MouseClick
     End Sub
-    Private Sub VIRTUALCHANNELS_ALL_CellMouseDown(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridCellMouseEventArgs) Handles VIRTUALCHANNELS_ALL.CellMouseDown
-    End Sub
-
-    Private Sub VIRTUALCHANNELS_ALL_CellMouseUp(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridCellMouseEventArgs) Handles VIRTUALCHANNELS_ALL.CellMouseUp
-        DeviceCalibration.CalibrationImporter.OnCellMouseDown(CType(e, DevComponents.DotNetBar.SuperGrid.SuperGridControl), m)
+    Private Sub VIRTUALCHANNELS_ALL_CellMouseDown(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridCellMouseEventArgs) Handles VIRTUALCHANNELS_ALL.CellMouseDown
     End Sub
 
-    Private Sub VIRTUALCHANNELS_ALL_DataBindingComplete(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridDataBindingCompleteEventArgs) Handles VIRTUALCHANNELS_ALL.DataBindingComplete
-        DeviceCalibration.CalibrationImporter.ApplyColumnLayout(CType(e, DevComponents.DotNetBar.SuperGrid.SuperGridControl), Me)
+    Private Sub VIRTUALCHANNELS_ALL_CellMouseUp(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridCellMouseEventArgs) Handles VIRTUALCHANNELS_ALL.CellMouseUp
+        DeviceCalibration.CalibrationImporter.OnCellMouseDown(CType(sender, DevComponents.DotNetBar.SuperGrid.SuperGridControl), e)
+    End Sub
+
+    Private Sub VIRTUALCHANNELS_ALL_DataBindingComplete(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridDataBindingCompleteEventArgs) Handles VIRTUALCHANNELS_ALL.DataBindingComplete
+        DeviceCalibration.CalibrationImporter.ApplyColumnLayout(CType(sender, DevComponents.DotNetBar.SuperGrid.SuperGridControl), Me)
         DeviceCalibration.CalibrationImporter.ApplySuperGridColumnWidths("VirtualChannels", VIRTUALCHANNELS_ALL)
         DeviceCalibration.CalibrationImporter.ActivateFirstColumnCell(VIRTUALCHANNELS_ALL)
         ' This flag is set by AppendVirtualChannels and consumed once, after the rebind that
@@ -1249,7 +1249,7 @@ ViSposti:
     Private Sub Filtrato_Click(sender As Object, e As EventArgs) Handles Filtrato.Click
     End Sub
 
-    Private Sub VIRTUALCHANNELS_ALL_ColumnResized(ByVal e As Object, ByVal m As DevComponents.DotNetBar.SuperGrid.GridColumnEventArgs) Handles VIRTUALCHANNELS_ALL.ColumnResized
+    Private Sub VIRTUALCHANNELS_ALL_ColumnResized(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.SuperGrid.GridColumnEventArgs) Handles VIRTUALCHANNELS_ALL.ColumnResized
         ' Widths are not saved while ShowDetails is True, so resizes caused by rebinds or
         ' filtering are not stored.
         If DeviceCalibration.CalibrationImporter.ShowDetails Then Exit Sub
