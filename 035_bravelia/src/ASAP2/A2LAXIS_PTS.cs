@@ -175,7 +175,7 @@ namespace bravelia.ASAP2
             // left to the base parse.
             int R = startIndex + 2;
 
-            // The positional order here must match the write order in nxnF3Ph96rw, or a written
+            // The positional order here must match the write order in writeNode, or a written
             // file will not read back.
             Address = (uint)parameterList[R++].parse2IntVal();
             InputQuantity = parameterList[R++];

@@ -115,7 +115,7 @@ namespace bravelia.ASAP2
         {
             // A non-empty own format always counts as set. Without one, the format counts as not
             // set when the compu method's format is empty or the compu method is
-            // mDefaultCompuMethod or h7IEZ4SCkWw.
+            // mDefaultCompuMethod (the test names that one twice).
             get { return string.IsNullOrEmpty(mFormat) ? string.IsNullOrEmpty(this.RefCompuMethod?.Format) || this.RefCompuMethod == A2LCOMPU_METHOD.mDefaultCompuMethod || this.RefCompuMethod == A2LCOMPU_METHOD.mDefaultCompuMethod : false; }
         }
 

@@ -373,7 +373,7 @@ namespace bravelia.ASAP2.Values
                     {
                         var offset = objData.RecordLayout.Offset[i];
                         // The offset and shift operands are fetched from the data at the index
-                        // A2LRECORD_LAYOUT_REF.FRwEUDpJvQS returns for their layout positions,
+                        // A2LRECORD_LAYOUT_REF.calculateSize returns for their layout positions,
                         // unmasked and in the characteristic's byte order.
                         int index = A2LRECORD_LAYOUT_REF.calculateSize(offset.Position, objData.RecordLayout, axisDesc, 0);
                         double attribOffset = objData.MemSeg.Data.getSingleRawValue(index, offset.DataType, objData.ByteOrder, ulong.MaxValue);
