@@ -166,7 +166,7 @@ namespace bravelia.ASAP2
         {
             // An address of 0 means offset 0. Any other value is absolute and is converted to an
             // offset from the segment start.
-            var offset = (long)(address > 0 ? address - Address : address);
+            var offset = address > 0 ? address - Address : address;
             setDataBytes((int)offset, data);
         }
 

@@ -141,7 +141,7 @@ namespace bravelia.MDF
 
         internal static void UnzipDataForMMF(DZBLOCKV4 dz, byte[] rawData, Stream target)
         {
-            long size = (long)dz.Size;
+            long size = dz.Size;
             if (size < 0)
                 throw new InvalidDataException("Invalid uncompressed data length.");
             int headerLength = Constants.ZLIB_HEADER.Length;

@@ -275,7 +275,7 @@ namespace bravelia.ASAP2.CCP {
                 if (!succeess && rasters.Count > 0)
                 {
                     // fallback if no raster matches the queue's event channel
-                    SourceAndRasterMap[queue.DAQNo] = new SourceAndRaster(source, rasters[(int)Math.Min(queue.DAQNo, rasters.Count - 1)]);
+                    SourceAndRasterMap[queue.DAQNo] = new SourceAndRaster(source, rasters[Math.Min(queue.DAQNo, rasters.Count - 1)]);
                 }
             }
         }

@@ -31,7 +31,7 @@ namespace bravelia.ASAP2.Helpers {
 				uint nCB = n;
 				for (int i = 8; i > 0; i--) {
 					if ((nCB & 1) == 1)
-						nCB = (uint)((nCB >> 1) ^ 0xEDB88320);
+						nCB = (nCB >> 1) ^ 0xEDB88320;
 					else
 						nCB >>= 1;
 				}

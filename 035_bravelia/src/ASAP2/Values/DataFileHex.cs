@@ -188,7 +188,7 @@ public sealed partial class DataFileHex(string filename, MemorySegmentList segme
                     byte lower2 = line.toByte(11);
                     byte lower3 = line.toByte(13);
                     byte lower4 = line.toByte(15);
-                    segmentBaseAddress = (uint)(upper2) + (uint)((uint)(lower2) << 16) + (uint)(lower3 << 8) + (uint)(lower4);
+                    segmentBaseAddress = (uint)(upper2) + ((uint)(lower2) << 16) + (uint)(lower3 << 8) + (uint)(lower4);
                     break;
                 case HEX_LINE_RECORD_TYPE.Extended_Linear_Address:
                     byte upper3 = line.toByte(9);
@@ -204,7 +204,7 @@ public sealed partial class DataFileHex(string filename, MemorySegmentList segme
                     checksum += lower;
                     // Base plus the 16-bit record address, e.g. base 0x80010000 and 0x0100 give
                     // 0x80010100.
-                    var startAddress = segmentBaseAddress + (uint)((uint)(upper) << 8) + lower;
+                    var startAddress = segmentBaseAddress + ((uint)(upper) << 8) + lower;
                     byte[] dataOfLine = new byte[recordCount];
                     int num = 9 + (recordCount << 1);
                     DataBytesPerLine = Math.Max(DataBytesPerLine, dataOfLine.Length);

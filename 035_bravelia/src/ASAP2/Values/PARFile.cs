@@ -353,7 +353,7 @@ namespace bravelia.ASAP2.Values
                             {
                                 // Record-layout references that are not characteristics, such as
                                 // axis points, are read like curves.
-                                CHAR_TYPE ct = (CHAR_TYPE)(recLayRef is A2LCHARACTERISTIC ch ? ch.CharType : CHAR_TYPE.CURVE);
+                                CHAR_TYPE ct = recLayRef is A2LCHARACTERISTIC ch ? ch.CharType : CHAR_TYPE.CURVE;
                                 var value = getCharValue(recLayRef, ct, dataType, dimensions);
                                 if (value == null)
                                 {

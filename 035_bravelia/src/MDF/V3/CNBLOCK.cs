@@ -123,15 +123,15 @@ namespace bravelia.MDF.V3
             // The last three fields are read only while the block size leaves room for them, so
             // shorter blocks are still accepted. After the base header the fields take 224 bytes,
             // of which these last 10 are optional.
-            if (br.BaseStream.Position - position < (long)BlockSize)
+            if (br.BaseStream.Position - position < BlockSize)
             {
                 this.longNameLink = br.ReadUInt32();
             }
-            if (br.BaseStream.Position - position < (long)BlockSize)
+            if (br.BaseStream.Position - position < BlockSize)
             {
                 this.displayNameLink = br.ReadUInt32();
             }
-            if (br.BaseStream.Position - position < (long)BlockSize)
+            if (br.BaseStream.Position - position < BlockSize)
             {
                 this.AddOffset = (uint)br.ReadUInt16();
             }

@@ -125,7 +125,7 @@ namespace bravelia.MDF.V3
             bw.Write(dat);
             // The reader maps 0 to little endian.
             bw.Write((UInt16)0);    // byte order, currently w/o further differentiation
-            bw.Write((UInt16)(ushort)FPFormat);
+            bw.Write((UInt16)FPFormat);
             bw.Write(Version);
             bw.Write(CodePage);
             // 4 x 8 = 32 bytes cover the reader's 28 reserved bytes and both flag words, so a
@@ -348,8 +348,8 @@ namespace bravelia.MDF.V3
             switch (ExtensionType)
             {
                 case ExtensionType.DIM:
-                    bw.Write((UInt16)DIM.Module);
-                    bw.Write((UInt32)DIM.Address);
+                    bw.Write(DIM.Module);
+                    bw.Write(DIM.Address);
                     // The field widths 80/32 and 36/36 must match the widths the reader consumes.
                     Common.setStringBytes(out data, 80, DIM.Description, true);
                     bw.Write(data);
@@ -357,8 +357,8 @@ namespace bravelia.MDF.V3
                     bw.Write(data);
                     break;
                 case ExtensionType.VectorCAN:
-                    bw.Write((UInt32)VectorCAN.Id);
-                    bw.Write((UInt32)VectorCAN.Index);
+                    bw.Write(VectorCAN.Id);
+                    bw.Write(VectorCAN.Index);
                     Common.setStringBytes(out data, 36, VectorCAN.Message, true);
                     bw.Write(data);
                     Common.setStringBytes(out data, 36, VectorCAN.Sender, true);

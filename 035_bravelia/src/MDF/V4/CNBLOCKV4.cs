@@ -544,8 +544,8 @@ namespace bravelia.MDF.V4
             bw.Write((byte)SignalType);// Signaltype
             bw.Write((byte)BitOffset);
 
-            bw.Write((uint)AddOffset);
-            bw.Write((uint)NoOfBits);
+            bw.Write(AddOffset);
+            bw.Write(NoOfBits);
 
             // Writing overwrites Min and Max from the conversion block when it has both limits and
             // may set LimitRangeValid, so this call changes the object's state.
@@ -560,7 +560,7 @@ namespace bravelia.MDF.V4
             }
 
             bw.Write((uint)Flags);
-            bw.Write((uint)InvalBitPos);
+            bw.Write(InvalBitPos);
             bw.Write(Precision);
             bw.Write((byte)0);//padding
             bw.Write((ushort)Attachments.Count);

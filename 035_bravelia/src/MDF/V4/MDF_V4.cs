@@ -76,7 +76,7 @@ namespace bravelia.MDF.V4
             Common.setStringBytes(out byte[] program, 8, ProgramId, false);
             bw.Write(program);
             bw.Write((UInt32)0);
-            bw.Write((ushort)Version);
+            bw.Write(Version);
             for (int i = 0; i < 17; i++)
             {
                 bw.Write((ushort)0);

@@ -133,20 +133,20 @@ namespace bravelia.Symbols.ELF.DWARF
 			var attr = getAttribute(DW_AT.bit_size);
 			// bit_size wins if present. Otherwise byte_size times 8 is used, e.g. byte_size 4
 			// gives 32. The result is 0 when neither is present.
-			return attr == null ? getByteSize() * 8 : (ulong)Convert.ToUInt64(attr.Value);
+			return attr == null ? getByteSize() * 8 : Convert.ToUInt64(attr.Value);
 		}
 
 		public ulong getByteSize()
 		{
 			var attr = getAttribute(DW_AT.byte_size);
 			Attribute byteSize = getAttribute(DW_AT.byte_size);
-			return byteSize == null ? 0 : (ulong)Convert.ToUInt64(attr.Value);
+			return byteSize == null ? 0 : Convert.ToUInt64(attr.Value);
 		}
 
 		public uint getBitOffset()
 		{
 			var attr = getAttribute(DW_AT.bit_offset);
-			return attr == null ? 0 : (uint)Convert.ToUInt32(attr.Value);
+			return attr == null ? 0 : Convert.ToUInt32(attr.Value);
 		}
 
     internal AbbrevEntry getTypeRef(DWARFInfo dwf, ref IDictionary<long, AbbrevEntry> entries)
