@@ -619,7 +619,7 @@ namespace bravelia.Helpers
             // Reads big-endian: the first byte is the most significant. For example, {01, 02} with
             // size 2 gives 0x0102. The offset is advanced by size.
             while (pos-- >= 0)
-                addr |= ((ulong)data[offset++] << (((int)(pos + 1)) * 8));
+                addr |= ((ulong)data[offset++] << ((pos + 1) * 8));
             return (long)addr;
         }
 
