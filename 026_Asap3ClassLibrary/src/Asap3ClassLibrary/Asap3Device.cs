@@ -233,7 +233,7 @@ namespace Asap3ClassLibrary
             {
                 AccessiTotali = AccessiTotali + 1;
 
-                AccessiS[AccessiTotali - 1].Accesso = ((ulong)(Fulladdress + (ambyte - FirstByte)));
+                AccessiS[AccessiTotali - 1].Accesso = (Fulladdress + (ambyte - FirstByte));
                 AccessiS[AccessiTotali - 1].AccessoFine = AccessiS[AccessiTotali - 1].Accesso;
                 AccessiS[AccessiTotali - 1].DeviceName = Devicename;
             }
