@@ -197,7 +197,7 @@ Module Asap3MainModule
 
         Dim DevID_Founded As Boolean
         Dim DevID_New_Value As String
-        Dim xxxxDevice As String
+        Dim currentBaseDevice As String
         Dim n_Tipo_Com As Integer
 
         Try
@@ -270,10 +270,10 @@ Module Asap3MainModule
         HandshakeButtonText = GetMenuText("Asap3MainForm", "BUTTON_HANDSHAKE")
 
         'SVL5256-SVL2286
-        xxxxDevice = DevicesXml.LeggiDeviceBaseDaRegistro_WITHMultiDeviceID().Trim.ToUpper()
+        currentBaseDevice = DevicesXml.LeggiDeviceBaseDaRegistro_WITHMultiDeviceID().Trim.ToUpper()
 
         'SVL5706
-        My.Forms.Asap3MainForm.StartWithCurrentDeviceButton.Text = GetLocalizedText("Asap3MainForm", "BUTTON_START") & " " & xxxxDevice
+        My.Forms.Asap3MainForm.StartWithCurrentDeviceButton.Text = GetLocalizedText("Asap3MainForm", "BUTTON_START") & " " & currentBaseDevice
         'SVL5706
         My.Forms.Asap3MainForm.SelectDeviceAndStartButton.Text = GetLocalizedText("Asap3MainForm", "BUTTON_SELECTANDSTART")
         'SVL5706
