@@ -77,18 +77,17 @@ Module Asap3MainModule
 
     'Server node
     Public ServerNodes As List(Of VallaLin.IxraDex)
-    'SVL2289
     Public DeviceScanner As TalvaLor.ECTScanForDevice
 
 
-    'SVL5352 Calibration modifier
+    ' Calibration modifier
     Public CalibrationModifier As TalvaLor.CalibrationModifier
 
-    'SVL2289 Remote Device Management DLL
+    ' Remote Device Management DLL
     Public RemoteDeviceStarter As RemoteDeviceManagementStartStop.RemoteDeviceManagementStartStopClass
     Public RemoteDeviceManager As RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface
 
-    'SVL2289 Remotable32 
+    ' Remotable32 
     Public RemoteAgentStarter As Remotable32AgentStartStop.Remotable32AgentStartStopClass
     Public RemoteAgent As Remotable32AgentInterface.IRemotable32AgentInterface
 
@@ -182,7 +181,7 @@ Module Asap3MainModule
         ' equal to "".
         ReDim portEntries(0)
 
-        'SVL4968 Enable/Disable comms
+        ' Enable/Disable comms
         CommunicationLineNames = New List(Of String) From {CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.RS232),
             CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.TCP),
             CommunicationLineTypeHelper.FromCodeToString(CommunicationLineType.AGENT)}
@@ -212,9 +211,9 @@ Module Asap3MainModule
             DefaultLanguageId = 0
         End Try
 
-        'SVL3579 - new folders (workgroup specific or node specific)
+        ' new folders (workgroup specific or node specific)
         LanguageCode = "L" & Trim(Str(DefaultLanguageId))
-        'SVL4309 Define Language file
+        ' Define Language file
         ResolveUserName()
 
         'Inizializzazione di MenuDataSet con i dati dalla lingua attuale
@@ -248,7 +247,6 @@ Module Asap3MainModule
             CalibrationEnabledFlag = CInt(DevID_New_Value)
         Else
             CalibrationEnabledFlag = 1
-            'SVL0047 (SVL2182)
             DevicesXml.Salva_Settaggi(RemoteDeviceManager, _
                                                 DeviceAlterMode, _
                                                 UserName, _
@@ -258,7 +256,7 @@ Module Asap3MainModule
                                                         False, _
                                                         False)
 
-            'SVL5352 i settaggi sono aggiornati o creati in DevicesXml.Salva_Settaggi
+            ' i settaggi sono aggiornati o creati in DevicesXml.Salva_Settaggi
         End If
 
         CalibrationLoader.BuildLayoutWithWaitCursor()
@@ -269,14 +267,10 @@ Module Asap3MainModule
         OfflineButtonText = GetMenuText("Asap3MainForm", "BUTTON_OFFLINE")
         HandshakeButtonText = GetMenuText("Asap3MainForm", "BUTTON_HANDSHAKE")
 
-        'SVL5256-SVL2286
         currentBaseDevice = DevicesXml.LeggiDeviceBaseDaRegistro_WITHMultiDeviceID().Trim.ToUpper()
 
-        'SVL5706
         My.Forms.Asap3MainForm.StartWithCurrentDeviceButton.Text = GetLocalizedText("Asap3MainForm", "BUTTON_START") & " " & currentBaseDevice
-        'SVL5706
         My.Forms.Asap3MainForm.SelectDeviceAndStartButton.Text = GetLocalizedText("Asap3MainForm", "BUTTON_SELECTANDSTART")
-        'SVL5706
         My.Forms.Asap3MainForm.StopButton.Text = GetLocalizedText("Asap3MainForm", "BUTTON_STOP")
 
         Call DevicesXml.LoadDeviceListDataTableFromFileAndAddMultiDevice(RemoteDeviceManager, _
@@ -441,7 +435,7 @@ Module Asap3MainModule
 
     End Sub
 
-    'SVL4309 Language Management
+    ' Language Management
     Public Function GetLocalizedText(ByVal formName As String, _
                                 ByVal itemKey As String, _
                                                 Optional ByVal replacements() As String = Nothing) As String
@@ -518,7 +512,7 @@ Module Asap3MainModule
 
         ' Get the user name and it recover the correspondent project
         Dim userFolderName, userPath As String
-        'SVL3350 Remote call
+        ' Remote call
         Try
             ' If the read fails, "DEFAULT" is also written back to the registry.
             userFolderName = CType(GetECTClientSettingRegistryValue(False, _
@@ -574,20 +568,19 @@ Module Asap3MainModule
         End If
 
     End Sub
-    'SVL51011
     Public Sub StripUserFileExtension()
 
         ' The length test keeps a bare ".USR" from being reduced to an empty name. Left keeps the
         ' original case. Example: "Default.usr" becomes "Default". An unset UserName has length 0
         ' and is left unchanged.
-        If Len(UserName) > Len(".USR") Then 'SVL51011
+        If Len(UserName) > Len(".USR") Then
 
             If UCase(UserName).EndsWith(".USR") Then
                 UserName = Left(UserName, Len(UserName) - Len(".USR"))
 
             End If
 
-        End If 'SVL51011
+        End If
 
     End Sub
 
@@ -620,7 +613,7 @@ Module Asap3MainModule
                     ' Runs only on a fresh successful connection, so stale start addresses from an
                     ' earlier session are cleared.
                     For Each nodeID As String In ServerNodes(0).ECTCommObj.DevIDVAR.Keys
-                        'SVL4803 clean the Var tables
+                        ' clean the Var tables
                         ServerNodes(0).ECTCommObj.DevIDVAR(nodeID).StaticTableStartAddress.Initialize()
 
                     Next nodeID
@@ -634,7 +627,6 @@ Module Asap3MainModule
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
     End Sub
-    'SVL54672 WorkPackageItem5467
     ' Disconnect from server
     Public Sub StopServerCommunication()
 
@@ -647,7 +639,7 @@ Module Asap3MainModule
             IsServerConnected = False
             ServerNodes(0).CloseCommunicationWithTheNode()
 
-            'SVL4803 clean the Var tables
+            ' clean the Var tables
             For Each nodeID As String In ServerNodes(0).ECTCommObj.DevIDVAR.Keys
                 ServerNodes(0).ECTCommObj.DevIDVAR(nodeID).StaticTableStartAddress.Initialize()
 
@@ -716,7 +708,6 @@ Module Asap3MainModule
                             False)
 
     End Function
-    'SVL54672
     Public Sub ResumeCommunication()
 
         If IsResumeRequested Then
@@ -752,7 +743,6 @@ Module Asap3MainModule
             Next
 
             My.Forms.Asap3MainForm.Enabled = True
-            'SVL4179
             CalibrationLoader.LastPollTick = My.Computer.Clock.TickCount
 
         End If
