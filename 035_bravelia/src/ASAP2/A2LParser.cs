@@ -1350,8 +1350,7 @@ namespace bravelia.ASAP2
 					}
 					else if (item is A2LXCP_DAQ_LIST_CAN_ID)
 					{
-						A2LXCP_DAQ_LIST_CAN_ID aLXCP_DAQ_LIST_CAN_ID = (item as A2LXCP_DAQ_LIST_CAN_ID);
-						checkCANId(item, aLXCP_DAQ_LIST_CAN_ID.CANId);
+						checkCANId(item, (item as A2LXCP_DAQ_LIST_CAN_ID).CANId);
 					}
 					else if (item is A2LCCP_TP_BLOB)
 					{
@@ -1361,8 +1360,7 @@ namespace bravelia.ASAP2
 					}
 					else if (item is A2LCCP_QP_BLOB)
 					{
-						A2LCCP_QP_BLOB aLCCP_QP_BLOB = (item as A2LCCP_QP_BLOB);
-						checkCANId(item, aLCCP_QP_BLOB.CANId);
+						checkCANId(item, (item as A2LCCP_QP_BLOB).CANId);
 					}
 					else if (item is A2LRECORD_LAYOUT_REF)
 					{

@@ -647,8 +647,7 @@ namespace bravelia.ASAP2.Values
 			set.DtdProcessing = DtdProcessing.Ignore;
 			using (var reader = XmlReader.Create(stream, set))
 			{
-				var msrsw = (MSRSW)_xmlSerializer.Deserialize(reader);
-				return msrsw;
+				return (MSRSW)_xmlSerializer.Deserialize(reader);
 			}
 		}
 

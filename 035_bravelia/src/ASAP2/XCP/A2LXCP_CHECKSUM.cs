@@ -144,8 +144,7 @@ namespace bravelia.ASAP2.XCP
                     {
                         // Removes the four-character "XCP_" prefix that Write adds before the
                         // checksum type name.
-                        string xmlEnum3 = parameterList[num - 1].Substring(4, parameterList[num - 1].Length - 4);
-                        CheckSum = xmlEnum3.parseEnum<ChecksumType>(parser, this, false);
+                        CheckSum = parameterList[num - 1].Substring(4, parameterList[num - 1].Length - 4).parseEnum<ChecksumType>(parser, this, false);
                         break;
                     }
                     // The MAX, EXT/DLL and MTA keywords take the following token as their value,

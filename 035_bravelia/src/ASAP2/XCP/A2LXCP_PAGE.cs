@@ -118,14 +118,11 @@ namespace bravelia.ASAP2.XCP
             PageNo = (byte)Math.Min(parameterList[num++].parse2IntVal(), 255);
             // Skips the 11-character "ECU_ACCESS_" prefix that Write puts in front of the enum
             // name. A shorter token throws ArgumentOutOfRangeException.
-            string str = parameterList[num++].Substring(11);
-            AccessECU = str.parseEnum<XCP_ECU_ACCESS>(parser, this, false);
+            AccessECU = parameterList[num++].Substring(11).parseEnum<XCP_ECU_ACCESS>(parser, this, false);
             // Skips the 16-character "XCP_READ_ACCESS_" prefix written by Write.
-            string str2 = parameterList[num++].Substring(16);
-            AccessRead = str2.parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
+            AccessRead = parameterList[num++].Substring(16).parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
             // Skips the 17-character "XCP_WRITE_ACCESS_" prefix written by Write.
-            string str3 = parameterList[num++].Substring(17);
-            AccessWrite = str3.parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
+            AccessWrite = parameterList[num++].Substring(17).parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
             return true;
         }
     }

@@ -69,18 +69,15 @@ namespace bravelia.MDF.V4
                     {
                         case "RD":
                             link = 0L;
-                            RDSDBLOCKV4 rDSDBLOCKV4 = new RDSDBLOCKV4(br, link);
-                            this.Blocks.Add(rDSDBLOCKV4);
+                            this.Blocks.Add(new RDSDBLOCKV4(br, link));
                             break;
                         case "HL":
                             link = 0L;
-                            HLBLOCKV4 hLBLOCKV4 = new HLBLOCKV4(br, ref this.mUncompressor);
-                            this.Blocks.Add(hLBLOCKV4);
+                            this.Blocks.Add(new HLBLOCKV4(br, ref this.mUncompressor));
                             break;
                         case "DT":
                             link = 0L;
-                            DTBLOCKV4 dTBLOCKV4 = new DTBLOCKV4(br);
-                            this.Blocks.Add(dTBLOCKV4);
+                            this.Blocks.Add(new DTBLOCKV4(br));
                             break;
                         case "DL":
                             DLBLOCKV4 dLBLOCKV4 = new DLBLOCKV4(br, ref this.mUncompressor);
