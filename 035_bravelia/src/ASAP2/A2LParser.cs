@@ -327,100 +327,100 @@ namespace bravelia.ASAP2
 		{
 			int tickCount = Environment.TickCount;
 			int nbLines = this.parseStream(stream, deleteEmptyNodes, encoding ?? Encoding.Default, createTempFile);
-			bool flag = this.finishParsing(nbLines, (uint)(Environment.TickCount - tickCount));
-			if (!flag)
+			bool finished = this.finishParsing(nbLines, (uint)(Environment.TickCount - tickCount));
+			if (!finished)
 			{
 				return false;
 			}
 			this.onParserMessage(new bravelia.Helpers.ParserEventArgs(this.mProject, MessageType.Info, string.Format(Properties.Resources.strStartCheckingLinks)));
 			this.checkLinks();
-			return flag;
+			return finished;
 		}
 
 		private int parseStream(Stream stream, bool deleteEmptyNodes, Encoding encoding, bool createTempFile)
 		{
-			int num = 0;
-			int num2 = 0;
-			int num3 = 0;
+			int nodeDepth = 0;
+			int commentDepth = 0;
+			int lineCount = 0;
 			Stack<NodeContext> stack = new Stack<NodeContext>();
-			NodeContext item = NodeContext.Empty;
-			List<string> list = new List<string>();
-			StringBuilder stringBuilder = new StringBuilder();
-			StringBuilder stringBuilder2 = new StringBuilder();
-			bool flag = false;
-			bool flag2 = false;
-			bool flag3 = false;
-			bool flag4 = false;
-			bool flag5 = false;
-			bool flag6 = false;
-			bool flag7 = false;
-			int num4 = 0;
-			int num5 = 0;
-			int num6 = 0;
-			int num7 = 0;
-			int num8 = 0;
-			int num9 = 0;
-			Dictionary<int, int> dictionary = new Dictionary<int, int>();
+			NodeContext currentContext = NodeContext.Empty;
+			List<string> parameterList = new List<string>();
+			StringBuilder tokenBuilder = new StringBuilder();
+			StringBuilder lineBuilder = new StringBuilder();
+			bool collectingParameters = false;
+			bool expectNodeName = false;
+			bool readingVersion = false;
+			bool stringEnded = false;
+			bool expectIncludeName = false;
+			bool nodeRemoved = false;
+			bool inUnsupportedNode = false;
+			int beginLine = 0;
+			int totalLength = 0;
+			int bufferPos = 0;
+			int charCount = 0;
+			int bufferLength = 0;
+			int ifDataDepth = 0;
+			Dictionary<int, int> nestedCommentLines = new Dictionary<int, int>();
 			char c = '\0';
 			ParseState state = ParseState.Idle;
-			char[] array = new char[mBufferSize];
+			char[] buffer = new char[mBufferSize];
 			StreamWriter streamWriter = null;
-			string text;
-			string text2;
-			FileStream stream2;
-			char c2;
-			int num10;
+			string tempFileName;
+			string token;
+			FileStream tempStream;
+			char prevChar;
+			int includedLength;
 			if (createTempFile)
 			{
-				text = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-				stream2 = new FileStream(text, FileMode.Create, FileAccess.Write, FileShare.None, 1048576);
-				TmpFileName = text;
-				streamWriter = new StreamWriter(stream2, encoding);
+				tempFileName = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+				tempStream = new FileStream(tempFileName, FileMode.Create, FileAccess.Write, FileShare.None, 1048576);
+				TmpFileName = tempFileName;
+				streamWriter = new StreamWriter(tempStream, encoding);
 			}
 			try
 			{
 
 				StreamReader streamReader = new StreamReader(stream, encoding, detectEncodingFromByteOrderMarks: true);
-				num5 = (int)streamReader.BaseStream.Length;
+				totalLength = (int)streamReader.BaseStream.Length;
 
-				while (num6 <= num8)
+				while (bufferPos <= bufferLength)
 				{
-					if (num6 == num8)
+					if (bufferPos == bufferLength)
 					{
-						num8 = streamReader.Read(array, 0, mBufferSize);
-						if (num8 == 0)
+						bufferLength = streamReader.Read(buffer, 0, mBufferSize);
+						if (bufferLength == 0)
 						{
 							break;
 						}
-						num6 = 0;
+						bufferPos = 0;
 					}
-					c2 = c;
-					c = array[num6];
-					num6++;
-					num7++;
-					if (num7 % 1048576 == 0)
+					prevChar = c;
+					c = buffer[bufferPos];
+					bufferPos++;
+					charCount++;
+					if (charCount % 1048576 == 0)
 					{
-						this.onProgressChanged(new A2LParserProgressEventArgs(num7, num5));
+						this.onProgressChanged(new A2LParserProgressEventArgs(charCount, totalLength));
 					}
-					if (item.Node is A2LUNSUPPORTEDNODE && flag)
+					if (currentContext.Node is A2LUNSUPPORTEDNODE && collectingParameters)
 					{
-						item.append(c);
+						currentContext.append(c);
 					}
-					if (!flag5)
+					if (!expectIncludeName)
 					{
-						if (c == '\r' || (c == '\n' && c2 != '\r'))
+						if (c == '\r' || (c == '\n' && prevChar != '\r'))
 						{
-							num3++;
-							if (stringBuilder2.Length == 0)
+							lineCount++;
+							if (lineBuilder.Length == 0)
 							{
 								streamWriter?.WriteLine();
 							}
 							else
 							{
-								int num12 = ((stringBuilder2[0] == '\n') ? 1 : 0);
-								streamWriter?.WriteLine(stringBuilder2.ToString(num12, stringBuilder2.Length - num12));
+								int lineStart = ((lineBuilder[0] == '\n') ? 1 : 0);
+								streamWriter?.WriteLine(lineBuilder.ToString(lineStart, lineBuilder.Length - lineStart));
 							}
-							stringBuilder2.Clear();
+							lineBuilder.Clear();
 							if (state == ParseState.LineComment)
 							{
 								state = ParseState.Idle;
@@ -428,7 +428,7 @@ namespace bravelia.ASAP2
 						}
 						else
 						{
-							stringBuilder2.Append(c);
+							lineBuilder.Append(c);
 						}
 					}
 					if (state == ParseState.LineComment)
@@ -440,7 +440,7 @@ namespace bravelia.ASAP2
 						if (c == '"')
 						{
 							state = ParseState.StringLiteral;
-							stringBuilder.Append(c);
+							tokenBuilder.Append(c);
 							continue;
 						}
 						state = ParseState.Idle;
@@ -451,25 +451,25 @@ namespace bravelia.ASAP2
 						switch (c)
 						{
 							case '*':
-								if (c2 != '/' || state == ParseState.StringLiteral)
+								if (prevChar != '/' || state == ParseState.StringLiteral)
 								{
 									break;
 								}
-								num2 = ((!flag7) ? (num2 + 1) : 1);
-								if (stringBuilder.Length > 0)
+								commentDepth = ((!inUnsupportedNode) ? (commentDepth + 1) : 1);
+								if (tokenBuilder.Length > 0)
 								{
-									stringBuilder.Remove(stringBuilder.Length - 1, 1);
+									tokenBuilder.Remove(tokenBuilder.Length - 1, 1);
 								}
-								if (state == ParseState.BlockComment && !flag7)
+								if (state == ParseState.BlockComment && !inUnsupportedNode)
 								{
 									if (mStrictParsing)
 									{
-										onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, string.Format(Properties.Resources.strNestedCommentNotAllowed, num3 + 1)));
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, string.Format(Properties.Resources.strNestedCommentNotAllowed, lineCount + 1)));
 										return 0;
 									}
-									if (!dictionary.ContainsKey(num2))
+									if (!nestedCommentLines.ContainsKey(commentDepth))
 									{
-										dictionary[num2] = num3 + 1;
+										nestedCommentLines[commentDepth] = lineCount + 1;
 									}
 								}
 								state = ParseState.BlockComment;
@@ -480,10 +480,10 @@ namespace bravelia.ASAP2
 								{
 									break;
 								}
-								if (c2 == '*')
+								if (prevChar == '*')
 								{
-									num2--;
-									if (num2 > 0)
+									commentDepth--;
+									if (commentDepth > 0)
 									{
 										break;
 									}
@@ -491,15 +491,15 @@ namespace bravelia.ASAP2
 									skipAppend = true;
 									break;
 								}
-								if (c2 == '/' && state != ParseState.BlockComment)
+								if (prevChar == '/' && state != ParseState.BlockComment)
 								{
 									state = ParseState.LineComment;
-									stringBuilder.Clear();
+									tokenBuilder.Clear();
 									continue;
 								}
 								break;
 							case '\\':
-								if (state == ParseState.StringLiteral && c2 == '\\')
+								if (state == ParseState.StringLiteral && prevChar == '\\')
 								{
 									c = '\0';
 									continue;
@@ -510,11 +510,11 @@ namespace bravelia.ASAP2
 								{
 									continue;
 								}
-								if (c2 == '\\')
+								if (prevChar == '\\')
 								{
-									if (stringBuilder.Length > 0)
+									if (tokenBuilder.Length > 0)
 									{
-										stringBuilder.Remove(stringBuilder.Length - 1, 1);
+										tokenBuilder.Remove(tokenBuilder.Length - 1, 1);
 									}
 								}
 								else
@@ -522,7 +522,7 @@ namespace bravelia.ASAP2
 									if (state == ParseState.StringLiteral)
 									{
 										state = ParseState.StringEnd;
-										flag4 = true;
+										stringEnded = true;
 										continue;
 									}
 									state = ParseState.StringLiteral;
@@ -551,7 +551,7 @@ namespace bravelia.ASAP2
 							}
 							if (state == ParseState.StringLiteral || state == ParseState.Token)
 							{
-								stringBuilder.Append(c);
+								tokenBuilder.Append(c);
 							}
 						}
 					}
@@ -559,173 +559,173 @@ namespace bravelia.ASAP2
 					{
 						continue;
 					}
-					if (stringBuilder.Length == 0 && !flag4)
+					if (tokenBuilder.Length == 0 && !stringEnded)
 					{
 						continue;
 					}
-					flag4 = false;
-					text2 = stringBuilder.ToString();
-					if (stack.Count == 0 && text2 == "ASAP2_VERSION")
+					stringEnded = false;
+					token = tokenBuilder.ToString();
+					if (stack.Count == 0 && token == "ASAP2_VERSION")
 					{
-						flag3 = true;
+						readingVersion = true;
 					}
-					else if (flag3 && mMajorVersion == -1)
+					else if (readingVersion && mMajorVersion == -1)
 					{
-						int.TryParse(text2, out mMajorVersion);
+						int.TryParse(token, out mMajorVersion);
 					}
-					else if (flag3 && mMajorVersion != -1)
+					else if (readingVersion && mMajorVersion != -1)
 					{
-						int.TryParse(text2, out mMinorVersion);
-						flag3 = false;
+						int.TryParse(token, out mMinorVersion);
+						readingVersion = false;
 					}
 					else
 					{
-						switch (text2)
+						switch (token)
 						{
 							case "/include":
-								stringBuilder2.Clear();
-								flag5 = true;
+								lineBuilder.Clear();
+								expectIncludeName = true;
 								break;
 							case "/begin":
 								mChildren++;
-								num++;
-								flag2 = true;
-								num4 = num3;
+								nodeDepth++;
+								expectNodeName = true;
+								beginLine = lineCount;
 								break;
 							case "/end":
 								{
-									num--;
-									flag = false;
-									NodeContext item2;
+									nodeDepth--;
+									collectingParameters = false;
+									NodeContext endedContext;
 									if (stack.Count <= 0)
 									{
-										item2 = NodeContext.Empty;
+										endedContext = NodeContext.Empty;
 									}
 									else
 									{
-										item2 = stack.Pop();
+										endedContext = stack.Pop();
 									}
-									item = item2;
-									if (item2.Node != null)
+									currentContext = endedContext;
+									if (endedContext.Node != null)
 									{
-										item2.Node.EndLine = num3;
-										if (item2.Node.Type == A2LType.IF_DATA)
+										endedContext.Node.EndLine = lineCount;
+										if (endedContext.Node.Type == A2LType.IF_DATA)
 										{
-											num9--;
+											ifDataDepth--;
 										}
-										if (item2.Content != null && item2.Content.Length > 0)
+										if (endedContext.Content != null && endedContext.Content.Length > 0)
 										{
-											item2.Content.Length -= "/end".Length + 1;
-											int num13 = item2.Content.Length - 1;
-											while (num13 > 0 && char.IsWhiteSpace(item2.Content[num13]))
+											endedContext.Content.Length -= "/end".Length + 1;
+											int contentEnd = endedContext.Content.Length - 1;
+											while (contentEnd > 0 && char.IsWhiteSpace(endedContext.Content[contentEnd]))
 											{
-												num13--;
+												contentEnd--;
 											}
-											item2.Content.Length = num13 + 1;
-											((A2LUNSUPPORTEDNODE)item2.Node).setContent(this, ref list, item2.ParamStart, item2.Content);
-											item2.Content = null;
+											endedContext.Content.Length = contentEnd + 1;
+											((A2LUNSUPPORTEDNODE)endedContext.Node).setContent(this, ref parameterList, endedContext.ParamStart, endedContext.Content);
+											endedContext.Content = null;
 										}
 										bool result = true;
 										try
 										{
-											result = item2.Node.parseParameterList(this, ref list, item2.ParamStart);
+											result = endedContext.Node.parseParameterList(this, ref parameterList, endedContext.ParamStart);
 										}
 										catch (FormatException exc)
 										{
-											onParserMessage(new bravelia.Helpers.ParserEventArgs(item2.Node, MessageType.Error, string.Format(Properties.Resources.strValueFormatError, exc.Message)));
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(endedContext.Node, MessageType.Error, string.Format(Properties.Resources.strValueFormatError, exc.Message)));
 										}
 										catch (ArgumentException e)
 										{
-											onParserMessage(new bravelia.Helpers.ParserEventArgs(item2.Node, MessageType.Error, string.Format(Properties.Resources.strValueFormatError, e.Message)));
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(endedContext.Node, MessageType.Error, string.Format(Properties.Resources.strValueFormatError, e.Message)));
 										}
 										catch (OverflowException e)
 										{
-											onParserMessage(new bravelia.Helpers.ParserEventArgs(item2.Node, MessageType.Error, string.Format(Properties.Resources.strValueOverflowError, e.Message)));
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(endedContext.Node, MessageType.Error, string.Format(Properties.Resources.strValueOverflowError, e.Message)));
 										}
 										catch (Exception e)
 										{
-											onParserMessage(new bravelia.Helpers.ParserEventArgs(item2.Node, MessageType.Error, string.Format(Properties.Resources.strValueUnkownError, e.Message)));
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(endedContext.Node, MessageType.Error, string.Format(Properties.Resources.strValueUnkownError, e.Message)));
 										}
-										list.RemoveRange(item2.ParamStart, list.Count - item2.ParamStart);
-										if (deleteEmptyNodes && !result && (item2.Node.Childs == null || item2.Node.Childs.Count == 0) && item2.Node.Parent != null)
+										parameterList.RemoveRange(endedContext.ParamStart, parameterList.Count - endedContext.ParamStart);
+										if (deleteEmptyNodes && !result && (endedContext.Node.Childs == null || endedContext.Node.Childs.Count == 0) && endedContext.Node.Parent != null)
 										{
-											item2.Node.Parent.Childs.Remove(item2.Node);
-											flag6 = true;
+											endedContext.Node.Parent.Childs.Remove(endedContext.Node);
+											nodeRemoved = true;
 										}
-										else if (!addToDictionaries(item2.Node) && !mKeepDuplicateNodes && item2.Node.Parent != null)
+										else if (!addToDictionaries(endedContext.Node) && !mKeepDuplicateNodes && endedContext.Node.Parent != null)
 										{
-											item2.Node.Parent.Childs.Remove(item2.Node);
-											flag6 = true;
+											endedContext.Node.Parent.Childs.Remove(endedContext.Node);
+											nodeRemoved = true;
 										}
-										flag7 = false;
-										num2 = 0;
+										inUnsupportedNode = false;
+										commentDepth = 0;
 									}
 									break;
 								}
 							default:
 								{
-									if (flag5)
+									if (expectIncludeName)
 									{
-										flag5 = false;
-										num10 = includeFile(text2, encoding, item.Node, ref num6, ref num8, ref mBufferSize, ref array);
-										num5 += num10;
+										expectIncludeName = false;
+										includedLength = includeFile(token, encoding, currentContext.Node, ref bufferPos, ref bufferLength, ref mBufferSize, ref buffer);
+										totalLength += includedLength;
 										break;
 									}
-									if (flag2)
+									if (expectNodeName)
 									{
-										flag = true;
-										flag2 = false;
-										if (item.Node != null && item.Content != null && item.Content.Length > 0)
+										collectingParameters = true;
+										expectNodeName = false;
+										if (currentContext.Node != null && currentContext.Content != null && currentContext.Content.Length > 0)
 										{
-											int num14 = item.Content.ToString().IndexOf('/');
-											if (num14 >= 0)
+											int slashIndex = currentContext.Content.ToString().IndexOf('/');
+											if (slashIndex >= 0)
 											{
-												item.Content.Length = num14;
+												currentContext.Content.Length = slashIndex;
 											}
 										}
-										A2LNODE aLNODE = A2LNODE.createNode(this, item.Node, text2, num4, num9 > 0);
-										item = new NodeContext(aLNODE, list.Count);
-										if (mProject == null && A2LType.PROJECT == aLNODE.Type)
+										A2LNODE newNode = A2LNODE.createNode(this, currentContext.Node, token, beginLine, ifDataDepth > 0);
+										currentContext = new NodeContext(newNode, parameterList.Count);
+										if (mProject == null && A2LType.PROJECT == newNode.Type)
 										{
-											mProject = aLNODE as A2LPROJECT;
+											mProject = newNode as A2LPROJECT;
 										}
-										flag7 = !(aLNODE is A2LIF_DATA) && aLNODE is A2LUNSUPPORTEDNODE;
-										stack.Push(item);
+										inUnsupportedNode = !(newNode is A2LIF_DATA) && newNode is A2LUNSUPPORTEDNODE;
+										stack.Push(currentContext);
 										break;
 									}
-									if (flag)
+									if (collectingParameters)
 									{
-										list.Add(text2);
-										if (item.Node != null && item.Node.Type == A2LType.IF_DATA && item.Node.Name == null)
+										parameterList.Add(token);
+										if (currentContext.Node != null && currentContext.Node.Type == A2LType.IF_DATA && currentContext.Node.Name == null)
 										{
-											item.Node.Name = text2;
-											num9++;
+											currentContext.Node.Name = token;
+											ifDataDepth++;
 										}
 										break;
 									}
-									flag = true;
-									if (!flag6 && item.Node != null)
+									collectingParameters = true;
+									if (!nodeRemoved && currentContext.Node != null)
 									{
-										string text4 = item.Node.Type.ToString();
-										if (!(item.Node is A2LUNSUPPORTEDNODE) && text4 != text2)
+										string typeName = currentContext.Node.Type.ToString();
+										if (!(currentContext.Node is A2LUNSUPPORTEDNODE) && typeName != token)
 										{
-											onParserMessage(new bravelia.Helpers.ParserEventArgs(item.Node, MessageType.Warning, string.Format(Properties.Resources.strNodeNameNotConform, num3, text4, text2)));
+											onParserMessage(new bravelia.Helpers.ParserEventArgs(currentContext.Node, MessageType.Warning, string.Format(Properties.Resources.strNodeNameNotConform, lineCount, typeName, token)));
 										}
 									}
-									item = (stack.Count <= 0) ? NodeContext.Empty : stack.Peek();
+									currentContext = (stack.Count <= 0) ? NodeContext.Empty : stack.Peek();
 									break;
 								}
 						}
 					}
-					stringBuilder.Clear();
+					tokenBuilder.Clear();
 				}
-				if (stringBuilder2.Length > 0)
+				if (lineBuilder.Length > 0)
 				{
-					int num15 = ((stringBuilder2[0] == '\n') ? 1 : 0);
-					string text5 = stringBuilder2.ToString(num15, stringBuilder2.Length - num15);
-					if (text5.Length > 0)
+					int lineStart = ((lineBuilder[0] == '\n') ? 1 : 0);
+					string lastLine = lineBuilder.ToString(lineStart, lineBuilder.Length - lineStart);
+					if (lastLine.Length > 0)
 					{
-						streamWriter?.Write(text5);
+						streamWriter?.Write(lastLine);
 					}
 				}
 			}
@@ -734,25 +734,25 @@ namespace bravelia.ASAP2
 				streamWriter?.Dispose();
 			}
 
-			if (num2 > 0)
+			if (commentDepth > 0)
 			{
-				StringBuilder stringBuilder3 = new StringBuilder();
-				foreach (int value in dictionary.Values)
+				StringBuilder commentLines = new StringBuilder();
+				foreach (int value in nestedCommentLines.Values)
 				{
-					stringBuilder3.AppendLine(value.ToString());
+					commentLines.AppendLine(value.ToString());
 				}
-				onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, string.Format(Properties.Resources.strCommentNotBalanced, stringBuilder3)));
+				onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, string.Format(Properties.Resources.strCommentNotBalanced, commentLines)));
 			}
-			else if (num != 0)
+			else if (nodeDepth != 0)
 			{
 				onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Error, string.Format(Properties.Resources.strNodeNotBalanced)));
 			}
-			onProgressChanged(new A2LParserProgressEventArgs(num5, num5));
-			if (num2 > 0 || num != 0)
+			onProgressChanged(new A2LParserProgressEventArgs(totalLength, totalLength));
+			if (commentDepth > 0 || nodeDepth != 0)
 			{
 				return 0;
 			}
-			return num3;
+			return lineCount;
 		}
 
 		private int includeFile(string includeName, Encoding encoding, A2LNODE node, ref int position, ref int length, ref int bufferSize, ref char[] buffer)
