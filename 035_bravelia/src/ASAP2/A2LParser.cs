@@ -767,16 +767,16 @@ namespace bravelia.ASAP2
 				}
 				using (StreamReader streamReader = new StreamReader(includeName, encoding, detectEncodingFromByteOrderMarks: true, mBufferSize))
 				{
-					string text = streamReader.ReadToEnd();
-					int num = length - position;
-					int num2 = (bufferSize = text.Length + 1 + num);
-					char[] array = new char[num2];
-					text.CopyTo(0, array, 0, text.Length);
-					array[text.Length] = '\n';
-					Array.Copy(buffer, position, array, text.Length + 1, num);
-					buffer = array;
+					string includedText = streamReader.ReadToEnd();
+					int remaining = length - position;
+					int newSize = (bufferSize = includedText.Length + 1 + remaining);
+					char[] newBuffer = new char[newSize];
+					includedText.CopyTo(0, newBuffer, 0, includedText.Length);
+					newBuffer[includedText.Length] = '\n';
+					Array.Copy(buffer, position, newBuffer, includedText.Length + 1, remaining);
+					buffer = newBuffer;
 					position = 0;
-					length = array.Length;
+					length = newBuffer.Length;
 					IncludedFiles.Add(((FileStream)streamReader.BaseStream).Name);
 					onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Info, string.Format(Properties.Resources.strRefIncludedFileMsg, Path.GetFileName(includeName))));
 					return (int)streamReader.BaseStream.Length;
