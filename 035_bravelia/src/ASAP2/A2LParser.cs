@@ -982,56 +982,56 @@ namespace bravelia.ASAP2
 			{
 				return false;
 			}
-			Dictionary<A2LNODE, A2LNODE> dictionary = new Dictionary<A2LNODE, A2LNODE>();
-			A2LMOD_PAR a2LMOD_PAR = null;
+			Dictionary<A2LNODE, A2LNODE> detachedNodes = new Dictionary<A2LNODE, A2LNODE>();
+			A2LMOD_PAR modPar = null;
 			try
 			{
 				if (optimize)
 				{
 					mProject.optimize(this, optimizeCaseInsensitive);
 				}
-				foreach (A2LNODE item in mProject.enumChildNodes<A2LNODE>())
+				foreach (A2LNODE node in mProject.enumChildNodes<A2LNODE>())
 				{
-					switch (item.Type)
+					switch (node.Type)
 					{
 						case A2LType.UNSUPPORTED:
 						case A2LType.A2ML:
-							dictionary[item] = item.Parent;
+							detachedNodes[node] = node.Parent;
 							continue;
 						case A2LType.IF_DATA:
-							if (!item.Name.Contains("ASAP1B_CCP") && !item.Name.Contains("ASAP1B_KWP2000") && !item.Name.Contains("XCP") && !item.Name.Contains("XCPplus") && !item.Name.Contains("CANAPE_ADDRESS_UPDATE"))
+							if (!node.Name.Contains("ASAP1B_CCP") && !node.Name.Contains("ASAP1B_KWP2000") && !node.Name.Contains("XCP") && !node.Name.Contains("XCPplus") && !node.Name.Contains("CANAPE_ADDRESS_UPDATE"))
 							{
-								dictionary[item] = item.Parent;
+								detachedNodes[node] = node.Parent;
 							}
 							break;
 					}
-					if ((item as A2LADDRESS)?.IsInstanced ?? false)
+					if ((node as A2LADDRESS)?.IsInstanced ?? false)
 					{
-						dictionary[item] = item.Parent;
+						detachedNodes[node] = node.Parent;
 					}
 				}
-				foreach (KeyValuePair<A2LNODE, A2LNODE> item2 in dictionary)
+				foreach (KeyValuePair<A2LNODE, A2LNODE> detached in detachedNodes)
 				{
-					item2.Value.Childs.Remove(item2.Key);
+					detached.Value.Childs.Remove(detached.Key);
 				}
-				foreach (A2LADDRESS item3 in mProject.enumChildNodes<A2LADDRESS>())
+				foreach (A2LADDRESS address in mProject.enumChildNodes<A2LADDRESS>())
 				{
-					if (item3.DisplayName.Equals(item3.Name))
+					if (address.DisplayName.Equals(address.Name))
 					{
-						item3.DisplayName = null;
+						address.DisplayName = null;
 					}
 				}
-				foreach (A2LCONVERSION_REF item4 in mProject.enumChildNodes<A2LCONVERSION_REF>())
+				foreach (A2LCONVERSION_REF conversionRef in mProject.enumChildNodes<A2LCONVERSION_REF>())
 				{
-					if (!(item4.Format != item4.RefCompuMethod?.Format))
+					if (!(conversionRef.Format != conversionRef.RefCompuMethod?.Format))
 					{
-						item4.Format = null;
+						conversionRef.Format = null;
 					}
 				}
-				a2LMOD_PAR = mProject.getNode<A2LMODULE>(false)?.RefModPar;
-				if (a2LMOD_PAR?.Childs != null)
+				modPar = mProject.getNode<A2LMODULE>(false)?.RefModPar;
+				if (modPar?.Childs != null)
 				{
-					foreach (A2LNODE child in a2LMOD_PAR.Childs)
+					foreach (A2LNODE child in modPar.Childs)
 					{
 						if (child is IA2LMemory iA2LMemory && iA2LMemory.Offsets.SequenceEqual(A2LNODE.DefaultIntArray))
 						{
@@ -1039,44 +1039,44 @@ namespace bravelia.ASAP2
 						}
 					}
 				}
-				foreach (A2LRECORD_LAYOUT item5 in mProject.enumChildNodes<A2LRECORD_LAYOUT>())
+				foreach (A2LRECORD_LAYOUT recordLayout in mProject.enumChildNodes<A2LRECORD_LAYOUT>())
 				{
-					if (item5.AxisPts[0] == null)
+					if (recordLayout.AxisPts[0] == null)
 					{
-						item5.AxisPts = null;
+						recordLayout.AxisPts = null;
 					}
-					if (item5.NoAxisPts[0] == null)
+					if (recordLayout.NoAxisPts[0] == null)
 					{
-						item5.NoAxisPts = null;
+						recordLayout.NoAxisPts = null;
 					}
-					if (item5.SrcAddress[0] == null)
+					if (recordLayout.SrcAddress[0] == null)
 					{
-						item5.SrcAddress = null;
+						recordLayout.SrcAddress = null;
 					}
-					if (item5.Offset[0] == null)
+					if (recordLayout.Offset[0] == null)
 					{
-						item5.Offset = null;
+						recordLayout.Offset = null;
 					}
-					if (item5.DistOp[0] == null)
+					if (recordLayout.DistOp[0] == null)
 					{
-						item5.DistOp = null;
+						recordLayout.DistOp = null;
 					}
-					if (item5.RipAddr[0] == null)
+					if (recordLayout.RipAddr[0] == null)
 					{
-						item5.RipAddr = null;
+						recordLayout.RipAddr = null;
 					}
-					if (item5.ShiftOp[0] == null)
+					if (recordLayout.ShiftOp[0] == null)
 					{
-						item5.ShiftOp = null;
+						recordLayout.ShiftOp = null;
 					}
-					int[] fixNoAxisPts = item5.FixNoAxisPts;
+					int[] fixNoAxisPts = recordLayout.FixNoAxisPts;
 					if (fixNoAxisPts != null && fixNoAxisPts.SequenceEqual(A2LNODE.DefaultIntArray))
 					{
-						item5.FixNoAxisPts = null;
+						recordLayout.FixNoAxisPts = null;
 					}
-					if (item5.Reserved.Count == 0)
+					if (recordLayout.Reserved.Count == 0)
 					{
-						item5.Reserved = null;
+						recordLayout.Reserved = null;
 					}
 				}
 				mProject.sortforWriting(sortMode);
@@ -1108,62 +1108,62 @@ namespace bravelia.ASAP2
 			}
 			finally
 			{
-				foreach (A2LADDRESS item6 in mProject.enumChildNodes<A2LADDRESS>())
+				foreach (A2LADDRESS address in mProject.enumChildNodes<A2LADDRESS>())
 				{
-					if (item6.DisplayName == null)
+					if (address.DisplayName == null)
 					{
-						item6.DisplayName = string.Empty;
+						address.DisplayName = string.Empty;
 					}
 				}
-				foreach (A2LCONVERSION_REF item7 in mProject.enumChildNodes<A2LCONVERSION_REF>())
+				foreach (A2LCONVERSION_REF conversionRef in mProject.enumChildNodes<A2LCONVERSION_REF>())
 				{
-					if (item7.Format == null)
+					if (conversionRef.Format == null)
 					{
-						item7.Format = string.Empty;
+						conversionRef.Format = string.Empty;
 					}
 				}
-				foreach (A2LRECORD_LAYOUT item8 in mProject.enumChildNodes<A2LRECORD_LAYOUT>())
+				foreach (A2LRECORD_LAYOUT recordLayout in mProject.enumChildNodes<A2LRECORD_LAYOUT>())
 				{
-					if (item8.AxisPts == null)
+					if (recordLayout.AxisPts == null)
 					{
-						item8.AxisPts = new A2LRECORD_LAYOUT.AxisPtsLayoutDesc[5];
+						recordLayout.AxisPts = new A2LRECORD_LAYOUT.AxisPtsLayoutDesc[5];
 					}
-					if (item8.NoAxisPts == null)
+					if (recordLayout.NoAxisPts == null)
 					{
-						item8.NoAxisPts = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						recordLayout.NoAxisPts = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 					}
-					if (item8.SrcAddress == null)
+					if (recordLayout.SrcAddress == null)
 					{
-						item8.SrcAddress = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						recordLayout.SrcAddress = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 					}
-					if (item8.Offset == null)
+					if (recordLayout.Offset == null)
 					{
-						item8.Offset = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						recordLayout.Offset = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 					}
-					if (item8.DistOp == null)
+					if (recordLayout.DistOp == null)
 					{
-						item8.DistOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						recordLayout.DistOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 					}
-					if (item8.RipAddr == null)
+					if (recordLayout.RipAddr == null)
 					{
-						item8.RipAddr = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						recordLayout.RipAddr = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 					}
-					if (item8.ShiftOp == null)
+					if (recordLayout.ShiftOp == null)
 					{
-						item8.ShiftOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+						recordLayout.ShiftOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 					}
-					if (item8.FixNoAxisPts == null)
+					if (recordLayout.FixNoAxisPts == null)
 					{
-						item8.FixNoAxisPts = (int[])A2LNODE.DefaultIntArray.Clone();
+						recordLayout.FixNoAxisPts = (int[])A2LNODE.DefaultIntArray.Clone();
 					}
-					if (item8.Reserved == null)
+					if (recordLayout.Reserved == null)
 					{
-						item8.Reserved = new List<A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc>();
+						recordLayout.Reserved = new List<A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc>();
 					}
 				}
-				if (a2LMOD_PAR?.Childs != null)
+				if (modPar?.Childs != null)
 				{
-					foreach (A2LNODE child2 in a2LMOD_PAR.Childs)
+					foreach (A2LNODE child2 in modPar.Childs)
 					{
 						if (child2 is IA2LMemory iA2LMemory2 && iA2LMemory2.Offsets == null)
 						{
@@ -1171,9 +1171,9 @@ namespace bravelia.ASAP2
 						}
 					}
 				}
-				foreach (KeyValuePair<A2LNODE, A2LNODE> item9 in dictionary)
+				foreach (KeyValuePair<A2LNODE, A2LNODE> detached in detachedNodes)
 				{
-					item9.Value.Childs.Add(item9.Key);
+					detached.Value.Childs.Add(detached.Key);
 				}
 			}
 		}
