@@ -1195,95 +1195,95 @@ namespace bravelia.ASAP2
 		private void checkLinks()
 		{
 			TimeSpan elapsed = TimeBase.Elapsed;
-			int num = 0;
+			int nodeCount = 0;
 			((ParserInterfaces.IA2LRefBuilder)mProject)?.buildRefs(this);
-			foreach (A2LNODE item in mProject.enumChildNodes<A2LNODE>())
+			foreach (A2LNODE node in mProject.enumChildNodes<A2LNODE>())
 			{
 				try
 				{
-					num++;
-					(item as ParserInterfaces.IA2LRefBuilder)?.buildRefs(this);
-					if (item is A2LNAMEDNODE)
+					nodeCount++;
+					(node as ParserInterfaces.IA2LRefBuilder)?.buildRefs(this);
+					if (node is A2LNAMEDNODE)
 					{
-						if (!string.IsNullOrEmpty(item.Name) && !isValidIdentifier(item.Name))
+						if (!string.IsNullOrEmpty(node.Name) && !isValidIdentifier(node.Name))
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Warning, string.Format(Properties.Resources.strInvalidIdentifier, item.Name)));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Warning, string.Format(Properties.Resources.strInvalidIdentifier, node.Name)));
 						}
-						if (!string.IsNullOrEmpty(CToCSharpMath.getFunction(item.Name)))
+						if (!string.IsNullOrEmpty(CToCSharpMath.getFunction(node.Name)))
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Warning, string.Format(Properties.Resources.strIdentIsReserved, item.Name)));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Warning, string.Format(Properties.Resources.strIdentIsReserved, node.Name)));
 						}
 					}
-					if (item is A2LCONVERSION_REF a2LCONVERSION_REF)
+					if (node is A2LCONVERSION_REF conversionRef)
 					{
-						if (a2LCONVERSION_REF.RefCompuMethod == A2LCOMPU_METHOD.NotFound)
+						if (conversionRef.RefCompuMethod == A2LCOMPU_METHOD.NotFound)
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCONVERSION_REF, MessageType.Error, string.Format(Properties.Resources.strMissingCompuMethod, a2LCONVERSION_REF.Conversion)));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(conversionRef, MessageType.Error, string.Format(Properties.Resources.strMissingCompuMethod, conversionRef.Conversion)));
 						}
-						if (!string.IsNullOrEmpty(a2LCONVERSION_REF.Format))
+						if (!string.IsNullOrEmpty(conversionRef.Format))
 						{
-							Match match = A2LCOMPU_METHOD.FormatMatcher.Match(a2LCONVERSION_REF.Format);
-							if (!match.Success || match.Value.Length != a2LCONVERSION_REF.Format.Length)
+							Match match = A2LCOMPU_METHOD.FormatMatcher.Match(conversionRef.Format);
+							if (!match.Success || match.Value.Length != conversionRef.Format.Length)
 							{
-								onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCONVERSION_REF, MessageType.Warning, string.Format(Properties.Resources.strInvalidFormatStr, a2LCONVERSION_REF.Format)));
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(conversionRef, MessageType.Warning, string.Format(Properties.Resources.strInvalidFormatStr, conversionRef.Format)));
 							}
 						}
 					}
-					if (item is A2LMOD_PAR)
+					if (node is A2LMOD_PAR)
 					{
-						foreach (string key in (item as A2LMOD_PAR).SystemConstants.Keys)
+						foreach (string key in (node as A2LMOD_PAR).SystemConstants.Keys)
 						{
 							if (!string.IsNullOrEmpty(CToCSharpMath.getFunction(key)))
 							{
-								onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Warning, string.Format(Properties.Resources.strConstNameIsReserved, item.Name)));
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Warning, string.Format(Properties.Resources.strConstNameIsReserved, node.Name)));
 							}
 						}
 					}
-					else if (item is A2LAXIS_DESCR a2LAXIS_DESCR)
+					else if (node is A2LAXIS_DESCR axisDescr)
 					{
-						if (a2LAXIS_DESCR.RefCompuMethod == A2LCOMPU_METHOD.NotFound)
+						if (axisDescr.RefCompuMethod == A2LCOMPU_METHOD.NotFound)
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strMissingCompuMethod, a2LAXIS_DESCR.Conversion)));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, string.Format(Properties.Resources.strMissingCompuMethod, axisDescr.Conversion)));
 						}
-						if (!string.IsNullOrEmpty(a2LAXIS_DESCR.InputQuantity) && a2LAXIS_DESCR.InputQuantity != "NO_INPUT_QUANTITY" && a2LAXIS_DESCR.RefMeasurement == null)
+						if (!string.IsNullOrEmpty(axisDescr.InputQuantity) && axisDescr.InputQuantity != "NO_INPUT_QUANTITY" && axisDescr.RefMeasurement == null)
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strMissingInputQuantity, a2LAXIS_DESCR.InputQuantity)));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, string.Format(Properties.Resources.strMissingInputQuantity, axisDescr.InputQuantity)));
 						}
-						switch (a2LAXIS_DESCR.AxisType)
+						switch (axisDescr.AxisType)
 						{
 							case AXIS_TYPE.COM_AXIS:
 							case AXIS_TYPE.RES_AXIS:
-								if (a2LAXIS_DESCR.RefAxisPtsRef == null)
+								if (axisDescr.RefAxisPtsRef == null)
 								{
-									onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strMissingAxisPtsRef, a2LAXIS_DESCR.AxisPtsRef)));
+									onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, string.Format(Properties.Resources.strMissingAxisPtsRef, axisDescr.AxisPtsRef)));
 								}
 								break;
 							case AXIS_TYPE.CURVE_AXIS:
-								if (a2LAXIS_DESCR.RefCurveAxisRef == null)
+								if (axisDescr.RefCurveAxisRef == null)
 								{
-									onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strMissingCurveAxisRef, a2LAXIS_DESCR.CurveAxisRef)));
+									onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, string.Format(Properties.Resources.strMissingCurveAxisRef, axisDescr.CurveAxisRef)));
 								}
 								break;
 						}
 					}
-					else if (item is A2LAXIS_PTS a2LAXIS_PTS)
+					else if (node is A2LAXIS_PTS axisPts)
 					{
-						if (!string.IsNullOrEmpty(a2LAXIS_PTS.InputQuantity) && a2LAXIS_PTS.InputQuantity != "NO_INPUT_QUANTITY" && a2LAXIS_PTS.RefMeasurement == null)
+						if (!string.IsNullOrEmpty(axisPts.InputQuantity) && axisPts.InputQuantity != "NO_INPUT_QUANTITY" && axisPts.RefMeasurement == null)
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LAXIS_PTS, MessageType.Error, string.Format(Properties.Resources.strMissingInputQuantity, a2LAXIS_PTS.InputQuantity)));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(axisPts, MessageType.Error, string.Format(Properties.Resources.strMissingInputQuantity, axisPts.InputQuantity)));
 						}
-						A2LRECORD_LAYOUT refRecordLayout = a2LAXIS_PTS.RefRecordLayout;
+						A2LRECORD_LAYOUT refRecordLayout = axisPts.RefRecordLayout;
 						if (refRecordLayout == null)
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LAXIS_PTS, MessageType.Error, string.Format(Properties.Resources.strMissingRecordLayout, a2LAXIS_PTS.RecordLayout)));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(axisPts, MessageType.Error, string.Format(Properties.Resources.strMissingRecordLayout, axisPts.RecordLayout)));
 							continue;
 						}
 						if (refRecordLayout.AxisPts[0] == null && refRecordLayout.AxisRescaleX == null)
 						{
-							int num2 = refRecordLayout.AxisPts.ToList().FindIndex(0, (x) => x != null);
-							if (num2 > 0)
+							int firstAxisIndex = refRecordLayout.AxisPts.ToList().FindIndex(0, (x) => x != null);
+							if (firstAxisIndex > 0)
 							{
-								A2LRECORD_LAYOUT.AxisPtsLayoutDesc val = refRecordLayout.AxisPts[num2];
+								A2LRECORD_LAYOUT.AxisPtsLayoutDesc val = refRecordLayout.AxisPts[firstAxisIndex];
 								onParserMessage(new bravelia.Helpers.ParserEventArgs(refRecordLayout, MessageType.Warning, string.Format(Properties.Resources.strMissingAxis2Layout, "X", val.Name)));
 								val.Name = "AXIS_PTS_X";
 								refRecordLayout.AxisPts = new A2LRECORD_LAYOUT.AxisPtsLayoutDesc[5]
@@ -1296,7 +1296,7 @@ namespace bravelia.ASAP2
 								};
 								int[] fixNoAxisPts = refRecordLayout.FixNoAxisPts;
 								refRecordLayout.FixNoAxisPts = (int[])A2LNODE.DefaultIntArray.Clone();
-								refRecordLayout.FixNoAxisPts[0] = fixNoAxisPts[num2];
+								refRecordLayout.FixNoAxisPts[0] = fixNoAxisPts[firstAxisIndex];
 							}
 							else
 							{
@@ -1304,125 +1304,125 @@ namespace bravelia.ASAP2
 							}
 						}
 					}
-					else if (item is A2LCOMPU_METHOD a2LCOMPU_METHOD)
+					else if (node is A2LCOMPU_METHOD compuMethod)
 					{
-						if (!string.IsNullOrEmpty(a2LCOMPU_METHOD.Format))
+						if (!string.IsNullOrEmpty(compuMethod.Format))
 						{
-							Match match2 = A2LCOMPU_METHOD.FormatMatcher.Match(a2LCOMPU_METHOD.Format);
-							if (!match2.Success || match2.Value.Length != a2LCOMPU_METHOD.Format.Length)
+							Match match2 = A2LCOMPU_METHOD.FormatMatcher.Match(compuMethod.Format);
+							if (!match2.Success || match2.Value.Length != compuMethod.Format.Length)
 							{
-								onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCOMPU_METHOD, MessageType.Warning, string.Format(Properties.Resources.strInvalidFormatStr, a2LCOMPU_METHOD.Format)));
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(compuMethod, MessageType.Warning, string.Format(Properties.Resources.strInvalidFormatStr, compuMethod.Format)));
 							}
 						}
-						switch (a2LCOMPU_METHOD.ConversionType)
+						switch (compuMethod.ConversionType)
 						{
 							case CONVERSION_TYPE.TAB_INTP:
 							case CONVERSION_TYPE.TAB_NOINTP:
 							case CONVERSION_TYPE.TAB_VERB:
-								if (a2LCOMPU_METHOD.RefCompuTab == null)
+								if (compuMethod.RefCompuTab == null)
 								{
-									onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCOMPU_METHOD, MessageType.Error, string.Format(Properties.Resources.strMissingTabConversion, a2LCOMPU_METHOD.CompuTabRef)));
+									onParserMessage(new bravelia.Helpers.ParserEventArgs(compuMethod, MessageType.Error, string.Format(Properties.Resources.strMissingTabConversion, compuMethod.CompuTabRef)));
 								}
 								break;
 						}
 					}
-					else if (item is A2LREFERENCE a2LREFERENCE)
+					else if (node is A2LREFERENCE reference)
 					{
 						try
 						{
-							_ = a2LREFERENCE.ReferencedNodes;
+							_ = reference.ReferencedNodes;
 						}
 						catch (ParserException ex)
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, ex.Message));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, ex.Message));
 						}
 					}
-					else if (item is A2LVARIANT_CODING)
+					else if (node is A2LVARIANT_CODING)
 					{
-						checkVariantCoding(item as A2LVARIANT_CODING);
+						checkVariantCoding(node as A2LVARIANT_CODING);
 					}
-					else if (item is A2LXCP_ON_CAN)
+					else if (node is A2LXCP_ON_CAN)
 					{
-						A2LXCP_ON_CAN a2LXCP_ON_CAN = (item as A2LXCP_ON_CAN);
-						checkCANId(item, a2LXCP_ON_CAN.CANIDCmd);
-						checkCANId(item, a2LXCP_ON_CAN.CANIDResp);
-						checkCANId(item, a2LXCP_ON_CAN.CANIDBroadcast);
+						A2LXCP_ON_CAN xcpOnCan = (node as A2LXCP_ON_CAN);
+						checkCANId(node, xcpOnCan.CANIDCmd);
+						checkCANId(node, xcpOnCan.CANIDResp);
+						checkCANId(node, xcpOnCan.CANIDBroadcast);
 					}
-					else if (item is A2LXCP_DAQ_LIST_CAN_ID)
+					else if (node is A2LXCP_DAQ_LIST_CAN_ID)
 					{
-						checkCANId(item, (item as A2LXCP_DAQ_LIST_CAN_ID).CANId);
+						checkCANId(node, (node as A2LXCP_DAQ_LIST_CAN_ID).CANId);
 					}
-					else if (item is A2LCCP_TP_BLOB)
+					else if (node is A2LCCP_TP_BLOB)
 					{
-						A2LCCP_TP_BLOB aLCCP_TP_BLOB = (item as A2LCCP_TP_BLOB);
-						checkCANId(item, aLCCP_TP_BLOB.CANIDCmd);
-						checkCANId(item, aLCCP_TP_BLOB.CANIDResp);
+						A2LCCP_TP_BLOB tpBlob = (node as A2LCCP_TP_BLOB);
+						checkCANId(node, tpBlob.CANIDCmd);
+						checkCANId(node, tpBlob.CANIDResp);
 					}
-					else if (item is A2LCCP_QP_BLOB)
+					else if (node is A2LCCP_QP_BLOB)
 					{
-						checkCANId(item, (item as A2LCCP_QP_BLOB).CANId);
+						checkCANId(node, (node as A2LCCP_QP_BLOB).CANId);
 					}
-					else if (item is A2LRECORD_LAYOUT_REF)
+					else if (node is A2LRECORD_LAYOUT_REF)
 					{
-						A2LRECORD_LAYOUT_REF aLRECORD_LAYOUT_REF = (item as A2LRECORD_LAYOUT_REF);
-						A2LRECORD_LAYOUT refRecordLayout2 = aLRECORD_LAYOUT_REF.RefRecordLayout;
+						A2LRECORD_LAYOUT_REF recordLayoutRef = (node as A2LRECORD_LAYOUT_REF);
+						A2LRECORD_LAYOUT refRecordLayout2 = recordLayoutRef.RefRecordLayout;
 						if (refRecordLayout2 == null)
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(aLRECORD_LAYOUT_REF, MessageType.Error, string.Format(Properties.Resources.strMissingRecordLayout, aLRECORD_LAYOUT_REF.RecordLayout)));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(recordLayoutRef, MessageType.Error, string.Format(Properties.Resources.strMissingRecordLayout, recordLayoutRef.RecordLayout)));
 						}
-						A2LCHARACTERISTIC a2LCHARACTERISTIC = item as A2LCHARACTERISTIC;
-						if (a2LCHARACTERISTIC != null)
+						A2LCHARACTERISTIC characteristic = node as A2LCHARACTERISTIC;
+						if (characteristic != null)
 						{
 							if (refRecordLayout2 != null && refRecordLayout2.FncValues == null)
 							{
 								onParserMessage(new bravelia.Helpers.ParserEventArgs(refRecordLayout2, MessageType.Error, Properties.Resources.strMissingFncValuesInRecordLayout));
 							}
-							if (a2LCHARACTERISTIC.UpperLimitEx < a2LCHARACTERISTIC.UpperLimit)
+							if (characteristic.UpperLimitEx < characteristic.UpperLimit)
 							{
-								onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Warning, string.Format(Properties.Resources.strUpperLimitViolation, a2LCHARACTERISTIC.ToString())));
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(characteristic, MessageType.Warning, string.Format(Properties.Resources.strUpperLimitViolation, characteristic.ToString())));
 							}
-							if (a2LCHARACTERISTIC.LowerLimitEx > a2LCHARACTERISTIC.LowerLimit)
+							if (characteristic.LowerLimitEx > characteristic.LowerLimit)
 							{
-								onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Warning, string.Format(Properties.Resources.strLowerLimitViolation, a2LCHARACTERISTIC.ToString())));
+								onParserMessage(new bravelia.Helpers.ParserEventArgs(characteristic, MessageType.Warning, string.Format(Properties.Resources.strLowerLimitViolation, characteristic.ToString())));
 							}
-							List<A2LAXIS_DESCR> nodeList = a2LCHARACTERISTIC.getNodeList<A2LAXIS_DESCR>(false);
-							switch (a2LCHARACTERISTIC.CharType)
+							List<A2LAXIS_DESCR> nodeList = characteristic.getNodeList<A2LAXIS_DESCR>(false);
+							switch (characteristic.CharType)
 							{
 								case CHAR_TYPE.VAL_BLK:
 								case CHAR_TYPE.ASCII:
-									if (a2LCHARACTERISTIC.Number == 0 && a2LCHARACTERISTIC.MatrixDim == null)
+									if (characteristic.Number == 0 && characteristic.MatrixDim == null)
 									{
-										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingCountElements, a2LCHARACTERISTIC.ToString())));
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(characteristic, MessageType.Error, string.Format(Properties.Resources.strMissingCountElements, characteristic.ToString())));
 									}
 									break;
 								case CHAR_TYPE.CURVE:
 									if (nodeList.Count != 1)
 									{
-										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(characteristic, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, characteristic.ToString())));
 									}
 									break;
 								case CHAR_TYPE.MAP:
 									if (nodeList.Count != 2)
 									{
-										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(characteristic, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, characteristic.ToString())));
 									}
 									break;
 								case CHAR_TYPE.CUBOID:
 									if (nodeList.Count != 3)
 									{
-										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(characteristic, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, characteristic.ToString())));
 									}
 									break;
 								case CHAR_TYPE.CUBE_4:
 									if (nodeList.Count != 4)
 									{
-										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(characteristic, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, characteristic.ToString())));
 									}
 									break;
 								case CHAR_TYPE.CUBE_5:
 									if (nodeList.Count != 5)
 									{
-										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LCHARACTERISTIC, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, a2LCHARACTERISTIC.ToString())));
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(characteristic, MessageType.Error, string.Format(Properties.Resources.strMissingAxisDesc, characteristic.ToString())));
 									}
 									break;
 							}
@@ -1432,49 +1432,49 @@ namespace bravelia.ASAP2
 								{
 									if (nodeList[i].AxisType == AXIS_TYPE.STD_AXIS && refRecordLayout2.AxisPts[i] == null)
 									{
-										string text;
+										string axisName;
 										A2LRECORD_LAYOUT a2LRECORD_LAYOUT = refRecordLayout2;
 										MessageType messageType = MessageType.Error;
 										string strMissingAxisLayout = Properties.Resources.strMissingAxisLayout;
 										switch (i)
 										{
 											case 0:
-												text = "X";
+												axisName = "X";
 												break;
 											case 1:
-												text = "Y";
+												axisName = "Y";
 												break;
 											case 2:
-												text = "Z";
+												axisName = "Z";
 												break;
 											case 3:
-												text = "4";
+												axisName = "4";
 												break;
 											default:
-												text = "5";
+												axisName = "5";
 												break;
 										}
-										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LRECORD_LAYOUT, messageType, string.Format(strMissingAxisLayout, text)));
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LRECORD_LAYOUT, messageType, string.Format(strMissingAxisLayout, axisName)));
 									}
 								}
 							}
 						}
 					}
-					else if (item is A2LSTRUCTURE_COMPONENT)
+					else if (node is A2LSTRUCTURE_COMPONENT)
 					{
-						A2LSTRUCTURE_COMPONENT a2LSTRUCTURE_COMPONENT = item as A2LSTRUCTURE_COMPONENT;
-						if (a2LSTRUCTURE_COMPONENT.RefTypedef == null)
+						A2LSTRUCTURE_COMPONENT structureComponent = node as A2LSTRUCTURE_COMPONENT;
+						if (structureComponent.RefTypedef == null)
 						{
-							onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LSTRUCTURE_COMPONENT, MessageType.Error, string.Format(Properties.Resources.strMissingTypedef, a2LSTRUCTURE_COMPONENT.TypedefName)));
+							onParserMessage(new bravelia.Helpers.ParserEventArgs(structureComponent, MessageType.Error, string.Format(Properties.Resources.strMissingTypedef, structureComponent.TypedefName)));
 						}
 					}
 				}
 				catch (ArgumentNullException ex2)
 				{
-					onParserMessage(new bravelia.Helpers.ParserEventArgs(item, MessageType.Error, string.Format(Properties.Resources.strNullArgumentErr, ex2.Message)));
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, string.Format(Properties.Resources.strNullArgumentErr, ex2.Message)));
 				}
 			}
-			onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Info, string.Format(Properties.Resources.strNodeCompletedMsg, num, (TimeBase.Elapsed - elapsed).TotalMilliseconds)));
+			onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Info, string.Format(Properties.Resources.strNodeCompletedMsg, nodeCount, (TimeBase.Elapsed - elapsed).TotalMilliseconds)));
 		}
 
 		private void checkVariantCoding(A2LVARIANT_CODING variantCoding)
