@@ -1433,9 +1433,6 @@ namespace bravelia.ASAP2
 									if (nodeList[i].AxisType == AXIS_TYPE.STD_AXIS && refRecordLayout2.AxisPts[i] == null)
 									{
 										string axisName;
-										A2LRECORD_LAYOUT a2LRECORD_LAYOUT = refRecordLayout2;
-										MessageType messageType = MessageType.Error;
-										string strMissingAxisLayout = Properties.Resources.strMissingAxisLayout;
 										switch (i)
 										{
 											case 0:
@@ -1454,7 +1451,7 @@ namespace bravelia.ASAP2
 												axisName = "5";
 												break;
 										}
-										onParserMessage(new bravelia.Helpers.ParserEventArgs(a2LRECORD_LAYOUT, messageType, string.Format(strMissingAxisLayout, axisName)));
+										onParserMessage(new bravelia.Helpers.ParserEventArgs(refRecordLayout2, MessageType.Error, string.Format(Properties.Resources.strMissingAxisLayout, axisName)));
 									}
 								}
 							}
