@@ -1476,44 +1476,44 @@ namespace bravelia.ASAP2
 
 		private void checkVariantCoding(A2LVARIANT_CODING variantCoding)
 		{
-			Dictionary<string, A2LVAR_CRITERION> dictionary = new Dictionary<string, A2LVAR_CRITERION>();
-			foreach (A2LVAR_CRITERION item2 in variantCoding.enumChildNodes<A2LVAR_CRITERION>())
+			Dictionary<string, A2LVAR_CRITERION> criteria = new Dictionary<string, A2LVAR_CRITERION>();
+			foreach (A2LVAR_CRITERION criterion in variantCoding.enumChildNodes<A2LVAR_CRITERION>())
 			{
-				dictionary[item2.Name] = item2;
-				if (!string.IsNullOrEmpty(item2.VarSelectionCharacteristic) && item2.RefVarSelectionCharacteristic == null)
+				criteria[criterion.Name] = criterion;
+				if (!string.IsNullOrEmpty(criterion.VarSelectionCharacteristic) && criterion.RefVarSelectionCharacteristic == null)
 				{
-					onParserMessage(new bravelia.Helpers.ParserEventArgs(item2, MessageType.Warning, string.Format(Properties.Resources.strMissingVarSelectionCharacteristic, item2.VarSelectionCharacteristic)));
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(criterion, MessageType.Warning, string.Format(Properties.Resources.strMissingVarSelectionCharacteristic, criterion.VarSelectionCharacteristic)));
 				}
-				if (!string.IsNullOrEmpty(item2.VarMeasurement) && item2.RefVarMeasurement == null)
+				if (!string.IsNullOrEmpty(criterion.VarMeasurement) && criterion.RefVarMeasurement == null)
 				{
-					onParserMessage(new bravelia.Helpers.ParserEventArgs(item2, MessageType.Warning, string.Format(Properties.Resources.strMissingVarMeasurement, item2.VarMeasurement)));
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(criterion, MessageType.Warning, string.Format(Properties.Resources.strMissingVarMeasurement, criterion.VarMeasurement)));
 				}
-				if (item2.RefVarMeasurement != null && item2.RefVarSelectionCharacteristic != null)
+				if (criterion.RefVarMeasurement != null && criterion.RefVarSelectionCharacteristic != null)
 				{
-					onParserMessage(new bravelia.Helpers.ParserEventArgs(item2, MessageType.Warning, string.Format(Properties.Resources.strVarMeasurementSelection, item2.VarMeasurement, item2.VarSelectionCharacteristic)));
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(criterion, MessageType.Warning, string.Format(Properties.Resources.strVarMeasurementSelection, criterion.VarMeasurement, criterion.VarSelectionCharacteristic)));
 				}
 			}
-			foreach (A2LVAR_CHARACTERISTIC nodeList in variantCoding.getNodeList<A2LVAR_CHARACTERISTIC>(false))
+			foreach (A2LVAR_CHARACTERISTIC varCharacteristic in variantCoding.getNodeList<A2LVAR_CHARACTERISTIC>(false))
 			{
-				if (!mProject.CharDict.ContainsKey(nodeList.Name))
+				if (!mProject.CharDict.ContainsKey(varCharacteristic.Name))
 				{
-					onParserMessage(new bravelia.Helpers.ParserEventArgs(nodeList, MessageType.Error, string.Format(Properties.Resources.strMissingVarCharacteristic, nodeList.Name)));
+					onParserMessage(new bravelia.Helpers.ParserEventArgs(varCharacteristic, MessageType.Error, string.Format(Properties.Resources.strMissingVarCharacteristic, varCharacteristic.Name)));
 				}
-				foreach (string criterionValue in nodeList.CriterionValues)
+				foreach (string criterionValue in varCharacteristic.CriterionValues)
 				{
-					if (!dictionary.ContainsKey(criterionValue))
+					if (!criteria.ContainsKey(criterionValue))
 					{
-						onParserMessage(new bravelia.Helpers.ParserEventArgs(nodeList, MessageType.Error, string.Format(Properties.Resources.strMissingCriterion, criterionValue)));
+						onParserMessage(new bravelia.Helpers.ParserEventArgs(varCharacteristic, MessageType.Error, string.Format(Properties.Resources.strMissingCriterion, criterionValue)));
 					}
 				}
 			}
-			foreach (A2LVAR_FORBIDDEN_COMB item3 in variantCoding.enumChildNodes<A2LVAR_FORBIDDEN_COMB>())
+			foreach (A2LVAR_FORBIDDEN_COMB forbiddenComb in variantCoding.enumChildNodes<A2LVAR_FORBIDDEN_COMB>())
 			{
-				foreach (KeyValuePair<string, string> forbiddenDict in item3.ForbiddenDict)
+				foreach (KeyValuePair<string, string> forbiddenDict in forbiddenComb.ForbiddenDict)
 				{
-					if (!dictionary.TryGetValue(forbiddenDict.Key, out A2LVAR_CRITERION value))
+					if (!criteria.TryGetValue(forbiddenDict.Key, out A2LVAR_CRITERION value))
 					{
-						onParserMessage(new bravelia.Helpers.ParserEventArgs(item3, MessageType.Error, string.Format(Properties.Resources.strMissingCriterion, forbiddenDict.Key)));
+						onParserMessage(new bravelia.Helpers.ParserEventArgs(forbiddenComb, MessageType.Error, string.Format(Properties.Resources.strMissingCriterion, forbiddenDict.Key)));
 					}
 					else if (!value.CriterionValues.Contains(forbiddenDict.Value))
 					{
@@ -1527,9 +1527,9 @@ namespace bravelia.ASAP2
 		{
 			if (canId != uint.MaxValue)
 			{
-				bool flag = (canId & 0x80000000u) != 0;
-				uint num = canId & 0x1FFFFFFFu;
-				if (!flag && num > 2047)
+				bool isExtended = (canId & 0x80000000u) != 0;
+				uint rawId = canId & 0x1FFFFFFFu;
+				if (!isExtended && rawId > 2047)
 				{
 					onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, string.Format(Properties.Resources.strWrongExtCANIdDef, canId)));
 				}
@@ -1538,8 +1538,8 @@ namespace bravelia.ASAP2
 
 		private bool finishParsing(int lines, uint elapsedMs)
 		{
-			bool num = mProject != null && lines > 0;
-			if (!num)
+			bool isValid = mProject != null && lines > 0;
+			if (!isValid)
 			{
 				onParserMessage(new bravelia.Helpers.ParserEventArgs(null, MessageType.Error, Properties.Resources.strNotAnA2LFile));
 			}
@@ -1569,7 +1569,7 @@ namespace bravelia.ASAP2
 				mProject.FormulaDict = new A2LFormulaDict(StrictParsing);
 			}
 			onParserMessage(new bravelia.Helpers.ParserEventArgs(mProject, MessageType.Info, string.Format(Properties.Resources.strParsingCompleted, (mMajorVersion > -1) ? $"{mMajorVersion}.{mMinorVersion}" : "Unknown", lines, mChildren, elapsedMs)));
-			return num;
+			return isValid;
 		}
 
 		private void throwNonCompliant(string message)
@@ -1585,22 +1585,22 @@ namespace bravelia.ASAP2
 
 		internal static int[] parseIntArray(ref int index, ref List<string> parameters)
 		{
-			List<int> list = new List<int>();
+			List<int> values = new List<int>();
 			long result = 0;
-			while (list.Count < 5 && index < parameters.Count)
+			while (values.Count < 5 && index < parameters.Count)
 			{
 				if (!parameters[index].tryParse2IntVal(out result))
 				{
 					break;
 				}
-				list.Add((int)result);
+				values.Add((int)result);
 				index++;
 			}
-			if (list.Count == 0)
+			if (values.Count == 0)
 			{
 				return null;
 			}
-			return list.ToArray();
+			return values.ToArray();
 		}
 
 		private static bool isValidIdentifier(string name)
