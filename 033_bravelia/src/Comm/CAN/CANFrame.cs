@@ -56,7 +56,7 @@ namespace bravelia.Comm.CAN
 		
 		public uint  RawID => ID & 0x7FFFFFFFu;
 
-		public bool IsExtendedID => (ID & 0x80000000u) != 0;
+		public bool IsExtendedID => (ID & CANProvider.CAN_EXT_FLAG) != 0;
 
 		public override string toCSV()
 		{
@@ -88,7 +88,7 @@ namespace bravelia.Comm.CAN
 		{
 			// Fixed bit overhead plus 8 bits per data byte: 0x40 for extended IDs, 0x2C for
 			// standard, so 8 standard bytes give 44 + 64 = 108.
-			return ((canID & 0x80000000u) > 0 ? 0x40 : 0x2C) + data.Length * 8;
+			return ((canID & CANProvider.CAN_EXT_FLAG) > 0 ? 0x40 : 0x2C) + data.Length * 8;
 		}
 	}
 }
