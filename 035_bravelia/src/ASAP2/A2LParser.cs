@@ -1527,9 +1527,9 @@ namespace bravelia.ASAP2
 		{
 			if (canId != uint.MaxValue)
 			{
-				bool isExtended = (canId & 0x80000000u) != 0;
-				uint rawId = canId & 0x1FFFFFFFu;
-				if (!isExtended && rawId > 2047)
+				bool isExtended = (canId & bravelia.Comm.CAN.CANProvider.CAN_EXT_FLAG) != 0;
+				uint rawId = canId & bravelia.Comm.CAN.CANProvider.CAN_EXT_ID_MASK;
+				if (!isExtended && rawId > bravelia.Comm.CAN.CANProvider.CAN_STD_ID_MASK)
 				{
 					onParserMessage(new bravelia.Helpers.ParserEventArgs(node, MessageType.Error, string.Format(Properties.Resources.strWrongExtCANIdDef, canId)));
 				}
