@@ -73,11 +73,11 @@ namespace bravelia.ASAP2.XCP
 
         internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = getContextIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
             // All three values go on one line in hex, separated by spaces, in the order
             // ParseParameter reads them back.
-            writeValue(wr, text, null, toHex(SrcAddress) + " " + toHex(DstAddress) + " " + toHex(Length));
+            writeValue(wr, indent, null, toHex(SrcAddress) + " " + toHex(DstAddress) + " " + toHex(Length));
             base.writeNode(wr, major, minor, filteredNodes);
         }
 
@@ -88,12 +88,12 @@ namespace bravelia.ASAP2.XCP
 
         internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            int num = startIndex;
+            int index = startIndex;
             // Exactly three tokens are expected. Fewer than three makes the list indexer throw
             // ArgumentOutOfRangeException.
-            SrcAddress = (uint)parameterList[num++].parse2IntVal();
-            DstAddress = (uint)parameterList[num++].parse2IntVal();
-            Length = (uint)parameterList[num++].parse2IntVal();
+            SrcAddress = (uint)parameterList[index++].parse2IntVal();
+            DstAddress = (uint)parameterList[index++].parse2IntVal();
+            Length = (uint)parameterList[index++].parse2IntVal();
             return true;
         }
     }

@@ -101,25 +101,25 @@ namespace bravelia.ASAP2.XCP
 
         internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = getContextIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
             // Enum value 0 counts as "not set" and produces no checksum token.
             if (CheckSum != 0)
             {
-                writeValue(wr, text, null, "XCP_" + CheckSum);
+                writeValue(wr, indent, null, "XCP_" + CheckSum);
             }
             if (MaxBlockSize < uint.MaxValue)
             {
-                writeValue(wr, text, "MAX_BLOCK_SIZE", toHex(MaxBlockSize));
+                writeValue(wr, indent, "MAX_BLOCK_SIZE", toHex(MaxBlockSize));
             }
             if (!string.IsNullOrEmpty(ExternalFunction))
             {
-                write(wr, text, true, A2LC_EXTERNAL_FUNCTION, ExternalFunction);
+                write(wr, indent, true, A2LC_EXTERNAL_FUNCTION, ExternalFunction);
             }
             // 0 means no alignment requirement and is left out.
             if (MTABlockSizeAlign > 0)
             {
-                write(wr, text, true, A2LC_MTA_BLOCK_SIZE_ALIGN, MTABlockSizeAlign.ToString());
+                write(wr, indent, true, A2LC_MTA_BLOCK_SIZE_ALIGN, MTABlockSizeAlign.ToString());
             }
             base.writeNode(wr, major, minor, filteredNodes);
         }
@@ -132,34 +132,34 @@ namespace bravelia.ASAP2.XCP
 
         internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            int num = startIndex;
-            while (num < parameterList.Count)
+            int index = startIndex;
+            while (index < parameterList.Count)
             {
                 // Tokens are told apart by their first three characters, and tokens with an
                 // unknown prefix are skipped one at a time. A token shorter than three characters
                 // makes Substring throw.
-                switch (parameterList[num++].Substring(0, 3))
+                switch (parameterList[index++].Substring(0, 3))
                 {
                     case A2LC_XCP:
                     {
                         // Removes the four-character "XCP_" prefix that Write adds before the
                         // checksum type name.
-                        CheckSum = parameterList[num - 1].Substring(4, parameterList[num - 1].Length - 4).parseEnum<ChecksumType>(parser, this, false);
+                        CheckSum = parameterList[index - 1].Substring(4, parameterList[index - 1].Length - 4).parseEnum<ChecksumType>(parser, this, false);
                         break;
                     }
                     // The MAX, EXT/DLL and MTA keywords take the following token as their value,
                     // so the index moves past two tokens.
                     case "MAX":
-                        MaxBlockSize = Math.Min((uint)parameterList[num++].parse2IntVal(), uint.MaxValue);
+                        MaxBlockSize = Math.Min((uint)parameterList[index++].parse2IntVal(), uint.MaxValue);
                         break;
                     case "EXT":
                     // Both prefixes fill ExternalFunction, but Write only ever emits the
                     // A2LC_EXTERNAL_FUNCTION keyword.
                     case "DLL":
-                        ExternalFunction = parameterList[num++];
+                        ExternalFunction = parameterList[index++];
                         break;
                     case "MTA":
-                        MTABlockSizeAlign = Math.Min((ushort)parameterList[num++].parse2IntVal(), (ushort)65535);
+                        MTABlockSizeAlign = Math.Min((ushort)parameterList[index++].parse2IntVal(), (ushort)65535);
                         break;
                 }
             }

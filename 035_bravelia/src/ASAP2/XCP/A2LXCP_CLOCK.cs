@@ -142,7 +142,7 @@ namespace bravelia.ASAP2.XCP
 
         internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = getContextIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
             StringBuilder stringBuilder = new StringBuilder();
             byte[] array = UUID;
@@ -155,14 +155,14 @@ namespace bravelia.ASAP2.XCP
             // Drops the trailing space. UUID must be non-null and non-empty here, because an empty
             // builder makes Remove(-1, 1) throw.
             stringBuilder.Remove(stringBuilder.Length - 1, 1);
-            writeValue(wr, text, null, stringBuilder.ToString());
+            writeValue(wr, indent, null, stringBuilder.ToString());
             // The values after the UUID must stay in the order ParseParameter reads them.
-            writeValue(wr, text, null, Mode.ToString());
-            writeValue(wr, text, null, Readability.ToString());
-            writeValue(wr, text, null, Feature.ToString());
-            writeValue(wr, text, null, Quality.ToString());
-            writeValue(wr, text, null, MaxTimestmampValueBeforeWraparound.ToString());
-            writeValue(wr, text, null, Epoch.ToString());
+            writeValue(wr, indent, null, Mode.ToString());
+            writeValue(wr, indent, null, Readability.ToString());
+            writeValue(wr, indent, null, Feature.ToString());
+            writeValue(wr, indent, null, Quality.ToString());
+            writeValue(wr, indent, null, MaxTimestmampValueBeforeWraparound.ToString());
+            writeValue(wr, indent, null, Epoch.ToString());
             base.writeNode(wr, major, minor, filteredNodes);
         }
 
@@ -173,19 +173,19 @@ namespace bravelia.ASAP2.XCP
 
         internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            int num = startIndex;
+            int index = startIndex;
             for (int i = 0; i < UUID.Length; i++)
             {
-                UUID[i] = Math.Min((byte)parameterList[num++].parse2IntVal(), (byte)255);
+                UUID[i] = Math.Min((byte)parameterList[index++].parse2IntVal(), (byte)255);
             }
             // After the UUID bytes, the remaining six tokens are read strictly by position with no
             // keywords, so a missing or extra token shifts every later field.
-            Mode = parameterList[num++].parseEnum<XCP_CLOCK_MODE>(parser, this, false);
-            Readability = parameterList[num++].parseEnum<XCP_CLOCK_READABILITY>(parser, this, false);
-            Feature = parameterList[num++].parseEnum<XCP_CLOCK_SYNC_FEATURE>(parser, this, false);
-            Quality = Math.Min((byte)parameterList[num++].parse2IntVal(), (byte)255);
-            MaxTimestmampValueBeforeWraparound = (ulong)parameterList[num++].parse2IntVal();
-            Epoch = parameterList[num++].parseEnum<XCP_CLOCK_EPOCH>(parser, this, false);
+            Mode = parameterList[index++].parseEnum<XCP_CLOCK_MODE>(parser, this, false);
+            Readability = parameterList[index++].parseEnum<XCP_CLOCK_READABILITY>(parser, this, false);
+            Feature = parameterList[index++].parseEnum<XCP_CLOCK_SYNC_FEATURE>(parser, this, false);
+            Quality = Math.Min((byte)parameterList[index++].parse2IntVal(), (byte)255);
+            MaxTimestmampValueBeforeWraparound = (ulong)parameterList[index++].parse2IntVal();
+            Epoch = parameterList[index++].parseEnum<XCP_CLOCK_EPOCH>(parser, this, false);
             return true;
         }
     }

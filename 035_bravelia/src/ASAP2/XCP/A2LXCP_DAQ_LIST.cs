@@ -185,30 +185,30 @@ namespace bravelia.ASAP2.XCP
 
         internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = getContextIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
-            writeValue(wr, text, null, DAQNo.ToString());
+            writeValue(wr, indent, null, DAQNo.ToString());
             // List type 0 is treated as the default and is not written.
             if (DAQListType != 0)
             {
-                writeValue(wr, text, A2LC_DAQ_LIST_TYPE, DAQListType.ToString());
+                writeValue(wr, indent, A2LC_DAQ_LIST_TYPE, DAQListType.ToString());
             }
             // MAX_ODT and MAX_ODT_ENTRIES are always written, even when they are 0.
-            writeValue(wr, text, A2LC_MAX_ODT, MaxODT.ToString());
-            writeValue(wr, text, A2LC_MAX_ODT_ENTRIES, MaxODTEntries.ToString());
+            writeValue(wr, indent, A2LC_MAX_ODT, MaxODT.ToString());
+            writeValue(wr, indent, A2LC_MAX_ODT_ENTRIES, MaxODTEntries.ToString());
             if (EventFixed != ushort.MaxValue)
             {
-                writeValue(wr, text, A2LC_EVENT_FIXED, EventFixed.ToString());
+                writeValue(wr, indent, A2LC_EVENT_FIXED, EventFixed.ToString());
             }
             // FIRST_PID is written in hex and only when it is above 0, which matches its
             // DefaultValue of 0.
             if (FirstPID > 0)
             {
-                writeValue(wr, text, A2LC_FIRST_PID, toHex(FirstPID));
+                writeValue(wr, indent, A2LC_FIRST_PID, toHex(FirstPID));
             }
             if (PackedModeSupported)
             {
-                writeValue(wr, text, null, A2LC_PACKED_MODE_SUPPORTED);
+                writeValue(wr, indent, null, A2LC_PACKED_MODE_SUPPORTED);
             }
             base.writeNode(wr, major, minor, filteredNodes);
         }
@@ -230,32 +230,32 @@ namespace bravelia.ASAP2.XCP
 
         internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            int num = startIndex;
+            int index = startIndex;
             // The first token is always the list number. The rest are keyword/value pairs or flags
             // in any order, and unknown tokens are skipped one at a time.
-            DAQNo = (ushort)parameterList[num++].parse2IntVal();
-            while (num < parameterList.Count)
+            DAQNo = (ushort)parameterList[index++].parse2IntVal();
+            while (index < parameterList.Count)
             {
-                switch (parameterList[num++])
+                switch (parameterList[index++])
                 {
                     case A2LC_DAQ_LIST_TYPE:
-                        DAQListType = parameterList[num++].parseEnum<XCP_DAQ_LIST_TYPE>(parser, this, false);
+                        DAQListType = parameterList[index++].parseEnum<XCP_DAQ_LIST_TYPE>(parser, this, false);
                         break;
                     case A2LC_MAX_ODT:
                         // Values above 255 are clamped, e.g. 300 becomes 255. The same applies to
                         // MAX_ODT_ENTRIES and FIRST_PID.
-                        MaxODT = (byte)Math.Min(parameterList[num++].parse2IntVal(), 255);
+                        MaxODT = (byte)Math.Min(parameterList[index++].parse2IntVal(), 255);
                         break;
                     case A2LC_MAX_ODT_ENTRIES:
-                        MaxODTEntries = (byte)Math.Min(parameterList[num++].parse2IntVal(), 255);
+                        MaxODTEntries = (byte)Math.Min(parameterList[index++].parse2IntVal(), 255);
                         break;
                     case A2LC_EVENT_FIXED:
                         // An explicit EVENT_FIXED of 0xFFFF cannot be told apart from having no
                         // fixed event, so that list is treated as cyclic.
-                        EventFixed = (ushort)parameterList[num++].parse2IntVal();
+                        EventFixed = (ushort)parameterList[index++].parse2IntVal();
                         break;
                     case A2LC_FIRST_PID:
-                        FirstPID = (byte)Math.Min(parameterList[num++].parse2IntVal(), 255);
+                        FirstPID = (byte)Math.Min(parameterList[index++].parse2IntVal(), 255);
                         break;
                     // PACKED_MODE_SUPPORTED is a bare flag with no value token.
                     case A2LC_PACKED_MODE_SUPPORTED:

@@ -96,12 +96,12 @@ namespace bravelia.ASAP2.XCP
         {
             // Write and ParseParameter use the same fixed value order and the same token prefixes,
             // so a change to one must be matched in the other.
-            string text = getContextIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
-            writeValue(wr, text, null, toHex(PageNo));
-            writeValue(wr, text, null, "ECU_ACCESS_" + AccessECU);
-            writeValue(wr, text, null, "XCP_READ_ACCESS_" + AccessRead);
-            writeValue(wr, text, null, "XCP_WRITE_ACCESS_" + AccessWrite);
+            writeValue(wr, indent, null, toHex(PageNo));
+            writeValue(wr, indent, null, "ECU_ACCESS_" + AccessECU);
+            writeValue(wr, indent, null, "XCP_READ_ACCESS_" + AccessRead);
+            writeValue(wr, indent, null, "XCP_WRITE_ACCESS_" + AccessWrite);
             base.writeNode(wr, major, minor, filteredNodes);
         }
 
@@ -112,17 +112,17 @@ namespace bravelia.ASAP2.XCP
 
         internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            int num = startIndex;
+            int index = startIndex;
             // Page numbers above 255 are clamped to 255 instead of wrapping, e.g. 300 is stored as
             // 255.
-            PageNo = (byte)Math.Min(parameterList[num++].parse2IntVal(), 255);
+            PageNo = (byte)Math.Min(parameterList[index++].parse2IntVal(), 255);
             // Skips the 11-character "ECU_ACCESS_" prefix that Write puts in front of the enum
             // name. A shorter token throws ArgumentOutOfRangeException.
-            AccessECU = parameterList[num++].Substring(11).parseEnum<XCP_ECU_ACCESS>(parser, this, false);
+            AccessECU = parameterList[index++].Substring(11).parseEnum<XCP_ECU_ACCESS>(parser, this, false);
             // Skips the 16-character "XCP_READ_ACCESS_" prefix written by Write.
-            AccessRead = parameterList[num++].Substring(16).parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
+            AccessRead = parameterList[index++].Substring(16).parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
             // Skips the 17-character "XCP_WRITE_ACCESS_" prefix written by Write.
-            AccessWrite = parameterList[num++].Substring(17).parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
+            AccessWrite = parameterList[index++].Substring(17).parseEnum<XCP_READ_WRITE_ACCESS>(parser, this, false);
             return true;
         }
     }

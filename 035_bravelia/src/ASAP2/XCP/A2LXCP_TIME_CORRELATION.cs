@@ -37,10 +37,10 @@ namespace bravelia.ASAP2.XCP
 
         internal override void writeNode(StreamWriter wr, int major, int minor, HashSet<string> filteredNodes)
         {
-            string text = getContextIndent(this, true);
+            string indent = getContextIndent(this, true);
             wr.WriteLine();
             // The keyword is always written, even for the default enum value.
-            writeValue(wr, text, A2LC_DAQ_TIMESTAMPS_RELATE_TO, TimestampsRelateTo.ToString());
+            writeValue(wr, indent, A2LC_DAQ_TIMESTAMPS_RELATE_TO, TimestampsRelateTo.ToString());
             base.writeNode(wr, major, minor, filteredNodes);
         }
 
@@ -51,15 +51,15 @@ namespace bravelia.ASAP2.XCP
 
         internal override bool parseParameterList(A2LParser parser, ref List<string> parameterList, int startIndex)
         {
-            int num = startIndex;
+            int index = startIndex;
             // Stopping one token before the end guarantees that a value follows a matched keyword.
             // A keyword in the last position is ignored, and if the keyword is repeated the last
             // value wins.
-            while (num < parameterList.Count - 1)
+            while (index < parameterList.Count - 1)
             {
-                if (parameterList[num++] == A2LC_DAQ_TIMESTAMPS_RELATE_TO)
+                if (parameterList[index++] == A2LC_DAQ_TIMESTAMPS_RELATE_TO)
                 {
-                    TimestampsRelateTo = parameterList[num++].parseEnum<XCP_TS_RELATION>(parser, this, false);
+                    TimestampsRelateTo = parameterList[index++].parseEnum<XCP_TS_RELATION>(parser, this, false);
                 }
             }
             return true;
