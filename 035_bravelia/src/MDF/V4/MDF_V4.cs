@@ -177,14 +177,14 @@ namespace bravelia.MDF.V4
         {
             if (string.IsNullOrEmpty(text)) return;
             bw.BaseStream.Position +=   (24 + Encoding.UTF8.GetByteCount(text) + 1); //write \0
-            long num = bw.BaseStream.Position % 8;
+            long misalignment = bw.BaseStream.Position % 8;
             if (forceAlign)
             {
-                bw.BaseStream.Position += (8 - num);
+                bw.BaseStream.Position += (8 - misalignment);
             }
             else
             {
-                bw.BaseStream.Position += num > 0 ? 8 - num : 0;
+                bw.BaseStream.Position += misalignment > 0 ? 8 - misalignment : 0;
             }
         }
     }
@@ -211,7 +211,7 @@ namespace bravelia.MDF.V4
 
         public sealed override long writeBlock(BinaryWriter bw, bool isLast = true)
         {
-            long num = base.writeBlock(bw);
+            long blockPosition = base.writeBlock(bw);
             switch (Id)
             {
                 case "MD":
@@ -233,9 +233,9 @@ namespace bravelia.MDF.V4
                     throw new NotSupportedException(Id);
             }
 
-            long num2 = bw.BaseStream.Position % 8;
-            bw.BaseStream.Position += 8 - num2;
-            return num;
+            long misalignment = bw.BaseStream.Position % 8;
+            bw.BaseStream.Position += 8 - misalignment;
+            return blockPosition;
         }
     }
     #endregion RDSD-BLOCK classes
@@ -323,12 +323,12 @@ namespace bravelia.MDF.V4
         {
             long position = bw.BaseStream.Position;
             bw.BaseStream.Position += BlockSize;
-            long num = 0;
+            long commentLink = 0;
             if (links == null)
             {
                 if (!string.IsNullOrEmpty(Comment))
                 {
-                    num = new TXBLOCKV4(Comment).writeBlock(bw);
+                    commentLink = new TXBLOCKV4(Comment).writeBlock(bw);
                 }
             }
             else
@@ -347,7 +347,7 @@ namespace bravelia.MDF.V4
                 }
                 else if (i == 1)
                 {
-                    bw.Write(num);
+                    bw.Write(commentLink);
                 }
                 else
                 {
@@ -388,7 +388,7 @@ namespace bravelia.MDF.V4
             chBlocks = new List<CHBLOCKV4>();
             readHeader(br);
 
-            long num = 0;
+            long firstChildLink = 0;
             long nameLink = 0;
             long commentLink = 0;
             for (int j = 0; j < links.Length; j++)
@@ -400,7 +400,7 @@ namespace bravelia.MDF.V4
                         chNext = link;
                         continue;
                     case 1:     // First sub CHBLOCK
-                        num = link;
+                        firstChildLink = link;
                         continue;
                     case 2:     // Name TXBLOCK
                         nameLink = link;
@@ -432,13 +432,13 @@ namespace bravelia.MDF.V4
             Comment = new TXBLOCKV4(br, commentLink).Text;
 
             // CHBLOCKs read:
-            long num2 = num;
-            while (num2 > 0)
+            long childLink = firstChildLink;
+            while (childLink > 0)
             {
-                br.BaseStream.Position = num2;
+                br.BaseStream.Position = childLink;
                 var block = new CHBLOCKV4(br);
                 CHBlocks.Add(block);
-                num2 = block.chNext; // Next CHBLOCK
+                childLink = block.chNext; // Next CHBLOCK
             }
         }
 
