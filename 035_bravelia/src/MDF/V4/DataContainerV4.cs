@@ -173,7 +173,7 @@ namespace bravelia.MDF.V4
             if (slices == null)
             {
                 slices = new List<Slice>();
-                long num = 0L;
+                long sliceStart = 0L;
                 foreach (BLOCKBASEV4 block in blocks)
                 {
                     if (block is DLBLOCKV4 dlid)
@@ -181,15 +181,15 @@ namespace bravelia.MDF.V4
                         var i = 0;
                         while (i < dlid.DataBlocks.Count)
                         {
-                            DTBLOCKV4 dTBLOCKV4 = (DTBLOCKV4)dlid.DataBlocks[i++];
-                            long num2 = num + dTBLOCKV4.Size - 1;
+                            DTBLOCKV4 dtBlock = (DTBLOCKV4)dlid.DataBlocks[i++];
+                            long sliceEnd = sliceStart + dtBlock.Size - 1;
                             slices.Add(new Slice
                             {
-                                Start = num,
-                                End = num2,
-                                DTBlock = dTBLOCKV4
+                                Start = sliceStart,
+                                End = sliceEnd,
+                                DTBlock = dtBlock
                             });
-                            num += dTBLOCKV4.Size;
+                            sliceStart += dtBlock.Size;
                         }
                     }
                 }
@@ -197,14 +197,14 @@ namespace bravelia.MDF.V4
                 // equal. A single-point search therefore finds the slice that contains the offset.
                 slices.Sort();
             }
-            var num1 = slices.BinarySearch(new Slice() { Start = offset, End = offset });
+            var sliceIndex = slices.BinarySearch(new Slice() { Start = offset, End = offset });
             // A negative result means no slice holds the offset. maxByteSize is then 0 and the
             // result is null.
-            if (num1 < 0)
+            if (sliceIndex < 0)
             {
                 return null;
             }
-            var slice = slices[num1];
+            var slice = slices[sliceIndex];
             maxByteSize = slice.End + 1L - offset;
             this.mBr.BaseStream.Position = slice.DTBlock.BasePosition + offset - slice.Start;
             return this.mBr;
@@ -212,13 +212,13 @@ namespace bravelia.MDF.V4
 
         /// <summary>
         /// Fills the buffer from offset. If the block there holds fewer bytes than the buffer, the
-        /// rest is taken from the following blocks in turn. When num is 0, nothing is read.
+        /// rest is taken from the following blocks in turn. When available is 0, nothing is read.
         /// </summary>
         void IDataContainer.readData(long offset, byte[] buffer)
         {
-            long num;
-            BinaryReader reader = getReader(offset, out num);
-            if (buffer.LongLength <= num)
+            long available;
+            BinaryReader reader = getReader(offset, out available);
+            if (buffer.LongLength <= available)
             {
                 if (reader != null)
                 {
@@ -226,22 +226,22 @@ namespace bravelia.MDF.V4
                     return;
                 }
             }
-            else if (num > 0L)
+            else if (available > 0L)
             {
                 if (reader != null)
                 {
-                    reader.Read(buffer, 0, (int)num);
+                    reader.Read(buffer, 0, (int)available);
                 }
-                int done = (int)num;
+                int done = (int)available;
                 while (done < buffer.Length)
                 {
-                    offset += num;
-                    BinaryReader reader2 = getReader(offset, out num);
-                    if (reader2 == null || num <= 0L)
+                    offset += available;
+                    BinaryReader reader2 = getReader(offset, out available);
+                    if (reader2 == null || available <= 0L)
                     {
                         break;
                     }
-                    int count = (int)Math.Min(num, (long)(buffer.Length - done));
+                    int count = (int)Math.Min(available, (long)(buffer.Length - done));
                     reader2.Read(buffer, done, count);
                     done += count;
                 }

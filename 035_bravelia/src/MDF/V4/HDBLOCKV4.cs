@@ -85,7 +85,7 @@ namespace bravelia.MDF.V4
             long dgLink = 0L;
             for (int i = 0; i < this.links.Length; i++)
             {
-                long num = this.links[i];
+                long link = this.links[i];
                 if (i != 0)
                 {
                     if (i != 1)
@@ -98,32 +98,32 @@ namespace bravelia.MDF.V4
                                 {
                                     if (i == 5)
                                     {
-                                        commentLink = num;
+                                        commentLink = link;
                                     }
                                 }
                                 else
                                 {
-                                    evLink = num;
+                                    evLink = link;
                                 }
                             }
                             else
                             {
-                                atLink = num;
+                                atLink = link;
                             }
                         }
                         else
                         {
-                            chLink = num;
+                            chLink = link;
                         }
                     }
                     else
                     {
-                        fhLink = num;
+                        fhLink = link;
                     }
                 }
                 else
                 {
-                    dgLink = num;
+                    dgLink = link;
                 }
             }
             // The data section follows the links in this order: 8-byte start time in nanoseconds,
