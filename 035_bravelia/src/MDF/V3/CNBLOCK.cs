@@ -99,12 +99,12 @@ namespace bravelia.MDF.V3
             }
             // Fixed 32-byte name field, always consumed in full so the following fields stay
             // aligned.
-            byte[] array = new byte[32];
-            br.Read(array, 0, array.Length);
-            this.Name = Common.getEncodedString(array, MDFReader.encodingFoundInIDBLOCK);
-            byte[] array2 = new byte[128];
-            br.Read(array2, 0, array2.Length);
-            this.description = Common.getEncodedString(array2, MDFReader.encodingFoundInIDBLOCK);
+            byte[] nameBytes = new byte[32];
+            br.Read(nameBytes, 0, nameBytes.Length);
+            this.Name = Common.getEncodedString(nameBytes, MDFReader.encodingFoundInIDBLOCK);
+            byte[] descriptionBytes = new byte[128];
+            br.Read(descriptionBytes, 0, descriptionBytes.Length);
+            this.description = Common.getEncodedString(descriptionBytes, MDFReader.encodingFoundInIDBLOCK);
             this.BitOffset = br.ReadUInt16();
             this.NoOfBits = (uint)br.ReadUInt16();
             this.signalType = CNBLOCK.toSignalType((DataType)br.ReadUInt16(), byteOrder);
@@ -564,13 +564,13 @@ namespace bravelia.MDF.V3
         /// </summary>
         long ICNBLOCK.getReadPosition(long recordIndex)
         {
-            long num = recordIndex * this.CGBlock.getRecordSize();
+            long position = recordIndex * this.CGBlock.getRecordSize();
             RecordIDType recordIDType = this.CGBlock.DGBlock.RecordIDType;
             if (recordIDType == RecordIDType.Before8Bit || recordIDType == RecordIDType.BeforeAndAfter8Bit)
             {
-                num += 1L;
+                position += 1L;
             }
-            return num;
+            return position;
         }
 
         /// <summary>

@@ -575,16 +575,16 @@ namespace bravelia.Symbols.ELF.DWARF
         internal static ulong readLEB128U(BinaryReader reader)
         {
             long value = 0L;
-            int num = 0;
+            int shift = 0;
             while (true)
             {
                 sbyte byteVal = (sbyte)reader.ReadByte();
-                value |= (long)(byteVal & 0x7f) << num;
+                value |= (long)(byteVal & 0x7f) << shift;
                 if ((byteVal & 0x80) == 0)
                 {
                     break;
                 }
-                num += 7;
+                shift += 7;
             }
             return (ulong)value;
         }
@@ -592,16 +592,16 @@ namespace bravelia.Symbols.ELF.DWARF
         internal static ulong readLEB128U(byte[] array, int ofs)
         {
             long value = 0L;
-            int num = 0;
+            int shift = 0;
             while (true)
             {
                 sbyte byteVal = (sbyte)array[ofs++];
-                value |= (long)(byteVal & 0x7f) << num;
+                value |= (long)(byteVal & 0x7f) << shift;
                 if ((byteVal & 0x80) == 0)
                 {
                     break;
                 }
-                num += 7;
+                shift += 7;
             }
             return (ulong)value;
         }
@@ -609,17 +609,17 @@ namespace bravelia.Symbols.ELF.DWARF
         private static long readLEB128S(BinaryReader reader)
         {
             long value = 0L;
-            int num = 0;
+            int shift = 0;
             sbyte byteVal;
             do
             {
                 byteVal = (sbyte)reader.ReadByte();
-                value |= (long)(byteVal & 0x7f) << num;
-                num += 7;
+                value |= (long)(byteVal & 0x7f) << shift;
+                shift += 7;
             } while ((byteVal & 0x80) != 0);
-            if ((byteVal & 0x40) != 0 && num < 64)
+            if ((byteVal & 0x40) != 0 && shift < 64)
             {
-                value |= -(1L << num);
+                value |= -(1L << shift);
             }
             return value;
         }
