@@ -98,7 +98,7 @@ namespace bravelia.ASAP2.Values
                 // text written here reads back with the same code page.
                 using (var sw = new StreamWriter(path, false, Encoding.Default, Constants.FILE_CACHE))
                 {
-                    int num = 0;
+                    int savedCount = 0;
 
                     sw.WriteLine(string.Format("% Created by {0} ({1})", AppName, AppVersion?.ToString()));
                     var dt = DateTime.Now;
@@ -136,7 +136,7 @@ namespace bravelia.ASAP2.Values
                             {
                                 case CHAR_TYPE.VALUE:
                                     // A NaN in the first element marks a value with no data. The
-                                    // continue skips both the output and the num++ below.
+                                    // continue skips both the output and the savedCount++ below.
                                     if (value.Value is double dval && double.IsNaN(dval))
                                     {
                                         continue;
@@ -263,10 +263,10 @@ namespace bravelia.ASAP2.Values
                                     var cuboid = (double[,,])value.Value;
                                     rows = cuboid.GetLength(0);
                                     columns = cuboid.GetLength(1);
-                                    var num1 = cuboid.GetLength(2);
+                                    var dim3Length = cuboid.GetLength(2);
                                     // The outermost loop runs over the last dimension, keeping the
                                     // first index fastest. The reader loops in the same order.
-                                    for (int z = 0; z < num1; z++)
+                                    for (int z = 0; z < dim3Length; z++)
                                     {
                                         for (int j = 0; j < columns; j++)
                                         {
@@ -278,7 +278,7 @@ namespace bravelia.ASAP2.Values
                                                     sw.Write(ColSep);
                                                 }
                                             }
-                                            if (j < columns - 1 || z < num1 - 1)
+                                            if (j < columns - 1 || z < dim3Length - 1)
                                             {
                                                 sw.Write(mEOL);
                                             }
@@ -299,11 +299,11 @@ namespace bravelia.ASAP2.Values
                                     var cube4 = (double[,,,])value.Value;
                                     rows = cube4.GetLength(0);
                                     columns = cube4.GetLength(1);
-                                    num1 = cube4.GetLength(2);
-                                    var num2 = cube4.GetLength(3);
-                                    for (int w = 0; w < num2; w++)
+                                    dim3Length = cube4.GetLength(2);
+                                    var dim4Length = cube4.GetLength(3);
+                                    for (int w = 0; w < dim4Length; w++)
                                     {
-                                        for (int z = 0; z < num1; z++)
+                                        for (int z = 0; z < dim3Length; z++)
                                         {
                                             for (int j = 0; j < columns; j++)
                                             {
@@ -315,7 +315,7 @@ namespace bravelia.ASAP2.Values
                                                         sw.Write(ColSep);
                                                     }
                                                 }
-                                                if (j < columns - 1 || z < num1 - 1 || w < num2 - 1)
+                                                if (j < columns - 1 || z < dim3Length - 1 || w < dim4Length - 1)
                                                 {
                                                     sw.Write(mEOL);
                                                 }
@@ -337,16 +337,16 @@ namespace bravelia.ASAP2.Values
                                     var cube5 = (double[,,,,])value.Value;
                                     rows = cube5.GetLength(0);
                                     columns = cube5.GetLength(1);
-                                    num1 = cube5.GetLength(2);
-                                    num2 = cube5.GetLength(3);
-                                    var num3 = cube5.GetLength(4);
+                                    dim3Length = cube5.GetLength(2);
+                                    dim4Length = cube5.GetLength(3);
+                                    var dim5Length = cube5.GetLength(4);
                                     // Loop order matches the reader: dimension 4 outermost,
                                     // dimension 0 innermost.
-                                    for (int j= 0; j < num3; j++)
+                                    for (int j= 0; j < dim5Length; j++)
                                     {
-                                        for (int k = 0; k < num2; k++)
+                                        for (int k = 0; k < dim4Length; k++)
                                         {
-                                            for (int l = 0; l < num1; l++)
+                                            for (int l = 0; l < dim3Length; l++)
                                             {
                                                 for (int m = 0; m < columns; m++)
                                                 {
@@ -358,7 +358,7 @@ namespace bravelia.ASAP2.Values
                                                             sw.Write(ColSep);
                                                         }
                                                     }
-                                                    if (m < columns - 1 || l < num1 - 1 || k < num2 - 1 || j < num3 - 1)
+                                                    if (m < columns - 1 || l < dim3Length - 1 || k < dim4Length - 1 || j < dim5Length - 1)
                                                     {
                                                         sw.Write(mEOL);
                                                     }
@@ -396,11 +396,11 @@ namespace bravelia.ASAP2.Values
                             }
                             sw.WriteLine("];");
                         }
-                        num++;
+                        savedCount++;
                     }
                     // The return sits inside the using block, so the writer is flushed and closed
                     // before the count reaches the caller.
-                    return num;
+                    return savedCount;
                 }
 #pragma warning disable CA1031
             }
@@ -513,8 +513,8 @@ namespace bravelia.ASAP2.Values
             {
                 // One statement can hold several matches; each is handled on its own.
                 var matches = rgxValue.Matches(splittedLines[i]);
-                int num = matches.Count;
-                for (int j = 0; j < num; j++)
+                int matchCount = matches.Count;
+                for (int j = 0; j < matchCount; j++)
                 {
                     Match match = matches[j];
                     string measName = match.Groups[1].Value;
@@ -530,8 +530,8 @@ namespace bravelia.ASAP2.Values
                             var charName = measName.Substring(0, measName.Length - 7);
                             if (recordLayouts.TryGetValue(charName, out recordLayout))
                             {
-                                var text7 = match.Groups[2].Value.Trim(ARRAY_CHAR);
-                                var axesDigits = text7.Split(Constants.WS_DELIMITER);
+                                var axesText = match.Groups[2].Value.Trim(ARRAY_CHAR);
+                                var axesDigits = axesText.Split(Constants.WS_DELIMITER);
                                 var values = new double[axesDigits.Length];
                                 for (int k = 0; k < axesDigits.Length; k++)
                                 {
@@ -560,8 +560,8 @@ namespace bravelia.ASAP2.Values
 
                             case CHAR_TYPE.ASCII:
                                 charValue = new ASCIIValue(a2l_char);
-                                var text = match.Groups[2].Value.Trim(ARRAY_CHAR);
-                                var digits = text.Split(Constants.WS_DELIMITER);
+                                var valuesText = match.Groups[2].Value.Trim(ARRAY_CHAR);
+                                var digits = valuesText.Split(Constants.WS_DELIMITER);
                                 var chars = new StringBuilder();
                                 for (int k = 0; k < digits.Length; k++)
                                 {
@@ -574,8 +574,8 @@ namespace bravelia.ASAP2.Values
 
                             case CHAR_TYPE.VAL_BLK:
                                 charValue = new ValBlkValue(a2l_char);
-                                text = match.Groups[2].Value.Trim(ARRAY_CHAR);
-                                digits = text.Split(Constants.WS_DELIMITER);
+                                valuesText = match.Groups[2].Value.Trim(ARRAY_CHAR);
+                                digits = valuesText.Split(Constants.WS_DELIMITER);
                                 var doubles1 = new double[digits.Length];
                                 for (int k = 0; k < digits.Length; k++)
                                 {
@@ -586,24 +586,24 @@ namespace bravelia.ASAP2.Values
 
                             case CHAR_TYPE.CURVE:
                                 charValue = new CurveValue(a2l_char);
-                                text = match.Groups[2].Value.Trim(ARRAY_CHAR);
-                                digits = text.Split(Constants.WS_DELIMITER);
-                                int num2 = getNoOfValuesToCopy(a2l_axisDescrs, exchangeable, 0, digits.Length);
+                                valuesText = match.Groups[2].Value.Trim(ARRAY_CHAR);
+                                digits = valuesText.Split(Constants.WS_DELIMITER);
+                                int valueCount = getNoOfValuesToCopy(a2l_axisDescrs, exchangeable, 0, digits.Length);
                                 // If there is no valid column count, the value is recorded as
                                 // skipped with XAxisInvalid instead of being imported.
-                                if (num2 == 0)
+                                if (valueCount == 0)
                                 {
                                     conservation.SkippedValues.Add(new Tuple<string, ErrorType>(measName, ErrorType.XAxisInvalid));
                                     continue;
                                 }
                                 // A curve with more points than columns is dropped without any
                                 // skip entry.
-                                if (digits.Length > num2)
+                                if (digits.Length > valueCount)
                                 {
                                     continue;
                                 }
                                 // Fewer points than columns leave the rest of the curve at 0.
-                                var curve = new double[num2];
+                                var curve = new double[valueCount];
                                 for (int k = 0; k < digits.Length; k++)
                                 {
                                     curve[k] = getDouble(digits[k]);
@@ -613,8 +613,8 @@ namespace bravelia.ASAP2.Values
 
                             case CHAR_TYPE.MAP:
                                 charValue = new MapValue(a2l_char);
-                                text = match.Groups[2].Value.Trim(ARRAY_CHAR);
-                                digits = text.Split(Constants.WS_DELIMITER);
+                                valuesText = match.Groups[2].Value.Trim(ARRAY_CHAR);
+                                digits = valuesText.Split(Constants.WS_DELIMITER);
                                 // The sizes come from MaxAxisPoints in the description, not from
                                 // the file. For example, X=8 and Y=6 accept exactly 48 numbers.
                                 var x2 = a2l_axisDescrs[0].MaxAxisPoints;
@@ -639,8 +639,8 @@ namespace bravelia.ASAP2.Values
 
                             case CHAR_TYPE.CUBOID:
                                 charValue = new CuboidValue(a2l_char);
-                                text = match.Groups[2].Value.Trim(ARRAY_CHAR);
-                                digits = text.Split(Constants.WS_DELIMITER);
+                                valuesText = match.Groups[2].Value.Trim(ARRAY_CHAR);
+                                digits = valuesText.Split(Constants.WS_DELIMITER);
                                 x2 = a2l_axisDescrs[0].MaxAxisPoints;
                                 y2 = a2l_axisDescrs[1].MaxAxisPoints;
                                 var z = a2l_axisDescrs[2].MaxAxisPoints;
@@ -665,8 +665,8 @@ namespace bravelia.ASAP2.Values
 
                             case CHAR_TYPE.CUBE_4:
                                 charValue = new Cube4Value(a2l_char);
-                                text = match.Groups[2].Value.Trim(ARRAY_CHAR);
-                                digits = text.Split(Constants.WS_DELIMITER);
+                                valuesText = match.Groups[2].Value.Trim(ARRAY_CHAR);
+                                digits = valuesText.Split(Constants.WS_DELIMITER);
                                 x2 = a2l_axisDescrs[0].MaxAxisPoints;
                                 y2 = a2l_axisDescrs[1].MaxAxisPoints;
                                 z = a2l_axisDescrs[2].MaxAxisPoints;
@@ -695,8 +695,8 @@ namespace bravelia.ASAP2.Values
 
                             case CHAR_TYPE.CUBE_5:
                                 charValue = new Cube5Value(a2l_char);
-                                text = match.Groups[2].Value.Trim(ARRAY_CHAR);
-                                digits = text.Split(Constants.WS_DELIMITER);
+                                valuesText = match.Groups[2].Value.Trim(ARRAY_CHAR);
+                                digits = valuesText.Split(Constants.WS_DELIMITER);
                                 x2 = a2l_axisDescrs[0].MaxAxisPoints;
                                 y2 = a2l_axisDescrs[1].MaxAxisPoints;
                                 z = a2l_axisDescrs[2].MaxAxisPoints;
@@ -733,8 +733,8 @@ namespace bravelia.ASAP2.Values
                             // block of numbers.
                             default: // data as valblk
                                 charValue = new ValBlkValue(recordLayout);
-                                text = match.Groups[2].Value.Trim(ARRAY_CHAR);
-                                digits = text.Split(Constants.WS_DELIMITER);
+                                valuesText = match.Groups[2].Value.Trim(ARRAY_CHAR);
+                                digits = valuesText.Split(Constants.WS_DELIMITER);
                                 var doubles = new double[digits.Length];
                                 for (int k = 0; k < digits.Length; k++)
                                 {
