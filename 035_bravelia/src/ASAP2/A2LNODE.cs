@@ -610,12 +610,12 @@ namespace bravelia.ASAP2
             if (data == null || data.Length == 0)
                 return;
 
-            StringBuilder array = new StringBuilder(name);
+            StringBuilder line = new StringBuilder(name);
             string format = asHex ? " 0x{0:X}" : " {0}";
             foreach (T u in data)
-                array.AppendFormat(format, u);
+                line.AppendFormat(format, u);
 
-            writeValue(wr, indent, null, array.ToString());
+            writeValue(wr, indent, null, line.ToString());
         }
 
         /// <summary>

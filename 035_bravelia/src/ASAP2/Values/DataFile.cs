@@ -135,7 +135,7 @@ public abstract class DataFile : ICloneable
             uint address_2 = DataOfLine.Item1;
             if (segstart == uint.MaxValue)
                 segstart = address_2;
-            int num = DataOfLine.Item2.Length;
+            int byteCount = DataOfLine.Item2.Length;
             // A record at 0x1000 with 16 bytes followed by 0x1010 continues the run; followed by
             // 0x1020 it closes the run and a new one starts at 0x1020.
             if (address_1 != uint.MaxValue && address_2 != address_1)
@@ -145,7 +145,7 @@ public abstract class DataFile : ICloneable
             }
             // Computed in 64 bits then truncated, so a record at 0xFFFFFFF0 with 16 bytes makes
             // the next expected address 0.
-            address_1 = (uint)((ulong)address_2 + (ulong)num);
+            address_1 = (uint)((ulong)address_2 + (ulong)byteCount);
             bytes.AddRange(DataOfLine.Item2);
         }
         if (bytes.Count > 0)

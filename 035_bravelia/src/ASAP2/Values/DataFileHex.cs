@@ -206,9 +206,9 @@ public sealed partial class DataFileHex(string filename, MemorySegmentList segme
                     // 0x80010100.
                     var startAddress = segmentBaseAddress + ((uint)(upper) << 8) + lower;
                     byte[] dataOfLine = new byte[recordCount];
-                    int num = 9 + (recordCount << 1);
+                    int dataEnd = 9 + (recordCount << 1);
                     DataBytesPerLine = Math.Max(DataBytesPerLine, dataOfLine.Length);
-                    for (int i = 9, j = 0; i < num; i += 2, j++)
+                    for (int i = 9, j = 0; i < dataEnd; i += 2, j++)
                     {
                         var b = line.toByte(i);
                         dataOfLine[j] = b;
