@@ -76,9 +76,9 @@ namespace Asap3ClassLibrary
 			maximumValue = (float)maximum;
 			// Step is the scaled value of raw 1 minus raw 0, i.e. one least-significant bit; with
 			// a 0.5 factor the increment is 0.5.
-			double num = descriptorItem.riga[2].Scaling.BintoingDouble_X(0uL, descriptorItem.BytesSingolaVar, descriptorItem.Signed);
-			double num2 = descriptorItem.riga[2].Scaling.BintoingDouble_X(1uL, descriptorItem.BytesSingolaVar, descriptorItem.Signed);
-			minimumIncrement = (float)(num2 - num);
+			double scaledZero = descriptorItem.riga[2].Scaling.BintoingDouble_X(0uL, descriptorItem.BytesSingolaVar, descriptorItem.Signed);
+			double scaledOne = descriptorItem.riga[2].Scaling.BintoingDouble_X(1uL, descriptorItem.BytesSingolaVar, descriptorItem.Signed);
+			minimumIncrement = (float)(scaledOne - scaledZero);
 		}
 
 		public void GetDimensions(ref int xDim, ref int yDim)
