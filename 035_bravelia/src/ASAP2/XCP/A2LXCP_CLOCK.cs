@@ -145,8 +145,7 @@ namespace bravelia.ASAP2.XCP
             string indent = getContextIndent(this, true);
             wr.WriteLine();
             StringBuilder stringBuilder = new StringBuilder();
-            byte[] array = UUID;
-            foreach (byte b in array)
+            foreach (byte b in UUID)
             {
                 // Each byte becomes "0x" plus two uppercase hex digits followed by a space, e.g.
                 // {1, 171} gives "0x01 0xAB ".
