@@ -32,12 +32,10 @@ namespace Asap3ClassLibrary
 		{
 			get
 			{
-				ulong num = 0uL;
 				// With ELF addressing the descriptor's own address is absolute; otherwise the byte
 				// offset is added to the e4 start, e.g. start 0x1000 plus offset 0x20 gives
 				// 0x1020.
-				num = ((!descriptorItem.ASAP3UsesELFAddress) ? (e4startAddress + (ulong)descriptorItem.byte_inizio.QByte) : descriptorItem.Address);
-				return num;
+				return ((!descriptorItem.ASAP3UsesELFAddress) ? (e4startAddress + (ulong)descriptorItem.byte_inizio.QByte) : descriptorItem.Address);
 			}
 		}
 
