@@ -846,35 +846,35 @@ namespace bravelia.ASAP2
 					break;
 				case A2LType.RECORD_LAYOUT:
 					{
-						A2LRECORD_LAYOUT a2LRECORD_LAYOUT = (A2LRECORD_LAYOUT)node;
-						mProject.RecLayDict[node.Name] = a2LRECORD_LAYOUT;
-						if (a2LRECORD_LAYOUT.AxisPts == null)
+						A2LRECORD_LAYOUT recordLayout = (A2LRECORD_LAYOUT)node;
+						mProject.RecLayDict[node.Name] = recordLayout;
+						if (recordLayout.AxisPts == null)
 						{
-							a2LRECORD_LAYOUT.AxisPts = new A2LRECORD_LAYOUT.AxisPtsLayoutDesc[5];
+							recordLayout.AxisPts = new A2LRECORD_LAYOUT.AxisPtsLayoutDesc[5];
 						}
-						if (a2LRECORD_LAYOUT.NoAxisPts == null)
+						if (recordLayout.NoAxisPts == null)
 						{
-							a2LRECORD_LAYOUT.NoAxisPts = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+							recordLayout.NoAxisPts = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 						}
-						if (a2LRECORD_LAYOUT.SrcAddress == null)
+						if (recordLayout.SrcAddress == null)
 						{
-							a2LRECORD_LAYOUT.SrcAddress = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+							recordLayout.SrcAddress = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 						}
-						if (a2LRECORD_LAYOUT.Offset == null)
+						if (recordLayout.Offset == null)
 						{
-							a2LRECORD_LAYOUT.Offset = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+							recordLayout.Offset = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 						}
-						if (a2LRECORD_LAYOUT.DistOp == null)
+						if (recordLayout.DistOp == null)
 						{
-							a2LRECORD_LAYOUT.DistOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+							recordLayout.DistOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 						}
-						if (a2LRECORD_LAYOUT.RipAddr == null)
+						if (recordLayout.RipAddr == null)
 						{
-							a2LRECORD_LAYOUT.RipAddr = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+							recordLayout.RipAddr = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 						}
-						if (a2LRECORD_LAYOUT.ShiftOp == null)
+						if (recordLayout.ShiftOp == null)
 						{
-							a2LRECORD_LAYOUT.ShiftOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
+							recordLayout.ShiftOp = new A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc[5];
 						}
 						break;
 					}
