@@ -316,7 +316,7 @@ namespace bravelia.ASAP2
 
 		public bool parse(string filename, bool deleteEmptyNodes = false, Encoding encoding = null, bool createTempFile = false)
 		{
-			using (FileStream stream = new FileStream(filename, FileMode.Open, FileAccess.Read, FileShare.Read, 1048576, FileOptions.SequentialScan))
+			using (FileStream stream = new FileStream(filename, FileMode.Open, FileAccess.Read, FileShare.Read, Constants.FILE_CACHE, FileOptions.SequentialScan))
 			{
 				this.FileName = filename;
 				return this.parse(stream, deleteEmptyNodes, encoding, createTempFile);
@@ -373,7 +373,7 @@ namespace bravelia.ASAP2
 			if (createTempFile)
 			{
 				tempFileName = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-				tempStream = new FileStream(tempFileName, FileMode.Create, FileAccess.Write, FileShare.None, 1048576);
+				tempStream = new FileStream(tempFileName, FileMode.Create, FileAccess.Write, FileShare.None, Constants.FILE_CACHE);
 				TmpFileName = tempFileName;
 				streamWriter = new StreamWriter(tempStream, encoding);
 			}
@@ -814,7 +814,7 @@ namespace bravelia.ASAP2
 						hashSet.Add(item.Name);
 					}
 				}
-				using (StreamWriter streamWriter = new StreamWriter(filename, append: false, Encoding.Default, 1048576))
+				using (StreamWriter streamWriter = new StreamWriter(filename, append: false, Encoding.Default, Constants.FILE_CACHE))
 				{
 					mProject.write(streamWriter, "Original file: " + Path.GetFileName(FileName) + (optimize ? "\n   created with optimizing mode" : string.Empty), useOriginalVersion ? mMajorVersion : -1, useOriginalVersion ? mMinorVersion : -1, hashSet);
 				}
@@ -970,7 +970,7 @@ namespace bravelia.ASAP2
 
 		public void readFromXML(string filename)
 		{
-			using (FileStream stream = new FileStream(filename, FileMode.Open, FileAccess.Read, FileShare.None, 1048576))
+			using (FileStream stream = new FileStream(filename, FileMode.Open, FileAccess.Read, FileShare.None, Constants.FILE_CACHE))
 			{
 				readFromXML(stream, filename);
 			}
@@ -1181,7 +1181,7 @@ namespace bravelia.ASAP2
 		public bool writeToXML(string filename, WriterSortMode sortMode = WriterSortMode.None, bool optimize = false, bool optimizeCaseInsensitive = false)
 		{
 			bool result = false;
-			using (FileStream stream = new FileStream(filename, FileMode.Create, FileAccess.ReadWrite, FileShare.None, 1048576))
+			using (FileStream stream = new FileStream(filename, FileMode.Create, FileAccess.ReadWrite, FileShare.None, Constants.FILE_CACHE))
 			{
 				result = writeToXML(stream, sortMode, optimize, optimizeCaseInsensitive);
 				if (result)

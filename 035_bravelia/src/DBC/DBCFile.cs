@@ -288,7 +288,7 @@ namespace bravelia.DBC
             // The reader detects a byte order mark and otherwise decodes with the system default
             // code page. Disposing it also closes the passed stream, so the stream is closed when
             // open returns.
-            using (StreamReader reader = new StreamReader(stream, Encoding.Default, true, 1048576))
+            using (StreamReader reader = new StreamReader(stream, Encoding.Default, true, Constants.FILE_CACHE))
             {
                 string line;
                 // End of stream ends the loop. Each line is trimmed first, so indented SG_ lines

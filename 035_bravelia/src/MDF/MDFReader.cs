@@ -663,7 +663,7 @@ namespace bravelia.MDF {
         /// <param name="targetPath">Path of csv file</param>
         /// <param name="masterDecimalPlaces">Decimal places of the master channel (usually: Time [s])</param>
         public bool ToCSV(string targetPath, byte masterDecimalPlaces, List<ICNBLOCK> channels = null, EventHandler<ProgressArgs> progressHandler = null) {
-            using (FileStream fsO = new FileStream(targetPath, FileMode.Create, FileAccess.Write, FileShare.None, 1048576, FileOptions.WriteThrough))
+            using (FileStream fsO = new FileStream(targetPath, FileMode.Create, FileAccess.Write, FileShare.None, bravelia.Helpers.Constants.FILE_CACHE, FileOptions.WriteThrough))
             using (StreamWriter twO = new(fsO)) {
                 // Export all channel groups
                 foreach (var dg in OpenChannelGroups) {

@@ -354,7 +354,7 @@ namespace bravelia.MDF
 					}
 
 					using (FileStream fs = new FileStream(zd.TempFileName, FileMode.Open, FileAccess.Read,
-						FileShare.None, 1048576/*1024 * 1024*/, FileOptions.SequentialScan)) 
+						FileShare.None, Constants.FILE_CACHE, FileOptions.SequentialScan)) 
 					{
 						// write data block and copy zipped content afterwards
 						// to save one file operation
@@ -414,7 +414,7 @@ namespace bravelia.MDF
                 MDFZipWriter lastZip = zippedData[zippedData.Count - 1];
                 lastZip.Finish(false);
                 using (FileStream fsw = new FileStream(lastZip.TempFileName, FileMode.Open, FileAccess.Read,
-                    FileShare.None, 1048576/*1024 * 1024*/, FileOptions.SequentialScan))
+                    FileShare.None, Constants.FILE_CACHE, FileOptions.SequentialScan))
                     fsw.CopyTo(e.Bw.BaseStream, 1048576/*1024 * 1024*/);
                 lastZip.Dispose();
 				return;
@@ -942,7 +942,7 @@ namespace bravelia.MDF
 			// Example: with 100-byte records, a new chunk starts once more than 4,194,204
 			// uncompressed bytes are buffered, so the next record still fits.
 			if (zd.ZipType != ZipType.None && zd.Position >
-			  4194304/*4 * 1024 * 1024*/ - cg.RecordSize)
+			  Constants.MAX_UNCOMPRESSED_ZIP - cg.RecordSize)
 			{
 				// V4.1 specification allows a maximum of 4 mb for DT blocks,
 				// thus split the file into smaller chunks (see db field at DZBLOCK)
@@ -1032,7 +1032,7 @@ namespace bravelia.MDF
                 // Random access suits the V4 handler, which seeks back to fill the HL and DL
                 // blocks.
                 using (FileStream fs = new FileStream(path, FileMode.Create, FileAccess.Write,
-					FileShare.None, 1048576/*1024 * 1024*/, FileOptions.RandomAccess))
+					FileShare.None, Constants.FILE_CACHE, FileOptions.RandomAccess))
 				using (BinaryWriter bw = new BinaryWriter(fs))
                 {
 					mIDBlock.writeBlock(bw, true);

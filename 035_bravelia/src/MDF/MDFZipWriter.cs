@@ -79,7 +79,7 @@ namespace bravelia.MDF
                 {
                     zipTemp = Path.GetTempFileName();
 
-                    using (BinaryWriter zipBw = new BinaryWriter(new FileStream(zipTemp, FileMode.Create, FileAccess.Write, FileShare.None, 1024 * 1024)))
+                    using (BinaryWriter zipBw = new BinaryWriter(new FileStream(zipTemp, FileMode.Create, FileAccess.Write, FileShare.None, bravelia.Helpers.Constants.FILE_CACHE)))
                     {
                         MemoryStream compressed = MDFReader4.CompressDataBlock(this, ZipType, ZipParameter);
                         compressed.CopyTo(zipBw.BaseStream, 1024 * 1024);

@@ -233,7 +233,7 @@ namespace bravelia.ASAP2.Values {
 		public static int save(string path, string description, IEnumerable<ICharValue> values, IEnumerable<A2LFUNCTION> functions, Encoding encoding = null, bool forceFmt = true) {
 			try {
 				var enc = encoding ?? Encoding.Default;
-				using (var str = new StreamWriter(path, false, enc, 1024 * 1024)) {
+				using (var str = new StreamWriter(path, false, enc, Constants.FILE_CACHE)) {
 					str.WriteLine("* encoding=\"{0}\"", enc.BodyName);
 					str.WriteLine("* DAMOS Format");
 					str.WriteLine(string.Format("* Created by {0} ({1})", Extensions.AppName, Extensions.AppVersion?.ToString()));
@@ -268,7 +268,7 @@ namespace bravelia.ASAP2.Values {
 		#region reader
 
 		public static DataConservation open(string path, A2LMODULE module) {
-			using (var stream = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.Read, 1024 * 1024, FileOptions.SequentialScan))
+			using (var stream = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.Read, Constants.FILE_CACHE, FileOptions.SequentialScan))
 				return open(stream, module);
 		}
 

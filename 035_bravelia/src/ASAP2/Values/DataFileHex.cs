@@ -49,7 +49,7 @@ public sealed partial class DataFileHex(string filename, MemorySegmentList segme
         else if (DataBytesPerLine == 0)
             DataBytesPerLine = DEFAULT_DATA_BYTES_PER_LINE;
         bool reverseEndian = !BitConverter.IsLittleEndian;
-        using var sw = new StreamWriter(fileName, false, Encoding.ASCII, 1048576);
+        using var sw = new StreamWriter(fileName, false, Encoding.ASCII, Constants.FILE_CACHE);
         foreach (var memorySegment in segments)
         {
             long index = 0L;
@@ -227,7 +227,7 @@ public sealed partial class DataFileHex(string filename, MemorySegmentList segme
     }
     public override void load(string fileName)
     {
-        using var fs = new FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.Read, 1048576, FileOptions.SequentialScan);
+        using var fs = new FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.Read, Constants.FILE_CACHE, FileOptions.SequentialScan);
         load(fs);
     }
 

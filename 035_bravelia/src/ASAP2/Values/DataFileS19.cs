@@ -74,7 +74,7 @@ namespace bravelia.ASAP2.Values
             // value falls back to 4-byte addresses.
             var fileType = (S19RecordType)(WriteFileType == default(MotorolaFileType) ? MotorolaFileType._4Byte : WriteFileType);
 
-            using (var w = new StreamWriter(fileName, false, Encoding.ASCII, 1024 * 1024))
+            using (var w = new StreamWriter(fileName, false, Encoding.ASCII, Constants.FILE_CACHE))
             {
                 w.WriteLine(mHeaderLine); // Header
 
@@ -337,7 +337,7 @@ namespace bravelia.ASAP2.Values
 
         public override void load(string fileName)
         {
-            using (FileStream fs = new FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.Read, 1024 * 1024, FileOptions.SequentialScan))
+            using (FileStream fs = new FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.Read, Constants.FILE_CACHE, FileOptions.SequentialScan))
                 load(fs);
         }
 

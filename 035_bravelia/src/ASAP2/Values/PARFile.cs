@@ -140,7 +140,7 @@ namespace bravelia.ASAP2.Values
                 // with the same code page.
                 encoding = encoding ?? Encoding.Default;
                 // Any existing file is overwritten.
-                using (var writer = new StreamWriter(path, false, encoding, 1024 * 1024))
+                using (var writer = new StreamWriter(path, false, encoding, Constants.FILE_CACHE))
                 {
                     createHeader(writer, a2LSource, dataSource, description, type, deviceNumber, onlyCurrentVariant,
                         new string[4] { user, department, project, subject });
@@ -292,7 +292,7 @@ namespace bravelia.ASAP2.Values
         public static DataConservation open(string path, A2LMODULE module)
         {
             // Other processes may still read the file while it is open.
-            using (var stream = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.Read, 1024 * 1024, FileOptions.SequentialScan))
+            using (var stream = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.Read, Constants.FILE_CACHE, FileOptions.SequentialScan))
             {
                 return open(stream, module);
             }
@@ -309,7 +309,7 @@ namespace bravelia.ASAP2.Values
             var recLayRefDict = module.getParent<A2LPROJECT>().CharDict;
             ParType type = ParType.Unknown;
 
-            using (var reader = new StreamReader(stream, Encoding.Default, false, 1024 * 1024))
+            using (var reader = new StreamReader(stream, Encoding.Default, false, Constants.FILE_CACHE))
             {
                 Match m;
                 string line;
