@@ -233,7 +233,7 @@ namespace bravelia.Comm.CAN
             if (payloadSize > MAX_DLC)
             {
                 // map length to next valid dlc value for CAN-FD
-                if (payloadSize > 48) msgSize = 64;
+                if (payloadSize > 48) msgSize = MAX_FD_DLC;
                 else if (payloadSize > 32) msgSize = 48;
                 else if (payloadSize > 24) msgSize = 32;
                 else if (payloadSize > 20) msgSize = 24;
