@@ -67,7 +67,7 @@ namespace bravelia.ASAP2.Values
             if (dataBytesPerLine > 0)
                 DataBytesPerLine = dataBytesPerLine;
             else if (DataBytesPerLine == 0)
-                DataBytesPerLine = 32;
+                DataBytesPerLine = DEFAULT_DATA_BYTES_PER_LINE;
 
             bool litteEndian = BitConverter.IsLittleEndian;
             // The cast assumes MotorolaFileType values match the S19RecordType digits. An unset
