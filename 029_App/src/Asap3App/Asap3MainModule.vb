@@ -46,7 +46,7 @@ Module Asap3MainModule
 
 #Region "Public Variables"
 
-    Public DeviceAlterMode As AlterDeviceEnum = CType(0, AlterDeviceEnum)
+    Public DeviceAlterMode As AlterDeviceEnum = AlterDeviceEnum.CanAlterDevice
     Public InitStage As Integer
     Public IsStartupComplete As Boolean
 
