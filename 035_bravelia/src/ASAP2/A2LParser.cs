@@ -57,27 +57,27 @@ namespace bravelia.ASAP2
 		{
 			add
 			{
-				EventHandler<A2LParserProgressEventArgs> eventHandler = mProgressChanged;
-				EventHandler<A2LParserProgressEventArgs> eventHandler2;
+				EventHandler<A2LParserProgressEventArgs> current = mProgressChanged;
+				EventHandler<A2LParserProgressEventArgs> expected;
 				do
 				{
-					eventHandler2 = eventHandler;
-					EventHandler<A2LParserProgressEventArgs> value2 = (EventHandler<A2LParserProgressEventArgs>)Delegate.Combine(eventHandler2, value);
-					eventHandler = System.Threading.Interlocked.CompareExchange(ref mProgressChanged, value2, eventHandler2);
+					expected = current;
+					EventHandler<A2LParserProgressEventArgs> updated = (EventHandler<A2LParserProgressEventArgs>)Delegate.Combine(expected, value);
+					current = System.Threading.Interlocked.CompareExchange(ref mProgressChanged, updated, expected);
 				}
-				while ((object)eventHandler != eventHandler2);
+				while ((object)current != expected);
 			}
 			remove
 			{
-				EventHandler<A2LParserProgressEventArgs> eventHandler = mProgressChanged;
-				EventHandler<A2LParserProgressEventArgs> eventHandler2;
+				EventHandler<A2LParserProgressEventArgs> current = mProgressChanged;
+				EventHandler<A2LParserProgressEventArgs> expected;
 				do
 				{
-					eventHandler2 = eventHandler;
-					EventHandler<A2LParserProgressEventArgs> value2 = (EventHandler<A2LParserProgressEventArgs>)Delegate.Remove(eventHandler2, value);
-					eventHandler = System.Threading.Interlocked.CompareExchange(ref mProgressChanged, value2, eventHandler2);
+					expected = current;
+					EventHandler<A2LParserProgressEventArgs> updated = (EventHandler<A2LParserProgressEventArgs>)Delegate.Remove(expected, value);
+					current = System.Threading.Interlocked.CompareExchange(ref mProgressChanged, updated, expected);
 				}
-				while ((object)eventHandler != eventHandler2);
+				while ((object)current != expected);
 			}
 		}
 
@@ -85,27 +85,27 @@ namespace bravelia.ASAP2
 		{
 			add
 			{
-				EventHandler<bravelia.Helpers.ParserEventArgs> eventHandler = mParserMessage;
-				EventHandler<bravelia.Helpers.ParserEventArgs> eventHandler2;
+				EventHandler<bravelia.Helpers.ParserEventArgs> current = mParserMessage;
+				EventHandler<bravelia.Helpers.ParserEventArgs> expected;
 				do
 				{
-					eventHandler2 = eventHandler;
-					EventHandler<bravelia.Helpers.ParserEventArgs> value2 = (EventHandler<bravelia.Helpers.ParserEventArgs>)Delegate.Combine(eventHandler2, value);
-					eventHandler = System.Threading.Interlocked.CompareExchange(ref mParserMessage, value2, eventHandler2);
+					expected = current;
+					EventHandler<bravelia.Helpers.ParserEventArgs> updated = (EventHandler<bravelia.Helpers.ParserEventArgs>)Delegate.Combine(expected, value);
+					current = System.Threading.Interlocked.CompareExchange(ref mParserMessage, updated, expected);
 				}
-				while ((object)eventHandler != eventHandler2);
+				while ((object)current != expected);
 			}
 			remove
 			{
-				EventHandler<bravelia.Helpers.ParserEventArgs> eventHandler = mParserMessage;
-				EventHandler<bravelia.Helpers.ParserEventArgs> eventHandler2;
+				EventHandler<bravelia.Helpers.ParserEventArgs> current = mParserMessage;
+				EventHandler<bravelia.Helpers.ParserEventArgs> expected;
 				do
 				{
-					eventHandler2 = eventHandler;
-					EventHandler<bravelia.Helpers.ParserEventArgs> value2 = (EventHandler<bravelia.Helpers.ParserEventArgs>)Delegate.Remove(eventHandler2, value);
-					eventHandler = System.Threading.Interlocked.CompareExchange(ref mParserMessage, value2, eventHandler2);
+					expected = current;
+					EventHandler<bravelia.Helpers.ParserEventArgs> updated = (EventHandler<bravelia.Helpers.ParserEventArgs>)Delegate.Remove(expected, value);
+					current = System.Threading.Interlocked.CompareExchange(ref mParserMessage, updated, expected);
 				}
-				while ((object)eventHandler != eventHandler2);
+				while ((object)current != expected);
 			}
 		}
 
