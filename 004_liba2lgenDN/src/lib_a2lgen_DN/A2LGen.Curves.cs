@@ -28,57 +28,57 @@ namespace lib_a2lgen_DN
             WriteCompuMethod(f, u, out ac, out ad); //Compu Method of the parmeter
 
             output.Append(u).Append("/begin CHARACTERISTIC ");
-            output.Append(f.ChyFhG2X9MQ).Append(StaticClass.NewLine);
-            output.Append(u).Append("	\"").Append(f.PgPFhYob7bP).Append("\"").Append(StaticClass.NewLine);
+            output.Append(f.CharacteristicName).Append(StaticClass.NewLine);
+            output.Append(u).Append("	\"").Append(f.CharacteristicLongIdentifier).Append("\"").Append(StaticClass.NewLine);
             output.Append(u).Append("	CURVE").Append(StaticClass.NewLine);
-            output.Append(u).Append("	0x").Append(f.dnTFhobNNDf.ToString("X")).Append(StaticClass.NewLine); //Address
+            output.Append(u).Append("	0x").Append(f.CharacteristicAddress.ToString("X")).Append(StaticClass.NewLine); //Address
 
             // Codes 2 and 7 pick byte layouts and 4 picks word layouts; any other code leaves s
             // empty, so the RECORD_LAYOUT line is written blank.
-            if ((f.wbhFhw3HgGY == 2) || (f.wbhFhw3HgGY == 7))
+            if ((f.CurveTypeCode == 2) || (f.CurveTypeCode == 7))
             {
-                if (f.sRJFhfcZD6H)
+                if (f.IsEquiSpacedAxis)
                 {
                     s = "CurveByteEqui";
                 }
                 else
                 {
-                    s = f.a5bFhpINN9C ? "CurveSignedByte" : "CurveByte";
+                    s = f.IsSignedValue ? "CurveSignedByte" : "CurveByte";
                 }
             }
-            else if (f.wbhFhw3HgGY == 4)
+            else if (f.CurveTypeCode == 4)
             {
-                s = f.a5bFhpINN9C ? "CurveSignedWord" : "CurveWord";
+                s = f.IsSignedValue ? "CurveSignedWord" : "CurveWord";
             }
             
             output.Append(u).Append("	").Append(s).Append(StaticClass.NewLine);//Record_Layout
             output.Append(u).Append("	0").Append(StaticClass.NewLine);//Max_Diff
-            output.Append(u).Append("	").Append(f.ChyFhG2X9MQ).Append(".val.CONV").Append(StaticClass.NewLine);//Conversion method  val                    
-            output.Append(u).Append("	").Append(FormatDouble(f.Yv1FhP3wRKe)).Append(StaticClass.NewLine);//Lower_Limit
-            output.Append(u).Append("	").Append(FormatDouble(f.d9VFhISv9jp)).Append(StaticClass.NewLine); //Upper_Limit
+            output.Append(u).Append("	").Append(f.CharacteristicName).Append(".val.CONV").Append(StaticClass.NewLine);//Conversion method  val                    
+            output.Append(u).Append("	").Append(FormatDouble(f.ValueLowerLimit)).Append(StaticClass.NewLine);//Lower_Limit
+            output.Append(u).Append("	").Append(FormatDouble(f.ValueUpperLimit)).Append(StaticClass.NewLine); //Upper_Limit
 
             output.Append(u).Append("	EXTENDED_LIMITS").Append(StaticClass.NewLine);//Extended_Limits
-            output.Append(u).Append("	").Append(FormatDouble(f.nIXFhHgGxci)).Append(StaticClass.NewLine);
-            output.Append(u).Append("	").Append(FormatDouble(f.asqFhlAMu15)).Append(StaticClass.NewLine);
+            output.Append(u).Append("	").Append(FormatDouble(f.ValueExtendedLowerLimit)).Append(StaticClass.NewLine);
+            output.Append(u).Append("	").Append(FormatDouble(f.ValueExtendedUpperLimit)).Append(StaticClass.NewLine);
             output.Append(u).Append("	FORMAT ").Append(ab).Append(StaticClass.NewLine);//Format
 
             // DISPLAY_IDENTIFIER is written only when the text matches the identifier pattern,
             // because a free-text value would not parse there.
-            if (Regex.Match(f.CtaFhWfsODX, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
+            if (Regex.Match(f.ValueDisplayIdentifier, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
             {
-                output.Append(u).Append("	DISPLAY_IDENTIFIER ").Append(f.CtaFhWfsODX).Append(StaticClass.NewLine);
+                output.Append(u).Append("	DISPLAY_IDENTIFIER ").Append(f.ValueDisplayIdentifier).Append(StaticClass.NewLine);
             }
             output.Append(u).Append("	/begin AXIS_DESCR").Append(StaticClass.NewLine);
                       
             // Choice of input quantity: an explicit name comes first, then a mapped name only when
             // o is set, and NO_INPUT_QUANTITY when neither applies.
-            if (!string.IsNullOrEmpty(f.uHwFhZM8Scg))
+            if (!string.IsNullOrEmpty(f.AxisInputQuantity))
             {
-                s = f.uHwFhZM8Scg;
+                s = f.AxisInputQuantity;
             }
-            else if ((!string.IsNullOrEmpty(f.bT5FhUi6WYT)) & (o))
+            else if ((!string.IsNullOrEmpty(f.AxisInputVariable)) & (o))
             {
-                s = ResolveInputQuantity(f.bT5FhUi6WYT);
+                s = ResolveInputQuantity(f.AxisInputVariable);
             }
             else
             {
@@ -87,9 +87,9 @@ namespace lib_a2lgen_DN
 
             // For byte codes, the equispaced flag turns the axis into FIX_AXIS, and its values are
             // then listed by FIX_AXIS_PAR_LIST below. Every other axis is STD_AXIS.
-            if ((f.wbhFhw3HgGY == 2) || (f.wbhFhw3HgGY == 7))
+            if ((f.CurveTypeCode == 2) || (f.CurveTypeCode == 7))
             {
-                if (f.sRJFhfcZD6H)
+                if (f.IsEquiSpacedAxis)
                 {
                     output.Append(u).Append("		FIX_AXIS ").Append(s).Append(StaticClass.NewLine);
                 }
@@ -102,38 +102,38 @@ namespace lib_a2lgen_DN
             {
                 output.Append(u).Append("		STD_AXIS ").Append(s).Append(StaticClass.NewLine);
             }
-            output.Append(u).Append("		").Append(f.ChyFhG2X9MQ).Append(".bkp.CONV").Append(StaticClass.NewLine);//Conversion method bkp
-            output.Append(u).Append("		").Append(f.KneFhxWkBlj).Append(StaticClass.NewLine);//Max
-            output.Append(u).Append("		").Append(FormatDouble(f.ExAFhJblp2R)).Append(StaticClass.NewLine);//Lower_Limit
-            output.Append(u).Append("		").Append(FormatDouble(f.guIFhqPRIxa)).Append(StaticClass.NewLine); //Upper_Limit
+            output.Append(u).Append("		").Append(f.CharacteristicName).Append(".bkp.CONV").Append(StaticClass.NewLine);//Conversion method bkp
+            output.Append(u).Append("		").Append(f.AxisMaxPoints).Append(StaticClass.NewLine);//Max
+            output.Append(u).Append("		").Append(FormatDouble(f.AxisLowerLimit)).Append(StaticClass.NewLine);//Lower_Limit
+            output.Append(u).Append("		").Append(FormatDouble(f.AxisUpperLimit)).Append(StaticClass.NewLine); //Upper_Limit
 
             output.Append(u).Append("		EXTENDED_LIMITS").Append(StaticClass.NewLine);//Extended_Limits           
-            output.Append(u).Append("		").Append(FormatDouble(f.Gr9FhXp7TWg)).Append(StaticClass.NewLine);
-            output.Append(u).Append("		").Append(FormatDouble(f.jZRFh11cht7)).Append(StaticClass.NewLine);
+            output.Append(u).Append("		").Append(FormatDouble(f.AxisExtendedLowerLimit)).Append(StaticClass.NewLine);
+            output.Append(u).Append("		").Append(FormatDouble(f.AxisExtendedUpperLimit)).Append(StaticClass.NewLine);
 
             output.Append(u).Append("		FORMAT ").Append(ad).Append(StaticClass.NewLine);//Format
 
-            if ((f.wbhFhw3HgGY == 2) || (f.wbhFhw3HgGY == 7))
+            if ((f.CurveTypeCode == 2) || (f.CurveTypeCode == 7))
             {
-                if (f.sRJFhfcZD6H)
+                if (f.IsEquiSpacedAxis)
                 {
                     output.Append(u).Append("		/begin FIX_AXIS_PAR_LIST").Append(StaticClass.NewLine);//Fix_Axis_Par_List
                     double ul, ll;
                     // Bounds of the raw integer type taken from the element size and signedness;
                     // computed raw breakpoints are clamped into them so each value fits the stored
                     // type.
-                    StaticClass.GetIntegerBounds((int)f.JS9FhAPlIS5, f.a5bFhpINN9C, out ll, out ul);
+                    StaticClass.GetIntegerBounds((int)f.SingleValueByteCount, f.IsSignedValue, out ll, out ul);
 
                     // Equal spacing across the extended axis range: with limits 0 and 100 and 11
                     // breakpoints, the step is 100 / 10 = 10, giving 0, 10, ..., 100.
-                    z = f.jZRFh11cht7 - f.Gr9FhXp7TWg;
-                    x = f.KneFhxWkBlj;
+                    z = f.AxisExtendedUpperLimit - f.AxisExtendedLowerLimit;
+                    x = f.AxisMaxPoints;
                     // A breakpoint count of 1 leaves a zero step, so the single value written is
                     // the lower extended limit.
                     z = (x > 1) ? z / (x - 1) : 0;
-                    for (i = 0; i < f.KneFhxWkBlj; i++)
+                    for (i = 0; i < f.AxisMaxPoints; i++)
                     {
-                        v = f.Gr9FhXp7TWg + z * i;
+                        v = f.AxisExtendedLowerLimit + z * i;
                         // Inverts the RAT_FUNC written by WriteCompuMethod (-Resolution*x +
                         // Maximum)/(Step*x - Minimum) to turn a physical breakpoint v into a raw
                         // value. Example: Resolution -2, Maximum 0, Step 0, Minimum -1 gives w =
@@ -155,7 +155,7 @@ namespace lib_a2lgen_DN
                 }
             }
 
-            t = MonotonyText(f.aJAFhSevQpy);
+            t = MonotonyText(f.AxisMonotonicity);
 
             // Codes 1 and 2 write a MONOTONY line, and 0 writes nothing. Any other code writes no
             // MONOTONY line and is logged as an error.
@@ -163,9 +163,9 @@ namespace lib_a2lgen_DN
             {
                 output.Append(u).Append("		MONOTONY ").Append(t).Append(StaticClass.NewLine);
             }
-            else if (f.aJAFhSevQpy != 0)
+            else if (f.AxisMonotonicity != 0)
             {
-                errors.Append("BreakPoint1_Monotonicity out of range! Variable name : ").Append(f.ChyFhG2X9MQ).Append(StaticClass.NewLine);
+                errors.Append("BreakPoint1_Monotonicity out of range! Variable name : ").Append(f.CharacteristicName).Append(StaticClass.NewLine);
                 errorCount++;
             }
 
@@ -174,27 +174,27 @@ namespace lib_a2lgen_DN
             if (specialIfDataFlags.hasASAP1B)
             {
                 output.Append(u).Append("	/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
-                output.Append(u).Append("		DP_BLOB 0x0 0x").Append(f.dnTFhobNNDf.ToString("X")).Append(" ").Append(FormatPlain(f.zrcFhhdpWpc)).Append(StaticClass.NewLine);
+                output.Append(u).Append("		DP_BLOB 0x0 0x").Append(f.CharacteristicAddress.ToString("X")).Append(" ").Append(FormatPlain(f.TotalByteCount)).Append(StaticClass.NewLine);
                 output.Append(u).Append("	/end IF_DATA").Append(StaticClass.NewLine);
             }
             if (specialIfDataFlags.hasCANAPE)
             {
                 output.Append(u).Append("	/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
                 output.Append(u).Append("		100").Append(StaticClass.NewLine);
-                s = f.ChyFhG2X9MQ;
+                s = f.CharacteristicName;
                 // Brackets are rewritten so that a name such as a[3] becomes a._3_ for LINK_MAP.
                 s = s.Replace("[", "._");
                 s = s.Replace("]", "_");
                 output.Append(u).Append("		LINK_MAP ").Append(s).Append(StaticClass.NewLine);
-                output.Append(u).Append("		0x").Append(f.dnTFhobNNDf.ToString("X")).Append(StaticClass.NewLine);//address
+                output.Append(u).Append("		0x").Append(f.CharacteristicAddress.ToString("X")).Append(StaticClass.NewLine);//address
                 output.Append(u).Append("		0x0").Append(StaticClass.NewLine);
                 output.Append(u).Append("		0").Append(StaticClass.NewLine);
                 output.Append(u).Append("		0x0").Append(StaticClass.NewLine);
                 output.Append(u).Append("		1").Append(StaticClass.NewLine);//size
                 // The bitmask is built from the same value that DP_BLOB writes as its size.
-                output.Append(u).Append("		").Append(HexCode((int)f.zrcFhhdpWpc, f.a5bFhpINN9C)).Append(StaticClass.NewLine);//bitmask
+                output.Append(u).Append("		").Append(HexCode((int)f.TotalByteCount, f.IsSignedValue)).Append(StaticClass.NewLine);//bitmask
                 output.Append(u).Append("		0x0").Append(StaticClass.NewLine);
-                output.Append(u).Append("		DISPLAY 0 ").Append(FormatDouble(f.Yv1FhP3wRKe)).Append(" ").Append(FormatDouble(f.d9VFhISv9jp)).Append(StaticClass.NewLine);
+                output.Append(u).Append("		DISPLAY 0 ").Append(FormatDouble(f.ValueLowerLimit)).Append(" ").Append(FormatDouble(f.ValueUpperLimit)).Append(StaticClass.NewLine);
                 output.Append(u).Append("	/end IF_DATA").Append(StaticClass.NewLine);
             }
             if (specialIfDataFlags.hasTELLARO)
@@ -244,18 +244,18 @@ namespace lib_a2lgen_DN
                 Resolution = 1
             };
             output.Append(o).Append("/begin COMPU_METHOD ");
-            output.Append(f.ChyFhG2X9MQ).Append(".bkp.CONV").Append(StaticClass.NewLine);
+            output.Append(f.CharacteristicName).Append(".bkp.CONV").Append(StaticClass.NewLine);
             output.Append(o).Append("	\"\"").Append(StaticClass.NewLine);
             ScalingEntry t = default;
-            if (compuTabNames.Contains(f.mkTFhka9uD6))
+            if (compuTabNames.Contains(f.AxisScalingId))
             {
                 s = "\"%3.0\"";
                 output.Append(o).Append("	TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(StaticClass.NewLine);
-                output.Append(o).Append("	COMPU_TAB_REF ").Append(f.mkTFhka9uD6).Append(StaticClass.NewLine);
+                output.Append(o).Append("	COMPU_TAB_REF ").Append(f.AxisScalingId).Append(StaticClass.NewLine);
 
 
 
-                t.Name = f.mkTFhka9uD6;
+                t.Name = f.AxisScalingId;
                 // The indexer throws KeyNotFoundException when the table name is in compuTabNames
                 // but missing from the scaling list; the value method uses TryGetValue at this
                 // point instead.
@@ -269,16 +269,16 @@ namespace lib_a2lgen_DN
             }
             else
             {
-                s = Format(f.VSWFh84beaT);
+                s = Format(f.AxisFormat);
                 output.Append(o).Append("	RAT_FUNC ").Append(s).Append(StaticClass.NewLine);
-                output.Append(o).Append("	\"").Append(f.BUUFhr44vXV).Append("\"").Append(StaticClass.NewLine);
+                output.Append(o).Append("	\"").Append(f.AxisUnit).Append("\"").Append(StaticClass.NewLine);
                 output.Append(o).Append("	COEFFS").Append(StaticClass.NewLine);
                 output.Append(o).Append("	0").Append(StaticClass.NewLine);
 
-                t.Name = f.mkTFhka9uD6;
+                t.Name = f.AxisScalingId;
                 if (!scalingList.Scalings.ContainsKey(t.Name))
                 {
-                    errors.Append("BreakPoint1_ScalingID >").Append(f.mkTFhka9uD6).Append("< not found!!! Variable name : ").Append(f.ChyFhG2X9MQ).Append(StaticClass.NewLine);
+                    errors.Append("BreakPoint1_ScalingID >").Append(f.AxisScalingId).Append("< not found!!! Variable name : ").Append(f.CharacteristicName).Append(StaticClass.NewLine);
                     errorCount++;
                     // r keeps the identity defaults, so identity coefficients are written and the
                     // COMPU_METHOD block is still closed. s is the format already written.
@@ -309,16 +309,16 @@ namespace lib_a2lgen_DN
                 Resolution = 1
             };
             output.Append(o).Append("/begin COMPU_METHOD ");
-            output.Append(f.ChyFhG2X9MQ).Append(".val.CONV").Append(StaticClass.NewLine);
+            output.Append(f.CharacteristicName).Append(".val.CONV").Append(StaticClass.NewLine);
             output.Append(o).Append("	\"\"").Append(StaticClass.NewLine);
             ScalingEntry t = default;
-            if (compuTabNames.Contains(f.WBIFhcm9J82))
+            if (compuTabNames.Contains(f.ValueScalingId))
             {
                 s = "\"%3.0\"";
 
                 output.Append(o).Append("	TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(StaticClass.NewLine);                
-                output.Append(o).Append("	COMPU_TAB_REF ").Append(f.WBIFhcm9J82).Append(StaticClass.NewLine);
-                t.Name = f.WBIFhcm9J82;
+                output.Append(o).Append("	COMPU_TAB_REF ").Append(f.ValueScalingId).Append(StaticClass.NewLine);
+                t.Name = f.ValueScalingId;
                 // When the name is absent, TryGetValue sets r to default, and the identity values
                 // are then assigned onto it.
                 scalingList.Scalings.TryGetValue(t.Name, out r);
@@ -329,16 +329,16 @@ namespace lib_a2lgen_DN
             }
             else
             {
-                s = Format(f.qk1Fh4H7pku);
+                s = Format(f.ValueFormat);
                 output.Append(o).Append("	RAT_FUNC ").Append(s).Append(StaticClass.NewLine);
-                output.Append(o).Append("	\"").Append(f.gEpFhs7Wq4T).Append("\"").Append(StaticClass.NewLine);
+                output.Append(o).Append("	\"").Append(f.ValueUnit).Append("\"").Append(StaticClass.NewLine);
                 output.Append(o).Append("	COEFFS").Append(StaticClass.NewLine);
                 output.Append(o).Append("	0").Append(StaticClass.NewLine);
 
-                t.Name = f.WBIFhcm9J82;
+                t.Name = f.ValueScalingId;
                 if (!scalingList.Scalings.ContainsKey(t.Name))
                 {
-                    errors.Append("Var_ScalingID >").Append(f.WBIFhcm9J82).Append("< not found!!! Variable name : ").Append(f.ChyFhG2X9MQ).Append(StaticClass.NewLine);
+                    errors.Append("Var_ScalingID >").Append(f.ValueScalingId).Append("< not found!!! Variable name : ").Append(f.CharacteristicName).Append(StaticClass.NewLine);
                     errorCount++;
                     // As in the breakpoint method, identity coefficients are written and the block
                     // is still closed, and the error is counted.
@@ -368,18 +368,18 @@ namespace lib_a2lgen_DN
                 output.Append(r).Append("	/begin IF_DATA TELLARO").Append(StaticClass.NewLine);// begin IF_DATA TELLARO
                 output.Append(r).Append("		").Append(EctVersion.ToString()).Append(StaticClass.NewLine);//Version
                 output.Append(r).Append("		CHARACTERISTIC_ARRAY").Append(StaticClass.NewLine);//characteristic array
-                output.Append(r).Append("		").Append(f.OeQFAFgYy8e).Append(StaticClass.NewLine);
-                s = FormatFlags(f.R6MFANoFFjI, f.dmjFAdb05JZ, f.JS9FhAPlIS5, (int)f.zrcFhhdpWpc);
+                output.Append(r).Append("		").Append(f.EctArrayName).Append(StaticClass.NewLine);
+                s = FormatFlags(f.EctStructureIsArray, f.EctStructureUseMaxSize, f.SingleValueByteCount, (int)f.TotalByteCount);
                 WriteEctStructure(s, r);
-                s = FormatQuotedArgs(f.qk1Fh4H7pku, f.VSWFh84beaT, "");
+                s = FormatQuotedArgs(f.ValueFormat, f.AxisFormat, "");
                 WriteEctFormat(s, r);
-                WriteEctDisplayIdentifier(f.LBEFAasG5Ux, f.D6HFAiWopRi, r);
-                WriteEctDescription(f.mvGFAOODkvF, f.oKrFAbxNFtr, f.OeQFAFgYy8e, r);
-                WriteEctNotes(f.XgUFAEy7suC, f.OeQFAFgYy8e, r);
-                WriteEctExport(f.oK0FAyq3fa3, f.TkTFA09qKir, r);
-                WriteEctScaling(f.WBIFhcm9J82, f.mkTFhka9uD6, "", r);//Var_ScalingID / BreakPoint1_ScalingID / BreakPoint2_ScalingID
-                WriteEctFormula(f.klOFAgitBTF, f.sNTFAeVNrXr, "", r);
-                WriteEctAsap(f.EM4FA5l90cP, f.xOFFAR54jtr, r);
+                WriteEctDisplayIdentifier(f.EctVarName0, f.EctVarName1, r);
+                WriteEctDescription(f.EctDescription0, f.EctDescription1, f.EctArrayName, r);
+                WriteEctNotes(f.EctNotes, f.EctArrayName, r);
+                WriteEctExport(f.EctIsEcuCalib, f.EctIsExternal, r);
+                WriteEctScaling(f.ValueScalingId, f.AxisScalingId, "", r);//Var_ScalingID / BreakPoint1_ScalingID / BreakPoint2_ScalingID
+                WriteEctFormula(f.EctValueFormulaId, f.EctBreakPointFormulaId, "", r);
+                WriteEctAsap(f.EctAsapName, f.EctIsAsapDescriptor, r);
                 WriteEctArray(f, r);//Ect_array_x
 
                 if (o)
@@ -428,10 +428,10 @@ namespace lib_a2lgen_DN
                 WriteEctFormat(s, r);
                 WriteEctDisplayIdentifier(f.ReferenceFormulaId, f.ReferenceIncrementId, r);
                 WriteEctDescription(f.ReferenceVarName, f.ReferenceDescription, f.ReferenceScalingId, r);
-                WriteEctNotes(f.he4FoadaIPc, f.ReferenceScalingId, r);
+                WriteEctNotes(f.EctNotes, f.ReferenceScalingId, r);
                 WriteEctExport(f.IsMonotone, f.IsExportable, r);
                 WriteEctScaling(f.VarScalingId, f.BreakPointLabel, f.BreakPointUnit, r);//Var_ScalingID / BreakPoint1_ScalingID / BreakPoint2_ScalingID
-                WriteEctFormula(f.ReferenceUnit, f.VRaFoyoHr7F, f.ReferenceLabel, r);
+                WriteEctFormula(f.ReferenceUnit, f.EctBreakPoint1FormulaId, f.ReferenceLabel, r);
                 WriteEctAsap(f.ReferenceNotes, f.IsOpen, r);
                 WriteMapEctArray(f, r);//Ect_array_x
 
@@ -483,7 +483,7 @@ namespace lib_a2lgen_DN
         {
             string r = " STANDARD_ARRAY";
             r += " LINEAR";
-            r = r + " \"\" \"\" \"" + f.ostFoU0uq9o + "\" \"" + f.ygxFoxX4w90 + "\" \"\" \"\" \"\"";
+            r = r + " \"\" \"\" \"" + f.EctBreakPointReferenceChannel + "\" \"" + f.EctBreakPointLabel + "\" \"\" \"\" \"\"";
             output.Append(o).Append("	").Append("	ECT_ARRAY").Append(r).Append(StaticClass.NewLine);
         }
 
@@ -491,7 +491,7 @@ namespace lib_a2lgen_DN
         {
             string r = "";
 
-            if (f.sRJFhfcZD6H)
+            if (f.IsEquiSpacedAxis)
             {
                 r += " EQUISPACED_ARRAY";
             }
@@ -501,7 +501,7 @@ namespace lib_a2lgen_DN
             }
 
             // Codes 7 and 67 mark threshold arrays; every other code is linear.
-            if ((f.wbhFhw3HgGY == 7) || (f.wbhFhw3HgGY == 67))
+            if ((f.CurveTypeCode == 7) || (f.CurveTypeCode == 67))
             {
                 r += " THRESHOLD";
             }
@@ -512,7 +512,7 @@ namespace lib_a2lgen_DN
 
             // Seven quoted fields in a fixed order. Positions five and six are always empty for
             // curves.
-            r = r + " \"" + f.Da6FAMpX1ZB + "\" \"" + f.RT8FhK4P2aj + "\" \"" + f.bQLFAu9S2fn + "\" \"" + f.bT5FhUi6WYT + "\" \"\" \"\" \"" + f.UWMFhzXAyA6 + "\"";
+            r = r + " \"" + f.EctValueReferenceChannel + "\" \"" + f.EctValueLabel + "\" \"" + f.EctBreakPointReferenceChannel + "\" \"" + f.AxisInputVariable + "\" \"\" \"\" \"" + f.EctValueIncrementId + "\"";
             output.Append(o).Append("	").Append("	ECT_ARRAY").Append(r).Append(StaticClass.NewLine);
         }
 
@@ -546,7 +546,7 @@ namespace lib_a2lgen_DN
         {
             string r = "";
 
-            r = r + " \"" + f.BreakPointFormat + "\" " + StringModule.NUM_to_STRINGA_formato(f.BreakPointMinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(f.BreakPointMaxEdit, "R") + "  \"" + f.BreakPointFactoryName + "\" " + StringModule.NUM_to_STRINGA_formato(f.PR9FAHA4MW1, "R") + "  " + StringModule.NUM_to_STRINGA_formato(f.Scale, "R") + " ";
+            r = r + " \"" + f.BreakPointFormat + "\" " + StringModule.NUM_to_STRINGA_formato(f.BreakPointMinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(f.BreakPointMaxEdit, "R") + "  \"" + f.BreakPointFactoryName + "\" " + StringModule.NUM_to_STRINGA_formato(f.EctBreakPoint2MinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(f.Scale, "R") + " ";
             
             output.Append(o).Append("	").Append("	ECT_ARRAY_EXTRA_PARAMETERS").Append(r).Append(StaticClass.NewLine);
         }
@@ -557,7 +557,7 @@ namespace lib_a2lgen_DN
 
             // Only the breakpoint format and limits are filled for curves. The name stays empty
             // and the last two numbers stay 0.
-            r = r + " \"" + f.BUUFhr44vXV + "\" " + StringModule.NUM_to_STRINGA_formato(f.ExAFhJblp2R, "R") + "  " + StringModule.NUM_to_STRINGA_formato(f.guIFhqPRIxa, "R") + "  \"\" " + "0" + "  " + "0" + " ";
+            r = r + " \"" + f.AxisUnit + "\" " + StringModule.NUM_to_STRINGA_formato(f.AxisLowerLimit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(f.AxisUpperLimit, "R") + "  \"\" " + "0" + "  " + "0" + " ";
 
             output.Append(o).Append("	").Append("	ECT_ARRAY_EXTRA_PARAMETERS").Append(r).Append(StaticClass.NewLine);
         }
@@ -570,7 +570,7 @@ namespace lib_a2lgen_DN
 
                 // Only curves with codes 72 or 74 are written here, and they are written as
                 // measurements. Every other curve is skipped by this loop.
-                if ((f.wbhFhw3HgGY == 72) || (f.wbhFhw3HgGY == 74))
+                if ((f.CurveTypeCode == 72) || (f.CurveTypeCode == 74))
                 {
                     WriteMeasurement(f);
                     output.Append(StaticClass.NewLine);

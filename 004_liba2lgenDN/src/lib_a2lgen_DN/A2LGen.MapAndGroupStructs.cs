@@ -84,9 +84,9 @@ namespace lib_a2lgen_DN
             internal string BreakPoint1ReferenceChannel;
             internal double BreakPoint2MinEdit;
             internal string NotesText;
-            internal double PR9FAHA4MW1;
-            internal string VRaFoyoHr7F;
-            internal string he4FoadaIPc;
+            internal double EctBreakPoint2MinEdit;
+            internal string EctBreakPoint1FormulaId;
+            internal string EctNotes;
         }
 
         /// <summary>
