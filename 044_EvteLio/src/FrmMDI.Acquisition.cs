@@ -24,7 +24,7 @@ namespace EvteLio
 {
     public partial class FrmMDI : Form
     {
-        void OnTwoCursorsMenuClick(object m, EventArgs o)
+        void OnTwoCursorsMenuClick(object sender, EventArgs e)
         {
             SetTwoCursorMode();
         }
@@ -39,40 +39,40 @@ namespace EvteLio
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorcount", new AppLevelECTSetting(2));
         }
 
-        void OnPrintMenuClick(object m, EventArgs o)
+        void OnPrintMenuClick(object sender, EventArgs e)
         {
             chart.PrintChart();
         }
 
-        void OnExportMdfClick(object m, EventArgs o)
+        void OnExportMdfClick(object sender, EventArgs e)
         {
             chart.ExportToMDFFile("", false);
         }
 
-        void OnExportCsvClick(object m, EventArgs o)
+        void OnExportCsvClick(object sender, EventArgs e)
         {
             chart.ExportToCSVFile(closeAllMenuItem.Checked, "", false);
         }
 
-        void OnExportImageClick(object m, EventArgs o)
+        void OnExportImageClick(object sender, EventArgs e)
         {
             chart.ExportImage();
         }
 
-        void HandleShortcutKeys(object m, KeyEventArgs o)
+        void HandleShortcutKeys(object sender, KeyEventArgs e)
         {
-            switch (o.KeyCode)
+            switch (e.KeyCode)
             {
                 case Keys.O:
-                    if (o.Control)
+                    if (e.Control)
                         chart.ResetFullView(chart.GetSideCount() == 2);
                     break;
                 case Keys.P:
-                    if (o.Control)
+                    if (e.Control)
                         UndoLastZoom();
                     break;
                 case Keys.R:
-                    if (o.Control)
+                    if (e.Control)
                     {
                         if (chart.GetCursorsCount() == 1)
                         {
@@ -85,32 +85,32 @@ namespace EvteLio
                     }
                     break;
                 case Keys.V:
-                    if (o.Control)
+                    if (e.Control)
                         chart.ChangeVisibilityOfSelectedChannels();
                     break;
                 case Keys.D1:
                 case Keys.NumPad1:
-                    if (o.Control)
+                    if (e.Control)
                         chart.MoveSelectedChannelsToSegment(1);
                     break;
                 case Keys.D2:
                 case Keys.NumPad2:
-                    if (o.Control)
+                    if (e.Control)
                         chart.MoveSelectedChannelsToSegment(2);
                     break;
                 case Keys.D3:
                 case Keys.NumPad3:
-                    if (o.Control)
+                    if (e.Control)
                         chart.MoveSelectedChannelsToSegment(3);
                     break;
                 case Keys.D4:
                 case Keys.NumPad4:
-                    if (o.Control)
+                    if (e.Control)
                         chart.MoveSelectedChannelsToSegment(4);
                     break;
                 case Keys.D5:
                 case Keys.NumPad5:
-                    if (o.Control)
+                    if (e.Control)
                         chart.MoveSelectedChannelsToSegment(5);
                     break;
                 case Keys.F3:
@@ -126,7 +126,7 @@ namespace EvteLio
         /// the status reaches 4 or the worker is cancelled. An unparsable status counts as 0, so
         /// polling simply continues.
         /// </summary>
-        void PollAcquisitionStatus(object m, DoWorkEventArgs o)
+        void PollAcquisitionStatus(object sender, DoWorkEventArgs e)
         {
             ProjectLibrary.MyOscilloscope.SendStartCommand();
             while (!acquisitionWorker.CancellationPending)
@@ -157,11 +157,11 @@ namespace EvteLio
         /// Only a run that ended by itself, still in Running mode, reads the captured block and
         /// then returns to Idle.
         /// </summary>
-        void OnAcquisitionCompleted(object m, RunWorkerCompletedEventArgs o)
+        void OnAcquisitionCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
-            if (o.Error != null)
+            if (e.Error != null)
             {
-                CommonModuleAC.SuperDebugPrint(o.Error.Message);
+                CommonModuleAC.SuperDebugPrint(e.Error.Message);
                 acquisitionMode = AcquisitionMode.GracefulEnding;
                 return;
             }
@@ -176,7 +176,7 @@ namespace EvteLio
         /// While acquiring, a stop request cancels a busy worker; otherwise it goes straight to
         /// GracefulEnding. The switch below then either starts the next run or tears down the UI.
         /// </summary>
-        void OnToggleAcquisitionClick(object m, EventArgs o)
+        void OnToggleAcquisitionClick(object sender, EventArgs e)
         {
             if (isAcquiring2)
             {
@@ -650,11 +650,11 @@ namespace EvteLio
                 maximum = value;
         }
 
-        private void OnReservedClick(object m, EventArgs o)
+        private void OnReservedClick(object sender, EventArgs e)
         {
         }
 
-        private void OnOpenConfigClick(object m, EventArgs o)
+        private void OnOpenConfigClick(object sender, EventArgs e)
         {
             // Blocks reconfiguration while an acquisition has the config item disabled, even when
             // the handler is reached through a shortcut.
@@ -662,12 +662,12 @@ namespace EvteLio
             ChooseDevice();
         }
 
-        private void OnAboutClick(object m, EventArgs o)
+        private void OnAboutClick(object sender, EventArgs e)
         {
             ProjectLibrary.AboutCode(this.GetType().Assembly);
         }
 
-        void OnHistorySelectionChanged(object m, GridEventArgs o)
+        void OnHistorySelectionChanged(object sender, GridEventArgs e)
         {
             // History selection is ignored while acquiring, so a click cannot replace the live
             // capture on the chart.
@@ -699,11 +699,11 @@ namespace EvteLio
             }
         }
 
-        void OnEmptyWorkerStart(object m, DoWorkEventArgs o)
+        void OnEmptyWorkerStart(object sender, DoWorkEventArgs e)
         {
         }
 
-        private void SingleRunButton_Click(object m, EventArgs o)
+        private void SingleRunButton_Click(object sender, EventArgs e)
         {
             // Resetting elapsedTicks and setting autoRestart means only one run is started by the
             // next Idle pass of the toggle.
@@ -752,7 +752,7 @@ namespace EvteLio
             }
         }
 
-        private void OnHistoryDoubleClick(object m, GridCellDoubleClickEventArgs o)
+        private void OnHistoryDoubleClick(object sender, GridCellDoubleClickEventArgs e)
         {
             OpenSelectedCapture();
         }
@@ -760,7 +760,7 @@ namespace EvteLio
         /// <summary>
         /// Any key pressed in the history grid opens the selected capture.
         /// </summary>
-        void OnHistoryKeyDown(object m, KeyEventArgs o)
+        void OnHistoryKeyDown(object sender, KeyEventArgs e)
         {
             OpenSelectedCapture();
         }

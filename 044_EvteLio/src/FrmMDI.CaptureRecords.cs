@@ -27,22 +27,22 @@ namespace EvteLio
             public int SampleCount;
 
             /// <summary>
-            /// m is the sample count. Array.Resize on a null field allocates a new zero-filled
-            /// array of length m, so both arrays start at zero.
+            /// Array.Resize on a null field allocates a new zero-filled
+            /// array of length sampleCount, so both arrays start at zero.
             /// </summary>
-            public ChannelSamples(int m)
+            public ChannelSamples(int sampleCount)
             {
-                Array.Resize(ref Values, m);
-                Array.Resize(ref Times, m);
-                SampleCount = m;
+                Array.Resize(ref Values, sampleCount);
+                Array.Resize(ref Times, sampleCount);
+                SampleCount = sampleCount;
             }
         }
 
         // CaptureRecord : registrazione acquisita
         // Contiene:
         //   - Buffers     : array di canali, ciascuno con buffer di campioni
-        //   - RowCount    : numero di canali (m)
-        //   - ColumnCount : numero di campioni per canale (o)
+        //   - RowCount    : numero di canali (channelCount)
+        //   - ColumnCount : numero di campioni per canale (sampleCount)
         //   - StartTime   : istante iniziale
         //   - TimeStep    : passo temporale
         private class CaptureRecord
@@ -54,18 +54,18 @@ namespace EvteLio
             public double TimeStep;
 
             /// <summary>
-            /// m channels of o samples each. RowCount and ColumnCount mirror the constructor
+            /// channelCount channels of sampleCount samples each. RowCount and ColumnCount mirror the constructor
             /// arguments and are not updated if Buffers is resized later.
             /// </summary>
-            public CaptureRecord(int m, int o)
+            public CaptureRecord(int channelCount, int sampleCount)
             {
-                Array.Resize(ref Buffers, m);
-                for (int q = 0; q < m; q++)
+                Array.Resize(ref Buffers, channelCount);
+                for (int channel = 0; channel < channelCount; channel++)
                 {
-                    Buffers[q] = new ChannelSamples(o);
+                    Buffers[channel] = new ChannelSamples(sampleCount);
                 }
-                RowCount = m;
-                ColumnCount = o;
+                RowCount = channelCount;
+                ColumnCount = sampleCount;
             }
         }
 

@@ -25,7 +25,7 @@ namespace EvteLio
         /// Handles pending requests from the main menu: notifications, closing,
         /// window state changes and device reload.
         /// </summary>
-        private void OnMessageTimerTick(object m, EventArgs o)
+        private void OnMessageTimerTick(object sender, EventArgs e)
         {
             //--------------------------------------------------------------------------------
             #region -- 1- Check if any message from main menu freeboard/toolbar --
@@ -369,11 +369,11 @@ namespace EvteLio
 
         #endregion Save_and_Load_parameters_pending_file_selection
 
-        private void OnEmptyHandler(object m, EventArgs o)
+        private void OnEmptyHandler(object sender, EventArgs e)
         {
         }
 
-        private void OnFilePrefixChanged(object m, EventArgs o)
+        private void OnFilePrefixChanged(object sender, EventArgs e)
         {
             // Save the original cursor's current location.
             int SelIndex = filePrefixItem.SelectionStart;
@@ -473,37 +473,29 @@ namespace EvteLio
             if (lastSampleTicks != captures) RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
         }
 
-        private void OnStartClick(object m, EventArgs o)
+        private void OnStartClick(object sender, EventArgs e)
         {
             // The readiness check is repeated on click so a start command is never sent when the
             // settings no longer match.
             if (RefreshStartButton()) StartTimedRun();
         }
 
-        private void OnTriggerChanged(object m, EventArgs o)
+        private void OnTriggerChanged(object sender, EventArgs e)
         {
             RefreshStartButton();
         }
 
-        private void OnPeriodChanged(object m, EventArgs o)
+        private void OnPeriodChanged(object sender, EventArgs e)
         {
             RefreshStartButton();
         }
 
-        private void OnDataValueChanged(object m, EventArgs o)
+        private void OnDataValueChanged(object sender, EventArgs e)
         {
             RefreshStartButton();
         }
 
-        private void OnChannelGridRefresh(object m, EventArgs o)
-        {
-            ((Control)channelGrid).Enabled = false;
-            LoadChartConfiguration();
-            RefreshStartButton();
-            ((Control)channelGrid).Enabled = true;
-        }
-
-        private void OnChannelGridReload(object m, EventArgs o)
+        private void OnChannelGridRefresh(object sender, EventArgs e)
         {
             ((Control)channelGrid).Enabled = false;
             LoadChartConfiguration();
@@ -511,7 +503,15 @@ namespace EvteLio
             ((Control)channelGrid).Enabled = true;
         }
 
-        private void OnChannelGridUpdate(object m, EventArgs o)
+        private void OnChannelGridReload(object sender, EventArgs e)
+        {
+            ((Control)channelGrid).Enabled = false;
+            LoadChartConfiguration();
+            RefreshStartButton();
+            ((Control)channelGrid).Enabled = true;
+        }
+
+        private void OnChannelGridUpdate(object sender, EventArgs e)
         {
             ((Control)channelGrid).Enabled = false;
             LoadChartConfiguration();
