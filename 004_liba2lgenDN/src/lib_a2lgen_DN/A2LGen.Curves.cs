@@ -8,137 +8,137 @@ namespace lib_a2lgen_DN
 {
     public partial class A2LGen
     {
-        private void WriteCharacteristic(Axis f, bool o)
+        private void WriteCharacteristic(Axis curve, bool resolveInputVariable)
         {
-            string s = "";
-            string t = "";
-            string u = Indent(0);
+            string text = "";
+            string monotony = "";
+            string indent = Indent(0);
             int i;
             double v, w, x, z;
-            ScalingEntry aa;
-            string ab;
+            ScalingEntry valueScaling;
+            string valueFormat;
             // Both COMPU_METHOD blocks are written before the CHARACTERISTIC opens, so they sit
             // beside it at the same level rather than inside it. The out parameters carry the
             // scaling and FORMAT string used further down.
-            WriteValCompuMethod(f, u, out aa, out ab);
-            ScalingEntry ac;
-            string ad;
-            // Writing the breakpoint method second leaves ac holding the breakpoint scaling that
+            WriteValCompuMethod(curve, indent, out valueScaling, out valueFormat);
+            ScalingEntry axisScaling;
+            string axisFormat;
+            // Writing the breakpoint method second leaves axisScaling holding the breakpoint scaling that
             // the FIX_AXIS_PAR_LIST values are computed from.
-            WriteCompuMethod(f, u, out ac, out ad); //Compu Method of the parmeter
+            WriteCompuMethod(curve, indent, out axisScaling, out axisFormat); //Compu Method of the parmeter
 
-            output.Append(u).Append("/begin CHARACTERISTIC ");
-            output.Append(f.CharacteristicName).Append(StaticClass.NewLine);
-            output.Append(u).Append("	\"").Append(f.CharacteristicLongIdentifier).Append("\"").Append(StaticClass.NewLine);
-            output.Append(u).Append("	CURVE").Append(StaticClass.NewLine);
-            output.Append(u).Append("	0x").Append(f.CharacteristicAddress.ToString("X")).Append(StaticClass.NewLine); //Address
+            output.Append(indent).Append("/begin CHARACTERISTIC ");
+            output.Append(curve.CharacteristicName).Append(StaticClass.NewLine);
+            output.Append(indent).Append("	\"").Append(curve.CharacteristicLongIdentifier).Append("\"").Append(StaticClass.NewLine);
+            output.Append(indent).Append("	CURVE").Append(StaticClass.NewLine);
+            output.Append(indent).Append("	0x").Append(curve.CharacteristicAddress.ToString("X")).Append(StaticClass.NewLine); //Address
 
-            // Codes 2 and 7 pick byte layouts and 4 picks word layouts; any other code leaves s
+            // Codes 2 and 7 pick byte layouts and 4 picks word layouts; any other code leaves text
             // empty, so the RECORD_LAYOUT line is written blank.
-            if ((f.CurveTypeCode == 2) || (f.CurveTypeCode == 7))
+            if ((curve.CurveTypeCode == 2) || (curve.CurveTypeCode == 7))
             {
-                if (f.IsEquiSpacedAxis)
+                if (curve.IsEquiSpacedAxis)
                 {
-                    s = "CurveByteEqui";
+                    text = "CurveByteEqui";
                 }
                 else
                 {
-                    s = f.IsSignedValue ? "CurveSignedByte" : "CurveByte";
+                    text = curve.IsSignedValue ? "CurveSignedByte" : "CurveByte";
                 }
             }
-            else if (f.CurveTypeCode == 4)
+            else if (curve.CurveTypeCode == 4)
             {
-                s = f.IsSignedValue ? "CurveSignedWord" : "CurveWord";
+                text = curve.IsSignedValue ? "CurveSignedWord" : "CurveWord";
             }
             
-            output.Append(u).Append("	").Append(s).Append(StaticClass.NewLine);//Record_Layout
-            output.Append(u).Append("	0").Append(StaticClass.NewLine);//Max_Diff
-            output.Append(u).Append("	").Append(f.CharacteristicName).Append(".val.CONV").Append(StaticClass.NewLine);//Conversion method  val                    
-            output.Append(u).Append("	").Append(FormatDouble(f.ValueLowerLimit)).Append(StaticClass.NewLine);//Lower_Limit
-            output.Append(u).Append("	").Append(FormatDouble(f.ValueUpperLimit)).Append(StaticClass.NewLine); //Upper_Limit
+            output.Append(indent).Append("	").Append(text).Append(StaticClass.NewLine);//Record_Layout
+            output.Append(indent).Append("	0").Append(StaticClass.NewLine);//Max_Diff
+            output.Append(indent).Append("	").Append(curve.CharacteristicName).Append(".val.CONV").Append(StaticClass.NewLine);//Conversion method  val                    
+            output.Append(indent).Append("	").Append(FormatDouble(curve.ValueLowerLimit)).Append(StaticClass.NewLine);//Lower_Limit
+            output.Append(indent).Append("	").Append(FormatDouble(curve.ValueUpperLimit)).Append(StaticClass.NewLine); //Upper_Limit
 
-            output.Append(u).Append("	EXTENDED_LIMITS").Append(StaticClass.NewLine);//Extended_Limits
-            output.Append(u).Append("	").Append(FormatDouble(f.ValueExtendedLowerLimit)).Append(StaticClass.NewLine);
-            output.Append(u).Append("	").Append(FormatDouble(f.ValueExtendedUpperLimit)).Append(StaticClass.NewLine);
-            output.Append(u).Append("	FORMAT ").Append(ab).Append(StaticClass.NewLine);//Format
+            output.Append(indent).Append("	EXTENDED_LIMITS").Append(StaticClass.NewLine);//Extended_Limits
+            output.Append(indent).Append("	").Append(FormatDouble(curve.ValueExtendedLowerLimit)).Append(StaticClass.NewLine);
+            output.Append(indent).Append("	").Append(FormatDouble(curve.ValueExtendedUpperLimit)).Append(StaticClass.NewLine);
+            output.Append(indent).Append("	FORMAT ").Append(valueFormat).Append(StaticClass.NewLine);//Format
 
             // DISPLAY_IDENTIFIER is written only when the text matches the identifier pattern,
             // because a free-text value would not parse there.
-            if (Regex.Match(f.ValueDisplayIdentifier, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
+            if (Regex.Match(curve.ValueDisplayIdentifier, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
             {
-                output.Append(u).Append("	DISPLAY_IDENTIFIER ").Append(f.ValueDisplayIdentifier).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	DISPLAY_IDENTIFIER ").Append(curve.ValueDisplayIdentifier).Append(StaticClass.NewLine);
             }
-            output.Append(u).Append("	/begin AXIS_DESCR").Append(StaticClass.NewLine);
+            output.Append(indent).Append("	/begin AXIS_DESCR").Append(StaticClass.NewLine);
                       
             // Choice of input quantity: an explicit name comes first, then a mapped name only when
-            // o is set, and NO_INPUT_QUANTITY when neither applies.
-            if (!string.IsNullOrEmpty(f.AxisInputQuantity))
+            // resolveInputVariable is set, and NO_INPUT_QUANTITY when neither applies.
+            if (!string.IsNullOrEmpty(curve.AxisInputQuantity))
             {
-                s = f.AxisInputQuantity;
+                text = curve.AxisInputQuantity;
             }
-            else if ((!string.IsNullOrEmpty(f.AxisInputVariable)) & (o))
+            else if ((!string.IsNullOrEmpty(curve.AxisInputVariable)) & (resolveInputVariable))
             {
-                s = ResolveInputQuantity(f.AxisInputVariable);
+                text = ResolveInputQuantity(curve.AxisInputVariable);
             }
             else
             {
-                s = "NO_INPUT_QUANTITY";
+                text = "NO_INPUT_QUANTITY";
             }
 
             // For byte codes, the equispaced flag turns the axis into FIX_AXIS, and its values are
             // then listed by FIX_AXIS_PAR_LIST below. Every other axis is STD_AXIS.
-            if ((f.CurveTypeCode == 2) || (f.CurveTypeCode == 7))
+            if ((curve.CurveTypeCode == 2) || (curve.CurveTypeCode == 7))
             {
-                if (f.IsEquiSpacedAxis)
+                if (curve.IsEquiSpacedAxis)
                 {
-                    output.Append(u).Append("		FIX_AXIS ").Append(s).Append(StaticClass.NewLine);
+                    output.Append(indent).Append("		FIX_AXIS ").Append(text).Append(StaticClass.NewLine);
                 }
                 else
                 {
-                    output.Append(u).Append("		STD_AXIS ").Append(s).Append(StaticClass.NewLine);
+                    output.Append(indent).Append("		STD_AXIS ").Append(text).Append(StaticClass.NewLine);
                 }
             }
             else
             {
-                output.Append(u).Append("		STD_AXIS ").Append(s).Append(StaticClass.NewLine);
+                output.Append(indent).Append("		STD_AXIS ").Append(text).Append(StaticClass.NewLine);
             }
-            output.Append(u).Append("		").Append(f.CharacteristicName).Append(".bkp.CONV").Append(StaticClass.NewLine);//Conversion method bkp
-            output.Append(u).Append("		").Append(f.AxisMaxPoints).Append(StaticClass.NewLine);//Max
-            output.Append(u).Append("		").Append(FormatDouble(f.AxisLowerLimit)).Append(StaticClass.NewLine);//Lower_Limit
-            output.Append(u).Append("		").Append(FormatDouble(f.AxisUpperLimit)).Append(StaticClass.NewLine); //Upper_Limit
+            output.Append(indent).Append("		").Append(curve.CharacteristicName).Append(".bkp.CONV").Append(StaticClass.NewLine);//Conversion method bkp
+            output.Append(indent).Append("		").Append(curve.AxisMaxPoints).Append(StaticClass.NewLine);//Max
+            output.Append(indent).Append("		").Append(FormatDouble(curve.AxisLowerLimit)).Append(StaticClass.NewLine);//Lower_Limit
+            output.Append(indent).Append("		").Append(FormatDouble(curve.AxisUpperLimit)).Append(StaticClass.NewLine); //Upper_Limit
 
-            output.Append(u).Append("		EXTENDED_LIMITS").Append(StaticClass.NewLine);//Extended_Limits           
-            output.Append(u).Append("		").Append(FormatDouble(f.AxisExtendedLowerLimit)).Append(StaticClass.NewLine);
-            output.Append(u).Append("		").Append(FormatDouble(f.AxisExtendedUpperLimit)).Append(StaticClass.NewLine);
+            output.Append(indent).Append("		EXTENDED_LIMITS").Append(StaticClass.NewLine);//Extended_Limits           
+            output.Append(indent).Append("		").Append(FormatDouble(curve.AxisExtendedLowerLimit)).Append(StaticClass.NewLine);
+            output.Append(indent).Append("		").Append(FormatDouble(curve.AxisExtendedUpperLimit)).Append(StaticClass.NewLine);
 
-            output.Append(u).Append("		FORMAT ").Append(ad).Append(StaticClass.NewLine);//Format
+            output.Append(indent).Append("		FORMAT ").Append(axisFormat).Append(StaticClass.NewLine);//Format
 
-            if ((f.CurveTypeCode == 2) || (f.CurveTypeCode == 7))
+            if ((curve.CurveTypeCode == 2) || (curve.CurveTypeCode == 7))
             {
-                if (f.IsEquiSpacedAxis)
+                if (curve.IsEquiSpacedAxis)
                 {
-                    output.Append(u).Append("		/begin FIX_AXIS_PAR_LIST").Append(StaticClass.NewLine);//Fix_Axis_Par_List
+                    output.Append(indent).Append("		/begin FIX_AXIS_PAR_LIST").Append(StaticClass.NewLine);//Fix_Axis_Par_List
                     double ul, ll;
                     // Bounds of the raw integer type taken from the element size and signedness;
                     // computed raw breakpoints are clamped into them so each value fits the stored
                     // type.
-                    StaticClass.GetIntegerBounds((int)f.SingleValueByteCount, f.IsSignedValue, out ll, out ul);
+                    StaticClass.GetIntegerBounds((int)curve.SingleValueByteCount, curve.IsSignedValue, out ll, out ul);
 
                     // Equal spacing across the extended axis range: with limits 0 and 100 and 11
                     // breakpoints, the step is 100 / 10 = 10, giving 0, 10, ..., 100.
-                    z = f.AxisExtendedUpperLimit - f.AxisExtendedLowerLimit;
-                    x = f.AxisMaxPoints;
+                    z = curve.AxisExtendedUpperLimit - curve.AxisExtendedLowerLimit;
+                    x = curve.AxisMaxPoints;
                     // A breakpoint count of 1 leaves a zero step, so the single value written is
                     // the lower extended limit.
                     z = (x > 1) ? z / (x - 1) : 0;
-                    for (i = 0; i < f.AxisMaxPoints; i++)
+                    for (i = 0; i < curve.AxisMaxPoints; i++)
                     {
-                        v = f.AxisExtendedLowerLimit + z * i;
+                        v = curve.AxisExtendedLowerLimit + z * i;
                         // Inverts the RAT_FUNC written by WriteCompuMethod (-Resolution*x +
                         // Maximum)/(Step*x - Minimum) to turn a physical breakpoint v into a raw
                         // value. Example: Resolution -2, Maximum 0, Step 0, Minimum -1 gives w =
                         // 2*v, so v = 5 becomes 10.
-                        w = (-1 * ac.Resolution * v + ac.Maximum) / (ac.Step * v - ac.Minimum);
+                        w = (-1 * axisScaling.Resolution * v + axisScaling.Maximum) / (axisScaling.Step * v - axisScaling.Minimum);
 
                         if (w > ul)
                         {
@@ -149,430 +149,430 @@ namespace lib_a2lgen_DN
                             w = ll;
                         }
 
-                        output.Append(u).Append("			").Append(FormatDouble(w)).Append(StaticClass.NewLine);
+                        output.Append(indent).Append("			").Append(FormatDouble(w)).Append(StaticClass.NewLine);
                     }
-                    output.Append(u).Append("		/end FIX_AXIS_PAR_LIST").Append(StaticClass.NewLine);
+                    output.Append(indent).Append("		/end FIX_AXIS_PAR_LIST").Append(StaticClass.NewLine);
                 }
             }
 
-            t = MonotonyText(f.AxisMonotonicity);
+            monotony = MonotonyText(curve.AxisMonotonicity);
 
             // Codes 1 and 2 write a MONOTONY line, and 0 writes nothing. Any other code writes no
             // MONOTONY line and is logged as an error.
-            if (!String.IsNullOrEmpty(t))
+            if (!String.IsNullOrEmpty(monotony))
             {
-                output.Append(u).Append("		MONOTONY ").Append(t).Append(StaticClass.NewLine);
+                output.Append(indent).Append("		MONOTONY ").Append(monotony).Append(StaticClass.NewLine);
             }
-            else if (f.AxisMonotonicity != 0)
+            else if (curve.AxisMonotonicity != 0)
             {
-                errors.Append("BreakPoint1_Monotonicity out of range! Variable name : ").Append(f.CharacteristicName).Append(StaticClass.NewLine);
+                errors.Append("BreakPoint1_Monotonicity out of range! Variable name : ").Append(curve.CharacteristicName).Append(StaticClass.NewLine);
                 errorCount++;
             }
 
-            output.Append(u).Append("	/end AXIS_DESCR").Append(StaticClass.NewLine);//Axis descr
+            output.Append(indent).Append("	/end AXIS_DESCR").Append(StaticClass.NewLine);//Axis descr
 
             if (specialIfDataFlags.hasASAP1B)
             {
-                output.Append(u).Append("	/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
-                output.Append(u).Append("		DP_BLOB 0x0 0x").Append(f.CharacteristicAddress.ToString("X")).Append(" ").Append(FormatPlain(f.TotalByteCount)).Append(StaticClass.NewLine);
-                output.Append(u).Append("	/end IF_DATA").Append(StaticClass.NewLine);
+                output.Append(indent).Append("	/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
+                output.Append(indent).Append("		DP_BLOB 0x0 0x").Append(curve.CharacteristicAddress.ToString("X")).Append(" ").Append(FormatPlain(curve.TotalByteCount)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	/end IF_DATA").Append(StaticClass.NewLine);
             }
             if (specialIfDataFlags.hasCANAPE)
             {
-                output.Append(u).Append("	/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
-                output.Append(u).Append("		100").Append(StaticClass.NewLine);
-                s = f.CharacteristicName;
+                output.Append(indent).Append("	/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
+                output.Append(indent).Append("		100").Append(StaticClass.NewLine);
+                text = curve.CharacteristicName;
                 // Brackets are rewritten so that a name such as a[3] becomes a._3_ for LINK_MAP.
-                s = s.Replace("[", "._");
-                s = s.Replace("]", "_");
-                output.Append(u).Append("		LINK_MAP ").Append(s).Append(StaticClass.NewLine);
-                output.Append(u).Append("		0x").Append(f.CharacteristicAddress.ToString("X")).Append(StaticClass.NewLine);//address
-                output.Append(u).Append("		0x0").Append(StaticClass.NewLine);
-                output.Append(u).Append("		0").Append(StaticClass.NewLine);
-                output.Append(u).Append("		0x0").Append(StaticClass.NewLine);
-                output.Append(u).Append("		1").Append(StaticClass.NewLine);//size
+                text = text.Replace("[", "._");
+                text = text.Replace("]", "_");
+                output.Append(indent).Append("		LINK_MAP ").Append(text).Append(StaticClass.NewLine);
+                output.Append(indent).Append("		0x").Append(curve.CharacteristicAddress.ToString("X")).Append(StaticClass.NewLine);//address
+                output.Append(indent).Append("		0x0").Append(StaticClass.NewLine);
+                output.Append(indent).Append("		0").Append(StaticClass.NewLine);
+                output.Append(indent).Append("		0x0").Append(StaticClass.NewLine);
+                output.Append(indent).Append("		1").Append(StaticClass.NewLine);//size
                 // The bitmask is built from the same value that DP_BLOB writes as its size.
-                output.Append(u).Append("		").Append(HexCode((int)f.TotalByteCount, f.IsSignedValue)).Append(StaticClass.NewLine);//bitmask
-                output.Append(u).Append("		0x0").Append(StaticClass.NewLine);
-                output.Append(u).Append("		DISPLAY 0 ").Append(FormatDouble(f.ValueLowerLimit)).Append(" ").Append(FormatDouble(f.ValueUpperLimit)).Append(StaticClass.NewLine);
-                output.Append(u).Append("	/end IF_DATA").Append(StaticClass.NewLine);
+                output.Append(indent).Append("		").Append(HexCode((int)curve.TotalByteCount, curve.IsSignedValue)).Append(StaticClass.NewLine);//bitmask
+                output.Append(indent).Append("		0x0").Append(StaticClass.NewLine);
+                output.Append(indent).Append("		DISPLAY 0 ").Append(FormatDouble(curve.ValueLowerLimit)).Append(" ").Append(FormatDouble(curve.ValueUpperLimit)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	/end IF_DATA").Append(StaticClass.NewLine);
             }
             if (specialIfDataFlags.hasTELLARO)
             {
                 // false skips ECT_ARRAY_EXTRA_PARAMETERS for curves.
-                WriteTellaRo(f, false, u);
+                WriteTellaRo(curve, false, indent);
             }
-            output.Append(u).Append("/end CHARACTERISTIC").Append(StaticClass.NewLine);
+            output.Append(indent).Append("/end CHARACTERISTIC").Append(StaticClass.NewLine);
         }
 
         /// <summary>
         /// Returns an empty string for any code other than 1 or 2, and the caller treats that as
         /// "no MONOTONY line".
         /// </summary>
-        private static string MonotonyText(uint f)
+        private static string MonotonyText(uint monotonicity)
         {
-            string o;
+            string text;
 
-            switch (f)
+            switch (monotonicity)
             {
                 case 1:
-                    o = "MON_INCREASE";
+                    text = "MON_INCREASE";
                     break;
 
                 case 2:
-                    o = "STRICT_INCREASE";
+                    text = "STRICT_INCREASE";
                     break;
 
                 default:
-                    o = "";
+                    text = "";
                     break;
             }
 
-            return o;
+            return text;
         }
 
-        private void WriteCompuMethod(Axis f, string o, out ScalingEntry r, out string s)
+        private void WriteCompuMethod(Axis curve, string indent, out ScalingEntry scaling, out string format)
         {
             // Defaults Minimum 1, Maximum 0, Step 0, Resolution 1 make the inverse in
             // WriteCharacteristic reduce to w = -v / -1 = v, so breakpoints pass through unscaled
             // when no scaling applies.
-            r = new ScalingEntry
+            scaling = new ScalingEntry
             {
                 Minimum = 1,
                 Maximum = 0,
                 Step = 0,
                 Resolution = 1
             };
-            output.Append(o).Append("/begin COMPU_METHOD ");
-            output.Append(f.CharacteristicName).Append(".bkp.CONV").Append(StaticClass.NewLine);
-            output.Append(o).Append("	\"\"").Append(StaticClass.NewLine);
-            ScalingEntry t = default;
-            if (compuTabNames.Contains(f.AxisScalingId))
+            output.Append(indent).Append("/begin COMPU_METHOD ");
+            output.Append(curve.CharacteristicName).Append(".bkp.CONV").Append(StaticClass.NewLine);
+            output.Append(indent).Append("	\"\"").Append(StaticClass.NewLine);
+            ScalingEntry scalingKey = default;
+            if (compuTabNames.Contains(curve.AxisScalingId))
             {
-                s = "\"%3.0\"";
-                output.Append(o).Append("	TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(StaticClass.NewLine);
-                output.Append(o).Append("	COMPU_TAB_REF ").Append(f.AxisScalingId).Append(StaticClass.NewLine);
+                format = "\"%3.0\"";
+                output.Append(indent).Append("	TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(StaticClass.NewLine);
+                output.Append(indent).Append("	COMPU_TAB_REF ").Append(curve.AxisScalingId).Append(StaticClass.NewLine);
 
 
 
-                t.Name = f.AxisScalingId;
+                scalingKey.Name = curve.AxisScalingId;
                 // The indexer throws KeyNotFoundException when the table name is in compuTabNames
                 // but missing from the scaling list; the value method uses TryGetValue at this
                 // point instead.
-                r = scalingList.Scalings[t.Name];
+                scaling = scalingList.Scalings[scalingKey.Name];
                 // Table-based conversions are overwritten with the identity defaults, so
                 // fixed-axis breakpoints are written as plain values.
-                r.Minimum = 1;
-                r.Maximum = 0;
-                r.Step = 0;
-                r.Resolution = 1;
+                scaling.Minimum = 1;
+                scaling.Maximum = 0;
+                scaling.Step = 0;
+                scaling.Resolution = 1;
             }
             else
             {
-                s = Format(f.AxisFormat);
-                output.Append(o).Append("	RAT_FUNC ").Append(s).Append(StaticClass.NewLine);
-                output.Append(o).Append("	\"").Append(f.AxisUnit).Append("\"").Append(StaticClass.NewLine);
-                output.Append(o).Append("	COEFFS").Append(StaticClass.NewLine);
-                output.Append(o).Append("	0").Append(StaticClass.NewLine);
+                format = Format(curve.AxisFormat);
+                output.Append(indent).Append("	RAT_FUNC ").Append(format).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	\"").Append(curve.AxisUnit).Append("\"").Append(StaticClass.NewLine);
+                output.Append(indent).Append("	COEFFS").Append(StaticClass.NewLine);
+                output.Append(indent).Append("	0").Append(StaticClass.NewLine);
 
-                t.Name = f.AxisScalingId;
-                if (!scalingList.Scalings.ContainsKey(t.Name))
+                scalingKey.Name = curve.AxisScalingId;
+                if (!scalingList.Scalings.ContainsKey(scalingKey.Name))
                 {
-                    errors.Append("BreakPoint1_ScalingID >").Append(f.AxisScalingId).Append("< not found!!! Variable name : ").Append(f.CharacteristicName).Append(StaticClass.NewLine);
+                    errors.Append("BreakPoint1_ScalingID >").Append(curve.AxisScalingId).Append("< not found!!! Variable name : ").Append(curve.CharacteristicName).Append(StaticClass.NewLine);
                     errorCount++;
-                    // r keeps the identity defaults, so identity coefficients are written and the
-                    // COMPU_METHOD block is still closed. s is the format already written.
+                    // scaling keeps the identity defaults, so identity coefficients are written and the
+                    // COMPU_METHOD block is still closed. format is the format already written.
                 }
                 else
                 {
-                    r = scalingList.Scalings[t.Name];
+                    scaling = scalingList.Scalings[scalingKey.Name];
                 }
                 // Coefficient order is a b c d e f for (a*x^2 + b*x + c)/(d*x^2 + e*x + f). The
                 // leading 0 sets the square term on top, the next three give -Resolution*x +
                 // Maximum, the line after 0 gives Step*x, and the one after that gives -Minimum.
-                output.Append(o).Append("	").Append(FormatDouble(-1 * r.Resolution)).Append(StaticClass.NewLine);
-                output.Append(o).Append("	").Append(FormatDouble(r.Maximum)).Append(StaticClass.NewLine);
-                output.Append(o).Append("	").Append("0").Append(StaticClass.NewLine);
-                output.Append(o).Append("	").Append(FormatDouble(r.Step)).Append(StaticClass.NewLine);
-                output.Append(o).Append("	").Append(FormatDouble(-1 * r.Minimum)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Resolution)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(scaling.Maximum)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append("0").Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(scaling.Step)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Minimum)).Append(StaticClass.NewLine);
             }
-            output.Append(o).Append("/end COMPU_METHOD").Append(StaticClass.NewLine);
+            output.Append(indent).Append("/end COMPU_METHOD").Append(StaticClass.NewLine);
         }
 
-        private void WriteValCompuMethod(Axis f, string o, out ScalingEntry r, out string s)
+        private void WriteValCompuMethod(Axis curve, string indent, out ScalingEntry scaling, out string format)
         {
-            r = new ScalingEntry
+            scaling = new ScalingEntry
             {
                 Minimum = 1,
                 Maximum = 0,
                 Step = 0,
                 Resolution = 1
             };
-            output.Append(o).Append("/begin COMPU_METHOD ");
-            output.Append(f.CharacteristicName).Append(".val.CONV").Append(StaticClass.NewLine);
-            output.Append(o).Append("	\"\"").Append(StaticClass.NewLine);
-            ScalingEntry t = default;
-            if (compuTabNames.Contains(f.ValueScalingId))
+            output.Append(indent).Append("/begin COMPU_METHOD ");
+            output.Append(curve.CharacteristicName).Append(".val.CONV").Append(StaticClass.NewLine);
+            output.Append(indent).Append("	\"\"").Append(StaticClass.NewLine);
+            ScalingEntry scalingKey = default;
+            if (compuTabNames.Contains(curve.ValueScalingId))
             {
-                s = "\"%3.0\"";
+                format = "\"%3.0\"";
 
-                output.Append(o).Append("	TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(StaticClass.NewLine);                
-                output.Append(o).Append("	COMPU_TAB_REF ").Append(f.ValueScalingId).Append(StaticClass.NewLine);
-                t.Name = f.ValueScalingId;
-                // When the name is absent, TryGetValue sets r to default, and the identity values
+                output.Append(indent).Append("	TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(StaticClass.NewLine);                
+                output.Append(indent).Append("	COMPU_TAB_REF ").Append(curve.ValueScalingId).Append(StaticClass.NewLine);
+                scalingKey.Name = curve.ValueScalingId;
+                // When the name is absent, TryGetValue sets scaling to default, and the identity values
                 // are then assigned onto it.
-                scalingList.Scalings.TryGetValue(t.Name, out r);
-                r.Minimum = 1;
-                r.Maximum = 0;
-                r.Step = 0;
-                r.Resolution = 1;
+                scalingList.Scalings.TryGetValue(scalingKey.Name, out scaling);
+                scaling.Minimum = 1;
+                scaling.Maximum = 0;
+                scaling.Step = 0;
+                scaling.Resolution = 1;
             }
             else
             {
-                s = Format(f.ValueFormat);
-                output.Append(o).Append("	RAT_FUNC ").Append(s).Append(StaticClass.NewLine);
-                output.Append(o).Append("	\"").Append(f.ValueUnit).Append("\"").Append(StaticClass.NewLine);
-                output.Append(o).Append("	COEFFS").Append(StaticClass.NewLine);
-                output.Append(o).Append("	0").Append(StaticClass.NewLine);
+                format = Format(curve.ValueFormat);
+                output.Append(indent).Append("	RAT_FUNC ").Append(format).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	\"").Append(curve.ValueUnit).Append("\"").Append(StaticClass.NewLine);
+                output.Append(indent).Append("	COEFFS").Append(StaticClass.NewLine);
+                output.Append(indent).Append("	0").Append(StaticClass.NewLine);
 
-                t.Name = f.ValueScalingId;
-                if (!scalingList.Scalings.ContainsKey(t.Name))
+                scalingKey.Name = curve.ValueScalingId;
+                if (!scalingList.Scalings.ContainsKey(scalingKey.Name))
                 {
-                    errors.Append("Var_ScalingID >").Append(f.ValueScalingId).Append("< not found!!! Variable name : ").Append(f.CharacteristicName).Append(StaticClass.NewLine);
+                    errors.Append("Var_ScalingID >").Append(curve.ValueScalingId).Append("< not found!!! Variable name : ").Append(curve.CharacteristicName).Append(StaticClass.NewLine);
                     errorCount++;
                     // As in the breakpoint method, identity coefficients are written and the block
                     // is still closed, and the error is counted.
                 }
                 else
                 {
-                    r = scalingList.Scalings[t.Name];
+                    scaling = scalingList.Scalings[scalingKey.Name];
                 }
-                output.Append(o).Append("	").Append(FormatDouble(-1 * r.Resolution)).Append(StaticClass.NewLine);
-                output.Append(o).Append("	").Append(FormatDouble(r.Maximum)).Append(StaticClass.NewLine);
-                output.Append(o).Append("	").Append("0").Append(StaticClass.NewLine);
-                output.Append(o).Append("	").Append(FormatDouble(r.Step)).Append(StaticClass.NewLine);
-                output.Append(o).Append("	").Append(FormatDouble(-1 * r.Minimum)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Resolution)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(scaling.Maximum)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append("0").Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(scaling.Step)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Minimum)).Append(StaticClass.NewLine);
 
                 
             }
-            output.Append(o).Append("/end COMPU_METHOD").Append(StaticClass.NewLine);
+            output.Append(indent).Append("/end COMPU_METHOD").Append(StaticClass.NewLine);
         }
 
-        private void WriteTellaRo(Axis f, bool o, string r)
+        private void WriteTellaRo(Axis curve, bool writeExtraParameters, string indent)
         {
-            string s = "";
+            string text = "";
 
             // Only version 1 writes anything. Any other version produces no TELLARO block at all.
             if (EctVersion == 1)
             {
-                output.Append(r).Append("	/begin IF_DATA TELLARO").Append(StaticClass.NewLine);// begin IF_DATA TELLARO
-                output.Append(r).Append("		").Append(EctVersion.ToString()).Append(StaticClass.NewLine);//Version
-                output.Append(r).Append("		CHARACTERISTIC_ARRAY").Append(StaticClass.NewLine);//characteristic array
-                output.Append(r).Append("		").Append(f.EctArrayName).Append(StaticClass.NewLine);
-                s = FormatFlags(f.EctStructureIsArray, f.EctStructureUseMaxSize, f.SingleValueByteCount, (int)f.TotalByteCount);
-                WriteEctStructure(s, r);
-                s = FormatQuotedArgs(f.ValueFormat, f.AxisFormat, "");
-                WriteEctFormat(s, r);
-                WriteEctDisplayIdentifier(f.EctVarName0, f.EctVarName1, r);
-                WriteEctDescription(f.EctDescription0, f.EctDescription1, f.EctArrayName, r);
-                WriteEctNotes(f.EctNotes, f.EctArrayName, r);
-                WriteEctExport(f.EctIsEcuCalib, f.EctIsExternal, r);
-                WriteEctScaling(f.ValueScalingId, f.AxisScalingId, "", r);//Var_ScalingID / BreakPoint1_ScalingID / BreakPoint2_ScalingID
-                WriteEctFormula(f.EctValueFormulaId, f.EctBreakPointFormulaId, "", r);
-                WriteEctAsap(f.EctAsapName, f.EctIsAsapDescriptor, r);
-                WriteEctArray(f, r);//Ect_array_x
+                output.Append(indent).Append("	/begin IF_DATA TELLARO").Append(StaticClass.NewLine);// begin IF_DATA TELLARO
+                output.Append(indent).Append("		").Append(EctVersion.ToString()).Append(StaticClass.NewLine);//Version
+                output.Append(indent).Append("		CHARACTERISTIC_ARRAY").Append(StaticClass.NewLine);//characteristic array
+                output.Append(indent).Append("		").Append(curve.EctArrayName).Append(StaticClass.NewLine);
+                text = FormatFlags(curve.EctStructureIsArray, curve.EctStructureUseMaxSize, curve.SingleValueByteCount, (int)curve.TotalByteCount);
+                WriteEctStructure(text, indent);
+                text = FormatQuotedArgs(curve.ValueFormat, curve.AxisFormat, "");
+                WriteEctFormat(text, indent);
+                WriteEctDisplayIdentifier(curve.EctVarName0, curve.EctVarName1, indent);
+                WriteEctDescription(curve.EctDescription0, curve.EctDescription1, curve.EctArrayName, indent);
+                WriteEctNotes(curve.EctNotes, curve.EctArrayName, indent);
+                WriteEctExport(curve.EctIsEcuCalib, curve.EctIsExternal, indent);
+                WriteEctScaling(curve.ValueScalingId, curve.AxisScalingId, "", indent);//Var_ScalingID / BreakPoint1_ScalingID / BreakPoint2_ScalingID
+                WriteEctFormula(curve.EctValueFormulaId, curve.EctBreakPointFormulaId, "", indent);
+                WriteEctAsap(curve.EctAsapName, curve.EctIsAsapDescriptor, indent);
+                WriteEctArray(curve, indent);//Ect_array_x
 
-                if (o)
+                if (writeExtraParameters)
                 {
-                    WriteEctExtraParameters(f, r);//Ect_array_extra_parameters
+                    WriteEctExtraParameters(curve, indent);//Ect_array_extra_parameters
                 }
-                output.Append(r).Append("	/end IF_DATA").Append(StaticClass.NewLine);//end IF_DATA TELLARO
+                output.Append(indent).Append("	/end IF_DATA").Append(StaticClass.NewLine);//end IF_DATA TELLARO
             }
         }
 
-        private void WriteEctFormula(string f, string o, string r, string s)
+        private void WriteEctFormula(string valueFormula, string breakPoint1Formula, string breakPoint2Formula, string indent)
         {
-            string t;
+            string text;
             // The line is left out only when all three fields are null or empty. Otherwise, empty
             // fields are still written as "" so the positions stay fixed.
-            if (!(string.IsNullOrEmpty(f)) || !(string.IsNullOrEmpty(o)) || !(string.IsNullOrEmpty(r)))
+            if (!(string.IsNullOrEmpty(valueFormula)) || !(string.IsNullOrEmpty(breakPoint1Formula)) || !(string.IsNullOrEmpty(breakPoint2Formula)))
             {
-                t = "\"" + f + "\" \"" + o + "\" \"" + r + "\"";
-                output.Append(s).Append("	").Append("	ECT_FORMULA ").Append(t).Append(StaticClass.NewLine);
+                text = "\"" + valueFormula + "\" \"" + breakPoint1Formula + "\" \"" + breakPoint2Formula + "\"";
+                output.Append(indent).Append("	").Append("	ECT_FORMULA ").Append(text).Append(StaticClass.NewLine);
             }
         }
 
-        private void WriteEctScaling(string f, string o, string r, string s)
+        private void WriteEctScaling(string valueScaling, string breakPoint1Scaling, string breakPoint2Scaling, string indent)
         {
-            string t;
-            if (!(string.IsNullOrEmpty(f)) || !(string.IsNullOrEmpty(o)) || !(string.IsNullOrEmpty(r)))
+            string text;
+            if (!(string.IsNullOrEmpty(valueScaling)) || !(string.IsNullOrEmpty(breakPoint1Scaling)) || !(string.IsNullOrEmpty(breakPoint2Scaling)))
             {
-                t = "\"" + f + "\" \"" + o + "\" \"" + r + "\"";
-                output.Append(s).Append("	").Append("	ECT_SCALING ").Append(t).Append(StaticClass.NewLine);
+                text = "\"" + valueScaling + "\" \"" + breakPoint1Scaling + "\" \"" + breakPoint2Scaling + "\"";
+                output.Append(indent).Append("	").Append("	ECT_SCALING ").Append(text).Append(StaticClass.NewLine);
             }
         }
 
-        private void WriteMapTellaRo(Characteristic f, bool o, string r)
+        private void WriteMapTellaRo(Characteristic map, bool writeExtraParameters, string indent)
         {
-            string s = "";
+            string text = "";
 
             if (EctVersion == 1)
             {
-                output.Append(r).Append("	/begin IF_DATA TELLARO").Append(StaticClass.NewLine);// begin IF_DATA TELLARO
-                output.Append(r).Append("		").Append(EctVersion.ToString()).Append(StaticClass.NewLine);//Version
-                output.Append(r).Append("		CHARACTERISTIC_ARRAY").Append(StaticClass.NewLine);//characteristic array
-                output.Append(r).Append("		").Append(f.ReferenceScalingId).Append(StaticClass.NewLine);
-                s = FormatFlags(f.IsGrouped, f.IsVisible, f.EndAddress, (int)f.StartAddress);
-                WriteEctStructure(s, r);
-                s = FormatQuotedArgs(f.VarLabel, f.BreakPointScalingId, f.BreakPointFormulaId);
-                WriteEctFormat(s, r);
-                WriteEctDisplayIdentifier(f.ReferenceFormulaId, f.ReferenceIncrementId, r);
-                WriteEctDescription(f.ReferenceVarName, f.ReferenceDescription, f.ReferenceScalingId, r);
-                WriteEctNotes(f.EctNotes, f.ReferenceScalingId, r);
-                WriteEctExport(f.IsMonotone, f.IsExportable, r);
-                WriteEctScaling(f.VarScalingId, f.BreakPointLabel, f.BreakPointUnit, r);//Var_ScalingID / BreakPoint1_ScalingID / BreakPoint2_ScalingID
-                WriteEctFormula(f.ReferenceUnit, f.EctBreakPoint1FormulaId, f.ReferenceLabel, r);
-                WriteEctAsap(f.ReferenceNotes, f.IsOpen, r);
-                WriteMapEctArray(f, r);//Ect_array_x
+                output.Append(indent).Append("	/begin IF_DATA TELLARO").Append(StaticClass.NewLine);// begin IF_DATA TELLARO
+                output.Append(indent).Append("		").Append(EctVersion.ToString()).Append(StaticClass.NewLine);//Version
+                output.Append(indent).Append("		CHARACTERISTIC_ARRAY").Append(StaticClass.NewLine);//characteristic array
+                output.Append(indent).Append("		").Append(map.ReferenceScalingId).Append(StaticClass.NewLine);
+                text = FormatFlags(map.IsGrouped, map.IsVisible, map.EndAddress, (int)map.StartAddress);
+                WriteEctStructure(text, indent);
+                text = FormatQuotedArgs(map.VarLabel, map.BreakPointScalingId, map.BreakPointFormulaId);
+                WriteEctFormat(text, indent);
+                WriteEctDisplayIdentifier(map.ReferenceFormulaId, map.ReferenceIncrementId, indent);
+                WriteEctDescription(map.ReferenceVarName, map.ReferenceDescription, map.ReferenceScalingId, indent);
+                WriteEctNotes(map.EctNotes, map.ReferenceScalingId, indent);
+                WriteEctExport(map.IsMonotone, map.IsExportable, indent);
+                WriteEctScaling(map.VarScalingId, map.BreakPointLabel, map.BreakPointUnit, indent);//Var_ScalingID / BreakPoint1_ScalingID / BreakPoint2_ScalingID
+                WriteEctFormula(map.ReferenceUnit, map.EctBreakPoint1FormulaId, map.ReferenceLabel, indent);
+                WriteEctAsap(map.ReferenceNotes, map.IsOpen, indent);
+                WriteMapEctArray(map, indent);//Ect_array_x
 
-                if (o)
+                if (writeExtraParameters)
                 {
-                    WriteMapEctExtraParameters(f, r);//Ect_array_extra_parameters
+                    WriteMapEctExtraParameters(map, indent);//Ect_array_extra_parameters
                 }
-                output.Append(r).Append("	/end IF_DATA").Append(StaticClass.NewLine);//end IF_DATA TELLARO
+                output.Append(indent).Append("	/end IF_DATA").Append(StaticClass.NewLine);//end IF_DATA TELLARO
             }
         }
 
-        private string FormatQuotedArgs(string f, string o, string r)
+        private string FormatQuotedArgs(string first, string second, string third)
         {
             // Leading space included, so the result can be appended directly after a keyword. Null
             // arguments are written as empty quotes.
-            return "" + " \"" + f + "\"" + " \"" + o + "\"" + " \"" + r + "\"";
+            return "" + " \"" + first + "\"" + " \"" + second + "\"" + " \"" + third + "\"";
         }
 
         /// <summary>
         /// Writes four space-prefixed fields: the two flags as 1 or 0, then the two numbers in
         /// decimal, as in " 1 0 4 2".
         /// </summary>
-        private static string FormatFlags(bool f, bool o, uint r, int s)//Calc_dependency / Data status bits / command bits / bit mask
+        private static string FormatFlags(bool calcDependency, bool dataStatusBits, uint commandBits, int bitMask)//Calc_dependency / Data status bits / command bits / bit mask
         {
-            string t = "";
+            string text = "";
 
-            if (f)
+            if (calcDependency)
             {
-                t = t + " 1";
+                text = text + " 1";
             }
             else
             {
-                t = t + " 0";
+                text = text + " 0";
             }
-            if (o)
+            if (dataStatusBits)
             {
-                t = t + " 1";
+                text = text + " 1";
             }
             else
             {
-                t = t + " 0";
+                text = text + " 0";
             }
-            t = t + " " + r.ToString();
-            t = t + " " + s.ToString();
-            return t;
+            text = text + " " + commandBits.ToString();
+            text = text + " " + bitMask.ToString();
+            return text;
         }
 
-        private void WriteStandardArray(AxisInfo f, string o)
+        private void WriteStandardArray(AxisInfo axis, string indent)
         {
-            string r = " STANDARD_ARRAY";
-            r += " LINEAR";
-            r = r + " \"\" \"\" \"" + f.EctBreakPointReferenceChannel + "\" \"" + f.EctBreakPointLabel + "\" \"\" \"\" \"\"";
-            output.Append(o).Append("	").Append("	ECT_ARRAY").Append(r).Append(StaticClass.NewLine);
+            string text = " STANDARD_ARRAY";
+            text += " LINEAR";
+            text = text + " \"\" \"\" \"" + axis.EctBreakPointReferenceChannel + "\" \"" + axis.EctBreakPointLabel + "\" \"\" \"\" \"\"";
+            output.Append(indent).Append("	").Append("	ECT_ARRAY").Append(text).Append(StaticClass.NewLine);
         }
 
-        private void WriteEctArray(Axis f, string o)
+        private void WriteEctArray(Axis curve, string indent)
         {
-            string r = "";
+            string text = "";
 
-            if (f.IsEquiSpacedAxis)
+            if (curve.IsEquiSpacedAxis)
             {
-                r += " EQUISPACED_ARRAY";
+                text += " EQUISPACED_ARRAY";
             }
             else
             {
-                r += " STANDARD_ARRAY";
+                text += " STANDARD_ARRAY";
             }
 
             // Codes 7 and 67 mark threshold arrays; every other code is linear.
-            if ((f.CurveTypeCode == 7) || (f.CurveTypeCode == 67))
+            if ((curve.CurveTypeCode == 7) || (curve.CurveTypeCode == 67))
             {
-                r += " THRESHOLD";
+                text += " THRESHOLD";
             }
             else
             {
-                r += " LINEAR";
+                text += " LINEAR";
             }
 
             // Seven quoted fields in a fixed order. Positions five and six are always empty for
             // curves.
-            r = r + " \"" + f.EctValueReferenceChannel + "\" \"" + f.EctValueLabel + "\" \"" + f.EctBreakPointReferenceChannel + "\" \"" + f.AxisInputVariable + "\" \"\" \"\" \"" + f.EctValueIncrementId + "\"";
-            output.Append(o).Append("	").Append("	ECT_ARRAY").Append(r).Append(StaticClass.NewLine);
+            text = text + " \"" + curve.EctValueReferenceChannel + "\" \"" + curve.EctValueLabel + "\" \"" + curve.EctBreakPointReferenceChannel + "\" \"" + curve.AxisInputVariable + "\" \"\" \"\" \"" + curve.EctValueIncrementId + "\"";
+            output.Append(indent).Append("	").Append("	ECT_ARRAY").Append(text).Append(StaticClass.NewLine);
         }
 
-        private void WriteMapEctArray(Characteristic f, string o)
+        private void WriteMapEctArray(Characteristic map, string indent)
         {
-            string r = "";
+            string text = "";
 
-            if (f.IsArray)
+            if (map.IsArray)
             {
-                r += " EQUISPACED_ARRAY";
+                text += " EQUISPACED_ARRAY";
             }
             else
             {
-                r += " STANDARD_ARRAY";
+                text += " STANDARD_ARRAY";
             }
 
-            if ((f.ElementSize == 8) || (f.ElementSize == 68))
+            if ((map.ElementSize == 8) || (map.ElementSize == 68))
             {
-                r += " THRESHOLD";
+                text += " THRESHOLD";
             }
             else
             {
-                r += " LINEAR";
+                text += " LINEAR";
             }
 
-            r = r + " \"" + f.GroupName + "\" \"" + f.Comment + "\" \"" + f.GroupLabel + "\" \"" + f.AsapName + "\" \"" + f.GroupNotes + "\" \"" + f.ElfAddressName + "\" \"" + f.ReferenceName + "\"";
-            output.Append(o).Append("	").Append("	ECT_ARRAY").Append(r).Append(StaticClass.NewLine);
+            text = text + " \"" + map.GroupName + "\" \"" + map.Comment + "\" \"" + map.GroupLabel + "\" \"" + map.AsapName + "\" \"" + map.GroupNotes + "\" \"" + map.ElfAddressName + "\" \"" + map.ReferenceName + "\"";
+            output.Append(indent).Append("	").Append("	ECT_ARRAY").Append(text).Append(StaticClass.NewLine);
         }
         
-        private void WriteMapEctExtraParameters(Characteristic f, string o)
+        private void WriteMapEctExtraParameters(Characteristic map, string indent)
         {
-            string r = "";
+            string text = "";
 
-            r = r + " \"" + f.BreakPointFormat + "\" " + StringModule.NUM_to_STRINGA_formato(f.BreakPointMinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(f.BreakPointMaxEdit, "R") + "  \"" + f.BreakPointFactoryName + "\" " + StringModule.NUM_to_STRINGA_formato(f.EctBreakPoint2MinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(f.Scale, "R") + " ";
+            text = text + " \"" + map.BreakPointFormat + "\" " + StringModule.NUM_to_STRINGA_formato(map.BreakPointMinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(map.BreakPointMaxEdit, "R") + "  \"" + map.BreakPointFactoryName + "\" " + StringModule.NUM_to_STRINGA_formato(map.EctBreakPoint2MinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(map.Scale, "R") + " ";
             
-            output.Append(o).Append("	").Append("	ECT_ARRAY_EXTRA_PARAMETERS").Append(r).Append(StaticClass.NewLine);
+            output.Append(indent).Append("	").Append("	ECT_ARRAY_EXTRA_PARAMETERS").Append(text).Append(StaticClass.NewLine);
         }
 
-        private void WriteEctExtraParameters(Axis f, string o)
+        private void WriteEctExtraParameters(Axis curve, string indent)
         {
-            string r = "";
+            string text = "";
 
             // Only the breakpoint format and limits are filled for curves. The name stays empty
             // and the last two numbers stay 0.
-            r = r + " \"" + f.AxisUnit + "\" " + StringModule.NUM_to_STRINGA_formato(f.AxisLowerLimit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(f.AxisUpperLimit, "R") + "  \"\" " + "0" + "  " + "0" + " ";
+            text = text + " \"" + curve.AxisUnit + "\" " + StringModule.NUM_to_STRINGA_formato(curve.AxisLowerLimit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(curve.AxisUpperLimit, "R") + "  \"\" " + "0" + "  " + "0" + " ";
 
-            output.Append(o).Append("	").Append("	ECT_ARRAY_EXTRA_PARAMETERS").Append(r).Append(StaticClass.NewLine);
+            output.Append(indent).Append("	").Append("	ECT_ARRAY_EXTRA_PARAMETERS").Append(text).Append(StaticClass.NewLine);
         }
 
         private void WriteAllCharacteristics()
         {
             foreach (KeyValuePair<string, Axis> kvp in CalibrationCurves.Curves)
             {//characteristic
-                Axis f = kvp.Value;
+                Axis curve = kvp.Value;
 
                 // Only curves with codes 72 or 74 are written here, and they are written as
                 // measurements. Every other curve is skipped by this loop.
-                if ((f.CurveTypeCode == 72) || (f.CurveTypeCode == 74))
+                if ((curve.CurveTypeCode == 72) || (curve.CurveTypeCode == 74))
                 {
-                    WriteMeasurement(f);
+                    WriteMeasurement(curve);
                     output.Append(StaticClass.NewLine);
                 }                    
             }
