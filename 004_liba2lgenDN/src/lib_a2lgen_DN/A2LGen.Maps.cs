@@ -10,7 +10,7 @@ namespace lib_a2lgen_DN
         /// <summary>
         /// A2Lのテキスト(Characteristick)を作成する
         /// </summary>
-        private void WriteCharacteristic(Characteristic axis, bool specificKemoku)
+        private void WriteCharacteristic(Characteristic axis, bool resolveInputVariable)
         {
             // The three COMPU_METHOD blocks are written before the CHARACTERISTIC opens, so they
             // sit ahead of it in the output. The order of the three calls matters:
@@ -74,13 +74,13 @@ namespace lib_a2lgen_DN
             string strFormerAXis;
             // The input quantity for the X axis is chosen in this order: an explicit
             // ReferenceChannel, then the global value looked up from AsapName (only when
-            // specificKemoku is set), then NO_INPUT_QUANTITY. The single & evaluates both
+            // resolveInputVariable is set), then NO_INPUT_QUANTITY. The single & evaluates both
             // operands, which has no side effect here.
             if (!string.IsNullOrEmpty(axis.ReferenceChannel))
             {
                 strFormerAXis = axis.ReferenceChannel;
             }
-            else if ((!string.IsNullOrEmpty(axis.AsapName)) & specificKemoku)
+            else if ((!string.IsNullOrEmpty(axis.AsapName)) & resolveInputVariable)
             {
                 strFormerAXis = ResolveInputQuantity(axis.AsapName);
             }
@@ -165,7 +165,7 @@ namespace lib_a2lgen_DN
             {
                 strFormerAXis = axis.BreakPointReferenceChannel;
             }
-            else if (!string.IsNullOrEmpty(axis.ElfAddressName) & specificKemoku)
+            else if (!string.IsNullOrEmpty(axis.ElfAddressName) & resolveInputVariable)
             {
                 strFormerAXis = ResolveInputQuantity(axis.ElfAddressName);
             }
@@ -451,15 +451,15 @@ namespace lib_a2lgen_DN
         /// <summary>
         /// この情報を作成する
         /// </summary>
-        private void WriteCharacteristics(bool specificKemoku, bool toWriteISO)
+        private void WriteCharacteristics(bool sharedAxisMaps, bool resolveInputVariable)
         {
-            // Each map is written through exactly one of two paths. Without specificKemoku,
+            // Each map is written through exactly one of two paths. Without sharedAxisMaps,
             // element sizes 3, 5 and 8 go through WriteCharacteristic. With it, sizes 63, 65 and
             // 68 go through WriteMapCharacteristic.
             foreach (var keyValue in CalibrationMaps.Entries)
             {
                 Characteristic axis = keyValue.Value;
-                if (!specificKemoku)
+                if (!sharedAxisMaps)
                 {
                     switch (axis.ElementSize)
                     {
@@ -467,14 +467,14 @@ namespace lib_a2lgen_DN
                         case 8:
                         case 5:
                             //２次元Char
-                            WriteCharacteristic(axis, toWriteISO);
+                            WriteCharacteristic(axis, resolveInputVariable);
                             output.Append(NewLine);
                             break;
                         default:
                             break;
                     };
                 }
-                if (specificKemoku)
+                if (sharedAxisMaps)
                 {
                     switch (axis.ElementSize)
                     {

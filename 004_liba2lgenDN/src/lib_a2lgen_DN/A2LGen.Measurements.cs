@@ -25,45 +25,43 @@ namespace lib_a2lgen_DN
         /// </summary>
         void WriteMeasurements()
         {
-            KeyValuePair<string, Measurement> pair;
-            Measurement vvvq;
+            Measurement measurement;
 
             foreach (var keyValueDao in measurements.Channels)
             {
-                pair = keyValueDao;
-                vvvq = pair.Value;
+                measurement = keyValueDao.Value;
 
                 // DataKind selects the writer. For 512, 768 and 1280, only sizes 1, 2, 4 and 8
                 // take the measurement path; other sizes are written as characteristics. Unlisted
                 // kinds write nothing, but still add a blank line.
-                switch (vvvq.DataKind)
+                switch (measurement.DataKind)
                 {
                     case 0:
                     case 1:
                     case 256:
                     case 257:
-                        WriteMeasurement(vvvq);
+                        WriteMeasurement(measurement);
                         break;
                     case 512:
                     case 768:
                     case 1280:
-                        switch (vvvq.ByteLength)
+                        switch (measurement.ByteLength)
                         {
                             case 1:
                             case 2:
                             case 4:
                             case 8:
-                                PrepareMeasurement(vvvq);
+                                PrepareMeasurement(measurement);
                                 break;
 
                             default:
-                                WriteCharacteristic(vvvq);
+                                WriteCharacteristic(measurement);
                                 break;
                         }
                         break;
 
                     case 1024:
-                        WriteCharacteristic(vvvq);
+                        WriteCharacteristic(measurement);
                         break;
                 }
 
@@ -400,7 +398,7 @@ namespace lib_a2lgen_DN
                 WriteEctAsap(pParamMgrDao.Revision, pParamMgrDao.IsLocked, pOffset);
 
                 if (pMeasMgrDao.Equals(default(Measurement)))
-                    WriteSolteViasum(pParamMgrDao, pOffset);
+                    WriteEctCalibrationChecksum(pParamMgrDao, pOffset);
 
                 output.Append(pOffset).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
@@ -501,7 +499,7 @@ namespace lib_a2lgen_DN
             output.Append(offset).Append("\t").Append("\t").Append(type.Trim()).Append(StaticClass.NewLine);
         }
 
-        void WriteSolteViasum(Characteristic2 pPmDao, string offset)
+        void WriteEctCalibrationChecksum(Characteristic2 pPmDao, string offset)
         {
             if (pPmDao.Index == 10u)  
             {
@@ -700,20 +698,20 @@ namespace lib_a2lgen_DN
             output.Append(offset).Append("/end CHARACTERISTIC").Append(StaticClass.NewLine);
         }
 
-        void WriteInfoBlocks(bool pAxesOnly, bool pOption)
+        void WriteInfoBlocks(bool sharedAxisCurves, bool resolveInputVariable)
         {
             foreach (KeyValuePair<string, Axis> pair in CalibrationCurves.Curves)
             {
                 Axis axis = pair.Value;
 
-                // pAxesOnly chooses between two disjoint sets of Kind values, each handled by a
+                // sharedAxisCurves chooses between two disjoint sets of Kind values, each handled by a
                 // different WriteCharacteristic overload. Other kinds are skipped.
-                if (!pAxesOnly && (axis.Kind == 2u || axis.Kind == 7u || axis.Kind == 4u))
+                if (!sharedAxisCurves && (axis.Kind == 2u || axis.Kind == 7u || axis.Kind == 4u))
                 {
-                    WriteCharacteristic(axis, pOption);
+                    WriteCharacteristic(axis, resolveInputVariable);
                     output.Append(StaticClass.NewLine);
                 }
-                else if (pAxesOnly && (axis.Kind == 62u || axis.Kind == 67u || axis.Kind == 64u))
+                else if (sharedAxisCurves && (axis.Kind == 62u || axis.Kind == 67u || axis.Kind == 64u))
                 {
                     WriteCharacteristic(axis);
                     output.Append(StaticClass.NewLine);

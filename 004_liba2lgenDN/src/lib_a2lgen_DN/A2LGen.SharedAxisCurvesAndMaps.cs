@@ -439,12 +439,11 @@ namespace lib_a2lgen_DN
         /// blank line after them; with no axes only that single blank line is written. Entry order
         /// follows the dictionary's enumeration order.
         /// </summary>
-        private void WriteAllAxes(bool flag)
+        private void WriteAllAxes(bool resolveInputVariable)
         {
             foreach (var i in CalibrationSharedAxes.Entries)
             {
-                var temp = i.Value;
-                WriteAxisPoints(temp, flag);
+                WriteAxisPoints(i.Value, resolveInputVariable);
 
                 _ = output.Append(NewLine);
             }

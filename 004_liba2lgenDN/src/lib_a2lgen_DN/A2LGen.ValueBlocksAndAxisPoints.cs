@@ -27,7 +27,7 @@ namespace lib_a2lgen_DN
             this.output.Append(indent).Append("\t").Append("\"\"").Append(StaticClass.NewLine);
 
             string Compu_Method_Format;
-            A2LGen.ScalingEntry aaa = new A2LGen.ScalingEntry();
+            A2LGen.ScalingEntry scalingKey = new A2LGen.ScalingEntry();
 
             // Ids listed in compuTabNames become a verbal table reference, and the format is fixed
             // to "%3.0". All other ids become a rational function built from the scaling list.
@@ -38,8 +38,8 @@ namespace lib_a2lgen_DN
                 // TAB_VERB "%3.0" "".
                 this.output.Append(indent).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append('"' + "\"").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("COMPU_TAB_REF ").Append(axis.VarScalingId).Append(StaticClass.NewLine);
-                aaa.Name = axis.VarScalingId;
-                scalingList.Scalings.TryGetValue(aaa.Name, out A2LGen.ScalingEntry ScalingTabRef);
+                scalingKey.Name = axis.VarScalingId;
+                scalingList.Scalings.TryGetValue(scalingKey.Name, out A2LGen.ScalingEntry ScalingTabRef);
                 ScalingTabRef.Minimum = 1;
                 ScalingTabRef.Maximum = 0;
                 ScalingTabRef.Step = 0;
@@ -55,18 +55,18 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("COEFFS").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
 
-                aaa.Name = axis.VarScalingId;
+                scalingKey.Name = axis.VarScalingId;
                 // A missing scaling is logged and counted, and the identity coefficients are
                 // written, so the COEFFS list and the block are still complete.
                 A2LGen.ScalingEntry Linear_map = new A2LGen.ScalingEntry() { Resolution = 1, Maximum = 0, Step = 0, Minimum = 1 };
-                if (!scalingList.Scalings.ContainsKey(aaa.Name))
+                if (!scalingList.Scalings.ContainsKey(scalingKey.Name))
                 {
                     errors.Append("Var_ScalingID >").Append(axis.VarScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(StaticClass.NewLine);
                     errorCount++;
                 }
                 else
                 {
-                    scalingList.Scalings.TryGetValue(aaa.Name, out Linear_map);
+                    scalingList.Scalings.TryGetValue(scalingKey.Name, out Linear_map);
                 }
                 // The six coefficients follow COEFFS in this order: 0, -Resolution, Maximum, 0,
                 // Step, -Minimum. For example, Resolution 2, Maximum 10 and Step 1 give the lines
@@ -206,15 +206,15 @@ namespace lib_a2lgen_DN
             this.output.Append(indent).Append("\t").Append("\"\"").Append(StaticClass.NewLine);
 
             string Compu_Method_Format;
-            A2LGen.ScalingEntry aaa = new A2LGen.ScalingEntry();
+            A2LGen.ScalingEntry scalingKey = new A2LGen.ScalingEntry();
 
             if (compuTabNames.Contains(characteristic.VarScalingId))
             {
                 Compu_Method_Format = "\"%3.0\"";
                 this.output.Append(indent).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append('"' + "\"").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("COMPU_TAB_REF ").Append(characteristic.VarScalingId).Append(StaticClass.NewLine);
-                aaa.Name = characteristic.VarScalingId;
-                scalingList.Scalings.TryGetValue(aaa.Name, out A2LGen.ScalingEntry ScalingTabRef);
+                scalingKey.Name = characteristic.VarScalingId;
+                scalingList.Scalings.TryGetValue(scalingKey.Name, out A2LGen.ScalingEntry ScalingTabRef);
                 ScalingTabRef.Minimum = 1;
                 ScalingTabRef.Maximum = 0;
                 ScalingTabRef.Step = 0;
@@ -228,16 +228,16 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("COEFFS").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
 
-                aaa.Name = characteristic.VarScalingId;
+                scalingKey.Name = characteristic.VarScalingId;
                 A2LGen.ScalingEntry Linear_map = new A2LGen.ScalingEntry() { Resolution = 1, Maximum = 0, Step = 0, Minimum = 1 };
-                if (!scalingList.Scalings.ContainsKey(aaa.Name))
+                if (!scalingList.Scalings.ContainsKey(scalingKey.Name))
                 {
                     errors.Append("Var_ScalingID >").Append(characteristic.VarScalingId).Append("< not found!!! Variable name : ").Append(characteristic.FactoryName).Append(StaticClass.NewLine);
                     errorCount++;
                 }
                 else
                 {
-                    scalingList.Scalings.TryGetValue(aaa.Name, out Linear_map);
+                    scalingList.Scalings.TryGetValue(scalingKey.Name, out Linear_map);
                 }
                 this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Resolution)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Maximum)).Append(StaticClass.NewLine);

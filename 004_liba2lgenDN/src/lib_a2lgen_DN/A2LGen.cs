@@ -11,7 +11,7 @@ namespace lib_a2lgen_DN
 {
     public partial class A2LGen
     {
-        private void WriteSections(bool compact)
+        private void WriteSections(bool labelCanReplaceReferenceChannel)
         {
             output.Append("/* Start Values */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
             this.writeParams();
@@ -20,15 +20,15 @@ namespace lib_a2lgen_DN
             output.Append("/* Start Maps - VAL_BLK */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
             this.WriteByteWordCharacteristics();
             output.Append("/* Start Curves */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
-            this.WriteInfoBlocks(false, compact);
+            this.WriteInfoBlocks(false, labelCanReplaceReferenceChannel);
             output.Append("/* Start Maps */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
-            this.WriteCharacteristics(false, compact);
+            this.WriteCharacteristics(false, labelCanReplaceReferenceChannel);
             output.Append("/* Start Curves - Shared Axes*/").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
-            this.WriteInfoBlocks(true, compact);
+            this.WriteInfoBlocks(true, labelCanReplaceReferenceChannel);
             output.Append("/* Start Maps - Shared Axes*/").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
-            this.WriteCharacteristics(true, compact);
+            this.WriteCharacteristics(true, labelCanReplaceReferenceChannel);
             output.Append("/* Start Shared Axes */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
-            this.WriteAllAxes(compact);
+            this.WriteAllAxes(labelCanReplaceReferenceChannel);
             output.Append("/* Start Measurements */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);
             this.WriteMeasurements();
             output.Append("/* Start Calibration Groups */").Append(StaticClass.NewLine).Append(StaticClass.NewLine);

@@ -712,7 +712,7 @@ namespace lib_a2lgen_DN
         /// A2ML, MOD_PAR, MOD_COMMON, IF_DATA, sections, text tables, then the closers. Reordering
         /// the steps changes the generated file.
         /// </summary>
-        internal void WriteHeader(bool _inIncludeGroupDefinitions)
+        internal void WriteHeader(bool labelCanReplaceReferenceChannel)
         {
             FileVersionInfo fvi = FileVersionInfo.GetVersionInfo(Assembly.GetExecutingAssembly().Location);
 
@@ -792,7 +792,7 @@ namespace lib_a2lgen_DN
             // after it.
             ReadCompuVtabNames(BasePath, File_compu_vtab_txt);
 
-            WriteSections(_inIncludeGroupDefinitions);
+            WriteSections(labelCanReplaceReferenceChannel);
 
 
             // The text-table file is copied only when at least one COMPU_VTAB name was found in
