@@ -38,54 +38,54 @@ namespace CalibrationMapping
             // that order is the one kept.
             foreach (DataRow row in dataSet.Tables["CalibrationMaps"].Select("", "FactoryName"))
             {
-                // These defaults hold for any column the table lacks. IsMonotone starts true, so a
+                // These defaults hold for any column the table lacks. IsExportable starts true, so a
                 // row without an "Exportable" column is validated and kept.
                 A2LGen.Characteristic entry = new A2LGen.Characteristic
                 {
                     GroupIds = new List<string>(),
-                    IsMonotone = true,
-                    Flags = 0,
-                    Monotonicity = 0,
-                    ReferenceScalingId = "",
-                    ReferenceFormulaId = "",
-                    ReferenceIncrementId = "",
-                    ReferenceVarName = "",
-                    ReferenceDescription = "",
-                    ReferenceNotes = "",
-                    IsOpen = false,
-                    GroupName = "",
-                    GroupLabel = "",
-                    GroupNotes = "",
-                    IsGrouped = false,
-                    IsVisible = false,
-                    EndAddress = 0,
-                    NotesText = ""
+                    IsExportable = true,
+                    BreakPoint1Monotonicity = 0,
+                    BreakPoint2Monotonicity = 0,
+                    ReferenceFactoryName = "",
+                    ReferenceVarName0 = "",
+                    ReferenceVarName1 = "",
+                    ReferenceDescription0 = "",
+                    ReferenceDescription1 = "",
+                    ReferenceAsapName = "",
+                    AsapUsesElfAddress = false,
+                    ReferenceVarChannel = "",
+                    ReferenceBreakPoint1Channel = "",
+                    ReferenceBreakPoint2Channel = "",
+                    IsArray = false,
+                    UseMaxSize = false,
+                    ElementSize = 0,
+                    Notes = ""
                 };
                 foreach (DataColumn column in dataSet.Tables["CalibrationMaps"].Columns)
                 {
-                    // Each column is matched by name and copied into a field whose name often
-                    // differs from the column's, so the pairing below is the only place that ties
-                    // them together. A direct cast throws on DBNull or on a value of another type.
+                    // Each column is matched by name and copied into the field named after it (the
+                    // localized name and description columns into VarName and Description, GroupID into
+                    // GroupId). A direct cast throws on DBNull or on a value of another type.
                     if (column.ColumnName == "FactoryName") entry.FactoryName = (string)row[column];
                     else
-                    if (column.ColumnName == "Address") entry.ByteSize = Convert.ToUInt32(Convert.ToString(row[column]), 16);
+                    if (column.ColumnName == "Address") entry.Address = Convert.ToUInt32(Convert.ToString(row[column]), 16);
                     else
-                    if (column.ColumnName == varNameColumn) entry.VarUnit = (string)row[column];
+                    if (column.ColumnName == varNameColumn) entry.VarName = (string)row[column];
                     else
                     if (column.ColumnName == descriptionColumn)
                     {
                         // Quotes are escaped and line breaks removed so the text can sit inside a
                         // single quoted string.
-                        entry.VarFormat = (string)row[column]; entry.VarFormat = entry.VarFormat.ReplaceDoubleQuoteWithEscapeSequence(); entry.VarFormat = entry.VarFormat.RemoveNewLine();
+                        entry.Description = (string)row[column]; entry.Description = entry.Description.ReplaceDoubleQuoteWithEscapeSequence(); entry.Description = entry.Description.RemoveNewLine();
                     }
                     else
-                    if (column.ColumnName == "Type") entry.ElementSize = Convert.ToUInt32(row[column]);
+                    if (column.ColumnName == "Type") entry.Type = Convert.ToUInt32(row[column]);
                     else
-                    if (column.ColumnName == "Var_Unit") entry.VarName = (string)row[column];
+                    if (column.ColumnName == "Var_Unit") entry.VarUnit = (string)row[column];
                     else
-                    if (column.ColumnName == "NByte") entry.StartAddress = Convert.ToUInt32(row[column]);
+                    if (column.ColumnName == "NByte") entry.ByteSize = Convert.ToUInt32(row[column]);
                     else
-                    if (column.ColumnName == "NByteSingleValue") entry.EndAddress = Convert.ToUInt32(row[column]);
+                    if (column.ColumnName == "NByteSingleValue") entry.ElementSize = Convert.ToUInt32(row[column]);
                     else
                     if (column.ColumnName == "Var_Min") entry.MinValue = (double)row[column];
                     else
@@ -95,41 +95,41 @@ namespace CalibrationMapping
                     else
                     if (column.ColumnName == "Var_MaxEdit") entry.MaxEditValue = (double)row[column];
                     else
-                    if (column.ColumnName == "BreakPoint1_Min") entry.BreakPointMin = (double)row[column];
+                    if (column.ColumnName == "BreakPoint1_Min") entry.BreakPoint1Min = (double)row[column];
                     else
-                    if (column.ColumnName == "BreakPoint1_Max") entry.BreakPointMax = (double)row[column];
+                    if (column.ColumnName == "BreakPoint1_Max") entry.BreakPoint1Max = (double)row[column];
                     else
-                    if (column.ColumnName == "BreakPoint1_MinEdit") entry.BreakPointMinEdit = (double)row[column];
+                    if (column.ColumnName == "BreakPoint1_MinEdit") entry.BreakPoint1MinEdit = (double)row[column];
                     else
-                    if (column.ColumnName == "BreakPoint1_MaxEdit") entry.BreakPointMaxEdit = (double)row[column];
+                    if (column.ColumnName == "BreakPoint1_MaxEdit") entry.BreakPoint1MaxEdit = (double)row[column];
                     else
-                    if (column.ColumnName == "BreakPoint1_Count") entry.BreakPointCount = Convert.ToInt32(row[column]);
+                    if (column.ColumnName == "BreakPoint1_Count") entry.BreakPoint1Count = Convert.ToInt32(row[column]);
                     else
-                    if (column.ColumnName == "BreakPoint2_Min") entry.Resolution = (double)row[column];
+                    if (column.ColumnName == "BreakPoint2_Min") entry.BreakPoint2Min = (double)row[column];
                     else
-                    if (column.ColumnName == "BreakPoint2_Max") entry.Offset = (double)row[column];
+                    if (column.ColumnName == "BreakPoint2_Max") entry.BreakPoint2Max = (double)row[column];
                     else
                     if (column.ColumnName == "BreakPoint2_MinEdit") entry.BreakPoint2MinEdit = (double)row[column];
                     else
-                    if (column.ColumnName == "BreakPoint2_MaxEdit") entry.Scale = (double)row[column];
+                    if (column.ColumnName == "BreakPoint2_MaxEdit") entry.BreakPoint2MaxEdit = (double)row[column];
                     else
-                    if (column.ColumnName == "BreakPoint2_Count") entry.Layout = Convert.ToInt32(row[column]);
+                    if (column.ColumnName == "BreakPoint2_Count") entry.BreakPoint2Count = Convert.ToInt32(row[column]);
                     else
-                    if (column.ColumnName == "EquiSpaced") entry.IsArray = (bool)row[column];
+                    if (column.ColumnName == "EquiSpaced") entry.IsEquiSpaced = (bool)row[column];
                     else
-                    if (column.ColumnName == "Var_Format") entry.VarLabel = (string)row[column];
+                    if (column.ColumnName == "Var_Format") entry.VarFormat = (string)row[column];
                     else
                     if (column.ColumnName == "Signed") entry.IsSigned = (bool)row[column];
                     else
-                    if (column.ColumnName == "ELFVarType") entry.IsEquiSpaced = Convert.ToUInt32(row[column]) == 3;
+                    if (column.ColumnName == "ELFVarType") entry.IsFloat = Convert.ToUInt32(row[column]) == 3;
                     else
                     {
                         // Splitting on ';' keeps empty pieces, so a value such as "a;;b" or an
                         // empty string also adds "" as a group id.
                         if (column.ColumnName == "GroupID")
                         {
-                            entry.VarFormulaId = (string)row[column];
-                            List<string> groups = entry.VarFormulaId.Split(';').ToList<string>();
+                            entry.GroupId = (string)row[column];
+                            List<string> groups = entry.GroupId.Split(';').ToList<string>();
                             entry.GroupIds.AddRange(groups);
                             foreach (string group in groups)
                                 GroupIds.Add(group);
@@ -137,115 +137,115 @@ namespace CalibrationMapping
                         else
                         if (column.ColumnName == "Var_ScalingID") entry.VarScalingId = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint1_ScalingID") entry.BreakPointLabel = (string)row[column];
+                        if (column.ColumnName == "BreakPoint1_ScalingID") entry.BreakPoint1ScalingId = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint1_Unit") entry.BreakPointFormat = (string)row[column];
+                        if (column.ColumnName == "BreakPoint1_Unit") entry.BreakPoint1Unit = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint1_Format") entry.BreakPointScalingId = (string)row[column];
+                        if (column.ColumnName == "BreakPoint1_Format") entry.BreakPoint1Format = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint2_ScalingID") entry.BreakPointUnit = (string)row[column];
+                        if (column.ColumnName == "BreakPoint2_ScalingID") entry.BreakPoint2ScalingId = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint2_Unit") entry.BreakPointFactoryName = (string)row[column];
+                        if (column.ColumnName == "BreakPoint2_Unit") entry.BreakPoint2Unit = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint2_Format") entry.BreakPointFormulaId = (string)row[column];
+                        if (column.ColumnName == "BreakPoint2_Format") entry.BreakPoint2Format = (string)row[column];
                         else
-                        if (column.ColumnName == "Var_ReferenceChannel") entry.VarIncrementId = (string)row[column];
+                        if (column.ColumnName == "Var_ReferenceChannel") entry.VarReferenceChannel = (string)row[column];
                         else
                         if (column.ColumnName == "BreakPoint1_ReferenceChannel") entry.BreakPoint1ReferenceChannel = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint1_Label") entry.AsapName = (string)row[column];
+                        if (column.ColumnName == "BreakPoint1_Label") entry.BreakPoint1Label = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint2_ReferenceChannel") entry.BreakPointReferenceChannel = (string)row[column];
+                        if (column.ColumnName == "BreakPoint2_ReferenceChannel") entry.BreakPoint2ReferenceChannel = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint2_Label") entry.ElfAddressName = (string)row[column];
+                        if (column.ColumnName == "BreakPoint2_Label") entry.BreakPoint2Label = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint1_FactoryName") entry.Description = (string)row[column];
+                        if (column.ColumnName == "BreakPoint1_FactoryName") entry.BreakPoint1FactoryName = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint2_FactoryName") entry.Notes = (string)row[column];
+                        if (column.ColumnName == "BreakPoint2_FactoryName") entry.BreakPoint2FactoryName = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint1_Monotonicity") entry.Flags = Convert.ToUInt32(row[column]);
+                        if (column.ColumnName == "BreakPoint1_Monotonicity") entry.BreakPoint1Monotonicity = Convert.ToUInt32(row[column]);
                         else
-                        if (column.ColumnName == "BreakPoint2_Monotonicity") entry.Monotonicity = Convert.ToUInt32(row[column]);
+                        if (column.ColumnName == "BreakPoint2_Monotonicity") entry.BreakPoint2Monotonicity = Convert.ToUInt32(row[column]);
                         else
-                        if (column.ColumnName == "Var_FormulaID") entry.ReferenceUnit = (string)row[column];
+                        if (column.ColumnName == "Var_FormulaID") entry.VarFormulaId = (string)row[column];
                         else
                         if (column.ColumnName == "BreakPoint1_FormulaID") entry.BreakPoint1FormulaId = (string)row[column];
                         else
-                        if (column.ColumnName == "BreakPoint2_FormulaID") entry.ReferenceLabel = (string)row[column];
+                        if (column.ColumnName == "BreakPoint2_FormulaID") entry.BreakPoint2FormulaId = (string)row[column];
                         else
-                        if (column.ColumnName == "Var_Label") entry.Comment = (string)row[column];
+                        if (column.ColumnName == "Var_Label") entry.VarLabel = (string)row[column];
                         else
-                        if (column.ColumnName == "Var_IncrementID") entry.ReferenceName = (string)row[column];
+                        if (column.ColumnName == "Var_IncrementID") entry.VarIncrementId = (string)row[column];
                         else
-                        if (column.ColumnName == "Exportable") entry.IsMonotone = (bool)row[column];
+                        if (column.ColumnName == "Exportable") entry.IsExportable = (bool)row[column];
                         else
-                        if (column.ColumnName == "Open") entry.IsExportable = (bool)row[column];
+                        if (column.ColumnName == "Open") entry.IsOpen = (bool)row[column];
                         else
                         if (column.ColumnName == "Notes")
                         {
                             // Notes keep their line breaks; only the quotes are escaped.
-                            entry.NotesText = (string)row[column]; entry.NotesText = entry.NotesText.ReplaceDoubleQuoteWithEscapeSequence();
+                            entry.Notes = (string)row[column]; entry.Notes = entry.Notes.ReplaceDoubleQuoteWithEscapeSequence();
                         }
                         else
-                        if (column.ColumnName == "ECT_FactoryName") entry.ReferenceScalingId = (string)row[column];
+                        if (column.ColumnName == "ECT_FactoryName") entry.ReferenceFactoryName = (string)row[column];
                         else
-                        if (column.ColumnName == "ECT_VarName_0") entry.ReferenceFormulaId = (string)row[column];
+                        if (column.ColumnName == "ECT_VarName_0") entry.ReferenceVarName0 = (string)row[column];
                         else
-                        if (column.ColumnName == "ECT_VarName_1") entry.ReferenceIncrementId = (string)row[column];
+                        if (column.ColumnName == "ECT_VarName_1") entry.ReferenceVarName1 = (string)row[column];
                         else
                         if (column.ColumnName == "ECT_Description_0")
                         {
-                            entry.ReferenceVarName = (string)row[column]; entry.ReferenceVarName = entry.ReferenceVarName.ReplaceDoubleQuoteWithEscapeSequence(); entry.ReferenceVarName = entry.ReferenceVarName.RemoveNewLine();
+                            entry.ReferenceDescription0 = (string)row[column]; entry.ReferenceDescription0 = entry.ReferenceDescription0.ReplaceDoubleQuoteWithEscapeSequence(); entry.ReferenceDescription0 = entry.ReferenceDescription0.RemoveNewLine();
                         }
                         else
                         if (column.ColumnName == "ECT_Description_1")
                         {
-                            entry.ReferenceDescription = (string)row[column]; entry.ReferenceDescription = entry.ReferenceDescription.ReplaceDoubleQuoteWithEscapeSequence(); entry.ReferenceDescription = entry.ReferenceDescription.RemoveNewLine();
+                            entry.ReferenceDescription1 = (string)row[column]; entry.ReferenceDescription1 = entry.ReferenceDescription1.ReplaceDoubleQuoteWithEscapeSequence(); entry.ReferenceDescription1 = entry.ReferenceDescription1.RemoveNewLine();
                         }
                         else
-                        if (column.ColumnName == "ECT_ASAPName") entry.ReferenceNotes = (string)row[column];
+                        if (column.ColumnName == "ECT_ASAPName") entry.ReferenceAsapName = (string)row[column];
                         else
-                        if (column.ColumnName == "ASAP3UsesELFAddress") entry.IsOpen = (bool)row[column];
+                        if (column.ColumnName == "ASAP3UsesELFAddress") entry.AsapUsesElfAddress = (bool)row[column];
                         else
-                        if (column.ColumnName == "IsArray") entry.IsGrouped = Convert.ToBoolean(row[column]);
+                        if (column.ColumnName == "IsArray") entry.IsArray = Convert.ToBoolean(row[column]);
                         else
-                        if (column.ColumnName == "UseMaxSize") entry.IsVisible = Convert.ToBoolean(row[column]);
+                        if (column.ColumnName == "UseMaxSize") entry.UseMaxSize = Convert.ToBoolean(row[column]);
                         else
-                        if (column.ColumnName == "ECT_Var_ReferenceChannel") entry.GroupName = (string)row[column];
+                        if (column.ColumnName == "ECT_Var_ReferenceChannel") entry.ReferenceVarChannel = (string)row[column];
                         else
-                        if (column.ColumnName == "ECT_BreakPoint1_ReferenceChannel") entry.GroupLabel = (string)row[column];
+                        if (column.ColumnName == "ECT_BreakPoint1_ReferenceChannel") entry.ReferenceBreakPoint1Channel = (string)row[column];
                         else
-                        if (column.ColumnName == "ECT_BreakPoint2_ReferenceChannel") entry.GroupNotes = (string)row[column];
+                        if (column.ColumnName == "ECT_BreakPoint2_ReferenceChannel") entry.ReferenceBreakPoint2Channel = (string)row[column];
                     }
                 }
 
-                // Only rows flagged by the "Exportable" column (stored in IsMonotone) are checked
+                // Only rows flagged by the "Exportable" column (stored in IsExportable) are checked
                 // and kept. Other rows are dropped with no error report.
-                if (entry.IsMonotone == true)
+                if (entry.IsExportable == true)
                 {
                     // A row is rejected if its name fails the identifier pattern, its size from
                     // "NByte" is 0, its type is not one of the allowed codes, its Var_ScalingID is
                     // empty, or a type that has axes lacks both the factory name and the scaling
                     // id for either breakpoint.
-                    if (!Regex.Match(entry.FactoryName, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success || entry.StartAddress == 0 ||
-                        (entry.ElementSize != 3 && entry.ElementSize != 8 && entry.ElementSize != 5 && entry.ElementSize != 63 && entry.ElementSize != 68 && entry.ElementSize != 65 && entry.ElementSize != 73 && entry.ElementSize != 75) ||
+                    if (!Regex.Match(entry.FactoryName, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success || entry.ByteSize == 0 ||
+                        (entry.Type != 3 && entry.Type != 8 && entry.Type != 5 && entry.Type != 63 && entry.Type != 68 && entry.Type != 65 && entry.Type != 73 && entry.Type != 75) ||
                         string.IsNullOrEmpty(entry.VarScalingId) ||
-                        (string.IsNullOrEmpty(entry.Description) && string.IsNullOrEmpty(entry.BreakPointLabel) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.ElementSize)) ||
-                        (string.IsNullOrEmpty(entry.Notes) && string.IsNullOrEmpty(entry.BreakPointUnit) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.ElementSize))
+                        (string.IsNullOrEmpty(entry.BreakPoint1FactoryName) && string.IsNullOrEmpty(entry.BreakPoint1ScalingId) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.Type)) ||
+                        (string.IsNullOrEmpty(entry.BreakPoint2FactoryName) && string.IsNullOrEmpty(entry.BreakPoint2ScalingId) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.Type))
                     )
                     {
                         // The header lists name, type and size, followed by one indented line for
                         // each reason found.
-                        errors.Append("Sw Name: ").Append(entry.FactoryName).Append(" - Type: ").Append(entry.ElementSize).Append(" - Size: ").Append(entry.StartAddress).Append(StaticClass.NewLine);
+                        errors.Append("Sw Name: ").Append(entry.FactoryName).Append(" - Type: ").Append(entry.Type).Append(" - Size: ").Append(entry.ByteSize).Append(StaticClass.NewLine);
                         if (!Regex.Match(entry.FactoryName, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
                         {
                             errors.Append("   Factory name is not compliant to ANSI C rule").Append(StaticClass.NewLine);
                         }
-                        if (entry.StartAddress == 0)
+                        if (entry.ByteSize == 0)
                         {
                             errors.Append("   Size is 0.").Append(StaticClass.NewLine);
                         }
-                        if (entry.ElementSize != 3 && entry.ElementSize != 8 && entry.ElementSize != 5 && entry.ElementSize != 63 && entry.ElementSize != 68 && entry.ElementSize != 65 && entry.ElementSize != 73 && entry.ElementSize != 75)
+                        if (entry.Type != 3 && entry.Type != 8 && entry.Type != 5 && entry.Type != 63 && entry.Type != 68 && entry.Type != 65 && entry.Type != 73 && entry.Type != 75)
                         {
                             errors.Append("   Incorrect type, should be ").AppendFormat("{0}, ", 3).AppendFormat("{0}, ", 8).AppendFormat("{0}, ", 5).AppendFormat("{0}, ", 63).AppendFormat("{0}, ", 68).AppendFormat("{0}, ", 65).AppendFormat("{0}, ", 73).AppendFormat("{0}.", 75).Append(StaticClass.NewLine);
                         }
@@ -255,11 +255,11 @@ namespace CalibrationMapping
                         }
                         // These messages follow the rejection rule: each is written only when both
                         // the breakpoint factory name and its scaling id are empty.
-                        if (string.IsNullOrEmpty(entry.Description) && string.IsNullOrEmpty(entry.BreakPointLabel) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.ElementSize))
+                        if (string.IsNullOrEmpty(entry.BreakPoint1FactoryName) && string.IsNullOrEmpty(entry.BreakPoint1ScalingId) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.Type))
                         {
                             errors.Append("   Empty BreakPoint1_ScalingID, should not be empty if BreakPoint1_FactoryName is empty").Append(StaticClass.NewLine);
                         }
-                        if (string.IsNullOrEmpty(entry.Notes) && string.IsNullOrEmpty(entry.BreakPointUnit) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.ElementSize))
+                        if (string.IsNullOrEmpty(entry.BreakPoint2FactoryName) && string.IsNullOrEmpty(entry.BreakPoint2ScalingId) && !GallaNor.ECTCalibrationMethods.ArrayHasNoAxis((int)entry.Type))
                         {
                             errors.Append("   Empty BreakPoint2_ScalingID, should not be empty if BreakPoint2_FactoryName is empty").Append(StaticClass.NewLine);
                         }

@@ -421,18 +421,18 @@ namespace lib_a2lgen_DN
                 output.Append(indent).Append("	/begin IF_DATA TELLARO").Append(StaticClass.NewLine);// begin IF_DATA TELLARO
                 output.Append(indent).Append("		").Append(EctVersion.ToString()).Append(StaticClass.NewLine);//Version
                 output.Append(indent).Append("		CHARACTERISTIC_ARRAY").Append(StaticClass.NewLine);//characteristic array
-                output.Append(indent).Append("		").Append(map.ReferenceScalingId).Append(StaticClass.NewLine);
-                text = FormatFlags(map.IsGrouped, map.IsVisible, map.EndAddress, (int)map.StartAddress);
+                output.Append(indent).Append("		").Append(map.ReferenceFactoryName).Append(StaticClass.NewLine);
+                text = FormatFlags(map.IsArray, map.UseMaxSize, map.ElementSize, (int)map.ByteSize);
                 WriteEctStructure(text, indent);
-                text = FormatQuotedArgs(map.VarLabel, map.BreakPointScalingId, map.BreakPointFormulaId);
+                text = FormatQuotedArgs(map.VarFormat, map.BreakPoint1Format, map.BreakPoint2Format);
                 WriteEctFormat(text, indent);
-                WriteEctDisplayIdentifier(map.ReferenceFormulaId, map.ReferenceIncrementId, indent);
-                WriteEctDescription(map.ReferenceVarName, map.ReferenceDescription, map.ReferenceScalingId, indent);
-                WriteEctNotes(map.EctNotes, map.ReferenceScalingId, indent);
-                WriteEctExport(map.IsMonotone, map.IsExportable, indent);
-                WriteEctScaling(map.VarScalingId, map.BreakPointLabel, map.BreakPointUnit, indent);//Var_ScalingID / BreakPoint1_ScalingID / BreakPoint2_ScalingID
-                WriteEctFormula(map.ReferenceUnit, map.EctBreakPoint1FormulaId, map.ReferenceLabel, indent);
-                WriteEctAsap(map.ReferenceNotes, map.IsOpen, indent);
+                WriteEctDisplayIdentifier(map.ReferenceVarName0, map.ReferenceVarName1, indent);
+                WriteEctDescription(map.ReferenceDescription0, map.ReferenceDescription1, map.ReferenceFactoryName, indent);
+                WriteEctNotes(map.EctNotes, map.ReferenceFactoryName, indent);
+                WriteEctExport(map.IsExportable, map.IsOpen, indent);
+                WriteEctScaling(map.VarScalingId, map.BreakPoint1ScalingId, map.BreakPoint2ScalingId, indent);//Var_ScalingID / BreakPoint1_ScalingID / BreakPoint2_ScalingID
+                WriteEctFormula(map.VarFormulaId, map.EctBreakPoint1FormulaId, map.BreakPoint2FormulaId, indent);
+                WriteEctAsap(map.ReferenceAsapName, map.AsapUsesElfAddress, indent);
                 WriteMapEctArray(map, indent);//Ect_array_x
 
                 if (writeExtraParameters)
@@ -520,7 +520,7 @@ namespace lib_a2lgen_DN
         {
             string text = "";
 
-            if (map.IsArray)
+            if (map.IsEquiSpaced)
             {
                 text += " EQUISPACED_ARRAY";
             }
@@ -529,7 +529,7 @@ namespace lib_a2lgen_DN
                 text += " STANDARD_ARRAY";
             }
 
-            if ((map.ElementSize == 8) || (map.ElementSize == 68))
+            if ((map.Type == 8) || (map.Type == 68))
             {
                 text += " THRESHOLD";
             }
@@ -538,7 +538,7 @@ namespace lib_a2lgen_DN
                 text += " LINEAR";
             }
 
-            text = text + " \"" + map.GroupName + "\" \"" + map.Comment + "\" \"" + map.GroupLabel + "\" \"" + map.AsapName + "\" \"" + map.GroupNotes + "\" \"" + map.ElfAddressName + "\" \"" + map.ReferenceName + "\"";
+            text = text + " \"" + map.ReferenceVarChannel + "\" \"" + map.VarLabel + "\" \"" + map.ReferenceBreakPoint1Channel + "\" \"" + map.BreakPoint1Label + "\" \"" + map.ReferenceBreakPoint2Channel + "\" \"" + map.BreakPoint2Label + "\" \"" + map.VarIncrementId + "\"";
             output.Append(indent).Append("	").Append("	ECT_ARRAY").Append(text).Append(StaticClass.NewLine);
         }
         
@@ -546,7 +546,7 @@ namespace lib_a2lgen_DN
         {
             string text = "";
 
-            text = text + " \"" + map.BreakPointFormat + "\" " + StringModule.NUM_to_STRINGA_formato(map.BreakPointMinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(map.BreakPointMaxEdit, "R") + "  \"" + map.BreakPointFactoryName + "\" " + StringModule.NUM_to_STRINGA_formato(map.EctBreakPoint2MinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(map.Scale, "R") + " ";
+            text = text + " \"" + map.BreakPoint1Unit + "\" " + StringModule.NUM_to_STRINGA_formato(map.BreakPoint1MinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(map.BreakPoint1MaxEdit, "R") + "  \"" + map.BreakPoint2Unit + "\" " + StringModule.NUM_to_STRINGA_formato(map.EctBreakPoint2MinEdit, "R") + "  " + StringModule.NUM_to_STRINGA_formato(map.BreakPoint2MaxEdit, "R") + " ";
             
             output.Append(indent).Append("	").Append("	ECT_ARRAY_EXTRA_PARAMETERS").Append(text).Append(StaticClass.NewLine);
         }

@@ -28,22 +28,22 @@ namespace lib_a2lgen_DN
 
             output.Append(n).Append("/begin CHARACTERISTIC ");
             output.Append(axis.FactoryName).Append(NewLine);
-            output.Append(n).Append("\t").Append("\"").Append(axis.VarFormat).Append("\"").Append(NewLine);
+            output.Append(n).Append("\t").Append("\"").Append(axis.Description).Append("\"").Append(NewLine);
             output.Append(n).Append("\t").Append("MAP").Append(NewLine);
-            output.Append(n).Append("\t").Append("0x").Append(axis.ByteSize.ToString("X")).Append(NewLine);
+            output.Append(n).Append("\t").Append("0x").Append(axis.Address.ToString("X")).Append(NewLine);
 
-            // The record layout depends only on ElementSize and IsArray. Size 3 arrays use the
+            // The record layout depends only on Type and IsEquiSpaced. Size 3 arrays use the
             // equidistant byte layout, size 3 scalars use byte or signed byte, and size 5 uses
             // word or signed word. Any other size, such as 8, leaves the layout empty.
-            if (axis.ElementSize == 3 && axis.IsArray)
+            if (axis.Type == 3 && axis.IsEquiSpaced)
             {
                 recordLayout = "MapByteEqui";
             }
-            else if (axis.ElementSize == 3 && !axis.IsArray)
+            else if (axis.Type == 3 && !axis.IsEquiSpaced)
             {
                 recordLayout = !axis.IsSigned ? "MapByte" : "MapSignedByte";
             }
-            else if (axis.ElementSize == 5)
+            else if (axis.Type == 5)
             {
                 recordLayout = !axis.IsSigned ? "MapWord" : "MapSignedWord";
             }
@@ -62,27 +62,27 @@ namespace lib_a2lgen_DN
             output.Append(n).Append("\t").Append(FormatDouble(axis.MaxValue)).Append(NewLine);
             output.Append(n).Append("\t").Append("FORMAT ").Append(valueFormat).Append(NewLine);
 
-            // DISPLAY_IDENTIFIER is written only when VarUnit matches IdentifierPattern, ignoring
+            // DISPLAY_IDENTIFIER is written only when VarName matches IdentifierPattern, ignoring
             // case. Otherwise the keyword is omitted entirely.
             Regex r = new Regex(IdentifierPattern, RegexOptions.IgnoreCase);
-            if (r.Match(axis.VarUnit).Success)
+            if (r.Match(axis.VarName).Success)
             {
-                output.Append(n).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(axis.VarUnit).Append(NewLine);
+                output.Append(n).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(axis.VarName).Append(NewLine);
             }
 
             output.Append(n).Append("\t").Append("/begin AXIS_DESCR /* bkpX */").Append(NewLine);
             string strFormerAXis;
             // The input quantity for the X axis is chosen in this order: an explicit
-            // ReferenceChannel, then the global value looked up from AsapName (only when
+            // ReferenceChannel, then the global value looked up from BreakPoint1Label (only when
             // resolveInputVariable is set), then NO_INPUT_QUANTITY. The single & evaluates both
             // operands, which has no side effect here.
             if (!string.IsNullOrEmpty(axis.ReferenceChannel))
             {
                 strFormerAXis = axis.ReferenceChannel;
             }
-            else if ((!string.IsNullOrEmpty(axis.AsapName)) & resolveInputVariable)
+            else if ((!string.IsNullOrEmpty(axis.BreakPoint1Label)) & resolveInputVariable)
             {
-                strFormerAXis = ResolveInputQuantity(axis.AsapName);
+                strFormerAXis = ResolveInputQuantity(axis.BreakPoint1Label);
             }
             else
             {
@@ -92,7 +92,7 @@ namespace lib_a2lgen_DN
             // The size 3 array case uses FIX_AXIS so it matches the MapByteEqui layout chosen
             // above. Its axis points are then listed in FIX_AXIS_PAR_LIST instead of being read
             // from memory.
-            if (axis.ElementSize == 3 && axis.IsArray)
+            if (axis.Type == 3 && axis.IsEquiSpaced)
             {
                 output.Append(n).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
             }
@@ -103,29 +103,29 @@ namespace lib_a2lgen_DN
 
             //ここから軸の処理
             output.Append(n).Append("\t").Append("\t").Append(axis.FactoryName).Append(".bkpX.CONV").Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(axis.BreakPointCount).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPointMinEdit)).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPointMaxEdit)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(axis.BreakPoint1Count).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint1MinEdit)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint1MaxEdit)).Append(NewLine);
 
             output.Append(n).Append("\t").Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPointMin)).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPointMax)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint1Min)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint1Max)).Append(NewLine);
 
             output.Append(n).Append("\t").Append("\t").Append("FORMAT ").Append(xFormat).Append(NewLine);
-            if (axis.ElementSize == 3 && axis.IsArray)
+            if (axis.Type == 3 && axis.IsEquiSpaced)
             {
                 output.Append(n).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
                 // The points are clamped to the integer range that GetIntegerBounds derives from
-                // EndAddress and IsSigned, so an out-of-range value is written at the limit.
-                GetIntegerBounds((int)axis.EndAddress, axis.IsSigned, out double lowerBound, out double upperBound);
-                // The axis points are evenly spaced from BreakPointMin to BreakPointMax. For
+                // ElementSize and IsSigned, so an out-of-range value is written at the limit.
+                GetIntegerBounds((int)axis.ElementSize, axis.IsSigned, out double lowerBound, out double upperBound);
+                // The axis points are evenly spaced from BreakPoint1Min to BreakPoint1Max. For
                 // example, min 0, max 100 and 5 points give a spacing of 25 and the points 0, 25,
                 // 50, 75, 100. With a count of 1, the spacing is 0 and the single point is
-                // BreakPointMin.
-                double distance = (axis.BreakPointCount > 1) ? (axis.BreakPointMax - axis.BreakPointMin) / (axis.BreakPointCount - 1) : 0;
-                for (int i = 0; i < axis.BreakPointCount; i++)
+                // BreakPoint1Min.
+                double distance = (axis.BreakPoint1Count > 1) ? (axis.BreakPoint1Max - axis.BreakPoint1Min) / (axis.BreakPoint1Count - 1) : 0;
+                for (int i = 0; i < axis.BreakPoint1Count; i++)
                 {
-                    double fy = axis.BreakPointMin + distance * i;
+                    double fy = axis.BreakPoint1Min + distance * i;
                     // This applies the same rational function written as COEFFS: internal =
                     // (-Resolution*phys + Maximum) / (Step*phys - Minimum). With the identity
                     // scaling it becomes (-fy + 0) / (0 - 1) = fy. With Resolution 1, Maximum 0,
@@ -144,14 +144,14 @@ namespace lib_a2lgen_DN
                 output.Append(n).Append("\t").Append("\t").Append("/end FIX_AXIS_PAR_LIST").Append(NewLine);
             }
 
-            // A Flags value of 0 simply means no MONOTONY entry is written. Only a non-zero value
+            // A BreakPoint1Monotonicity value of 0 simply means no MONOTONY entry is written. Only a non-zero value
             // with no text mapping is counted as an error.
-            string monotony = MonotonyText(axis.Flags);
+            string monotony = MonotonyText(axis.BreakPoint1Monotonicity);
             if (!string.IsNullOrEmpty(monotony))
             {
                 output.Append(n).Append("\t").Append("\t").Append("MONOTONY ").Append(monotony).Append(NewLine);
             }
-            else if (axis.Flags != 0)
+            else if (axis.BreakPoint1Monotonicity != 0)
             {
                 errors.Append("BreakPoint1_Monotonicity out of range! Variable name : ").Append(axis.FactoryName).Append(NewLine);
                 errorCount++;
@@ -159,22 +159,22 @@ namespace lib_a2lgen_DN
             output.Append(n).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
 
             output.Append(n).Append("\t").Append("/begin AXIS_DESCR /* bkpY */").Append(NewLine);
-            // The Y axis uses the same fallback order as X, with BreakPointReferenceChannel first
-            // and then ElfAddressName.
-            if (!string.IsNullOrEmpty(axis.BreakPointReferenceChannel))
+            // The Y axis uses the same fallback order as X, with BreakPoint2ReferenceChannel first
+            // and then BreakPoint2Label.
+            if (!string.IsNullOrEmpty(axis.BreakPoint2ReferenceChannel))
             {
-                strFormerAXis = axis.BreakPointReferenceChannel;
+                strFormerAXis = axis.BreakPoint2ReferenceChannel;
             }
-            else if (!string.IsNullOrEmpty(axis.ElfAddressName) & resolveInputVariable)
+            else if (!string.IsNullOrEmpty(axis.BreakPoint2Label) & resolveInputVariable)
             {
-                strFormerAXis = ResolveInputQuantity(axis.ElfAddressName);
+                strFormerAXis = ResolveInputQuantity(axis.BreakPoint2Label);
             }
             else
             {
                 strFormerAXis = "NO_INPUT_QUANTITY";
             }
 
-            if (axis.ElementSize == 3 && axis.IsArray)
+            if (axis.Type == 3 && axis.IsEquiSpaced)
             {
                 output.Append(n).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
             }
@@ -184,29 +184,29 @@ namespace lib_a2lgen_DN
             }
 
             output.Append(n).Append("\t").Append("\t").Append(axis.FactoryName).Append(".bkpY.CONV").Append(NewLine);
-            // For the Y axis, Layout is the point count. BreakPoint2MinEdit and Scale are the edit
-            // limits, and Resolution and Offset are the extended limits. The fixed-point list
-            // below spans Resolution to Offset.
-            output.Append(n).Append("\t").Append("\t").Append(axis.Layout).Append(NewLine);
+            // For the Y axis, BreakPoint2Count is the point count. BreakPoint2MinEdit and BreakPoint2MaxEdit are the edit
+            // limits, and BreakPoint2Min and BreakPoint2Max are the extended limits. The fixed-point list
+            // below spans BreakPoint2Min to BreakPoint2Max.
+            output.Append(n).Append("\t").Append("\t").Append(axis.BreakPoint2Count).Append(NewLine);
 
             output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint2MinEdit)).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.Scale)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint2MaxEdit)).Append(NewLine);
 
             output.Append(n).Append("\t").Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.Resolution)).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.Offset)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint2Min)).Append(NewLine);
+            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint2Max)).Append(NewLine);
 
             output.Append(n).Append("\t").Append("\t").Append("FORMAT ").Append(yFormat).Append(NewLine);
-            if (axis.ElementSize == 3 && axis.IsArray)
+            if (axis.Type == 3 && axis.IsEquiSpaced)
             {
                 output.Append(n).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
-                GetIntegerBounds((int)axis.EndAddress, axis.IsSigned, out double lowerBound, out double upperBound);
-                // The spacing is computed as for X but over Resolution to Offset with Layout
+                GetIntegerBounds((int)axis.ElementSize, axis.IsSigned, out double lowerBound, out double upperBound);
+                // The spacing is computed as for X but over BreakPoint2Min to BreakPoint2Max with BreakPoint2Count
                 // points. For example, 10 to 40 with 4 points gives 10, 20, 30, 40.
-                double distance = (axis.Layout > 1) ? (axis.Offset - axis.Resolution) / (axis.Layout - 1) : 0;
-                for (int i = 0; i < axis.Layout; i++)
+                double distance = (axis.BreakPoint2Count > 1) ? (axis.BreakPoint2Max - axis.BreakPoint2Min) / (axis.BreakPoint2Count - 1) : 0;
+                for (int i = 0; i < axis.BreakPoint2Count; i++)
                 {
-                    double fy = axis.Resolution + distance * i;
+                    double fy = axis.BreakPoint2Min + distance * i;
                     double bkpY = (-yScaling.Resolution * fy + yScaling.Maximum) / (yScaling.Step * fy - yScaling.Minimum);
                     if (bkpY > upperBound)
                     {
@@ -221,12 +221,12 @@ namespace lib_a2lgen_DN
                 output.Append(n).Append("\t").Append("\t").Append("/end FIX_AXIS_PAR_LIST").Append(NewLine);
             }
 
-            monotony = MonotonyText(axis.Monotonicity);
+            monotony = MonotonyText(axis.BreakPoint2Monotonicity);
             if (!string.IsNullOrEmpty(monotony))
             {
                 output.Append(n).Append("\t").Append("\t").Append("MONOTONY ").Append(monotony).Append(NewLine);
             }
-            else if (axis.Monotonicity != 0)
+            else if (axis.BreakPoint2Monotonicity != 0)
             {
                 errors.Append("BreakPoint2_Monotonicity out of range! Variable name : ").Append(axis.FactoryName).Append(NewLine);
                 errorCount++;
@@ -237,7 +237,7 @@ namespace lib_a2lgen_DN
             {
                 output.Append(n).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(NewLine);
                 // The DP_BLOB holds the size in hex followed by the start address.
-                output.Append(n).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(axis.ByteSize.ToString("X")).Append(" ").Append(FormatPlain(axis.StartAddress)).Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(axis.Address.ToString("X")).Append(" ").Append(FormatPlain(axis.ByteSize)).Append(NewLine);
                 output.Append(n).Append("\t").Append("/end IF_DATA").Append(NewLine);
             }
 
@@ -250,12 +250,12 @@ namespace lib_a2lgen_DN
                 linkName = linkName.Replace("[", "._");
                 linkName = linkName.Replace("]", "_");
                 output.Append(n).Append("\t").Append("\t").Append("LINK_MAP ").Append(linkName).Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append("0x").Append(axis.ByteSize.ToString("X")).Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append("0x").Append(axis.Address.ToString("X")).Append(NewLine);
                 output.Append(n).Append("\t").Append("\t").Append("0x0").Append(NewLine);
                 output.Append(n).Append("\t").Append("\t").Append("0").Append(NewLine);
                 output.Append(n).Append("\t").Append("\t").Append("0x0").Append(NewLine);
                 output.Append(n).Append("\t").Append("\t").Append("1").Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append(HexCode((int)axis.StartAddress, axis.IsSigned)).Append(NewLine);
+                output.Append(n).Append("\t").Append("\t").Append(HexCode((int)axis.ByteSize, axis.IsSigned)).Append(NewLine);
                 output.Append(n).Append("\t").Append("\t").Append("0x0").Append(NewLine);
                 output.Append(n).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(FormatDouble(axis.MinEditValue)).Append(" ").Append(FormatDouble(axis.MaxEditValue)).Append(NewLine);
                 output.Append(n).Append("\t").Append("/end IF_DATA").Append(NewLine);
@@ -289,13 +289,13 @@ namespace lib_a2lgen_DN
             // Names listed in compuTabNames are written as a verbal table reference. For them, the
             // scaling is forced to the identity so that fixed-axis points are written as raw
             // values. The indexer throws if such a name is missing from scalingList.
-            if (compuTabNames.Contains(axis.BreakPointUnit))
+            if (compuTabNames.Contains(axis.BreakPoint2ScalingId))
             {
                 format = "\"%3.0\"";
                 //固定軸
                 output.Append(n).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
-                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPointUnit).Append(NewLine);
-                sc = new ScalingEntry { Name = axis.BreakPointUnit };
+                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPoint2ScalingId).Append(NewLine);
+                sc = new ScalingEntry { Name = axis.BreakPoint2ScalingId };
                 valScal = scalingList.Scalings[sc.Name];
                 valScal.Minimum = 1;
                 valScal.Maximum = 0;
@@ -306,21 +306,21 @@ namespace lib_a2lgen_DN
             else
             {
                 //他はすべてLinにする
-                format = Format(axis.BreakPointFormulaId);
+                format = Format(axis.BreakPoint2Format);
                 // The six COEFFS written below are 0, -Resolution, Maximum, 0, Step and -Minimum.
                 // These are the same terms used to compute the fixed-axis points in
                 // WriteCharacteristic.
                 output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
-                output.Append(n).Append("\t").Append("\"").Append(axis.BreakPointFactoryName).Append("\"").Append(NewLine);
+                output.Append(n).Append("\t").Append("\"").Append(axis.BreakPoint2Unit).Append("\"").Append(NewLine);
                 output.Append(n).Append("\t").Append("COEFFS").Append(NewLine);
                 output.Append(n).Append("\t").Append("0").Append(NewLine);
 
-                sc = new ScalingEntry { Name = axis.BreakPointUnit };
+                sc = new ScalingEntry { Name = axis.BreakPoint2ScalingId };
                 // A missing scaling is logged and counted. The identity default is then written, so
                 // the block still gets its coefficients and its end.
                 if (!scalingList.Scalings.ContainsKey(sc.Name))
                 {
-                    errors.Append("BreakPoint2_ScalingID >").Append(axis.BreakPointUnit).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                    errors.Append("BreakPoint2_ScalingID >").Append(axis.BreakPoint2ScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
                     errorCount++;
                 }
                 else
@@ -345,13 +345,13 @@ namespace lib_a2lgen_DN
             valScal = new ScalingEntry { Minimum = 1, Maximum = 0, Step = 0, Resolution = 1 };
 
             ScalingEntry sc;
-            if (compuTabNames.Contains(axis.BreakPointLabel))
+            if (compuTabNames.Contains(axis.BreakPoint1ScalingId))
             {
                 format = "\"%3.0\"";
                 //固定軸
                 output.Append(n).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
-                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPointLabel).Append(NewLine);
-                sc = new ScalingEntry { Name = axis.BreakPointLabel };
+                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPoint1ScalingId).Append(NewLine);
+                sc = new ScalingEntry { Name = axis.BreakPoint1ScalingId };
                 valScal = scalingList.Scalings[sc.Name];
                 valScal.Minimum = 1;
                 valScal.Maximum = 0;
@@ -362,16 +362,16 @@ namespace lib_a2lgen_DN
             else
             {
                 //他はすべてLinにする
-                format = Format(axis.BreakPointScalingId);
+                format = Format(axis.BreakPoint1Format);
                 output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
-                output.Append(n).Append("\t").Append("\"").Append(axis.BreakPointFormat).Append("\"").Append(NewLine);
+                output.Append(n).Append("\t").Append("\"").Append(axis.BreakPoint1Unit).Append("\"").Append(NewLine);
                 output.Append(n).Append("\t").Append("COEFFS").Append(NewLine);
                 output.Append(n).Append("\t").Append("0").Append(NewLine);
 
-                sc = new ScalingEntry { Name = axis.BreakPointLabel };
+                sc = new ScalingEntry { Name = axis.BreakPoint1ScalingId };
                 if (!scalingList.Scalings.ContainsKey(sc.Name))
                 {
-                    errors.Append("BreakPoint1_ScalingID >").Append(axis.BreakPointLabel).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                    errors.Append("BreakPoint1_ScalingID >").Append(axis.BreakPoint1ScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
                     errorCount++;
                 }
                 else
@@ -418,9 +418,9 @@ namespace lib_a2lgen_DN
             else
             {
                 //他はすべてLinにする
-                format = Format(axis.VarLabel);
+                format = Format(axis.VarFormat);
                 output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
-                output.Append(n).Append("\t").Append("\"").Append(axis.VarName).Append("\"").Append(NewLine);
+                output.Append(n).Append("\t").Append("\"").Append(axis.VarUnit).Append("\"").Append(NewLine);
                 output.Append(n).Append("\t").Append("COEFFS").Append(NewLine);
                 output.Append(n).Append("\t").Append("0").Append(NewLine);
 
@@ -461,7 +461,7 @@ namespace lib_a2lgen_DN
                 Characteristic axis = keyValue.Value;
                 if (!sharedAxisMaps)
                 {
-                    switch (axis.ElementSize)
+                    switch (axis.Type)
                     {
                         case 3:
                         case 8:
@@ -476,7 +476,7 @@ namespace lib_a2lgen_DN
                 }
                 if (sharedAxisMaps)
                 {
-                    switch (axis.ElementSize)
+                    switch (axis.Type)
                     {
                         case 63:
                         case 68:

@@ -241,7 +241,7 @@ namespace lib_a2lgen_DN
 
         /// <summary>
         /// Same layout as the curve writer but with MAP and two shared axes. The first axis name
-        /// comes from Description and the second from Notes, and the axis order in the output
+        /// comes from BreakPoint1FactoryName and the second from BreakPoint2FactoryName, and the axis order in the output
         /// follows that order.
         /// </summary>
         private void WriteMapCharacteristic(Characteristic map)
@@ -271,9 +271,9 @@ namespace lib_a2lgen_DN
             }
             else
             {
-                formatField = Format(map.VarLabel);
+                formatField = Format(map.VarFormat);
                 _ = output.Append(tabs).Append("\t").Append("RAT_FUNC ").Append(formatField).Append(NewLine);
-                _ = output.Append(tabs).Append("\t").Append("\"").Append(map.VarName).Append("\"").Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append("\"").Append(map.VarUnit).Append("\"").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("COEFFS").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("0").Append(NewLine);
                 scalingKey.Name = map.VarScalingId;
@@ -297,23 +297,23 @@ namespace lib_a2lgen_DN
 
             _ = output.Append(tabs).Append("/begin CHARACTERISTIC ");
             _ = output.Append(map.FactoryName).Append(NewLine);
-            // The long identifier line of the MAP is taken from VarFormat, while VarLabel supplies
+            // The long identifier line of the MAP is taken from Description, while VarFormat supplies
             // the format in the conversion above; the two must not be swapped.
-            _ = output.Append(tabs).Append("\t").Append("\"").Append(map.VarFormat).Append("\"").Append(NewLine);
+            _ = output.Append(tabs).Append("\t").Append("\"").Append(map.Description).Append("\"").Append(NewLine);
             _ = output.Append(tabs).Append("\t").Append("MAP").Append(NewLine);
 
-            // The address line is written from ByteSize, and ByteSize is used again for the ASAP1B
+            // The address line is written from Address, and Address is used again for the ASAP1B
             // and CANAPE addresses below, so all three addresses in the entry come from the same
             // field.
-            _ = output.Append(tabs).Append("\t").Append("0x").Append(map.ByteSize.ToString("X")).Append(NewLine);
+            _ = output.Append(tabs).Append("\t").Append("0x").Append(map.Address.ToString("X")).Append(NewLine);
             // Maps use their own codes (63 and 68 for byte, 65 for word), each one higher than the
-            // matching curve code; any other ElementSize leaves fnc empty and writes a blank
+            // matching curve code; any other Type leaves fnc empty and writes a blank
             // record-layout line.
-            if (map.ElementSize == 63 || map.ElementSize == 68)
+            if (map.Type == 63 || map.Type == 68)
             {
                 fnc = !map.IsSigned ? "Map_Byte_Com_Ax" : "Map_SignedByte_Com_Ax";
             }
-            else if (map.ElementSize == 65)
+            else if (map.Type == 65)
             {
                 fnc = !map.IsSigned ? "Map_Word_Com_Ax" : "Map_SignedWord_Com_Ax";
             }
@@ -331,19 +331,19 @@ namespace lib_a2lgen_DN
 
             _ = output.Append(tabs).Append("\t").Append("FORMAT ").Append(formatField).Append(NewLine);
 
-            if (Regex.Match(map.VarUnit, IdentifierPattern, IgnoreCase).Success)
+            if (Regex.Match(map.VarName, IdentifierPattern, IgnoreCase).Success)
             {
-                _ = output.Append(tabs).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(map.VarUnit).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(map.VarName).Append(NewLine);
             }
 
             AxisInfo axis, axisKey = default;
 
             // Each axis is checked just before it is written, so when the second axis is missing
             // the first AXIS_DESCR is already in the output before the return.
-            axisKey.Name = map.Description;
+            axisKey.Name = map.BreakPoint1FactoryName;
             if (!CalibrationSharedAxes.Entries.ContainsKey(axisKey.Name))
             {
-                _ = errors.Append("Shared Axis >").Append(map.Description).Append("< not found!!!").Append(NewLine);
+                _ = errors.Append("Shared Axis >").Append(map.BreakPoint1FactoryName).Append("< not found!!!").Append(NewLine);
                 errorCount += 1;
                 return;
             }
@@ -368,10 +368,10 @@ namespace lib_a2lgen_DN
             }
             _ = output.Append(tabs).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
             // axisKey is reused for the second lookup; only its Name is changed.
-            axisKey.Name = map.Notes;
+            axisKey.Name = map.BreakPoint2FactoryName;
             if (!CalibrationSharedAxes.Entries.ContainsKey(axisKey.Name))
             {
-                _ = errors.Append("Shared Axis >").Append(map.Notes).Append("< not found!!!").Append(NewLine);
+                _ = errors.Append("Shared Axis >").Append(map.BreakPoint2FactoryName).Append("< not found!!!").Append(NewLine);
                 errorCount += 1;
                 return;
             }
@@ -399,9 +399,9 @@ namespace lib_a2lgen_DN
             if (specialIfDataFlags.hasASAP1B)
             {
                 _ = output.Append(tabs).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(NewLine);
-                // Here the second DP_BLOB field comes from StartAddress, the mirror image of the
+                // Here the second DP_BLOB field comes from ByteSize, as in the
                 // curve case where the address is hex and Size is plain.
-                _ = output.Append(tabs).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(map.ByteSize.ToString("X")).Append(" ").Append(FormatPlain(map.StartAddress)).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(map.Address.ToString("X")).Append(" ").Append(FormatPlain(map.ByteSize)).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("/end IF_DATA").Append(NewLine);
             }
 
@@ -415,13 +415,13 @@ namespace lib_a2lgen_DN
                 line = line.Replace("]", "_");
 
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("LINK_MAP ").Append(line).Append(NewLine);
-                _ = output.Append(tabs).Append("\t").Append("\t").Append("0x").Append(map.ByteSize.ToString("X")).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append("\t").Append("0x").Append(map.Address.ToString("X")).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("0x0").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("0").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("0x0").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("1").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t")
-                    .Append(HexCode((int)map.StartAddress, map.IsSigned)).Append(NewLine);
+                    .Append(HexCode((int)map.ByteSize, map.IsSigned)).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("0x0").Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(FormatDouble(map.MinEditValue)).Append(" ").Append(FormatDouble(map.MaxEditValue)).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("/end IF_DATA").Append(NewLine);

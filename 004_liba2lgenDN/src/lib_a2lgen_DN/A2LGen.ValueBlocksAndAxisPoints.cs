@@ -180,7 +180,7 @@ namespace lib_a2lgen_DN
                 A2LGen.Characteristic CharNode = b.Value;
                 // Other size codes are skipped here, so a map with any other code never reaches
                 // the output.
-                if (CharNode.ElementSize == 73u || CharNode.ElementSize == 75u)
+                if (CharNode.Type == 73u || CharNode.Type == 75u)
                 {
                     this.WriteCharacteristic(CharNode);
                     this.output.Append(StaticClass.NewLine);
@@ -222,9 +222,9 @@ namespace lib_a2lgen_DN
             }
             else
             {
-                Compu_Method_Format = this.Format(characteristic.VarLabel);
+                Compu_Method_Format = this.Format(characteristic.VarFormat);
                 this.output.Append(indent).Append("\t").Append("RAT_FUNC ").Append(Compu_Method_Format).Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append("\"").Append(characteristic.VarName).Append("\"").Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append("\"").Append(characteristic.VarUnit).Append("\"").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("COEFFS").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
 
@@ -252,9 +252,9 @@ namespace lib_a2lgen_DN
             // Characteristic Begin
             this.output.Append(indent).Append("/begin CHARACTERISTIC ");
             this.output.Append(characteristic.FactoryName).Append(StaticClass.NewLine);
-            this.output.Append(indent).Append("\t").Append("\"").Append(characteristic.VarFormat).Append("\"").Append(StaticClass.NewLine);
+            this.output.Append(indent).Append("\t").Append("\"").Append(characteristic.Description).Append("\"").Append(StaticClass.NewLine);
             this.output.Append(indent).Append("\t").Append("VAL_BLK").Append(StaticClass.NewLine);
-            this.output.Append(indent).Append("\t").Append("0x").Append(characteristic.ByteSize.ToString("X")).Append(StaticClass.NewLine);
+            this.output.Append(indent).Append("\t").Append("0x").Append(characteristic.Address.ToString("X")).Append(StaticClass.NewLine);
 
             if (characteristic.IsSigned)
             {
@@ -267,7 +267,7 @@ namespace lib_a2lgen_DN
 
             // Characteristics use the codes 73 and 75, which differ from the axis codes 72 and 74.
             // Any other code leaves the type without a Byte or Word suffix.
-            switch (characteristic.ElementSize)
+            switch (characteristic.Type)
             {
                 case 73: dataType += "Byte"; break;
                 case 75: dataType += "Word"; break;
@@ -279,22 +279,22 @@ namespace lib_a2lgen_DN
             this.output.Append(indent).Append("\t").Append(characteristic.FactoryName).Append(".val.CONV").Append(StaticClass.NewLine);
             this.output.Append(indent).Append("\t").Append(this.FormatDouble(characteristic.MinEditValue)).Append(StaticClass.NewLine);
             this.output.Append(indent).Append("\t").Append(this.FormatDouble(characteristic.MaxEditValue)).Append(StaticClass.NewLine);
-            // The second dimension comes from Layout, while the third is always 1.
-            this.output.Append(indent).Append("\t").Append("MATRIX_DIM ").Append(this.FormatPlain(characteristic.BreakPointCount)).Append(" ").Append(this.FormatPlain(characteristic.Layout)).Append(" 1 ").Append(StaticClass.NewLine);
+            // The second dimension comes from BreakPoint2Count, while the third is always 1.
+            this.output.Append(indent).Append("\t").Append("MATRIX_DIM ").Append(this.FormatPlain(characteristic.BreakPoint1Count)).Append(" ").Append(this.FormatPlain(characteristic.BreakPoint2Count)).Append(" 1 ").Append(StaticClass.NewLine);
             this.output.Append(indent).Append("\t").Append("EXTENDED_LIMITS").Append(StaticClass.NewLine);
             this.output.Append(indent).Append("\t").Append(this.FormatDouble(characteristic.MinValue)).Append(StaticClass.NewLine);
             this.output.Append(indent).Append("\t").Append(this.FormatDouble(characteristic.MaxValue)).Append(StaticClass.NewLine);
             this.output.Append(indent).Append("\t").Append("FORMAT ").Append(Compu_Method_Format).Append(StaticClass.NewLine);
 
 
-            if (Regex.Match(characteristic.VarUnit, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
+            if (Regex.Match(characteristic.VarName, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
             {
-                this.output.Append(indent).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(characteristic.VarUnit).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(characteristic.VarName).Append(StaticClass.NewLine);
             }
             if (this.specialIfDataFlags.hasASAP1B)
             {
                 this.output.Append(indent).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(characteristic.ByteSize.ToString("X")).Append(" ").Append(this.FormatPlain(characteristic.StartAddress)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(characteristic.Address.ToString("X")).Append(" ").Append(this.FormatPlain(characteristic.ByteSize)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
             if (this.specialIfDataFlags.hasCANAPE)
@@ -306,12 +306,12 @@ namespace lib_a2lgen_DN
                 newFieldName = newFieldName.Replace("[", "._");
                 newFieldName = newFieldName.Replace("]", "_");
                 this.output.Append(indent).Append("\t").Append("\t").Append("LINK_MAP ").Append(newFieldName).Append(StaticClass.NewLine); // name
-                this.output.Append(indent).Append("\t").Append("\t").Append("0x").Append(characteristic.ByteSize.ToString("X")).Append(StaticClass.NewLine); // address
+                this.output.Append(indent).Append("\t").Append("\t").Append("0x").Append(characteristic.Address.ToString("X")).Append(StaticClass.NewLine); // address
                 this.output.Append(indent).Append("\t").Append("\t").Append("0x0").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("\t").Append("0").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("\t").Append("0x0").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("\t").Append("1").Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append("\t").Append(this.HexCode((int)characteristic.StartAddress, characteristic.IsSigned)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append("\t").Append(this.HexCode((int)characteristic.ByteSize, characteristic.IsSigned)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("\t").Append("0x0").Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(this.FormatDouble(characteristic.MinEditValue)).Append(" ").Append(this.FormatDouble(characteristic.MaxEditValue)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
