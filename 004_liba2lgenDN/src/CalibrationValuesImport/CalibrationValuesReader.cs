@@ -41,162 +41,162 @@ namespace CalibrationValuesImport
             // name order.
             foreach (var row in dataSet.Tables["CalibrationValues"].Select("", "FactoryName"))
             {
-                // Defaults apply when the table lacks a column; IsDerived starts true, so a table
-                // without "Exportable" treats every row as exportable, and Limit starts null so
+                // Defaults apply when the table lacks a column; IsExportable starts true, so a table
+                // without "Exportable" treats every row as exportable, and RepresentationType starts null so
                 // the type-based default below can tell it was not supplied.
                 Characteristic2 item = new Characteristic2()
                 {
-                    Tags = new List<string>(),
-                    IsDerived = true,
-                    Group = "",
-                    Comment = "",
-                    Reference = "",
-                    Version = "",
-                    Author = "",
-                    Revision = "",
-                    IsLocked = false,
-                    IsEnabled = false,
-                    IsValid = false,
-                    Timeout = 0,
-                    Category = "",
-                    Limit = null
+                    GroupIds = new List<string>(),
+                    IsExportable = true,
+                    ReferenceFactoryName = "",
+                    ReferenceVarName0 = "",
+                    ReferenceVarName1 = "",
+                    ReferenceDescription0 = "",
+                    ReferenceDescription1 = "",
+                    ReferenceAsapName = "",
+                    AsapUsesElfAddress = false,
+                    IsArray = false,
+                    UseMaxSize = false,
+                    ElementSize = 0,
+                    Notes = "",
+                    RepresentationType = null
                 };
                 foreach (DataColumn column in dataSet.Tables["CalibrationValues"].Columns)
                 {
                     if (column.ColumnName == "FactoryName")
-                        item.Name = (string)row[column];
+                        item.FactoryName = (string)row[column];
                     else if (column.ColumnName == "Address")
-                        item.ColumnCount = Convert.ToUInt32(Convert.ToString(row[column]), 16);
+                        item.Address = Convert.ToUInt32(Convert.ToString(row[column]), 16);
                     else if (column.ColumnName == varNameColumn)
-                        item.Unit = (string)row[column];
+                        item.VarName = (string)row[column];
                     else if (column.ColumnName == descriptionColumn)
                     {
-                        item.Format2 = (string)row[column];
+                        item.Description = (string)row[column];
                         // Quotes are escaped and line breaks removed because the description is
                         // written inside a quoted string on one line.
-                        item.Format2 = item.Format2.ReplaceDoubleQuoteWithEscapeSequence().RemoveNewLine();
+                        item.Description = item.Description.ReplaceDoubleQuoteWithEscapeSequence().RemoveNewLine();
                     }
                     else if (column.ColumnName == "Type")
-                        item.Index = Convert.ToUInt32(row[column]);
+                        item.Type = Convert.ToUInt32(row[column]);
                     else if (column.ColumnName == "Var_Unit")
-                        item.Label = (string)row[column];
+                        item.VarUnit = (string)row[column];
                     else if (column.ColumnName == "NByte")
-                        item.RowCount = Convert.ToUInt32(row[column]);
+                        item.ByteSize = Convert.ToUInt32(row[column]);
                     else if (column.ColumnName == "Var_Min")
-                        item.Min = (double)row[column];
+                        item.MinValue = (double)row[column];
                     else if (column.ColumnName == "Var_Max")
-                        item.Max = (double)row[column];
+                        item.MaxValue = (double)row[column];
                     else if (column.ColumnName == "Var_MinEdit")
-                        item.Step = (double)row[column];
+                        item.MinEditValue = (double)row[column];
                     else if (column.ColumnName == "Var_MaxEdit")
-                        item.DefaultValue = (double)row[column];
+                        item.MaxEditValue = (double)row[column];
                     else if (column.ColumnName == "Var_Format")
-                        item.Alias = (string)row[column];
+                        item.VarFormat = (string)row[column];
                     else if (column.ColumnName == "Signed")
-                        item.IsFixed = (bool)row[column];
+                        item.IsSigned = (bool)row[column];
                     else if (column.ColumnName == "ELFVarType")
-                        item.IsReadOnly = Convert.ToUInt32(row[column]) == 3;
+                        item.IsFloat = Convert.ToUInt32(row[column]) == 3;
                     else if (column.ColumnName == "GroupID")
                     {
-                        // Group ids are separated by ';', so "A;B" gives tags A and B; an empty
+                        // Group ids are separated by ';', so "A;B" gives group ids A and B; an empty
                         // cell adds one empty id.
-                        item.Target = (string)row[column];
-                        var groups = item.Target.Split(';').ToList();
-                        item.Tags.AddRange(groups);
+                        item.GroupId = (string)row[column];
+                        var groups = item.GroupId.Split(';').ToList();
+                        item.GroupIds.AddRange(groups);
                         foreach (var group in groups)
                             GroupIds.Add(group);
                     }
                     else if (column.ColumnName == "Var_ScalingID")
-                        item.Source = (string)row[column];
+                        item.VarScalingId = (string)row[column];
                     else if (column.ColumnName == "Var_FormulaID")
-                        item.Owner = (string)row[column];
+                        item.VarFormulaId = (string)row[column];
                     else if (column.ColumnName == "Exportable")
-                        item.IsDerived = (bool)row[column];
+                        item.IsExportable = (bool)row[column];
                     else if (column.ColumnName == "Open")
-                        item.IsHidden = (bool)row[column];
+                        item.IsOpen = (bool)row[column];
                     else if (column.ColumnName == "SubType")
-                        item.Precision = Convert.ToInt32(row[column]);
+                        item.SubType = Convert.ToInt32(row[column]);
                     else if (column.ColumnName == "Notes")
                     {
-                        item.Category = (string)row[column];
+                        item.Notes = (string)row[column];
                         // Notes keep their line breaks and only have quotes escaped.
-                        item.Category = item.Category.ReplaceDoubleQuoteWithEscapeSequence();
+                        item.Notes = item.Notes.ReplaceDoubleQuoteWithEscapeSequence();
                     }
                     else if (column.ColumnName == "ECT_FactoryName")
-                        item.Group = (string)row[column];
+                        item.ReferenceFactoryName = (string)row[column];
                     else if (column.ColumnName == "ECT_VarName_0")
-                        item.Comment = (string)row[column];
+                        item.ReferenceVarName0 = (string)row[column];
                     else if (column.ColumnName == "ECT_VarName_1")
-                        item.Reference = (string)row[column];
+                        item.ReferenceVarName1 = (string)row[column];
                     else if (column.ColumnName == "ECT_Description_0")
                     {
-                        item.Version = (string)row[column];
-                        item.Version = item.Version.ReplaceDoubleQuoteWithEscapeSequence().RemoveNewLine();
+                        item.ReferenceDescription0 = (string)row[column];
+                        item.ReferenceDescription0 = item.ReferenceDescription0.ReplaceDoubleQuoteWithEscapeSequence().RemoveNewLine();
                     }
                     else if (column.ColumnName == "ECT_Description_1")
                     {
-                        item.Author = (string)row[column];
-                        item.Author = item.Author.ReplaceDoubleQuoteWithEscapeSequence().RemoveNewLine();
+                        item.ReferenceDescription1 = (string)row[column];
+                        item.ReferenceDescription1 = item.ReferenceDescription1.ReplaceDoubleQuoteWithEscapeSequence().RemoveNewLine();
                     }
                     else if (column.ColumnName == "ECT_ASAPName")
-                        item.Revision = (string)row[column];
+                        item.ReferenceAsapName = (string)row[column];
                     else if (column.ColumnName == "ASAP3UsesELFAddress")
-                        item.IsLocked = (bool)row[column];
+                        item.AsapUsesElfAddress = (bool)row[column];
                     else if (column.ColumnName == "IsArray")
-                        item.IsEnabled = Convert.ToBoolean(row[column]);
+                        item.IsArray = Convert.ToBoolean(row[column]);
                     else if (column.ColumnName == "UseMaxSize")
-                        item.IsValid = Convert.ToBoolean(row[column]);
+                        item.UseMaxSize = Convert.ToBoolean(row[column]);
                     else if (column.ColumnName == "NByteSingleValue")
-                        item.Timeout = Convert.ToUInt32(row[column]);
+                        item.ElementSize = Convert.ToUInt32(row[column]);
                     else if (column.ColumnName == "Var_RepresentationType")
-                        item.Limit = Convert.ToUInt32(row[column]);
+                        item.RepresentationType = Convert.ToUInt32(row[column]);
                 }
                 // The default only applies when "Var_RepresentationType" was missing; a value read
                 // from the table is kept as is.
-                if (item.Limit == null)
+                if (item.RepresentationType == null)
                 {
-                    switch (item.Index)
+                    switch (item.Type)
                     {
-                        // Types 1 and 10 get 256 when IsFixed is set, otherwise 0; types 6 and 50
-                        // always get 1024; any other type keeps a null Limit.
+                        // Types 1 and 10 get 256 when IsSigned is set, otherwise 0; types 6 and 50
+                        // always get 1024; any other type keeps a null RepresentationType.
                         case 10:
                         case 1:                            
-                            item.Limit = item.IsFixed ? 256u : 0u;                            
+                            item.RepresentationType = item.IsSigned ? 256u : 0u;                            
                             break;
                         case 6:
                         case 50:
-                            item.Limit = 1024u;                            
+                            item.RepresentationType = 1024u;                            
                             break;
                     }
                 } 
                 // Rows flagged not exportable are skipped entirely: they are neither checked nor
                 // reported.
-                if (item.IsDerived)
+                if (item.IsExportable)
                 {
-                    var match = Regex.Match(item.Name, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase);
+                    var match = Regex.Match(item.FactoryName, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase);
                     // A row is rejected when its name is not a valid identifier, its size is 0,
                     // its type is not 1, 6, 10 or 50, or it has type 1 with no scaling id.
-                    if (!match.Success || item.RowCount == 0 || (item.Index != 1 && item.Index != 6 && item.Index != 10 && item.Index != 50) || (item.Index == 1 && string.IsNullOrEmpty(item.Source)))
+                    if (!match.Success || item.ByteSize == 0 || (item.Type != 1 && item.Type != 6 && item.Type != 10 && item.Type != 50) || (item.Type == 1 && string.IsNullOrEmpty(item.VarScalingId)))
                     {
-                        messages.Append("Sw Name: ").Append(item.Name).Append(" - Type: ").Append(item.Index).Append(" - Size: ").Append(item.RowCount).Append(StaticClass.NewLine);
-                        if (!Regex.Match(item.Name, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
+                        messages.Append("Sw Name: ").Append(item.FactoryName).Append(" - Type: ").Append(item.Type).Append(" - Size: ").Append(item.ByteSize).Append(StaticClass.NewLine);
+                        if (!Regex.Match(item.FactoryName, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
                             messages.Append("   Factory name is not compliant to ANSI C rule").Append(StaticClass.NewLine);
-                        if (item.RowCount == 0)
+                        if (item.ByteSize == 0)
                             messages.Append("   Size is 0.").Append(StaticClass.NewLine);
                         // A type 1 row with an empty scaling id is rejected, and the last line
                         // below names that reason.
-                        if (item.Index != 1 && item.Index != 6 && item.Index != 10 && item.Index != 50)
+                        if (item.Type != 1 && item.Type != 6 && item.Type != 10 && item.Type != 50)
                             messages.Append($"   Incorrect type, should be {1}, {6}, {10}, {50}.").Append(StaticClass.NewLine);
-                        if (item.Index == 1 && string.IsNullOrEmpty(item.Source))
+                        if (item.Type == 1 && string.IsNullOrEmpty(item.VarScalingId))
                             messages.Append("   Scaling id is empty.").Append(StaticClass.NewLine);
                         messages.Append(StaticClass.NewLine);
                         success = false;
                     }
-                    else if (!validItems.ContainsKey(item.Name))
-                        validItems.Add(item.Name, item);
+                    else if (!validItems.ContainsKey(item.FactoryName))
+                        validItems.Add(item.FactoryName, item);
                     else
                     {
-                        messages.Append("Sw Name: ").Append(item.Name).Append(StaticClass.NewLine);
+                        messages.Append("Sw Name: ").Append(item.FactoryName).Append(StaticClass.NewLine);
                         messages.Append("   Factory name is used more than once.").Append(StaticClass.NewLine);
                         messages.Append(StaticClass.NewLine);
                         success = false;

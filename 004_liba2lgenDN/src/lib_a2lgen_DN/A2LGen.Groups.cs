@@ -151,10 +151,10 @@ namespace lib_a2lgen_DN
             foreach (KeyValuePair<string, Characteristic2> kvp in characteristics.CalibrationValues)
             {
                 Characteristic2 mRec = kvp.Value;
-                if (mRec.Tags.Contains(group.Id))
+                if (mRec.GroupIds.Contains(group.Id))
                 {
 
-                    output.Append(indent).Append("\t").Append("\t").Append(mRec.Name).Append(StaticClass.NewLine);
+                    output.Append(indent).Append("\t").Append("\t").Append(mRec.FactoryName).Append(StaticClass.NewLine);
                 }
             }
             foreach (KeyValuePair<string, Axis> kvp in CalibrationCurves.Curves)

@@ -90,47 +90,47 @@ namespace lib_a2lgen_DN
         }
 
         /// <summary>
-        /// Describes a value block by its row and column count plus edit limits, labels and
-        /// bookkeeping flags.
+        /// Holds one calibration value as loaded from the CalibrationValues table: address, sizes,
+        /// limits, texts, reference data and group membership.
         /// </summary>
         internal struct Characteristic2
         {
-            internal uint RowCount;
-            internal uint ColumnCount;
-            internal uint Index;
-            internal bool IsFixed;
-            internal bool IsReadOnly;
-            internal double Min;
-            internal double Max;
-            internal double Step;
-            internal double DefaultValue;
-            internal string Name;
-            internal string Label;
-            internal string Unit;
-            internal string Format2;
-            internal string Alias;
-            internal string Source;
-            internal string Target;
-            internal List<string> Tags;
-            internal string Owner;
-            internal bool IsDerived;
-            internal bool IsHidden;
-            internal int Precision;
-            internal string Category;
-            internal string Group;
-            internal string Comment;
-            internal string Reference;
-            internal string Version;
-            internal string Author;
-            internal string Revision;
-            internal bool IsLocked;
-            internal bool IsEnabled;
-            internal bool IsValid;
-            internal uint Timeout;
+            internal uint ByteSize;
+            internal uint Address;
+            internal uint Type;
+            internal bool IsSigned;
+            internal bool IsFloat;
+            internal double MinValue;
+            internal double MaxValue;
+            internal double MinEditValue;
+            internal double MaxEditValue;
+            internal string FactoryName;
+            internal string VarUnit;
+            internal string VarName;
+            internal string Description;
+            internal string VarFormat;
+            internal string VarScalingId;
+            internal string GroupId;
+            internal List<string> GroupIds;
+            internal string VarFormulaId;
+            internal bool IsExportable;
+            internal bool IsOpen;
+            internal int SubType;
+            internal string Notes;
+            internal string ReferenceFactoryName;
+            internal string ReferenceVarName0;
+            internal string ReferenceVarName1;
+            internal string ReferenceDescription0;
+            internal string ReferenceDescription1;
+            internal string ReferenceAsapName;
+            internal bool AsapUsesElfAddress;
+            internal bool IsArray;
+            internal bool UseMaxSize;
+            internal uint ElementSize;
             /// <summary>
             /// Nullable so that "no limit" can be told apart from a limit of zero.
             /// </summary>
-            internal uint? Limit;
+            internal uint? RepresentationType;
         }
 
         /// <summary>

@@ -82,8 +82,8 @@ namespace lib_a2lgen_DN
                 keyValuePair = keyValueDao;
                 paramMgrDao = keyValuePair.Value;
 
-                // Only Index 1, 10, 6 and 50 are written. Other indexes are skipped silently.
-                switch (paramMgrDao.Index)
+                // Only Type 1, 10, 6 and 50 are written. Other types are skipped silently.
+                switch (paramMgrDao.Type)
                 {
                     case 1:
                         WriteCharacteristicBlock(paramMgrDao, false, default(Measurement));
@@ -109,41 +109,41 @@ namespace lib_a2lgen_DN
 
         void WriteMeasurementAsCharacteristic(Measurement pDao)
         {
-            // Fields are remapped by position rather than by meaning: ByteLength becomes RowCount,
-            // Address becomes ColumnCount, IsFloat becomes IsReadOnly, and so on.
+            // Each field is copied into the calibration value field of the same meaning: ByteLength
+            // into ByteSize, DisplayIdentifier into VarName, IsEcuCalib into IsExportable, and so on.
             // WriteCharacteristicBlock and WriteEctIfData read them back under the Characteristic2
             // names, so both sides must change together.
             Characteristic2 characteristic = new Characteristic2
             {
-                RowCount = pDao.ByteLength,
-                ColumnCount = pDao.Address,
-                Index = 1,
-                IsFixed = pDao.IsSigned,
-                IsReadOnly = pDao.IsFloat,
-                IsDerived = pDao.IsEcuCalib,
-                IsHidden = pDao.IsExternal,
-                Min = pDao.ExtendedLowerLimit,
-                Max = pDao.ExtendedUpperLimit,
-                Step = pDao.LowerLimit,
-                DefaultValue = pDao.UpperLimit,
-                Name = pDao.Name,
-                Label = pDao.NumberMask,
-                Unit = pDao.DisplayIdentifier,
-                Format2 = pDao.Description,
-                Alias = pDao.FormatText,
-                Source = pDao.ScalingName,
-                Owner = "",
-                Target = pDao.Target,
-                Group = pDao.CalibSysCode,
-                Comment = pDao.EctDisplayMask,
-                Reference = pDao.UserDefineScalingId,
-                Version = pDao.EctDescription,
-                Author = pDao.EctLongDescription,
-                Revision = pDao.Revision,
-                IsEnabled = pDao.IsEnabled,
-                IsValid = pDao.IsValid,
-                Timeout = pDao.Timeout,
-                Category = pDao.Notes
+                ByteSize = pDao.ByteLength,
+                Address = pDao.Address,
+                Type = 1,
+                IsSigned = pDao.IsSigned,
+                IsFloat = pDao.IsFloat,
+                IsExportable = pDao.IsEcuCalib,
+                IsOpen = pDao.IsExternal,
+                MinValue = pDao.ExtendedLowerLimit,
+                MaxValue = pDao.ExtendedUpperLimit,
+                MinEditValue = pDao.LowerLimit,
+                MaxEditValue = pDao.UpperLimit,
+                FactoryName = pDao.Name,
+                VarUnit = pDao.NumberMask,
+                VarName = pDao.DisplayIdentifier,
+                Description = pDao.Description,
+                VarFormat = pDao.FormatText,
+                VarScalingId = pDao.ScalingName,
+                VarFormulaId = "",
+                GroupId = pDao.Target,
+                ReferenceFactoryName = pDao.CalibSysCode,
+                ReferenceVarName0 = pDao.EctDisplayMask,
+                ReferenceVarName1 = pDao.UserDefineScalingId,
+                ReferenceDescription0 = pDao.EctDescription,
+                ReferenceDescription1 = pDao.EctLongDescription,
+                ReferenceAsapName = pDao.Revision,
+                IsArray = pDao.IsEnabled,
+                UseMaxSize = pDao.IsValid,
+                ElementSize = pDao.Timeout,
+                Notes = pDao.Notes
             };
 
             // isMeasurement true adds MAX_REFRESH. Passing the measurement makes the ECT section
@@ -156,21 +156,21 @@ namespace lib_a2lgen_DN
         /// </summary>
         void WriteCharacteristicBlock(Characteristic2 pDao, bool isMeasurement, Measurement measurement)
         {
-            // Three conditions gate this: a table-based scaling, an Index 10 entry (its scaling is
+            // Three conditions gate this: a table-based scaling, an Type 10 entry (its scaling is
             // fixed below) or a known scaling name. Anything else is recorded as an error and
             // emits nothing, not even the COMPU_METHOD, so the output never references a
             // conversion that was not written.
-            if (!compuTabNames.Contains(pDao.Source) && pDao.Index != 10u && !scalingList.Scalings.ContainsKey(pDao.Source))
+            if (!compuTabNames.Contains(pDao.VarScalingId) && pDao.Type != 10u && !scalingList.Scalings.ContainsKey(pDao.VarScalingId))
             {
-                errors.Append("Var_ScalingID >" + pDao.Source + "< not found!!! Variable name : " +
-                    pDao.Name).Append(StaticClass.NewLine);
+                errors.Append("Var_ScalingID >" + pDao.VarScalingId + "< not found!!! Variable name : " +
+                    pDao.FactoryName).Append(StaticClass.NewLine);
                 errorCount++;
                 return;
             }
 
             //COMPU_METHOD
             output.Append(Indent(0)).Append("/begin COMPU_METHOD ");
-            output.Append(pDao.Name).Append(".val.CONV").Append(StaticClass.NewLine);
+            output.Append(pDao.FactoryName).Append(".val.CONV").Append(StaticClass.NewLine);
             output.Append(Indent(0)).Append("\t").Append("\"\"").Append(StaticClass.NewLine);
 
             // scaling starts as the default value. If TryGetValue fails, it is reset to the
@@ -178,19 +178,19 @@ namespace lib_a2lgen_DN
             ScalingEntry scaling = default(ScalingEntry);
             ScalingEntry keyScaling = new ScalingEntry();
             string strFormat;
-            if (compuTabNames.Contains(pDao.Source))
+            if (compuTabNames.Contains(pDao.VarScalingId))
             {
                 strFormat = "\"%3.0\"";
                 output.Append(Indent(0)).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(StaticClass.NewLine);
 
-                output.Append(Indent(0)).Append("\t").Append("COMPU_TAB_REF ").Append(pDao.Source).Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append("COMPU_TAB_REF ").Append(pDao.VarScalingId).Append(StaticClass.NewLine);
 
-                keyScaling.Name = pDao.Source;
+                keyScaling.Name = pDao.VarScalingId;
                 scalingList.Scalings.TryGetValue(keyScaling.Name, out scaling);
 
                 // For table conversions these values overwrite whatever TryGetValue returned, so
                 // the looked-up entry only matters for the lookup itself. Minimum 1.0 with Maximum
-                // 0.0 is deliberate and matches the Index 10 case below.
+                // 0.0 is deliberate and matches the Type 10 case below.
                 scaling.Minimum = 1.0;
                 scaling.Maximum = 0.0;
                 scaling.Step = 0.0;
@@ -198,16 +198,16 @@ namespace lib_a2lgen_DN
             }
             else
             {
-                strFormat = Format(pDao.Alias);
+                strFormat = Format(pDao.VarFormat);
                 output.Append(Indent(0)).Append("\t").Append("RAT_FUNC ").Append(strFormat).Append(StaticClass.NewLine);
-                output.Append(Indent(0)).Append("\t").Append("\"").Append(pDao.Label).Append("\"").Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append("\"").Append(pDao.VarUnit).Append("\"").Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("COEFFS").Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("0").Append(StaticClass.NewLine);
 
-                keyScaling.Name = pDao.Source; //ScalingName
-                // Checksum entries (Index 10) may have no scaling entry at all. The guard above
+                keyScaling.Name = pDao.VarScalingId; //ScalingName
+                // Checksum entries (Type 10) may have no scaling entry at all. The guard above
                 // lets them through, and fixed values are used here instead of a lookup.
-                if (pDao.Index == 10u)   
+                if (pDao.Type == 10u)   
                 {
                     scaling.Minimum = 1.0;
                     scaling.Maximum = 0.0;
@@ -233,18 +233,18 @@ namespace lib_a2lgen_DN
 
             //CHARACTERISTIC
             output.Append(Indent(0)).Append("/begin CHARACTERISTIC ");
-            output.Append(pDao.Name).Append(StaticClass.NewLine);
+            output.Append(pDao.FactoryName).Append(StaticClass.NewLine);
 
-            output.Append(Indent(0)).Append("\t").Append("\"").Append(pDao.Format2).Append("\"").Append(StaticClass.NewLine);
+            output.Append(Indent(0)).Append("\t").Append("\"").Append(pDao.Description).Append("\"").Append(StaticClass.NewLine);
             output.Append(Indent(0)).Append("\t").Append("VALUE").Append(StaticClass.NewLine);
-            output.Append(Indent(0)).Append("\t").Append("0x").Append(pDao.ColumnCount.ToString("X")).Append(StaticClass.NewLine);
+            output.Append(Indent(0)).Append("\t").Append("0x").Append(pDao.Address.ToString("X")).Append(StaticClass.NewLine);
 
             string DataType = "";
-            // Floats (IsReadOnly here) are named by size only. A float that is not 4 or 8 bytes
+            // Floats are named by size only. A float that is not 4 or 8 bytes
             // gets an empty data type.
-            if (pDao.IsReadOnly)
+            if (pDao.IsFloat)
             {
-                switch (pDao.RowCount)
+                switch (pDao.ByteSize)
                 {
                     case 4:
                         DataType = "ValueFLOAT32_IEEE";
@@ -257,15 +257,15 @@ namespace lib_a2lgen_DN
                         break;
                 }
             }
-            else if (pDao.IsFixed)
+            else if (pDao.IsSigned)
                 DataType = "ValueSigned";
             else
                 DataType = "ValueUnsigned";
             // Integer types get a size suffix. A size other than 1, 2 or 4 leaves "ValueSigned" or
             // "ValueUnsigned" without one.
-            if (!pDao.IsReadOnly)
+            if (!pDao.IsFloat)
             {
-                switch (pDao.RowCount)
+                switch (pDao.ByteSize)
                 {
                     case 1:
                         DataType += "Byte";
@@ -280,29 +280,29 @@ namespace lib_a2lgen_DN
             }
             output.Append(Indent(0)).Append("\t").Append(DataType).Append(StaticClass.NewLine);
             output.Append(Indent(0)).Append("\t").Append("0").Append(StaticClass.NewLine);
-            output.Append(Indent(0)).Append("\t").Append(pDao.Name).Append(".val.CONV").Append(StaticClass.NewLine);
-            output.Append(Indent(0)).Append("\t").Append(FormatDouble(pDao.Step)).Append(StaticClass.NewLine);
-            output.Append(Indent(0)).Append("\t").Append(FormatDouble(pDao.DefaultValue)).Append(StaticClass.NewLine);
+            output.Append(Indent(0)).Append("\t").Append(pDao.FactoryName).Append(".val.CONV").Append(StaticClass.NewLine);
+            output.Append(Indent(0)).Append("\t").Append(FormatDouble(pDao.MinEditValue)).Append(StaticClass.NewLine);
+            output.Append(Indent(0)).Append("\t").Append(FormatDouble(pDao.MaxEditValue)).Append(StaticClass.NewLine);
 
             output.Append(Indent(0)).Append("\t").Append("EXTENDED_LIMITS").Append(StaticClass.NewLine);
-            output.Append(Indent(0)).Append("\t").Append(FormatDouble(pDao.Min)).Append(StaticClass.NewLine);
-            output.Append(Indent(0)).Append("\t").Append(FormatDouble(pDao.Max)).Append(StaticClass.NewLine);
+            output.Append(Indent(0)).Append("\t").Append(FormatDouble(pDao.MinValue)).Append(StaticClass.NewLine);
+            output.Append(Indent(0)).Append("\t").Append(FormatDouble(pDao.MaxValue)).Append(StaticClass.NewLine);
 
             if (isMeasurement)
                 output.Append(Indent(0)).Append("\t").Append("MAX_REFRESH 3 250").Append(StaticClass.NewLine);
             output.Append(Indent(0)).Append("\t").Append("FORMAT ").Append(strFormat).Append(StaticClass.NewLine);
 
-            // DISPLAY_IDENTIFIER is written only when Unit matches the identifier pattern.
+            // DISPLAY_IDENTIFIER is written only when VarName matches the identifier pattern.
             // Otherwise the tag is left out entirely.
-            if (Regex.Match(pDao.Unit, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
-                output.Append(Indent(0)).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(pDao.Unit).Append(StaticClass.NewLine);
+            if (Regex.Match(pDao.VarName, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
+                output.Append(Indent(0)).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(pDao.VarName).Append(StaticClass.NewLine);
 
             // IF_DATA order matters: ASAP1B_CCP must come before TELLARO, because the ECT editor
             // reads MOD_PAR and IF_DATA from ASAP1B only.
             if (specialIfDataFlags.hasASAP1B)
             {
                 output.Append(Indent(0)).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
-                output.Append(Indent(0)).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(pDao.ColumnCount.ToString("X")).Append(" ").Append(FormatPlain(pDao.RowCount)).Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(pDao.Address.ToString("X")).Append(" ").Append(FormatPlain(pDao.ByteSize)).Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
 
@@ -311,23 +311,23 @@ namespace lib_a2lgen_DN
                 output.Append(Indent(0)).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("\t").Append("100").Append(StaticClass.NewLine);
 
-                string msrID = pDao.Name;
+                string msrID = pDao.FactoryName;
                 // "[" becomes "._" and "]" becomes "_", so a[3] becomes a._3_ in LINK_MAP.
                 msrID = msrID.Replace("[", "._");
                 msrID = msrID.Replace("]", "_");
 
                 output.Append(Indent(0)).Append("\t").Append("\t").Append("LINK_MAP ").Append(msrID).Append(StaticClass.NewLine);
-                output.Append(Indent(0)).Append("\t").Append("\t").Append("0x").Append(pDao.ColumnCount.ToString("X")).Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append("\t").Append("0x").Append(pDao.Address.ToString("X")).Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("\t").Append("0x0").Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("\t").Append("0").Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("\t").Append("0x0").Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("\t").Append("1").Append(StaticClass.NewLine);
 
-                output.Append(Indent(0)).Append("\t").Append("\t").Append(HexCode((int)pDao.RowCount, pDao.IsFixed)).Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append("\t").Append(HexCode((int)pDao.ByteSize, pDao.IsSigned)).Append(StaticClass.NewLine);
 
                 output.Append(Indent(0)).Append("\t").Append("\t").Append("0x0").Append(StaticClass.NewLine);
 
-                output.Append(Indent(0)).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(FormatDouble(pDao.Step)).Append(" ").Append(FormatDouble(pDao.DefaultValue)).Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(FormatDouble(pDao.MinEditValue)).Append(" ").Append(FormatDouble(pDao.MaxEditValue)).Append(StaticClass.NewLine);
 
                 output.Append(Indent(0)).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
@@ -350,16 +350,16 @@ namespace lib_a2lgen_DN
                 output.Append(pOffset).Append("\t").Append("\t").Append(EctVersion.ToString()).Append(StaticClass.NewLine);
 
                 WriteEctType(pParamMgrDao, pMeasMgrDao, pOffset);
-                output.Append(pOffset).Append("\t").Append("\t").Append(pParamMgrDao.Group).Append(StaticClass.NewLine);
+                output.Append(pOffset).Append("\t").Append("\t").Append(pParamMgrDao.ReferenceFactoryName).Append(StaticClass.NewLine);
 
-                string structure = FormatFlags(pParamMgrDao.IsEnabled, pParamMgrDao.IsValid, pParamMgrDao.Timeout, (int)pParamMgrDao.RowCount);
+                string structure = FormatFlags(pParamMgrDao.IsArray, pParamMgrDao.UseMaxSize, pParamMgrDao.ElementSize, (int)pParamMgrDao.ByteSize);
                 WriteEctStructure(structure, pOffset);
 
-                WriteEctDisplayIdentifier(pParamMgrDao.Comment, pParamMgrDao.Reference, pOffset);
+                WriteEctDisplayIdentifier(pParamMgrDao.ReferenceVarName0, pParamMgrDao.ReferenceVarName1, pOffset);
 
-                WriteEctDescription(pParamMgrDao.Version, pParamMgrDao.Author, pParamMgrDao.Group, pOffset);
+                WriteEctDescription(pParamMgrDao.ReferenceDescription0, pParamMgrDao.ReferenceDescription1, pParamMgrDao.ReferenceFactoryName, pOffset);
 
-                WriteEctNotes(pParamMgrDao.Category, pParamMgrDao.Group, pOffset);
+                WriteEctNotes(pParamMgrDao.Notes, pParamMgrDao.ReferenceFactoryName, pOffset);
 
                 // A default Measurement means "no measurement". Both WriteAsciiCharacteristic and
                 // calls from writeParams pass one, so those take the characteristic branch.
@@ -379,7 +379,7 @@ namespace lib_a2lgen_DN
                 }
                 else
                 {
-                    string characteristicFormat = FormatQuotedArgs(pParamMgrDao.Alias, "", "");
+                    string characteristicFormat = FormatQuotedArgs(pParamMgrDao.VarFormat, "", "");
                     WriteEctFormat(characteristicFormat, pOffset);
 
                     WriteEctRepresentation(pParamMgrDao, pOffset);
@@ -388,14 +388,14 @@ namespace lib_a2lgen_DN
                 if (pIsString)
                     WriteEctUnitName(pParamMgrDao, pOffset);
 
-                WriteEctExport(pParamMgrDao.IsDerived, pParamMgrDao.IsHidden, pOffset);
-                WriteEctScaling(pParamMgrDao.Source, "", "", pOffset);
+                WriteEctExport(pParamMgrDao.IsExportable, pParamMgrDao.IsOpen, pOffset);
+                WriteEctScaling(pParamMgrDao.VarScalingId, "", "", pOffset);
 
                 // Formula and checksum tags are written only for pure characteristics.
                 if (pMeasMgrDao.Equals(default(Measurement)))
-                    WriteEctFormula(pParamMgrDao.Owner, "", "", pOffset);
+                    WriteEctFormula(pParamMgrDao.VarFormulaId, "", "", pOffset);
 
-                WriteEctAsap(pParamMgrDao.Revision, pParamMgrDao.IsLocked, pOffset);
+                WriteEctAsap(pParamMgrDao.ReferenceAsapName, pParamMgrDao.AsapUsesElfAddress, pOffset);
 
                 if (pMeasMgrDao.Equals(default(Measurement)))
                     WriteEctCalibrationChecksum(pParamMgrDao, pOffset);
@@ -407,8 +407,8 @@ namespace lib_a2lgen_DN
         void WriteEctRepresentation(Characteristic2 pPmDao, string offset)
         {
             string representation;
-            // Unlisted Limit values fall back to unsigned decimal.
-            switch (pPmDao.Limit)
+            // Unlisted RepresentationType values fall back to unsigned decimal.
+            switch (pPmDao.RepresentationType)
             {
                 case 0:
                     representation = "UNSIGNED_INT_TO_DECIMAL";
@@ -472,7 +472,7 @@ namespace lib_a2lgen_DN
             }
             else
             {
-                switch (pPmDao.Index)
+                switch (pPmDao.Type)
                 {
                     case 1: 
                         type = "CHARACTERISTIC_VALUE";
@@ -501,12 +501,12 @@ namespace lib_a2lgen_DN
 
         void WriteEctCalibrationChecksum(Characteristic2 pPmDao, string offset)
         {
-            if (pPmDao.Index == 10u)  
+            if (pPmDao.Type == 10u)  
             {
                 string mtype;
-                switch (pPmDao.Precision) 
+                switch (pPmDao.SubType) 
                 {
-                    // default shares the case 1 branch, so an unknown Precision gives the standard
+                    // default shares the case 1 branch, so an unknown SubType gives the standard
                     // checksum.
                     default:
                     case 1:
@@ -642,11 +642,11 @@ namespace lib_a2lgen_DN
             string offset = Indent(0);
 
             output.Append(offset).Append("/begin CHARACTERISTIC ");
-            output.Append(pDao.Name).Append(StaticClass.NewLine);
+            output.Append(pDao.FactoryName).Append(StaticClass.NewLine);
 
-            output.Append(offset).Append("\t").Append("\"").Append(pDao.Format2).Append("\"").Append(StaticClass.NewLine);
+            output.Append(offset).Append("\t").Append("\"").Append(pDao.Description).Append("\"").Append(StaticClass.NewLine);
             output.Append(offset).Append("\t").Append("ASCII").Append(StaticClass.NewLine);
-            output.Append(offset).Append("\t").Append("0x").Append(pDao.ColumnCount.ToString("X")).Append(StaticClass.NewLine);
+            output.Append(offset).Append("\t").Append("0x").Append(pDao.Address.ToString("X")).Append(StaticClass.NewLine);
             output.Append(offset).Append("\t").Append("ValueStringRecordLayout").Append(StaticClass.NewLine);
             output.Append(offset).Append("\t").Append("0").Append(StaticClass.NewLine);
             output.Append(offset).Append("\t").Append("ASCII_COMPU_METHOD").Append(StaticClass.NewLine);
@@ -656,14 +656,14 @@ namespace lib_a2lgen_DN
             output.Append(offset).Append("\t").Append("EXTENDED_LIMITS").Append(StaticClass.NewLine);
             output.Append(offset).Append("\t").Append("0").Append(StaticClass.NewLine);
             output.Append(offset).Append("\t").Append("255").Append(StaticClass.NewLine);
-            output.Append(offset).Append("\t").Append("NUMBER ").Append(FormatPlain(pDao.RowCount)).Append(StaticClass.NewLine);
-            if (Regex.Match(pDao.Unit, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
-                output.Append(offset).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(pDao.Unit).Append(StaticClass.NewLine);
+            output.Append(offset).Append("\t").Append("NUMBER ").Append(FormatPlain(pDao.ByteSize)).Append(StaticClass.NewLine);
+            if (Regex.Match(pDao.VarName, StaticClass.IdentifierPattern, RegexOptions.IgnoreCase).Success)
+                output.Append(offset).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(pDao.VarName).Append(StaticClass.NewLine);
 
             if (specialIfDataFlags.hasASAP1B)
             {
                 output.Append(offset).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(StaticClass.NewLine);
-                output.Append(offset).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(pDao.ColumnCount.ToString("X")).Append(" ").Append(FormatPlain(pDao.RowCount)).Append(StaticClass.NewLine);
+                output.Append(offset).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(pDao.Address.ToString("X")).Append(" ").Append(FormatPlain(pDao.ByteSize)).Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("/end IF_DATA").Append(StaticClass.NewLine);
             }
 
@@ -672,18 +672,18 @@ namespace lib_a2lgen_DN
                 output.Append(offset).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("\t").Append("100").Append(StaticClass.NewLine);
 
-                msrId = pDao.Name;
+                msrId = pDao.FactoryName;
                 msrId = msrId.Replace("[", "._");
                 msrId = msrId.Replace("]", "_");
 
                 output.Append(offset).Append("\t").Append("\t").Append("LINK_MAP ").Append(msrId).Append(StaticClass.NewLine);
-                output.Append(offset).Append("\t").Append("\t").Append("0x").Append(pDao.ColumnCount.ToString("X")).Append(StaticClass.NewLine);
+                output.Append(offset).Append("\t").Append("\t").Append("0x").Append(pDao.Address.ToString("X")).Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("\t").Append("0x0").Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("\t").Append("0").Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("\t").Append("0x0").Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("\t").Append("1").Append(StaticClass.NewLine);
 
-                output.Append(offset).Append("\t").Append("\t").Append(HexCode((int)pDao.RowCount, pDao.IsFixed)).Append(StaticClass.NewLine);
+                output.Append(offset).Append("\t").Append("\t").Append(HexCode((int)pDao.ByteSize, pDao.IsSigned)).Append(StaticClass.NewLine);
 
                 output.Append(offset).Append("\t").Append("\t").Append("0x0").Append(StaticClass.NewLine);
                 output.Append(offset).Append("\t").Append("\t").Append("DISPLAY 0 0 255").Append(StaticClass.NewLine);

@@ -511,7 +511,7 @@ namespace lib_a2lgen_DN
         private void WriteEctUnitName(A2LGen.Characteristic2 characteristic, string indent)
         {
             output.Append(indent).Append("\t").Append("\t").Append("ECT_UNIT").Append(" ").Append("\"")
-                .Append(characteristic.Label).Append("\"").Append(StaticClass.NewLine);
+                .Append(characteristic.VarUnit).Append("\"").Append(StaticClass.NewLine);
         }
 
         private void WriteEctUnit(A2LGen.Measurement measurement, string indent)
