@@ -134,11 +134,11 @@ namespace lib_a2lgen_DN
                     for (i = 0; i < curve.AxisMaxPoints; i++)
                     {
                         v = curve.AxisExtendedLowerLimit + z * i;
-                        // Inverts the RAT_FUNC written by WriteCompuMethod (-Resolution*x +
-                        // Maximum)/(Step*x - Minimum) to turn a physical breakpoint v into a raw
-                        // value. Example: Resolution -2, Maximum 0, Step 0, Minimum -1 gives w =
+                        // Inverts the RAT_FUNC written by WriteCompuMethod (-Offset2*x +
+                        // Offset1)/(Gain2*x - Gain1) to turn a physical breakpoint v into a raw
+                        // value. Example: Offset2 -2, Offset1 0, Gain2 0, Gain1 -1 gives w =
                         // 2*v, so v = 5 becomes 10.
-                        w = (-1 * axisScaling.Resolution * v + axisScaling.Maximum) / (axisScaling.Step * v - axisScaling.Minimum);
+                        w = (-1 * axisScaling.Offset2 * v + axisScaling.Offset1) / (axisScaling.Gain2 * v - axisScaling.Gain1);
 
                         if (w > ul)
                         {
@@ -233,15 +233,15 @@ namespace lib_a2lgen_DN
 
         private void WriteCompuMethod(Axis curve, string indent, out ScalingEntry scaling, out string format)
         {
-            // Defaults Minimum 1, Maximum 0, Step 0, Resolution 1 make the inverse in
+            // Defaults Gain1 1, Offset1 0, Gain2 0, Offset2 1 make the inverse in
             // WriteCharacteristic reduce to w = -v / -1 = v, so breakpoints pass through unscaled
             // when no scaling applies.
             scaling = new ScalingEntry
             {
-                Minimum = 1,
-                Maximum = 0,
-                Step = 0,
-                Resolution = 1
+                Gain1 = 1,
+                Offset1 = 0,
+                Gain2 = 0,
+                Offset2 = 1
             };
             output.Append(indent).Append("/begin COMPU_METHOD ");
             output.Append(curve.CharacteristicName).Append(".bkp.CONV").Append(StaticClass.NewLine);
@@ -262,10 +262,10 @@ namespace lib_a2lgen_DN
                 scaling = scalingList.Scalings[scalingKey.Name];
                 // Table-based conversions are overwritten with the identity defaults, so
                 // fixed-axis breakpoints are written as plain values.
-                scaling.Minimum = 1;
-                scaling.Maximum = 0;
-                scaling.Step = 0;
-                scaling.Resolution = 1;
+                scaling.Gain1 = 1;
+                scaling.Offset1 = 0;
+                scaling.Gain2 = 0;
+                scaling.Offset2 = 1;
             }
             else
             {
@@ -288,13 +288,13 @@ namespace lib_a2lgen_DN
                     scaling = scalingList.Scalings[scalingKey.Name];
                 }
                 // Coefficient order is a b c d e f for (a*x^2 + b*x + c)/(d*x^2 + e*x + f). The
-                // leading 0 sets the square term on top, the next three give -Resolution*x +
-                // Maximum, the line after 0 gives Step*x, and the one after that gives -Minimum.
-                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Resolution)).Append(StaticClass.NewLine);
-                output.Append(indent).Append("	").Append(FormatDouble(scaling.Maximum)).Append(StaticClass.NewLine);
+                // leading 0 sets the square term on top, the next three give -Offset2*x +
+                // Offset1, the line after 0 gives Gain2*x, and the one after that gives -Gain1.
+                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Offset2)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(scaling.Offset1)).Append(StaticClass.NewLine);
                 output.Append(indent).Append("	").Append("0").Append(StaticClass.NewLine);
-                output.Append(indent).Append("	").Append(FormatDouble(scaling.Step)).Append(StaticClass.NewLine);
-                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Minimum)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(scaling.Gain2)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Gain1)).Append(StaticClass.NewLine);
             }
             output.Append(indent).Append("/end COMPU_METHOD").Append(StaticClass.NewLine);
         }
@@ -303,10 +303,10 @@ namespace lib_a2lgen_DN
         {
             scaling = new ScalingEntry
             {
-                Minimum = 1,
-                Maximum = 0,
-                Step = 0,
-                Resolution = 1
+                Gain1 = 1,
+                Offset1 = 0,
+                Gain2 = 0,
+                Offset2 = 1
             };
             output.Append(indent).Append("/begin COMPU_METHOD ");
             output.Append(curve.CharacteristicName).Append(".val.CONV").Append(StaticClass.NewLine);
@@ -322,10 +322,10 @@ namespace lib_a2lgen_DN
                 // When the name is absent, TryGetValue sets scaling to default, and the identity values
                 // are then assigned onto it.
                 scalingList.Scalings.TryGetValue(scalingKey.Name, out scaling);
-                scaling.Minimum = 1;
-                scaling.Maximum = 0;
-                scaling.Step = 0;
-                scaling.Resolution = 1;
+                scaling.Gain1 = 1;
+                scaling.Offset1 = 0;
+                scaling.Gain2 = 0;
+                scaling.Offset2 = 1;
             }
             else
             {
@@ -347,11 +347,11 @@ namespace lib_a2lgen_DN
                 {
                     scaling = scalingList.Scalings[scalingKey.Name];
                 }
-                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Resolution)).Append(StaticClass.NewLine);
-                output.Append(indent).Append("	").Append(FormatDouble(scaling.Maximum)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Offset2)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(scaling.Offset1)).Append(StaticClass.NewLine);
                 output.Append(indent).Append("	").Append("0").Append(StaticClass.NewLine);
-                output.Append(indent).Append("	").Append(FormatDouble(scaling.Step)).Append(StaticClass.NewLine);
-                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Minimum)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(scaling.Gain2)).Append(StaticClass.NewLine);
+                output.Append(indent).Append("	").Append(FormatDouble(-1 * scaling.Gain1)).Append(StaticClass.NewLine);
 
                 
             }

@@ -153,10 +153,10 @@ namespace lib_a2lgen_DN
         internal struct ScalingEntry
         {
             internal string Name;
-            internal double Minimum;
-            internal double Maximum;
-            internal double Step;
-            internal double Resolution;
+            internal double Gain1;
+            internal double Offset1;
+            internal double Gain2;
+            internal double Offset2;
         }
 
         /// <summary>

@@ -20,8 +20,8 @@ namespace lib_a2lgen_DN
             string recordLayout = "";
             string n = Indent(0);
             // The scalings returned here feed the fixed-axis point calculation below. When the
-            // unit is found in compuTabNames, the scaling is the identity (Minimum 1, Maximum 0,
-            // Step 0, Resolution 1), so each point is emitted unchanged.
+            // unit is found in compuTabNames, the scaling is the identity (Gain1 1, Offset1 0,
+            // Gain2 0, Offset2 1), so each point is emitted unchanged.
             WriteValueCompuMethod(axis, n, out ScalingEntry valueScaling, out string valueFormat);
             WriteBreakPoint1CompuMethod(axis, n, out ScalingEntry xScaling, out string xFormat);
             WriteBreakPoint2CompuMethod(axis, n, out ScalingEntry yScaling, out string yFormat);
@@ -127,10 +127,10 @@ namespace lib_a2lgen_DN
                 {
                     double fy = axis.BreakPoint1Min + distance * i;
                     // This applies the same rational function written as COEFFS: internal =
-                    // (-Resolution*phys + Maximum) / (Step*phys - Minimum). With the identity
-                    // scaling it becomes (-fy + 0) / (0 - 1) = fy. With Resolution 1, Maximum 0,
-                    // Step 0 and Minimum -0.5, the physical value 10 gives 20.
-                    double bkpY = (-xScaling.Resolution * fy + xScaling.Maximum) / (xScaling.Step * fy - xScaling.Minimum);
+                    // (-Offset2*phys + Offset1) / (Gain2*phys - Gain1). With the identity
+                    // scaling it becomes (-fy + 0) / (0 - 1) = fy. With Offset2 1, Offset1 0,
+                    // Gain2 0 and Gain1 -0.5, the physical value 10 gives 20.
+                    double bkpY = (-xScaling.Offset2 * fy + xScaling.Offset1) / (xScaling.Gain2 * fy - xScaling.Gain1);
                     if (bkpY > upperBound)
                     {
                         bkpY = upperBound;
@@ -207,7 +207,7 @@ namespace lib_a2lgen_DN
                 for (int i = 0; i < axis.BreakPoint2Count; i++)
                 {
                     double fy = axis.BreakPoint2Min + distance * i;
-                    double bkpY = (-yScaling.Resolution * fy + yScaling.Maximum) / (yScaling.Step * fy - yScaling.Minimum);
+                    double bkpY = (-yScaling.Offset2 * fy + yScaling.Offset1) / (yScaling.Gain2 * fy - yScaling.Gain1);
                     if (bkpY > upperBound)
                     {
                         bkpY = upperBound;
@@ -279,7 +279,7 @@ namespace lib_a2lgen_DN
         {
             // This identity default stays in place when the scaling lookup fails, so callers still
             // receive a usable scaling after an error.
-            valScal = new ScalingEntry { Minimum = 1, Maximum = 0, Step = 0, Resolution = 1 };
+            valScal = new ScalingEntry { Gain1 = 1, Offset1 = 0, Gain2 = 0, Offset2 = 1 };
 
             output.Append(n).Append("/begin COMPU_METHOD ");
             output.Append(axis.FactoryName).Append(".bkpY.CONV").Append(NewLine);
@@ -297,17 +297,17 @@ namespace lib_a2lgen_DN
                 output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPoint2ScalingId).Append(NewLine);
                 sc = new ScalingEntry { Name = axis.BreakPoint2ScalingId };
                 valScal = scalingList.Scalings[sc.Name];
-                valScal.Minimum = 1;
-                valScal.Maximum = 0;
-                valScal.Step = 0;
-                valScal.Resolution = 1;
+                valScal.Gain1 = 1;
+                valScal.Offset1 = 0;
+                valScal.Gain2 = 0;
+                valScal.Offset2 = 1;
 
             }
             else
             {
                 //他はすべてLinにする
                 format = Format(axis.BreakPoint2Format);
-                // The six COEFFS written below are 0, -Resolution, Maximum, 0, Step and -Minimum.
+                // The six COEFFS written below are 0, -Offset2, Offset1, 0, Gain2 and -Gain1.
                 // These are the same terms used to compute the fixed-axis points in
                 // WriteCharacteristic.
                 output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
@@ -327,11 +327,11 @@ namespace lib_a2lgen_DN
                 {
                     valScal = scalingList.Scalings[sc.Name];
                 }
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Resolution)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Maximum)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Offset2)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Offset1)).Append(NewLine);
                 output.Append(n).Append("\t").Append("0").Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Step)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Minimum)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Gain2)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Gain1)).Append(NewLine);
             }
             output.Append(n).Append("/end COMPU_METHOD").Append(NewLine);
         }
@@ -342,7 +342,7 @@ namespace lib_a2lgen_DN
         {
             // This method writes no header because WriteValueCompuMethod has already opened the
             // bkpX block. It must therefore be called immediately after that method.
-            valScal = new ScalingEntry { Minimum = 1, Maximum = 0, Step = 0, Resolution = 1 };
+            valScal = new ScalingEntry { Gain1 = 1, Offset1 = 0, Gain2 = 0, Offset2 = 1 };
 
             ScalingEntry sc;
             if (compuTabNames.Contains(axis.BreakPoint1ScalingId))
@@ -353,10 +353,10 @@ namespace lib_a2lgen_DN
                 output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPoint1ScalingId).Append(NewLine);
                 sc = new ScalingEntry { Name = axis.BreakPoint1ScalingId };
                 valScal = scalingList.Scalings[sc.Name];
-                valScal.Minimum = 1;
-                valScal.Maximum = 0;
-                valScal.Step = 0;
-                valScal.Resolution = 1;
+                valScal.Gain1 = 1;
+                valScal.Offset1 = 0;
+                valScal.Gain2 = 0;
+                valScal.Offset2 = 1;
 
             }
             else
@@ -378,11 +378,11 @@ namespace lib_a2lgen_DN
                 {
                     valScal = scalingList.Scalings[sc.Name];
                 }
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Resolution)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Maximum)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Offset2)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Offset1)).Append(NewLine);
                 output.Append(n).Append("\t").Append("0").Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Step)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Minimum)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Gain2)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Gain1)).Append(NewLine);
             }
             output.Append(n).Append("/end COMPU_METHOD").Append(NewLine);
         }
@@ -392,7 +392,7 @@ namespace lib_a2lgen_DN
         /// </summary>
         private void WriteValueCompuMethod(Characteristic axis, string n, out ScalingEntry valScal, out string format)
         {
-            valScal = new ScalingEntry { Minimum = 1, Maximum = 0, Step = 0, Resolution = 1 };
+            valScal = new ScalingEntry { Gain1 = 1, Offset1 = 0, Gain2 = 0, Offset2 = 1 };
 
             output.Append(n).Append("/begin COMPU_METHOD ");
             output.Append(axis.FactoryName).Append(".val.CONV").Append(NewLine);
@@ -409,10 +409,10 @@ namespace lib_a2lgen_DN
                 // TryGetValue is used here instead of the indexer. If the name is absent, valScal
                 // becomes the type's default value before the fields are set.
                 scalingList.Scalings.TryGetValue(sVBw5.Name, out valScal);
-                valScal.Minimum = 1;
-                valScal.Maximum = 0;
-                valScal.Step = 0;
-                valScal.Resolution = 1;
+                valScal.Gain1 = 1;
+                valScal.Offset1 = 0;
+                valScal.Gain2 = 0;
+                valScal.Offset2 = 1;
 
             }
             else
@@ -436,11 +436,11 @@ namespace lib_a2lgen_DN
                 }
 
 
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Resolution)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Maximum)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Offset2)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Offset1)).Append(NewLine);
                 output.Append(n).Append("\t").Append("0").Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Step)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Minimum)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(valScal.Gain2)).Append(NewLine);
+                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Gain1)).Append(NewLine);
             }
             output.Append(n).Append("/end COMPU_METHOD").Append(NewLine);
             // This opens the bkpX COMPU_METHOD whose body WriteBreakPoint1CompuMethod writes next.

@@ -189,12 +189,12 @@ namespace lib_a2lgen_DN
                 scalingList.Scalings.TryGetValue(keyScaling.Name, out scaling);
 
                 // For table conversions these values overwrite whatever TryGetValue returned, so
-                // the looked-up entry only matters for the lookup itself. Minimum 1.0 with Maximum
+                // the looked-up entry only matters for the lookup itself. Gain1 1.0 with Offset1
                 // 0.0 is deliberate and matches the Type 10 case below.
-                scaling.Minimum = 1.0;
-                scaling.Maximum = 0.0;
-                scaling.Step = 0.0;
-                scaling.Resolution = 1.0;
+                scaling.Gain1 = 1.0;
+                scaling.Offset1 = 0.0;
+                scaling.Gain2 = 0.0;
+                scaling.Offset2 = 1.0;
             }
             else
             {
@@ -209,25 +209,25 @@ namespace lib_a2lgen_DN
                 // lets them through, and fixed values are used here instead of a lookup.
                 if (pDao.Type == 10u)   
                 {
-                    scaling.Minimum = 1.0;
-                    scaling.Maximum = 0.0;
-                    scaling.Step = 0.0;
-                    scaling.Resolution = 1.0;
+                    scaling.Gain1 = 1.0;
+                    scaling.Offset1 = 0.0;
+                    scaling.Gain2 = 0.0;
+                    scaling.Offset2 = 1.0;
                 }
                 else
                 {
                     scalingList.Scalings.TryGetValue(keyScaling.Name, out scaling);
                 }
 
-                // The five values after COEFFS 0 are written as -Resolution, Maximum, 0, Step,
-                // -Minimum. For example, Resolution 0.5, Maximum 2, Step 0 and Minimum 10 give
+                // The five values after COEFFS 0 are written as -Offset2, Offset1, 0, Gain2,
+                // -Gain1. For example, Offset2 0.5, Offset1 2, Gain2 0 and Gain1 10 give
                 // -0.5, 2, 0, 0, -10. The sign flips and the order are part of the format and must
                 // not be reordered.
-                output.Append(Indent(0)).Append("\t").Append(FormatDouble(-1.0 * scaling.Resolution)).Append(StaticClass.NewLine);
-                output.Append(Indent(0)).Append("\t").Append(FormatDouble(scaling.Maximum)).Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append(FormatDouble(-1.0 * scaling.Offset2)).Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append(FormatDouble(scaling.Offset1)).Append(StaticClass.NewLine);
                 output.Append(Indent(0)).Append("\t").Append("0").Append(StaticClass.NewLine);
-                output.Append(Indent(0)).Append("\t").Append(FormatDouble(scaling.Step)).Append(StaticClass.NewLine);
-                output.Append(Indent(0)).Append("\t").Append(FormatDouble(-1.0 * scaling.Minimum)).Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append(FormatDouble(scaling.Gain2)).Append(StaticClass.NewLine);
+                output.Append(Indent(0)).Append("\t").Append(FormatDouble(-1.0 * scaling.Gain1)).Append(StaticClass.NewLine);
             }
             output.Append(Indent(0)).Append("/end COMPU_METHOD").Append(StaticClass.NewLine);
 

@@ -36,10 +36,10 @@ namespace lib_a2lgen_DN
                 // and the four fields set below still apply, so nothing here depends on the
                 // scaling being found.
                 _ = scalingList.Scalings.TryGetValue(scalingKey.Name, out scaling);
-                scaling.Minimum = 1d;
-                scaling.Maximum = 0d;
-                scaling.Step = 0d;
-                scaling.Resolution = 1d;
+                scaling.Gain1 = 1d;
+                scaling.Offset1 = 0d;
+                scaling.Gain2 = 0d;
+                scaling.Offset2 = 1d;
             }
             else
             {
@@ -55,7 +55,7 @@ namespace lib_a2lgen_DN
                 {
                     _ = errors.Append("Var_ScalingID >").Append(curve.ScalingId).Append("< not found!!! Variable name : ").Append(curve.Name).Append(NewLine);
                     errorCount += 1;
-                    scaling = new ScalingEntry { Minimum = 1d, Maximum = 0d, Step = 0d, Resolution = 1d };
+                    scaling = new ScalingEntry { Gain1 = 1d, Offset1 = 0d, Gain2 = 0d, Offset2 = 1d };
                 }
                 else
                 {
@@ -63,13 +63,13 @@ namespace lib_a2lgen_DN
                 }
 
                 // Coefficients are written in a fixed order as the six RAT_FUNC values: 0,
-                // -Resolution, Maximum, 0, Step, -Minimum. For Resolution 2, Maximum 1, Step 0,
-                // Minimum 3 the lines read 0, -2, 1, 0, 0, -3.
-                _ = output.Append(tabs).Append("\t").Append(FormatDouble(-1 * scaling.Resolution)).Append(NewLine);
-                _ = output.Append(tabs).Append("\t").Append(FormatDouble(scaling.Maximum)).Append(NewLine);
+                // -Offset2, Offset1, 0, Gain2, -Gain1. For Offset2 2, Offset1 1, Gain2 0,
+                // Gain1 3 the lines read 0, -2, 1, 0, 0, -3.
+                _ = output.Append(tabs).Append("\t").Append(FormatDouble(-1 * scaling.Offset2)).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append(FormatDouble(scaling.Offset1)).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("0").Append(NewLine);
-                _ = output.Append(tabs).Append("\t").Append(FormatDouble(scaling.Step)).Append(NewLine);
-                _ = output.Append(tabs).Append("\t").Append(FormatDouble(-1 * scaling.Minimum)).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append(FormatDouble(scaling.Gain2)).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append(FormatDouble(-1 * scaling.Gain1)).Append(NewLine);
             }
             _ = output.Append(tabs).Append("/end COMPU_METHOD").Append(NewLine);
 
@@ -264,10 +264,10 @@ namespace lib_a2lgen_DN
                 _ = output.Append(tabs).Append("\t").Append("COMPU_TAB_REF ").Append(map.VarScalingId).Append(NewLine);
                 scalingKey.Name = map.VarScalingId;
                 _ = scalingList.Scalings.TryGetValue(scalingKey.Name, out scaling);
-                scaling.Minimum = 1d;
-                scaling.Maximum = 0d;
-                scaling.Step = 0d;
-                scaling.Resolution = 1d;
+                scaling.Gain1 = 1d;
+                scaling.Offset1 = 0d;
+                scaling.Gain2 = 0d;
+                scaling.Offset2 = 1d;
             }
             else
             {
@@ -281,17 +281,17 @@ namespace lib_a2lgen_DN
                 {
                     _ = errors.Append("Var_ScalingID >").Append(map.VarScalingId).Append("< not found!!! Variable name : ").Append(map.FactoryName).Append(NewLine);
                     errorCount += 1;
-                    scaling = new ScalingEntry { Minimum = 1d, Maximum = 0d, Step = 0d, Resolution = 1d };
+                    scaling = new ScalingEntry { Gain1 = 1d, Offset1 = 0d, Gain2 = 0d, Offset2 = 1d };
                 }
                 else
                 {
                     scaling = scalingList.Scalings[scalingKey.Name];
                 }
-                _ = output.Append(tabs).Append("\t").Append(FormatDouble(-1 * scaling.Resolution)).Append(NewLine);
-                _ = output.Append(tabs).Append("\t").Append(FormatDouble(scaling.Maximum)).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append(FormatDouble(-1 * scaling.Offset2)).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append(FormatDouble(scaling.Offset1)).Append(NewLine);
                 _ = output.Append(tabs).Append("\t").Append("0").Append(NewLine);
-                _ = output.Append(tabs).Append("\t").Append(FormatDouble(scaling.Step)).Append(NewLine);
-                _ = output.Append(tabs).Append("\t").Append(FormatDouble(-1 * scaling.Minimum)).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append(FormatDouble(scaling.Gain2)).Append(NewLine);
+                _ = output.Append(tabs).Append("\t").Append(FormatDouble(-1 * scaling.Gain1)).Append(NewLine);
             }
             _ = output.Append(tabs).Append("/end COMPU_METHOD").Append(NewLine);
 

@@ -40,10 +40,10 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("COMPU_TAB_REF ").Append(axis.VarScalingId).Append(StaticClass.NewLine);
                 scalingKey.Name = axis.VarScalingId;
                 scalingList.Scalings.TryGetValue(scalingKey.Name, out A2LGen.ScalingEntry ScalingTabRef);
-                ScalingTabRef.Minimum = 1;
-                ScalingTabRef.Maximum = 0;
-                ScalingTabRef.Step = 0;
-                ScalingTabRef.Resolution = 1;
+                ScalingTabRef.Gain1 = 1;
+                ScalingTabRef.Offset1 = 0;
+                ScalingTabRef.Gain2 = 0;
+                ScalingTabRef.Offset2 = 1;
             }
             else
             {
@@ -58,7 +58,7 @@ namespace lib_a2lgen_DN
                 scalingKey.Name = axis.VarScalingId;
                 // A missing scaling is logged and counted, and the identity coefficients are
                 // written, so the COEFFS list and the block are still complete.
-                A2LGen.ScalingEntry Linear_map = new A2LGen.ScalingEntry() { Resolution = 1, Maximum = 0, Step = 0, Minimum = 1 };
+                A2LGen.ScalingEntry Linear_map = new A2LGen.ScalingEntry() { Offset2 = 1, Offset1 = 0, Gain2 = 0, Gain1 = 1 };
                 if (!scalingList.Scalings.ContainsKey(scalingKey.Name))
                 {
                     errors.Append("Var_ScalingID >").Append(axis.VarScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(StaticClass.NewLine);
@@ -68,14 +68,14 @@ namespace lib_a2lgen_DN
                 {
                     scalingList.Scalings.TryGetValue(scalingKey.Name, out Linear_map);
                 }
-                // The six coefficients follow COEFFS in this order: 0, -Resolution, Maximum, 0,
-                // Step, -Minimum. For example, Resolution 2, Maximum 10 and Step 1 give the lines
-                // 0, -2, 10, 0, 1, followed by the negated Minimum.
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Resolution)).Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Maximum)).Append(StaticClass.NewLine);
+                // The six coefficients follow COEFFS in this order: 0, -Offset2, Offset1, 0,
+                // Gain2, -Gain1. For example, Offset2 2, Offset1 10 and Gain2 1 give the lines
+                // 0, -2, 10, 0, 1, followed by the negated Gain1.
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Offset2)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Offset1)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Step)).Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Minimum)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Gain2)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Gain1)).Append(StaticClass.NewLine);
             }
 
             this.output.Append(indent).Append("/end COMPU_METHOD").Append(StaticClass.NewLine);
@@ -215,10 +215,10 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("COMPU_TAB_REF ").Append(characteristic.VarScalingId).Append(StaticClass.NewLine);
                 scalingKey.Name = characteristic.VarScalingId;
                 scalingList.Scalings.TryGetValue(scalingKey.Name, out A2LGen.ScalingEntry ScalingTabRef);
-                ScalingTabRef.Minimum = 1;
-                ScalingTabRef.Maximum = 0;
-                ScalingTabRef.Step = 0;
-                ScalingTabRef.Resolution = 1;
+                ScalingTabRef.Gain1 = 1;
+                ScalingTabRef.Offset1 = 0;
+                ScalingTabRef.Gain2 = 0;
+                ScalingTabRef.Offset2 = 1;
             }
             else
             {
@@ -229,7 +229,7 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
 
                 scalingKey.Name = characteristic.VarScalingId;
-                A2LGen.ScalingEntry Linear_map = new A2LGen.ScalingEntry() { Resolution = 1, Maximum = 0, Step = 0, Minimum = 1 };
+                A2LGen.ScalingEntry Linear_map = new A2LGen.ScalingEntry() { Offset2 = 1, Offset1 = 0, Gain2 = 0, Gain1 = 1 };
                 if (!scalingList.Scalings.ContainsKey(scalingKey.Name))
                 {
                     errors.Append("Var_ScalingID >").Append(characteristic.VarScalingId).Append("< not found!!! Variable name : ").Append(characteristic.FactoryName).Append(StaticClass.NewLine);
@@ -239,11 +239,11 @@ namespace lib_a2lgen_DN
                 {
                     scalingList.Scalings.TryGetValue(scalingKey.Name, out Linear_map);
                 }
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Resolution)).Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Maximum)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Offset2)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Offset1)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Step)).Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Minimum)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_map.Gain2)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_map.Gain1)).Append(StaticClass.NewLine);
             }
 
             this.output.Append(indent).Append("/end COMPU_METHOD").Append(StaticClass.NewLine);
@@ -409,8 +409,8 @@ namespace lib_a2lgen_DN
         {
 
             // Set before any early return so the caller always gets a value. The defaults are
-            // Resolution 1, Maximum 0, Step 0 and Minimum 1.
-            Linear_bkp = new A2LGen.ScalingEntry() { Resolution = 1, Maximum = 0, Step = 0, Minimum = 1 };
+            // Offset2 1, Offset1 0, Gain2 0 and Gain1 1.
+            Linear_bkp = new A2LGen.ScalingEntry() { Offset2 = 1, Offset1 = 0, Gain2 = 0, Gain1 = 1 };
             this.output.Append(indent).Append("/begin COMPU_METHOD ");
             this.output.Append(axisInfo.Name).Append(".bkp.CONV").Append(StaticClass.NewLine);
             this.output.Append(indent).Append("\t").Append("\"\"").Append(StaticClass.NewLine);
@@ -429,10 +429,10 @@ namespace lib_a2lgen_DN
                 this.output.Append(indent).Append("\t").Append("COMPU_TAB_REF ").Append(axisInfo.ScalingId).Append(StaticClass.NewLine);
                 compuScaling.Name = axisInfo.ScalingId;
                 scalingList.Scalings.TryGetValue(compuScaling.Name, out Linear_bkp);
-                Linear_bkp.Resolution = 1;
-                Linear_bkp.Maximum = 0;
-                Linear_bkp.Step = 0;
-                Linear_bkp.Minimum = 1;
+                Linear_bkp.Offset2 = 1;
+                Linear_bkp.Offset1 = 0;
+                Linear_bkp.Gain2 = 0;
+                Linear_bkp.Gain1 = 1;
             }
             else
             {
@@ -454,13 +454,13 @@ namespace lib_a2lgen_DN
                 {
                     scalingList.Scalings.TryGetValue(compuScaling.Name, out Linear_bkp);
                 }
-                // The coefficient order matches the value conversions above: 0, -Resolution,
-                // Maximum, 0, Step, -Minimum.
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_bkp.Resolution)).Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_bkp.Maximum)).Append(StaticClass.NewLine);
+                // The coefficient order matches the value conversions above: 0, -Offset2,
+                // Offset1, 0, Gain2, -Gain1.
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_bkp.Offset2)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_bkp.Offset1)).Append(StaticClass.NewLine);
                 this.output.Append(indent).Append("\t").Append("0").Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_bkp.Step)).Append(StaticClass.NewLine);
-                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_bkp.Minimum)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(Linear_bkp.Gain2)).Append(StaticClass.NewLine);
+                this.output.Append(indent).Append("\t").Append(this.FormatDouble(-1 * Linear_bkp.Gain1)).Append(StaticClass.NewLine);
             }
             this.output.Append(indent).Append("/end COMPU_METHOD").Append(StaticClass.NewLine);
         }

@@ -172,8 +172,8 @@ namespace lib_a2lgen_DN
                 double maximum, resolution, minimum, step;
                 string text;
                 // Scalings registered as conversion tables are written as TAB_VERB with a
-                // COMPU_TAB_REF. Limits are then forced to the 1:1 identity values (Minimum 1,
-                // Maximum 0, Step 0, Resolution 1). Any stored scaling data is overwritten before
+                // COMPU_TAB_REF. Limits are then forced to the 1:1 identity values (Gain1 1,
+                // Offset1 0, Gain2 0, Offset2 1). Any stored scaling data is overwritten before
                 // use.
                 if (this.compuTabNames.Contains(measurement.ScalingId))
                 {
@@ -187,14 +187,14 @@ namespace lib_a2lgen_DN
                     // The lookup result is discarded in effect, because every field read
                     // afterwards is assigned on the next lines.
                     this.scalingList.Scalings.TryGetValue(scalingKey.Name, out scaling);
-                    scaling.Minimum = 1.0;
-                    scaling.Maximum = 0.0;
-                    scaling.Step = 0.0;
-                    scaling.Resolution = 1.0;
-                    maximum = scaling.Maximum;
-                    resolution = scaling.Resolution;
-                    minimum = scaling.Minimum;
-                    step = scaling.Step;
+                    scaling.Gain1 = 1.0;
+                    scaling.Offset1 = 0.0;
+                    scaling.Gain2 = 0.0;
+                    scaling.Offset2 = 1.0;
+                    maximum = scaling.Offset1;
+                    resolution = scaling.Offset2;
+                    minimum = scaling.Gain1;
+                    step = scaling.Gain2;
                 }
                 else
                 {
@@ -219,10 +219,10 @@ namespace lib_a2lgen_DN
                         }
 
                         this.scalingList.Scalings.TryGetValue(scalingBuffer.Name, out scaling);
-                        maximum = scaling.Maximum;
-                        resolution = scaling.Resolution;
-                        minimum = scaling.Minimum;
-                        step = scaling.Step;
+                        maximum = scaling.Offset1;
+                        resolution = scaling.Offset2;
+                        minimum = scaling.Gain1;
+                        step = scaling.Gain2;
                     }
                     else
                     {
@@ -234,8 +234,8 @@ namespace lib_a2lgen_DN
                         step = measurement.ScaleStep;
                     }
 
-                    // The six RAT_FUNC coefficients are written in the order 0, -Resolution,
-                    // Maximum, 0, Step, -Minimum. With the identity scaling (1, 0, 0, 1) this
+                    // The six RAT_FUNC coefficients are written in the order 0, -Offset2,
+                    // Offset1, 0, Gain2, -Gain1. With the identity scaling (1, 0, 0, 1) this
                     // gives 0, -1, 0, 0, 0, -1. The order matters, since each position is a fixed
                     // coefficient slot.
                     output.Append(indent).Append("\t").Append(this.FormatDouble(-1.0 * resolution)).Append(StaticClass.NewLine);
@@ -669,11 +669,11 @@ namespace lib_a2lgen_DN
                 }
 
                 this.scalingList.Scalings.TryGetValue(scalingBuffer.Name, out scaling);
-                // Only the 1:1 identity scaling is accepted (Minimum 1, Maximum 0, Step 0,
-                // Resolution 1). A different scaling is reported as an error but is still copied
+                // Only the 1:1 identity scaling is accepted (Gain1 1, Offset1 0, Gain2 0,
+                // Offset2 1). A different scaling is reported as an error but is still copied
                 // and used.
-                if (scaling.Maximum != 0.0 || scaling.Resolution != 1.0 || scaling.Minimum != 1.0 ||
-                    scaling.Step != 0.0)
+                if (scaling.Offset1 != 0.0 || scaling.Offset2 != 1.0 || scaling.Gain1 != 1.0 ||
+                    scaling.Gain2 != 0.0)
                 {
                     errors.Append("Wrong calibration scaling Var_ScalingID >")
                         .Append(measurement.ScalingId).Append("< for variable name : ").Append(measurement.Name)
@@ -681,10 +681,10 @@ namespace lib_a2lgen_DN
                     this.errorCount += 1;
                 }
 
-                measurement.ScaleMinimum = scaling.Minimum;
-                measurement.ScaleMaximum = scaling.Maximum;
-                measurement.ScaleStep = scaling.Step;
-                measurement.ScaleResolution = scaling.Resolution;
+                measurement.ScaleMinimum = scaling.Gain1;
+                measurement.ScaleMaximum = scaling.Offset1;
+                measurement.ScaleStep = scaling.Gain2;
+                measurement.ScaleResolution = scaling.Offset2;
             }
             else
             {

@@ -25,13 +25,13 @@ namespace lib_a2lgen_DN
                     // cast throw.
                     if (column.ColumnName == "ID") scaling.Name = (string)row[column];
                     else
-                    if (column.ColumnName == "O1") scaling.Maximum = (double)row[column];
+                    if (column.ColumnName == "O1") scaling.Offset1 = (double)row[column];
                     else
-                    if (column.ColumnName == "G1") scaling.Minimum = (double)row[column];
+                    if (column.ColumnName == "G1") scaling.Gain1 = (double)row[column];
                     else
-                    if (column.ColumnName == "O2") scaling.Resolution = (double)row[column];
+                    if (column.ColumnName == "O2") scaling.Offset2 = (double)row[column];
                     else
-                    if (column.ColumnName == "G2") scaling.Step = (double)row[column];
+                    if (column.ColumnName == "G2") scaling.Gain2 = (double)row[column];
                 }
                 // A duplicate ID makes Add throw, and so does a row without an "ID" column,
                 // because its key is then null.
