@@ -31,10 +31,10 @@ namespace EvteLio
 
         void SetTwoCursorMode()
         {
-            connectMenuItem.Checked = false;
-            disconnectMenuItem.Checked = true;
+            cursor1ToolStripMenuItem.Checked = false;
+            cursor2ToolStripMenuItem.Checked = true;
             chart.SetCursorsCount(2);
-            copyMenuItem.Enabled = true;
+            offsetBetween2XValuesToolStripMenuItem.Enabled = true;
 
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorcount", new AppLevelECTSetting(2));
         }
@@ -51,7 +51,7 @@ namespace EvteLio
 
         void OnExportCsvClick(object sender, EventArgs e)
         {
-            chart.ExportToCSVFile(closeAllMenuItem.Checked, "", false);
+            chart.ExportToCSVFile(dateAxisToolStripMenuItem.Checked, "", false);
         }
 
         void OnExportImageClick(object sender, EventArgs e)
@@ -213,7 +213,7 @@ namespace EvteLio
                         // Mode is set to Running before the worker starts, so
                         // OnAcquisitionCompleted sees Running when the run ends normally.
                         // Reload stays off while the run goes on (the drawing enabled it on the capture's status).
-                        cancelButton.Enabled = false;
+                        ReloadDataButton.Enabled = false;
                         acquisitionWorker.RunWorkerAsync();
                     }
                     else
@@ -232,30 +232,30 @@ namespace EvteLio
             // A new acquisition drops all history. The list and the grid are cleared together,
             // because grid row indexes are used as indexes into captureHistory.
             captureHistory = new List<CaptureRecord>();
-            fileGrid.PrimaryGrid.Rows.Clear();
-            clearHistoryItem.Enabled = false;
-            channelGrid.Enabled = false;
+            history.PrimaryGrid.Rows.Clear();
+            ExportItem.Enabled = false;
+            channelEnablingGrid.Enabled = false;
 
-            configItem.Enabled = false;
-            addButton.Enabled = false;
-            basePeriodItem.Enabled = false;
-            dataPercentageItem.Enabled = false;
-            dataPercentageAfterTriggerItem.Enabled = false;
-            channelCountItem.Enabled = false;
-            sideItem.Enabled = false;
-            noteTextItem.Enabled = false;
+            DeviceList.Enabled = false;
+            RefreshButton.Enabled = false;
+            BasePeriodMultiplier.Enabled = false;
+            DataPercentage.Enabled = false;
+            DataPercentageAfterTrigger.Enabled = false;
+            TriggerType.Enabled = false;
+            TriggerChannelNameList.Enabled = false;
+            TriggerChannelValue.Enabled = false;
 
-            countLabel2.Text = "0";
-            statusLabelB.Text = "0s";
+            labelCounter.Text = "0";
+            labelPeriod.Text = "0s";
 
             lastSampleTicks = 0;
 
-            countLabel2.Visible = true;
-            statusLabelB.Visible = true;
-            progressItem.Visible = true;
-            progressItem.Refresh();
-            toolBar.RecalcLayout();
-            toolBar.Refresh();
+            labelCounter.Visible = true;
+            labelPeriod.Visible = true;
+            downloadingProgressCircle.Visible = true;
+            downloadingProgressCircle.Refresh();
+            activationBar.RecalcLayout();
+            activationBar.Refresh();
 
             elapsedTimer = new System.Diagnostics.Stopwatch();
             elapsedTimer.Start();
@@ -269,32 +269,32 @@ namespace EvteLio
         /// </summary>
         void EndAcquisitionUi()
         {
-            countLabel2.Visible = false;
-            statusLabelB.Visible = false;
+            labelCounter.Visible = false;
+            labelPeriod.Visible = false;
 
             lastSampleTicks = 0;
 
-            progressItem.Visible = false;
-            progressItem.Refresh();
-            toolBar.RecalcLayout();
-            toolBar.Refresh();
+            downloadingProgressCircle.Visible = false;
+            downloadingProgressCircle.Refresh();
+            activationBar.RecalcLayout();
+            activationBar.Refresh();
 
             elapsedTimer.Stop();
             refreshTimer.Enabled = false;
 
-            channelGrid.Enabled = true;
+            channelEnablingGrid.Enabled = true;
 
-            configItem.Enabled = true;
-            addButton.Enabled = true;
-            basePeriodItem.Enabled = true;
-            dataPercentageItem.Enabled = true;
-            dataPercentageAfterTriggerItem.Enabled = true;
-            channelCountItem.Enabled = true;
-            sideItem.Enabled = true;
-            noteTextItem.Enabled = true;
+            DeviceList.Enabled = true;
+            RefreshButton.Enabled = true;
+            BasePeriodMultiplier.Enabled = true;
+            DataPercentage.Enabled = true;
+            DataPercentageAfterTrigger.Enabled = true;
+            TriggerType.Enabled = true;
+            TriggerChannelNameList.Enabled = true;
+            TriggerChannelValue.Enabled = true;
 
-            startStopButton.Symbol = "\uF04B";
-            startStopButton.Text = "Start";
+            StartStopButton.Symbol = "\uF04B";
+            StartStopButton.Text = "Start";
 
             // Idle and isAcquiring2 = false must both be set here, otherwise the next toggle click
             // would go through the stop branch again.
@@ -309,9 +309,9 @@ namespace EvteLio
 
             UpdateChartStatus();
 
-            connectButton.Enabled = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0
+            SingleRunButton.Enabled = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0
                                 && ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
-            startStopButton.Enabled = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0
+            StartStopButton.Enabled = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0
                                 && ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
         }
 
@@ -322,13 +322,13 @@ namespace EvteLio
         void RunDataTransfer()
         {
             isRecording = true;
-            progressItem.Value = 0;
-            progressItem.Refresh();
+            downloadingProgressCircle.Value = 0;
+            downloadingProgressCircle.Refresh();
 
             ReadCapturedBlock();
 
-            progressItem.Value = 0;
-            progressItem.Refresh();
+            downloadingProgressCircle.Value = 0;
+            downloadingProgressCircle.Refresh();
             isRecording = false;
         }
 
@@ -393,7 +393,7 @@ namespace EvteLio
             // The base period is in microseconds and is multiplied by scanProgress to give seconds
             // per sample. For example, scanProgress 2 with a period of 10 gives 20e-6 s, so
             // samplingRate is 50000.
-            double timeStep = scanProgress * StringModule.ValVirgoleDouble(basePeriodItem.Text, ref conversionError) / 1e+06;
+            double timeStep = scanProgress * StringModule.ValVirgoleDouble(BasePeriodMultiplier.Text, ref conversionError) / 1e+06;
             double samplingRate = 1d / timeStep;
             bool lsbMsb = ProjectLibrary.ectserver.GetLSBMSB(ProjectLibrary.MyOscilloscope.DeviceFullName);
             CaptureRecord record = new CaptureRecord(ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count, numberOfBuffers);
@@ -465,29 +465,29 @@ namespace EvteLio
             if (captureHistory.Count == 50)
             {
                 captureHistory.RemoveAt(0);
-                fileGrid.PrimaryGrid.Rows.RemoveAt(0);
+                history.PrimaryGrid.Rows.RemoveAt(0);
             }
             captureHistory.Add(record);
 
-            if (!countLabel2.Visible)
-                countLabel2.Visible = true;
-            if (!statusLabelB.Visible)
-                statusLabelB.Visible = true;
+            if (!labelCounter.Visible)
+                labelCounter.Visible = true;
+            if (!labelPeriod.Visible)
+                labelPeriod.Visible = true;
 
             lastSampleTicks++;
-            countLabel2.Text = " | " + lastSampleTicks.ToString();
+            labelCounter.Text = " | " + lastSampleTicks.ToString();
 
-            GridRow row = fileGrid.PrimaryGrid.NewRow();
+            GridRow row = history.PrimaryGrid.NewRow();
             row["Index"].Value = lastSampleTicks;
             row["DateAndTime"].Value = triggerDateTime.ToString("yyyy/MM/dd HH:mm:ss.fff");
-            fileGrid.PrimaryGrid.Rows.Add(row);
-            clearHistoryItem.Enabled = fileGrid.PrimaryGrid.Rows.Count > 0;
+            history.PrimaryGrid.Rows.Add(row);
+            ExportItem.Enabled = history.PrimaryGrid.Rows.Count > 0;
 
             // The status shows the time since the previous capture, or since the start for the
             // first one; the stopwatch restarts for the next interval.
             elapsedTimer.Stop();
             double elapsedMilliseconds = elapsedTimer.ElapsedMilliseconds;
-            statusLabelB.Text = " | " + (elapsedMilliseconds / 1000d).ToString("0.000") + "s";
+            labelPeriod.Text = " | " + (elapsedMilliseconds / 1000d).ToString("0.000") + "s";
             elapsedTimer.Reset();
             elapsedTimer.Start();
         }
@@ -658,7 +658,7 @@ namespace EvteLio
         {
             // Blocks reconfiguration while an acquisition has the config item disabled, even when
             // the handler is reached through a shortcut.
-            if (!configItem.Enabled) return;
+            if (!DeviceList.Enabled) return;
             ChooseDevice();
         }
 
@@ -674,18 +674,18 @@ namespace EvteLio
             if (!refreshTimer.Enabled)
             {
                 int rowClicked = -1;
-                if (fileGrid.PrimaryGrid.ActiveRow != null)
+                if (history.PrimaryGrid.ActiveRow != null)
                 {
-                    rowClicked = fileGrid.PrimaryGrid.ActiveRow.Index;
+                    rowClicked = history.PrimaryGrid.ActiveRow.Index;
                 }
-                else if (fileGrid.PrimaryGrid.ActiveCell != null)
+                else if (history.PrimaryGrid.ActiveCell != null)
                 {
-                    rowClicked = fileGrid.PrimaryGrid.ActiveCell.RowIndex;
+                    rowClicked = history.PrimaryGrid.ActiveCell.RowIndex;
                 }
 
                 // The row must exist in both the grid and the list; the two can differ in length
                 // while a capture is being added.
-                if (rowClicked <= -1 || rowClicked >= fileGrid.PrimaryGrid.Rows.Count || rowClicked >= captureHistory.Count) return;
+                if (rowClicked <= -1 || rowClicked >= history.PrimaryGrid.Rows.Count || rowClicked >= captureHistory.Count) return;
 
                 try
                 {
@@ -711,7 +711,7 @@ namespace EvteLio
             autoRestart = true;
             SendAcquisitionSettings();
 
-            startStopButton.Enabled = !refreshTimer.Enabled;
+            StartStopButton.Enabled = !refreshTimer.Enabled;
         }
 
         /// <summary>
@@ -723,20 +723,20 @@ namespace EvteLio
             if (refreshTimer.Enabled) return;
 
             int rowClicked = -1;
-            if (fileGrid.PrimaryGrid.ActiveRow != null)
+            if (history.PrimaryGrid.ActiveRow != null)
             {
-                rowClicked = fileGrid.PrimaryGrid.ActiveRow.Index;
+                rowClicked = history.PrimaryGrid.ActiveRow.Index;
             }
-            else if (fileGrid.PrimaryGrid.ActiveCell != null)
+            else if (history.PrimaryGrid.ActiveCell != null)
             {
-                rowClicked = fileGrid.PrimaryGrid.ActiveCell.RowIndex;
+                rowClicked = history.PrimaryGrid.ActiveCell.RowIndex;
             }
 
-            if (rowClicked <= -1 || rowClicked >= fileGrid.PrimaryGrid.Rows.Count || rowClicked >= captureHistory.Count) return;
+            if (rowClicked <= -1 || rowClicked >= history.PrimaryGrid.Rows.Count || rowClicked >= captureHistory.Count) return;
 
             try
             {
-                string choosenFileName = (string)((GridRow)fileGrid.PrimaryGrid.Rows[rowClicked]).Cells[dateColumn].Value;
+                string choosenFileName = (string)((GridRow)history.PrimaryGrid.Rows[rowClicked]).Cells[DateAndTimeColumn].Value;
                 // Slashes, dots and colons are replaced to make a valid file name. For example,
                 // 2000/01/02 03:04:05.678 becomes 2000_01_02 03_04_05_678.MDF.
                 choosenFileName = choosenFileName.Replace("/", "_").Replace(".", "_").Replace(":", "_") + ".MDF";

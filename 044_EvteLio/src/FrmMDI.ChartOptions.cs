@@ -23,12 +23,12 @@ namespace EvteLio
         {
             if (ProjectLibrary.deviceIsSet && ProjectLibrary.oscilloscopeConfigurationIsLoaded)
             {
-                basePeriodItem.Enabled = true;
-                dataPercentageItem.Enabled = true;
-                dataPercentageAfterTriggerItem.Enabled = true;
-                connectButton.Enabled = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0 && ProjectLibrary.MyOscilloscope.
+                BasePeriodMultiplier.Enabled = true;
+                DataPercentage.Enabled = true;
+                DataPercentageAfterTrigger.Enabled = true;
+                SingleRunButton.Enabled = ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0 && ProjectLibrary.MyOscilloscope.
                     selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
-                startStopButton.Enabled =ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0 && ProjectLibrary.MyOscilloscope.
+                StartStopButton.Enabled =ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count > 0 && ProjectLibrary.MyOscilloscope.
                     selectedChannelFactoryNamesList.Count <= ProjectLibrary.MyOscilloscope.MaximumChannelCount;
                 // Over the limit, the label shows the selected count and the maximum as
                 // translation parameters, in that order. The label is hidden again once the count
@@ -38,34 +38,34 @@ namespace EvteLio
 
                     string[] param = new string[] {ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count .ToString()
                     ,ProjectLibrary.MyOscilloscope.MaximumChannelCount .ToString()};
-                    progressLabel.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("TooManyChannelsSelected", param);
-                    progressLabel.Visible = true;
+                    InfoMessage.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("TooManyChannelsSelected", param);
+                    InfoMessage.Visible = true;
                     // Refresh repaints at once instead of waiting for the message loop, so the
                     // label updates even while the UI thread stays busy.
-                    progressLabel.Refresh();
-                    toolBar.Refresh();
+                    InfoMessage.Refresh();
+                    activationBar.Refresh();
                 }
                 else
                 {
-                    progressLabel.Text = "";
-                    progressLabel.Visible = false;
-                    progressLabel.Refresh();
-                    toolBar.Refresh();
+                    InfoMessage.Text = "";
+                    InfoMessage.Visible = false;
+                    InfoMessage.Refresh();
+                    activationBar.Refresh();
                 }
-                sideItem.Enabled = true;
-                noteTextItem.Enabled = true;
-                channelCountItem.Enabled = true;
+                TriggerChannelNameList.Enabled = true;
+                TriggerChannelValue.Enabled = true;
+                TriggerType.Enabled = true;
             }
             else
             {
-                basePeriodItem.Enabled = false;
-                dataPercentageItem.Enabled = false;
-                dataPercentageAfterTriggerItem.Enabled = false;
-                connectButton.Enabled = false;
-                startStopButton.Enabled = false;
-                sideItem.Enabled = false;
-                noteTextItem.Enabled = false;
-                channelCountItem.Enabled = false;
+                BasePeriodMultiplier.Enabled = false;
+                DataPercentage.Enabled = false;
+                DataPercentageAfterTrigger.Enabled = false;
+                SingleRunButton.Enabled = false;
+                StartStopButton.Enabled = false;
+                TriggerChannelNameList.Enabled = false;
+                TriggerChannelValue.Enabled = false;
+                TriggerType.Enabled = false;
             }
         }
 
@@ -104,26 +104,26 @@ namespace EvteLio
             switch (tempint)
             {
                 case 1:
-                    stopMenuItem.Checked = false;
-                    singleMenuItem.Checked = false;
-                    runMenuItem.Checked = true;
+                    CursorWidth3.Checked = false;
+                    CursorWidth5.Checked = false;
+                    CursorWidth1.Checked = true;
                     break;
                 case 3:
-                    runMenuItem.Checked = false;
-                    singleMenuItem.Checked = false;
-                    stopMenuItem.Checked = true;
+                    CursorWidth1.Checked = false;
+                    CursorWidth5.Checked = false;
+                    CursorWidth3.Checked = true;
                     break;
                 case 5:
-                    runMenuItem.Checked = false;
-                    stopMenuItem.Checked = false;
-                    singleMenuItem.Checked = true;
+                    CursorWidth1.Checked = false;
+                    CursorWidth3.Checked = false;
+                    CursorWidth5.Checked = true;
                     break;
                 default:
                     SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting(  "Cursorwidth"
                         , new AppLevelECTSetting("1"));
-                    stopMenuItem.Checked = false;
-                    singleMenuItem.Checked = false;
-                    runMenuItem.Checked = true;
+                    CursorWidth3.Checked = false;
+                    CursorWidth5.Checked = false;
+                    CursorWidth1.Checked = true;
                     break;
             }
 
@@ -139,14 +139,14 @@ namespace EvteLio
             int.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "Cursorcount", "1").settingValue, out selectedChannelIndex);
             if (selectedChannelIndex == 2)
             {
-                connectMenuItem.Checked = false;
-                disconnectMenuItem.Checked = true;
+                cursor1ToolStripMenuItem.Checked = false;
+                cursor2ToolStripMenuItem.Checked = true;
                 chart.SetCursorsCount(2);
             }
             else
             {
-                connectMenuItem.Checked = true;
-                disconnectMenuItem.Checked = false;
+                cursor1ToolStripMenuItem.Checked = true;
+                cursor2ToolStripMenuItem.Checked = false;
                 chart.SetCursorsCount(1);
             }
 
@@ -154,7 +154,7 @@ namespace EvteLio
             // On an unparsable value bool.TryParse yields false, not the default passed in. The
             // same holds for every bool setting read below.
             bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("ChartToolTip", bool.TrueString).settingValue, out isTriggered);
-            aboutMenuItem.Checked = isTriggered;
+            TTHelpMenu.Checked = isTriggered;
            
                 chart.SetToolTips(isTriggered);
            
@@ -162,21 +162,21 @@ namespace EvteLio
 
 
             bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("YValuesAreInterpolated", bool.TrueString).settingValue, out autoScaleEnabled);
-            contextMenuItem.Checked = autoScaleEnabled;
+            YValuesAreInterpolated.Checked = autoScaleEnabled;
            
                 chart.SetYValuesAreInterpolated(autoScaleEnabled);
           
 
 
             bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CurrentValuesOnChartBackground", bool.FalseString).settingValue, out isCalibrated);
-            helpTopicsMenuItem.Checked = isCalibrated;
+            ValuesOnChartBackgroundMenu.Checked = isCalibrated;
            
              chart.SetCurrentValuesOnChartBackground(isCalibrated);
           
 
 
             bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "CurrentValuesOnBalloon", bool.FalseString).settingValue, out showGrid);
-            updateMenuItem.Checked = showGrid;
+            ValuesOnBalloonMenu.Checked = showGrid;
            
                 chart.SetCurrentValuesOnBalloon(showGrid);
           
@@ -190,7 +190,7 @@ namespace EvteLio
 
 
             bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ApplySavedChannelProperties", bool.TrueString).settingValue, out showMarkers);
-            licenseMenuItem.Checked = showMarkers;
+            ApplySavedChannelPropertiesMenu.Checked = showMarkers;
            
                 chart.SetApplySavedChannelProperties(showMarkers);
           
@@ -213,14 +213,14 @@ namespace EvteLio
 
 
             bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ShowXAxisGridLines", bool.TrueString).settingValue, out isGridVisible);
-            timeoutMenuItem.Checked = isGridVisible;
+            showXAxisGridLinesMenu.Checked = isGridVisible;
            
                 chart.ShowXAxisGridLines = isGridVisible;
             
 
 
             bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ShowYAxesGridLines", bool.TrueString).settingValue, out isAutoRangeEnabled);
-            retryMenuItem.Checked = isAutoRangeEnabled;
+            showYAxesGridLinesMenu.Checked = isAutoRangeEnabled;
            
                 chart.ShowYAxesGridLines = isAutoRangeEnabled;
 
@@ -245,27 +245,27 @@ namespace EvteLio
             bool timesAreAllignedWithSamplingRate = chart.SamplignTimesAreAlignedCode();
             bool noChannelIsFloat = chart.NoFloatChannel();
 
-            instrumentMenuButton.Visible = anyChart;
+            CursorsMenuItem.Visible = anyChart;
 
-            undoMenuItem.Enabled = anyChart;
+            PrintToolStripMenuItem.Enabled = anyChart;
 
-            redoMenuItem.Enabled = anyChart
+            ExportToolStripMenuItem.Enabled = anyChart
                 && chart.GetSideCount() == 1;
 
             // Non-short-circuit & means all three checks are evaluated, though they are already
             // computed booleans. chart.Duration is indexed before the null checks below, so chart
             // must be non-null here.
-            viewMenuItem.Enabled = chart.Duration[0] > 0.0 &
+            ExportToCsvFileToolStripMenuItem.Enabled = chart.Duration[0] > 0.0 &
                 sameFrequency
                 & timesAreAllignedWithSamplingRate;
 
-            zoomOutMenuItem.Enabled = chart.Duration[0] > 0.0
+            ExportToMDFFileToolStripMenuItem.Enabled = chart.Duration[0] > 0.0
               & sameFrequency
               & timesAreAllignedWithSamplingRate;
 
             if (chart != null)
             {
-                viewMenuItem.ToolTipText = "1) " + 
+                ExportToCsvFileToolStripMenuItem.ToolTipText = "1) " + 
                     LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined") + " : " 
                     + (ProjectLibrary.CheckSymbol( chart.Duration[0]>0.0)) + Environment.NewLine
                     + "2) " + LanguageAndUIStaticClass.Tooltip_tr("allchannelshavethesamesamplingrate") + " : " +
@@ -276,7 +276,7 @@ namespace EvteLio
 
             if (chart != null)
             {
-                zoomInMenuItem.ToolTipText = "1) " + 
+                ExportToEBLfileToolStripMenuItem.ToolTipText = "1) " + 
                     LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined") + " : "
                     + (ProjectLibrary.CheckSymbol(chart.Duration[0] > 0.0)) + Environment.NewLine
                     + "2) " + LanguageAndUIStaticClass.Tooltip_tr("allchannelshavethesamesamplingrate") + " : " +
@@ -287,7 +287,7 @@ namespace EvteLio
 
             if (chart != null)
             {
-                zoomOutMenuItem.ToolTipText = "1) " +
+                ExportToMDFFileToolStripMenuItem.ToolTipText = "1) " +
                     LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined") + " : "
                     + (ProjectLibrary.CheckSymbol(chart.Duration[0] > 0.0)) + Environment.NewLine
                     + "2) " + LanguageAndUIStaticClass.Tooltip_tr("allchannelshavethesamesamplingrate") + " : " +
@@ -300,7 +300,7 @@ namespace EvteLio
             {
                 // Fit-to-window lists a fourth condition, no float channel. Its Enabled state is
                 // not set in this method.
-                fitToWindowMenuItem.ToolTipText = "1) " +
+                ExportTo2DFormatToolStripMenuItem.ToolTipText = "1) " +
                     LanguageAndUIStaticClass.Tooltip_tr("samplingtimesaredefined") + " : "
                                         + (ProjectLibrary.CheckSymbol(chart.Duration[0] > 0.0)) + Environment.NewLine
                     + "2) " + LanguageAndUIStaticClass.Tooltip_tr("allchannelshavethesamesamplingrate") + " : " +
@@ -313,12 +313,12 @@ namespace EvteLio
             // The zoom history keeps the initial view as its first entry. Previous zoom appears
             // only when there is at least one step to undo, and it shows the count minus one, e.g.
             // 3 entries show "(2)".
-            stopToolButton.Visible = chart.ZoomHandler.GetZoomCount() > 1;
+            pz.Visible = chart.ZoomHandler.GetZoomCount() > 1;
 
-            stopToolButton.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom")
+            pz.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom")
                 + "(" + (chart.ZoomHandler.GetZoomCount() - 1).ToString() + ")";
 
-            runToolButton.Visible = chart.ZoomHandler.GetZoomCount() > 1;
+            ZoomOutToolStripMenuItem.Visible = chart.ZoomHandler.GetZoomCount() > 1;
         }
 
         private void WhiteBackgroundMenu_Click(System.Object sender, System.EventArgs e)
@@ -356,7 +356,7 @@ namespace EvteLio
 
         private void EnableCommonLayout()
         {
-            preferencesMenuItem.Checked = false;
+            FileBasedLayoutListMenu.Checked = false;
             CommonLayoutListMenu.Checked = true;
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting( "CommonLayout", new LandaVik.AppLevelECTSetting(true.ToString()));
         }
@@ -369,7 +369,7 @@ namespace EvteLio
 
         private void OnAcquireClicked(object sender, EventArgs e)
         {
-            if (!configItem.Enabled)
+            if (!DeviceList.Enabled)
                 return;
 
             ChooseDevice();
@@ -381,23 +381,23 @@ namespace EvteLio
 
             // Enabling a channel or changing auto-scale reloads the chart configuration. The grid
             // is disabled during the reload so no further edits arrive mid-reload.
-            if (channelGrid.PrimaryGrid.Columns[e.GridCell.ColumnIndex].Name == "EnabledChannel" ||
-            channelGrid.PrimaryGrid.Columns[e.GridCell.ColumnIndex].Name == "AutoScale")
+            if (channelEnablingGrid.PrimaryGrid.Columns[e.GridCell.ColumnIndex].Name == "EnabledChannel" ||
+            channelEnablingGrid.PrimaryGrid.Columns[e.GridCell.ColumnIndex].Name == "AutoScale")
             {
-                channelGrid.Enabled = false;
+                channelEnablingGrid.Enabled = false;
                 LoadChartConfiguration();
-                channelGrid.Enabled = true;
+                channelEnablingGrid.Enabled = true;
             }
 
-            if (channelGrid.PrimaryGrid.Columns[e.GridCell.ColumnIndex].Name == "EnabledChannel")
+            if (channelEnablingGrid.PrimaryGrid.Columns[e.GridCell.ColumnIndex].Name == "EnabledChannel")
             {
                 RefreshStartButton();
             }
 
 
             // Any cell change clears the file list and disables clear-history.
-            fileGrid.PrimaryGrid.Rows.Clear();
-            clearHistoryItem.Enabled = false;
+            history.PrimaryGrid.Rows.Clear();
+            ExportItem.Enabled = false;
 
 
         }
@@ -413,9 +413,9 @@ namespace EvteLio
             SendAcquisitionSettings();
             if (refreshTimer.Enabled)
             {
-                connectButton.Enabled = false;
-                startStopButton.Symbol = "\uF04D";
-                startStopButton.Text = "Stop";
+                SingleRunButton.Enabled = false;
+                StartStopButton.Symbol = "\uF04D";
+                StartStopButton.Text = "Stop";
             }
         }
 
@@ -447,7 +447,7 @@ namespace EvteLio
             if (tempvalstr == "#")
             {
                 ProjectLibrary.OscilloscopeErrorList.Add(ProjectLibrary.OscilloscopeError.UnableToCommunicateWithTheDevice);
-                filePrefixBox.Text = "#";
+                BasePeriod.Text = "#";
             }
             else
             {
@@ -455,20 +455,20 @@ namespace EvteLio
                 // The raw period value is divided by 1000 and displayed to 2 significant decimals,
                 // e.g. "2500" gives 2.5.
                 scanProgress = LandaVik.StringModule.ValVirgoleDouble(tempvalstr, ref errconversion) / 1000.0;
-                filePrefixBox.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(scanProgress, 2, ".");
+                BasePeriod.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(scanProgress, 2, ".");
             }
             // The selected index is cast to byte, so it must be non-negative; an unselected combo
             // (-1) would wrap to 255.
-            if (!ProjectLibrary.MyOscilloscope.SendTrigger(sideItem.Text, (byte)channelCountItem.SelectedIndex,
-                noteTextItem.Text))
+            if (!ProjectLibrary.MyOscilloscope.SendTrigger(TriggerChannelNameList.Text, (byte)TriggerType.SelectedIndex,
+                TriggerChannelValue.Text))
             {
                 ProjectLibrary.ShowErrors(this);
                 return;
             }
             // Convert.ToInt32 throws on empty or non-numeric text in these boxes, and nothing here
             // catches it. This call's result is not checked.
-            ProjectLibrary.MyOscilloscope.SendPeriodAndDataBufferUsage(Convert.ToInt32(basePeriodItem.Text), Convert.ToInt32(dataPercentageItem.Text)
-                , Convert.ToInt32(dataPercentageAfterTriggerItem.Text));
+            ProjectLibrary.MyOscilloscope.SendPeriodAndDataBufferUsage(Convert.ToInt32(BasePeriodMultiplier.Text), Convert.ToInt32(DataPercentage.Text)
+                , Convert.ToInt32(DataPercentageAfterTrigger.Text));
             if (ProjectLibrary.MyOscilloscope.SendAcquiredChannelsList())
             {
                 BeginAcquisitionUi();
@@ -499,10 +499,10 @@ namespace EvteLio
                 // range is then applied to the chart.
                 chart.ZoomHandler.RemoveLastZoom(ref Zoom_XleftVal, ref Zoom_XrightVal);
                 chart.PerformProgrammaticMainChartXRange(Zoom_XleftVal, Zoom_XrightVal);
-                stopToolButton.Visible = chart.ZoomHandler.GetZoomCount() > 1;
-                stopToolButton.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom")
+                pz.Visible = chart.ZoomHandler.GetZoomCount() > 1;
+                pz.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom")
                     + "(" + ( chart.ZoomHandler.GetZoomCount() - 1).ToString() + ")";
-                runToolButton.Visible = chart.ZoomHandler.GetZoomCount() > 1;
+                ZoomOutToolStripMenuItem.Visible = chart.ZoomHandler.GetZoomCount() > 1;
             }
         }
 
@@ -518,10 +518,10 @@ namespace EvteLio
         /// </summary>
         private void OnChartZoomChanged(object sender, EventArgs e)
         {
-            stopToolButton.Visible = ((ELVENOChart)sender).ZoomHandler.GetZoomCount()>1;
-            stopToolButton.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom")
+            pz.Visible = ((ELVENOChart)sender).ZoomHandler.GetZoomCount()>1;
+            pz.Text = LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom")
                 + "(" + (((ELVENOChart)sender).ZoomHandler.GetZoomCount()-1).ToString()+ ")";
-            runToolButton.Visible = ((ELVENOChart)sender).ZoomHandler.GetZoomCount()>1;
+            ZoomOutToolStripMenuItem.Visible = ((ELVENOChart)sender).ZoomHandler.GetZoomCount()>1;
         }
 
         private void OnApplyLayoutClicked(object sender, EventArgs e)
@@ -673,7 +673,7 @@ namespace EvteLio
         /// </summary>
         private void OnToggleChartToolTip(object sender, EventArgs e)
         {
-            if (aboutMenuItem.Checked)
+            if (TTHelpMenu.Checked)
             {
                 isTriggered = true;
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("ChartToolTip", new LandaVik.AppLevelECTSetting(true.ToString()));
@@ -694,9 +694,9 @@ namespace EvteLio
         /// </summary>
         private void OnCursorWidthOneClicked(object sender, EventArgs e)
         {
-            runMenuItem.Checked = true;
-            stopMenuItem.Checked = false;
-            singleMenuItem.Checked = false;
+            CursorWidth1.Checked = true;
+            CursorWidth3.Checked = false;
+            CursorWidth5.Checked = false;
             selectedTimebaseIndex = 1;
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(selectedTimebaseIndex));
 
@@ -705,9 +705,9 @@ namespace EvteLio
 
         private void OnCursorWidthThreeClicked(object sender, EventArgs e)
         {
-            runMenuItem.Checked = false;
-            stopMenuItem.Checked = true;
-            singleMenuItem.Checked = false;
+            CursorWidth1.Checked = false;
+            CursorWidth3.Checked = true;
+            CursorWidth5.Checked = false;
             selectedTimebaseIndex = 3;
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(selectedTimebaseIndex));
 
@@ -716,9 +716,9 @@ namespace EvteLio
 
         private void OnCursorWidthFiveClicked(object sender, EventArgs e)
         {
-            runMenuItem.Checked = false;
-            stopMenuItem.Checked = false;
-            singleMenuItem.Checked = true;
+            CursorWidth1.Checked = false;
+            CursorWidth3.Checked = false;
+            CursorWidth5.Checked = true;
             selectedTimebaseIndex = 5;
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(selectedTimebaseIndex));
 
@@ -738,10 +738,10 @@ namespace EvteLio
         /// </summary>
         private void SetSingleCursorMode()
         {
-            disconnectMenuItem.Checked = false;
-            connectMenuItem.Checked = true;
+            cursor2ToolStripMenuItem.Checked = false;
+            cursor1ToolStripMenuItem.Checked = true;
             chart.SetCursorsCount(1);
-            copyMenuItem.Enabled = false;
+            offsetBetween2XValuesToolStripMenuItem.Enabled = false;
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorcount", new LandaVik.AppLevelECTSetting(1));
         }
     }

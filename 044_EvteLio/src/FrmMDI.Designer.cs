@@ -27,17 +27,17 @@ namespace EvteLio
             this.displayModeItem = new DevComponents.Editors.ComboItem();
             this.persistenceItem = new DevComponents.Editors.ComboItem();
             this.colorSchemeItem = new DevComponents.Editors.ComboItem();
-            this.settingsBar = new DevComponents.DotNetBar.Bar();
-            this.settingsLabel = new DevComponents.DotNetBar.LabelItem();
-            this.configItem = new DevComponents.DotNetBar.ComboBoxItem();
+            this.mainSettingsBar = new DevComponents.DotNetBar.Bar();
+            this.DeviceLabel = new DevComponents.DotNetBar.LabelItem();
+            this.DeviceList = new DevComponents.DotNetBar.ComboBoxItem();
             this.deviceSelectItemA = new DevComponents.Editors.ComboItem();
             this.deviceSelectItemB = new DevComponents.Editors.ComboItem();
-            this.addButton = new DevComponents.DotNetBar.ButtonItem();
-            this.countLabel = new DevComponents.DotNetBar.LabelItem();
-            this.fileNameLabel = new DevComponents.DotNetBar.LabelItem();
-            this.filePrefixBox = new DevComponents.DotNetBar.TextBoxItem();
-            this.filePrefixLabel = new DevComponents.DotNetBar.LabelItem();
-            this.basePeriodItem = new DevComponents.DotNetBar.ComboBoxItem();
+            this.RefreshButton = new DevComponents.DotNetBar.ButtonItem();
+            this.separator1 = new DevComponents.DotNetBar.LabelItem();
+            this.BasePeriodLabel = new DevComponents.DotNetBar.LabelItem();
+            this.BasePeriod = new DevComponents.DotNetBar.TextBoxItem();
+            this.MultiplierLabel = new DevComponents.DotNetBar.LabelItem();
+            this.BasePeriodMultiplier = new DevComponents.DotNetBar.ComboBoxItem();
             this.channelOneItem = new DevComponents.Editors.ComboItem();
             this.channelTwoItem = new DevComponents.Editors.ComboItem();
             this.channelThreeItem = new DevComponents.Editors.ComboItem();
@@ -51,136 +51,136 @@ namespace EvteLio
             this.bandwidthItemA = new DevComponents.Editors.ComboItem();
             this.bandwidthItemB = new DevComponents.Editors.ComboItem();
             this.bandwidthItemC = new DevComponents.Editors.ComboItem();
-            this.sampleRateLabel = new DevComponents.DotNetBar.LabelItem();
-            this.dataPercentageItem = new DevComponents.DotNetBar.ComboBoxItem();
+            this.DataPercLabel = new DevComponents.DotNetBar.LabelItem();
+            this.DataPercentage = new DevComponents.DotNetBar.ComboBoxItem();
             this.DataPercentageAfterTriggerLabel = new DevComponents.DotNetBar.LabelItem();
-            this.dataPercentageAfterTriggerItem = new DevComponents.DotNetBar.ComboBoxItem();
-            this.removeButton = new DevComponents.DotNetBar.ButtonItem();
-            this.channelGrid = new DevComponents.DotNetBar.SuperGrid.SuperGridControl();
-            this.timeColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
-            this.dateColumn2 = new DevComponents.DotNetBar.SuperGrid.GridColumn();
-            this.valueColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
-            this.nameColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
-            this.toolBar = new DevComponents.DotNetBar.Bar();
+            this.DataPercentageAfterTrigger = new DevComponents.DotNetBar.ComboBoxItem();
+            this.AboutButton = new DevComponents.DotNetBar.ButtonItem();
+            this.channelEnablingGrid = new DevComponents.DotNetBar.SuperGrid.SuperGridControl();
+            this.EnabledChannelColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
+            this.ChannelDisplayNameColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
+            this.ChannelNameColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
+            this.AutoScaleColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
+            this.activationBar = new DevComponents.DotNetBar.Bar();
             this.TriggerTypeLabel = new DevComponents.DotNetBar.LabelItem();
-            this.channelCountItem = new DevComponents.DotNetBar.ComboBoxItem();
+            this.TriggerType = new DevComponents.DotNetBar.ComboBoxItem();
             this.unitItemA = new DevComponents.Editors.ComboItem();
             this.unitItemB = new DevComponents.Editors.ComboItem();
             this.unitItemC = new DevComponents.Editors.ComboItem();
-            this.unitLabel = new DevComponents.DotNetBar.LabelItem();
-            this.sideItem = new DevComponents.DotNetBar.ComboBoxItem();
-            this.zoomLabel = new DevComponents.DotNetBar.LabelItem();
-            this.noteTextItem = new DevComponents.DotNetBar.TextBoxItem();
-            this.cancelButton = new DevComponents.DotNetBar.ButtonItem();
-            this.connectButton = new DevComponents.DotNetBar.ButtonItem();
-            this.startStopButton = new DevComponents.DotNetBar.ButtonItem();
-            this.countLabel2 = new DevComponents.DotNetBar.LabelItem();
-            this.statusLabelB = new DevComponents.DotNetBar.LabelItem();
-            this.progressLabel = new DevComponents.DotNetBar.LabelItem();
-            this.progressItem = new DevComponents.DotNetBar.CircularProgressItem();
-            this.spinnerB = new DevComponents.DotNetBar.CircularProgressItem();
+            this.TriggerChannelNameLabel = new DevComponents.DotNetBar.LabelItem();
+            this.TriggerChannelNameList = new DevComponents.DotNetBar.ComboBoxItem();
+            this.TriggerVariableValueLabel = new DevComponents.DotNetBar.LabelItem();
+            this.TriggerChannelValue = new DevComponents.DotNetBar.TextBoxItem();
+            this.ReloadDataButton = new DevComponents.DotNetBar.ButtonItem();
+            this.SingleRunButton = new DevComponents.DotNetBar.ButtonItem();
+            this.StartStopButton = new DevComponents.DotNetBar.ButtonItem();
+            this.labelCounter = new DevComponents.DotNetBar.LabelItem();
+            this.labelPeriod = new DevComponents.DotNetBar.LabelItem();
+            this.InfoMessage = new DevComponents.DotNetBar.LabelItem();
+            this.downloadingProgressCircle = new DevComponents.DotNetBar.CircularProgressItem();
+            this.showingProgressCircle = new DevComponents.DotNetBar.CircularProgressItem();
             this.gridPanel = new System.Windows.Forms.Panel();
-            this.resultsSplitter = new System.Windows.Forms.SplitContainer();
-            this.footerLayout = new System.Windows.Forms.TableLayoutPanel();
-            this.actionBar = new DevComponents.DotNetBar.Bar();
-            this.clearHistoryItem = new DevComponents.DotNetBar.ButtonItem();
-            this.stopButton = new DevComponents.DotNetBar.ButtonItem();
-            this.clearButton = new DevComponents.DotNetBar.ButtonItem();
-            this.deviceLabel = new DevComponents.DotNetBar.LabelItem();
-            this.timeLabel = new DevComponents.DotNetBar.LabelItem();
-            this.filePrefixItem = new DevComponents.DotNetBar.TextBoxItem();
-            this.fileGrid = new DevComponents.DotNetBar.SuperGrid.SuperGridControl();
-            this.firstColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
-            this.dateColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
-            this.thirdColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
-            this.gridSplitter = new DevComponents.DotNetBar.ExpandableSplitter();
+            this.ChannelList_History_Splitter = new System.Windows.Forms.SplitContainer();
+            this.historyLayout = new System.Windows.Forms.TableLayoutPanel();
+            this.HistoryBar = new DevComponents.DotNetBar.Bar();
+            this.ExportItem = new DevComponents.DotNetBar.ButtonItem();
+            this.ExportMDF = new DevComponents.DotNetBar.ButtonItem();
+            this.ExportCSV = new DevComponents.DotNetBar.ButtonItem();
+            this.separatorP = new DevComponents.DotNetBar.LabelItem();
+            this.FilePrefixLabel = new DevComponents.DotNetBar.LabelItem();
+            this.PrefixBox = new DevComponents.DotNetBar.TextBoxItem();
+            this.history = new DevComponents.DotNetBar.SuperGrid.SuperGridControl();
+            this.IndexColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
+            this.DateAndTimeColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
+            this.ChartColumn = new DevComponents.DotNetBar.SuperGrid.GridColumn();
+            this.gridAndChartExpandableSplitter = new DevComponents.DotNetBar.ExpandableSplitter();
             this.chartPanel = new System.Windows.Forms.Panel();
-            this.mainLayout = new System.Windows.Forms.TableLayoutPanel();
+            this.chartTableLayout = new System.Windows.Forms.TableLayoutPanel();
             this.mainToolStrip = new System.Windows.Forms.ToolStrip();
-            this.fileMenuButton = new System.Windows.Forms.ToolStripDropDownButton();
-            this.openMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.saveMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.saveAsMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.fileSeparatorA = new System.Windows.Forms.ToolStripSeparator();
-            this.printMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.printPreviewMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.recentFilesMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.exportMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.importMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.copyMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.pasteMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.editSeparatorA = new System.Windows.Forms.ToolStripSeparator();
-            this.undoMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.redoMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.selectAllMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.clearMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.viewMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.zoomInMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.zoomOutMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.fitToWindowMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.viewSeparatorA = new System.Windows.Forms.ToolStripSeparator();
-            this.gridMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.instrumentMenuButton = new System.Windows.Forms.ToolStripDropDownButton();
-            this.connectMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.disconnectMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.autoSetupMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.runMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.stopMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.singleMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.instrumentSeparatorA = new System.Windows.Forms.ToolStripSeparator();
-            this.helpMenuButton = new System.Windows.Forms.ToolStripDropDownButton();
-            this.aboutMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.helpSeparatorA = new System.Windows.Forms.ToolStripSeparator();
-            this.contextMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.helpTopicsMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.updateMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.helpSeparatorB = new System.Windows.Forms.ToolStripSeparator();
+            this.FileToolStripMenuItem = new System.Windows.Forms.ToolStripDropDownButton();
+            this.OpenMenu_Quick = new System.Windows.Forms.ToolStripMenuItem();
+            this.OpenMenu_Quick_Select_Channels = new System.Windows.Forms.ToolStripMenuItem();
+            this.OpenMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator2 = new System.Windows.Forms.ToolStripSeparator();
+            this.OpenFileForComparisonMenu_Quick = new System.Windows.Forms.ToolStripMenuItem();
+            this.OpenFileForComparisonMenu_Quick_Select_Channels = new System.Windows.Forms.ToolStripMenuItem();
+            this.OpenFileForComparisonMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.OffsetMenuGroup = new System.Windows.Forms.ToolStripMenuItem();
+            this.offsetValueToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.offsetBetween2XValuesToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.CloseComparisonFileMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator1 = new System.Windows.Forms.ToolStripSeparator();
+            this.PrintToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.ExportToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.ExportImage = new System.Windows.Forms.ToolStripMenuItem();
+            this.ExportToCsvFileToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.ExportToEBLfileToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.ExportToMDFFileToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.ExportTo2DFormatToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator3 = new System.Windows.Forms.ToolStripSeparator();
+            this.ExitToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.CursorsMenuItem = new System.Windows.Forms.ToolStripDropDownButton();
+            this.cursor1ToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.cursor2ToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.CursorWidthMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.CursorWidth1 = new System.Windows.Forms.ToolStripMenuItem();
+            this.CursorWidth3 = new System.Windows.Forms.ToolStripMenuItem();
+            this.CursorWidth5 = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator18 = new System.Windows.Forms.ToolStripSeparator();
+            this.OptionsMenu = new System.Windows.Forms.ToolStripDropDownButton();
+            this.TTHelpMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator6 = new System.Windows.Forms.ToolStripSeparator();
+            this.YValuesAreInterpolated = new System.Windows.Forms.ToolStripMenuItem();
+            this.ValuesOnChartBackgroundMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.ValuesOnBalloonMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator8 = new System.Windows.Forms.ToolStripSeparator();
             this.AutoSplitPositionMenu = new System.Windows.Forms.ToolStripMenuItem();
-            this.helpSeparatorC = new System.Windows.Forms.ToolStripSeparator();
-            this.licenseMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.supportMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolsSeparatorA = new System.Windows.Forms.ToolStripSeparator();
-            this.optionsMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.preferencesMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator9 = new System.Windows.Forms.ToolStripSeparator();
+            this.ApplySavedChannelPropertiesMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.ClearHistoryMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator10 = new System.Windows.Forms.ToolStripSeparator();
+            this.LayoutListManagementMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.FileBasedLayoutListMenu = new System.Windows.Forms.ToolStripMenuItem();
             this.CommonLayoutListMenu = new System.Windows.Forms.ToolStripMenuItem();
-            this.toolsSeparatorB = new System.Windows.Forms.ToolStripSeparator();
-            this.logMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.languageComboBox = new System.Windows.Forms.ToolStripComboBox();
-            this.languageSeparator = new System.Windows.Forms.ToolStripSeparator();
-            this.networkMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator14 = new System.Windows.Forms.ToolStripSeparator();
+            this.SegmentCountToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.SegmentCountCombo = new System.Windows.Forms.ToolStripComboBox();
+            this.toolStripSeparator11 = new System.Windows.Forms.ToolStripSeparator();
+            this.BackgroundColorMenu = new System.Windows.Forms.ToolStripMenuItem();
             this.BlackBackgroundMenu = new System.Windows.Forms.ToolStripMenuItem();
             this.WhiteBackgroundMenu = new System.Windows.Forms.ToolStripMenuItem();
             this.toolStripSeparator16 = new System.Windows.Forms.ToolStripSeparator();
-            this.proxyMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.timeoutMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.retryMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.resetMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.resetSeparator = new System.Windows.Forms.ToolStripSeparator();
-            this.calibrationMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.probeCalMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.offsetMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.gainMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.skewMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.deskewMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.testMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.diagnosticsMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.selfTestMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.firmwareMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.upgradeMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.backupMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.backupSeparator = new System.Windows.Forms.ToolStripSeparator();
-            this.restoreMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.importSettingsMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.exportSeparator = new System.Windows.Forms.ToolStripSeparator();
-            this.exportSettingsMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.windowSeparatorA = new System.Windows.Forms.ToolStripSeparator();
-            this.windowMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.cascadeMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.tileMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.windowSeparatorB = new System.Windows.Forms.ToolStripSeparator();
-            this.closeAllMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.runToolButton = new System.Windows.Forms.ToolStripButton();
-            this.stopToolButton = new System.Windows.Forms.ToolStripButton();
+            this.AxesGridManagementMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.showXAxisGridLinesMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.showYAxesGridLinesMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.axesGridLinesColorMenu = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator12 = new System.Windows.Forms.ToolStripSeparator();
+            this.eventToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.eventLineWidth = new System.Windows.Forms.ToolStripMenuItem();
+            this.EventWidth1 = new System.Windows.Forms.ToolStripMenuItem();
+            this.EventWidth3 = new System.Windows.Forms.ToolStripMenuItem();
+            this.EventWidth5 = new System.Windows.Forms.ToolStripMenuItem();
+            this.eventLinePattern = new System.Windows.Forms.ToolStripMenuItem();
+            this.eventSolidLine = new System.Windows.Forms.ToolStripMenuItem();
+            this.eventDashLine = new System.Windows.Forms.ToolStripMenuItem();
+            this.eventDashDotLine = new System.Windows.Forms.ToolStripMenuItem();
+            this.eventDotLine = new System.Windows.Forms.ToolStripMenuItem();
+            this.eventSmallDotLine = new System.Windows.Forms.ToolStripMenuItem();
+            this.eventLineColor = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator7 = new System.Windows.Forms.ToolStripSeparator();
+            this.showEventOffset = new System.Windows.Forms.ToolStripMenuItem();
+            this.showEventIndex = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator15 = new System.Windows.Forms.ToolStripSeparator();
+            this.BandsVisibility = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator13 = new System.Windows.Forms.ToolStripSeparator();
+            this.UserInteractionWhileOpeningFilesMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.AutomaticallyDeleteDuplicateChannelsMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.AskTheUserWhetherToShowDuplicateChannelsMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.toolStripSeparator17 = new System.Windows.Forms.ToolStripSeparator();
+            this.dateAxisToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+            this.ZoomOutToolStripMenuItem = new System.Windows.Forms.ToolStripButton();
+            this.pz = new System.Windows.Forms.ToolStripButton();
             this.acquisitionWorker = new System.ComponentModel.BackgroundWorker();
             this.refreshTimer = new System.Windows.Forms.Timer(this.components);
             this.modeItemA = new DevComponents.Editors.ComboItem();
@@ -190,17 +190,17 @@ namespace EvteLio
             this.comboItem22 = new DevComponents.Editors.ComboItem();
             this.bgW = new System.ComponentModel.BackgroundWorker();
             this.messageTimer = new System.Windows.Forms.Timer(this.components);
-            ((System.ComponentModel.ISupportInitialize)(this.settingsBar)).BeginInit();
-            ((System.ComponentModel.ISupportInitialize)(this.toolBar)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.mainSettingsBar)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.activationBar)).BeginInit();
             this.gridPanel.SuspendLayout();
-            ((System.ComponentModel.ISupportInitialize)(this.resultsSplitter)).BeginInit();
-            this.resultsSplitter.Panel1.SuspendLayout();
-            this.resultsSplitter.Panel2.SuspendLayout();
-            this.resultsSplitter.SuspendLayout();
-            this.footerLayout.SuspendLayout();
-            ((System.ComponentModel.ISupportInitialize)(this.actionBar)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ChannelList_History_Splitter)).BeginInit();
+            this.ChannelList_History_Splitter.Panel1.SuspendLayout();
+            this.ChannelList_History_Splitter.Panel2.SuspendLayout();
+            this.ChannelList_History_Splitter.SuspendLayout();
+            this.historyLayout.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.HistoryBar)).BeginInit();
             this.chartPanel.SuspendLayout();
-            this.mainLayout.SuspendLayout();
+            this.chartTableLayout.SuspendLayout();
             this.mainToolStrip.SuspendLayout();
             this.SuspendLayout();
             // 
@@ -252,71 +252,71 @@ namespace EvteLio
             // 
             this.colorSchemeItem.Text = "10";
             // 
-            // settingsBar
+            // mainSettingsBar
             // 
-            this.settingsBar.AccessibleDescription = "DeviceBar (mainSettingsBar)";
-            this.settingsBar.AccessibleName = "DeviceBar";
-            this.settingsBar.AccessibleRole = System.Windows.Forms.AccessibleRole.ToolBar;
-            this.settingsBar.AntiAlias = true;
-            this.settingsBar.CanAutoHide = false;
-            this.settingsBar.CanCustomize = false;
-            this.settingsBar.CanDockBottom = false;
-            this.settingsBar.CanDockLeft = false;
-            this.settingsBar.CanDockRight = false;
-            this.settingsBar.CanDockTab = false;
-            this.settingsBar.CanDockTop = false;
-            this.settingsBar.CanMaximizeFloating = false;
-            this.settingsBar.CanMove = false;
-            this.settingsBar.CanReorderTabs = false;
-            this.settingsBar.CanUndock = false;
-            this.settingsBar.Dock = System.Windows.Forms.DockStyle.Top;
-            this.settingsBar.DockLine = 1;
-            this.settingsBar.DoubleClickBehavior = DevComponents.DotNetBar.eDoubleClickBarBehavior.None;
-            this.settingsBar.Font = new System.Drawing.Font("Segoe UI", 9F);
-            this.settingsBar.ForeColor = System.Drawing.Color.Black;
-            this.settingsBar.IsMaximized = false;
-            this.settingsBar.Items.AddRange(new DevComponents.DotNetBar.BaseItem[] {
-            this.settingsLabel,
-            this.configItem,
-            this.addButton,
-            this.countLabel,
-            this.fileNameLabel,
-            this.filePrefixBox,
-            this.filePrefixLabel,
-            this.basePeriodItem,
-            this.sampleRateLabel,
-            this.dataPercentageItem,
+            this.mainSettingsBar.AccessibleDescription = "DeviceBar (mainSettingsBar)";
+            this.mainSettingsBar.AccessibleName = "DeviceBar";
+            this.mainSettingsBar.AccessibleRole = System.Windows.Forms.AccessibleRole.ToolBar;
+            this.mainSettingsBar.AntiAlias = true;
+            this.mainSettingsBar.CanAutoHide = false;
+            this.mainSettingsBar.CanCustomize = false;
+            this.mainSettingsBar.CanDockBottom = false;
+            this.mainSettingsBar.CanDockLeft = false;
+            this.mainSettingsBar.CanDockRight = false;
+            this.mainSettingsBar.CanDockTab = false;
+            this.mainSettingsBar.CanDockTop = false;
+            this.mainSettingsBar.CanMaximizeFloating = false;
+            this.mainSettingsBar.CanMove = false;
+            this.mainSettingsBar.CanReorderTabs = false;
+            this.mainSettingsBar.CanUndock = false;
+            this.mainSettingsBar.Dock = System.Windows.Forms.DockStyle.Top;
+            this.mainSettingsBar.DockLine = 1;
+            this.mainSettingsBar.DoubleClickBehavior = DevComponents.DotNetBar.eDoubleClickBarBehavior.None;
+            this.mainSettingsBar.Font = new System.Drawing.Font("Segoe UI", 9F);
+            this.mainSettingsBar.ForeColor = System.Drawing.Color.Black;
+            this.mainSettingsBar.IsMaximized = false;
+            this.mainSettingsBar.Items.AddRange(new DevComponents.DotNetBar.BaseItem[] {
+            this.DeviceLabel,
+            this.DeviceList,
+            this.RefreshButton,
+            this.separator1,
+            this.BasePeriodLabel,
+            this.BasePeriod,
+            this.MultiplierLabel,
+            this.BasePeriodMultiplier,
+            this.DataPercLabel,
+            this.DataPercentage,
             this.DataPercentageAfterTriggerLabel,
-            this.dataPercentageAfterTriggerItem,
-            this.removeButton});
-            this.settingsBar.Location = new System.Drawing.Point(0, 0);
-            this.settingsBar.Name = "mainSettingsBar";
-            this.settingsBar.Size = new System.Drawing.Size(1462, 37);
-            this.settingsBar.Stretch = true;
-            this.settingsBar.Style = DevComponents.DotNetBar.eDotNetBarStyle.OfficeMobile2014;
-            this.settingsBar.TabIndex = 2;
-            this.settingsBar.TabStop = false;
-            this.settingsBar.Text = "DeviceBar";
+            this.DataPercentageAfterTrigger,
+            this.AboutButton});
+            this.mainSettingsBar.Location = new System.Drawing.Point(0, 0);
+            this.mainSettingsBar.Name = "mainSettingsBar";
+            this.mainSettingsBar.Size = new System.Drawing.Size(1462, 37);
+            this.mainSettingsBar.Stretch = true;
+            this.mainSettingsBar.Style = DevComponents.DotNetBar.eDotNetBarStyle.OfficeMobile2014;
+            this.mainSettingsBar.TabIndex = 2;
+            this.mainSettingsBar.TabStop = false;
+            this.mainSettingsBar.Text = "DeviceBar";
             // 
-            // settingsLabel
+            // DeviceLabel
             // 
-            this.settingsLabel.Name = "DeviceLabel";
-            this.settingsLabel.Tag = "DEVICE";
-            this.settingsLabel.Text = "Device:";
+            this.DeviceLabel.Name = "DeviceLabel";
+            this.DeviceLabel.Tag = "DEVICE";
+            this.DeviceLabel.Text = "Device:";
             // 
-            // configItem
+            // DeviceList
             // 
-            this.configItem.ComboWidth = 200;
-            this.configItem.DropDownHeight = 106;
-            this.configItem.DropDownWidth = 300;
-            this.configItem.ItemHeight = 26;
-            this.configItem.Items.AddRange(new object[] {
+            this.DeviceList.ComboWidth = 200;
+            this.DeviceList.DropDownHeight = 106;
+            this.DeviceList.DropDownWidth = 300;
+            this.DeviceList.ItemHeight = 26;
+            this.DeviceList.Items.AddRange(new object[] {
             this.deviceSelectItemA,
             this.deviceSelectItemB});
-            this.configItem.Name = "DeviceList";
-            this.configItem.Text = "Debug";
-            this.configItem.SelectedIndexChanged += new System.EventHandler(this.OnAcquireClicked);
-            this.configItem.Click += new System.EventHandler(this.OnReservedClick);
+            this.DeviceList.Name = "DeviceList";
+            this.DeviceList.Text = "Debug";
+            this.DeviceList.SelectedIndexChanged += new System.EventHandler(this.OnAcquireClicked);
+            this.DeviceList.Click += new System.EventHandler(this.OnReservedClick);
             // 
             // deviceSelectItemA
             // 
@@ -326,42 +326,42 @@ namespace EvteLio
             // 
             this.deviceSelectItemB.Text = "Release";
             // 
-            // addButton
+            // RefreshButton
             // 
-            this.addButton.Image = global::EvteLio.Properties.Resources.RedoDark;
-            this.addButton.Name = "RefreshButton";
-            this.addButton.Visible = false;
-            this.addButton.Click += new System.EventHandler(this.OnOpenConfigClick);
+            this.RefreshButton.Image = global::EvteLio.Properties.Resources.RedoDark;
+            this.RefreshButton.Name = "RefreshButton";
+            this.RefreshButton.Visible = false;
+            this.RefreshButton.Click += new System.EventHandler(this.OnOpenConfigClick);
             // 
-            // countLabel
+            // separator1
             // 
-            this.countLabel.Name = "separator1";
-            this.countLabel.Text = "|";
+            this.separator1.Name = "separator1";
+            this.separator1.Text = "|";
             // 
-            // fileNameLabel
+            // BasePeriodLabel
             // 
-            this.fileNameLabel.Name = "BasePeriodLabel";
-            this.fileNameLabel.Tag = "BASEPERIOD";
-            this.fileNameLabel.Text = "Base period us:";
+            this.BasePeriodLabel.Name = "BasePeriodLabel";
+            this.BasePeriodLabel.Tag = "BASEPERIOD";
+            this.BasePeriodLabel.Text = "Base period us:";
             // 
-            // filePrefixBox
+            // BasePeriod
             // 
-            this.filePrefixBox.Enabled = false;
-            this.filePrefixBox.Name = "BasePeriod";
-            this.filePrefixBox.Text = "0";
-            this.filePrefixBox.WatermarkColor = System.Drawing.SystemColors.GrayText;
+            this.BasePeriod.Enabled = false;
+            this.BasePeriod.Name = "BasePeriod";
+            this.BasePeriod.Text = "0";
+            this.BasePeriod.WatermarkColor = System.Drawing.SystemColors.GrayText;
             // 
-            // filePrefixLabel
+            // MultiplierLabel
             // 
-            this.filePrefixLabel.Name = "MultiplierLabel";
-            this.filePrefixLabel.Text = "X";
+            this.MultiplierLabel.Name = "MultiplierLabel";
+            this.MultiplierLabel.Text = "X";
             // 
-            // basePeriodItem
+            // BasePeriodMultiplier
             // 
-            this.basePeriodItem.DropDownHeight = 106;
-            this.basePeriodItem.Enabled = false;
-            this.basePeriodItem.ItemHeight = 26;
-            this.basePeriodItem.Items.AddRange(new object[] {
+            this.BasePeriodMultiplier.DropDownHeight = 106;
+            this.BasePeriodMultiplier.Enabled = false;
+            this.BasePeriodMultiplier.ItemHeight = 26;
+            this.BasePeriodMultiplier.Items.AddRange(new object[] {
             this.channelOneItem,
             this.channelTwoItem,
             this.channelThreeItem,
@@ -375,8 +375,8 @@ namespace EvteLio
             this.bandwidthItemA,
             this.bandwidthItemB,
             this.bandwidthItemC});
-            this.basePeriodItem.Name = "BasePeriodMultiplier";
-            this.basePeriodItem.Text = "1";
+            this.BasePeriodMultiplier.Name = "BasePeriodMultiplier";
+            this.BasePeriodMultiplier.Text = "1";
             // 
             // channelOneItem
             // 
@@ -430,17 +430,17 @@ namespace EvteLio
             // 
             this.bandwidthItemC.Text = "100";
             // 
-            // sampleRateLabel
+            // DataPercLabel
             // 
-            this.sampleRateLabel.Name = "DataPercLabel";
-            this.sampleRateLabel.Tag = "DATABUFFERPERCENTAGE";
-            this.sampleRateLabel.Text = "Data %";
+            this.DataPercLabel.Name = "DataPercLabel";
+            this.DataPercLabel.Tag = "DATABUFFERPERCENTAGE";
+            this.DataPercLabel.Text = "Data %";
             // 
-            // dataPercentageItem
+            // DataPercentage
             // 
-            this.dataPercentageItem.DropDownHeight = 106;
-            this.dataPercentageItem.ItemHeight = 26;
-            this.dataPercentageItem.Name = "DataPercentage";
+            this.DataPercentage.DropDownHeight = 106;
+            this.DataPercentage.ItemHeight = 26;
+            this.DataPercentage.Name = "DataPercentage";
             // 
             // DataPercentageAfterTriggerLabel
             // 
@@ -448,105 +448,105 @@ namespace EvteLio
             this.DataPercentageAfterTriggerLabel.Tag = "DATAPERCENTAGEAFTERTRIGGER";
             this.DataPercentageAfterTriggerLabel.Text = "Data % after trigger";
             // 
-            // dataPercentageAfterTriggerItem
+            // DataPercentageAfterTrigger
             // 
-            this.dataPercentageAfterTriggerItem.DropDownHeight = 106;
-            this.dataPercentageAfterTriggerItem.ItemHeight = 26;
-            this.dataPercentageAfterTriggerItem.Name = "DataPercentageAfterTrigger";
+            this.DataPercentageAfterTrigger.DropDownHeight = 106;
+            this.DataPercentageAfterTrigger.ItemHeight = 26;
+            this.DataPercentageAfterTrigger.Name = "DataPercentageAfterTrigger";
             // 
-            // removeButton
+            // AboutButton
             // 
-            this.removeButton.Image = global::EvteLio.Properties.Resources.info;
-            this.removeButton.ItemAlignment = DevComponents.DotNetBar.eItemAlignment.Far;
-            this.removeButton.Name = "AboutButton";
-            this.removeButton.Click += new System.EventHandler(this.OnAboutClick);
+            this.AboutButton.Image = global::EvteLio.Properties.Resources.info;
+            this.AboutButton.ItemAlignment = DevComponents.DotNetBar.eItemAlignment.Far;
+            this.AboutButton.Name = "AboutButton";
+            this.AboutButton.Click += new System.EventHandler(this.OnAboutClick);
             // 
-            // channelGrid
+            // channelEnablingGrid
             // 
-            this.channelGrid.BackColor = System.Drawing.Color.White;
-            this.channelGrid.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.channelGrid.FilterExprColors.SysFunction = System.Drawing.Color.DarkRed;
-            this.channelGrid.ForeColor = System.Drawing.Color.Black;
-            this.channelGrid.LicenseKey = "LICENSE-KEY-PLACEHOLDER";
-            this.channelGrid.Location = new System.Drawing.Point(0, 0);
-            this.channelGrid.Name = "channelEnablingGrid";
-            this.channelGrid.PrimaryGrid.Columns.Add(this.timeColumn);
-            this.channelGrid.PrimaryGrid.Columns.Add(this.dateColumn2);
-            this.channelGrid.PrimaryGrid.Columns.Add(this.valueColumn);
-            this.channelGrid.PrimaryGrid.Columns.Add(this.nameColumn);
-            this.channelGrid.PrimaryGrid.ShowRowHeaders = false;
-            this.channelGrid.Size = new System.Drawing.Size(198, 487);
-            this.channelGrid.TabIndex = 0;
+            this.channelEnablingGrid.BackColor = System.Drawing.Color.White;
+            this.channelEnablingGrid.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.channelEnablingGrid.FilterExprColors.SysFunction = System.Drawing.Color.DarkRed;
+            this.channelEnablingGrid.ForeColor = System.Drawing.Color.Black;
+            this.channelEnablingGrid.LicenseKey = "LICENSE-KEY-PLACEHOLDER";
+            this.channelEnablingGrid.Location = new System.Drawing.Point(0, 0);
+            this.channelEnablingGrid.Name = "channelEnablingGrid";
+            this.channelEnablingGrid.PrimaryGrid.Columns.Add(this.EnabledChannelColumn);
+            this.channelEnablingGrid.PrimaryGrid.Columns.Add(this.ChannelDisplayNameColumn);
+            this.channelEnablingGrid.PrimaryGrid.Columns.Add(this.ChannelNameColumn);
+            this.channelEnablingGrid.PrimaryGrid.Columns.Add(this.AutoScaleColumn);
+            this.channelEnablingGrid.PrimaryGrid.ShowRowHeaders = false;
+            this.channelEnablingGrid.Size = new System.Drawing.Size(198, 487);
+            this.channelEnablingGrid.TabIndex = 0;
             // 
-            // timeColumn
+            // EnabledChannelColumn
             // 
-            this.timeColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.Fill;
-            this.timeColumn.EditorType = typeof(DevComponents.DotNetBar.SuperGrid.GridCheckBoxXEditControl);
-            this.timeColumn.HeaderText = "Enabled";
-            this.timeColumn.Name = "EnabledChannel";
+            this.EnabledChannelColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.Fill;
+            this.EnabledChannelColumn.EditorType = typeof(DevComponents.DotNetBar.SuperGrid.GridCheckBoxXEditControl);
+            this.EnabledChannelColumn.HeaderText = "Enabled";
+            this.EnabledChannelColumn.Name = "EnabledChannel";
             // 
-            // dateColumn2
+            // ChannelDisplayNameColumn
             // 
-            this.dateColumn2.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.ColumnHeader;
-            this.dateColumn2.HeaderText = "Display name";
-            this.dateColumn2.Name = "ChannelDisplayName";
+            this.ChannelDisplayNameColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.ColumnHeader;
+            this.ChannelDisplayNameColumn.HeaderText = "Display name";
+            this.ChannelDisplayNameColumn.Name = "ChannelDisplayName";
             // 
-            // valueColumn
+            // ChannelNameColumn
             // 
-            this.valueColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.ColumnHeader;
-            this.valueColumn.HeaderText = "Factory name";
-            this.valueColumn.Name = "ChannelName";
+            this.ChannelNameColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.ColumnHeader;
+            this.ChannelNameColumn.HeaderText = "Factory name";
+            this.ChannelNameColumn.Name = "ChannelName";
             // 
-            // nameColumn
+            // AutoScaleColumn
             // 
-            this.nameColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.Fill;
-            this.nameColumn.EditorType = typeof(DevComponents.DotNetBar.SuperGrid.GridCheckBoxXEditControl);
-            this.nameColumn.Name = "AutoScale";
+            this.AutoScaleColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.Fill;
+            this.AutoScaleColumn.EditorType = typeof(DevComponents.DotNetBar.SuperGrid.GridCheckBoxXEditControl);
+            this.AutoScaleColumn.Name = "AutoScale";
             // 
-            // toolBar
+            // activationBar
             // 
-            this.toolBar.AccessibleDescription = "DotNetBar Bar (activationBar)";
-            this.toolBar.AccessibleName = "DotNetBar Bar";
-            this.toolBar.AccessibleRole = System.Windows.Forms.AccessibleRole.ToolBar;
-            this.toolBar.CanAutoHide = false;
-            this.toolBar.CanCustomize = false;
-            this.toolBar.CanDockBottom = false;
-            this.toolBar.CanDockLeft = false;
-            this.toolBar.CanDockRight = false;
-            this.toolBar.CanDockTab = false;
-            this.toolBar.CanDockTop = false;
-            this.toolBar.CanMaximizeFloating = false;
-            this.toolBar.CanMove = false;
-            this.toolBar.CanReorderTabs = false;
-            this.toolBar.CanUndock = false;
-            this.toolBar.Dock = System.Windows.Forms.DockStyle.Top;
-            this.toolBar.DockLine = 1;
-            this.toolBar.DoubleClickBehavior = DevComponents.DotNetBar.eDoubleClickBarBehavior.None;
-            this.toolBar.Font = new System.Drawing.Font("Segoe UI", 9F);
-            this.toolBar.ForeColor = System.Drawing.Color.Black;
-            this.toolBar.IsMaximized = false;
-            this.toolBar.Items.AddRange(new DevComponents.DotNetBar.BaseItem[] {
+            this.activationBar.AccessibleDescription = "DotNetBar Bar (activationBar)";
+            this.activationBar.AccessibleName = "DotNetBar Bar";
+            this.activationBar.AccessibleRole = System.Windows.Forms.AccessibleRole.ToolBar;
+            this.activationBar.CanAutoHide = false;
+            this.activationBar.CanCustomize = false;
+            this.activationBar.CanDockBottom = false;
+            this.activationBar.CanDockLeft = false;
+            this.activationBar.CanDockRight = false;
+            this.activationBar.CanDockTab = false;
+            this.activationBar.CanDockTop = false;
+            this.activationBar.CanMaximizeFloating = false;
+            this.activationBar.CanMove = false;
+            this.activationBar.CanReorderTabs = false;
+            this.activationBar.CanUndock = false;
+            this.activationBar.Dock = System.Windows.Forms.DockStyle.Top;
+            this.activationBar.DockLine = 1;
+            this.activationBar.DoubleClickBehavior = DevComponents.DotNetBar.eDoubleClickBarBehavior.None;
+            this.activationBar.Font = new System.Drawing.Font("Segoe UI", 9F);
+            this.activationBar.ForeColor = System.Drawing.Color.Black;
+            this.activationBar.IsMaximized = false;
+            this.activationBar.Items.AddRange(new DevComponents.DotNetBar.BaseItem[] {
             this.TriggerTypeLabel,
-            this.channelCountItem,
-            this.unitLabel,
-            this.sideItem,
-            this.zoomLabel,
-            this.noteTextItem,
-            this.cancelButton,
-            this.connectButton,
-            this.startStopButton,
-            this.countLabel2,
-            this.statusLabelB,
-            this.progressLabel,
-            this.progressItem,
-            this.spinnerB});
-            this.toolBar.Location = new System.Drawing.Point(0, 37);
-            this.toolBar.Name = "activationBar";
-            this.toolBar.Size = new System.Drawing.Size(1462, 45);
-            this.toolBar.Stretch = true;
-            this.toolBar.Style = DevComponents.DotNetBar.eDotNetBarStyle.OfficeMobile2014;
-            this.toolBar.TabIndex = 4;
-            this.toolBar.TabStop = false;
+            this.TriggerType,
+            this.TriggerChannelNameLabel,
+            this.TriggerChannelNameList,
+            this.TriggerVariableValueLabel,
+            this.TriggerChannelValue,
+            this.ReloadDataButton,
+            this.SingleRunButton,
+            this.StartStopButton,
+            this.labelCounter,
+            this.labelPeriod,
+            this.InfoMessage,
+            this.downloadingProgressCircle,
+            this.showingProgressCircle});
+            this.activationBar.Location = new System.Drawing.Point(0, 37);
+            this.activationBar.Name = "activationBar";
+            this.activationBar.Size = new System.Drawing.Size(1462, 45);
+            this.activationBar.Stretch = true;
+            this.activationBar.Style = DevComponents.DotNetBar.eDotNetBarStyle.OfficeMobile2014;
+            this.activationBar.TabIndex = 4;
+            this.activationBar.TabStop = false;
             // 
             // TriggerTypeLabel
             // 
@@ -554,17 +554,17 @@ namespace EvteLio
             this.TriggerTypeLabel.Tag = "TRIGGERTYPE";
             this.TriggerTypeLabel.Text = "Trigger type:";
             // 
-            // channelCountItem
+            // TriggerType
             // 
-            this.channelCountItem.ComboWidth = 150;
-            this.channelCountItem.DropDownHeight = 150;
-            this.channelCountItem.ItemHeight = 26;
-            this.channelCountItem.Items.AddRange(new object[] {
+            this.TriggerType.ComboWidth = 150;
+            this.TriggerType.DropDownHeight = 150;
+            this.TriggerType.ItemHeight = 26;
+            this.TriggerType.Items.AddRange(new object[] {
             this.unitItemA,
             this.unitItemB,
             this.unitItemC});
-            this.channelCountItem.Name = "TriggerType";
-            this.channelCountItem.Text = "1";
+            this.TriggerType.Name = "TriggerType";
+            this.TriggerType.Text = "1";
             // 
             // unitItemA
             // 
@@ -578,656 +578,656 @@ namespace EvteLio
             // 
             this.unitItemC.Text = "Falling edge";
             // 
-            // unitLabel
+            // TriggerChannelNameLabel
             // 
-            this.unitLabel.Name = "TriggerChannelNameLabel";
-            this.unitLabel.Text = "Trigger:";
+            this.TriggerChannelNameLabel.Name = "TriggerChannelNameLabel";
+            this.TriggerChannelNameLabel.Text = "Trigger:";
             // 
-            // sideItem
+            // TriggerChannelNameList
             // 
-            this.sideItem.ComboWidth = 300;
-            this.sideItem.DropDownHeight = 106;
-            this.sideItem.DropDownWidth = 300;
-            this.sideItem.ItemHeight = 26;
-            this.sideItem.Name = "TriggerChannelNameList";
+            this.TriggerChannelNameList.ComboWidth = 300;
+            this.TriggerChannelNameList.DropDownHeight = 106;
+            this.TriggerChannelNameList.DropDownWidth = 300;
+            this.TriggerChannelNameList.ItemHeight = 26;
+            this.TriggerChannelNameList.Name = "TriggerChannelNameList";
             // 
-            // zoomLabel
+            // TriggerVariableValueLabel
             // 
-            this.zoomLabel.Name = "TriggerVariableValueLabel";
-            this.zoomLabel.Tag = "TRIGGERCHANNELREFERENCEVALUE";
-            this.zoomLabel.Text = "Value:";
+            this.TriggerVariableValueLabel.Name = "TriggerVariableValueLabel";
+            this.TriggerVariableValueLabel.Tag = "TRIGGERCHANNELREFERENCEVALUE";
+            this.TriggerVariableValueLabel.Text = "Value:";
             // 
-            // noteTextItem
+            // TriggerChannelValue
             // 
-            this.noteTextItem.Name = "TriggerChannelValue";
-            this.noteTextItem.WatermarkColor = System.Drawing.SystemColors.GrayText;
+            this.TriggerChannelValue.Name = "TriggerChannelValue";
+            this.TriggerChannelValue.WatermarkColor = System.Drawing.SystemColors.GrayText;
             // 
-            // cancelButton
+            // ReloadDataButton
             // 
-            this.cancelButton.Image = global::EvteLio.Properties.Resources.reload;
-            this.cancelButton.ImageFixedSize = new System.Drawing.Size(24, 24);
-            this.cancelButton.ItemAlignment = DevComponents.DotNetBar.eItemAlignment.Center;
-            this.cancelButton.Name = "ReloadDataButton";
-            this.cancelButton.Tag = "RELOADDATA";
-            this.cancelButton.Click += new System.EventHandler(this.OnStartClick);
+            this.ReloadDataButton.Image = global::EvteLio.Properties.Resources.reload;
+            this.ReloadDataButton.ImageFixedSize = new System.Drawing.Size(24, 24);
+            this.ReloadDataButton.ItemAlignment = DevComponents.DotNetBar.eItemAlignment.Center;
+            this.ReloadDataButton.Name = "ReloadDataButton";
+            this.ReloadDataButton.Tag = "RELOADDATA";
+            this.ReloadDataButton.Click += new System.EventHandler(this.OnStartClick);
             // 
-            // connectButton
+            // SingleRunButton
             // 
-            this.connectButton.Name = "SingleRunButton";
-            this.connectButton.Tag = "SINGLERUN";
-            this.connectButton.Text = "sr";
-            this.connectButton.Click += new System.EventHandler(this.SingleRunButton_Click);
+            this.SingleRunButton.Name = "SingleRunButton";
+            this.SingleRunButton.Tag = "SINGLERUN";
+            this.SingleRunButton.Text = "sr";
+            this.SingleRunButton.Click += new System.EventHandler(this.SingleRunButton_Click);
             // 
-            // startStopButton
+            // StartStopButton
             // 
-            this.startStopButton.BeginGroup = true;
-            this.startStopButton.ButtonStyle = DevComponents.DotNetBar.eButtonStyle.ImageAndText;
-            this.startStopButton.Enabled = false;
-            this.startStopButton.Name = "StartStopButton";
-            this.startStopButton.Symbol = "\uF04B";
-            this.startStopButton.Tag = "STARTSTOP";
-            this.startStopButton.Click += new System.EventHandler(this.OnStartAcquisitionClicked);
+            this.StartStopButton.BeginGroup = true;
+            this.StartStopButton.ButtonStyle = DevComponents.DotNetBar.eButtonStyle.ImageAndText;
+            this.StartStopButton.Enabled = false;
+            this.StartStopButton.Name = "StartStopButton";
+            this.StartStopButton.Symbol = "\uF04B";
+            this.StartStopButton.Tag = "STARTSTOP";
+            this.StartStopButton.Click += new System.EventHandler(this.OnStartAcquisitionClicked);
             // 
-            // countLabel2
+            // labelCounter
             // 
-            this.countLabel2.Name = "labelCounter";
-            this.countLabel2.Text = "0";
-            this.countLabel2.Visible = false;
+            this.labelCounter.Name = "labelCounter";
+            this.labelCounter.Text = "0";
+            this.labelCounter.Visible = false;
             // 
-            // statusLabelB
+            // labelPeriod
             // 
-            this.statusLabelB.Name = "labelPeriod";
-            this.statusLabelB.Text = "0s";
-            this.statusLabelB.Visible = false;
+            this.labelPeriod.Name = "labelPeriod";
+            this.labelPeriod.Text = "0s";
+            this.labelPeriod.Visible = false;
             // 
-            // progressLabel
+            // InfoMessage
             // 
-            this.progressLabel.Name = "InfoMessage";
-            this.progressLabel.Text = "IM";
-            this.progressLabel.Visible = false;
+            this.InfoMessage.Name = "InfoMessage";
+            this.InfoMessage.Text = "IM";
+            this.InfoMessage.Visible = false;
             // 
-            // progressItem
+            // downloadingProgressCircle
             // 
-            this.progressItem.AnimationSpeed = 1;
-            this.progressItem.ItemAlignment = DevComponents.DotNetBar.eItemAlignment.Far;
-            this.progressItem.Name = "downloadingProgressCircle";
-            this.progressItem.PieBorderDark = System.Drawing.Color.LightGray;
-            this.progressItem.ProgressBarType = DevComponents.DotNetBar.eCircularProgressType.Ring;
-            this.progressItem.ProgressColor = System.Drawing.Color.OrangeRed;
-            this.progressItem.Visible = false;
+            this.downloadingProgressCircle.AnimationSpeed = 1;
+            this.downloadingProgressCircle.ItemAlignment = DevComponents.DotNetBar.eItemAlignment.Far;
+            this.downloadingProgressCircle.Name = "downloadingProgressCircle";
+            this.downloadingProgressCircle.PieBorderDark = System.Drawing.Color.LightGray;
+            this.downloadingProgressCircle.ProgressBarType = DevComponents.DotNetBar.eCircularProgressType.Ring;
+            this.downloadingProgressCircle.ProgressColor = System.Drawing.Color.OrangeRed;
+            this.downloadingProgressCircle.Visible = false;
             // 
-            // spinnerB
+            // showingProgressCircle
             // 
-            this.spinnerB.AnimationSpeed = 1;
-            this.spinnerB.Name = "showingProgressCircle";
-            this.spinnerB.ProgressBarType = DevComponents.DotNetBar.eCircularProgressType.Ring;
-            this.spinnerB.ProgressColor = System.Drawing.Color.LightSeaGreen;
-            this.spinnerB.Visible = false;
+            this.showingProgressCircle.AnimationSpeed = 1;
+            this.showingProgressCircle.Name = "showingProgressCircle";
+            this.showingProgressCircle.ProgressBarType = DevComponents.DotNetBar.eCircularProgressType.Ring;
+            this.showingProgressCircle.ProgressColor = System.Drawing.Color.LightSeaGreen;
+            this.showingProgressCircle.Visible = false;
             // 
             // gridPanel
             // 
-            this.gridPanel.Controls.Add(this.resultsSplitter);
+            this.gridPanel.Controls.Add(this.ChannelList_History_Splitter);
             this.gridPanel.Dock = System.Windows.Forms.DockStyle.Left;
             this.gridPanel.Location = new System.Drawing.Point(0, 82);
             this.gridPanel.Name = "gridPanel";
             this.gridPanel.Size = new System.Drawing.Size(198, 767);
             this.gridPanel.TabIndex = 5;
             // 
-            // resultsSplitter
+            // ChannelList_History_Splitter
             // 
-            this.resultsSplitter.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.resultsSplitter.Location = new System.Drawing.Point(0, 0);
-            this.resultsSplitter.Name = "ChannelList_History_Splitter";
-            this.resultsSplitter.Orientation = System.Windows.Forms.Orientation.Horizontal;
+            this.ChannelList_History_Splitter.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.ChannelList_History_Splitter.Location = new System.Drawing.Point(0, 0);
+            this.ChannelList_History_Splitter.Name = "ChannelList_History_Splitter";
+            this.ChannelList_History_Splitter.Orientation = System.Windows.Forms.Orientation.Horizontal;
             // 
-            // resultsSplitter.Panel1
+            // ChannelList_History_Splitter.Panel1
             // 
-            this.resultsSplitter.Panel1.Controls.Add(this.channelGrid);
+            this.ChannelList_History_Splitter.Panel1.Controls.Add(this.channelEnablingGrid);
             // 
-            // resultsSplitter.Panel2
+            // ChannelList_History_Splitter.Panel2
             // 
-            this.resultsSplitter.Panel2.Controls.Add(this.footerLayout);
-            this.resultsSplitter.Size = new System.Drawing.Size(198, 767);
-            this.resultsSplitter.SplitterDistance = 487;
-            this.resultsSplitter.TabIndex = 1;
+            this.ChannelList_History_Splitter.Panel2.Controls.Add(this.historyLayout);
+            this.ChannelList_History_Splitter.Size = new System.Drawing.Size(198, 767);
+            this.ChannelList_History_Splitter.SplitterDistance = 487;
+            this.ChannelList_History_Splitter.TabIndex = 1;
             // 
-            // footerLayout
+            // historyLayout
             // 
-            this.footerLayout.ColumnCount = 1;
-            this.footerLayout.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
-            this.footerLayout.Controls.Add(this.actionBar, 0, 0);
-            this.footerLayout.Controls.Add(this.fileGrid, 0, 1);
-            this.footerLayout.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.footerLayout.Location = new System.Drawing.Point(0, 0);
-            this.footerLayout.Name = "historyLayout";
-            this.footerLayout.RowCount = 2;
-            this.footerLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 34F));
-            this.footerLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
-            this.footerLayout.Size = new System.Drawing.Size(198, 276);
-            this.footerLayout.TabIndex = 3;
+            this.historyLayout.ColumnCount = 1;
+            this.historyLayout.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.historyLayout.Controls.Add(this.HistoryBar, 0, 0);
+            this.historyLayout.Controls.Add(this.history, 0, 1);
+            this.historyLayout.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.historyLayout.Location = new System.Drawing.Point(0, 0);
+            this.historyLayout.Name = "historyLayout";
+            this.historyLayout.RowCount = 2;
+            this.historyLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 34F));
+            this.historyLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.historyLayout.Size = new System.Drawing.Size(198, 276);
+            this.historyLayout.TabIndex = 3;
             // 
-            // actionBar
+            // HistoryBar
             // 
-            this.actionBar.AntiAlias = true;
-            this.actionBar.CanAutoHide = false;
-            this.actionBar.CanCustomize = false;
-            this.actionBar.CanDockBottom = false;
-            this.actionBar.CanDockLeft = false;
-            this.actionBar.CanDockRight = false;
-            this.actionBar.CanDockTab = false;
-            this.actionBar.CanDockTop = false;
-            this.actionBar.CanMaximizeFloating = false;
-            this.actionBar.CanMove = false;
-            this.actionBar.CanReorderTabs = false;
-            this.actionBar.CanUndock = false;
-            this.actionBar.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.actionBar.DockSide = DevComponents.DotNetBar.eDockSide.Document;
-            this.actionBar.DoubleClickBehavior = DevComponents.DotNetBar.eDoubleClickBarBehavior.None;
-            this.actionBar.Font = new System.Drawing.Font("Segoe UI", 9F);
-            this.actionBar.IsMaximized = false;
-            this.actionBar.Items.AddRange(new DevComponents.DotNetBar.BaseItem[] {
-            this.clearHistoryItem,
-            this.deviceLabel,
-            this.timeLabel,
-            this.filePrefixItem});
-            this.actionBar.Location = new System.Drawing.Point(3, 3);
-            this.actionBar.Name = "HistoryBar";
-            this.actionBar.Size = new System.Drawing.Size(192, 33);
-            this.actionBar.Stretch = true;
-            this.actionBar.Style = DevComponents.DotNetBar.eDotNetBarStyle.OfficeMobile2014;
-            this.actionBar.TabIndex = 2;
-            this.actionBar.TabStop = false;
-            this.actionBar.Text = "HistoryBar";
+            this.HistoryBar.AntiAlias = true;
+            this.HistoryBar.CanAutoHide = false;
+            this.HistoryBar.CanCustomize = false;
+            this.HistoryBar.CanDockBottom = false;
+            this.HistoryBar.CanDockLeft = false;
+            this.HistoryBar.CanDockRight = false;
+            this.HistoryBar.CanDockTab = false;
+            this.HistoryBar.CanDockTop = false;
+            this.HistoryBar.CanMaximizeFloating = false;
+            this.HistoryBar.CanMove = false;
+            this.HistoryBar.CanReorderTabs = false;
+            this.HistoryBar.CanUndock = false;
+            this.HistoryBar.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.HistoryBar.DockSide = DevComponents.DotNetBar.eDockSide.Document;
+            this.HistoryBar.DoubleClickBehavior = DevComponents.DotNetBar.eDoubleClickBarBehavior.None;
+            this.HistoryBar.Font = new System.Drawing.Font("Segoe UI", 9F);
+            this.HistoryBar.IsMaximized = false;
+            this.HistoryBar.Items.AddRange(new DevComponents.DotNetBar.BaseItem[] {
+            this.ExportItem,
+            this.separatorP,
+            this.FilePrefixLabel,
+            this.PrefixBox});
+            this.HistoryBar.Location = new System.Drawing.Point(3, 3);
+            this.HistoryBar.Name = "HistoryBar";
+            this.HistoryBar.Size = new System.Drawing.Size(192, 33);
+            this.HistoryBar.Stretch = true;
+            this.HistoryBar.Style = DevComponents.DotNetBar.eDotNetBarStyle.OfficeMobile2014;
+            this.HistoryBar.TabIndex = 2;
+            this.HistoryBar.TabStop = false;
+            this.HistoryBar.Text = "HistoryBar";
             // 
-            // clearHistoryItem
+            // ExportItem
             // 
-            this.clearHistoryItem.Name = "ExportItem";
-            this.clearHistoryItem.SubItems.AddRange(new DevComponents.DotNetBar.BaseItem[] {
-            this.stopButton,
-            this.clearButton});
-            this.clearHistoryItem.Tag = "EXPORTALL";
-            this.clearHistoryItem.Text = "ex";
+            this.ExportItem.Name = "ExportItem";
+            this.ExportItem.SubItems.AddRange(new DevComponents.DotNetBar.BaseItem[] {
+            this.ExportMDF,
+            this.ExportCSV});
+            this.ExportItem.Tag = "EXPORTALL";
+            this.ExportItem.Text = "ex";
             // 
-            // stopButton
+            // ExportMDF
             // 
-            this.stopButton.Name = "ExportMDF";
-            this.stopButton.Tag = "EXPORTALLMDF";
-            this.stopButton.Text = "mdf";
-            this.stopButton.Click += new System.EventHandler(this.OnBrowseMdfClick);
+            this.ExportMDF.Name = "ExportMDF";
+            this.ExportMDF.Tag = "EXPORTALLMDF";
+            this.ExportMDF.Text = "mdf";
+            this.ExportMDF.Click += new System.EventHandler(this.OnBrowseMdfClick);
             // 
-            // clearButton
+            // ExportCSV
             // 
-            this.clearButton.Name = "ExportCSV";
-            this.clearButton.Tag = "EXPORTALLCSV";
-            this.clearButton.Text = "csv";
-            this.clearButton.Click += new System.EventHandler(this.OnBrowseCsvClick);
+            this.ExportCSV.Name = "ExportCSV";
+            this.ExportCSV.Tag = "EXPORTALLCSV";
+            this.ExportCSV.Text = "csv";
+            this.ExportCSV.Click += new System.EventHandler(this.OnBrowseCsvClick);
             // 
-            // deviceLabel
+            // separatorP
             // 
-            this.deviceLabel.Name = "separatorP";
-            this.deviceLabel.Text = "|";
+            this.separatorP.Name = "separatorP";
+            this.separatorP.Text = "|";
             // 
-            // timeLabel
+            // FilePrefixLabel
             // 
-            this.timeLabel.Name = "FilePrefixLabel";
-            this.timeLabel.Tag = "FilePrefixLabel";
-            this.timeLabel.Text = "prefix:";
+            this.FilePrefixLabel.Name = "FilePrefixLabel";
+            this.FilePrefixLabel.Tag = "FilePrefixLabel";
+            this.FilePrefixLabel.Text = "prefix:";
             // 
-            // filePrefixItem
+            // PrefixBox
             // 
-            this.filePrefixItem.Name = "PrefixBox";
-            this.filePrefixItem.Stretch = true;
-            this.filePrefixItem.WatermarkColor = System.Drawing.SystemColors.GrayText;
-            this.filePrefixItem.TextChanged += new System.EventHandler(this.OnFilePrefixChanged);
+            this.PrefixBox.Name = "PrefixBox";
+            this.PrefixBox.Stretch = true;
+            this.PrefixBox.WatermarkColor = System.Drawing.SystemColors.GrayText;
+            this.PrefixBox.TextChanged += new System.EventHandler(this.OnFilePrefixChanged);
             // 
-            // fileGrid
+            // history
             // 
-            this.fileGrid.Anchor = ((System.Windows.Forms.AnchorStyles)((((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Bottom) 
+            this.history.Anchor = ((System.Windows.Forms.AnchorStyles)((((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Bottom) 
             | System.Windows.Forms.AnchorStyles.Left) 
             | System.Windows.Forms.AnchorStyles.Right)));
-            this.fileGrid.BackColor = System.Drawing.Color.White;
-            this.fileGrid.FilterExprColors.SysFunction = System.Drawing.Color.DarkRed;
-            this.fileGrid.ForeColor = System.Drawing.Color.Black;
-            this.fileGrid.LicenseKey = "LICENSE-KEY-PLACEHOLDER";
-            this.fileGrid.Location = new System.Drawing.Point(3, 37);
-            this.fileGrid.Name = "history";
-            this.fileGrid.PrimaryGrid.Columns.Add(this.firstColumn);
-            this.fileGrid.PrimaryGrid.Columns.Add(this.dateColumn);
-            this.fileGrid.PrimaryGrid.Columns.Add(this.thirdColumn);
-            this.fileGrid.PrimaryGrid.SelectionGranularity = DevComponents.DotNetBar.SuperGrid.SelectionGranularity.RowWithCellHighlight;
-            this.fileGrid.PrimaryGrid.ShowRowHeaders = false;
-            this.fileGrid.Size = new System.Drawing.Size(192, 236);
-            this.fileGrid.TabIndex = 1;
-            this.fileGrid.CellDoubleClick += new System.EventHandler<DevComponents.DotNetBar.SuperGrid.GridCellDoubleClickEventArgs>(this.OnHistoryDoubleClick);
-            this.fileGrid.SelectionChanged += new System.EventHandler<DevComponents.DotNetBar.SuperGrid.GridEventArgs>(this.OnHistorySelectionChanged);
-            this.fileGrid.KeyDown += new System.Windows.Forms.KeyEventHandler(this.OnHistoryKeyDown);
+            this.history.BackColor = System.Drawing.Color.White;
+            this.history.FilterExprColors.SysFunction = System.Drawing.Color.DarkRed;
+            this.history.ForeColor = System.Drawing.Color.Black;
+            this.history.LicenseKey = "LICENSE-KEY-PLACEHOLDER";
+            this.history.Location = new System.Drawing.Point(3, 37);
+            this.history.Name = "history";
+            this.history.PrimaryGrid.Columns.Add(this.IndexColumn);
+            this.history.PrimaryGrid.Columns.Add(this.DateAndTimeColumn);
+            this.history.PrimaryGrid.Columns.Add(this.ChartColumn);
+            this.history.PrimaryGrid.SelectionGranularity = DevComponents.DotNetBar.SuperGrid.SelectionGranularity.RowWithCellHighlight;
+            this.history.PrimaryGrid.ShowRowHeaders = false;
+            this.history.Size = new System.Drawing.Size(192, 236);
+            this.history.TabIndex = 1;
+            this.history.CellDoubleClick += new System.EventHandler<DevComponents.DotNetBar.SuperGrid.GridCellDoubleClickEventArgs>(this.OnHistoryDoubleClick);
+            this.history.SelectionChanged += new System.EventHandler<DevComponents.DotNetBar.SuperGrid.GridEventArgs>(this.OnHistorySelectionChanged);
+            this.history.KeyDown += new System.Windows.Forms.KeyEventHandler(this.OnHistoryKeyDown);
             // 
-            // firstColumn
+            // IndexColumn
             // 
-            this.firstColumn.AllowEdit = false;
-            this.firstColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.Fill;
-            this.firstColumn.Name = "Index";
+            this.IndexColumn.AllowEdit = false;
+            this.IndexColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.Fill;
+            this.IndexColumn.Name = "Index";
             // 
-            // dateColumn
+            // DateAndTimeColumn
             // 
-            this.dateColumn.AllowEdit = false;
-            this.dateColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.Fill;
-            this.dateColumn.HeaderText = "Date and time";
-            this.dateColumn.Name = "DateAndTime";
+            this.DateAndTimeColumn.AllowEdit = false;
+            this.DateAndTimeColumn.AutoSizeMode = DevComponents.DotNetBar.SuperGrid.ColumnAutoSizeMode.Fill;
+            this.DateAndTimeColumn.HeaderText = "Date and time";
+            this.DateAndTimeColumn.Name = "DateAndTime";
             // 
-            // thirdColumn
+            // ChartColumn
             // 
-            this.thirdColumn.AllowEdit = false;
-            this.thirdColumn.EditorType = typeof(DevComponents.DotNetBar.SuperGrid.GridImageEditControl);
-            this.thirdColumn.Name = "Chart";
-            this.thirdColumn.Visible = false;
+            this.ChartColumn.AllowEdit = false;
+            this.ChartColumn.EditorType = typeof(DevComponents.DotNetBar.SuperGrid.GridImageEditControl);
+            this.ChartColumn.Name = "Chart";
+            this.ChartColumn.Visible = false;
             // 
-            // gridSplitter
+            // gridAndChartExpandableSplitter
             // 
-            this.gridSplitter.BackColor2 = System.Drawing.Color.FromArgb(((int)(((byte)(101)))), ((int)(((byte)(147)))), ((int)(((byte)(207)))));
-            this.gridSplitter.BackColor2SchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
-            this.gridSplitter.BackColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBackground;
-            this.gridSplitter.ExpandableControl = this.gridPanel;
-            this.gridSplitter.ExpandFillColor = System.Drawing.Color.FromArgb(((int)(((byte)(101)))), ((int)(((byte)(147)))), ((int)(((byte)(207)))));
-            this.gridSplitter.ExpandFillColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
-            this.gridSplitter.ExpandLineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
-            this.gridSplitter.ExpandLineColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemText;
-            this.gridSplitter.GripDarkColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
-            this.gridSplitter.GripDarkColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemText;
-            this.gridSplitter.GripLightColor = System.Drawing.Color.FromArgb(((int)(((byte)(227)))), ((int)(((byte)(239)))), ((int)(((byte)(255)))));
-            this.gridSplitter.GripLightColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.BarBackground;
-            this.gridSplitter.HotBackColor = System.Drawing.Color.FromArgb(((int)(((byte)(252)))), ((int)(((byte)(151)))), ((int)(((byte)(61)))));
-            this.gridSplitter.HotBackColor2 = System.Drawing.Color.FromArgb(((int)(((byte)(255)))), ((int)(((byte)(184)))), ((int)(((byte)(94)))));
-            this.gridSplitter.HotBackColor2SchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemPressedBackground2;
-            this.gridSplitter.HotBackColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemPressedBackground;
-            this.gridSplitter.HotExpandFillColor = System.Drawing.Color.FromArgb(((int)(((byte)(101)))), ((int)(((byte)(147)))), ((int)(((byte)(207)))));
-            this.gridSplitter.HotExpandFillColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
-            this.gridSplitter.HotExpandLineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
-            this.gridSplitter.HotExpandLineColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemText;
-            this.gridSplitter.HotGripDarkColor = System.Drawing.Color.FromArgb(((int)(((byte)(101)))), ((int)(((byte)(147)))), ((int)(((byte)(207)))));
-            this.gridSplitter.HotGripDarkColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
-            this.gridSplitter.HotGripLightColor = System.Drawing.Color.FromArgb(((int)(((byte)(227)))), ((int)(((byte)(239)))), ((int)(((byte)(255)))));
-            this.gridSplitter.HotGripLightColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.BarBackground;
-            this.gridSplitter.Location = new System.Drawing.Point(198, 82);
-            this.gridSplitter.Name = "gridAndChartExpandableSplitter";
-            this.gridSplitter.Size = new System.Drawing.Size(6, 767);
-            this.gridSplitter.Style = DevComponents.DotNetBar.eSplitterStyle.Office2007;
-            this.gridSplitter.TabIndex = 6;
-            this.gridSplitter.TabStop = false;
+            this.gridAndChartExpandableSplitter.BackColor2 = System.Drawing.Color.FromArgb(((int)(((byte)(101)))), ((int)(((byte)(147)))), ((int)(((byte)(207)))));
+            this.gridAndChartExpandableSplitter.BackColor2SchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
+            this.gridAndChartExpandableSplitter.BackColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBackground;
+            this.gridAndChartExpandableSplitter.ExpandableControl = this.gridPanel;
+            this.gridAndChartExpandableSplitter.ExpandFillColor = System.Drawing.Color.FromArgb(((int)(((byte)(101)))), ((int)(((byte)(147)))), ((int)(((byte)(207)))));
+            this.gridAndChartExpandableSplitter.ExpandFillColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
+            this.gridAndChartExpandableSplitter.ExpandLineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
+            this.gridAndChartExpandableSplitter.ExpandLineColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemText;
+            this.gridAndChartExpandableSplitter.GripDarkColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
+            this.gridAndChartExpandableSplitter.GripDarkColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemText;
+            this.gridAndChartExpandableSplitter.GripLightColor = System.Drawing.Color.FromArgb(((int)(((byte)(227)))), ((int)(((byte)(239)))), ((int)(((byte)(255)))));
+            this.gridAndChartExpandableSplitter.GripLightColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.BarBackground;
+            this.gridAndChartExpandableSplitter.HotBackColor = System.Drawing.Color.FromArgb(((int)(((byte)(252)))), ((int)(((byte)(151)))), ((int)(((byte)(61)))));
+            this.gridAndChartExpandableSplitter.HotBackColor2 = System.Drawing.Color.FromArgb(((int)(((byte)(255)))), ((int)(((byte)(184)))), ((int)(((byte)(94)))));
+            this.gridAndChartExpandableSplitter.HotBackColor2SchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemPressedBackground2;
+            this.gridAndChartExpandableSplitter.HotBackColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemPressedBackground;
+            this.gridAndChartExpandableSplitter.HotExpandFillColor = System.Drawing.Color.FromArgb(((int)(((byte)(101)))), ((int)(((byte)(147)))), ((int)(((byte)(207)))));
+            this.gridAndChartExpandableSplitter.HotExpandFillColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
+            this.gridAndChartExpandableSplitter.HotExpandLineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
+            this.gridAndChartExpandableSplitter.HotExpandLineColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.ItemText;
+            this.gridAndChartExpandableSplitter.HotGripDarkColor = System.Drawing.Color.FromArgb(((int)(((byte)(101)))), ((int)(((byte)(147)))), ((int)(((byte)(207)))));
+            this.gridAndChartExpandableSplitter.HotGripDarkColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
+            this.gridAndChartExpandableSplitter.HotGripLightColor = System.Drawing.Color.FromArgb(((int)(((byte)(227)))), ((int)(((byte)(239)))), ((int)(((byte)(255)))));
+            this.gridAndChartExpandableSplitter.HotGripLightColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.BarBackground;
+            this.gridAndChartExpandableSplitter.Location = new System.Drawing.Point(198, 82);
+            this.gridAndChartExpandableSplitter.Name = "gridAndChartExpandableSplitter";
+            this.gridAndChartExpandableSplitter.Size = new System.Drawing.Size(6, 767);
+            this.gridAndChartExpandableSplitter.Style = DevComponents.DotNetBar.eSplitterStyle.Office2007;
+            this.gridAndChartExpandableSplitter.TabIndex = 6;
+            this.gridAndChartExpandableSplitter.TabStop = false;
             // 
             // chartPanel
             // 
-            this.chartPanel.Controls.Add(this.mainLayout);
+            this.chartPanel.Controls.Add(this.chartTableLayout);
             this.chartPanel.Dock = System.Windows.Forms.DockStyle.Fill;
             this.chartPanel.Location = new System.Drawing.Point(204, 82);
             this.chartPanel.Name = "chartPanel";
             this.chartPanel.Size = new System.Drawing.Size(1258, 767);
             this.chartPanel.TabIndex = 7;
             // 
-            // mainLayout
+            // chartTableLayout
             // 
-            this.mainLayout.ColumnCount = 1;
-            this.mainLayout.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
-            this.mainLayout.Controls.Add(this.mainToolStrip, 0, 0);
-            this.mainLayout.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.mainLayout.Location = new System.Drawing.Point(0, 0);
-            this.mainLayout.Name = "chartTableLayout";
-            this.mainLayout.RowCount = 2;
-            this.mainLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 48F));
-            this.mainLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
-            this.mainLayout.Size = new System.Drawing.Size(1258, 767);
-            this.mainLayout.TabIndex = 0;
+            this.chartTableLayout.ColumnCount = 1;
+            this.chartTableLayout.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.chartTableLayout.Controls.Add(this.mainToolStrip, 0, 0);
+            this.chartTableLayout.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.chartTableLayout.Location = new System.Drawing.Point(0, 0);
+            this.chartTableLayout.Name = "chartTableLayout";
+            this.chartTableLayout.RowCount = 2;
+            this.chartTableLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 48F));
+            this.chartTableLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.chartTableLayout.Size = new System.Drawing.Size(1258, 767);
+            this.chartTableLayout.TabIndex = 0;
             // 
             // mainToolStrip
             // 
             this.mainToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden;
             this.mainToolStrip.ImageScalingSize = new System.Drawing.Size(24, 24);
             this.mainToolStrip.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.fileMenuButton,
-            this.instrumentMenuButton,
-            this.instrumentSeparatorA,
-            this.helpMenuButton,
-            this.runToolButton,
-            this.stopToolButton});
+            this.FileToolStripMenuItem,
+            this.CursorsMenuItem,
+            this.toolStripSeparator18,
+            this.OptionsMenu,
+            this.ZoomOutToolStripMenuItem,
+            this.pz});
             this.mainToolStrip.Location = new System.Drawing.Point(0, 0);
             this.mainToolStrip.Name = "mainToolStrip";
             this.mainToolStrip.Padding = new System.Windows.Forms.Padding(0, 0, 3, 0);
             this.mainToolStrip.Size = new System.Drawing.Size(1258, 34);
             this.mainToolStrip.TabIndex = 10;
             // 
-            // fileMenuButton
+            // FileToolStripMenuItem
             // 
-            this.fileMenuButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
-            this.fileMenuButton.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.openMenuItem,
-            this.saveMenuItem,
-            this.saveAsMenuItem,
-            this.fileSeparatorA,
-            this.printMenuItem,
-            this.printPreviewMenuItem,
-            this.recentFilesMenuItem,
-            this.exportMenuItem,
-            this.pasteMenuItem,
-            this.editSeparatorA,
-            this.undoMenuItem,
-            this.redoMenuItem,
-            this.viewSeparatorA,
-            this.gridMenuItem});
-            this.fileMenuButton.Image = ((System.Drawing.Image)(resources.GetObject("FileToolStripMenuItem.Image")));
-            this.fileMenuButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.fileMenuButton.Name = "FileToolStripMenuItem";
-            this.fileMenuButton.Size = new System.Drawing.Size(56, 29);
-            this.fileMenuButton.Text = "File";
+            this.FileToolStripMenuItem.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
+            this.FileToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.OpenMenu_Quick,
+            this.OpenMenu_Quick_Select_Channels,
+            this.OpenMenu,
+            this.toolStripSeparator2,
+            this.OpenFileForComparisonMenu_Quick,
+            this.OpenFileForComparisonMenu_Quick_Select_Channels,
+            this.OpenFileForComparisonMenu,
+            this.OffsetMenuGroup,
+            this.CloseComparisonFileMenu,
+            this.toolStripSeparator1,
+            this.PrintToolStripMenuItem,
+            this.ExportToolStripMenuItem,
+            this.toolStripSeparator3,
+            this.ExitToolStripMenuItem});
+            this.FileToolStripMenuItem.Image = ((System.Drawing.Image)(resources.GetObject("FileToolStripMenuItem.Image")));
+            this.FileToolStripMenuItem.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.FileToolStripMenuItem.Name = "FileToolStripMenuItem";
+            this.FileToolStripMenuItem.Size = new System.Drawing.Size(56, 29);
+            this.FileToolStripMenuItem.Text = "File";
             // 
-            // openMenuItem
+            // OpenMenu_Quick
             // 
-            this.openMenuItem.Name = "OpenMenu_Quick";
-            this.openMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.openMenuItem.Text = "Open - q";
-            this.openMenuItem.Visible = false;
+            this.OpenMenu_Quick.Name = "OpenMenu_Quick";
+            this.OpenMenu_Quick.Size = new System.Drawing.Size(465, 34);
+            this.OpenMenu_Quick.Text = "Open - q";
+            this.OpenMenu_Quick.Visible = false;
             // 
-            // saveMenuItem
+            // OpenMenu_Quick_Select_Channels
             // 
-            this.saveMenuItem.Name = "OpenMenu_Quick_Select_Channels";
-            this.saveMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.saveMenuItem.Text = "Open - q - select - channels";
-            this.saveMenuItem.Visible = false;
+            this.OpenMenu_Quick_Select_Channels.Name = "OpenMenu_Quick_Select_Channels";
+            this.OpenMenu_Quick_Select_Channels.Size = new System.Drawing.Size(465, 34);
+            this.OpenMenu_Quick_Select_Channels.Text = "Open - q - select - channels";
+            this.OpenMenu_Quick_Select_Channels.Visible = false;
             // 
-            // saveAsMenuItem
+            // OpenMenu
             // 
-            this.saveAsMenuItem.Name = "OpenMenu";
-            this.saveAsMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.saveAsMenuItem.Text = "Open";
-            this.saveAsMenuItem.Visible = false;
+            this.OpenMenu.Name = "OpenMenu";
+            this.OpenMenu.Size = new System.Drawing.Size(465, 34);
+            this.OpenMenu.Text = "Open";
+            this.OpenMenu.Visible = false;
             // 
-            // fileSeparatorA
+            // toolStripSeparator2
             // 
-            this.fileSeparatorA.Name = "toolStripSeparator2";
-            this.fileSeparatorA.Size = new System.Drawing.Size(462, 6);
-            this.fileSeparatorA.Visible = false;
+            this.toolStripSeparator2.Name = "toolStripSeparator2";
+            this.toolStripSeparator2.Size = new System.Drawing.Size(462, 6);
+            this.toolStripSeparator2.Visible = false;
             // 
-            // printMenuItem
+            // OpenFileForComparisonMenu_Quick
             // 
-            this.printMenuItem.Enabled = false;
-            this.printMenuItem.Name = "OpenFileForComparisonMenu_Quick";
-            this.printMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.printMenuItem.Text = "Open For Comparison - q";
-            this.printMenuItem.Visible = false;
+            this.OpenFileForComparisonMenu_Quick.Enabled = false;
+            this.OpenFileForComparisonMenu_Quick.Name = "OpenFileForComparisonMenu_Quick";
+            this.OpenFileForComparisonMenu_Quick.Size = new System.Drawing.Size(465, 34);
+            this.OpenFileForComparisonMenu_Quick.Text = "Open For Comparison - q";
+            this.OpenFileForComparisonMenu_Quick.Visible = false;
             // 
-            // printPreviewMenuItem
+            // OpenFileForComparisonMenu_Quick_Select_Channels
             // 
-            this.printPreviewMenuItem.Name = "OpenFileForComparisonMenu_Quick_Select_Channels";
-            this.printPreviewMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.printPreviewMenuItem.Text = "Open For Comparison - q - select - channels";
-            this.printPreviewMenuItem.Visible = false;
+            this.OpenFileForComparisonMenu_Quick_Select_Channels.Name = "OpenFileForComparisonMenu_Quick_Select_Channels";
+            this.OpenFileForComparisonMenu_Quick_Select_Channels.Size = new System.Drawing.Size(465, 34);
+            this.OpenFileForComparisonMenu_Quick_Select_Channels.Text = "Open For Comparison - q - select - channels";
+            this.OpenFileForComparisonMenu_Quick_Select_Channels.Visible = false;
             // 
-            // recentFilesMenuItem
+            // OpenFileForComparisonMenu
             // 
-            this.recentFilesMenuItem.Enabled = false;
-            this.recentFilesMenuItem.Name = "OpenFileForComparisonMenu";
-            this.recentFilesMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.recentFilesMenuItem.Text = "Open For Comparison";
-            this.recentFilesMenuItem.Visible = false;
+            this.OpenFileForComparisonMenu.Enabled = false;
+            this.OpenFileForComparisonMenu.Name = "OpenFileForComparisonMenu";
+            this.OpenFileForComparisonMenu.Size = new System.Drawing.Size(465, 34);
+            this.OpenFileForComparisonMenu.Text = "Open For Comparison";
+            this.OpenFileForComparisonMenu.Visible = false;
             // 
-            // exportMenuItem
+            // OffsetMenuGroup
             // 
-            this.exportMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.importMenuItem,
-            this.copyMenuItem});
-            this.exportMenuItem.Enabled = false;
-            this.exportMenuItem.Name = "OffsetMenuGroup";
-            this.exportMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.exportMenuItem.Text = "offset";
-            this.exportMenuItem.Visible = false;
+            this.OffsetMenuGroup.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.offsetValueToolStripMenuItem,
+            this.offsetBetween2XValuesToolStripMenuItem});
+            this.OffsetMenuGroup.Enabled = false;
+            this.OffsetMenuGroup.Name = "OffsetMenuGroup";
+            this.OffsetMenuGroup.Size = new System.Drawing.Size(465, 34);
+            this.OffsetMenuGroup.Text = "offset";
+            this.OffsetMenuGroup.Visible = false;
             // 
-            // importMenuItem
+            // offsetValueToolStripMenuItem
             // 
-            this.importMenuItem.Name = "offsetValueToolStripMenuItem";
-            this.importMenuItem.Size = new System.Drawing.Size(300, 34);
-            this.importMenuItem.Text = "OffsetValue";
+            this.offsetValueToolStripMenuItem.Name = "offsetValueToolStripMenuItem";
+            this.offsetValueToolStripMenuItem.Size = new System.Drawing.Size(300, 34);
+            this.offsetValueToolStripMenuItem.Text = "OffsetValue";
             // 
-            // copyMenuItem
+            // offsetBetween2XValuesToolStripMenuItem
             // 
-            this.copyMenuItem.Enabled = false;
-            this.copyMenuItem.Name = "offsetBetween2XValuesToolStripMenuItem";
-            this.copyMenuItem.Size = new System.Drawing.Size(300, 34);
-            this.copyMenuItem.Text = "OffsetBetween2XValues";
+            this.offsetBetween2XValuesToolStripMenuItem.Enabled = false;
+            this.offsetBetween2XValuesToolStripMenuItem.Name = "offsetBetween2XValuesToolStripMenuItem";
+            this.offsetBetween2XValuesToolStripMenuItem.Size = new System.Drawing.Size(300, 34);
+            this.offsetBetween2XValuesToolStripMenuItem.Text = "OffsetBetween2XValues";
             // 
-            // pasteMenuItem
+            // CloseComparisonFileMenu
             // 
-            this.pasteMenuItem.Enabled = false;
-            this.pasteMenuItem.Name = "CloseComparisonFileMenu";
-            this.pasteMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.pasteMenuItem.Text = "Close Comparison File";
-            this.pasteMenuItem.Visible = false;
+            this.CloseComparisonFileMenu.Enabled = false;
+            this.CloseComparisonFileMenu.Name = "CloseComparisonFileMenu";
+            this.CloseComparisonFileMenu.Size = new System.Drawing.Size(465, 34);
+            this.CloseComparisonFileMenu.Text = "Close Comparison File";
+            this.CloseComparisonFileMenu.Visible = false;
             // 
-            // editSeparatorA
+            // toolStripSeparator1
             // 
-            this.editSeparatorA.Name = "toolStripSeparator1";
-            this.editSeparatorA.Size = new System.Drawing.Size(462, 6);
-            this.editSeparatorA.Visible = false;
+            this.toolStripSeparator1.Name = "toolStripSeparator1";
+            this.toolStripSeparator1.Size = new System.Drawing.Size(462, 6);
+            this.toolStripSeparator1.Visible = false;
             // 
-            // undoMenuItem
+            // PrintToolStripMenuItem
             // 
-            this.undoMenuItem.Enabled = false;
-            this.undoMenuItem.Name = "PrintToolStripMenuItem";
-            this.undoMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.undoMenuItem.Text = "Print";
-            this.undoMenuItem.Click += new System.EventHandler(this.OnPrintMenuClick);
+            this.PrintToolStripMenuItem.Enabled = false;
+            this.PrintToolStripMenuItem.Name = "PrintToolStripMenuItem";
+            this.PrintToolStripMenuItem.Size = new System.Drawing.Size(465, 34);
+            this.PrintToolStripMenuItem.Text = "Print";
+            this.PrintToolStripMenuItem.Click += new System.EventHandler(this.OnPrintMenuClick);
             // 
-            // redoMenuItem
+            // ExportToolStripMenuItem
             // 
-            this.redoMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.selectAllMenuItem,
-            this.clearMenuItem,
-            this.viewMenuItem,
-            this.zoomInMenuItem,
-            this.zoomOutMenuItem,
-            this.fitToWindowMenuItem});
-            this.redoMenuItem.Enabled = false;
-            this.redoMenuItem.Name = "ExportToolStripMenuItem";
-            this.redoMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.redoMenuItem.Text = "Export";
+            this.ExportToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem,
+            this.ExportImage,
+            this.ExportToCsvFileToolStripMenuItem,
+            this.ExportToEBLfileToolStripMenuItem,
+            this.ExportToMDFFileToolStripMenuItem,
+            this.ExportTo2DFormatToolStripMenuItem});
+            this.ExportToolStripMenuItem.Enabled = false;
+            this.ExportToolStripMenuItem.Name = "ExportToolStripMenuItem";
+            this.ExportToolStripMenuItem.Size = new System.Drawing.Size(465, 34);
+            this.ExportToolStripMenuItem.Text = "Export";
             // 
-            // selectAllMenuItem
+            // ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem
             // 
-            this.selectAllMenuItem.Name = "ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem";
-            this.selectAllMenuItem.Size = new System.Drawing.Size(610, 34);
-            this.selectAllMenuItem.Text = "ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem";
-            this.selectAllMenuItem.Visible = false;
+            this.ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem.Name = "ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem";
+            this.ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem.Size = new System.Drawing.Size(610, 34);
+            this.ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem.Text = "ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem";
+            this.ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem.Visible = false;
             // 
-            // clearMenuItem
+            // ExportImage
             // 
-            this.clearMenuItem.Name = "ExportImage";
-            this.clearMenuItem.Size = new System.Drawing.Size(610, 34);
-            this.clearMenuItem.Text = "Image";
-            this.clearMenuItem.Click += new System.EventHandler(this.OnExportImageClick);
+            this.ExportImage.Name = "ExportImage";
+            this.ExportImage.Size = new System.Drawing.Size(610, 34);
+            this.ExportImage.Text = "Image";
+            this.ExportImage.Click += new System.EventHandler(this.OnExportImageClick);
             // 
-            // viewMenuItem
+            // ExportToCsvFileToolStripMenuItem
             // 
-            this.viewMenuItem.Name = "ExportToCsvFileToolStripMenuItem";
-            this.viewMenuItem.Size = new System.Drawing.Size(610, 34);
-            this.viewMenuItem.Text = "ExportToCsvFileToolStripMenuItem";
-            this.viewMenuItem.Click += new System.EventHandler(this.OnExportCsvClick);
+            this.ExportToCsvFileToolStripMenuItem.Name = "ExportToCsvFileToolStripMenuItem";
+            this.ExportToCsvFileToolStripMenuItem.Size = new System.Drawing.Size(610, 34);
+            this.ExportToCsvFileToolStripMenuItem.Text = "ExportToCsvFileToolStripMenuItem";
+            this.ExportToCsvFileToolStripMenuItem.Click += new System.EventHandler(this.OnExportCsvClick);
             // 
-            // zoomInMenuItem
+            // ExportToEBLfileToolStripMenuItem
             // 
-            this.zoomInMenuItem.Name = "ExportToEBLfileToolStripMenuItem";
-            this.zoomInMenuItem.Size = new System.Drawing.Size(610, 34);
-            this.zoomInMenuItem.Text = "ExportToEBLfileToolStripMenuItem";
-            this.zoomInMenuItem.Visible = false;
+            this.ExportToEBLfileToolStripMenuItem.Name = "ExportToEBLfileToolStripMenuItem";
+            this.ExportToEBLfileToolStripMenuItem.Size = new System.Drawing.Size(610, 34);
+            this.ExportToEBLfileToolStripMenuItem.Text = "ExportToEBLfileToolStripMenuItem";
+            this.ExportToEBLfileToolStripMenuItem.Visible = false;
             // 
-            // zoomOutMenuItem
+            // ExportToMDFFileToolStripMenuItem
             // 
-            this.zoomOutMenuItem.Name = "ExportToMDFFileToolStripMenuItem";
-            this.zoomOutMenuItem.Size = new System.Drawing.Size(610, 34);
-            this.zoomOutMenuItem.Text = "ExportToMDFFileToolStripMenuItem";
-            this.zoomOutMenuItem.Click += new System.EventHandler(this.OnExportMdfClick);
+            this.ExportToMDFFileToolStripMenuItem.Name = "ExportToMDFFileToolStripMenuItem";
+            this.ExportToMDFFileToolStripMenuItem.Size = new System.Drawing.Size(610, 34);
+            this.ExportToMDFFileToolStripMenuItem.Text = "ExportToMDFFileToolStripMenuItem";
+            this.ExportToMDFFileToolStripMenuItem.Click += new System.EventHandler(this.OnExportMdfClick);
             // 
-            // fitToWindowMenuItem
+            // ExportTo2DFormatToolStripMenuItem
             // 
-            this.fitToWindowMenuItem.Name = "ExportTo2DFormatToolStripMenuItem";
-            this.fitToWindowMenuItem.Size = new System.Drawing.Size(610, 34);
-            this.fitToWindowMenuItem.Text = "ExportTo2DFormatToolStripMenuItem";
-            this.fitToWindowMenuItem.Visible = false;
+            this.ExportTo2DFormatToolStripMenuItem.Name = "ExportTo2DFormatToolStripMenuItem";
+            this.ExportTo2DFormatToolStripMenuItem.Size = new System.Drawing.Size(610, 34);
+            this.ExportTo2DFormatToolStripMenuItem.Text = "ExportTo2DFormatToolStripMenuItem";
+            this.ExportTo2DFormatToolStripMenuItem.Visible = false;
             // 
-            // viewSeparatorA
+            // toolStripSeparator3
             // 
-            this.viewSeparatorA.Name = "toolStripSeparator3";
-            this.viewSeparatorA.Size = new System.Drawing.Size(462, 6);
-            this.viewSeparatorA.Visible = false;
+            this.toolStripSeparator3.Name = "toolStripSeparator3";
+            this.toolStripSeparator3.Size = new System.Drawing.Size(462, 6);
+            this.toolStripSeparator3.Visible = false;
             // 
-            // gridMenuItem
+            // ExitToolStripMenuItem
             // 
-            this.gridMenuItem.Name = "ExitToolStripMenuItem";
-            this.gridMenuItem.Size = new System.Drawing.Size(465, 34);
-            this.gridMenuItem.Text = "Exit";
-            this.gridMenuItem.Visible = false;
+            this.ExitToolStripMenuItem.Name = "ExitToolStripMenuItem";
+            this.ExitToolStripMenuItem.Size = new System.Drawing.Size(465, 34);
+            this.ExitToolStripMenuItem.Text = "Exit";
+            this.ExitToolStripMenuItem.Visible = false;
             // 
-            // instrumentMenuButton
+            // CursorsMenuItem
             // 
-            this.instrumentMenuButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
-            this.instrumentMenuButton.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.connectMenuItem,
-            this.disconnectMenuItem,
-            this.autoSetupMenuItem});
-            this.instrumentMenuButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.instrumentMenuButton.Name = "CursorsMenuItem";
-            this.instrumentMenuButton.Size = new System.Drawing.Size(87, 29);
-            this.instrumentMenuButton.Text = "cursors";
+            this.CursorsMenuItem.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
+            this.CursorsMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.cursor1ToolStripMenuItem,
+            this.cursor2ToolStripMenuItem,
+            this.CursorWidthMenu});
+            this.CursorsMenuItem.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.CursorsMenuItem.Name = "CursorsMenuItem";
+            this.CursorsMenuItem.Size = new System.Drawing.Size(87, 29);
+            this.CursorsMenuItem.Text = "cursors";
             // 
-            // connectMenuItem
+            // cursor1ToolStripMenuItem
             // 
-            this.connectMenuItem.Checked = true;
-            this.connectMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.connectMenuItem.Name = "cursor1ToolStripMenuItem";
-            this.connectMenuItem.Size = new System.Drawing.Size(212, 34);
-            this.connectMenuItem.Text = "1";
-            this.connectMenuItem.Click += new System.EventHandler(this.OnSingleCursorClicked);
+            this.cursor1ToolStripMenuItem.Checked = true;
+            this.cursor1ToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
+            this.cursor1ToolStripMenuItem.Name = "cursor1ToolStripMenuItem";
+            this.cursor1ToolStripMenuItem.Size = new System.Drawing.Size(212, 34);
+            this.cursor1ToolStripMenuItem.Text = "1";
+            this.cursor1ToolStripMenuItem.Click += new System.EventHandler(this.OnSingleCursorClicked);
             // 
-            // disconnectMenuItem
+            // cursor2ToolStripMenuItem
             // 
-            this.disconnectMenuItem.Name = "cursor2ToolStripMenuItem";
-            this.disconnectMenuItem.Size = new System.Drawing.Size(212, 34);
-            this.disconnectMenuItem.Text = "2";
-            this.disconnectMenuItem.Click += new System.EventHandler(this.OnTwoCursorsMenuClick);
+            this.cursor2ToolStripMenuItem.Name = "cursor2ToolStripMenuItem";
+            this.cursor2ToolStripMenuItem.Size = new System.Drawing.Size(212, 34);
+            this.cursor2ToolStripMenuItem.Text = "2";
+            this.cursor2ToolStripMenuItem.Click += new System.EventHandler(this.OnTwoCursorsMenuClick);
             // 
-            // autoSetupMenuItem
+            // CursorWidthMenu
             // 
-            this.autoSetupMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.runMenuItem,
-            this.stopMenuItem,
-            this.singleMenuItem});
-            this.autoSetupMenuItem.Name = "CursorWidthMenu";
-            this.autoSetupMenuItem.Size = new System.Drawing.Size(212, 34);
-            this.autoSetupMenuItem.Text = "cursor width";
+            this.CursorWidthMenu.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.CursorWidth1,
+            this.CursorWidth3,
+            this.CursorWidth5});
+            this.CursorWidthMenu.Name = "CursorWidthMenu";
+            this.CursorWidthMenu.Size = new System.Drawing.Size(212, 34);
+            this.CursorWidthMenu.Text = "cursor width";
             // 
-            // runMenuItem
+            // CursorWidth1
             // 
-            this.runMenuItem.Name = "CursorWidth1";
-            this.runMenuItem.Size = new System.Drawing.Size(124, 34);
-            this.runMenuItem.Text = "1";
-            this.runMenuItem.Click += new System.EventHandler(this.OnCursorWidthOneClicked);
+            this.CursorWidth1.Name = "CursorWidth1";
+            this.CursorWidth1.Size = new System.Drawing.Size(124, 34);
+            this.CursorWidth1.Text = "1";
+            this.CursorWidth1.Click += new System.EventHandler(this.OnCursorWidthOneClicked);
             // 
-            // stopMenuItem
+            // CursorWidth3
             // 
-            this.stopMenuItem.Name = "CursorWidth3";
-            this.stopMenuItem.Size = new System.Drawing.Size(124, 34);
-            this.stopMenuItem.Text = "3";
-            this.stopMenuItem.Click += new System.EventHandler(this.OnCursorWidthThreeClicked);
+            this.CursorWidth3.Name = "CursorWidth3";
+            this.CursorWidth3.Size = new System.Drawing.Size(124, 34);
+            this.CursorWidth3.Text = "3";
+            this.CursorWidth3.Click += new System.EventHandler(this.OnCursorWidthThreeClicked);
             // 
-            // singleMenuItem
+            // CursorWidth5
             // 
-            this.singleMenuItem.Name = "CursorWidth5";
-            this.singleMenuItem.Size = new System.Drawing.Size(124, 34);
-            this.singleMenuItem.Text = "5";
-            this.singleMenuItem.Click += new System.EventHandler(this.OnCursorWidthFiveClicked);
+            this.CursorWidth5.Name = "CursorWidth5";
+            this.CursorWidth5.Size = new System.Drawing.Size(124, 34);
+            this.CursorWidth5.Text = "5";
+            this.CursorWidth5.Click += new System.EventHandler(this.OnCursorWidthFiveClicked);
             // 
-            // instrumentSeparatorA
+            // toolStripSeparator18
             // 
-            this.instrumentSeparatorA.Name = "toolStripSeparator18";
-            this.instrumentSeparatorA.Size = new System.Drawing.Size(6, 34);
+            this.toolStripSeparator18.Name = "toolStripSeparator18";
+            this.toolStripSeparator18.Size = new System.Drawing.Size(6, 34);
             // 
-            // helpMenuButton
+            // OptionsMenu
             // 
-            this.helpMenuButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
-            this.helpMenuButton.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.aboutMenuItem,
-            this.helpSeparatorA,
-            this.contextMenuItem,
-            this.helpTopicsMenuItem,
-            this.updateMenuItem,
-            this.helpSeparatorB,
+            this.OptionsMenu.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
+            this.OptionsMenu.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.TTHelpMenu,
+            this.toolStripSeparator6,
+            this.YValuesAreInterpolated,
+            this.ValuesOnChartBackgroundMenu,
+            this.ValuesOnBalloonMenu,
+            this.toolStripSeparator8,
             this.AutoSplitPositionMenu,
-            this.helpSeparatorC,
-            this.licenseMenuItem,
-            this.supportMenuItem,
-            this.toolsSeparatorA,
-            this.optionsMenuItem,
-            this.toolsSeparatorB,
-            this.logMenuItem,
-            this.languageSeparator,
-            this.networkMenuItem,
+            this.toolStripSeparator9,
+            this.ApplySavedChannelPropertiesMenu,
+            this.ClearHistoryMenu,
+            this.toolStripSeparator10,
+            this.LayoutListManagementMenu,
+            this.toolStripSeparator14,
+            this.SegmentCountToolStripMenuItem,
+            this.toolStripSeparator11,
+            this.BackgroundColorMenu,
             this.toolStripSeparator16,
-            this.proxyMenuItem,
-            this.resetSeparator,
-            this.calibrationMenuItem,
-            this.exportSeparator,
-            this.exportSettingsMenuItem,
-            this.windowSeparatorA,
-            this.windowMenuItem,
-            this.windowSeparatorB,
-            this.closeAllMenuItem});
-            this.helpMenuButton.Image = global::EvteLio.Properties.Resources.gear_22;
-            this.helpMenuButton.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None;
-            this.helpMenuButton.ImageTransparentColor = System.Drawing.Color.White;
-            this.helpMenuButton.Name = "OptionsMenu";
-            this.helpMenuButton.Size = new System.Drawing.Size(40, 29);
-            this.helpMenuButton.Text = "options";
+            this.AxesGridManagementMenu,
+            this.toolStripSeparator12,
+            this.eventToolStripMenuItem,
+            this.toolStripSeparator15,
+            this.BandsVisibility,
+            this.toolStripSeparator13,
+            this.UserInteractionWhileOpeningFilesMenuItem,
+            this.toolStripSeparator17,
+            this.dateAxisToolStripMenuItem});
+            this.OptionsMenu.Image = global::EvteLio.Properties.Resources.gear_22;
+            this.OptionsMenu.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None;
+            this.OptionsMenu.ImageTransparentColor = System.Drawing.Color.White;
+            this.OptionsMenu.Name = "OptionsMenu";
+            this.OptionsMenu.Size = new System.Drawing.Size(40, 29);
+            this.OptionsMenu.Text = "options";
             // 
-            // aboutMenuItem
+            // TTHelpMenu
             // 
-            this.aboutMenuItem.Checked = true;
-            this.aboutMenuItem.CheckOnClick = true;
-            this.aboutMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.aboutMenuItem.Name = "TTHelpMenu";
-            this.aboutMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.aboutMenuItem.Text = "TThelp";
-            this.aboutMenuItem.Click += new System.EventHandler(this.OnToggleChartToolTip);
+            this.TTHelpMenu.Checked = true;
+            this.TTHelpMenu.CheckOnClick = true;
+            this.TTHelpMenu.CheckState = System.Windows.Forms.CheckState.Checked;
+            this.TTHelpMenu.Name = "TTHelpMenu";
+            this.TTHelpMenu.Size = new System.Drawing.Size(389, 34);
+            this.TTHelpMenu.Text = "TThelp";
+            this.TTHelpMenu.Click += new System.EventHandler(this.OnToggleChartToolTip);
             // 
-            // helpSeparatorA
+            // toolStripSeparator6
             // 
-            this.helpSeparatorA.Name = "toolStripSeparator6";
-            this.helpSeparatorA.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator6.Name = "toolStripSeparator6";
+            this.toolStripSeparator6.Size = new System.Drawing.Size(386, 6);
             // 
-            // contextMenuItem
+            // YValuesAreInterpolated
             // 
-            this.contextMenuItem.CheckOnClick = true;
-            this.contextMenuItem.Name = "YValuesAreInterpolated";
-            this.contextMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.contextMenuItem.Text = "YValuesAreInterpolated";
-            this.contextMenuItem.Click += new System.EventHandler(this.OnToggleYValuesInterpolated);
+            this.YValuesAreInterpolated.CheckOnClick = true;
+            this.YValuesAreInterpolated.Name = "YValuesAreInterpolated";
+            this.YValuesAreInterpolated.Size = new System.Drawing.Size(389, 34);
+            this.YValuesAreInterpolated.Text = "YValuesAreInterpolated";
+            this.YValuesAreInterpolated.Click += new System.EventHandler(this.OnToggleYValuesInterpolated);
             // 
-            // helpTopicsMenuItem
+            // ValuesOnChartBackgroundMenu
             // 
-            this.helpTopicsMenuItem.CheckOnClick = true;
-            this.helpTopicsMenuItem.Name = "ValuesOnChartBackgroundMenu";
-            this.helpTopicsMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.helpTopicsMenuItem.Text = "ValuesOnChartBackground";
-            this.helpTopicsMenuItem.Click += new System.EventHandler(this.OnToggleCurrentValuesOnChart);
+            this.ValuesOnChartBackgroundMenu.CheckOnClick = true;
+            this.ValuesOnChartBackgroundMenu.Name = "ValuesOnChartBackgroundMenu";
+            this.ValuesOnChartBackgroundMenu.Size = new System.Drawing.Size(389, 34);
+            this.ValuesOnChartBackgroundMenu.Text = "ValuesOnChartBackground";
+            this.ValuesOnChartBackgroundMenu.Click += new System.EventHandler(this.OnToggleCurrentValuesOnChart);
             // 
-            // updateMenuItem
+            // ValuesOnBalloonMenu
             // 
-            this.updateMenuItem.CheckOnClick = true;
-            this.updateMenuItem.Name = "ValuesOnBalloonMenu";
-            this.updateMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.updateMenuItem.Text = "ValuesOnBalloon";
-            this.updateMenuItem.Click += new System.EventHandler(this.ValuesOnBalloonMenu_Click);
+            this.ValuesOnBalloonMenu.CheckOnClick = true;
+            this.ValuesOnBalloonMenu.Name = "ValuesOnBalloonMenu";
+            this.ValuesOnBalloonMenu.Size = new System.Drawing.Size(389, 34);
+            this.ValuesOnBalloonMenu.Text = "ValuesOnBalloon";
+            this.ValuesOnBalloonMenu.Click += new System.EventHandler(this.ValuesOnBalloonMenu_Click);
             // 
-            // helpSeparatorB
+            // toolStripSeparator8
             // 
-            this.helpSeparatorB.Name = "toolStripSeparator8";
-            this.helpSeparatorB.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator8.Name = "toolStripSeparator8";
+            this.toolStripSeparator8.Size = new System.Drawing.Size(386, 6);
             // 
             // AutoSplitPositionMenu
             // 
@@ -1237,50 +1237,50 @@ namespace EvteLio
             this.AutoSplitPositionMenu.Text = "AutoSplitPosition";
             this.AutoSplitPositionMenu.Click += new System.EventHandler(this.OnToggleAutoSplitPosition);
             // 
-            // helpSeparatorC
+            // toolStripSeparator9
             // 
-            this.helpSeparatorC.Name = "toolStripSeparator9";
-            this.helpSeparatorC.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator9.Name = "toolStripSeparator9";
+            this.toolStripSeparator9.Size = new System.Drawing.Size(386, 6);
             // 
-            // licenseMenuItem
+            // ApplySavedChannelPropertiesMenu
             // 
-            this.licenseMenuItem.CheckOnClick = true;
-            this.licenseMenuItem.Name = "ApplySavedChannelPropertiesMenu";
-            this.licenseMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.licenseMenuItem.Text = "ApplySavedProperties";
-            this.licenseMenuItem.Click += new System.EventHandler(this.OnToggleApplySavedChannelProperties);
+            this.ApplySavedChannelPropertiesMenu.CheckOnClick = true;
+            this.ApplySavedChannelPropertiesMenu.Name = "ApplySavedChannelPropertiesMenu";
+            this.ApplySavedChannelPropertiesMenu.Size = new System.Drawing.Size(389, 34);
+            this.ApplySavedChannelPropertiesMenu.Text = "ApplySavedProperties";
+            this.ApplySavedChannelPropertiesMenu.Click += new System.EventHandler(this.OnToggleApplySavedChannelProperties);
             // 
-            // supportMenuItem
+            // ClearHistoryMenu
             // 
-            this.supportMenuItem.Name = "ClearHistoryMenu";
-            this.supportMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.supportMenuItem.Text = "ClearHistory";
-            this.supportMenuItem.Click += new System.EventHandler(this.OnClearHistoryClicked);
+            this.ClearHistoryMenu.Name = "ClearHistoryMenu";
+            this.ClearHistoryMenu.Size = new System.Drawing.Size(389, 34);
+            this.ClearHistoryMenu.Text = "ClearHistory";
+            this.ClearHistoryMenu.Click += new System.EventHandler(this.OnClearHistoryClicked);
             // 
-            // toolsSeparatorA
+            // toolStripSeparator10
             // 
-            this.toolsSeparatorA.Name = "toolStripSeparator10";
-            this.toolsSeparatorA.Size = new System.Drawing.Size(386, 6);
-            this.toolsSeparatorA.Visible = false;
+            this.toolStripSeparator10.Name = "toolStripSeparator10";
+            this.toolStripSeparator10.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator10.Visible = false;
             // 
-            // optionsMenuItem
+            // LayoutListManagementMenu
             // 
-            this.optionsMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.preferencesMenuItem,
+            this.LayoutListManagementMenu.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.FileBasedLayoutListMenu,
             this.CommonLayoutListMenu});
-            this.optionsMenuItem.Name = "LayoutListManagementMenu";
-            this.optionsMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.optionsMenuItem.Text = "Layout List Management";
-            this.optionsMenuItem.Visible = false;
+            this.LayoutListManagementMenu.Name = "LayoutListManagementMenu";
+            this.LayoutListManagementMenu.Size = new System.Drawing.Size(389, 34);
+            this.LayoutListManagementMenu.Text = "Layout List Management";
+            this.LayoutListManagementMenu.Visible = false;
             // 
-            // preferencesMenuItem
+            // FileBasedLayoutListMenu
             // 
-            this.preferencesMenuItem.Checked = true;
-            this.preferencesMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.preferencesMenuItem.Name = "FileBasedLayoutListMenu";
-            this.preferencesMenuItem.Size = new System.Drawing.Size(281, 34);
-            this.preferencesMenuItem.Text = "File Based Layout List";
-            this.preferencesMenuItem.Click += new System.EventHandler(this.OnIgnoredEvent);
+            this.FileBasedLayoutListMenu.Checked = true;
+            this.FileBasedLayoutListMenu.CheckState = System.Windows.Forms.CheckState.Checked;
+            this.FileBasedLayoutListMenu.Name = "FileBasedLayoutListMenu";
+            this.FileBasedLayoutListMenu.Size = new System.Drawing.Size(281, 34);
+            this.FileBasedLayoutListMenu.Text = "File Based Layout List";
+            this.FileBasedLayoutListMenu.Click += new System.EventHandler(this.OnIgnoredEvent);
             // 
             // CommonLayoutListMenu
             // 
@@ -1289,46 +1289,46 @@ namespace EvteLio
             this.CommonLayoutListMenu.Text = "Common Layout List";
             this.CommonLayoutListMenu.Click += new System.EventHandler(this.OnCommonLayoutClicked);
             // 
-            // toolsSeparatorB
+            // toolStripSeparator14
             // 
-            this.toolsSeparatorB.Name = "toolStripSeparator14";
-            this.toolsSeparatorB.Size = new System.Drawing.Size(386, 6);
-            this.toolsSeparatorB.Visible = false;
+            this.toolStripSeparator14.Name = "toolStripSeparator14";
+            this.toolStripSeparator14.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator14.Visible = false;
             // 
-            // logMenuItem
+            // SegmentCountToolStripMenuItem
             // 
-            this.logMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.languageComboBox});
-            this.logMenuItem.Name = "SegmentCountToolStripMenuItem";
-            this.logMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.logMenuItem.Text = "Segment count";
-            this.logMenuItem.Visible = false;
+            this.SegmentCountToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.SegmentCountCombo});
+            this.SegmentCountToolStripMenuItem.Name = "SegmentCountToolStripMenuItem";
+            this.SegmentCountToolStripMenuItem.Size = new System.Drawing.Size(389, 34);
+            this.SegmentCountToolStripMenuItem.Text = "Segment count";
+            this.SegmentCountToolStripMenuItem.Visible = false;
             // 
-            // languageComboBox
+            // SegmentCountCombo
             // 
-            this.languageComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
-            this.languageComboBox.Items.AddRange(new object[] {
+            this.SegmentCountCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
+            this.SegmentCountCombo.Items.AddRange(new object[] {
             "1",
             "2",
             "3",
             "4",
             "5"});
-            this.languageComboBox.Name = "SegmentCountCombo";
-            this.languageComboBox.Size = new System.Drawing.Size(121, 33);
+            this.SegmentCountCombo.Name = "SegmentCountCombo";
+            this.SegmentCountCombo.Size = new System.Drawing.Size(121, 33);
             // 
-            // languageSeparator
+            // toolStripSeparator11
             // 
-            this.languageSeparator.Name = "toolStripSeparator11";
-            this.languageSeparator.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator11.Name = "toolStripSeparator11";
+            this.toolStripSeparator11.Size = new System.Drawing.Size(386, 6);
             // 
-            // networkMenuItem
+            // BackgroundColorMenu
             // 
-            this.networkMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.BackgroundColorMenu.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
             this.BlackBackgroundMenu,
             this.WhiteBackgroundMenu});
-            this.networkMenuItem.Name = "BackgroundColorMenu";
-            this.networkMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.networkMenuItem.Text = "Background";
+            this.BackgroundColorMenu.Name = "BackgroundColorMenu";
+            this.BackgroundColorMenu.Size = new System.Drawing.Size(389, 34);
+            this.BackgroundColorMenu.Text = "Background";
             // 
             // BlackBackgroundMenu
             // 
@@ -1351,244 +1351,244 @@ namespace EvteLio
             this.toolStripSeparator16.Name = "toolStripSeparator16";
             this.toolStripSeparator16.Size = new System.Drawing.Size(386, 6);
             // 
-            // proxyMenuItem
+            // AxesGridManagementMenu
             // 
-            this.proxyMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.timeoutMenuItem,
-            this.retryMenuItem,
-            this.resetMenuItem});
-            this.proxyMenuItem.Name = "AxesGridManagementMenu";
-            this.proxyMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.proxyMenuItem.Text = "Axes grid";
+            this.AxesGridManagementMenu.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.showXAxisGridLinesMenu,
+            this.showYAxesGridLinesMenu,
+            this.axesGridLinesColorMenu});
+            this.AxesGridManagementMenu.Name = "AxesGridManagementMenu";
+            this.AxesGridManagementMenu.Size = new System.Drawing.Size(389, 34);
+            this.AxesGridManagementMenu.Text = "Axes grid";
             // 
-            // timeoutMenuItem
+            // showXAxisGridLinesMenu
             // 
-            this.timeoutMenuItem.Checked = true;
-            this.timeoutMenuItem.CheckOnClick = true;
-            this.timeoutMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.timeoutMenuItem.Name = "showXAxisGridLinesMenu";
-            this.timeoutMenuItem.Size = new System.Drawing.Size(276, 34);
-            this.timeoutMenuItem.Text = "ShowXAxisGridLines";
-            this.timeoutMenuItem.Click += new System.EventHandler(this.OnToggleXAxisGridLines);
+            this.showXAxisGridLinesMenu.Checked = true;
+            this.showXAxisGridLinesMenu.CheckOnClick = true;
+            this.showXAxisGridLinesMenu.CheckState = System.Windows.Forms.CheckState.Checked;
+            this.showXAxisGridLinesMenu.Name = "showXAxisGridLinesMenu";
+            this.showXAxisGridLinesMenu.Size = new System.Drawing.Size(276, 34);
+            this.showXAxisGridLinesMenu.Text = "ShowXAxisGridLines";
+            this.showXAxisGridLinesMenu.Click += new System.EventHandler(this.OnToggleXAxisGridLines);
             // 
-            // retryMenuItem
+            // showYAxesGridLinesMenu
             // 
-            this.retryMenuItem.Checked = true;
-            this.retryMenuItem.CheckOnClick = true;
-            this.retryMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.retryMenuItem.Name = "showYAxesGridLinesMenu";
-            this.retryMenuItem.Size = new System.Drawing.Size(276, 34);
-            this.retryMenuItem.Text = "ShowYAxesGridLines";
-            this.retryMenuItem.Click += new System.EventHandler(this.OnToggleYAxesGridLines);
+            this.showYAxesGridLinesMenu.Checked = true;
+            this.showYAxesGridLinesMenu.CheckOnClick = true;
+            this.showYAxesGridLinesMenu.CheckState = System.Windows.Forms.CheckState.Checked;
+            this.showYAxesGridLinesMenu.Name = "showYAxesGridLinesMenu";
+            this.showYAxesGridLinesMenu.Size = new System.Drawing.Size(276, 34);
+            this.showYAxesGridLinesMenu.Text = "ShowYAxesGridLines";
+            this.showYAxesGridLinesMenu.Click += new System.EventHandler(this.OnToggleYAxesGridLines);
             // 
-            // resetMenuItem
+            // axesGridLinesColorMenu
             // 
-            this.resetMenuItem.Name = "axesGridLinesColorMenu";
-            this.resetMenuItem.Size = new System.Drawing.Size(276, 34);
-            this.resetMenuItem.Text = "AxesGridLinesColor";
-            this.resetMenuItem.Click += new System.EventHandler(this.OnAxisGridLineColorClicked);
+            this.axesGridLinesColorMenu.Name = "axesGridLinesColorMenu";
+            this.axesGridLinesColorMenu.Size = new System.Drawing.Size(276, 34);
+            this.axesGridLinesColorMenu.Text = "AxesGridLinesColor";
+            this.axesGridLinesColorMenu.Click += new System.EventHandler(this.OnAxisGridLineColorClicked);
             // 
-            // resetSeparator
+            // toolStripSeparator12
             // 
-            this.resetSeparator.Name = "toolStripSeparator12";
-            this.resetSeparator.Size = new System.Drawing.Size(386, 6);
-            this.resetSeparator.Visible = false;
+            this.toolStripSeparator12.Name = "toolStripSeparator12";
+            this.toolStripSeparator12.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator12.Visible = false;
             // 
-            // calibrationMenuItem
+            // eventToolStripMenuItem
             // 
-            this.calibrationMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.probeCalMenuItem,
-            this.deskewMenuItem,
-            this.backupMenuItem,
-            this.backupSeparator,
-            this.restoreMenuItem,
-            this.importSettingsMenuItem});
-            this.calibrationMenuItem.Name = "eventToolStripMenuItem";
-            this.calibrationMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.calibrationMenuItem.Text = "Event";
-            this.calibrationMenuItem.Visible = false;
+            this.eventToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.eventLineWidth,
+            this.eventLinePattern,
+            this.eventLineColor,
+            this.toolStripSeparator7,
+            this.showEventOffset,
+            this.showEventIndex});
+            this.eventToolStripMenuItem.Name = "eventToolStripMenuItem";
+            this.eventToolStripMenuItem.Size = new System.Drawing.Size(389, 34);
+            this.eventToolStripMenuItem.Text = "Event";
+            this.eventToolStripMenuItem.Visible = false;
             // 
-            // probeCalMenuItem
+            // eventLineWidth
             // 
-            this.probeCalMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.offsetMenuItem,
-            this.gainMenuItem,
-            this.skewMenuItem});
-            this.probeCalMenuItem.Name = "eventLineWidth";
-            this.probeCalMenuItem.Size = new System.Drawing.Size(209, 34);
-            this.probeCalMenuItem.Text = "Line width";
+            this.eventLineWidth.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.EventWidth1,
+            this.EventWidth3,
+            this.EventWidth5});
+            this.eventLineWidth.Name = "eventLineWidth";
+            this.eventLineWidth.Size = new System.Drawing.Size(209, 34);
+            this.eventLineWidth.Text = "Line width";
             // 
-            // offsetMenuItem
+            // EventWidth1
             // 
-            this.offsetMenuItem.CheckOnClick = true;
-            this.offsetMenuItem.Name = "EventWidth1";
-            this.offsetMenuItem.Size = new System.Drawing.Size(124, 34);
-            this.offsetMenuItem.Text = "1";
+            this.EventWidth1.CheckOnClick = true;
+            this.EventWidth1.Name = "EventWidth1";
+            this.EventWidth1.Size = new System.Drawing.Size(124, 34);
+            this.EventWidth1.Text = "1";
             // 
-            // gainMenuItem
+            // EventWidth3
             // 
-            this.gainMenuItem.CheckOnClick = true;
-            this.gainMenuItem.Name = "EventWidth3";
-            this.gainMenuItem.Size = new System.Drawing.Size(124, 34);
-            this.gainMenuItem.Text = "3";
+            this.EventWidth3.CheckOnClick = true;
+            this.EventWidth3.Name = "EventWidth3";
+            this.EventWidth3.Size = new System.Drawing.Size(124, 34);
+            this.EventWidth3.Text = "3";
             // 
-            // skewMenuItem
+            // EventWidth5
             // 
-            this.skewMenuItem.CheckOnClick = true;
-            this.skewMenuItem.Name = "EventWidth5";
-            this.skewMenuItem.Size = new System.Drawing.Size(124, 34);
-            this.skewMenuItem.Text = "5";
+            this.EventWidth5.CheckOnClick = true;
+            this.EventWidth5.Name = "EventWidth5";
+            this.EventWidth5.Size = new System.Drawing.Size(124, 34);
+            this.EventWidth5.Text = "5";
             // 
-            // deskewMenuItem
+            // eventLinePattern
             // 
-            this.deskewMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.testMenuItem,
-            this.diagnosticsMenuItem,
-            this.selfTestMenuItem,
-            this.firmwareMenuItem,
-            this.upgradeMenuItem});
-            this.deskewMenuItem.Name = "eventLinePattern";
-            this.deskewMenuItem.Size = new System.Drawing.Size(209, 34);
-            this.deskewMenuItem.Text = "Line Type";
+            this.eventLinePattern.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.eventSolidLine,
+            this.eventDashLine,
+            this.eventDashDotLine,
+            this.eventDotLine,
+            this.eventSmallDotLine});
+            this.eventLinePattern.Name = "eventLinePattern";
+            this.eventLinePattern.Size = new System.Drawing.Size(209, 34);
+            this.eventLinePattern.Text = "Line Type";
             // 
-            // testMenuItem
+            // eventSolidLine
             // 
-            this.testMenuItem.CheckOnClick = true;
-            this.testMenuItem.Name = "eventSolidLine";
-            this.testMenuItem.Size = new System.Drawing.Size(222, 34);
-            this.testMenuItem.Text = "Solid line";
+            this.eventSolidLine.CheckOnClick = true;
+            this.eventSolidLine.Name = "eventSolidLine";
+            this.eventSolidLine.Size = new System.Drawing.Size(222, 34);
+            this.eventSolidLine.Text = "Solid line";
             // 
-            // diagnosticsMenuItem
+            // eventDashLine
             // 
-            this.diagnosticsMenuItem.CheckOnClick = true;
-            this.diagnosticsMenuItem.Name = "eventDashLine";
-            this.diagnosticsMenuItem.Size = new System.Drawing.Size(222, 34);
-            this.diagnosticsMenuItem.Text = "Dash line";
+            this.eventDashLine.CheckOnClick = true;
+            this.eventDashLine.Name = "eventDashLine";
+            this.eventDashLine.Size = new System.Drawing.Size(222, 34);
+            this.eventDashLine.Text = "Dash line";
             // 
-            // selfTestMenuItem
+            // eventDashDotLine
             // 
-            this.selfTestMenuItem.CheckOnClick = true;
-            this.selfTestMenuItem.Name = "eventDashDotLine";
-            this.selfTestMenuItem.Size = new System.Drawing.Size(222, 34);
-            this.selfTestMenuItem.Text = "Dash-dot line";
+            this.eventDashDotLine.CheckOnClick = true;
+            this.eventDashDotLine.Name = "eventDashDotLine";
+            this.eventDashDotLine.Size = new System.Drawing.Size(222, 34);
+            this.eventDashDotLine.Text = "Dash-dot line";
             // 
-            // firmwareMenuItem
+            // eventDotLine
             // 
-            this.firmwareMenuItem.CheckOnClick = true;
-            this.firmwareMenuItem.Name = "eventDotLine";
-            this.firmwareMenuItem.Size = new System.Drawing.Size(222, 34);
-            this.firmwareMenuItem.Text = "Dot line";
+            this.eventDotLine.CheckOnClick = true;
+            this.eventDotLine.Name = "eventDotLine";
+            this.eventDotLine.Size = new System.Drawing.Size(222, 34);
+            this.eventDotLine.Text = "Dot line";
             // 
-            // upgradeMenuItem
+            // eventSmallDotLine
             // 
-            this.upgradeMenuItem.CheckOnClick = true;
-            this.upgradeMenuItem.Name = "eventSmallDotLine";
-            this.upgradeMenuItem.Size = new System.Drawing.Size(222, 34);
-            this.upgradeMenuItem.Text = "Small dot line";
+            this.eventSmallDotLine.CheckOnClick = true;
+            this.eventSmallDotLine.Name = "eventSmallDotLine";
+            this.eventSmallDotLine.Size = new System.Drawing.Size(222, 34);
+            this.eventSmallDotLine.Text = "Small dot line";
             // 
-            // backupMenuItem
+            // eventLineColor
             // 
-            this.backupMenuItem.Name = "eventLineColor";
-            this.backupMenuItem.Size = new System.Drawing.Size(209, 34);
-            this.backupMenuItem.Text = "Line color";
+            this.eventLineColor.Name = "eventLineColor";
+            this.eventLineColor.Size = new System.Drawing.Size(209, 34);
+            this.eventLineColor.Text = "Line color";
             // 
-            // backupSeparator
+            // toolStripSeparator7
             // 
-            this.backupSeparator.Name = "toolStripSeparator7";
-            this.backupSeparator.Size = new System.Drawing.Size(206, 6);
+            this.toolStripSeparator7.Name = "toolStripSeparator7";
+            this.toolStripSeparator7.Size = new System.Drawing.Size(206, 6);
             // 
-            // restoreMenuItem
+            // showEventOffset
             // 
-            this.restoreMenuItem.Checked = true;
-            this.restoreMenuItem.CheckOnClick = true;
-            this.restoreMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
-            this.restoreMenuItem.Name = "showEventOffset";
-            this.restoreMenuItem.Size = new System.Drawing.Size(209, 34);
-            this.restoreMenuItem.Text = "Show offset";
+            this.showEventOffset.Checked = true;
+            this.showEventOffset.CheckOnClick = true;
+            this.showEventOffset.CheckState = System.Windows.Forms.CheckState.Checked;
+            this.showEventOffset.Name = "showEventOffset";
+            this.showEventOffset.Size = new System.Drawing.Size(209, 34);
+            this.showEventOffset.Text = "Show offset";
             // 
-            // importSettingsMenuItem
+            // showEventIndex
             // 
-            this.importSettingsMenuItem.CheckOnClick = true;
-            this.importSettingsMenuItem.Name = "showEventIndex";
-            this.importSettingsMenuItem.Size = new System.Drawing.Size(209, 34);
-            this.importSettingsMenuItem.Text = "Show index";
+            this.showEventIndex.CheckOnClick = true;
+            this.showEventIndex.Name = "showEventIndex";
+            this.showEventIndex.Size = new System.Drawing.Size(209, 34);
+            this.showEventIndex.Text = "Show index";
             // 
-            // exportSeparator
+            // toolStripSeparator15
             // 
-            this.exportSeparator.Name = "toolStripSeparator15";
-            this.exportSeparator.Size = new System.Drawing.Size(386, 6);
-            this.exportSeparator.Visible = false;
+            this.toolStripSeparator15.Name = "toolStripSeparator15";
+            this.toolStripSeparator15.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator15.Visible = false;
             // 
-            // exportSettingsMenuItem
+            // BandsVisibility
             // 
-            this.exportSettingsMenuItem.Name = "BandsVisibility";
-            this.exportSettingsMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.exportSettingsMenuItem.Text = "b";
-            this.exportSettingsMenuItem.Visible = false;
+            this.BandsVisibility.Name = "BandsVisibility";
+            this.BandsVisibility.Size = new System.Drawing.Size(389, 34);
+            this.BandsVisibility.Text = "b";
+            this.BandsVisibility.Visible = false;
             // 
-            // windowSeparatorA
+            // toolStripSeparator13
             // 
-            this.windowSeparatorA.Name = "toolStripSeparator13";
-            this.windowSeparatorA.Size = new System.Drawing.Size(386, 6);
-            this.windowSeparatorA.Visible = false;
+            this.toolStripSeparator13.Name = "toolStripSeparator13";
+            this.toolStripSeparator13.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator13.Visible = false;
             // 
-            // windowMenuItem
+            // UserInteractionWhileOpeningFilesMenuItem
             // 
-            this.windowMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.cascadeMenuItem,
-            this.tileMenuItem});
-            this.windowMenuItem.Name = "UserInteractionWhileOpeningFilesMenuItem";
-            this.windowMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.windowMenuItem.Text = "User interaction while opening files";
-            this.windowMenuItem.Visible = false;
+            this.UserInteractionWhileOpeningFilesMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.AutomaticallyDeleteDuplicateChannelsMenuItem,
+            this.AskTheUserWhetherToShowDuplicateChannelsMenuItem});
+            this.UserInteractionWhileOpeningFilesMenuItem.Name = "UserInteractionWhileOpeningFilesMenuItem";
+            this.UserInteractionWhileOpeningFilesMenuItem.Size = new System.Drawing.Size(389, 34);
+            this.UserInteractionWhileOpeningFilesMenuItem.Text = "User interaction while opening files";
+            this.UserInteractionWhileOpeningFilesMenuItem.Visible = false;
             // 
-            // cascadeMenuItem
+            // AutomaticallyDeleteDuplicateChannelsMenuItem
             // 
-            this.cascadeMenuItem.Name = "AutomaticallyDeleteDuplicateChannelsMenuItem";
-            this.cascadeMenuItem.Size = new System.Drawing.Size(564, 34);
-            this.cascadeMenuItem.Text = "Automatically delete duplicate channels";
+            this.AutomaticallyDeleteDuplicateChannelsMenuItem.Name = "AutomaticallyDeleteDuplicateChannelsMenuItem";
+            this.AutomaticallyDeleteDuplicateChannelsMenuItem.Size = new System.Drawing.Size(564, 34);
+            this.AutomaticallyDeleteDuplicateChannelsMenuItem.Text = "Automatically delete duplicate channels";
             // 
-            // tileMenuItem
+            // AskTheUserWhetherToShowDuplicateChannelsMenuItem
             // 
-            this.tileMenuItem.Name = "AskTheUserWhetherToShowDuplicateChannelsMenuItem";
-            this.tileMenuItem.Size = new System.Drawing.Size(564, 34);
-            this.tileMenuItem.Text = "Ask the user whether ECT has to show duplicate channles";
+            this.AskTheUserWhetherToShowDuplicateChannelsMenuItem.Name = "AskTheUserWhetherToShowDuplicateChannelsMenuItem";
+            this.AskTheUserWhetherToShowDuplicateChannelsMenuItem.Size = new System.Drawing.Size(564, 34);
+            this.AskTheUserWhetherToShowDuplicateChannelsMenuItem.Text = "Ask the user whether ECT has to show duplicate channles";
             // 
-            // windowSeparatorB
+            // toolStripSeparator17
             // 
-            this.windowSeparatorB.Name = "toolStripSeparator17";
-            this.windowSeparatorB.Size = new System.Drawing.Size(386, 6);
-            this.windowSeparatorB.Visible = false;
+            this.toolStripSeparator17.Name = "toolStripSeparator17";
+            this.toolStripSeparator17.Size = new System.Drawing.Size(386, 6);
+            this.toolStripSeparator17.Visible = false;
             // 
-            // closeAllMenuItem
+            // dateAxisToolStripMenuItem
             // 
-            this.closeAllMenuItem.CheckOnClick = true;
-            this.closeAllMenuItem.Name = "dateAxisToolStripMenuItem";
-            this.closeAllMenuItem.Size = new System.Drawing.Size(389, 34);
-            this.closeAllMenuItem.Text = "Date axis";
-            this.closeAllMenuItem.Visible = false;
+            this.dateAxisToolStripMenuItem.CheckOnClick = true;
+            this.dateAxisToolStripMenuItem.Name = "dateAxisToolStripMenuItem";
+            this.dateAxisToolStripMenuItem.Size = new System.Drawing.Size(389, 34);
+            this.dateAxisToolStripMenuItem.Text = "Date axis";
+            this.dateAxisToolStripMenuItem.Visible = false;
             // 
-            // runToolButton
+            // ZoomOutToolStripMenuItem
             // 
-            this.runToolButton.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right;
-            this.runToolButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
-            this.runToolButton.Image = ((System.Drawing.Image)(resources.GetObject("ZoomOutToolStripMenuItem.Image")));
-            this.runToolButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.runToolButton.Name = "ZoomOutToolStripMenuItem";
-            this.runToolButton.Size = new System.Drawing.Size(35, 29);
-            this.runToolButton.Text = "zo";
-            this.runToolButton.Click += new System.EventHandler(this.OnFullViewClicked);
+            this.ZoomOutToolStripMenuItem.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right;
+            this.ZoomOutToolStripMenuItem.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
+            this.ZoomOutToolStripMenuItem.Image = ((System.Drawing.Image)(resources.GetObject("ZoomOutToolStripMenuItem.Image")));
+            this.ZoomOutToolStripMenuItem.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.ZoomOutToolStripMenuItem.Name = "ZoomOutToolStripMenuItem";
+            this.ZoomOutToolStripMenuItem.Size = new System.Drawing.Size(35, 29);
+            this.ZoomOutToolStripMenuItem.Text = "zo";
+            this.ZoomOutToolStripMenuItem.Click += new System.EventHandler(this.OnFullViewClicked);
             // 
-            // stopToolButton
+            // pz
             // 
-            this.stopToolButton.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right;
-            this.stopToolButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
-            this.stopToolButton.Image = ((System.Drawing.Image)(resources.GetObject("pz.Image")));
-            this.stopToolButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.stopToolButton.Name = "pz";
-            this.stopToolButton.Size = new System.Drawing.Size(35, 29);
-            this.stopToolButton.Text = "pz";
-            this.stopToolButton.Click += new System.EventHandler(this.OnPreviousZoomClicked);
+            this.pz.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right;
+            this.pz.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
+            this.pz.Image = ((System.Drawing.Image)(resources.GetObject("pz.Image")));
+            this.pz.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.pz.Name = "pz";
+            this.pz.Size = new System.Drawing.Size(35, 29);
+            this.pz.Text = "pz";
+            this.pz.Click += new System.EventHandler(this.OnPreviousZoomClicked);
             // 
             // acquisitionWorker
             // 
@@ -1636,10 +1636,10 @@ namespace EvteLio
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi;
             this.ClientSize = new System.Drawing.Size(1462, 849);
             this.Controls.Add(this.chartPanel);
-            this.Controls.Add(this.gridSplitter);
+            this.Controls.Add(this.gridAndChartExpandableSplitter);
             this.Controls.Add(this.gridPanel);
-            this.Controls.Add(this.toolBar);
-            this.Controls.Add(this.settingsBar);
+            this.Controls.Add(this.activationBar);
+            this.Controls.Add(this.mainSettingsBar);
             this.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
             this.KeyPreview = true;
@@ -1651,18 +1651,18 @@ namespace EvteLio
             this.Load += new System.EventHandler(this.RestoreGridLayout);
             this.Paint += new System.Windows.Forms.PaintEventHandler(this.OnFirstPaint);
             this.KeyDown += new System.Windows.Forms.KeyEventHandler(this.HandleShortcutKeys);
-            ((System.ComponentModel.ISupportInitialize)(this.settingsBar)).EndInit();
-            ((System.ComponentModel.ISupportInitialize)(this.toolBar)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.mainSettingsBar)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.activationBar)).EndInit();
             this.gridPanel.ResumeLayout(false);
-            this.resultsSplitter.Panel1.ResumeLayout(false);
-            this.resultsSplitter.Panel2.ResumeLayout(false);
-            ((System.ComponentModel.ISupportInitialize)(this.resultsSplitter)).EndInit();
-            this.resultsSplitter.ResumeLayout(false);
-            this.footerLayout.ResumeLayout(false);
-            ((System.ComponentModel.ISupportInitialize)(this.actionBar)).EndInit();
+            this.ChannelList_History_Splitter.Panel1.ResumeLayout(false);
+            this.ChannelList_History_Splitter.Panel2.ResumeLayout(false);
+            ((System.ComponentModel.ISupportInitialize)(this.ChannelList_History_Splitter)).EndInit();
+            this.ChannelList_History_Splitter.ResumeLayout(false);
+            this.historyLayout.ResumeLayout(false);
+            ((System.ComponentModel.ISupportInitialize)(this.HistoryBar)).EndInit();
             this.chartPanel.ResumeLayout(false);
-            this.mainLayout.ResumeLayout(false);
-            this.mainLayout.PerformLayout();
+            this.chartTableLayout.ResumeLayout(false);
+            this.chartTableLayout.PerformLayout();
             this.mainToolStrip.ResumeLayout(false);
             this.mainToolStrip.PerformLayout();
             this.ResumeLayout(false);

@@ -21,87 +21,87 @@ namespace EvteLio
 
         private void ApplyMenuTexts()
         {
-            fileMenuButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("File");              //FILE
-            openMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Open_Q");             //APRI
-            saveMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Open_Q_ChannelSelection");           //APRI CON SELEZIONE DEI CANALI
-            saveAsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Open");               //APRI
-            printMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OpenCompare_Q");      //APRI CONFRONTO
-            printPreviewMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OpenCompare_Q_ChannelSelection");            //APRI CONFRONTO CON SELEZIONE DEI CANALI
-            recentFilesMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OpenCompare");        //APRI FILE CONFRONTO
-            pasteMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CloseCompare");       //CHIUDI CONFRONTO
-            undoMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Print");               //STAMPA
-            redoMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Export");              //ESPORTA
-            selectAllMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportTC");            //ESPORTA SU CANALE DI MISURA
-            clearMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportImage");         //ESPORTA IMMAGINE
-            viewMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportCSV");            //ESPORTA CSV
-            zoomInMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportEBL");            //ESPORTA EBL
-            zoomOutMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportMDF");           //ESPORTA MDF
-            fitToWindowMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Export2D");            //ESPORTA 2D
-            gridMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Exit");                //ESCI
-            stopToolButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom");        //ZOOM PRECEDENTE
-            runToolButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ZoomOut");             //ZOOM COMPLESSIVO
-            instrumentMenuButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Cursors");             //CURSORI
-            autoSetupMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CursorWidth");         //LARGHEZZA CURSORI
-            exportMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Offset");              //OFFSET
-            importMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OffsetValue");        //VALORE OFFSET
-            copyMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OffsetBetween2XValues");            //CALCOLA OFFSET  TRA X1 E X2
-            helpMenuButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Options");           //OPZIONI
-            networkMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("BackgroundColor");    //COLORE DI SFONDO
+            FileToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("File");              //FILE
+            OpenMenu_Quick.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Open_Q");             //APRI
+            OpenMenu_Quick_Select_Channels.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Open_Q_ChannelSelection");           //APRI CON SELEZIONE DEI CANALI
+            OpenMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Open");               //APRI
+            OpenFileForComparisonMenu_Quick.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OpenCompare_Q");      //APRI CONFRONTO
+            OpenFileForComparisonMenu_Quick_Select_Channels.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OpenCompare_Q_ChannelSelection");            //APRI CONFRONTO CON SELEZIONE DEI CANALI
+            OpenFileForComparisonMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OpenCompare");        //APRI FILE CONFRONTO
+            CloseComparisonFileMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CloseCompare");       //CHIUDI CONFRONTO
+            PrintToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Print");               //STAMPA
+            ExportToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Export");              //ESPORTA
+            ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportTC");            //ESPORTA SU CANALE DI MISURA
+            ExportImage.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportImage");         //ESPORTA IMMAGINE
+            ExportToCsvFileToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportCSV");            //ESPORTA CSV
+            ExportToEBLfileToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportEBL");            //ESPORTA EBL
+            ExportToMDFFileToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ExportMDF");           //ESPORTA MDF
+            ExportTo2DFormatToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Export2D");            //ESPORTA 2D
+            ExitToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Exit");                //ESCI
+            pz.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("PreviousZoom");        //ZOOM PRECEDENTE
+            ZoomOutToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ZoomOut");             //ZOOM COMPLESSIVO
+            CursorsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Cursors");             //CURSORI
+            CursorWidthMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CursorWidth");         //LARGHEZZA CURSORI
+            OffsetMenuGroup.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Offset");              //OFFSET
+            offsetValueToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OffsetValue");        //VALORE OFFSET
+            offsetBetween2XValuesToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("OffsetBetween2XValues");            //CALCOLA OFFSET  TRA X1 E X2
+            OptionsMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Options");           //OPZIONI
+            BackgroundColorMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("BackgroundColor");    //COLORE DI SFONDO
             BlackBackgroundMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("BlackBackground");    // SFONDO NERO
             WhiteBackgroundMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("WhiteBackground");    // SFONDO BIANCO
-            proxyMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AxesGridManagement");     //GESTIONE DELLA GRIGLIA DEGLI ASSI
-            timeoutMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowTheXAxisGrid");   //   MOSTRA LA GRIGLIA ASSE X
-            retryMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowTheYAxesGrid");    //  MOSTRA LA GRIGLIA ASSI Y
-            resetMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("SetAxisGridColour");   //  IMPOSTA COLORE DELLA GRIGLIA
-            optionsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("LayoutCatalogManagement");    //   GESTIONE CATALOGO DEI LAYOUT
-            preferencesMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("LayoutCatalog_File");   //   CATTURA LAYOUT CORRENTE (FILE)
+            AxesGridManagementMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AxesGridManagement");     //GESTIONE DELLA GRIGLIA DEGLI ASSI
+            showXAxisGridLinesMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowTheXAxisGrid");   //   MOSTRA LA GRIGLIA ASSE X
+            showYAxesGridLinesMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowTheYAxesGrid");    //  MOSTRA LA GRIGLIA ASSI Y
+            axesGridLinesColorMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("SetAxisGridColour");   //  IMPOSTA COLORE DELLA GRIGLIA
+            LayoutListManagementMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("LayoutCatalogManagement");    //   GESTIONE CATALOGO DEI LAYOUT
+            FileBasedLayoutListMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("LayoutCatalog_File");   //   CATTURA LAYOUT CORRENTE (FILE)
             CommonLayoutListMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("LayoutCatalog_Common");    //   CATTURA LAYOUT CORRENTE (COMUNE)
-            logMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("SegmentCount");    // N° DI SEGMENTI
-            instrumentMenuButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Cursors");    //CURSORI
-            calibrationMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Events");    //EVENTI
-            probeCalMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLineWidth");    // SPESSORE LINEE EVENTI
-            deskewMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern");    //TIPO LINEE DEGLI EVENTI
-            backupMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLineColor");    // COLORE LINEE DEGLI EVENTI
-            restoreMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowEventOffset");    // VISUALIZZA OFFSET EVENTI
-            importSettingsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowEventIndex");    // VISUALIZZA NUMERO EVENTI
-            testMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_Solid");     //CONTINUA
-            diagnosticsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_Dash");    //TRATTEGGIATA
-            selfTestMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_DashDot");    //TRATTEGGIO-PUNTO
-            firmwareMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_Dot");    //PUNTINATA
-            upgradeMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_SmallDot");     //PUNTINATA FITTA
-            helpMenuButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Options");    // OPZIONI
-            aboutMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChartToolTip");    // IMPOSTAZIONI TOOL TIP E BALLOON
-            updateMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CurrentValuesOnBalloon");     //VISUALIZZA VALORI CORRENTI NEL BALLOON
+            SegmentCountToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("SegmentCount");    // N° DI SEGMENTI
+            CursorsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Cursors");    //CURSORI
+            eventToolStripMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Events");    //EVENTI
+            eventLineWidth.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLineWidth");    // SPESSORE LINEE EVENTI
+            eventLinePattern.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern");    //TIPO LINEE DEGLI EVENTI
+            eventLineColor.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLineColor");    // COLORE LINEE DEGLI EVENTI
+            showEventOffset.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowEventOffset");    // VISUALIZZA OFFSET EVENTI
+            showEventIndex.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ShowEventIndex");    // VISUALIZZA NUMERO EVENTI
+            eventSolidLine.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_Solid");     //CONTINUA
+            eventDashLine.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_Dash");    //TRATTEGGIATA
+            eventDashDotLine.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_DashDot");    //TRATTEGGIO-PUNTO
+            eventDotLine.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_Dot");    //PUNTINATA
+            eventSmallDotLine.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EventLinePattern_SmallDot");     //PUNTINATA FITTA
+            OptionsMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("Options");    // OPZIONI
+            TTHelpMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChartToolTip");    // IMPOSTAZIONI TOOL TIP E BALLOON
+            ValuesOnBalloonMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CurrentValuesOnBalloon");     //VISUALIZZA VALORI CORRENTI NEL BALLOON
             AutoSplitPositionMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AutoSplitPosition");    //VISUALIZZA SEPARATORI A POSIZIONE AUTOMATICA
-            contextMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("YValuesAreInterpolated");    // VISUALIZZA NOTA PER VALORE INTERPOLATO
-            helpTopicsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CurrentValuesOnChartBackground");    // VISUALIZZA VALORI CORRENTI SULLO SFONDO DEL CHART
-            licenseMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ApplySavedChannelProperties");    // APPLICA PROPRIETA' DEI CANALI SALVATI NELLO STORICO
-            supportMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ClearChannelPropertiesHistory");    // CANCELLA STORICO DELLE PROPRIETA DEI CANALI
-            windowMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("UserInteractionWhileOpeningFiles");    //INTERAZIONE CON L'UTENTE IN APERTURA FILE
-            cascadeMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AutomaticallyDeleteDuplicateChannels");    // ELIMINA AUTOMATICAMENTE I CANALI DUPLICATI
-            tileMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AskTheUserWhetherToShowDuplicateChannels");    // CHIEDI ALL'UTENTE SE VISUALIZZARE E ELIMINARE I CANALI DUPLICATI
+            YValuesAreInterpolated.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("YValuesAreInterpolated");    // VISUALIZZA NOTA PER VALORE INTERPOLATO
+            ValuesOnChartBackgroundMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("CurrentValuesOnChartBackground");    // VISUALIZZA VALORI CORRENTI SULLO SFONDO DEL CHART
+            ApplySavedChannelPropertiesMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ApplySavedChannelProperties");    // APPLICA PROPRIETA' DEI CANALI SALVATI NELLO STORICO
+            ClearHistoryMenu.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ClearChannelPropertiesHistory");    // CANCELLA STORICO DELLE PROPRIETA DEI CANALI
+            UserInteractionWhileOpeningFilesMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("UserInteractionWhileOpeningFiles");    //INTERAZIONE CON L'UTENTE IN APERTURA FILE
+            AutomaticallyDeleteDuplicateChannelsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AutomaticallyDeleteDuplicateChannels");    // ELIMINA AUTOMATICAMENTE I CANALI DUPLICATI
+            AskTheUserWhetherToShowDuplicateChannelsMenuItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("AskTheUserWhetherToShowDuplicateChannels");    // CHIEDI ALL'UTENTE SE VISUALIZZARE E ELIMINARE I CANALI DUPLICATI
 
-            channelGrid.PrimaryGrid.Columns["ChannelName"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChannelSelectionGrid_ChannelName");
-            channelGrid.PrimaryGrid.Columns["ChannelDisplayName"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChannelSelectionGrid_ChannelDisplayName");
-            channelGrid.PrimaryGrid.Columns["EnabledChannel"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChannelSelectionGrid_Enabled");
-            channelGrid.PrimaryGrid.Columns["AutoScale"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChannelSelectionGrid_AutoScale");
+            channelEnablingGrid.PrimaryGrid.Columns["ChannelName"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChannelSelectionGrid_ChannelName");
+            channelEnablingGrid.PrimaryGrid.Columns["ChannelDisplayName"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChannelSelectionGrid_ChannelDisplayName");
+            channelEnablingGrid.PrimaryGrid.Columns["EnabledChannel"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChannelSelectionGrid_Enabled");
+            channelEnablingGrid.PrimaryGrid.Columns["AutoScale"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("ChannelSelectionGrid_AutoScale");
 
-            fileGrid.PrimaryGrid.Columns["Index"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("History_Index");
-            fileGrid.PrimaryGrid.Columns["DateAndTime"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("History_DateAndTime");
+            history.PrimaryGrid.Columns["Index"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("History_Index");
+            history.PrimaryGrid.Columns["DateAndTime"].HeaderText = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("History_DateAndTime");
 
-            settingsLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("DEVICE");                  //DEVICE
-            fileNameLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("BASEPERIOD");                 //PERIODO BASE
-            sampleRateLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("DATABUFFERPERCENTAGE");      //DATABUFFERPERCENTAGE
+            DeviceLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("DEVICE");                  //DEVICE
+            BasePeriodLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("BASEPERIOD");                 //PERIODO BASE
+            DataPercLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("DATABUFFERPERCENTAGE");      //DATABUFFERPERCENTAGE
             DataPercentageAfterTriggerLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("DATAPERCENTAGEAFTERTRIGGER");      //DATAPERCENTAGE
             TriggerTypeLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("TRIGGERTYPE");                 //TRIGGERTYPE
-            zoomLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("TRIGGERCHANNELREFERENCEVALUE");                 //CORRISPONDENZA EVENTO
-            startStopButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("STARTSTOP");                 //STARTSTOP
-            connectButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("SINGLERUN");                 //RUN SINGOLO
-            cancelButton.Tooltip = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("RELOADDATA");                 //RELOAD DATI
-            clearHistoryItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EXPORTALL");                 //ESPORTA
-            stopButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EXPORTALLMDF");                  //MDF
-            clearButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EXPORTALLCSV");                 //CSV
-            timeLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("FILEPREFIX");                  //FILE-PREFIX-      
+            TriggerVariableValueLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("TRIGGERCHANNELREFERENCEVALUE");                 //CORRISPONDENZA EVENTO
+            StartStopButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("STARTSTOP");                 //STARTSTOP
+            SingleRunButton.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("SINGLERUN");                 //RUN SINGOLO
+            ReloadDataButton.Tooltip = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("RELOADDATA");                 //RELOAD DATI
+            ExportItem.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EXPORTALL");                 //ESPORTA
+            ExportMDF.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EXPORTALLMDF");                  //MDF
+            ExportCSV.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("EXPORTALLCSV");                 //CSV
+            FilePrefixLabel.Text = ElneTix.LanguageAndUIStaticClass.TranslationBaseOnInterfaceTable("FILEPREFIX");                  //FILE-PREFIX-      
         }
 
 
@@ -163,9 +163,9 @@ namespace EvteLio
 
 
 
-            if (configItem.Text != "")
+            if (DeviceList.Text != "")
             {
-                MsgBoxResult msgBoxResult = ProjectLibrary.SelectDevice(this, configItem.Text);
+                MsgBoxResult msgBoxResult = ProjectLibrary.SelectDevice(this, DeviceList.Text);
                 if (msgBoxResult == MsgBoxResult.Yes)
                 {
                     // On Yes, the device settings, the channel grid and the chart are reloaded in
@@ -197,7 +197,7 @@ namespace EvteLio
         /// </summary>
         private void LoadChartConfiguration()
         {
-            CreateChartControl(mainLayout, 0, 1);
+            CreateChartControl(chartTableLayout, 0, 1);
 
             if (LoadSelectedChannels())
             {
@@ -245,20 +245,20 @@ namespace EvteLio
             // number.
             if (s == "#" || s == "")
             {
-                filePrefixBox.Text = "#";
+                BasePeriod.Text = "#";
             }
             else
             {
                 bool bb = false;
                 scanProgress = (double)LandaVik.StringModule.ValVirgoleDouble(s, ref bb) / 1000.0;
-                filePrefixBox.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(scanProgress, 2, ".");
+                BasePeriod.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(scanProgress, 2, ".");
             }
 
             // The base period selection is not taken from the device; it always starts at the
             // first item with the text "1".
-            basePeriodItem.SelectedIndex = 0;
-            basePeriodItem.Text = "1";
-            basePeriodItem.Enabled = true;
+            BasePeriodMultiplier.SelectedIndex = 0;
+            BasePeriodMultiplier.Text = "1";
+            BasePeriodMultiplier.Enabled = true;
 
 
             s = "";
@@ -272,8 +272,8 @@ namespace EvteLio
 
             // Convert.ToInt32 throws if the device returns a non-numeric string other than "#" or
             // empty.
-            SelectNearestItem(dataPercentageItem, System.Convert.ToInt32(s));
-            dataPercentageItem.Enabled = true;
+            SelectNearestItem(DataPercentage, System.Convert.ToInt32(s));
+            DataPercentage.Enabled = true;
 
             ProjectLibrary.ectserver.ReadChannelValue(ProjectLibrary.MyOscilloscope.DeviceFullName, ProjectLibrary.MyOscilloscope.XA_AfterTriggerEventDataBufferPercentageAddress.name, ref s);
             // A missing after-trigger percentage becomes 0, so the selection snaps to the item
@@ -283,15 +283,15 @@ namespace EvteLio
                 s = "0";
             }
 
-            SelectNearestItem(dataPercentageAfterTriggerItem, Convert.ToInt32(s));
-            dataPercentageAfterTriggerItem.Enabled = true;
+            SelectNearestItem(DataPercentageAfterTrigger, Convert.ToInt32(s));
+            DataPercentageAfterTrigger.Enabled = true;
 
 
             // The channel count combo and the note text always start from their first item and "0"
             // on every device change.
-            channelCountItem.SelectedIndex = 0;
-            channelCountItem.Text = Convert.ToString(channelCountItem.Items[0]);
-            noteTextItem.Text = "0";
+            TriggerType.SelectedIndex = 0;
+            TriggerType.Text = Convert.ToString(TriggerType.Items[0]);
+            TriggerChannelValue.Text = "0";
         }
         /// <summary>
         /// Shows the item whose numeric value is closest to val. Every item must be an integer
@@ -328,8 +328,8 @@ namespace EvteLio
         /// </summary>
         private void FillChannelGrid()
         {
-            channelGrid.PrimaryGrid.Rows.Clear();
-            sideItem.Items.Clear();
+            channelEnablingGrid.PrimaryGrid.Rows.Clear();
+            TriggerChannelNameList.Items.Clear();
             float MaxTextWidth = 200;
             foreach (var channel in ProjectLibrary.MyOscilloscope.OscilloscopeChannels)
             {
@@ -355,12 +355,12 @@ namespace EvteLio
                     {
                         // New rows start with the channel disabled and auto-scale off, so the user
                         // has to opt in to each channel.
-                        DevComponents.DotNetBar.SuperGrid.GridRow row12 = channelGrid.PrimaryGrid.NewRow();
+                        DevComponents.DotNetBar.SuperGrid.GridRow row12 = channelEnablingGrid.PrimaryGrid.NewRow();
                         row12["ChannelName"].Value = channel.name;
                         row12["ChannelDisplayName"].Value = channel.displayName;
                         row12["EnabledChannel"].Value = false;
                         row12["AutoScale"].Value = false;
-                        channelGrid.PrimaryGrid.Rows.Add(row12);
+                        channelEnablingGrid.PrimaryGrid.Rows.Add(row12);
 
                         // A 1x1 bitmap is used only to get a Graphics object for measuring text.
                         // The combo width becomes the widest name plus 40 pixels, but never less
@@ -375,17 +375,17 @@ namespace EvteLio
                                 MaxTextWidth = newTextWidth;
                             }
                         }
-                        sideItem.Items.Add(channel.name);
+                        TriggerChannelNameList.Items.Add(channel.name);
                     }
                 }
             }
-            sideItem.ComboWidth = (int)MaxTextWidth;
-            sideItem.DropDownWidth = (int)MaxTextWidth;
+            TriggerChannelNameList.ComboWidth = (int)MaxTextWidth;
+            TriggerChannelNameList.DropDownWidth = (int)MaxTextWidth;
             // If no channel passes the filters, the combo stays empty and nothing is selected.
-            if (sideItem.Items.Count > 0)
+            if (TriggerChannelNameList.Items.Count > 0)
             {
-                sideItem.SelectedIndex = 0;
-                sideItem.Text = Convert.ToString(sideItem.Items[0]);
+                TriggerChannelNameList.SelectedIndex = 0;
+                TriggerChannelNameList.Text = Convert.ToString(TriggerChannelNameList.Items[0]);
             }
         }
 
@@ -411,9 +411,9 @@ namespace EvteLio
             // The auto-scale flag is recorded for every grid row, including disabled ones.
             autoScaleByChannel.Clear();
 
-            for (int i = 0; i < channelGrid.PrimaryGrid.Rows.Count; i++)
+            for (int i = 0; i < channelEnablingGrid.PrimaryGrid.Rows.Count; i++)
             {
-                DevComponents.DotNetBar.SuperGrid.GridRow row = (DevComponents.DotNetBar.SuperGrid.GridRow)channelGrid.PrimaryGrid.Rows[i];
+                DevComponents.DotNetBar.SuperGrid.GridRow row = (DevComponents.DotNetBar.SuperGrid.GridRow)channelEnablingGrid.PrimaryGrid.Rows[i];
                 bool autoScaleEnabled = Convert.ToBoolean(row["AutoScale"].Value);
                 bool enabled = Convert.ToBoolean(row["EnabledChannel"].Value);
                 string channelName = Convert.ToString(row["ChannelName"].Value);

@@ -137,18 +137,18 @@ namespace EvteLio
             // Saved settings are applied only when the stored device base name equals the current
             // one, compared case-insensitively; for any other device the current control values
             // are kept.
-            if (SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "DeviceBaseName", "").settingValue.ToUpper() == configItem.Text.ToUpper())
+            if (SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "DeviceBaseName", "").settingValue.ToUpper() == DeviceList.Text.ToUpper())
             {
 
                 String settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "DataPercentage", "").settingValue;
                 // An empty stored value leaves the control's current text unchanged.
-                this.dataPercentageItem.Text = String.IsNullOrEmpty(settingValue) ? this.dataPercentageItem.Text : settingValue;
+                this.DataPercentage.Text = String.IsNullOrEmpty(settingValue) ? this.DataPercentage.Text : settingValue;
 
                 settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "DataPercentageAfterTrigger", "").settingValue;
-                this.dataPercentageAfterTriggerItem.Text = String.IsNullOrEmpty(settingValue) ? this.dataPercentageAfterTriggerItem.Text : settingValue;
+                this.DataPercentageAfterTrigger.Text = String.IsNullOrEmpty(settingValue) ? this.DataPercentageAfterTrigger.Text : settingValue;
 
                 settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "BasePeriodMultiplier", "").settingValue;
-                this.basePeriodItem.Text = String.IsNullOrEmpty(settingValue) ? this.basePeriodItem.Text : settingValue;
+                this.BasePeriodMultiplier.Text = String.IsNullOrEmpty(settingValue) ? this.BasePeriodMultiplier.Text : settingValue;
 
                 settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "TriggerType", "").settingValue;
                 if (!String.IsNullOrEmpty(settingValue))
@@ -157,21 +157,21 @@ namespace EvteLio
                     // A negative stored index is clamped to 0; a non-numeric value throws from
                     // Convert.ToInt32 and is not caught here.
                     if (iValue < 0) iValue = 0;
-                    channelCountItem.SelectedIndex = iValue;
+                    TriggerType.SelectedIndex = iValue;
                 }
                 else
-                    channelCountItem.SelectedIndex = 0;
+                    TriggerType.SelectedIndex = 0;
 
                 settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "TriggerChannelName", "").settingValue;
                 // If the saved trigger channel is no longer in the list, the first entry is used;
                 // with an empty list the text is left unchanged.
-                if (sideItem.Items.Contains(settingValue))
-                    this.sideItem.Text = settingValue;
-                else if (sideItem.Items.Count > 0)
-                    this.sideItem.Text = sideItem.Items[0].ToString();
+                if (TriggerChannelNameList.Items.Contains(settingValue))
+                    this.TriggerChannelNameList.Text = settingValue;
+                else if (TriggerChannelNameList.Items.Count > 0)
+                    this.TriggerChannelNameList.Text = TriggerChannelNameList.Items[0].ToString();
 
                 settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "TriggerChannelValue", "").settingValue;
-                this.noteTextItem.Text = String.IsNullOrEmpty(settingValue) ? this.noteTextItem.Text : settingValue;
+                this.TriggerChannelValue.Text = String.IsNullOrEmpty(settingValue) ? this.TriggerChannelValue.Text : settingValue;
 
                 settingValue = SettingsStaticClass.ApplicationLevelSettingsObj.GetSetting("OscilloscopeConfiguration", "EnabledChannels", "").settingValue;
                 // Only a value built by SaveSettings (starting with <channellist> and holding at
@@ -187,7 +187,7 @@ namespace EvteLio
                         {
                             string channelName = Convert.ToString(row["name"]);
                             bool autoscale = (Convert.ToString(row["autoscale"]).ToLower() == "true");
-                            foreach (GridRow item in channelGrid.PrimaryGrid.Rows.Cast<GridRow>())
+                            foreach (GridRow item in channelEnablingGrid.PrimaryGrid.Rows.Cast<GridRow>())
                             {
                                 if (Convert.ToString(item.Cells["ChannelName"].Value) == channelName)
                                 {
@@ -260,12 +260,12 @@ namespace EvteLio
                 // selection or chart while each record is drawn and written.
                 this.Enabled = false;
                 int oldSelectedRowIndex = -1;
-                if (fileGrid.PrimaryGrid.ActiveRow != null)
-                    oldSelectedRowIndex = fileGrid.PrimaryGrid.ActiveRow.Index;
-                else if (fileGrid.PrimaryGrid.ActiveCell != null)
-                    oldSelectedRowIndex = fileGrid.PrimaryGrid.ActiveCell.RowIndex;
+                if (history.PrimaryGrid.ActiveRow != null)
+                    oldSelectedRowIndex = history.PrimaryGrid.ActiveRow.Index;
+                else if (history.PrimaryGrid.ActiveCell != null)
+                    oldSelectedRowIndex = history.PrimaryGrid.ActiveCell.RowIndex;
 
-                for (int i=0; i < fileGrid.PrimaryGrid.Rows.Count; i++)
+                for (int i=0; i < history.PrimaryGrid.Rows.Count; i++)
                 {
                     try
                     {
@@ -276,7 +276,7 @@ namespace EvteLio
                         // File name is the saved prefix plus the row's date cell;
                         // captureHistory[i] is assumed to line up with grid row i, and any failure
                         // for one row is logged and the loop moves on to the next.
-                        string fileName = EvteLio.Properties.Settings.Default.filePrefix + (string)((GridRow)fileGrid.PrimaryGrid.Rows[i]).Cells[dateColumn].Value;
+                        string fileName = EvteLio.Properties.Settings.Default.filePrefix + (string)((GridRow)history.PrimaryGrid.Rows[i]).Cells[DateAndTimeColumn].Value;
                         switch (mesuFormat)
                         {
                             case "MDF":
@@ -293,7 +293,7 @@ namespace EvteLio
                                 fileName = fileName.Replace("/", "_").Replace(".", "_").Replace(":", "_") + ".CSV";
                                 string path1 = Path.Combine(filePath, fileName);
 
-                                chart.ExportToCSVFile(closeAllMenuItem.Checked, path1, true);
+                                chart.ExportToCSVFile(dateAxisToolStripMenuItem.Checked, path1, true);
                                 break;
                         }
                     }
@@ -327,12 +327,12 @@ namespace EvteLio
         private void SaveSettings()
         //=================================
         {
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "BasePeriodMultiplier", new AppLevelECTSetting(basePeriodItem.Text));
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "DataPercentage", new AppLevelECTSetting(dataPercentageItem.Text));
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "DataPercentageAfterTrigger", new AppLevelECTSetting(dataPercentageAfterTriggerItem.Text));
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "TriggerType", new AppLevelECTSetting(channelCountItem.SelectedIndex));
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "TriggerChannelName", new AppLevelECTSetting(sideItem.Text));
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "TriggerChannelValue", new AppLevelECTSetting(noteTextItem.Text));
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "BasePeriodMultiplier", new AppLevelECTSetting(BasePeriodMultiplier.Text));
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "DataPercentage", new AppLevelECTSetting(DataPercentage.Text));
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "DataPercentageAfterTrigger", new AppLevelECTSetting(DataPercentageAfterTrigger.Text));
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "TriggerType", new AppLevelECTSetting(TriggerType.SelectedIndex));
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "TriggerChannelName", new AppLevelECTSetting(TriggerChannelNameList.Text));
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetSetting("OscilloscopeConfiguration", "TriggerChannelValue", new AppLevelECTSetting(TriggerChannelValue.Text));
             String EnabledChannels = "";
             if (ProjectLibrary.ActiveConfigurationChannelTable != null)
             {
@@ -376,17 +376,17 @@ namespace EvteLio
         private void OnFilePrefixChanged(object sender, EventArgs e)
         {
             // Save the original cursor's current location.
-            int SelIndex = filePrefixItem.SelectionStart;
+            int SelIndex = PrefixBox.SelectionStart;
             
             // Update the Text.
-            filePrefixItem.Text = SanitizeFileName(filePrefixItem.Text) ;
+            PrefixBox.Text = SanitizeFileName(PrefixBox.Text) ;
 
             // Reset the cursor to it's original location.
-            filePrefixItem.SelectionStart = SelIndex;
+            PrefixBox.SelectionStart = SelIndex;
 
             // The prefix is saved on every keystroke, after sanitising, so the export uses it
             // directly as part of the file name.
-            EvteLio.Properties.Settings.Default.filePrefix = filePrefixItem.Text;
+            EvteLio.Properties.Settings.Default.filePrefix = PrefixBox.Text;
             EvteLio.Properties.Settings.Default.Save();
         }
 
@@ -407,10 +407,10 @@ namespace EvteLio
         private void AdvanceProgress()
         {
             // Values run 0..100 and then wrap: 99 goes to 100, and 100 goes back to 0.
-            if (progressItem.Value == 100) progressItem.Value = 0;
+            if (downloadingProgressCircle.Value == 100) downloadingProgressCircle.Value = 0;
             else
-                progressItem.Value = progressItem.Value + 1;
-            progressItem.Refresh();
+                downloadingProgressCircle.Value = downloadingProgressCircle.Value + 1;
+            downloadingProgressCircle.Refresh();
         }
         #endregion ProcedureToUpdateUI
 
@@ -424,8 +424,8 @@ namespace EvteLio
             // Three checks must all pass: the trigger, the period and buffer usage, and the
             // acquired channel list must match the device. Non-numeric period or percentage text
             // throws from Convert.ToInt32 and is not caught here.
-            if (ProjectLibrary.MyOscilloscope.UITriggerDataMatchECUTriggerData(sideItem.Text, (byte)channelCountItem.SelectedIndex, noteTextItem.Text) &&
-               ProjectLibrary.MyOscilloscope.UIPeriodAndDataBufferUsageDataMatchECUPeriodAndDataBufferUsageData(Convert.ToInt32(basePeriodItem.Text), Convert.ToInt32(dataPercentageItem.Text), Convert.ToInt32(dataPercentageAfterTriggerItem.Text)) &&
+            if (ProjectLibrary.MyOscilloscope.UITriggerDataMatchECUTriggerData(TriggerChannelNameList.Text, (byte)TriggerType.SelectedIndex, TriggerChannelValue.Text) &&
+               ProjectLibrary.MyOscilloscope.UIPeriodAndDataBufferUsageDataMatchECUPeriodAndDataBufferUsageData(Convert.ToInt32(BasePeriodMultiplier.Text), Convert.ToInt32(DataPercentage.Text), Convert.ToInt32(DataPercentageAfterTrigger.Text)) &&
                ProjectLibrary.MyOscilloscope.UIAcquiredChannelsListMatchesECUAcquiredChannelsList())
             {
                 // Check That If The ECU Who Got The Acquisition Command Is Free Now
@@ -443,17 +443,17 @@ namespace EvteLio
                 }
 
                 // The device is treated as ready only when the recording status is above 3;
-                // cancelButton is enabled only in that case.
+                // ReloadDataButton is enabled only in that case.
                 if (IntValue > 3)
                 {
                     // Here, we are ready to receive the acquisition command
-                    cancelButton.Enabled = true;
+                    ReloadDataButton.Enabled = true;
                     return true;
                 }
             }
 
             // Here, we are not ready to receive the acquisition command
-            cancelButton.Enabled = false;
+            ReloadDataButton.Enabled = false;
             return false;
         }
 
@@ -497,26 +497,26 @@ namespace EvteLio
 
         private void OnChannelGridRefresh(object sender, EventArgs e)
         {
-            ((Control)channelGrid).Enabled = false;
+            ((Control)channelEnablingGrid).Enabled = false;
             LoadChartConfiguration();
             RefreshStartButton();
-            ((Control)channelGrid).Enabled = true;
+            ((Control)channelEnablingGrid).Enabled = true;
         }
 
         private void OnChannelGridReload(object sender, EventArgs e)
         {
-            ((Control)channelGrid).Enabled = false;
+            ((Control)channelEnablingGrid).Enabled = false;
             LoadChartConfiguration();
             RefreshStartButton();
-            ((Control)channelGrid).Enabled = true;
+            ((Control)channelEnablingGrid).Enabled = true;
         }
 
         private void OnChannelGridUpdate(object sender, EventArgs e)
         {
-            ((Control)channelGrid).Enabled = false;
+            ((Control)channelEnablingGrid).Enabled = false;
             LoadChartConfiguration();
             RefreshStartButton();
-            ((Control)channelGrid).Enabled = true;
+            ((Control)channelEnablingGrid).Enabled = true;
         }
         #endregion ProcedureToAcquireData
 

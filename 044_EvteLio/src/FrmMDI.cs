@@ -59,15 +59,15 @@ namespace EvteLio
     private DevComponents.Editors.ComboItem displayModeItem;
     private DevComponents.Editors.ComboItem persistenceItem;
     private DevComponents.Editors.ComboItem colorSchemeItem;
-    private DevComponents.DotNetBar.Bar settingsBar;
-    private DevComponents.DotNetBar.LabelItem settingsLabel;
-    private DevComponents.DotNetBar.ComboBoxItem configItem;
+    private DevComponents.DotNetBar.Bar mainSettingsBar;
+    private DevComponents.DotNetBar.LabelItem DeviceLabel;
+    private DevComponents.DotNetBar.ComboBoxItem DeviceList;
     private DevComponents.Editors.ComboItem deviceSelectItemA;
     private DevComponents.Editors.ComboItem deviceSelectItemB;
-    private DevComponents.DotNetBar.LabelItem fileNameLabel;
-    private DevComponents.DotNetBar.TextBoxItem filePrefixBox;
-    private DevComponents.DotNetBar.LabelItem filePrefixLabel;
-    private DevComponents.DotNetBar.ComboBoxItem basePeriodItem;
+    private DevComponents.DotNetBar.LabelItem BasePeriodLabel;
+    private DevComponents.DotNetBar.TextBoxItem BasePeriod;
+    private DevComponents.DotNetBar.LabelItem MultiplierLabel;
+    private DevComponents.DotNetBar.ComboBoxItem BasePeriodMultiplier;
     private DevComponents.Editors.ComboItem channelOneItem;
     private DevComponents.Editors.ComboItem channelTwoItem;
     private DevComponents.Editors.ComboItem channelThreeItem;
@@ -78,150 +78,150 @@ namespace EvteLio
     private DevComponents.Editors.ComboItem sampleRateItemD;
     private DevComponents.Editors.ComboItem sampleRateItemE;
     private DevComponents.Editors.ComboItem sampleRateItemF;
-    private DevComponents.DotNetBar.LabelItem sampleRateLabel;
-    private DevComponents.DotNetBar.ComboBoxItem dataPercentageItem;
+    private DevComponents.DotNetBar.LabelItem DataPercLabel;
+    private DevComponents.DotNetBar.ComboBoxItem DataPercentage;
     private DevComponents.DotNetBar.LabelItem DataPercentageAfterTriggerLabel;
-    private DevComponents.DotNetBar.ComboBoxItem dataPercentageAfterTriggerItem;
-    private DevComponents.DotNetBar.SuperGrid.SuperGridControl channelGrid;
-    private DevComponents.DotNetBar.SuperGrid.GridColumn timeColumn;
-    private DevComponents.DotNetBar.SuperGrid.GridColumn valueColumn;
-    private DevComponents.DotNetBar.Bar toolBar;
+    private DevComponents.DotNetBar.ComboBoxItem DataPercentageAfterTrigger;
+    private DevComponents.DotNetBar.SuperGrid.SuperGridControl channelEnablingGrid;
+    private DevComponents.DotNetBar.SuperGrid.GridColumn EnabledChannelColumn;
+    private DevComponents.DotNetBar.SuperGrid.GridColumn ChannelNameColumn;
+    private DevComponents.DotNetBar.Bar activationBar;
     private DevComponents.DotNetBar.LabelItem TriggerTypeLabel;
-    private DevComponents.DotNetBar.ComboBoxItem channelCountItem;
+    private DevComponents.DotNetBar.ComboBoxItem TriggerType;
     private DevComponents.Editors.ComboItem unitItemA;
     private DevComponents.Editors.ComboItem unitItemB;
     private DevComponents.Editors.ComboItem unitItemC;
-    private DevComponents.DotNetBar.LabelItem unitLabel;
-    private DevComponents.DotNetBar.LabelItem zoomLabel;
-    private DevComponents.DotNetBar.ButtonItem startStopButton;
-    private DevComponents.DotNetBar.ComboBoxItem sideItem;
-    private DevComponents.DotNetBar.TextBoxItem noteTextItem;
+    private DevComponents.DotNetBar.LabelItem TriggerChannelNameLabel;
+    private DevComponents.DotNetBar.LabelItem TriggerVariableValueLabel;
+    private DevComponents.DotNetBar.ButtonItem StartStopButton;
+    private DevComponents.DotNetBar.ComboBoxItem TriggerChannelNameList;
+    private DevComponents.DotNetBar.TextBoxItem TriggerChannelValue;
     private System.Windows.Forms.Panel gridPanel;
-    private DevComponents.DotNetBar.ExpandableSplitter gridSplitter;
+    private DevComponents.DotNetBar.ExpandableSplitter gridAndChartExpandableSplitter;
     private System.Windows.Forms.Panel chartPanel;
     private System.ComponentModel.BackgroundWorker acquisitionWorker;
     private System.Windows.Forms.Timer refreshTimer;
-    private System.Windows.Forms.TableLayoutPanel mainLayout;
+    private System.Windows.Forms.TableLayoutPanel chartTableLayout;
     private DevComponents.Editors.ComboItem modeItemA;
     private DevComponents.Editors.ComboItem modeItemB;
     private DevComponents.Editors.ComboItem modeItemC;
     private DevComponents.Editors.ComboItem modeItemD;
     private DevComponents.Editors.ComboItem comboItem22;
     private System.Windows.Forms.ToolStrip mainToolStrip;
-    private System.Windows.Forms.ToolStripDropDownButton fileMenuButton;
-    private System.Windows.Forms.ToolStripMenuItem openMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem saveMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem saveAsMenuItem;
-    private System.Windows.Forms.ToolStripSeparator fileSeparatorA;
-    private System.Windows.Forms.ToolStripMenuItem printMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem printPreviewMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem recentFilesMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem exportMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem importMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem copyMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem pasteMenuItem;
-    private System.Windows.Forms.ToolStripSeparator editSeparatorA;
-    private System.Windows.Forms.ToolStripMenuItem undoMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem redoMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem selectAllMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem clearMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem viewMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem zoomInMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem zoomOutMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem fitToWindowMenuItem;
-    private System.Windows.Forms.ToolStripSeparator viewSeparatorA;
-    private System.Windows.Forms.ToolStripMenuItem gridMenuItem;
-    private System.Windows.Forms.ToolStripDropDownButton instrumentMenuButton;
-    private System.Windows.Forms.ToolStripMenuItem connectMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem disconnectMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem autoSetupMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem runMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem stopMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem singleMenuItem;
-    private System.Windows.Forms.ToolStripSeparator instrumentSeparatorA;
-    private System.Windows.Forms.ToolStripDropDownButton helpMenuButton;
-    private System.Windows.Forms.ToolStripMenuItem aboutMenuItem;
-    private System.Windows.Forms.ToolStripSeparator helpSeparatorA;
-    private System.Windows.Forms.ToolStripMenuItem helpTopicsMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem updateMenuItem;
-    private System.Windows.Forms.ToolStripSeparator helpSeparatorB;
+    private System.Windows.Forms.ToolStripDropDownButton FileToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem OpenMenu_Quick;
+    private System.Windows.Forms.ToolStripMenuItem OpenMenu_Quick_Select_Channels;
+    private System.Windows.Forms.ToolStripMenuItem OpenMenu;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator2;
+    private System.Windows.Forms.ToolStripMenuItem OpenFileForComparisonMenu_Quick;
+    private System.Windows.Forms.ToolStripMenuItem OpenFileForComparisonMenu_Quick_Select_Channels;
+    private System.Windows.Forms.ToolStripMenuItem OpenFileForComparisonMenu;
+    private System.Windows.Forms.ToolStripMenuItem OffsetMenuGroup;
+    private System.Windows.Forms.ToolStripMenuItem offsetValueToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem offsetBetween2XValuesToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem CloseComparisonFileMenu;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator1;
+    private System.Windows.Forms.ToolStripMenuItem PrintToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem ExportToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem ExportOptionsIncludedInTheChartingLibraryToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem ExportImage;
+    private System.Windows.Forms.ToolStripMenuItem ExportToCsvFileToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem ExportToEBLfileToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem ExportToMDFFileToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem ExportTo2DFormatToolStripMenuItem;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator3;
+    private System.Windows.Forms.ToolStripMenuItem ExitToolStripMenuItem;
+    private System.Windows.Forms.ToolStripDropDownButton CursorsMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem cursor1ToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem cursor2ToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem CursorWidthMenu;
+    private System.Windows.Forms.ToolStripMenuItem CursorWidth1;
+    private System.Windows.Forms.ToolStripMenuItem CursorWidth3;
+    private System.Windows.Forms.ToolStripMenuItem CursorWidth5;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator18;
+    private System.Windows.Forms.ToolStripDropDownButton OptionsMenu;
+    private System.Windows.Forms.ToolStripMenuItem TTHelpMenu;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator6;
+    private System.Windows.Forms.ToolStripMenuItem ValuesOnChartBackgroundMenu;
+    private System.Windows.Forms.ToolStripMenuItem ValuesOnBalloonMenu;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator8;
     private System.Windows.Forms.ToolStripMenuItem AutoSplitPositionMenu;
-    private System.Windows.Forms.ToolStripSeparator helpSeparatorC;
-    private System.Windows.Forms.ToolStripMenuItem licenseMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem supportMenuItem;
-    private System.Windows.Forms.ToolStripSeparator toolsSeparatorA;
-    private System.Windows.Forms.ToolStripMenuItem optionsMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem preferencesMenuItem;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator9;
+    private System.Windows.Forms.ToolStripMenuItem ApplySavedChannelPropertiesMenu;
+    private System.Windows.Forms.ToolStripMenuItem ClearHistoryMenu;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator10;
+    private System.Windows.Forms.ToolStripMenuItem LayoutListManagementMenu;
+    private System.Windows.Forms.ToolStripMenuItem FileBasedLayoutListMenu;
     private System.Windows.Forms.ToolStripMenuItem CommonLayoutListMenu;
-    private System.Windows.Forms.ToolStripSeparator toolsSeparatorB;
-    private System.Windows.Forms.ToolStripMenuItem logMenuItem;
-    private System.Windows.Forms.ToolStripComboBox languageComboBox;
-    private System.Windows.Forms.ToolStripSeparator languageSeparator;
-    private System.Windows.Forms.ToolStripMenuItem networkMenuItem;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator14;
+    private System.Windows.Forms.ToolStripMenuItem SegmentCountToolStripMenuItem;
+    private System.Windows.Forms.ToolStripComboBox SegmentCountCombo;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator11;
+    private System.Windows.Forms.ToolStripMenuItem BackgroundColorMenu;
     private System.Windows.Forms.ToolStripMenuItem BlackBackgroundMenu;
     private System.Windows.Forms.ToolStripMenuItem WhiteBackgroundMenu;
     private System.Windows.Forms.ToolStripSeparator toolStripSeparator16;
-    private System.Windows.Forms.ToolStripMenuItem proxyMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem timeoutMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem retryMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem resetMenuItem;
-    private System.Windows.Forms.ToolStripSeparator resetSeparator;
-    private System.Windows.Forms.ToolStripMenuItem calibrationMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem probeCalMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem offsetMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem gainMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem skewMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem deskewMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem testMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem diagnosticsMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem selfTestMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem firmwareMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem upgradeMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem backupMenuItem;
-    private System.Windows.Forms.ToolStripSeparator backupSeparator;
-    private System.Windows.Forms.ToolStripMenuItem restoreMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem importSettingsMenuItem;
-    private System.Windows.Forms.ToolStripSeparator exportSeparator;
-    private System.Windows.Forms.ToolStripMenuItem exportSettingsMenuItem;
-    private System.Windows.Forms.ToolStripSeparator windowSeparatorA;
-    private System.Windows.Forms.ToolStripMenuItem windowMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem cascadeMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem tileMenuItem;
-    private System.Windows.Forms.ToolStripSeparator windowSeparatorB;
-    private System.Windows.Forms.ToolStripMenuItem closeAllMenuItem;
-    private System.Windows.Forms.ToolStripButton runToolButton;
-    private System.Windows.Forms.ToolStripButton stopToolButton;
-    private DevComponents.DotNetBar.LabelItem countLabel2;
-    private DevComponents.DotNetBar.LabelItem statusLabelB;
-    private DevComponents.DotNetBar.SuperGrid.GridColumn nameColumn;
-    private DevComponents.DotNetBar.ButtonItem addButton;
-    private DevComponents.DotNetBar.LabelItem countLabel;
-    private DevComponents.DotNetBar.ButtonItem removeButton;
-    private System.Windows.Forms.SplitContainer resultsSplitter;
-    private DevComponents.DotNetBar.SuperGrid.SuperGridControl fileGrid;
-    private DevComponents.DotNetBar.SuperGrid.GridColumn firstColumn;
-    private DevComponents.DotNetBar.SuperGrid.GridColumn dateColumn;
-    private DevComponents.DotNetBar.SuperGrid.GridColumn thirdColumn;
-    private DevComponents.DotNetBar.LabelItem progressLabel;
+    private System.Windows.Forms.ToolStripMenuItem AxesGridManagementMenu;
+    private System.Windows.Forms.ToolStripMenuItem showXAxisGridLinesMenu;
+    private System.Windows.Forms.ToolStripMenuItem showYAxesGridLinesMenu;
+    private System.Windows.Forms.ToolStripMenuItem axesGridLinesColorMenu;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator12;
+    private System.Windows.Forms.ToolStripMenuItem eventToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem eventLineWidth;
+    private System.Windows.Forms.ToolStripMenuItem EventWidth1;
+    private System.Windows.Forms.ToolStripMenuItem EventWidth3;
+    private System.Windows.Forms.ToolStripMenuItem EventWidth5;
+    private System.Windows.Forms.ToolStripMenuItem eventLinePattern;
+    private System.Windows.Forms.ToolStripMenuItem eventSolidLine;
+    private System.Windows.Forms.ToolStripMenuItem eventDashLine;
+    private System.Windows.Forms.ToolStripMenuItem eventDashDotLine;
+    private System.Windows.Forms.ToolStripMenuItem eventDotLine;
+    private System.Windows.Forms.ToolStripMenuItem eventSmallDotLine;
+    private System.Windows.Forms.ToolStripMenuItem eventLineColor;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator7;
+    private System.Windows.Forms.ToolStripMenuItem showEventOffset;
+    private System.Windows.Forms.ToolStripMenuItem showEventIndex;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator15;
+    private System.Windows.Forms.ToolStripMenuItem BandsVisibility;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator13;
+    private System.Windows.Forms.ToolStripMenuItem UserInteractionWhileOpeningFilesMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem AutomaticallyDeleteDuplicateChannelsMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem AskTheUserWhetherToShowDuplicateChannelsMenuItem;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator17;
+    private System.Windows.Forms.ToolStripMenuItem dateAxisToolStripMenuItem;
+    private System.Windows.Forms.ToolStripButton ZoomOutToolStripMenuItem;
+    private System.Windows.Forms.ToolStripButton pz;
+    private DevComponents.DotNetBar.LabelItem labelCounter;
+    private DevComponents.DotNetBar.LabelItem labelPeriod;
+    private DevComponents.DotNetBar.SuperGrid.GridColumn AutoScaleColumn;
+    private DevComponents.DotNetBar.ButtonItem RefreshButton;
+    private DevComponents.DotNetBar.LabelItem separator1;
+    private DevComponents.DotNetBar.ButtonItem AboutButton;
+    private System.Windows.Forms.SplitContainer ChannelList_History_Splitter;
+    private DevComponents.DotNetBar.SuperGrid.SuperGridControl history;
+    private DevComponents.DotNetBar.SuperGrid.GridColumn IndexColumn;
+    private DevComponents.DotNetBar.SuperGrid.GridColumn DateAndTimeColumn;
+    private DevComponents.DotNetBar.SuperGrid.GridColumn ChartColumn;
+    private DevComponents.DotNetBar.LabelItem InfoMessage;
     private System.ComponentModel.BackgroundWorker bgW;
-    private DevComponents.DotNetBar.ButtonItem connectButton;
-    private DevComponents.DotNetBar.CircularProgressItem progressItem;
-    private DevComponents.DotNetBar.CircularProgressItem spinnerB;
-    private DevComponents.DotNetBar.ButtonItem cancelButton;
-    private DevComponents.DotNetBar.Bar actionBar;
-    private DevComponents.DotNetBar.ButtonItem clearHistoryItem;
-    private DevComponents.DotNetBar.ButtonItem stopButton;
-    private DevComponents.DotNetBar.ButtonItem clearButton;
-    private DevComponents.DotNetBar.LabelItem deviceLabel;
-    private DevComponents.DotNetBar.LabelItem timeLabel;
-    private DevComponents.DotNetBar.TextBoxItem filePrefixItem;
-    private DevComponents.DotNetBar.SuperGrid.GridColumn dateColumn2;
-    private System.Windows.Forms.TableLayoutPanel footerLayout;
+    private DevComponents.DotNetBar.ButtonItem SingleRunButton;
+    private DevComponents.DotNetBar.CircularProgressItem downloadingProgressCircle;
+    private DevComponents.DotNetBar.CircularProgressItem showingProgressCircle;
+    private DevComponents.DotNetBar.ButtonItem ReloadDataButton;
+    private DevComponents.DotNetBar.Bar HistoryBar;
+    private DevComponents.DotNetBar.ButtonItem ExportItem;
+    private DevComponents.DotNetBar.ButtonItem ExportMDF;
+    private DevComponents.DotNetBar.ButtonItem ExportCSV;
+    private DevComponents.DotNetBar.LabelItem separatorP;
+    private DevComponents.DotNetBar.LabelItem FilePrefixLabel;
+    private DevComponents.DotNetBar.TextBoxItem PrefixBox;
+    private DevComponents.DotNetBar.SuperGrid.GridColumn ChannelDisplayNameColumn;
+    private System.Windows.Forms.TableLayoutPanel historyLayout;
     private System.Windows.Forms.Timer messageTimer;
     private DevComponents.Editors.ComboItem bandwidthItemA;
     private DevComponents.Editors.ComboItem bandwidthItemB;
     private DevComponents.Editors.ComboItem bandwidthItemC;
-    private System.Windows.Forms.ToolStripMenuItem contextMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem YValuesAreInterpolated;
 
     /// <summary>
     /// Returns false through result when the ECT libraries fail to initialise. The constructor then
@@ -273,12 +273,12 @@ namespace EvteLio
       }
       // Runs after the language pass so the menu texts use the loaded dictionary.
       this.ApplyMenuTexts();
-      this.filePrefixItem.Text = Settings.Default.filePrefix;
+      this.PrefixBox.Text = Settings.Default.filePrefix;
       // Communication is opened and the oscilloscope object created before the chart and display
       // settings that may use them.
       ProjectLibrary.ApriComunicazione();
       ProjectLibrary.MyOscilloscope = new OscilloscopeClass();
-      CreateChartControl(this.mainLayout, 0, 1);
+      CreateChartControl(this.chartTableLayout, 0, 1);
       this.LoadDisplaySettings();
       this.UpdateChartStatus();
       // Moves the flag from 1 to 2 once the chart and display state are ready. A flag left at 0 is
@@ -289,9 +289,9 @@ namespace EvteLio
       }
       // Delegate kept for marshalling progress updates to AdvanceProgress.
       this.refreshCallback = new RefreshCallback(this.AdvanceProgress);
-      ((GridContainer)this.fileGrid.PrimaryGrid).Rows.Clear();
+      ((GridContainer)this.history.PrimaryGrid).Rows.Clear();
       // Starts disabled because the file history grid was just emptied.
-      this.clearHistoryItem.Enabled = false;
+      this.ExportItem.Enabled = false;
       // Order matters. The lists are filled and the default state loaded before handlers are
       // attached, so filling them does not fire OnTriggerChanged, OnChannelGridReload and the
       // others.
@@ -308,13 +308,13 @@ namespace EvteLio
     /// </summary>
     private void SubscribeControlEvents()
     {
-      this.channelCountItem.SelectedIndexChanged += this.OnTriggerChanged;
-      this.sideItem.SelectedIndexChanged += this.OnPeriodChanged;
-      this.noteTextItem.TextChanged += this.OnDataValueChanged;
-      this.basePeriodItem.SelectedIndexChanged += this.OnChannelGridRefresh;
-      this.dataPercentageItem.SelectedIndexChanged += this.OnChannelGridReload;
-      this.dataPercentageAfterTriggerItem.SelectedIndexChanged += this.OnChannelGridUpdate;
-      this.channelGrid.CellValueChanged += this.OnChannelGridCellValueChanged;
+      this.TriggerType.SelectedIndexChanged += this.OnTriggerChanged;
+      this.TriggerChannelNameList.SelectedIndexChanged += this.OnPeriodChanged;
+      this.TriggerChannelValue.TextChanged += this.OnDataValueChanged;
+      this.BasePeriodMultiplier.SelectedIndexChanged += this.OnChannelGridRefresh;
+      this.DataPercentage.SelectedIndexChanged += this.OnChannelGridReload;
+      this.DataPercentageAfterTrigger.SelectedIndexChanged += this.OnChannelGridUpdate;
+      this.channelEnablingGrid.CellValueChanged += this.OnChannelGridCellValueChanged;
     }
 
     /// <summary>
@@ -323,13 +323,13 @@ namespace EvteLio
     /// </summary>
     private void UnsubscribeControlEvents()
     {
-      this.channelCountItem.SelectedIndexChanged -= this.OnTriggerChanged;
-      this.sideItem.SelectedIndexChanged -= this.OnPeriodChanged;
-      this.noteTextItem.TextChanged -= this.OnDataValueChanged;
-      this.basePeriodItem.SelectedIndexChanged -= this.OnChannelGridRefresh;
-      this.dataPercentageItem.SelectedIndexChanged -= this.OnChannelGridReload;
-      this.dataPercentageAfterTriggerItem.SelectedIndexChanged -= this.OnChannelGridUpdate;
-      this.channelGrid.CellValueChanged -= this.OnChannelGridCellValueChanged;
+      this.TriggerType.SelectedIndexChanged -= this.OnTriggerChanged;
+      this.TriggerChannelNameList.SelectedIndexChanged -= this.OnPeriodChanged;
+      this.TriggerChannelValue.TextChanged -= this.OnDataValueChanged;
+      this.BasePeriodMultiplier.SelectedIndexChanged -= this.OnChannelGridRefresh;
+      this.DataPercentage.SelectedIndexChanged -= this.OnChannelGridReload;
+      this.DataPercentageAfterTrigger.SelectedIndexChanged -= this.OnChannelGridUpdate;
+      this.channelEnablingGrid.CellValueChanged -= this.OnChannelGridCellValueChanged;
     }
 
     private void LoadDefaultState()
@@ -345,12 +345,12 @@ namespace EvteLio
     /// </summary>
     private void PopulateComboItems()
     {
-      this.dataPercentageItem.Items.Add("1");
+      this.DataPercentage.Items.Add("1");
       for (int percentage = 10; percentage <= 100; percentage += 10)
-        this.dataPercentageItem.Items.Add(percentage.ToString());
-      this.dataPercentageAfterTriggerItem.Items.Clear();
+        this.DataPercentage.Items.Add(percentage.ToString());
+      this.DataPercentageAfterTrigger.Items.Clear();
       for (int percentage = 10; percentage <= 100; percentage += 10)
-        this.dataPercentageAfterTriggerItem.Items.Add(percentage.ToString());
+        this.DataPercentageAfterTrigger.Items.Add(percentage.ToString());
       // Both flags are reset before the device list is rebuilt, because PopulateDeviceList ends by
       // calling ChooseDevice.
       ProjectLibrary.deviceIsSet = false;
@@ -366,7 +366,7 @@ namespace EvteLio
       Size size = this.gridPanel.Size;
       size.Width = Settings.Default.gridAndChartSliptter_SplitterDistance;
       this.gridPanel.Size = size;
-      this.gridSplitter.Expanded = Settings.Default.gridPanelIsExpanded;
+      this.gridAndChartExpandableSplitter.Expanded = Settings.Default.gridPanelIsExpanded;
     }
 
     /// <summary>
@@ -380,12 +380,12 @@ namespace EvteLio
         return;
       }
       // The chart is released before settings are saved and communication is closed.
-      this.DisposeChartControl(this.mainLayout, 0, 1);
+      this.DisposeChartControl(this.chartTableLayout, 0, 1);
       this.SaveSettings();
       ProjectLibrary.ChiudiComunicazione();
       // The splitter state is read here, while the controls still exist, and is reloaded by
       // RestoreGridLayout.
-      Settings.Default.gridPanelIsExpanded = this.gridSplitter.Expanded;
+      Settings.Default.gridPanelIsExpanded = this.gridAndChartExpandableSplitter.Expanded;
       Settings.Default.gridAndChartSliptter_SplitterDistance = this.gridPanel.Size.Width;
       Settings.Default.Save();
       // Only temporary files dated from this program's start time are removed.
@@ -449,10 +449,10 @@ namespace EvteLio
     /// </summary>
     private void PopulateDeviceList()
     {
-      this.configItem.Enabled = false;
-      this.configItem.Text = "";
-      this.configItem.Items.Clear();
-      this.configItem.Text = "";
+      this.DeviceList.Enabled = false;
+      this.DeviceList.Text = "";
+      this.DeviceList.Items.Clear();
+      this.DeviceList.Text = "";
       string deviceBaseName = ProjectLibrary.ECTSharedDataClassObj.LeggiDeviceBaseDaRegistro_WITHMultiDeviceID().Trim().ToUpper();
       // The registry device base name is the default when no device name was saved in
       // OscilloscopeConfiguration.
@@ -473,20 +473,20 @@ namespace EvteLio
             // listed.
             if (ProjectLibrary.ECTSharedDataClassObj.DtbHaOscilloscopio(originalDeviceIndex))
             {
-              this.configItem.Items.Add(deviceFriendlyName);
+              this.DeviceList.Items.Add(deviceFriendlyName);
               // The saved device is matched trimmed and case-insensitively. If several names
               // match, the last one wins.
               if (deviceFriendlyName.ToUpper().Trim() == savedDeviceName.ToUpper().Trim())
-                this.configItem.Text = deviceFriendlyName;
+                this.DeviceList.Text = deviceFriendlyName;
             }
           }
         }
       }
       // The first listed device is the fallback when the saved one is absent. With no devices,
       // Text stays empty.
-      if (this.configItem.Items.Count > 0 && this.configItem.Text == "")
-        this.configItem.Text = this.configItem.Items[0].ToString();
-      this.configItem.Enabled = true;
+      if (this.DeviceList.Items.Count > 0 && this.DeviceList.Text == "")
+        this.DeviceList.Text = this.DeviceList.Items[0].ToString();
+      this.DeviceList.Enabled = true;
       // Called even when the list is empty, so ChooseDevice has to cope with an empty Text.
       this.ChooseDevice();
     }

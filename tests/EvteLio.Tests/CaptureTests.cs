@@ -52,7 +52,7 @@ namespace EvteLio.Tests
             Assert.True(ok);
             form.Bounds = Screen.PrimaryScreen.Bounds;   // as the program shows it
             form.Show();
-            foreach (GridRow row in ((SuperGridControl)Field(form, "channelGrid")).PrimaryGrid.Rows) row.Cells["EnabledChannel"].Value = true;
+            foreach (GridRow row in ((SuperGridControl)Field(form, "channelEnablingGrid")).PrimaryGrid.Rows) row.Cells["EnabledChannel"].Value = true;
             return form;
         }
 
@@ -149,8 +149,8 @@ namespace EvteLio.Tests
                 try
                 {
                     // The window's texts come from the language file (English, as the bench sets it).
-                    Assert.Equal("Single run", ((DevComponents.DotNetBar.ButtonItem)Field(form, "connectButton")).Text);
-                    var grid = (SuperGridControl)Field(form, "channelGrid");
+                    Assert.Equal("Single run", ((DevComponents.DotNetBar.ButtonItem)Field(form, "SingleRunButton")).Text);
+                    var grid = (SuperGridControl)Field(form, "channelEnablingGrid");
                     Assert.Equal(new[] { "*20", "*21" }, grid.PrimaryGrid.Rows.Cast<GridRow>().Select(r => (string)r.Cells["ChannelName"].Value).ToArray());
                     Assert.Equal(new[] { "*20", "*21" }, ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList);
 
@@ -194,7 +194,7 @@ namespace EvteLio.Tests
                     Assert.Equal(new[] { 600d, 700, 800, 500 }, Shown(form, "*20"));
 
                     // The history lists both captures; choosing the first one in the grid shows it.
-                    var grid = (SuperGridControl)Field(form, "fileGrid");
+                    var grid = (SuperGridControl)Field(form, "history");
                     Assert.Equal(new object[] { 1UL, 2UL }, grid.PrimaryGrid.Rows.Cast<GridRow>().Select(r => r.Cells["Index"].Value).ToArray());
                     var view = (DataGridView)Field(grid, "View");
                     view.CurrentCell = view.Rows[0].Cells[0];
@@ -236,7 +236,7 @@ namespace EvteLio.Tests
                 var form = Open();
                 try
                 {
-                    var reload = (DevComponents.DotNetBar.ButtonItem)Field(form, "cancelButton");
+                    var reload = (DevComponents.DotNetBar.ButtonItem)Field(form, "ReloadDataButton");
                     Call(form, "OnStartAcquisitionClicked", null, EventArgs.Empty);
                     Until(() => Bench.Memory(0x3000, 1)[0] == 1);
                     PlaceCapture();
@@ -265,7 +265,7 @@ namespace EvteLio.Tests
                 {
                     RunTwice(form);
                     // A prefix typed with a character no file name can hold loses it.
-                    ((DevComponents.DotNetBar.TextBoxItem)Field(form, "filePrefixItem")).Text = "bench/A_";
+                    ((DevComponents.DotNetBar.TextBoxItem)Field(form, "PrefixBox")).Text = "bench/A_";
                     string dir = Path.Combine(bench.Data, "mdf");
                     Directory.CreateDirectory(dir);
                     ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("MDFDirectory", new LandaVik.AppLevelECTSetting(dir));
@@ -316,7 +316,7 @@ namespace EvteLio.Tests
                 try
                 {
                     RunOnce(form);
-                    var grid = (SuperGridControl)Field(form, "fileGrid");
+                    var grid = (SuperGridControl)Field(form, "history");
                     var view = (DataGridView)Field(grid, "View");
                     view.CurrentCell = view.Rows[0].Cells[0];
                     string file = Path.Combine(Path.GetTempPath(), ((string)((GridRow)grid.PrimaryGrid.Rows[0]).Cells["DateAndTime"].Value).Replace("/", "_").Replace(".", "_").Replace(":", "_") + ".MDF");
@@ -343,7 +343,7 @@ namespace EvteLio.Tests
                 var form = Open();
                 try
                 {
-                    ((GridRow)((SuperGridControl)Field(form, "channelGrid")).PrimaryGrid.Rows[0]).Cells["AutoScale"].Value = true;
+                    ((GridRow)((SuperGridControl)Field(form, "channelEnablingGrid")).PrimaryGrid.Rows[0]).Cells["AutoScale"].Value = true;
                     RunOnce(form);
                     var chart = (ZentaRio.ELVENOChart)Field(form, "chart");
                     var guids = ProjectLibrary.MyOscilloscope.chartChannelsGUIDFormFactoryNameDictionary;
@@ -365,13 +365,13 @@ namespace EvteLio.Tests
                 var form = Open();
                 try
                 {
-                    var label = (DevComponents.DotNetBar.LabelItem)Field(form, "progressLabel");
-                    var start = (DevComponents.DotNetBar.ButtonItem)Field(form, "startStopButton");
-                    var single = (DevComponents.DotNetBar.ButtonItem)Field(form, "connectButton");
+                    var label = (DevComponents.DotNetBar.LabelItem)Field(form, "InfoMessage");
+                    var start = (DevComponents.DotNetBar.ButtonItem)Field(form, "StartStopButton");
+                    var single = (DevComponents.DotNetBar.ButtonItem)Field(form, "SingleRunButton");
                     Assert.False(start.Enabled || single.Enabled);
                     Assert.True(label.Visible);
                     Assert.Equal("2 channels selected: at most 1.", label.Text);
-                    ((GridRow)((SuperGridControl)Field(form, "channelGrid")).PrimaryGrid.Rows[1]).Cells["EnabledChannel"].Value = false;
+                    ((GridRow)((SuperGridControl)Field(form, "channelEnablingGrid")).PrimaryGrid.Rows[1]).Cells["EnabledChannel"].Value = false;
                     Assert.True(start.Enabled && single.Enabled);
                     Assert.False(label.Visible);
                 }
@@ -387,11 +387,11 @@ namespace EvteLio.Tests
         {
             using (new Bench())
             {
-                Func<FrmMDI, ToolStripMenuItem> dark = f => (ToolStripMenuItem)Field(f, "BlackBackgroundMenu"), white = f => (ToolStripMenuItem)Field(f, "WhiteBackgroundMenu"), xGrid = f => (ToolStripMenuItem)Field(f, "timeoutMenuItem");
+                Func<FrmMDI, ToolStripMenuItem> dark = f => (ToolStripMenuItem)Field(f, "BlackBackgroundMenu"), white = f => (ToolStripMenuItem)Field(f, "WhiteBackgroundMenu"), xGrid = f => (ToolStripMenuItem)Field(f, "showXAxisGridLinesMenu");
                 Func<FrmMDI, ZentaRio.ELVENOChart> chart = f => (ZentaRio.ELVENOChart)Field(f, "chart");
                 Func<FrmMDI, System.Drawing.Color> background = f => ((LightningChartLib.WinForms.Charting.LightningChart)Field(chart(f), "mainChart")).Background.Color;
-                Func<FrmMDI, ToolStripMenuItem> interpolated = f => (ToolStripMenuItem)Field(f, "contextMenuItem");
-                Func<FrmMDI, DevComponents.DotNetBar.ComboBoxItem> multiplier = f => (DevComponents.DotNetBar.ComboBoxItem)Field(f, "basePeriodItem");
+                Func<FrmMDI, ToolStripMenuItem> interpolated = f => (ToolStripMenuItem)Field(f, "YValuesAreInterpolated");
+                Func<FrmMDI, DevComponents.DotNetBar.ComboBoxItem> multiplier = f => (DevComponents.DotNetBar.ComboBoxItem)Field(f, "BasePeriodMultiplier");
                 var form = Open();
                 try
                 {
