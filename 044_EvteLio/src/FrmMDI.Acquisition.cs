@@ -176,7 +176,7 @@ namespace EvteLio
         /// While acquiring, a stop request cancels a busy worker; otherwise it goes straight to
         /// GracefulEnding. The switch below then either starts the next run or tears down the UI.
         /// </summary>
-        void OnToggleAcquisitionClick(object sender, EventArgs e)
+        void refreshTimer_Tick(object sender, EventArgs e)
         {
             if (isAcquiring2)
             {
@@ -650,11 +650,11 @@ namespace EvteLio
                 maximum = value;
         }
 
-        private void OnReservedClick(object sender, EventArgs e)
+        private void DeviceList_Click(object sender, EventArgs e)
         {
         }
 
-        private void OnOpenConfigClick(object sender, EventArgs e)
+        private void RefreshButton_Click(object sender, EventArgs e)
         {
             // Blocks reconfiguration while an acquisition has the config item disabled, even when
             // the handler is reached through a shortcut.

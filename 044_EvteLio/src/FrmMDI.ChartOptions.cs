@@ -367,7 +367,7 @@ namespace EvteLio
         {
         }
 
-        private void OnAcquireClicked(object sender, EventArgs e)
+        private void DeviceList_SelectedIndexChanged(object sender, EventArgs e)
         {
             if (!DeviceList.Enabled)
                 return;

@@ -315,8 +315,8 @@ namespace EvteLio
             this.deviceSelectItemB});
             this.DeviceList.Name = "DeviceList";
             this.DeviceList.Text = "Debug";
-            this.DeviceList.SelectedIndexChanged += new System.EventHandler(this.OnAcquireClicked);
-            this.DeviceList.Click += new System.EventHandler(this.OnReservedClick);
+            this.DeviceList.SelectedIndexChanged += new System.EventHandler(this.DeviceList_SelectedIndexChanged);
+            this.DeviceList.Click += new System.EventHandler(this.DeviceList_Click);
             // 
             // deviceSelectItemA
             // 
@@ -331,7 +331,7 @@ namespace EvteLio
             this.RefreshButton.Image = global::EvteLio.Properties.Resources.RedoDark;
             this.RefreshButton.Name = "RefreshButton";
             this.RefreshButton.Visible = false;
-            this.RefreshButton.Click += new System.EventHandler(this.OnOpenConfigClick);
+            this.RefreshButton.Click += new System.EventHandler(this.RefreshButton_Click);
             // 
             // separator1
             // 
@@ -609,7 +609,7 @@ namespace EvteLio
             this.ReloadDataButton.ItemAlignment = DevComponents.DotNetBar.eItemAlignment.Center;
             this.ReloadDataButton.Name = "ReloadDataButton";
             this.ReloadDataButton.Tag = "RELOADDATA";
-            this.ReloadDataButton.Click += new System.EventHandler(this.OnStartClick);
+            this.ReloadDataButton.Click += new System.EventHandler(this.ReloadDataButton_Click);
             // 
             // SingleRunButton
             // 
@@ -1599,7 +1599,7 @@ namespace EvteLio
             // refreshTimer
             // 
             this.refreshTimer.Interval = 1;
-            this.refreshTimer.Tick += new System.EventHandler(this.OnToggleAcquisitionClick);
+            this.refreshTimer.Tick += new System.EventHandler(this.refreshTimer_Tick);
             // 
             // modeItemA
             // 

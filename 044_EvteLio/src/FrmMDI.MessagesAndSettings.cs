@@ -473,7 +473,7 @@ namespace EvteLio
             if (lastSampleTicks != captures) RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
         }
 
-        private void OnStartClick(object sender, EventArgs e)
+        private void ReloadDataButton_Click(object sender, EventArgs e)
         {
             // The readiness check is repeated on click so a start command is never sent when the
             // settings no longer match.
@@ -485,25 +485,17 @@ namespace EvteLio
             RefreshStartButton();
         }
 
-        private void OnPeriodChanged(object sender, EventArgs e)
+        private void TriggerChannelNameList_SelectedIndexChanged(object sender, EventArgs e)
         {
             RefreshStartButton();
         }
 
-        private void OnDataValueChanged(object sender, EventArgs e)
+        private void TriggerChannelValue_TextChanged(object sender, EventArgs e)
         {
             RefreshStartButton();
         }
 
-        private void OnChannelGridRefresh(object sender, EventArgs e)
-        {
-            ((Control)channelEnablingGrid).Enabled = false;
-            LoadChartConfiguration();
-            RefreshStartButton();
-            ((Control)channelEnablingGrid).Enabled = true;
-        }
-
-        private void OnChannelGridReload(object sender, EventArgs e)
+        private void BasePeriodMultiplier_SelectedIndexChanged(object sender, EventArgs e)
         {
             ((Control)channelEnablingGrid).Enabled = false;
             LoadChartConfiguration();
@@ -511,7 +503,15 @@ namespace EvteLio
             ((Control)channelEnablingGrid).Enabled = true;
         }
 
-        private void OnChannelGridUpdate(object sender, EventArgs e)
+        private void DataPercentage_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            ((Control)channelEnablingGrid).Enabled = false;
+            LoadChartConfiguration();
+            RefreshStartButton();
+            ((Control)channelEnablingGrid).Enabled = true;
+        }
+
+        private void DataPercentageAfterTrigger_SelectedIndexChanged(object sender, EventArgs e)
         {
             ((Control)channelEnablingGrid).Enabled = false;
             LoadChartConfiguration();

@@ -293,7 +293,7 @@ namespace EvteLio
       // Starts disabled because the file history grid was just emptied.
       this.ExportItem.Enabled = false;
       // Order matters. The lists are filled and the default state loaded before handlers are
-      // attached, so filling them does not fire OnTriggerChanged, OnChannelGridReload and the
+      // attached, so filling them does not fire OnTriggerChanged, DataPercentage_SelectedIndexChanged and the
       // others.
       this.PopulateComboItems();
       this.LoadDefaultState();
@@ -309,11 +309,11 @@ namespace EvteLio
     private void SubscribeControlEvents()
     {
       this.TriggerType.SelectedIndexChanged += this.OnTriggerChanged;
-      this.TriggerChannelNameList.SelectedIndexChanged += this.OnPeriodChanged;
-      this.TriggerChannelValue.TextChanged += this.OnDataValueChanged;
-      this.BasePeriodMultiplier.SelectedIndexChanged += this.OnChannelGridRefresh;
-      this.DataPercentage.SelectedIndexChanged += this.OnChannelGridReload;
-      this.DataPercentageAfterTrigger.SelectedIndexChanged += this.OnChannelGridUpdate;
+      this.TriggerChannelNameList.SelectedIndexChanged += this.TriggerChannelNameList_SelectedIndexChanged;
+      this.TriggerChannelValue.TextChanged += this.TriggerChannelValue_TextChanged;
+      this.BasePeriodMultiplier.SelectedIndexChanged += this.BasePeriodMultiplier_SelectedIndexChanged;
+      this.DataPercentage.SelectedIndexChanged += this.DataPercentage_SelectedIndexChanged;
+      this.DataPercentageAfterTrigger.SelectedIndexChanged += this.DataPercentageAfterTrigger_SelectedIndexChanged;
       this.channelEnablingGrid.CellValueChanged += this.OnChannelGridCellValueChanged;
     }
 
@@ -324,11 +324,11 @@ namespace EvteLio
     private void UnsubscribeControlEvents()
     {
       this.TriggerType.SelectedIndexChanged -= this.OnTriggerChanged;
-      this.TriggerChannelNameList.SelectedIndexChanged -= this.OnPeriodChanged;
-      this.TriggerChannelValue.TextChanged -= this.OnDataValueChanged;
-      this.BasePeriodMultiplier.SelectedIndexChanged -= this.OnChannelGridRefresh;
-      this.DataPercentage.SelectedIndexChanged -= this.OnChannelGridReload;
-      this.DataPercentageAfterTrigger.SelectedIndexChanged -= this.OnChannelGridUpdate;
+      this.TriggerChannelNameList.SelectedIndexChanged -= this.TriggerChannelNameList_SelectedIndexChanged;
+      this.TriggerChannelValue.TextChanged -= this.TriggerChannelValue_TextChanged;
+      this.BasePeriodMultiplier.SelectedIndexChanged -= this.BasePeriodMultiplier_SelectedIndexChanged;
+      this.DataPercentage.SelectedIndexChanged -= this.DataPercentage_SelectedIndexChanged;
+      this.DataPercentageAfterTrigger.SelectedIndexChanged -= this.DataPercentageAfterTrigger_SelectedIndexChanged;
       this.channelEnablingGrid.CellValueChanged -= this.OnChannelGridCellValueChanged;
     }
 

@@ -217,7 +217,7 @@ namespace EvteLio.Tests
                 {
                     RunOnce(form);
                     PlaceCapture(2000);
-                    Call(form, "OnStartClick", null, EventArgs.Empty);
+                    Call(form, "ReloadDataButton_Click", null, EventArgs.Empty);
                     Assert.Equal(2, History(form).Count);
                     Assert.Equal(new[] { 600d, 700, 800, 500 }, Shown(form, "*20"));
                 }
