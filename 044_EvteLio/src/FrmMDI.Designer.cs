@@ -38,19 +38,19 @@ namespace EvteLio
             this.BasePeriod = new DevComponents.DotNetBar.TextBoxItem();
             this.MultiplierLabel = new DevComponents.DotNetBar.LabelItem();
             this.BasePeriodMultiplier = new DevComponents.DotNetBar.ComboBoxItem();
-            this.channelOneItem = new DevComponents.Editors.ComboItem();
-            this.channelTwoItem = new DevComponents.Editors.ComboItem();
-            this.channelThreeItem = new DevComponents.Editors.ComboItem();
-            this.channelFourItem = new DevComponents.Editors.ComboItem();
-            this.sampleRateItemA = new DevComponents.Editors.ComboItem();
-            this.sampleRateItemB = new DevComponents.Editors.ComboItem();
-            this.sampleRateItemC = new DevComponents.Editors.ComboItem();
-            this.sampleRateItemD = new DevComponents.Editors.ComboItem();
-            this.sampleRateItemE = new DevComponents.Editors.ComboItem();
-            this.sampleRateItemF = new DevComponents.Editors.ComboItem();
-            this.bandwidthItemA = new DevComponents.Editors.ComboItem();
-            this.bandwidthItemB = new DevComponents.Editors.ComboItem();
-            this.bandwidthItemC = new DevComponents.Editors.ComboItem();
+            this.multiplierItem1 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem2 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem3 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem4 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem5 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem6 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem7 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem8 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem9 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem10 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem25 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem50 = new DevComponents.Editors.ComboItem();
+            this.multiplierItem100 = new DevComponents.Editors.ComboItem();
             this.DataPercLabel = new DevComponents.DotNetBar.LabelItem();
             this.DataPercentage = new DevComponents.DotNetBar.ComboBoxItem();
             this.DataPercentageAfterTriggerLabel = new DevComponents.DotNetBar.LabelItem();
@@ -64,9 +64,9 @@ namespace EvteLio
             this.activationBar = new DevComponents.DotNetBar.Bar();
             this.TriggerTypeLabel = new DevComponents.DotNetBar.LabelItem();
             this.TriggerType = new DevComponents.DotNetBar.ComboBoxItem();
-            this.unitItemA = new DevComponents.Editors.ComboItem();
-            this.unitItemB = new DevComponents.Editors.ComboItem();
-            this.unitItemC = new DevComponents.Editors.ComboItem();
+            this.noTriggerItem = new DevComponents.Editors.ComboItem();
+            this.risingEdgeItem = new DevComponents.Editors.ComboItem();
+            this.fallingEdgeItem = new DevComponents.Editors.ComboItem();
             this.TriggerChannelNameLabel = new DevComponents.DotNetBar.LabelItem();
             this.TriggerChannelNameList = new DevComponents.DotNetBar.ComboBoxItem();
             this.TriggerVariableValueLabel = new DevComponents.DotNetBar.LabelItem();
@@ -362,73 +362,73 @@ namespace EvteLio
             this.BasePeriodMultiplier.Enabled = false;
             this.BasePeriodMultiplier.ItemHeight = 26;
             this.BasePeriodMultiplier.Items.AddRange(new object[] {
-            this.channelOneItem,
-            this.channelTwoItem,
-            this.channelThreeItem,
-            this.channelFourItem,
-            this.sampleRateItemA,
-            this.sampleRateItemB,
-            this.sampleRateItemC,
-            this.sampleRateItemD,
-            this.sampleRateItemE,
-            this.sampleRateItemF,
-            this.bandwidthItemA,
-            this.bandwidthItemB,
-            this.bandwidthItemC});
+            this.multiplierItem1,
+            this.multiplierItem2,
+            this.multiplierItem3,
+            this.multiplierItem4,
+            this.multiplierItem5,
+            this.multiplierItem6,
+            this.multiplierItem7,
+            this.multiplierItem8,
+            this.multiplierItem9,
+            this.multiplierItem10,
+            this.multiplierItem25,
+            this.multiplierItem50,
+            this.multiplierItem100});
             this.BasePeriodMultiplier.Name = "BasePeriodMultiplier";
             this.BasePeriodMultiplier.Text = "1";
             // 
-            // channelOneItem
+            // multiplierItem1
             // 
-            this.channelOneItem.Text = "1";
+            this.multiplierItem1.Text = "1";
             // 
-            // channelTwoItem
+            // multiplierItem2
             // 
-            this.channelTwoItem.Text = "2";
+            this.multiplierItem2.Text = "2";
             // 
-            // channelThreeItem
+            // multiplierItem3
             // 
-            this.channelThreeItem.Text = "3";
+            this.multiplierItem3.Text = "3";
             // 
-            // channelFourItem
+            // multiplierItem4
             // 
-            this.channelFourItem.Text = "4";
+            this.multiplierItem4.Text = "4";
             // 
-            // sampleRateItemA
+            // multiplierItem5
             // 
-            this.sampleRateItemA.Text = "5";
+            this.multiplierItem5.Text = "5";
             // 
-            // sampleRateItemB
+            // multiplierItem6
             // 
-            this.sampleRateItemB.Text = "6";
+            this.multiplierItem6.Text = "6";
             // 
-            // sampleRateItemC
+            // multiplierItem7
             // 
-            this.sampleRateItemC.Text = "7";
+            this.multiplierItem7.Text = "7";
             // 
-            // sampleRateItemD
+            // multiplierItem8
             // 
-            this.sampleRateItemD.Text = "8";
+            this.multiplierItem8.Text = "8";
             // 
-            // sampleRateItemE
+            // multiplierItem9
             // 
-            this.sampleRateItemE.Text = "9";
+            this.multiplierItem9.Text = "9";
             // 
-            // sampleRateItemF
+            // multiplierItem10
             // 
-            this.sampleRateItemF.Text = "10";
+            this.multiplierItem10.Text = "10";
             // 
-            // bandwidthItemA
+            // multiplierItem25
             // 
-            this.bandwidthItemA.Text = "25";
+            this.multiplierItem25.Text = "25";
             // 
-            // bandwidthItemB
+            // multiplierItem50
             // 
-            this.bandwidthItemB.Text = "50";
+            this.multiplierItem50.Text = "50";
             // 
-            // bandwidthItemC
+            // multiplierItem100
             // 
-            this.bandwidthItemC.Text = "100";
+            this.multiplierItem100.Text = "100";
             // 
             // DataPercLabel
             // 
@@ -560,23 +560,23 @@ namespace EvteLio
             this.TriggerType.DropDownHeight = 150;
             this.TriggerType.ItemHeight = 26;
             this.TriggerType.Items.AddRange(new object[] {
-            this.unitItemA,
-            this.unitItemB,
-            this.unitItemC});
+            this.noTriggerItem,
+            this.risingEdgeItem,
+            this.fallingEdgeItem});
             this.TriggerType.Name = "TriggerType";
             this.TriggerType.Text = "1";
             // 
-            // unitItemA
+            // noTriggerItem
             // 
-            this.unitItemA.Text = "No trigger";
+            this.noTriggerItem.Text = "No trigger";
             // 
-            // unitItemB
+            // risingEdgeItem
             // 
-            this.unitItemB.Text = "Rising edge";
+            this.risingEdgeItem.Text = "Rising edge";
             // 
-            // unitItemC
+            // fallingEdgeItem
             // 
-            this.unitItemC.Text = "Falling edge";
+            this.fallingEdgeItem.Text = "Falling edge";
             // 
             // TriggerChannelNameLabel
             // 

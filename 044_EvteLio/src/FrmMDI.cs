@@ -68,16 +68,16 @@ namespace EvteLio
     private DevComponents.DotNetBar.TextBoxItem BasePeriod;
     private DevComponents.DotNetBar.LabelItem MultiplierLabel;
     private DevComponents.DotNetBar.ComboBoxItem BasePeriodMultiplier;
-    private DevComponents.Editors.ComboItem channelOneItem;
-    private DevComponents.Editors.ComboItem channelTwoItem;
-    private DevComponents.Editors.ComboItem channelThreeItem;
-    private DevComponents.Editors.ComboItem channelFourItem;
-    private DevComponents.Editors.ComboItem sampleRateItemA;
-    private DevComponents.Editors.ComboItem sampleRateItemB;
-    private DevComponents.Editors.ComboItem sampleRateItemC;
-    private DevComponents.Editors.ComboItem sampleRateItemD;
-    private DevComponents.Editors.ComboItem sampleRateItemE;
-    private DevComponents.Editors.ComboItem sampleRateItemF;
+    private DevComponents.Editors.ComboItem multiplierItem1;
+    private DevComponents.Editors.ComboItem multiplierItem2;
+    private DevComponents.Editors.ComboItem multiplierItem3;
+    private DevComponents.Editors.ComboItem multiplierItem4;
+    private DevComponents.Editors.ComboItem multiplierItem5;
+    private DevComponents.Editors.ComboItem multiplierItem6;
+    private DevComponents.Editors.ComboItem multiplierItem7;
+    private DevComponents.Editors.ComboItem multiplierItem8;
+    private DevComponents.Editors.ComboItem multiplierItem9;
+    private DevComponents.Editors.ComboItem multiplierItem10;
     private DevComponents.DotNetBar.LabelItem DataPercLabel;
     private DevComponents.DotNetBar.ComboBoxItem DataPercentage;
     private DevComponents.DotNetBar.LabelItem DataPercentageAfterTriggerLabel;
@@ -88,9 +88,9 @@ namespace EvteLio
     private DevComponents.DotNetBar.Bar activationBar;
     private DevComponents.DotNetBar.LabelItem TriggerTypeLabel;
     private DevComponents.DotNetBar.ComboBoxItem TriggerType;
-    private DevComponents.Editors.ComboItem unitItemA;
-    private DevComponents.Editors.ComboItem unitItemB;
-    private DevComponents.Editors.ComboItem unitItemC;
+    private DevComponents.Editors.ComboItem noTriggerItem;
+    private DevComponents.Editors.ComboItem risingEdgeItem;
+    private DevComponents.Editors.ComboItem fallingEdgeItem;
     private DevComponents.DotNetBar.LabelItem TriggerChannelNameLabel;
     private DevComponents.DotNetBar.LabelItem TriggerVariableValueLabel;
     private DevComponents.DotNetBar.ButtonItem StartStopButton;
@@ -218,9 +218,9 @@ namespace EvteLio
     private DevComponents.DotNetBar.SuperGrid.GridColumn ChannelDisplayNameColumn;
     private System.Windows.Forms.TableLayoutPanel historyLayout;
     private System.Windows.Forms.Timer messageTimer;
-    private DevComponents.Editors.ComboItem bandwidthItemA;
-    private DevComponents.Editors.ComboItem bandwidthItemB;
-    private DevComponents.Editors.ComboItem bandwidthItemC;
+    private DevComponents.Editors.ComboItem multiplierItem25;
+    private DevComponents.Editors.ComboItem multiplierItem50;
+    private DevComponents.Editors.ComboItem multiplierItem100;
     private System.Windows.Forms.ToolStripMenuItem YValuesAreInterpolated;
 
     /// <summary>
