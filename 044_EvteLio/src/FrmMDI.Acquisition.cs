@@ -178,7 +178,7 @@ namespace EvteLio
         /// </summary>
         void refreshTimer_Tick(object sender, EventArgs e)
         {
-            if (isAcquiring2)
+            if (isAcquiring)
             {
                 if (acquisitionWorker != null)
                 {
@@ -203,12 +203,12 @@ namespace EvteLio
                     // (RefreshStartButton), and ECT's requests must not overlap (one channel slot).
                     if (captureHistory.Count > 0)
                         RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
-                    // With autoRestart set, only the first pass (elapsedTicks == 0) starts a run,
+                    // With autoRestart set, only the first pass (runsStarted == 0) starts a run,
                     // and any later pass ends the acquisition. Without autoRestart, every Idle
                     // pass starts another run.
-                    if (!autoRestart || elapsedTicks == 0)
+                    if (!autoRestart || runsStarted == 0)
                     {
-                        elapsedTicks++;
+                        runsStarted++;
                         acquisitionMode = AcquisitionMode.Running;
                         // Mode is set to Running before the worker starts, so
                         // OnAcquisitionCompleted sees Running when the run ends normally.
@@ -248,7 +248,7 @@ namespace EvteLio
             labelCounter.Text = "0";
             labelPeriod.Text = "0s";
 
-            lastSampleTicks = 0;
+            captureCount = 0;
 
             labelCounter.Visible = true;
             labelPeriod.Visible = true;
@@ -272,7 +272,7 @@ namespace EvteLio
             labelCounter.Visible = false;
             labelPeriod.Visible = false;
 
-            lastSampleTicks = 0;
+            captureCount = 0;
 
             downloadingProgressCircle.Visible = false;
             downloadingProgressCircle.Refresh();
@@ -296,11 +296,11 @@ namespace EvteLio
             StartStopButton.Symbol = "\uF04B";
             StartStopButton.Text = "Start";
 
-            // Idle and isAcquiring2 = false must both be set here, otherwise the next toggle click
+            // Idle and isAcquiring = false must both be set here, otherwise the next toggle click
             // would go through the stop branch again.
             acquisitionMode = AcquisitionMode.Idle;
 
-            isAcquiring2 = false;
+            isAcquiring = false;
 
             if (captureHistory.Count > 0)
                 RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
@@ -390,10 +390,10 @@ namespace EvteLio
         void ProcessCapturedBlock(DateTime triggerDateTime, int numberOfBuffers, int triggerPositionInBufferCount, byte[] bufferData)
         {
             bool conversionError = false;
-            // The base period is in microseconds and is multiplied by scanProgress to give seconds
-            // per sample. For example, scanProgress 2 with a period of 10 gives 20e-6 s, so
+            // The base period (basePeriodValue, in microseconds) is multiplied by the multiplier to give seconds
+            // per sample. For example, a base period of 2 with a multiplier of 10 gives 20e-6 s, so
             // samplingRate is 50000.
-            double timeStep = scanProgress * StringModule.ValVirgoleDouble(BasePeriodMultiplier.Text, ref conversionError) / 1e+06;
+            double timeStep = basePeriodValue * StringModule.ValVirgoleDouble(BasePeriodMultiplier.Text, ref conversionError) / 1e+06;
             double samplingRate = 1d / timeStep;
             bool lsbMsb = ProjectLibrary.ectserver.GetLSBMSB(ProjectLibrary.MyOscilloscope.DeviceFullName);
             CaptureRecord record = new CaptureRecord(ProjectLibrary.MyOscilloscope.selectedChannelFactoryNamesList.Count, numberOfBuffers);
@@ -474,11 +474,11 @@ namespace EvteLio
             if (!labelPeriod.Visible)
                 labelPeriod.Visible = true;
 
-            lastSampleTicks++;
-            labelCounter.Text = " | " + lastSampleTicks.ToString();
+            captureCount++;
+            labelCounter.Text = " | " + captureCount.ToString();
 
             GridRow row = history.PrimaryGrid.NewRow();
-            row["Index"].Value = lastSampleTicks;
+            row["Index"].Value = captureCount;
             row["DateAndTime"].Value = triggerDateTime.ToString("yyyy/MM/dd HH:mm:ss.fff");
             history.PrimaryGrid.Rows.Add(row);
             ExportItem.Enabled = history.PrimaryGrid.Rows.Count > 0;
@@ -705,9 +705,9 @@ namespace EvteLio
 
         private void SingleRunButton_Click(object sender, EventArgs e)
         {
-            // Resetting elapsedTicks and setting autoRestart means only one run is started by the
+            // Resetting runsStarted and setting autoRestart means only one run is started by the
             // next Idle pass of the toggle.
-            elapsedTicks = 0;
+            runsStarted = 0;
             autoRestart = true;
             SendAcquisitionSettings();
 

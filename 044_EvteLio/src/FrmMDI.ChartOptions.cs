@@ -129,15 +129,15 @@ namespace EvteLio
 
             // This re-reads the setting after the switch, so a value that the default branch
             // replaced comes back as 1 here, not as the bad value.
-            int.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "Cursorwidth", "1").settingValue, out selectedTimebaseIndex);
-            chart.RigeneraCursori(selectedTimebaseIndex);
+            int.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "Cursorwidth", "1").settingValue, out cursorWidth);
+            chart.RigeneraCursori(cursorWidth);
 
 
 
             // Any value other than 2, including one that fails to parse, gives single-cursor mode.
             // The setting itself is left unchanged.
-            int.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "Cursorcount", "1").settingValue, out selectedChannelIndex);
-            if (selectedChannelIndex == 2)
+            int.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "Cursorcount", "1").settingValue, out cursorCount);
+            if (cursorCount == 2)
             {
                 cursor1ToolStripMenuItem.Checked = false;
                 cursor2ToolStripMenuItem.Checked = true;
@@ -153,46 +153,46 @@ namespace EvteLio
 
             // On an unparsable value bool.TryParse yields false, not the default passed in. The
             // same holds for every bool setting read below.
-            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("ChartToolTip", bool.TrueString).settingValue, out isTriggered);
-            TTHelpMenu.Checked = isTriggered;
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("ChartToolTip", bool.TrueString).settingValue, out showChartToolTip);
+            TTHelpMenu.Checked = showChartToolTip;
            
-                chart.SetToolTips(isTriggered);
+                chart.SetToolTips(showChartToolTip);
            
           
 
 
-            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("YValuesAreInterpolated", bool.TrueString).settingValue, out autoScaleEnabled);
-            YValuesAreInterpolated.Checked = autoScaleEnabled;
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("YValuesAreInterpolated", bool.TrueString).settingValue, out yValuesAreInterpolated);
+            YValuesAreInterpolated.Checked = yValuesAreInterpolated;
            
-                chart.SetYValuesAreInterpolated(autoScaleEnabled);
+                chart.SetYValuesAreInterpolated(yValuesAreInterpolated);
           
 
 
-            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CurrentValuesOnChartBackground", bool.FalseString).settingValue, out isCalibrated);
-            ValuesOnChartBackgroundMenu.Checked = isCalibrated;
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("CurrentValuesOnChartBackground", bool.FalseString).settingValue, out currentValuesOnChartBackground);
+            ValuesOnChartBackgroundMenu.Checked = currentValuesOnChartBackground;
            
-             chart.SetCurrentValuesOnChartBackground(isCalibrated);
+             chart.SetCurrentValuesOnChartBackground(currentValuesOnChartBackground);
           
 
 
-            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "CurrentValuesOnBalloon", bool.FalseString).settingValue, out showGrid);
-            ValuesOnBalloonMenu.Checked = showGrid;
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "CurrentValuesOnBalloon", bool.FalseString).settingValue, out currentValuesOnBalloon);
+            ValuesOnBalloonMenu.Checked = currentValuesOnBalloon;
            
-                chart.SetCurrentValuesOnBalloon(showGrid);
+                chart.SetCurrentValuesOnBalloon(currentValuesOnBalloon);
           
 
 
-            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "AutoSplitPosition", bool.TrueString).settingValue, out showLegend);
-            AutoSplitPositionMenu.Checked = showLegend;
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "AutoSplitPosition", bool.TrueString).settingValue, out autoSplitPosition);
+            AutoSplitPositionMenu.Checked = autoSplitPosition;
            
-                chart.SetAutoSplitPosition(showLegend);
+                chart.SetAutoSplitPosition(autoSplitPosition);
           
 
 
-            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ApplySavedChannelProperties", bool.TrueString).settingValue, out showMarkers);
-            ApplySavedChannelPropertiesMenu.Checked = showMarkers;
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ApplySavedChannelProperties", bool.TrueString).settingValue, out applySavedChannelProperties);
+            ApplySavedChannelPropertiesMenu.Checked = applySavedChannelProperties;
            
-                chart.SetApplySavedChannelProperties(showMarkers);
+                chart.SetApplySavedChannelProperties(applySavedChannelProperties);
           
 
 
@@ -201,28 +201,28 @@ namespace EvteLio
             string myStringColor = SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting(
                 "AxisGridLineColor", Convert.ToInt32(ColorTranslator.ToOle(Color.LightGray)).ToString()).settingValue;
             // A value that is not numeric throws in Convert.ToInt32. The catch keeps the previous
-            // chartBackColor, and that colour is still applied below.
+            // axisGridLineColor, and that colour is still applied below.
             try
             {
-                chartBackColor = ColorTranslator.FromOle(Convert.ToInt32(myStringColor));
+                axisGridLineColor = ColorTranslator.FromOle(Convert.ToInt32(myStringColor));
             }
             catch { }
            
-                chart.AxisGridLineColor = chartBackColor;
+                chart.AxisGridLineColor = axisGridLineColor;
            
 
 
-            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ShowXAxisGridLines", bool.TrueString).settingValue, out isGridVisible);
-            showXAxisGridLinesMenu.Checked = isGridVisible;
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ShowXAxisGridLines", bool.TrueString).settingValue, out showXAxisGridLines);
+            showXAxisGridLinesMenu.Checked = showXAxisGridLines;
            
-                chart.ShowXAxisGridLines = isGridVisible;
+                chart.ShowXAxisGridLines = showXAxisGridLines;
             
 
 
-            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ShowYAxesGridLines", bool.TrueString).settingValue, out isAutoRangeEnabled);
-            showYAxesGridLinesMenu.Checked = isAutoRangeEnabled;
+            bool.TryParse(SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting( "ShowYAxesGridLines", bool.TrueString).settingValue, out showYAxesGridLines);
+            showYAxesGridLinesMenu.Checked = showYAxesGridLines;
            
-                chart.ShowYAxesGridLines = isAutoRangeEnabled;
+                chart.ShowYAxesGridLines = showYAxesGridLines;
 
 
                 // Changing the grid line flags or colour has no visible effect until the lines are
@@ -408,7 +408,7 @@ namespace EvteLio
         /// </summary>
         private void OnStartAcquisitionClicked(object sender, System.EventArgs e)
         {
-            elapsedTicks = UInt64.MinValue;
+            runsStarted = UInt64.MinValue;
             autoRestart = false;
             SendAcquisitionSettings();
             if (refreshTimer.Enabled)
@@ -428,11 +428,11 @@ namespace EvteLio
         {
             if (refreshTimer.Enabled)
             {
-                isAcquiring2 = true;
+                isAcquiring = true;
                 return;
             }
             ProjectLibrary.OscilloscopeErrorList = new List<ProjectLibrary.OscilloscopeError>();
-            isAcquiring2 = false;
+            isAcquiring = false;
 
             if (!ProjectLibrary.ApriComunicazione())
             {
@@ -443,7 +443,7 @@ namespace EvteLio
             // The device answers "#" when it cannot be read. That marker is recorded as an error
             // and shown in the box as it is.
             ProjectLibrary.ectserver.ReadChannelValue(ProjectLibrary.MyOscilloscope.DeviceFullName, ProjectLibrary.MyOscilloscope.XA_PediodAddress.name, ref tempvalstr);
-            scanProgress = 0.0;
+            basePeriodValue = 0.0;
             if (tempvalstr == "#")
             {
                 ProjectLibrary.OscilloscopeErrorList.Add(ProjectLibrary.OscilloscopeError.UnableToCommunicateWithTheDevice);
@@ -454,8 +454,8 @@ namespace EvteLio
                 bool errconversion = false;
                 // The raw period value is divided by 1000 and displayed to 2 significant decimals,
                 // e.g. "2500" gives 2.5.
-                scanProgress = LandaVik.StringModule.ValVirgoleDouble(tempvalstr, ref errconversion) / 1000.0;
-                BasePeriod.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(scanProgress, 2, ".");
+                basePeriodValue = LandaVik.StringModule.ValVirgoleDouble(tempvalstr, ref errconversion) / 1000.0;
+                BasePeriod.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(basePeriodValue, 2, ".");
             }
             // The selected index is cast to byte, so it must be non-negative; an unselected combo
             // (-1) would wrap to 255.
@@ -537,36 +537,35 @@ namespace EvteLio
         }
 
         /// <summary>
-        /// The isGridVisible field holds the X-axis grid state. The new state is saved as "True" or
+        /// The showXAxisGridLines field holds the X-axis grid state. The new state is saved as "True" or
         /// "False", the same form LoadDisplaySettings parses.
         /// </summary>
         private void OnToggleXAxisGridLines(object sender, EventArgs e)
         {
-            isGridVisible = !isGridVisible;
+            showXAxisGridLines = !showXAxisGridLines;
             string tempstr;
-            if (isGridVisible)
+            if (showXAxisGridLines)
             { tempstr = true.ToString(); }
             else
             { tempstr = false.ToString(); }
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting( "ShowXAxisGridLines", new LandaVik.AppLevelECTSetting(tempstr));
-                chart.ShowXAxisGridLines = isGridVisible;
+                chart.ShowXAxisGridLines = showXAxisGridLines;
                 chart.RegenXAxisGridLines();
         }
 
         /// <summary>
-        /// The isAutoRangeEnabled field holds the Y-axes grid visibility, not an auto-range
-        /// setting.
+        /// The showYAxesGridLines field holds the Y-axes grid visibility.
         /// </summary>
         private void OnToggleYAxesGridLines(object sender, EventArgs e)
         {
-            isAutoRangeEnabled = !isAutoRangeEnabled;
+            showYAxesGridLines = !showYAxesGridLines;
             string tempstr;
-            if (isAutoRangeEnabled)
+            if (showYAxesGridLines)
             { tempstr = true.ToString(); }
             else
             { tempstr = false.ToString(); }
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting( "ShowYAxesGridLines", new LandaVik.AppLevelECTSetting(tempstr));
-                chart.ShowYAxesGridLines = isAutoRangeEnabled;
+                chart.ShowYAxesGridLines = showYAxesGridLines;
                 chart.RegenYAxesGridLines();
            
         }
@@ -578,15 +577,15 @@ namespace EvteLio
         private void OnAxisGridLineColorClicked(object sender, EventArgs e)
         {
             ColorDialog MyDialog = new ColorDialog();
-            MyDialog.Color = chartBackColor;
+            MyDialog.Color = axisGridLineColor;
 
             MyDialog.ShowDialog(OscilloscopeLauncher.Program.MainForm);
-            chartBackColor = MyDialog.Color;
+            axisGridLineColor = MyDialog.Color;
 
             // Saved in the same OLE integer form that LoadDisplaySettings parses back.
-            string tempstr = Convert.ToInt32(ColorTranslator.ToOle(chartBackColor)).ToString();
+            string tempstr = Convert.ToInt32(ColorTranslator.ToOle(axisGridLineColor)).ToString();
             SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("AxisGridLineColor", new LandaVik.AppLevelECTSetting(tempstr));
-                chart.AxisGridLineColor = chartBackColor;
+                chart.AxisGridLineColor = axisGridLineColor;
                 chart.RegenXAxisGridLines();
                 chart.RegenYAxesGridLines();
            
@@ -594,8 +593,8 @@ namespace EvteLio
 
         private void OnToggleYValuesInterpolated(object sender, EventArgs e)
         {
-            autoScaleEnabled = !autoScaleEnabled;
-            if (autoScaleEnabled)
+            yValuesAreInterpolated = !yValuesAreInterpolated;
+            if (yValuesAreInterpolated)
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("YValuesAreInterpolated", new LandaVik.AppLevelECTSetting(true.ToString()));
             }
@@ -603,13 +602,13 @@ namespace EvteLio
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("YValuesAreInterpolated", new LandaVik.AppLevelECTSetting(false.ToString()));
             }
-            chart.SetYValuesAreInterpolated(autoScaleEnabled);
+            chart.SetYValuesAreInterpolated(yValuesAreInterpolated);
         }
 
         private void OnToggleCurrentValuesOnChart(object sender, EventArgs e)
         {
-            isCalibrated = !isCalibrated;
-            if (isCalibrated)
+            currentValuesOnChartBackground = !currentValuesOnChartBackground;
+            if (currentValuesOnChartBackground)
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CurrentValuesOnChartBackground", new LandaVik.AppLevelECTSetting(true.ToString()));
             }
@@ -617,13 +616,13 @@ namespace EvteLio
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CurrentValuesOnChartBackground", new LandaVik.AppLevelECTSetting(false.ToString()));
             }
-            chart.SetCurrentValuesOnChartBackground(isCalibrated);
+            chart.SetCurrentValuesOnChartBackground(currentValuesOnChartBackground);
         }
 
         private void ValuesOnBalloonMenu_Click(object sender, EventArgs e)
         {
-            showGrid = !showGrid;
-            if (showGrid)
+            currentValuesOnBalloon = !currentValuesOnBalloon;
+            if (currentValuesOnBalloon)
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CurrentValuesOnBalloon", new LandaVik.AppLevelECTSetting(true.ToString()));
             }
@@ -631,13 +630,13 @@ namespace EvteLio
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("CurrentValuesOnBalloon", new LandaVik.AppLevelECTSetting(false.ToString()));
             }
-            chart.SetCurrentValuesOnBalloon(showGrid);
+            chart.SetCurrentValuesOnBalloon(currentValuesOnBalloon);
         }
 
         private void OnToggleAutoSplitPosition(object sender, EventArgs e)
         {
-            showLegend = !showLegend;
-            if (showLegend)
+            autoSplitPosition = !autoSplitPosition;
+            if (autoSplitPosition)
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("AutoSplitPosition", new LandaVik.AppLevelECTSetting(true.ToString()));
             }
@@ -645,13 +644,13 @@ namespace EvteLio
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("AutoSplitPosition", new LandaVik.AppLevelECTSetting(false.ToString()));
             }
-            chart.SetAutoSplitPosition(showLegend);
+            chart.SetAutoSplitPosition(autoSplitPosition);
         }
 
         private void OnToggleApplySavedChannelProperties(object sender, EventArgs e)
         {
-            showMarkers = !showMarkers;
-            if (showMarkers)
+            applySavedChannelProperties = !applySavedChannelProperties;
+            if (applySavedChannelProperties)
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("ApplySavedChannelProperties", new LandaVik.AppLevelECTSetting(true.ToString()));
             }
@@ -659,7 +658,7 @@ namespace EvteLio
             {
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("ApplySavedChannelProperties", new LandaVik.AppLevelECTSetting(false.ToString()));
             }
-            chart.SetApplySavedChannelProperties(showMarkers);
+            chart.SetApplySavedChannelProperties(applySavedChannelProperties);
         }
 
         private void OnClearHistoryClicked(object sender, EventArgs e)
@@ -675,15 +674,15 @@ namespace EvteLio
         {
             if (TTHelpMenu.Checked)
             {
-                isTriggered = true;
+                showChartToolTip = true;
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("ChartToolTip", new LandaVik.AppLevelECTSetting(true.ToString()));
             }
             else
             {
-                isTriggered = false;
+                showChartToolTip = false;
                 SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("ChartToolTip", new LandaVik.AppLevelECTSetting(false.ToString()));
             }
-            chart.SetToolTips(isTriggered);
+            chart.SetToolTips(showChartToolTip);
         }
 
        
@@ -697,10 +696,10 @@ namespace EvteLio
             CursorWidth1.Checked = true;
             CursorWidth3.Checked = false;
             CursorWidth5.Checked = false;
-            selectedTimebaseIndex = 1;
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(selectedTimebaseIndex));
+            cursorWidth = 1;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(cursorWidth));
 
-            chart.RigeneraCursori(selectedTimebaseIndex);
+            chart.RigeneraCursori(cursorWidth);
         }
 
         private void OnCursorWidthThreeClicked(object sender, EventArgs e)
@@ -708,10 +707,10 @@ namespace EvteLio
             CursorWidth1.Checked = false;
             CursorWidth3.Checked = true;
             CursorWidth5.Checked = false;
-            selectedTimebaseIndex = 3;
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(selectedTimebaseIndex));
+            cursorWidth = 3;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(cursorWidth));
 
-            chart.RigeneraCursori(selectedTimebaseIndex);
+            chart.RigeneraCursori(cursorWidth);
         }
 
         private void OnCursorWidthFiveClicked(object sender, EventArgs e)
@@ -719,10 +718,10 @@ namespace EvteLio
             CursorWidth1.Checked = false;
             CursorWidth3.Checked = false;
             CursorWidth5.Checked = true;
-            selectedTimebaseIndex = 5;
-            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(selectedTimebaseIndex));
+            cursorWidth = 5;
+            SettingsStaticClass.ApplicationLevelSettingsObj.SetGeneralSetting("Cursorwidth", new LandaVik.AppLevelECTSetting(cursorWidth));
 
-            chart.RigeneraCursori(selectedTimebaseIndex);
+            chart.RigeneraCursori(cursorWidth);
         }
 
 

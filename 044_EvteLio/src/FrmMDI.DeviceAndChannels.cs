@@ -240,8 +240,8 @@ namespace EvteLio
             // shown with two significant decimals. For example, "2500" becomes 2.5 and is shown as
             // "2.5".
             ProjectLibrary.ectserver.ReadChannelValue(ProjectLibrary.MyOscilloscope.DeviceFullName, ProjectLibrary.MyOscilloscope.XA_PediodAddress.name, ref s);
-            scanProgress = 0.0;
-            // With no period value, scanProgress stays at 0.0 and the box shows "#" instead of a
+            basePeriodValue = 0.0;
+            // With no period value, basePeriodValue stays at 0.0 and the box shows "#" instead of a
             // number.
             if (s == "#" || s == "")
             {
@@ -250,8 +250,8 @@ namespace EvteLio
             else
             {
                 bool bb = false;
-                scanProgress = (double)LandaVik.StringModule.ValVirgoleDouble(s, ref bb) / 1000.0;
-                BasePeriod.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(scanProgress, 2, ".");
+                basePeriodValue = (double)LandaVik.StringModule.ValVirgoleDouble(s, ref bb) / 1000.0;
+                BasePeriod.Text = LandaVik.StringModule.NUM_to_STRINGA_decimali_significativi(basePeriodValue, 2, ".");
             }
 
             // The base period selection is not taken from the device; it always starts at the

@@ -64,7 +64,7 @@ namespace EvteLio
 
             //--------------------------------------------------------------------------------
             #region -- 3- Check if any order to maximize/miminize window is pending --
-            if ((ProjectLibrary.extern_pending_windowstate_received == true) && (isAcquiring == true)) // if maximize window .................
+            if ((ProjectLibrary.extern_pending_windowstate_received == true) && (isFullyLoaded == true)) // if maximize window .................
             {
                 ProjectLibrary.extern_pending_windowstate_received = false;
                 // The flag is cleared even when another form is open, so a request received while
@@ -86,7 +86,7 @@ namespace EvteLio
                 }
                 return;
             }
-            else if ((pendingMaximize == true) && (isAcquiring == true)) //if maximize window ..: maximize on begin up ....................................................                                
+            else if ((pendingMaximize == true) && (isFullyLoaded == true)) //if maximize window ..: maximize on begin up ....................................................                                
             {
                 pendingMaximize = false;
                 FormAndControlModule.MaximizeForm(Screen.FromControl(this),this);
@@ -467,10 +467,10 @@ namespace EvteLio
             elapsedTimer.Start();
 
             // trying to send the Acquisition command to the ECU
-            ulong captures = lastSampleTicks;
+            ulong captures = captureCount;
             RunDataTransfer();
             // The capture read again is drawn, as a run's capture is at the timer's next pass.
-            if (lastSampleTicks != captures) RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
+            if (captureCount != captures) RenderCaptureRecord(captureHistory[captureHistory.Count - 1]);
         }
 
         private void ReloadDataButton_Click(object sender, EventArgs e)
@@ -632,7 +632,7 @@ namespace EvteLio
         private void OnFirstPaint(object sender, PaintEventArgs e)
         {
             //indique que la fenetre s'est bien affichée
-            isAcquiring = true;
+            isFullyLoaded = true;
 
         }
         #endregion event

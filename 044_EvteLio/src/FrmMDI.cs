@@ -19,31 +19,31 @@ namespace EvteLio
 {
   public partial class FrmMDI : Form
   {
-    private double scanProgress;
-    private bool isAcquiring;
+    private double basePeriodValue;
+    private bool isFullyLoaded;
     private bool pendingMaximize;
     private readonly float screenScale;
     private readonly FrmMDI.RefreshCallback refreshCallback;
-    private ulong elapsedTicks;
+    private ulong runsStarted;
     private bool autoRestart;
     private Stopwatch elapsedTimer;
-    private ulong lastSampleTicks;
+    private ulong captureCount;
     private bool isRecording;
     private List<FrmMDI.CaptureRecord> captureHistory;
     private readonly Dictionary<string, bool> autoScaleByChannel;
-    private bool isTriggered;
-    private bool autoScaleEnabled;
-    private bool isCalibrated;
-    private bool showGrid;
-    private bool showLegend;
-    private bool showMarkers;
-    private int selectedChannelIndex;
-    private int selectedTimebaseIndex;
-    private Color chartBackColor;
-    private bool isGridVisible;
-    private bool isAutoRangeEnabled;
+    private bool showChartToolTip;
+    private bool yValuesAreInterpolated;
+    private bool currentValuesOnChartBackground;
+    private bool currentValuesOnBalloon;
+    private bool autoSplitPosition;
+    private bool applySavedChannelProperties;
+    private int cursorCount;
+    private int cursorWidth;
+    private Color axisGridLineColor;
+    private bool showXAxisGridLines;
+    private bool showYAxesGridLines;
     private FrmMDI.AcquisitionMode acquisitionMode;
-    private bool isAcquiring2;
+    private bool isAcquiring;
     private System.Windows.Forms.ProgressBar progressBar;
     private ZentaRio.ELVENOChart chart;
     private System.ComponentModel.IContainer components;
@@ -235,15 +235,15 @@ namespace EvteLio
       this.screenScale = 1f;
       this.captureHistory = new List<FrmMDI.CaptureRecord>();
       this.autoScaleByChannel = new Dictionary<string, bool>();
-      this.autoScaleEnabled = true;
-      this.showLegend = true;
-      this.showMarkers = true;
+      this.yValuesAreInterpolated = true;
+      this.autoSplitPosition = true;
+      this.applySavedChannelProperties = true;
       // Index 1, not 0, is the starting selection for both channel and timebase.
-      this.selectedChannelIndex = 1;
-      this.selectedTimebaseIndex = 1;
-      this.chartBackColor = Color.LightGray;
-      this.isGridVisible = true;
-      this.isAutoRangeEnabled = true;
+      this.cursorCount = 1;
+      this.cursorWidth = 1;
+      this.axisGridLineColor = Color.LightGray;
+      this.showXAxisGridLines = true;
+      this.showYAxesGridLines = true;
       // Assumed success; only the library initialisation check below sets it back to false.
       result = true;
       this.InitializeComponent();
