@@ -10,7 +10,7 @@ namespace lib_a2lgen_DN
         /// <summary>
         /// A2Lのテキスト(Characteristick)を作成する
         /// </summary>
-        private void WriteCharacteristic(Characteristic axis, bool resolveInputVariable)
+        private void WriteCharacteristic(Characteristic map, bool resolveInputVariable)
         {
             // The three COMPU_METHOD blocks are written before the CHARACTERISTIC opens, so they
             // sit ahead of it in the output. The order of the three calls matters:
@@ -18,71 +18,71 @@ namespace lib_a2lgen_DN
             // WriteBreakPoint1CompuMethod writes only that block's body and its end. Reordering or
             // dropping either call leaves an unbalanced block.
             string recordLayout = "";
-            string n = Indent(0);
+            string indent = Indent(0);
             // The scalings returned here feed the fixed-axis point calculation below. When the
             // unit is found in compuTabNames, the scaling is the identity (Gain1 1, Offset1 0,
             // Gain2 0, Offset2 1), so each point is emitted unchanged.
-            WriteValueCompuMethod(axis, n, out ScalingEntry valueScaling, out string valueFormat);
-            WriteBreakPoint1CompuMethod(axis, n, out ScalingEntry xScaling, out string xFormat);
-            WriteBreakPoint2CompuMethod(axis, n, out ScalingEntry yScaling, out string yFormat);
+            WriteValueCompuMethod(map, indent, out ScalingEntry valueScaling, out string valueFormat);
+            WriteBreakPoint1CompuMethod(map, indent, out ScalingEntry xScaling, out string xFormat);
+            WriteBreakPoint2CompuMethod(map, indent, out ScalingEntry yScaling, out string yFormat);
 
-            output.Append(n).Append("/begin CHARACTERISTIC ");
-            output.Append(axis.FactoryName).Append(NewLine);
-            output.Append(n).Append("\t").Append("\"").Append(axis.Description).Append("\"").Append(NewLine);
-            output.Append(n).Append("\t").Append("MAP").Append(NewLine);
-            output.Append(n).Append("\t").Append("0x").Append(axis.Address.ToString("X")).Append(NewLine);
+            output.Append(indent).Append("/begin CHARACTERISTIC ");
+            output.Append(map.FactoryName).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\"").Append(map.Description).Append("\"").Append(NewLine);
+            output.Append(indent).Append("\t").Append("MAP").Append(NewLine);
+            output.Append(indent).Append("\t").Append("0x").Append(map.Address.ToString("X")).Append(NewLine);
 
             // The record layout depends only on Type and IsEquiSpaced. Size 3 arrays use the
             // equidistant byte layout, size 3 scalars use byte or signed byte, and size 5 uses
             // word or signed word. Any other size, such as 8, leaves the layout empty.
-            if (axis.Type == 3 && axis.IsEquiSpaced)
+            if (map.Type == 3 && map.IsEquiSpaced)
             {
                 recordLayout = "MapByteEqui";
             }
-            else if (axis.Type == 3 && !axis.IsEquiSpaced)
+            else if (map.Type == 3 && !map.IsEquiSpaced)
             {
-                recordLayout = !axis.IsSigned ? "MapByte" : "MapSignedByte";
+                recordLayout = !map.IsSigned ? "MapByte" : "MapSignedByte";
             }
-            else if (axis.Type == 5)
+            else if (map.Type == 5)
             {
-                recordLayout = !axis.IsSigned ? "MapWord" : "MapSignedWord";
+                recordLayout = !map.IsSigned ? "MapWord" : "MapSignedWord";
             }
 
-            output.Append(n).Append("\t").Append(recordLayout).Append(NewLine);
-            output.Append(n).Append("\t").Append("0").Append(NewLine);
-            output.Append(n).Append("\t").Append(axis.FactoryName).Append(".val.CONV").Append(NewLine);
+            output.Append(indent).Append("\t").Append(recordLayout).Append(NewLine);
+            output.Append(indent).Append("\t").Append("0").Append(NewLine);
+            output.Append(indent).Append("\t").Append(map.FactoryName).Append(".val.CONV").Append(NewLine);
             // The edit limits form the normal range. EXTENDED_LIMITS below carries the wider
             // MinValue and MaxValue range.
-            output.Append(n).Append("\t").Append(FormatDouble(axis.MinEditValue)).Append(NewLine);
-            output.Append(n).Append("\t").Append(FormatDouble(axis.MaxEditValue)).Append(NewLine);
+            output.Append(indent).Append("\t").Append(FormatDouble(map.MinEditValue)).Append(NewLine);
+            output.Append(indent).Append("\t").Append(FormatDouble(map.MaxEditValue)).Append(NewLine);
 
 
-            output.Append(n).Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
-            output.Append(n).Append("\t").Append(FormatDouble(axis.MinValue)).Append(NewLine);
-            output.Append(n).Append("\t").Append(FormatDouble(axis.MaxValue)).Append(NewLine);
-            output.Append(n).Append("\t").Append("FORMAT ").Append(valueFormat).Append(NewLine);
+            output.Append(indent).Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
+            output.Append(indent).Append("\t").Append(FormatDouble(map.MinValue)).Append(NewLine);
+            output.Append(indent).Append("\t").Append(FormatDouble(map.MaxValue)).Append(NewLine);
+            output.Append(indent).Append("\t").Append("FORMAT ").Append(valueFormat).Append(NewLine);
 
             // DISPLAY_IDENTIFIER is written only when VarName matches IdentifierPattern, ignoring
             // case. Otherwise the keyword is omitted entirely.
             Regex r = new Regex(IdentifierPattern, RegexOptions.IgnoreCase);
-            if (r.Match(axis.VarName).Success)
+            if (r.Match(map.VarName).Success)
             {
-                output.Append(n).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(axis.VarName).Append(NewLine);
+                output.Append(indent).Append("\t").Append("DISPLAY_IDENTIFIER ").Append(map.VarName).Append(NewLine);
             }
 
-            output.Append(n).Append("\t").Append("/begin AXIS_DESCR /* bkpX */").Append(NewLine);
+            output.Append(indent).Append("\t").Append("/begin AXIS_DESCR /* bkpX */").Append(NewLine);
             string strFormerAXis;
             // The input quantity for the X axis is chosen in this order: an explicit
             // ReferenceChannel, then the global value looked up from BreakPoint1Label (only when
             // resolveInputVariable is set), then NO_INPUT_QUANTITY. The single & evaluates both
             // operands, which has no side effect here.
-            if (!string.IsNullOrEmpty(axis.ReferenceChannel))
+            if (!string.IsNullOrEmpty(map.ReferenceChannel))
             {
-                strFormerAXis = axis.ReferenceChannel;
+                strFormerAXis = map.ReferenceChannel;
             }
-            else if ((!string.IsNullOrEmpty(axis.BreakPoint1Label)) & resolveInputVariable)
+            else if ((!string.IsNullOrEmpty(map.BreakPoint1Label)) & resolveInputVariable)
             {
-                strFormerAXis = ResolveInputQuantity(axis.BreakPoint1Label);
+                strFormerAXis = ResolveInputQuantity(map.BreakPoint1Label);
             }
             else
             {
@@ -92,40 +92,40 @@ namespace lib_a2lgen_DN
             // The size 3 array case uses FIX_AXIS so it matches the MapByteEqui layout chosen
             // above. Its axis points are then listed in FIX_AXIS_PAR_LIST instead of being read
             // from memory.
-            if (axis.Type == 3 && axis.IsEquiSpaced)
+            if (map.Type == 3 && map.IsEquiSpaced)
             {
-                output.Append(n).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
             }
             else
             {
-                output.Append(n).Append("\t").Append("\t").Append("STD_AXIS ").Append(strFormerAXis).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("STD_AXIS ").Append(strFormerAXis).Append(NewLine);
             }
 
             //ここから軸の処理
-            output.Append(n).Append("\t").Append("\t").Append(axis.FactoryName).Append(".bkpX.CONV").Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(axis.BreakPoint1Count).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint1MinEdit)).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint1MaxEdit)).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(map.FactoryName).Append(".bkpX.CONV").Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(map.BreakPoint1Count).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint1MinEdit)).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint1MaxEdit)).Append(NewLine);
 
-            output.Append(n).Append("\t").Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint1Min)).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint1Max)).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint1Min)).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint1Max)).Append(NewLine);
 
-            output.Append(n).Append("\t").Append("\t").Append("FORMAT ").Append(xFormat).Append(NewLine);
-            if (axis.Type == 3 && axis.IsEquiSpaced)
+            output.Append(indent).Append("\t").Append("\t").Append("FORMAT ").Append(xFormat).Append(NewLine);
+            if (map.Type == 3 && map.IsEquiSpaced)
             {
-                output.Append(n).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
                 // The points are clamped to the integer range that GetIntegerBounds derives from
                 // ElementSize and IsSigned, so an out-of-range value is written at the limit.
-                GetIntegerBounds((int)axis.ElementSize, axis.IsSigned, out double lowerBound, out double upperBound);
+                GetIntegerBounds((int)map.ElementSize, map.IsSigned, out double lowerBound, out double upperBound);
                 // The axis points are evenly spaced from BreakPoint1Min to BreakPoint1Max. For
                 // example, min 0, max 100 and 5 points give a spacing of 25 and the points 0, 25,
                 // 50, 75, 100. With a count of 1, the spacing is 0 and the single point is
                 // BreakPoint1Min.
-                double distance = (axis.BreakPoint1Count > 1) ? (axis.BreakPoint1Max - axis.BreakPoint1Min) / (axis.BreakPoint1Count - 1) : 0;
-                for (int i = 0; i < axis.BreakPoint1Count; i++)
+                double distance = (map.BreakPoint1Count > 1) ? (map.BreakPoint1Max - map.BreakPoint1Min) / (map.BreakPoint1Count - 1) : 0;
+                for (int i = 0; i < map.BreakPoint1Count; i++)
                 {
-                    double fy = axis.BreakPoint1Min + distance * i;
+                    double fy = map.BreakPoint1Min + distance * i;
                     // This applies the same rational function written as COEFFS: internal =
                     // (-Offset2*phys + Offset1) / (Gain2*phys - Gain1). With the identity
                     // scaling it becomes (-fy + 0) / (0 - 1) = fy. With Offset2 1, Offset1 0,
@@ -139,74 +139,74 @@ namespace lib_a2lgen_DN
                     {
                         bkpY = lowerBound;
                     }
-                    output.Append(n).Append("\t").Append("\t").Append("\t").Append(FormatDouble(bkpY)).Append(NewLine);
+                    output.Append(indent).Append("\t").Append("\t").Append("\t").Append(FormatDouble(bkpY)).Append(NewLine);
                 }
-                output.Append(n).Append("\t").Append("\t").Append("/end FIX_AXIS_PAR_LIST").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("/end FIX_AXIS_PAR_LIST").Append(NewLine);
             }
 
             // A BreakPoint1Monotonicity value of 0 simply means no MONOTONY entry is written. Only a non-zero value
             // with no text mapping is counted as an error.
-            string monotony = MonotonyText(axis.BreakPoint1Monotonicity);
+            string monotony = MonotonyText(map.BreakPoint1Monotonicity);
             if (!string.IsNullOrEmpty(monotony))
             {
-                output.Append(n).Append("\t").Append("\t").Append("MONOTONY ").Append(monotony).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("MONOTONY ").Append(monotony).Append(NewLine);
             }
-            else if (axis.BreakPoint1Monotonicity != 0)
+            else if (map.BreakPoint1Monotonicity != 0)
             {
-                errors.Append("BreakPoint1_Monotonicity out of range! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                errors.Append("BreakPoint1_Monotonicity out of range! Variable name : ").Append(map.FactoryName).Append(NewLine);
                 errorCount++;
             }
-            output.Append(n).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
+            output.Append(indent).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
 
-            output.Append(n).Append("\t").Append("/begin AXIS_DESCR /* bkpY */").Append(NewLine);
+            output.Append(indent).Append("\t").Append("/begin AXIS_DESCR /* bkpY */").Append(NewLine);
             // The Y axis uses the same fallback order as X, with BreakPoint2ReferenceChannel first
             // and then BreakPoint2Label.
-            if (!string.IsNullOrEmpty(axis.BreakPoint2ReferenceChannel))
+            if (!string.IsNullOrEmpty(map.BreakPoint2ReferenceChannel))
             {
-                strFormerAXis = axis.BreakPoint2ReferenceChannel;
+                strFormerAXis = map.BreakPoint2ReferenceChannel;
             }
-            else if (!string.IsNullOrEmpty(axis.BreakPoint2Label) & resolveInputVariable)
+            else if (!string.IsNullOrEmpty(map.BreakPoint2Label) & resolveInputVariable)
             {
-                strFormerAXis = ResolveInputQuantity(axis.BreakPoint2Label);
+                strFormerAXis = ResolveInputQuantity(map.BreakPoint2Label);
             }
             else
             {
                 strFormerAXis = "NO_INPUT_QUANTITY";
             }
 
-            if (axis.Type == 3 && axis.IsEquiSpaced)
+            if (map.Type == 3 && map.IsEquiSpaced)
             {
-                output.Append(n).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
             }
             else
             {
-                output.Append(n).Append("\t").Append("\t").Append("STD_AXIS ").Append(strFormerAXis).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("STD_AXIS ").Append(strFormerAXis).Append(NewLine);
             }
 
-            output.Append(n).Append("\t").Append("\t").Append(axis.FactoryName).Append(".bkpY.CONV").Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(map.FactoryName).Append(".bkpY.CONV").Append(NewLine);
             // For the Y axis, BreakPoint2Count is the point count. BreakPoint2MinEdit and BreakPoint2MaxEdit are the edit
             // limits, and BreakPoint2Min and BreakPoint2Max are the extended limits. The fixed-point list
             // below spans BreakPoint2Min to BreakPoint2Max.
-            output.Append(n).Append("\t").Append("\t").Append(axis.BreakPoint2Count).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(map.BreakPoint2Count).Append(NewLine);
 
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint2MinEdit)).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint2MaxEdit)).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint2MinEdit)).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint2MaxEdit)).Append(NewLine);
 
-            output.Append(n).Append("\t").Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint2Min)).Append(NewLine);
-            output.Append(n).Append("\t").Append("\t").Append(FormatDouble(axis.BreakPoint2Max)).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append("EXTENDED_LIMITS").Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint2Min)).Append(NewLine);
+            output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint2Max)).Append(NewLine);
 
-            output.Append(n).Append("\t").Append("\t").Append("FORMAT ").Append(yFormat).Append(NewLine);
-            if (axis.Type == 3 && axis.IsEquiSpaced)
+            output.Append(indent).Append("\t").Append("\t").Append("FORMAT ").Append(yFormat).Append(NewLine);
+            if (map.Type == 3 && map.IsEquiSpaced)
             {
-                output.Append(n).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
-                GetIntegerBounds((int)axis.ElementSize, axis.IsSigned, out double lowerBound, out double upperBound);
+                output.Append(indent).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
+                GetIntegerBounds((int)map.ElementSize, map.IsSigned, out double lowerBound, out double upperBound);
                 // The spacing is computed as for X but over BreakPoint2Min to BreakPoint2Max with BreakPoint2Count
                 // points. For example, 10 to 40 with 4 points gives 10, 20, 30, 40.
-                double distance = (axis.BreakPoint2Count > 1) ? (axis.BreakPoint2Max - axis.BreakPoint2Min) / (axis.BreakPoint2Count - 1) : 0;
-                for (int i = 0; i < axis.BreakPoint2Count; i++)
+                double distance = (map.BreakPoint2Count > 1) ? (map.BreakPoint2Max - map.BreakPoint2Min) / (map.BreakPoint2Count - 1) : 0;
+                for (int i = 0; i < map.BreakPoint2Count; i++)
                 {
-                    double fy = axis.BreakPoint2Min + distance * i;
+                    double fy = map.BreakPoint2Min + distance * i;
                     double bkpY = (-yScaling.Offset2 * fy + yScaling.Offset1) / (yScaling.Gain2 * fy - yScaling.Gain1);
                     if (bkpY > upperBound)
                     {
@@ -216,49 +216,49 @@ namespace lib_a2lgen_DN
                     {
                         bkpY = lowerBound;
                     }
-                    output.Append(n).Append("\t").Append("\t").Append("\t").Append(FormatDouble(bkpY)).Append(NewLine);
+                    output.Append(indent).Append("\t").Append("\t").Append("\t").Append(FormatDouble(bkpY)).Append(NewLine);
                 }
-                output.Append(n).Append("\t").Append("\t").Append("/end FIX_AXIS_PAR_LIST").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("/end FIX_AXIS_PAR_LIST").Append(NewLine);
             }
 
-            monotony = MonotonyText(axis.BreakPoint2Monotonicity);
+            monotony = MonotonyText(map.BreakPoint2Monotonicity);
             if (!string.IsNullOrEmpty(monotony))
             {
-                output.Append(n).Append("\t").Append("\t").Append("MONOTONY ").Append(monotony).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("MONOTONY ").Append(monotony).Append(NewLine);
             }
-            else if (axis.BreakPoint2Monotonicity != 0)
+            else if (map.BreakPoint2Monotonicity != 0)
             {
-                errors.Append("BreakPoint2_Monotonicity out of range! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                errors.Append("BreakPoint2_Monotonicity out of range! Variable name : ").Append(map.FactoryName).Append(NewLine);
                 errorCount++;
             }
-            output.Append(n).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
+            output.Append(indent).Append("\t").Append("/end AXIS_DESCR").Append(NewLine);
 
             if (specialIfDataFlags.hasASAP1B == true)
             {
-                output.Append(n).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(NewLine);
+                output.Append(indent).Append("\t").Append("/begin IF_DATA ASAP1B_CCP").Append(NewLine);
                 // The DP_BLOB holds the size in hex followed by the start address.
-                output.Append(n).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(axis.Address.ToString("X")).Append(" ").Append(FormatPlain(axis.ByteSize)).Append(NewLine);
-                output.Append(n).Append("\t").Append("/end IF_DATA").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("DP_BLOB 0x0 0x").Append(map.Address.ToString("X")).Append(" ").Append(FormatPlain(map.ByteSize)).Append(NewLine);
+                output.Append(indent).Append("\t").Append("/end IF_DATA").Append(NewLine);
             }
 
             if (specialIfDataFlags.hasCANAPE == true)
             {
-                output.Append(n).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append("100").Append(NewLine);
-                string linkName = axis.FactoryName;
+                output.Append(indent).Append("\t").Append("/begin IF_DATA CANAPE_EXT").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("100").Append(NewLine);
+                string linkName = map.FactoryName;
                 // Brackets in the name are rewritten for LINK_MAP, so "a[2]" becomes "a._2_".
                 linkName = linkName.Replace("[", "._");
                 linkName = linkName.Replace("]", "_");
-                output.Append(n).Append("\t").Append("\t").Append("LINK_MAP ").Append(linkName).Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append("0x").Append(axis.Address.ToString("X")).Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append("0x0").Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append("0").Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append("0x0").Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append("1").Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append(HexCode((int)axis.ByteSize, axis.IsSigned)).Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append("0x0").Append(NewLine);
-                output.Append(n).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(FormatDouble(axis.MinEditValue)).Append(" ").Append(FormatDouble(axis.MaxEditValue)).Append(NewLine);
-                output.Append(n).Append("\t").Append("/end IF_DATA").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("LINK_MAP ").Append(linkName).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("0x").Append(map.Address.ToString("X")).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("0x0").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("0").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("0x0").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("1").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append(HexCode((int)map.ByteSize, map.IsSigned)).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("0x0").Append(NewLine);
+                output.Append(indent).Append("\t").Append("\t").Append("DISPLAY 0 ").Append(FormatDouble(map.MinEditValue)).Append(" ").Append(FormatDouble(map.MaxEditValue)).Append(NewLine);
+                output.Append(indent).Append("\t").Append("/end IF_DATA").Append(NewLine);
             }
 
             // The false argument selects which of the two TELLARO extension variants
@@ -266,36 +266,36 @@ namespace lib_a2lgen_DN
             if (specialIfDataFlags.hasTELLARO == true)
             {
                 //TELLARO拡張は入りの場合と入らないケースがある
-                WriteMapTellaRo(axis, false, n);
+                WriteMapTellaRo(map, false, indent);
             }
 
 
-            output.Append(n).Append("/end CHARACTERISTIC").Append(NewLine);
+            output.Append(indent).Append("/end CHARACTERISTIC").Append(NewLine);
         }
         /// <summary>
         /// 出力因子情報を作成する
         /// </summary>
-        private void WriteBreakPoint2CompuMethod(Characteristic axis, string n, out ScalingEntry valScal, out string format)
+        private void WriteBreakPoint2CompuMethod(Characteristic map, string indent, out ScalingEntry valScal, out string format)
         {
             // This identity default stays in place when the scaling lookup fails, so callers still
             // receive a usable scaling after an error.
             valScal = new ScalingEntry { Gain1 = 1, Offset1 = 0, Gain2 = 0, Offset2 = 1 };
 
-            output.Append(n).Append("/begin COMPU_METHOD ");
-            output.Append(axis.FactoryName).Append(".bkpY.CONV").Append(NewLine);
-            output.Append(n).Append("\t").Append("\"\"").Append(NewLine);
+            output.Append(indent).Append("/begin COMPU_METHOD ");
+            output.Append(map.FactoryName).Append(".bkpY.CONV").Append(NewLine);
+            output.Append(indent).Append("\t").Append("\"\"").Append(NewLine);
 
             ScalingEntry sc;
             // Names listed in compuTabNames are written as a verbal table reference. For them, the
             // scaling is forced to the identity so that fixed-axis points are written as raw
             // values. The indexer throws if such a name is missing from scalingList.
-            if (compuTabNames.Contains(axis.BreakPoint2ScalingId))
+            if (compuTabNames.Contains(map.BreakPoint2ScalingId))
             {
                 format = "\"%3.0\"";
                 //固定軸
-                output.Append(n).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
-                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPoint2ScalingId).Append(NewLine);
-                sc = new ScalingEntry { Name = axis.BreakPoint2ScalingId };
+                output.Append(indent).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
+                output.Append(indent).Append("\t").Append("COMPU_TAB_REF ").Append(map.BreakPoint2ScalingId).Append(NewLine);
+                sc = new ScalingEntry { Name = map.BreakPoint2ScalingId };
                 valScal = scalingList.Scalings[sc.Name];
                 valScal.Gain1 = 1;
                 valScal.Offset1 = 0;
@@ -306,52 +306,52 @@ namespace lib_a2lgen_DN
             else
             {
                 //他はすべてLinにする
-                format = Format(axis.BreakPoint2Format);
+                format = Format(map.BreakPoint2Format);
                 // The six COEFFS written below are 0, -Offset2, Offset1, 0, Gain2 and -Gain1.
                 // These are the same terms used to compute the fixed-axis points in
                 // WriteCharacteristic.
-                output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
-                output.Append(n).Append("\t").Append("\"").Append(axis.BreakPoint2Unit).Append("\"").Append(NewLine);
-                output.Append(n).Append("\t").Append("COEFFS").Append(NewLine);
-                output.Append(n).Append("\t").Append("0").Append(NewLine);
+                output.Append(indent).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\"").Append(map.BreakPoint2Unit).Append("\"").Append(NewLine);
+                output.Append(indent).Append("\t").Append("COEFFS").Append(NewLine);
+                output.Append(indent).Append("\t").Append("0").Append(NewLine);
 
-                sc = new ScalingEntry { Name = axis.BreakPoint2ScalingId };
+                sc = new ScalingEntry { Name = map.BreakPoint2ScalingId };
                 // A missing scaling is logged and counted. The identity default is then written, so
                 // the block still gets its coefficients and its end.
                 if (!scalingList.Scalings.ContainsKey(sc.Name))
                 {
-                    errors.Append("BreakPoint2_ScalingID >").Append(axis.BreakPoint2ScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                    errors.Append("BreakPoint2_ScalingID >").Append(map.BreakPoint2ScalingId).Append("< not found!!! Variable name : ").Append(map.FactoryName).Append(NewLine);
                     errorCount++;
                 }
                 else
                 {
                     valScal = scalingList.Scalings[sc.Name];
                 }
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Offset2)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Offset1)).Append(NewLine);
-                output.Append(n).Append("\t").Append("0").Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Gain2)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Gain1)).Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(-1.0 * valScal.Offset2)).Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(valScal.Offset1)).Append(NewLine);
+                output.Append(indent).Append("\t").Append("0").Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(valScal.Gain2)).Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(-1.0 * valScal.Gain1)).Append(NewLine);
             }
-            output.Append(n).Append("/end COMPU_METHOD").Append(NewLine);
+            output.Append(indent).Append("/end COMPU_METHOD").Append(NewLine);
         }
         /// <summary>
         /// 出力因子情報を作成する
         /// </summary>
-        private void WriteBreakPoint1CompuMethod(Characteristic axis, string n, out ScalingEntry valScal, out string format)
+        private void WriteBreakPoint1CompuMethod(Characteristic map, string indent, out ScalingEntry valScal, out string format)
         {
             // This method writes no header because WriteValueCompuMethod has already opened the
             // bkpX block. It must therefore be called immediately after that method.
             valScal = new ScalingEntry { Gain1 = 1, Offset1 = 0, Gain2 = 0, Offset2 = 1 };
 
             ScalingEntry sc;
-            if (compuTabNames.Contains(axis.BreakPoint1ScalingId))
+            if (compuTabNames.Contains(map.BreakPoint1ScalingId))
             {
                 format = "\"%3.0\"";
                 //固定軸
-                output.Append(n).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
-                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.BreakPoint1ScalingId).Append(NewLine);
-                sc = new ScalingEntry { Name = axis.BreakPoint1ScalingId };
+                output.Append(indent).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
+                output.Append(indent).Append("\t").Append("COMPU_TAB_REF ").Append(map.BreakPoint1ScalingId).Append(NewLine);
+                sc = new ScalingEntry { Name = map.BreakPoint1ScalingId };
                 valScal = scalingList.Scalings[sc.Name];
                 valScal.Gain1 = 1;
                 valScal.Offset1 = 0;
@@ -362,50 +362,50 @@ namespace lib_a2lgen_DN
             else
             {
                 //他はすべてLinにする
-                format = Format(axis.BreakPoint1Format);
-                output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
-                output.Append(n).Append("\t").Append("\"").Append(axis.BreakPoint1Unit).Append("\"").Append(NewLine);
-                output.Append(n).Append("\t").Append("COEFFS").Append(NewLine);
-                output.Append(n).Append("\t").Append("0").Append(NewLine);
+                format = Format(map.BreakPoint1Format);
+                output.Append(indent).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\"").Append(map.BreakPoint1Unit).Append("\"").Append(NewLine);
+                output.Append(indent).Append("\t").Append("COEFFS").Append(NewLine);
+                output.Append(indent).Append("\t").Append("0").Append(NewLine);
 
-                sc = new ScalingEntry { Name = axis.BreakPoint1ScalingId };
+                sc = new ScalingEntry { Name = map.BreakPoint1ScalingId };
                 if (!scalingList.Scalings.ContainsKey(sc.Name))
                 {
-                    errors.Append("BreakPoint1_ScalingID >").Append(axis.BreakPoint1ScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                    errors.Append("BreakPoint1_ScalingID >").Append(map.BreakPoint1ScalingId).Append("< not found!!! Variable name : ").Append(map.FactoryName).Append(NewLine);
                     errorCount++;
                 }
                 else
                 {
                     valScal = scalingList.Scalings[sc.Name];
                 }
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Offset2)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Offset1)).Append(NewLine);
-                output.Append(n).Append("\t").Append("0").Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Gain2)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Gain1)).Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(-1.0 * valScal.Offset2)).Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(valScal.Offset1)).Append(NewLine);
+                output.Append(indent).Append("\t").Append("0").Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(valScal.Gain2)).Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(-1.0 * valScal.Gain1)).Append(NewLine);
             }
-            output.Append(n).Append("/end COMPU_METHOD").Append(NewLine);
+            output.Append(indent).Append("/end COMPU_METHOD").Append(NewLine);
         }
 
         /// <summary>
         /// 入出力因子情報を作成する
         /// </summary>
-        private void WriteValueCompuMethod(Characteristic axis, string n, out ScalingEntry valScal, out string format)
+        private void WriteValueCompuMethod(Characteristic map, string indent, out ScalingEntry valScal, out string format)
         {
             valScal = new ScalingEntry { Gain1 = 1, Offset1 = 0, Gain2 = 0, Offset2 = 1 };
 
-            output.Append(n).Append("/begin COMPU_METHOD ");
-            output.Append(axis.FactoryName).Append(".val.CONV").Append(NewLine);
-            output.Append(n).Append("\t").Append("\"\"").Append(NewLine);
+            output.Append(indent).Append("/begin COMPU_METHOD ");
+            output.Append(map.FactoryName).Append(".val.CONV").Append(NewLine);
+            output.Append(indent).Append("\t").Append("\"\"").Append(NewLine);
 
             ScalingEntry sVBw5;
-            if (compuTabNames.Contains(axis.VarScalingId))
+            if (compuTabNames.Contains(map.VarScalingId))
             {
                 //固定軸
                 format = "\"%3.0\"";
-                output.Append(n).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
-                output.Append(n).Append("\t").Append("COMPU_TAB_REF ").Append(axis.VarScalingId).Append(NewLine);
-                sVBw5 = new ScalingEntry { Name = axis.VarScalingId };
+                output.Append(indent).Append("\t").Append("TAB_VERB ").Append("\"").Append("%3.0").Append("\"").Append(" ").Append("\"").Append("\"").Append(NewLine);
+                output.Append(indent).Append("\t").Append("COMPU_TAB_REF ").Append(map.VarScalingId).Append(NewLine);
+                sVBw5 = new ScalingEntry { Name = map.VarScalingId };
                 // TryGetValue is used here instead of the indexer. If the name is absent, valScal
                 // becomes the type's default value before the fields are set.
                 scalingList.Scalings.TryGetValue(sVBw5.Name, out valScal);
@@ -418,16 +418,16 @@ namespace lib_a2lgen_DN
             else
             {
                 //他はすべてLinにする
-                format = Format(axis.VarFormat);
-                output.Append(n).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
-                output.Append(n).Append("\t").Append("\"").Append(axis.VarUnit).Append("\"").Append(NewLine);
-                output.Append(n).Append("\t").Append("COEFFS").Append(NewLine);
-                output.Append(n).Append("\t").Append("0").Append(NewLine);
+                format = Format(map.VarFormat);
+                output.Append(indent).Append("\t").Append("RAT_FUNC ").Append(format).Append(NewLine);
+                output.Append(indent).Append("\t").Append("\"").Append(map.VarUnit).Append("\"").Append(NewLine);
+                output.Append(indent).Append("\t").Append("COEFFS").Append(NewLine);
+                output.Append(indent).Append("\t").Append("0").Append(NewLine);
 
-                sVBw5 = new ScalingEntry { Name = axis.VarScalingId };
+                sVBw5 = new ScalingEntry { Name = map.VarScalingId };
                 if (!scalingList.Scalings.ContainsKey(sVBw5.Name))
                 {
-                    errors.Append("Var_ScalingID >").Append(axis.VarScalingId).Append("< not found!!! Variable name : ").Append(axis.FactoryName).Append(NewLine);
+                    errors.Append("Var_ScalingID >").Append(map.VarScalingId).Append("< not found!!! Variable name : ").Append(map.FactoryName).Append(NewLine);
                     errorCount++;
                 }
                 else
@@ -436,17 +436,17 @@ namespace lib_a2lgen_DN
                 }
 
 
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Offset2)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Offset1)).Append(NewLine);
-                output.Append(n).Append("\t").Append("0").Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(valScal.Gain2)).Append(NewLine);
-                output.Append(n).Append("\t").Append(FormatDouble(-1.0 * valScal.Gain1)).Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(-1.0 * valScal.Offset2)).Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(valScal.Offset1)).Append(NewLine);
+                output.Append(indent).Append("\t").Append("0").Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(valScal.Gain2)).Append(NewLine);
+                output.Append(indent).Append("\t").Append(FormatDouble(-1.0 * valScal.Gain1)).Append(NewLine);
             }
-            output.Append(n).Append("/end COMPU_METHOD").Append(NewLine);
+            output.Append(indent).Append("/end COMPU_METHOD").Append(NewLine);
             // This opens the bkpX COMPU_METHOD whose body WriteBreakPoint1CompuMethod writes next.
-            output.Append(n).Append("/begin COMPU_METHOD ");
-            output.Append(axis.FactoryName).Append(".bkpX.CONV").Append(NewLine);
-            output.Append(n).Append("\t").Append("\"\"").Append(NewLine);
+            output.Append(indent).Append("/begin COMPU_METHOD ");
+            output.Append(map.FactoryName).Append(".bkpX.CONV").Append(NewLine);
+            output.Append(indent).Append("\t").Append("\"\"").Append(NewLine);
         }
         /// <summary>
         /// この情報を作成する
@@ -458,16 +458,16 @@ namespace lib_a2lgen_DN
             // 68 go through WriteMapCharacteristic.
             foreach (var keyValue in CalibrationMaps.Entries)
             {
-                Characteristic axis = keyValue.Value;
+                Characteristic map = keyValue.Value;
                 if (!sharedAxisMaps)
                 {
-                    switch (axis.Type)
+                    switch (map.Type)
                     {
                         case 3:
                         case 8:
                         case 5:
                             //２次元Char
-                            WriteCharacteristic(axis, resolveInputVariable);
+                            WriteCharacteristic(map, resolveInputVariable);
                             output.Append(NewLine);
                             break;
                         default:
@@ -476,12 +476,12 @@ namespace lib_a2lgen_DN
                 }
                 if (sharedAxisMaps)
                 {
-                    switch (axis.Type)
+                    switch (map.Type)
                     {
                         case 63:
                         case 68:
                         case 65:
-                            WriteMapCharacteristic(axis);
+                            WriteMapCharacteristic(map);
                             output.Append(NewLine);
                             break;
                         default:

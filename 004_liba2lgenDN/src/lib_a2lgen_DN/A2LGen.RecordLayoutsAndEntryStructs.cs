@@ -10,73 +10,73 @@ namespace lib_a2lgen_DN {
             // Writes a fixed block of text to output that depends on no input, so every call
             // appends the same record layouts and conversion method again. Each block is a /begin
             // line, its member lines, an /end line, then one extra NewLine that leaves the blank
-            // separator. Every line starts with the prefix f, and member lines add one tab so they
+            // separator. Every line starts with the prefix indent, and member lines add one tab so they
             // sit inside their block. Keep the layout names as written, because A2L objects refer
             // to a record layout by its name.
-            string f = Indent(0); // indent level 0
+            string indent = Indent(0); // indent level 0
             // Each Value* layout describes a single value at position 1. There is one layout for
             // each data type, from UBYTE through FLOAT64_IEEE.
-            output.Append(f).Append("/begin RECORD_LAYOUT ValueUnsignedByte");
+            output.Append(indent).Append("/begin RECORD_LAYOUT ValueUnsignedByte");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT ValueSignedByte");
+            output.Append(indent).Append("/begin RECORD_LAYOUT ValueSignedByte");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT ValueUnsignedWord");
+            output.Append(indent).Append("/begin RECORD_LAYOUT ValueUnsignedWord");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT ValueSignedWord");
+            output.Append(indent).Append("/begin RECORD_LAYOUT ValueSignedWord");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT ValueUnsignedLong");
+            output.Append(indent).Append("/begin RECORD_LAYOUT ValueUnsignedLong");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 ULONG ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 ULONG ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT ValueSignedLong");
+            output.Append(indent).Append("/begin RECORD_LAYOUT ValueSignedLong");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 SLONG ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 SLONG ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT ValueFLOAT32_IEEE");
+            output.Append(indent).Append("/begin RECORD_LAYOUT ValueFLOAT32_IEEE");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 FLOAT32_IEEE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 FLOAT32_IEEE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT ValueFLOAT64_IEEE");
+            output.Append(indent).Append("/begin RECORD_LAYOUT ValueFLOAT64_IEEE");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 FLOAT64_IEEE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 FLOAT64_IEEE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
@@ -84,112 +84,112 @@ namespace lib_a2lgen_DN {
             // record. This layout therefore has the axis points at position 1 and the values at
             // position 2. INDEX_INCR stores axis points in increasing index order, and ROW_DIR
             // stores values row by row.
-            output.Append(f).Append("/begin RECORD_LAYOUT CurveByte");
+            output.Append(indent).Append("/begin RECORD_LAYOUT CurveByte");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("FNC_VALUES 2 UBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 2 UBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT CurveSignedByte");
+            output.Append(indent).Append("/begin RECORD_LAYOUT CurveSignedByte");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("FNC_VALUES 2 SBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 2 SBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
             // Unlike CurveByte, this layout has only FNC_VALUES, so the axis points are not part
             // of this record.
-            output.Append(f).Append("/begin RECORD_LAYOUT CurveByteEqui");
+            output.Append(indent).Append("/begin RECORD_LAYOUT CurveByteEqui");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT CurveWord");
+            output.Append(indent).Append("/begin RECORD_LAYOUT CurveWord");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("FNC_VALUES 2 UWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 2 UWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT CurveSignedWord");
+            output.Append(indent).Append("/begin RECORD_LAYOUT CurveSignedWord");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("FNC_VALUES 2 SWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 2 SWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
             // Map layouts hold three items: X axis points at position 1, Y axis points at position
             // 2 and values at position 3. Changing these numbers changes where each item is
             // expected in memory.
-            output.Append(f).Append("/begin RECORD_LAYOUT MapByte");
+            output.Append(indent).Append("/begin RECORD_LAYOUT MapByte");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("AXIS_PTS_Y 2 UBYTE INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_Y 2 UBYTE INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("FNC_VALUES 3 UBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 3 UBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT MapSignedByte");
+            output.Append(indent).Append("/begin RECORD_LAYOUT MapSignedByte");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("AXIS_PTS_Y 2 SBYTE INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_Y 2 SBYTE INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("FNC_VALUES 3 SBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 3 SBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT MapByteEqui");
+            output.Append(indent).Append("/begin RECORD_LAYOUT MapByteEqui");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT MapWord");
+            output.Append(indent).Append("/begin RECORD_LAYOUT MapWord");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("AXIS_PTS_Y 2 UWORD INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_Y 2 UWORD INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("FNC_VALUES 3 UWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 3 UWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT MapSignedWord");
+            output.Append(indent).Append("/begin RECORD_LAYOUT MapSignedWord");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("AXIS_PTS_Y 2 SWORD INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_Y 2 SWORD INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("FNC_VALUES 3 SWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 3 SWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
@@ -198,123 +198,123 @@ namespace lib_a2lgen_DN {
             // f). The values 0 1 0 0 0 1 reduce this to x / 1, so raw and physical values are
             // equal, and 65 stays 65. "%6.2" is the display format with width 6 and 2 decimals.
             // The first empty string is the long identifier and the last one is the unit.
-            output.Append(f).Append("/begin COMPU_METHOD ASCII_COMPU_METHOD \"\"");
+            output.Append(indent).Append("/begin COMPU_METHOD ASCII_COMPU_METHOD \"\"");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("RAT_FUNC \"%6.2\" \"\"");
+            output.Append(indent).Append("\t").Append("RAT_FUNC \"%6.2\" \"\"");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("\t").Append("COEFFS 0 1 0 0 0 1");
+            output.Append(indent).Append("\t").Append("COEFFS 0 1 0 0 0 1");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end COMPU_METHOD");
+            output.Append(indent).Append("/end COMPU_METHOD");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
             // Values with this layout are read as UBYTE elements, one byte per character of the
             // string.
-            output.Append(f).Append("/begin RECORD_LAYOUT ValueStringRecordLayout");
+            output.Append(indent).Append("/begin RECORD_LAYOUT ValueStringRecordLayout");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
             // The *_Com_Ax layouts hold only the values at position 1, with no axis points in the
             // record. The axis data is laid out separately by the Com_Axis_* layouts further down.
-            output.Append(f).Append("/begin RECORD_LAYOUT Curve_Byte_Com_Ax");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Curve_Byte_Com_Ax");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Curve_Word_Com_Ax");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Curve_Word_Com_Ax");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Curve_SignedByte_Com_Ax");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Curve_SignedByte_Com_Ax");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Curve_SignedWord_Com_Ax");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Curve_SignedWord_Com_Ax");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Map_Byte_Com_Ax");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Map_Byte_Com_Ax");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 UBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Map_Word_Com_Ax");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Map_Word_Com_Ax");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 UWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Map_SignedByte_Com_Ax");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Map_SignedByte_Com_Ax");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 SBYTE ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Map_SignedWord_Com_Ax");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Map_SignedWord_Com_Ax");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
+            output.Append(indent).Append("\t").Append("FNC_VALUES 1 SWORD ROW_DIR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
             // Each Com_Axis_* layout holds only AXIS_PTS_X at position 1. There is one for each of
             // the four data types used by the *_Com_Ax value layouts above.
-            output.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_Byte");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Com_Axis_Byte");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 UBYTE INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_Word");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Com_Axis_Word");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 UWORD INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_SignedByte");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Com_Axis_SignedByte");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 SBYTE INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
 
-            output.Append(f).Append("/begin RECORD_LAYOUT Com_Axis_SignedWord");
+            output.Append(indent).Append("/begin RECORD_LAYOUT Com_Axis_SignedWord");
             output.Append(StaticClass.NewLine); // this defines a new line
-            output.Append(f).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
+            output.Append(indent).Append("\t").Append("AXIS_PTS_X 1 SWORD INDEX_INCR DIRECT");
             output.Append(StaticClass.NewLine);
-            output.Append(f).Append("/end RECORD_LAYOUT");
+            output.Append(indent).Append("/end RECORD_LAYOUT");
             output.Append(StaticClass.NewLine);
             output.Append(StaticClass.NewLine); // add this blank line.
         }
