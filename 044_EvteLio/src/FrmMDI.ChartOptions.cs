@@ -524,7 +524,7 @@ namespace EvteLio
             ZoomOutToolStripMenuItem.Visible = ((ELVENOChart)sender).ZoomHandler.GetZoomCount()>1;
         }
 
-        private void OnApplyLayoutClicked(object sender, EventArgs e)
+        private void OnChartResize(object sender, EventArgs e)
         {
             ((ELVENOChart)sender).Apply_CurrentFormLayout();
         }

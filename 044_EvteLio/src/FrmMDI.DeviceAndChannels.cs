@@ -137,7 +137,7 @@ namespace EvteLio
                 chart = new ELVENOChart(Process.GetCurrentProcess().Id, ZentaRio.ELVENOChart.ChartMode.V4, this, ProjectLibrary.MyRemotableInterfaceAC, ProjectLibrary.ECTSharedDataClassACObj, progressBar);
                 // Any resize of the chart reapplies the layout through the same handler that the
                 // layout menu uses.
-                chart.Resize += new EventHandler(OnApplyLayoutClicked);
+                chart.Resize += new EventHandler(OnChartResize);
                 chart.ZoomEvent += new EventHandler(OnChartZoomChanged);
                 chart.SetMainFormMenu += new EventHandler(OnChartStatusRefresh);
                 chart.CurrentFileChanged += new EventHandler(OnEmptyHandler);
