@@ -1,7 +1,7 @@
 Imports GallaNor
 Imports System.Reflection
 
-Namespace Global.HU56EEE0ef9u4WN3yQVr
+Namespace Global.MethodBinding
 Class DelegateBinder
     Friend Shared ManifestModule As System.Reflection.Module
 
