@@ -131,7 +131,7 @@ Partial Public Module ECTCalibrationMethods
                                     Dim eqStepnIngCB As Double
                                     'IN QUESTO CASO OFFSET COMPENSATIVO E L'INDICE CORRETTIVO
                                     eqStepnIngCB = (.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False)) / (ArrayDescriptorObject.Bp1Count)
-                                    valore_ing = CDbl(.Scaling.BintoingDouble_X(0, 1, False)) + eqStepnIngCB
+                                    valore_ing = .Scaling.BintoingDouble_X(0, 1, False) + eqStepnIngCB
                                     For index = 0 To ArrayDescriptorObject.Bp1Count - 1
                                         ValuesMatrix(0, index + 1) = valore_ing
                                         FormattedStringValuesMatrix(0, index + 1) = FORMATTA_VALORE(valore_ing, .Format)
@@ -149,7 +149,7 @@ Partial Public Module ECTCalibrationMethods
                                     ' ing(0). Example: 0, 51, 102, 153, 204, so ing(255) is never
                                     ' reached.
                                     eqStepnIng = (.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False)) / (ArrayDescriptorObject.Bp1Count)
-                                    valore_ing = CDbl(.Scaling.BintoingDouble_X(0, 1, False))
+                                    valore_ing = .Scaling.BintoingDouble_X(0, 1, False)
                                     For index = 0 To ArrayDescriptorObject.Bp1Count - 1
                                         ValuesMatrix(0, index + 1) = valore_ing
                                         FormattedStringValuesMatrix(0, index + 1) = FORMATTA_VALORE(valore_ing, .Format)
@@ -166,7 +166,7 @@ Partial Public Module ECTCalibrationMethods
                                     ' or NaN, but it is added only after the single point ing(0)
                                     ' has been written.
                                     eqStepnIng = (.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False)) / (ArrayDescriptorObject.Bp1Count - 1)
-                                    valore_ing = CDbl(.Scaling.BintoingDouble_X(0, 1, False))
+                                    valore_ing = .Scaling.BintoingDouble_X(0, 1, False)
                                     For index = 0 To ArrayDescriptorObject.Bp1Count - 1
                                         ValuesMatrix(0, index + 1) = valore_ing
                                         FormattedStringValuesMatrix(0, index + 1) = FORMATTA_VALORE(valore_ing, .Format)
@@ -382,7 +382,7 @@ Partial Public Module ECTCalibrationMethods
                             ' point is written.
                             eqStepBp1nIng = CInt(.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False)) / (ArrayDescriptorObject.Bp1Count - 1)
 
-                            valore_ing = CDbl(.Scaling.BintoingDouble_X(0, 1, False))
+                            valore_ing = .Scaling.BintoingDouble_X(0, 1, False)
                             For index = 0 To ArrayDescriptorObject.Bp1Count - 1
                                 ValuesMatrix(0, index + 1) = valore_ing
                                 FormattedStringValuesMatrix(0, index + 1) = FORMATTA_VALORE(valore_ing, .Format)
@@ -395,7 +395,7 @@ Partial Public Module ECTCalibrationMethods
                             ' Same rule for Bp2, using riga(4) and Bp2Count.
                             eqStepBp1nIng = CInt(.Scaling.BintoingDouble_X(255, 1, False) - .Scaling.BintoingDouble_X(0, 1, False)) / (ArrayDescriptorObject.Bp2Count - 1)
 
-                            valore_ing = CDbl(.Scaling.BintoingDouble_X(0, 1, False))
+                            valore_ing = .Scaling.BintoingDouble_X(0, 1, False)
                             For index = 0 To ArrayDescriptorObject.Bp2Count - 1
                                 ValuesMatrix(index + 1, 0) = valore_ing
                                 FormattedStringValuesMatrix(index + 1, 0) = FORMATTA_VALORE(valore_ing, .Format)
