@@ -500,10 +500,10 @@ Etichetta_2:
         Else
             ' MSG_Array is indexed by the error code. It must therefore hold entries up to the
             ' highest code recorded, for example index 51 for ERRORE_Errore_Imprevisto.
-            Gestione_frmStato_Programmazione("SINGLE", CStr(MSG_Array(StatoCorrente_Code(1)) & Trim(StatoCorrente_Text(1))))
+            Gestione_frmStato_Programmazione("SINGLE", MSG_Array(StatoCorrente_Code(1)) & Trim(StatoCorrente_Text(1)))
         End If
         For Lunghezza1 = 2 To UBound(StatoCorrente_Code)
-            Gestione_frmStato_Programmazione("APPEND", CStr(MSG_Array(StatoCorrente_Code(Lunghezza1)) & Trim(StatoCorrente_Text(Lunghezza1))))
+            Gestione_frmStato_Programmazione("APPEND", MSG_Array(StatoCorrente_Code(Lunghezza1)) & Trim(StatoCorrente_Text(Lunghezza1)))
         Next Lunghezza1
 
         If UBound(StatoCorrente_Code) > 0 Then

@@ -360,7 +360,7 @@ TrattaErrore:
                 Exit Do
             End If
             cain2(1) = _communication.SCO_GenericaLetturaPacchettoCan_ker(devicename)
-            nspacchieff = CInt(1)
+            nspacchieff = 1
             Logga("Numero pacchetti ricevuti: " & Str(nspacchieff), True)
             For pnro = 1 To nspacchieff
                 Logga("Pacchetto: " & Str(pnro), True)
@@ -433,13 +433,13 @@ TrattaErrore:
                                 GoTo chkfine
                             Else
                                 If My.Computer.Clock.TickCount - time_iniziale > TimeOutLimit_mSec Then
-                                    AssegnaErrore_Auto(StatoCorrente_Code, StatoCorrente_Text, CInt(Programming.ERRORE_Errore_di_Checksum), "")
+                                    AssegnaErrore_Auto(StatoCorrente_Code, StatoCorrente_Text, Programming.ERRORE_Errore_di_Checksum, "")
                                     GoTo chkfine
                                 End If
                             End If
                         Case Else
                             If My.Computer.Clock.TickCount - time_iniziale > TimeOutLimit_mSec Then
-                                AssegnaErrore_Auto(StatoCorrente_Code, StatoCorrente_Text, CInt(Programming.ERRORE_Nessun_checksum_ricevuto_Ricevuto_errato_numero_caratteri), " (" & Trim(Str(cain2(pnro).Nbytes)) & ")")
+                                AssegnaErrore_Auto(StatoCorrente_Code, StatoCorrente_Text, Programming.ERRORE_Nessun_checksum_ricevuto_Ricevuto_errato_numero_caratteri, " (" & Trim(Str(cain2(pnro).Nbytes)) & ")")
                                 GoTo chkfine
                             End If
                         End Select
