@@ -167,7 +167,7 @@ Public Class FrmCustomInputBox
             '#################Notes management
             PromptLayout.RowStyles.Item(PromptLayout.RowCount - 1).Height = currentHandlerActiveCellValue * 3
             messageRowTotalHeight = messageRowTotalHeight + (currentHandlerActiveCellValue * 3)
-            With CType(currentHandlerNotes, RichTextBox)
+            With currentHandlerNotes
                 .Location = New System.Drawing.Point(0, 0)
                 .Margin = New System.Windows.Forms.Padding(0, 0, 0, 0)
                 .BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
