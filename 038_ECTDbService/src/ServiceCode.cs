@@ -38,7 +38,7 @@ namespace ECTDbService
             if (info != null)
             {
                 int value = (int)info.GetValue(this);
-                info.SetValue(this, (int)value | 0x100);
+                info.SetValue(this, value | 0x100);
             } 
         }
 
