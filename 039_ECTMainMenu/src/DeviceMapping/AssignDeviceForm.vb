@@ -392,7 +392,7 @@ Partial Friend Class AssignDeviceForm
                                                         ' that differs from the stored name only in case is
                                                         ' not written and does not set Changed.
                                                         If CStr(MappaDevice.Rows(k).Cells(1).Value).ToUpper <> "_NOCHANGE" AndAlso
-                                                        CStr(CStr(maintable.Tables(j).Rows(h)("DeviceName"))) <> CStr(MappaDevice.Rows(k).Cells(1).Value) Then
+                                                        CStr(maintable.Tables(j).Rows(h)("DeviceName")) <> CStr(MappaDevice.Rows(k).Cells(1).Value) Then
                                                             maintable.Tables(j).Rows(h)("DeviceName") = CStr(MappaDevice.Rows(k).Cells(1).Value)
                                                             Changed = True
                                                         End If

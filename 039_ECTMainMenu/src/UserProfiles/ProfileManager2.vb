@@ -28,7 +28,7 @@ Module ProfileManager2
         Dim FoundCurrentDir As Boolean = False
         ' Reads the "Profile"/"Path" setting of the active profile. An empty result leaves the
         ' dialog's previous folder in place.
-        Dim CurrentDir As String = dev.Carica_SingoloSettaggio(DirectCast(rdms, RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface), tyDevice, NetworkID, section, variable, FoundCurrentDir)
+        Dim CurrentDir As String = dev.Carica_SingoloSettaggio(rdms, tyDevice, NetworkID, section, variable, FoundCurrentDir)
         If CurrentDir <> "" Then
             MainMenuForm.OpenFileDialog2.InitialDirectory = CurrentDir
         End If
@@ -63,7 +63,7 @@ Module ProfileManager2
         Dim section As String = "Profile"
         Dim variable As String = "Path"
         Dim FoundCurrentDir As Boolean = False
-        Dim CurrentDir As String = dev.Carica_SingoloSettaggio(DirectCast(rdms, RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface), tyDevice, NetworkID, section, variable, FoundCurrentDir)
+        Dim CurrentDir As String = dev.Carica_SingoloSettaggio(rdms, tyDevice, NetworkID, section, variable, FoundCurrentDir)
         If CurrentDir <> "" Then
             MainMenuForm.SaveFileDialog2.InitialDirectory = CurrentDir
         End If
