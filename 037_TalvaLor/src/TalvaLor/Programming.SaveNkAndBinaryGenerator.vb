@@ -351,13 +351,13 @@ Partial Public Class Programming
 
         ' When the line type code is 8, the data bit rate is passed instead of the nominal bit
         ' rate. The same rule applies to the kernel line below.
-        If LandaVik.LorneNex.CommunicationLineTypeHelper.FromStringToCode(DeviceRegistry.DevIDVAR(deviceName).LineString_Application) = CType(8, LandaVik.LorneNex.CommunicationLineType) Then
+        If LandaVik.LorneNex.CommunicationLineTypeHelper.FromStringToCode(DeviceRegistry.DevIDVAR(deviceName).LineString_Application) = LandaVik.LorneNex.CommunicationLineType.ISO_CAN_FD_LINE_CODE Then
             parameters(17) = DeviceRegistry.DevIDVAR(deviceName).DataBitRate_Application
         Else
             parameters(17) = DeviceRegistry.DevIDVAR(deviceName).BitRate_Application
         End If
 
-        If LandaVik.LorneNex.CommunicationLineTypeHelper.FromStringToCode(DeviceRegistry.DevIDVAR(deviceName).LineString_Kernel) = CType(8, LandaVik.LorneNex.CommunicationLineType) Then
+        If LandaVik.LorneNex.CommunicationLineTypeHelper.FromStringToCode(DeviceRegistry.DevIDVAR(deviceName).LineString_Kernel) = LandaVik.LorneNex.CommunicationLineType.ISO_CAN_FD_LINE_CODE Then
             parameters(18) = DeviceRegistry.DevIDVAR(deviceName).DataBitRate_Kernel
         Else
             parameters(18) = DeviceRegistry.DevIDVAR(deviceName).BitRate_Kernel
