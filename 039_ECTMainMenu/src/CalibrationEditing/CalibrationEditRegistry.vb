@@ -756,7 +756,7 @@ Partial Module CalibrationEditRegistry
 
         Dim Vdrr() As DataRow = New DataRow() {}
         Dim VTypeCount As CalibrationTypeCount = Nothing
-        MainMenuStartup.DevicesXmlStore.RicavaInsiemi_download_upload_editable_exportable(deviceData.Tables("MemoryMap"), CType(3, LandaVik.LorneNex.SoftwareCategory), "", Vdrr, VTypeCount)
+        MainMenuStartup.DevicesXmlStore.RicavaInsiemi_download_upload_editable_exportable(deviceData.Tables("MemoryMap"), LandaVik.LorneNex.SoftwareCategory.SetupCalibration, "", Vdrr, VTypeCount)
 
         If CStr(Vdrr(0)(VNomeCampoXA_ResetECUAddress)) = "" Then
             Exit Sub

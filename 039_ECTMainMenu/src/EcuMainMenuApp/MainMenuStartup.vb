@@ -9,7 +9,7 @@ Namespace EcuMainMenuApp
     Module MainMenuStartup
 
         Public ManageDisplayInXml As Boolean = False
-        Public AlterDeviceMode As LandaVik.LorneNex.AlterDeviceEnum = CType(0, LandaVik.LorneNex.AlterDeviceEnum)
+        Public AlterDeviceMode As LandaVik.LorneNex.AlterDeviceEnum = LandaVik.LorneNex.AlterDeviceEnum.CanAlterDevice
         Public OverflowMenuStrip As MenuStrip
         Public ECCE_Alert As Boolean = False
         Public StartupCounter As Integer
