@@ -48,8 +48,7 @@ Public Class AppLevelECTSetting
     ''' <returns></returns>
     Public Shared Function FontToString(ByVal fontAsFont As System.Drawing.Font) As String
         Dim fntCvt As System.Drawing.FontConverter = New System.Drawing.FontConverter
-        Dim stringFont As String = fntCvt.ConvertToString(fontAsFont)
-        Return stringFont
+        Return fntCvt.ConvertToString(fontAsFont)
     End Function
 
     Private Function ObjToStringBool(ByVal a As Boolean) As String
