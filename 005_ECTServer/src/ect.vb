@@ -2565,8 +2565,7 @@ Public Class ECT
 #Region "Write and Read CAN Protocol"
 
     Private Function WriteCanPacket(ByVal BitRate As Integer, ByVal DataBitRate As Integer, ByVal MyMask As Integer, ByVal LineString As String, ByVal Extended_CAN_Id_Flag As Boolean, ByVal id As UInteger, ByVal length As Integer, ByVal bytearray() As Byte)
-        Dim returnvalue As Boolean = currentNode.ECTCommObj.SCO_GenericaScritturaPacchettoCan_nodevice(BitRate, DataBitRate, MyMask, LineString, Extended_CAN_Id_Flag, id, length, bytearray) = 1
-        Return returnvalue
+        Return currentNode.ECTCommObj.SCO_GenericaScritturaPacchettoCan_nodevice(BitRate, DataBitRate, MyMask, LineString, Extended_CAN_Id_Flag, id, length, bytearray) = 1
     End Function
 
     Private Function WriteReadCanPacket(ByVal BitRate As Integer, ByVal DataBitRate As Integer, ByVal AnswerBaseCANId As UInteger, ByVal MyMask As Integer, ByVal LineString As String, ByVal Extended_CAN_Id_Flag As Boolean, ByVal id As UInteger, ByVal length As Integer, ByVal bytearray() As Byte, ByVal rx_timeout As UInteger, ByRef rx_id0 As Short, ByRef rx_id1 As Short, ByRef rx_id2 As Short, ByRef rx_id3 As Short, ByRef rx_length As Byte, ByRef rx_bytearray() As Short) As Boolean
