@@ -158,15 +158,15 @@ Friend Module UserDatabaseScanner
                                 If dt.Columns.Contains("DeviceName") Then
                                     If dt.Rows.Count > 0 Then
                                         For Each row As DataRow In dt.Rows
-                                            Dim value1 As String = UCase(CStr(row("DeviceName")))
+                                            Dim rowDeviceName As String = UCase(CStr(row("DeviceName")))
                                             ' For "ABC" the built path is
                                             ' .\DEVICE\ABC.DEV\ABC.DDB, and the next line reduces
                                             ' it back to "ABC".
-                                            value1 = ".\DEVICE\" & value1 & ".DEV\" & value1 & ".DDB"
-                                            value1 = Path.GetFileNameWithoutExtension(value1)
-                                            If value1 <> "" Then
-                                                If ArrDB.Contains(value1) = False Then
-                                                    ArrDB.Add(value1)
+                                            rowDeviceName = ".\DEVICE\" & rowDeviceName & ".DEV\" & rowDeviceName & ".DDB"
+                                            rowDeviceName = Path.GetFileNameWithoutExtension(rowDeviceName)
+                                            If rowDeviceName <> "" Then
+                                                If ArrDB.Contains(rowDeviceName) = False Then
+                                                    ArrDB.Add(rowDeviceName)
                                                 End If
                                             End If
                                         Next row
