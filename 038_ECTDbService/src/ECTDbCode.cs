@@ -72,8 +72,8 @@ namespace ECTDbService
                 }
                 else
                 {
-                    long lDmSTestVal = MyRemoteDeviceManagementInterface.Version();
-                    Serilog.Log.Information("server version:" + Convert.ToString(lDmSTestVal));
+                    long serverVersion = MyRemoteDeviceManagementInterface.Version();
+                    Serilog.Log.Information("server version:" + Convert.ToString(serverVersion));
 
 
                 }
