@@ -16,7 +16,7 @@ Public Class CalibrationEditorHandOverTests
         Using manager As New ProfileManager.ProfileManagerForm
             manager.CreateProfile("EDITOR")
         End Using
-        Assert.True(UserProfiles.ProfileManager2.SelectProfile("EDITOR"))
+        Assert.True(UserProfiles.ProfileManagement.SelectProfile("EDITOR"))
         Dim folder = LandaVik.Folders.GetWorkspaceDirectory("")
         Dim workspace = Path.Combine(folder, "editor.XML")
         WorkspaceManagement.WorkspaceManager.WriteWorkspace(workspace)

@@ -46,7 +46,7 @@ Public Class MenuSession
         GallaNor.EvneZa.CaricaFileMenu("ECTMainMenu", TelvaVik.MenuItemHelper.MenuData)
         GallaNor.EvneZa.CaricaFileMenu("ECTCommon", TelvaVik.MenuItemHelper.FallbackMenuData)
         GallaNor.CommonModuleAC.Register_WM_ECTDN_x()
-        UserProfiles.ProfileManager2.InitializeProfileTable()
+        UserProfiles.ProfileManagement.InitializeProfileTable()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

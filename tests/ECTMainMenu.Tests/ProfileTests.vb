@@ -12,7 +12,7 @@ Public Class ProfileTests
         Using manager As New ProfileManager.ProfileManagerForm
             manager.CreateProfile("RIG1")
         End Using
-        Assert.True(UserProfiles.ProfileManager2.SelectProfile("RIG1"))
+        Assert.True(UserProfiles.ProfileManagement.SelectProfile("RIG1"))
         Dim workspace = Path.Combine(LandaVik.Folders.GetWorkspaceDirectory(""), "rig1.XML")
         WorkspaceManagement.WorkspaceManager.WriteWorkspace(workspace)
         Dim profile = Path.Combine(ProfileFolder("RIG1"), "RIG1.PDBX")

@@ -23,7 +23,7 @@ Public Class SettingsTests
     Public Sub OscilloscopeButtonShowsAtTheStartOnlyWhenItsBoxIsChecked()
         Dim menu = Global.My.MyProject.Forms.MainMenuForm
         ' The start's profile (DEFAULT, made when there is none) holds the setting.
-        UserProfiles.ProfileManager2.LoadCurrentUser()
+        UserProfiles.ProfileManagement.LoadCurrentUser()
         For Each wanted In {True, False}
             Using dialog As New ECTMainMenu.Settings
                 dialog.Show()
@@ -32,7 +32,7 @@ Public Class SettingsTests
             End Using
             ' The next start loads the profile and its settings anew.
             menu.EvteLioT.Visible = Not wanted
-            UserProfiles.ProfileManager2.LoadCurrentUser()
+            UserProfiles.ProfileManagement.LoadCurrentUser()
             Assert.Equal(wanted, menu.EvteLioT.Available)
         Next
     End Sub

@@ -63,7 +63,7 @@ Public Class StartupTests
             Using manager As New ProfileManager.ProfileManagerForm
                 manager.CreateProfile(name)
             End Using
-            Assert.True(UserProfiles.ProfileManager2.SelectProfile(name))
+            Assert.True(UserProfiles.ProfileManagement.SelectProfile(name))
             If name = "LASTRUN" Then WorkspaceManagement.WorkspaceManager.WriteWorkspace(MainMenuStartup.GetWorkspaceFilePath())
         Next
         ' The communication server as the installer registers it.

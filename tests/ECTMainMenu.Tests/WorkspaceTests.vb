@@ -8,7 +8,7 @@ Public Class WorkspaceTests
         Using manager As New ProfileManager.ProfileManagerForm
             manager.CreateProfile("BENCH")
         End Using
-        Assert.True(UserProfiles.ProfileManager2.SelectProfile("BENCH"))
+        Assert.True(UserProfiles.ProfileManagement.SelectProfile("BENCH"))
         MainMenuStartup.HelpLanguageIndex = 0
         Dim workspace = Path.Combine(LandaVik.Folders.GetWorkspaceDirectory(""), "bench.XML")
         WorkspaceManagement.WorkspaceManager.WriteWorkspace(workspace)
@@ -17,7 +17,7 @@ Public Class WorkspaceTests
         Using manager As New ProfileManager.ProfileManagerForm
             manager.CreateProfile("OTHER")
         End Using
-        UserProfiles.ProfileManager2.SelectProfile("OTHER")
+        UserProfiles.ProfileManagement.SelectProfile("OTHER")
         MainMenuStartup.HelpLanguageIndex = 1
         WorkspaceManagement.WorkspaceManager.LoadWorkspaceFile(workspace, True)
         Assert.Equal("BENCH", MainMenuStartup.ActiveProfileName)

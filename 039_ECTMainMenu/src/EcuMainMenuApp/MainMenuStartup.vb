@@ -281,7 +281,7 @@ Namespace EcuMainMenuApp
             TelvaVik.MenuItemHelper.MenuData = New DataSet
             TelvaVik.MenuItemHelper.FallbackMenuData = New DataSet
 
-            UserProfiles.ProfileManager2.InitializeProfileTable()
+            UserProfiles.ProfileManagement.InitializeProfileTable()
             GallaNor.MessageModule.SendDebugMessage(1, "profile info")
 
             'leggo i menu dal file
@@ -307,10 +307,10 @@ Namespace EcuMainMenuApp
                 If result = eTaskDialogResult.Cancel Then
                     Call ExitWithMessage("profile request cancelled")
                 ElseIf result = eTaskDialogResult.Ok Then
-                    If UserProfiles.ProfileManager2.OpenProfileAndDevices(False, True) Then
+                    If UserProfiles.ProfileManagement.OpenProfileAndDevices(False, True) Then
                         Dim dirs() As String = System.IO.Directory.GetDirectories(LandaVik.Folders.GET_Directory_Data_ECT("") & "\USER\", "*" & ".USR")
                         If dirs.Length = 1 Then
-                            UserProfiles.ProfileManager2.SelectProfile(IO.Path.GetFileNameWithoutExtension(dirs(0)))
+                            UserProfiles.ProfileManagement.SelectProfile(IO.Path.GetFileNameWithoutExtension(dirs(0)))
                         Else
                             Call ExitWithMessage("no profile dir after import")
                         End If
@@ -884,7 +884,7 @@ Namespace EcuMainMenuApp
             ProfilePathList.Add(MainDirTempFile)
 
             Dim datatemp_ As Boolean
-            UserProfiles.ProfileManager2.CollectProfileFiles(ECTTuneFilePath, ProfilePathList, datatemp_)
+            UserProfiles.ProfileManagement.CollectProfileFiles(ECTTuneFilePath, ProfilePathList, datatemp_)
 
 
             Dim File_Missing As New List(Of String)
@@ -1051,9 +1051,9 @@ Namespace EcuMainMenuApp
 
             If String.Compare(System.IO.Path.GetExtension(FileName), ".PDBX", True) = 0 Then
 
-                ' .PDBX goes to ProfileManager2, while .XIP and .ZIP go through the compression
+                ' .PDBX goes to ProfileManagement, while .XIP and .ZIP go through the compression
                 ' form; any other extension is ignored.
-                Call UserProfiles.ProfileManager2.ImportProfile(FileName)
+                Call UserProfiles.ProfileManagement.ImportProfile(FileName)
 
             ElseIf String.Compare(System.IO.Path.GetExtension(FileName), ".XIP", True) = 0 Or String.Compare(System.IO.Path.GetExtension(FileName), ".ZIP", True) = 0 Then
 

@@ -394,7 +394,7 @@ Friend Class MainMenuForm
         indice = indice + 1
         GallaNor.MessageModule.SendDebugMessage(1, "first load " & indice.ToString)
 
-        ProfileManager2.LoadCurrentUser()
+        ProfileManagement.LoadCurrentUser()
         indice = indice + 1
         GallaNor.MessageModule.SendDebugMessage(1, "first load " & indice.ToString)
 
@@ -811,7 +811,7 @@ Friend Class MainMenuForm
         countLast30 = LoadProfileList(True, True)
 
         Dim listaprofili() As LandaVik.ProfileModule.Profiledata
-        listaprofili = ProfileManager2.GetRecentProfiles(10)
+        listaprofili = ProfileManagement.GetRecentProfiles(10)
         ' Up to 10 recent profiles are listed, skipping any whose folder no longer exists. The
         ' header label, separator and "all profiles" submenu appear only when there are more than
         ' 10 profiles. Otherwise ToolsMenuItem is Nothing, and LoadProfileList and
@@ -908,7 +908,7 @@ Friend Class MainMenuForm
         On Error Resume Next
 
         If (Not solocontatore) And (Not (MainMenuStartup.ToolsMenuItem Is Nothing)) Then
-            ProfileManager2.ClearRecentProfileMenu()
+            ProfileManagement.ClearRecentProfileMenu()
         End If
 
         Dim sPATH As String
@@ -930,7 +930,7 @@ Friend Class MainMenuForm
                 ' A missing profile file is created by EnsureDefaultProfileFile. A folder that
                 ' still lacks one is not counted and gets no menu item.
                 If Not eisExists Then
-                    ProfileManager2.EnsureDefaultProfileFile(profileDir, profileName)
+                    ProfileManagement.EnsureDefaultProfileFile(profileDir, profileName)
                     eisExists = System.IO.File.Exists(pdbxFile)
                 End If
 
@@ -976,10 +976,10 @@ Friend Class MainMenuForm
         Next
 
         If CaricaDForm Then
-            ProfileManager2.RemoveStaleProfiles(profileDirs)
+            ProfileManagement.RemoveStaleProfiles(profileDirs)
         End If
 
-        ProfileManager2.ProfileVersion = i
+        ProfileManagement.ProfileVersion = i
 
         LoadProfileList = i
 
@@ -993,9 +993,9 @@ Friend Class MainMenuForm
         Try
 
             Dim ProfiloNuovo As String = UCase(CType(eventSender, System.Windows.Forms.ToolStripMenuItem).Text)
-            ProfileManager2.SelectProfile(ProfiloNuovo)
+            ProfileManagement.SelectProfile(ProfiloNuovo)
 
-            ProfileManager2.LoadCurrentUser()
+            ProfileManagement.LoadCurrentUser()
 
             RebuildProfileMenu()
 
@@ -1093,7 +1093,7 @@ Friend Class MainMenuForm
 
                 RebuildProfileMenu()
 
-                ProfileManager2.LoadCurrentUser()
+                ProfileManagement.LoadCurrentUser()
                 MainMenuStartup.SyncProcessWindowStates()
 
                 ToolLauncher.UpdateMenuState()

@@ -229,7 +229,7 @@ Partial Friend Class ProfileManagerForm
                     If _file_pdbx_before = False Then
                         ' No file pdbx.
                         ' Create the pdbx db file
-                        UserProfiles.ProfileManager2.EnsureDefaultProfileFile(LandaVik.Folders.GET_Directory_Data_ECT("") + "\USER\" + Name_str + ".USR", Name_str)
+                        UserProfiles.ProfileManagement.EnsureDefaultProfileFile(LandaVik.Folders.GET_Directory_Data_ECT("") + "\USER\" + Name_str + ".USR", Name_str)
                         _file_pdbx_before = System.IO.File.Exists(lcl_profile_db_file_name)
                     End If
 
@@ -287,7 +287,7 @@ Partial Friend Class ProfileManagerForm
                 Exit Sub
             End If
 
-        Loop While UserProfiles.ProfileManager2.IsValidProfileName(CP2_PACON_PROFILE_NAME_NEW_STR) = False
+        Loop While UserProfiles.ProfileManagement.IsValidProfileName(CP2_PACON_PROFILE_NAME_NEW_STR) = False
 
         CP2_PACON_PROFILE_NAME_NEW_STR = UCase(CP2_PACON_PROFILE_NAME_NEW_STR)
 
@@ -318,7 +318,7 @@ Partial Friend Class ProfileManagerForm
 
             ' If the target folder already exists, execution never reaches this call and nothing
             ' happens, with no message.
-            UserProfiles.ProfileManager2.CopyProfileFolder(_ProfileName_NEW_Str, _CurrentProfileName_Str)
+            UserProfiles.ProfileManagement.CopyProfileFolder(_ProfileName_NEW_Str, _CurrentProfileName_Str)
 
             ' Elenco dei nomi dei profili.
             RefreshProfileList()
@@ -361,7 +361,7 @@ Partial Friend Class ProfileManagerForm
                 Exit Sub
             End If
 
-        Loop While UserProfiles.ProfileManager2.IsValidProfileName(CP2_PACON_PROFILE_NAME_NEW_STR) = False
+        Loop While UserProfiles.ProfileManagement.IsValidProfileName(CP2_PACON_PROFILE_NAME_NEW_STR) = False
 
 
         ' La variabile con il valore della directory contente tutti i file USR.
@@ -447,7 +447,7 @@ Partial Friend Class ProfileManagerForm
         End If
 
         ' The active profile cannot be deleted. Message 83 is shown instead.
-        If UserProfiles.ProfileManager2.NormalizeName(EcuMainMenuApp.MainMenuStartup.ActiveProfileName) = UserProfiles.ProfileManager2.NormalizeName(CP1_PACON_PROFILE_NAME_NEW_STR) Then
+        If UserProfiles.ProfileManagement.NormalizeName(EcuMainMenuApp.MainMenuStartup.ActiveProfileName) = UserProfiles.ProfileManagement.NormalizeName(CP1_PACON_PROFILE_NAME_NEW_STR) Then
             Dim OptionKey_Str_Array() As String = {}
             IxneLor.FormAndControlModule.Gestione_MsgBox(My.Forms.MainMenuForm, My.Application.Info.Title, TelvaVik.MenuItemHelper.MenuData, TelvaVik.MenuItemHelper.FallbackMenuData, EcuMainMenuApp.MainMenuStartup.LanguageCode, MsgBoxStyle.OkOnly, 83S, OptionKey_Str_Array)
             Exit Sub
@@ -509,9 +509,9 @@ Partial Friend Class ProfileManagerForm
         End If
 
         ' Apro il database.
-        UserProfiles.ProfileManager2.InitializeProfileTable()
+        UserProfiles.ProfileManagement.InitializeProfileTable()
 
-        UserProfiles.ProfileManager2.UpdateProfileDescription(CP1_PACON_PROFILE_NAME_STR, Descrizione.Text)
+        UserProfiles.ProfileManagement.UpdateProfileDescription(CP1_PACON_PROFILE_NAME_STR, Descrizione.Text)
 
     End Sub
 
@@ -528,7 +528,7 @@ Partial Friend Class ProfileManagerForm
         End If
 
         CP2_Description_Str = ""
-        UserProfiles.ProfileManager2.UpdateProfileDescription(Name_STR, CP2_Description_Str)
+        UserProfiles.ProfileManagement.UpdateProfileDescription(Name_STR, CP2_Description_Str)
         Descrizione.Text = CP2_Description_Str
 
         ' The form is disabled while device and workspace lists load, so no other button can act
@@ -553,7 +553,7 @@ Partial Friend Class ProfileManagerForm
         _ProfileName_Change_Str = UCase(Trim(LandaVik.StringModule.PULISCI_STRINGA(_ProfileName_Change_Str, False, False)))
 
         ' Prima di cambiare profilo controllo che sia un nome accettabile così da non mandare in crash il tutto.
-        If UserProfiles.ProfileManager2.IsValidProfileName(_ProfileName_Change_Str) = False Then
+        If UserProfiles.ProfileManagement.IsValidProfileName(_ProfileName_Change_Str) = False Then
             ' An invalid name is blanked so the check below exits without creating anything.
             _ProfileName_Change_Str = ""
         End If
@@ -600,9 +600,9 @@ Partial Friend Class ProfileManagerForm
             End Try
         End If
 
-        UserProfiles.ProfileManager2.CopyTemplateProfile(CP1_UI_USER_ACCOUNT_NEW_STR, CP1_PROFILE_NAME_STR)
+        UserProfiles.ProfileManagement.CopyTemplateProfile(CP1_UI_USER_ACCOUNT_NEW_STR, CP1_PROFILE_NAME_STR)
 
-        UserProfiles.ProfileManager2.AddProfileIfMissing(CP1_PROFILE_NAME_STR)
+        UserProfiles.ProfileManagement.AddProfileIfMissing(CP1_PROFILE_NAME_STR)
 
         ' The active name is always stored uppercase, matching folder and list names.
         EcuMainMenuApp.MainMenuStartup.ActiveProfileName = UCase(CP1_PROFILE_NAME_STR)
@@ -670,7 +670,7 @@ Partial Friend Class ProfileManagerForm
 
         Me.Enabled = False
         ' The list is rebuilt only when the import reports success.
-        If UserProfiles.ProfileManager2.OpenProfileAndDevices(False, False) = True Then
+        If UserProfiles.ProfileManagement.OpenProfileAndDevices(False, False) = True Then
             RefreshProfileList()
         End If
         Me.Enabled = True
@@ -731,7 +731,7 @@ Partial Friend Class ProfileManagerForm
             Name_STR = UCase(Trim(IxneLor.FormAndControlModule.Gestione_InputBox(My.Forms.MainMenuForm, My.Application.Info.Title, TelvaVik.MenuItemHelper.MenuData, TelvaVik.MenuItemHelper.FallbackMenuData, EcuMainMenuApp.MainMenuStartup.LanguageCode, 1, OptionKey_Str_Array, "", "", User_Canceled, False)))
             ' An empty answer or Cancel ends creation. An invalid name prompts again.
             If Name_STR = "" Or User_Canceled = True Then Exit Sub
-        Loop While UserProfiles.ProfileManager2.IsValidProfileName(Name_STR) = False
+        Loop While UserProfiles.ProfileManagement.IsValidProfileName(Name_STR) = False
 
 
         CreateProfile(Name_STR)
@@ -778,7 +778,7 @@ Partial Friend Class ProfileManagerForm
     Private Sub ModifyXIPfile_Click(sender As Object, e As EventArgs) Handles ModifyXIPfile.Click
         Me.Enabled = False
 
-        UserProfiles.ProfileManager2.EditXipFiles()
+        UserProfiles.ProfileManagement.EditXipFiles()
 
         ' Aperto il tutto posso modificare lo stato.
         Me.Enabled = True

@@ -1,7 +1,7 @@
 Option Compare Text
 
 Namespace UserProfiles
-Partial Module ProfileManager2
+Partial Module ProfileManagement
 
     ''' <summary>
     ''' Modifies a profile archive: the user picks a .XIP archive, then the files to add to it

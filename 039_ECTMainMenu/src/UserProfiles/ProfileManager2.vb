@@ -6,7 +6,7 @@ Namespace UserProfiles
 ''' recent-profiles table is kept in USER\mru.PRLX. Option Compare Text makes every = and &lt;&gt;
 ''' between strings in this file case-insensitive, so ".usr" matches ".USR".
 ''' </summary>
-Module ProfileManager2
+Module ProfileManagement
     Public ProfileVersion As Integer
     ''' <summary>
     ''' Stays Nothing until InitializeProfileTable runs. Every recent-profile accessor below reads

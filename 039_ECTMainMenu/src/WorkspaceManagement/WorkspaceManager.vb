@@ -172,14 +172,14 @@ Namespace WorkspaceManagement
 
                             ' If the profile cannot be selected, nothing from the file is applied.
                             ' During RoStartUp the message box is suppressed.
-                            If ProfileManager2.SelectProfile(sProfile) = False Then
+                            If ProfileManagement.SelectProfile(sProfile) = False Then
                                 If Not bIsRoStartUp Then
                                     FormAndControlModule.Gestione_MsgBox(My.Forms.MainMenuForm, My.Application.Info.Title, MenuItemHelper.MenuData, MenuItemHelper.FallbackMenuData, MainMenuStartup.LanguageCode, MsgBoxStyle.OkOnly, 17, New String() {"'" & sProfile & "'"})
                                 End If
                                 Exit Sub
                             End If
 
-                            ProfileManager2.LoadCurrentUser()
+                            ProfileManagement.LoadCurrentUser()
 
                             ' The language index is stored as-is. It also feeds the registry
                             ' default and the language code.
@@ -304,12 +304,12 @@ Namespace WorkspaceManagement
                             ' Validation already switches the profile and loads the user. A
                             ' profile failure returns False with its own message and skips the
                             ' missing-chart report.
-                            If ProfileManager2.SelectProfile(sProfile) = False Then
+                            If ProfileManagement.SelectProfile(sProfile) = False Then
                                 FormAndControlModule.Gestione_MsgBox(My.Forms.MainMenuForm, My.Application.Info.Title, MenuItemHelper.MenuData, MenuItemHelper.FallbackMenuData, MainMenuStartup.LanguageCode, MsgBoxStyle.OkOnly, 17, New String() {"'" & sProfile & "'"})
                                 Return False
                             End If
 
-                            ProfileManager2.LoadCurrentUser()
+                            ProfileManagement.LoadCurrentUser()
 
                             'Crea il path cartella profilo e file corrente
                             Dim sPathProfileWSFileCurrent As String = System.IO.Path.Combine(Folders.GET_Directory_Data_ECT("") & "\USER\", MainMenuStartup.ActiveProfileName & ".USR")
