@@ -189,8 +189,8 @@ Public NotInheritable Class ClsWindowMessaging
                         ToolWindowController.ProgrammerWindowState = m.LParam.ToInt32
 
                 End Select
-            Case 26
-            Case 74
+            Case LandaVik.LorneNex.WM_WININICHANGE
+            Case LandaVik.LorneNex.WM_COPYDATA
                 Select Case m.WParam.ToInt32
                     Case 1002, 1003
                         Dim myCDS As New MessageModule.COPYDATASTRUCT
