@@ -208,9 +208,9 @@ Partial Module CalibrationEditRegistry
             ' The debug line is "<code>; <GUID>; <device>; <descriptor>", with 1100 when the
             ' window closes and 1150 when it keeps editing. It is sent before the validity check,
             ' so invalid data are logged too.
-            VMsgType = CStr(1100)
+            VMsgType = CStr(LandaVik.LorneNex.ECT_CALIBRATION_NORMAL_LEAVING_NOTIFICATION_BASE)
         Else
-            VMsgType = CStr(1150)
+            VMsgType = CStr(LandaVik.LorneNex.ECT_CALIBRATION_SILENT_LEAVING_NOTIFICATION_BASE)
         End If
         VMsgType &= "; "
         VMsgType &= New String(editData.ECTObjectGUID).Trim
