@@ -339,8 +339,7 @@ Public Module Dialogs
                 DI_defbutton = DevComponents.DotNetBar.eTaskDialogButton.Yes
             End If
         End If
-        Dim RetVal As DevComponents.DotNetBar.TaskDialogInfo = New DevComponents.DotNetBar.TaskDialogInfo(title, DI_Icona, header, "", DI_buttons, DI_defbutton)
-        FromMsgbox2TaskDialogInfo = RetVal
+        FromMsgbox2TaskDialogInfo = New DevComponents.DotNetBar.TaskDialogInfo(title, DI_Icona, header, "", DI_buttons, DI_defbutton)
     End Function
 #End Region
 End Module

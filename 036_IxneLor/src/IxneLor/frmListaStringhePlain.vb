@@ -254,11 +254,9 @@ Public Class FrmListaStringhePlain
 
 
     Public Function RegolarizzaPerLike(ByVal stringa As String) As String
-        Dim stringaout As String
         ' Like treats "[" as the start of a character class. For example "A[1" becomes "A[[]1" and
         ' matches the text literally. "?", "*" and "#" still act as wildcards.
-        stringaout = Replace(stringa, "[", "[[]")
-        Return stringaout
+        Return Replace(stringa, "[", "[[]")
     End Function
 
     Public Sub Cercatesto()
