@@ -27,9 +27,7 @@ Public Class ContenutoArray
     Default Public Property Vettore_visualizzato(finestra As Integer, row As Integer, Col As Integer) As Integer
 #Enable Warning BC40005 ' Si consiglia di far sì che gli identificatori secondari delle proprietà differiscano solo per maiuscole/minuscole. 
         Get
-            Dim ris As Integer
-            ris = valoriVisualizzati(finestra, row, Col)
-            Return ris
+            Return valoriVisualizzati(finestra, row, Col)
         End Get
         Set(value As Integer)
             valoriVisualizzati(finestra, row, Col) = value
@@ -37,9 +35,7 @@ Public Class ContenutoArray
     End Property
     Public Property Vettore_default(finestra As Integer, row As Integer, Col As Integer) As Integer
         Get
-            Dim ris As Integer
-            ris = valoriDefault(finestra, row, Col)
-            Return ris
+            Return valoriDefault(finestra, row, Col)
         End Get
         Set(value As Integer)
             valoriDefault(finestra, row, Col) = value
