@@ -792,7 +792,6 @@ Public Module StringModule
         'tolgo il POSIZIONEsimo carattere della stringa
         Dim PRIMA, DOPO As String
         Dim myPosizione As Integer
-        Dim NuovaStringa As String
         myPosizione = POSIZIONE
         If myPosizione > 1 Then
             PRIMA = Left(Complessiva, myPosizione - 1)
@@ -807,8 +806,7 @@ Public Module StringModule
             DOPO = ""
         End If
 
-        NuovaStringa = PRIMA + DOPO
-        EliminaCarattereX = NuovaStringa
+        EliminaCarattereX = PRIMA + DOPO
     End Function
 
     Public Function EliminaStringaDaStringa(ByVal Complessiva As String, ByVal StringaDaEliminare As String) As String
