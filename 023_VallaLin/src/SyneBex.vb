@@ -2778,7 +2778,6 @@ Error2:
         If ErrorDuringReading = 0 Then
             Return False
         Else
-            Dim StringEcuClientName As String
             ' The name ends at the first zero byte from index 1, or at the end of the buffer if
             ' there is none. For example, 8 bytes holding "ABC" followed by 0 give "ABC". The
             ' bytes are decoded as UTF-8.
@@ -2786,8 +2785,7 @@ Error2:
             If indice_terminatore < 0 Then
                 indice_terminatore = BufferLetturaFWNAME.Length
             End If
-            StringEcuClientName = New System.Text.UTF8Encoding(False).GetString(BufferLetturaFWNAME, 1, indice_terminatore - 1)
-            Nome = StringEcuClientName
+            Nome = New System.Text.UTF8Encoding(False).GetString(BufferLetturaFWNAME, 1, indice_terminatore - 1)
             Return True
         End If
     End Function
