@@ -1275,9 +1275,7 @@ Namespace EcuMainMenuApp
             End If
 
 
-            Dim TempFilePath As String
-            TempFilePath = System.IO.Path.Combine(WorPath2, "~" + WorkspaceManagement.WorkspaceManager.TempFileSuffix)
-            GetWorkspaceFilePath = TempFilePath
+            GetWorkspaceFilePath = System.IO.Path.Combine(WorPath2, "~" + WorkspaceManagement.WorkspaceManager.TempFileSuffix)
 
         End Function
 
