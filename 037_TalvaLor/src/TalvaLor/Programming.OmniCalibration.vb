@@ -318,7 +318,7 @@ Partial Public Class Programming
                 SomethingInterestingAboutCalibrationDataStructMessage.dwData = IntPtr.Zero
                 SomethingInterestingAboutCalibrationDataStructMessage.lpData = ptr0
                 ' &H4A is WM_COPYDATA. lpData points to the unmanaged copy of the descriptor.
-                GallaNor.MessageModule.SuperSendMessageCopy(windowHandle, &H4A, CustomBase + 6, SomethingInterestingAboutCalibrationDataStructMessage)
+                GallaNor.MessageModule.SuperSendMessageCopy(windowHandle, GallaNor.MessageModule.WM_COPYDATA, CustomBase + 6, SomethingInterestingAboutCalibrationDataStructMessage)
                 Finally
                     System.Runtime.InteropServices.Marshal.FreeCoTaskMem(ptr0)
                 End Try
