@@ -54,7 +54,7 @@ Partial Module CalibrationEditRegistry
     Public Sub RegisterEdit(ByVal editData As PassaggioDatiEditazioneCalibrazione)
 
         ' Client ID 1 is the ID ApplyUndoRedo stamps on the changes it sends itself.
-        If editData.ECTModifierClientID = 1 Then Return
+        If editData.ECTModifierClientID = ECTModifierClientIDEnum.MainMenu Then Return
 
         ' Index 0 means no calibration, because the memory-map index is 1-based. Both tests always
         ' run because Or does not short-circuit.
@@ -201,7 +201,7 @@ Partial Module CalibrationEditRegistry
 
     Public Sub UnregisterEdit(ByVal editData As PassaggioDatiEditazioneCalibrazione, ByVal stillEditing As Boolean)
 
-        If editData.ECTModifierClientID = 1 Then Return
+        If editData.ECTModifierClientID = ECTModifierClientIDEnum.MainMenu Then Return
 
         Dim VMsgType As String
         If Not stillEditing Then
@@ -473,7 +473,7 @@ Partial Module CalibrationEditRegistry
     Public Sub RecordEdit(ByVal editData As PassaggioDatiEditazioneCalibrazione, ByVal changes() As ModifiedByteInfo)
 
         ' se sono io a causa della modifica salto la gestione della lista
-        If editData.ECTModifierClientID = 1 Then Return
+        If editData.ECTModifierClientID = ECTModifierClientIDEnum.MainMenu Then Return
 
         If New String(editData.FullDeviceNameWithMultiIDAndElf).Trim = "" Or editData.AbsoluteNotFilteredMemoryMapCalibration1BasedIndex = 0 Then
             Return
@@ -1576,7 +1576,7 @@ Partial Module CalibrationEditRegistry
                                             ' at once for client ID 1. So data stamped here never
                                             ' adds an undo batch or a client reference. A new GUID
                                             ' is created for every step.
-                                            CalibrationData.ECTModifierClientID = 1
+                                            CalibrationData.ECTModifierClientID = ECTModifierClientIDEnum.MainMenu
                                             CalibrationData.ECTObjectGUID = CType(Guid.NewGuid.ToString, Char())
                                             CalibrationDataSender.SendCalibrationDataExceptClient(Me)
                                         End If
@@ -1656,7 +1656,7 @@ Partial Module CalibrationEditRegistry
                                             UpdateUndoMenuItems(Me)
                                             CalibrationData.ChangedMemoryAreaStartAddress = M_MemoryBufferStart
                                             CalibrationData.ChangedMemoryAreaSize = CInt(M_MemoryBufferEnd - M_MemoryBufferStart + 1)
-                                            CalibrationData.ECTModifierClientID = 1
+                                            CalibrationData.ECTModifierClientID = ECTModifierClientIDEnum.MainMenu
                                             CalibrationData.ECTObjectGUID = CType(Guid.NewGuid.ToString, Char())
                                             CalibrationDataSender.SendCalibrationDataExceptClient(Me)
                                         End If

@@ -57,7 +57,7 @@ Module CalibrationDataSender
                 cp.dwData = System.IntPtr.Zero
                 cp.lpData = pData
                 ' e' messo cp cosi viene passato per reference e non per value
-                SuperSendMessageCopy(pCalibration, 74, 1001, cp)
+                SuperSendMessageCopy(pCalibration, WM_COPYDATA, 1001, cp)
                 Marshal.FreeCoTaskMem(pData)
             End If
 
@@ -79,7 +79,7 @@ Module CalibrationDataSender
                 cp.dwData = System.IntPtr.Zero
                 cp.lpData = pData
                 ' e' messo cp cosi viene passato per reference e non per value
-                SuperSendMessageCopy(pCalibration, 74, 1001, cp)
+                SuperSendMessageCopy(pCalibration, WM_COPYDATA, 1001, cp)
                 Marshal.FreeCoTaskMem(pData)
             End If
 
@@ -100,7 +100,7 @@ Module CalibrationDataSender
             ' ** Tell TELLARODN_DISPLAY_MSG_MANAGER that the new Table Structure is ready
             ' ************************************************************************* 
             ' ************************************************************************* 
-            If pdati.ECTModifierClientID <> 3 Then
+            If pdati.ECTModifierClientID <> ECTModifierClientIDEnum.Displays Then
                 ' Reached only when the edit did not come from client 3, the display tool.
                 Dim pCalibration As System.IntPtr = GetWindowHandleFromWindowName(Nothing, "TELLARODN_DISPLAY_MSG_MANAGER")
                 If pCalibration.ToInt32 Then
@@ -115,7 +115,7 @@ Module CalibrationDataSender
                     cp.dwData = System.IntPtr.Zero
                     cp.lpData = pData
                     ' e' messo cp cosi viene passato per reference e non per value
-                    SuperSendMessageCopy(pCalibration, 74, 1301, cp)
+                    SuperSendMessageCopy(pCalibration, WM_COPYDATA, 1301, cp)
                     Marshal.FreeCoTaskMem(pData)
                 End If
             End If
@@ -125,7 +125,7 @@ Module CalibrationDataSender
             ' ** Tell TELLARODN_CALIBRATION_MSG_MANAGER that the new Table Structure is ready
             ' ************************************************************************* 
             ' ************************************************************************* 
-            If pdati.ECTModifierClientID <> 2 Then
+            If pdati.ECTModifierClientID <> ECTModifierClientIDEnum.CalibrationEditor Then
                 ' Reached only when the edit did not come from client 2, the calibration tool.
                 Dim pCalibration As System.IntPtr = GetWindowHandleFromWindowName(Nothing, "TELLARODN_CALIBRATION_MSG_MANAGER")
                 If pCalibration.ToInt32 Then
@@ -140,7 +140,7 @@ Module CalibrationDataSender
                     cp.dwData = System.IntPtr.Zero
                     cp.lpData = pData
                     ' e' messo cp cosi viene passato per reference e non per value
-                    SuperSendMessageCopy(pCalibration, 74, 1301, cp)
+                    SuperSendMessageCopy(pCalibration, WM_COPYDATA, 1301, cp)
                     Marshal.FreeCoTaskMem(pData)
                 End If
 
