@@ -283,7 +283,7 @@ Rileggi:
                                                                         For index_obj_in_CDFXFile = 1 To UBound(OGGETTI_ARRAY)
                                                                             Select Case CDFXKeyFiled
                                                                                 Case KeyFieldEnum.FactoryName
-                                                                                    If CType(OGGETTI_ARRAY(index_obj_in_CDFXFile), OggettoDescrittoreClass).FactoryName.Trim = variable_short_name Then
+                                                                                    If OGGETTI_ARRAY(index_obj_in_CDFXFile).FactoryName.Trim = variable_short_name Then
                                                                                         index_obj = index_obj_in_CDFXFile
                                                                                         variablecount += 1
                                                                                         GoTo trovato_nomevariabileincdfx
@@ -292,13 +292,13 @@ Rileggi:
                                                                                     ' The display name is taken from column
                                                                                     ' _displayColumnIndex + 1 of the object's
                                                                                     ' identifiers.
-                                                                                    If CType(OGGETTI_ARRAY(index_obj_in_CDFXFile), OggettoDescrittoreClass).DisplayIdentifierOggetto(_displayColumnIndex + 1).Trim = variable_short_name Then
+                                                                                    If OGGETTI_ARRAY(index_obj_in_CDFXFile).DisplayIdentifierOggetto(_displayColumnIndex + 1).Trim = variable_short_name Then
                                                                                         index_obj = index_obj_in_CDFXFile
                                                                                         variablecount += 1
                                                                                         GoTo trovato_nomevariabileincdfx
                                                                                     End If
                                                                                 Case KeyFieldEnum.ASAPName
-                                                                                    If CType(OGGETTI_ARRAY(index_obj_in_CDFXFile), OggettoDescrittoreClass).ASAPName.Trim = variable_short_name Then
+                                                                                    If OGGETTI_ARRAY(index_obj_in_CDFXFile).ASAPName.Trim = variable_short_name Then
                                                                                         index_obj = index_obj_in_CDFXFile
                                                                                         variablecount += 1
                                                                                         GoTo trovato_nomevariabileincdfx
@@ -314,21 +314,21 @@ trovato_nomevariabileincdfx:
                                                                         ' the check after the loop uses them to offer a
                                                                         ' better key.
                                                                         For index_obj_in_CDFXFile = 1 To UBound(OGGETTI_ARRAY)
-                                                                            If CType(OGGETTI_ARRAY(index_obj_in_CDFXFile), OggettoDescrittoreClass).FactoryName.Trim = variable_short_name Then
+                                                                            If OGGETTI_ARRAY(index_obj_in_CDFXFile).FactoryName.Trim = variable_short_name Then
                                                                                 variablecount_FactoryName += 1
                                                                                 Exit For
                                                                             End If
                                                                         Next
 
                                                                         For index_obj_in_CDFXFile = 1 To UBound(OGGETTI_ARRAY)
-                                                                            If CType(OGGETTI_ARRAY(index_obj_in_CDFXFile), OggettoDescrittoreClass).DisplayIdentifierOggetto(_displayColumnIndex + 1).Trim = variable_short_name Then
+                                                                            If OGGETTI_ARRAY(index_obj_in_CDFXFile).DisplayIdentifierOggetto(_displayColumnIndex + 1).Trim = variable_short_name Then
                                                                                 variablecount_DisplayName += 1
                                                                                 Exit For
                                                                             End If
                                                                         Next
 
                                                                         For index_obj_in_CDFXFile = 1 To UBound(OGGETTI_ARRAY)
-                                                                            If CType(OGGETTI_ARRAY(index_obj_in_CDFXFile), OggettoDescrittoreClass).ASAPName.Trim = variable_short_name Then
+                                                                            If OGGETTI_ARRAY(index_obj_in_CDFXFile).ASAPName.Trim = variable_short_name Then
                                                                                 variablecount_ASAPName += 1
                                                                                 Exit For
                                                                             End If
@@ -344,7 +344,7 @@ trovato_nomevariabileincdfx:
                                                                             Dim v_index As Integer = 2
                                                                             ' Values are written with v_index 2, or 3 when the
                                                                             ' object's type has a shared axis.
-                                                                            If ECTCalibrationMethods.ArrayIsSharedAxis(CType(OGGETTI_ARRAY(index_obj), OggettoDescrittoreClass).tipo) Then v_index = 3
+                                                                            If ECTCalibrationMethods.ArrayIsSharedAxis(OGGETTI_ARRAY(index_obj).tipo) Then v_index = 3
                                                                             For Each xmlchild8 As System.Xml.XmlNode In xmlchild6.ChildNodes
                                                                                 Select Case xmlchild8.Name
                                                                                     Case "SW-VALUES-PHYS" 'Valore della Variabile
@@ -386,7 +386,7 @@ trovato_nomevariabileincdfx:
                                                                         Dim offset = 0
                                                                         Dim v_index As Integer = -1
                                                                         If index_obj > 0 Then
-                                                                            If Not CType(OGGETTI_ARRAY(index_obj), OggettoDescrittoreClass).Equispaziato Then
+                                                                            If Not OGGETTI_ARRAY(index_obj).Equispaziato Then
 
                                                                                 For Each xmlchild8 As System.Xml.XmlNode In xmlchild6.ChildNodes
                                                                                     Select Case xmlchild8.Name
