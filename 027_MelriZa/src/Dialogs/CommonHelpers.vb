@@ -55,10 +55,10 @@ Module CommonHelpers
         ColorDialog1.Color = ColoreIniziale
         ' The previous flag value is saved and put back after the dialog, not forced to False, so
         ' a dialog opened while the flag is already True leaves it True.
-        Dim old_Stato As Boolean = MdiController.TscyQOs2EtM
-        MdiController.TscyQOs2EtM = True
+        Dim old_Stato As Boolean = MdiController.IsCommonDialogShown
+        MdiController.IsCommonDialogShown = True
         ColorDialog1.ShowDialog(My.Forms.frmMDI)
-        MdiController.TscyQOs2EtM = old_Stato
+        MdiController.IsCommonDialogShown = old_Stato
         ' DialogResult is not checked. Color is read whichever button closed the dialog, and it
         ' must be read before Dispose.
         Dim ctColor As Color = ColorDialog1.Color
@@ -164,12 +164,12 @@ Module CommonHelpers
     ''' <param name="Title">Titolo</param>
     ''' <returns></returns>
     Public Function ShowMessageBox(ByVal frm As Windows.Forms.Form, ByVal prmt As String, Optional ByVal BUTTON As MsgBoxStyle = MsgBoxStyle.OkOnly, Optional ByVal Title As String = "") As MsgBoxResult
-        ' Same save, set and restore of TscyQOs2EtM as ShowColorPicker. No icon is ever shown.
-        Dim old_Stato As Boolean = MdiController.TscyQOs2EtM
-        MdiController.TscyQOs2EtM = True
+        ' Same save, set and restore of IsCommonDialogShown as ShowColorPicker. No icon is ever shown.
+        Dim old_Stato As Boolean = MdiController.IsCommonDialogShown
+        MdiController.IsCommonDialogShown = True
         Dim msgicon As MessageBoxIcon = MessageBoxIcon.None
         Dim ritorno As MsgBoxResult = Gestione_MsgBox32(frm, Title, prmt, BUTTON, msgicon)
-        MdiController.TscyQOs2EtM = old_Stato
+        MdiController.IsCommonDialogShown = old_Stato
         Return ritorno
     End Function
 
@@ -187,11 +187,11 @@ Module CommonHelpers
         If GallaNor.BriraLix.GetFreezeRayStatus() Then
             If Ds.Tables.Contains("frmLog") Then Return MsgBoxResult.Abort
         End If
-        Dim old_Stato As Boolean = MdiController.TscyQOs2EtM
-        MdiController.TscyQOs2EtM = True
+        Dim old_Stato As Boolean = MdiController.IsCommonDialogShown
+        MdiController.IsCommonDialogShown = True
         ' The box is owned by MdiController.ActiveChildForm and titled with the application title.
         Dim ritorno As MsgBoxResult = Gestione_MsgBox32(MdiController.ActiveChildForm, My.Application.Info.Title, Ds, DsGest, prmt, BUTTON, Opzione, Parametri)
-        MdiController.TscyQOs2EtM = old_Stato
+        MdiController.IsCommonDialogShown = old_Stato
         Return ritorno
     End Function
 
@@ -203,12 +203,12 @@ Module CommonHelpers
     ''' <param name="title">Titolo</param>
     ''' <returns></returns>
     Public Function ShowInputBox(ByVal frm As Windows.Forms.Form, ByVal Ds As DataSet, ByVal DsGest As DataSet, ByVal prmt As String, ByVal MascheraCarCaratteriImmessi As Short, ByVal StringaListaCaratteriValidi() As String, ByVal defaultValue As String, ByVal title As String, Optional ByRef ButtonPressed As Boolean = False, Optional ByVal ChiudiFORMRayON As Boolean = False) As String
-        Dim old_Stato As Boolean = MdiController.TscyQOs2EtM
-        MdiController.TscyQOs2EtM = True
+        Dim old_Stato As Boolean = MdiController.IsCommonDialogShown
+        MdiController.IsCommonDialogShown = True
         ' The answer is trimmed, so leading and trailing spaces typed by the user are lost.
         ' ButtonPressed is passed through ByRef.
         Dim ritorno As String = Trim(Gestione_InputBox32(MdiController.ActiveChildForm, My.Application.Info.Title, Ds, DsGest, prmt, MascheraCarCaratteriImmessi, StringaListaCaratteriValidi, defaultValue, title, ButtonPressed, ChiudiFORMRayON))
-        MdiController.TscyQOs2EtM = old_Stato
+        MdiController.IsCommonDialogShown = old_Stato
         Return ritorno
     End Function
 #End Region

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports yjEyAIyAYf50sYabYfQZ
 Imports GallaNor
 Imports System.ComponentModel
 Imports StreamCopy

@@ -182,7 +182,7 @@ Public Class UserControlTabContainer
         mybar = CType(sender, Bar)
         For Each mybaritem As BaseItem In mybar.Items
             Dim ind As Integer = CType(CType(mybaritem, DockContainerItem).Control, ScreenContent).GetwindowIndex()
-            DisplayState.DisplayForms(ind).G6ueZ23EvaT(True)
+            DisplayState.DisplayForms(ind).RelayoutAfterDock(True)
         Next
 
     End Sub

@@ -20,7 +20,6 @@ Imports BitSequenceConversion
 Imports App.Devices
 Imports ControlConfiguration
 Imports hMt90rerO9e4DGddxWvK
-Imports Od5pVgyIkxlG7x4t4kTc
 
 Namespace App.Calibration
     Partial Friend Class DisplayWindow

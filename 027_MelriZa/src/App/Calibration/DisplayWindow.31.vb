@@ -208,7 +208,7 @@ Partial Friend Class DisplayWindow
     End Sub
 
     ''' <summary>A bar holding the window was docked: the window's content is laid out again.</summary>
-    Public Sub G6ueZ23EvaT(ByVal docked As Boolean)
+    Public Sub RelayoutAfterDock(ByVal docked As Boolean)
         RefreshVisibleContent(docked)
     End Sub
 

@@ -77,7 +77,7 @@ Module MdiController
     Public TcpLaunched As Boolean
     Public Timer1 As Boolean
     Public TscIsActive As Boolean
-    Public TscyQOs2EtM As Boolean
+    Public IsCommonDialogShown As Boolean
     Public WritePermission As Boolean
     Public AutoSaveEnabled As Boolean = True
     ''' <summary>Display files are kept as XML (.WDBX) rather than text tables (.WDB).</summary>
