@@ -1,8 +1,8 @@
 using VallaLin;
 
-namespace UWgOHSBLeewrulINRZrt
+namespace App.Calibration
 {
-    internal partial class BgryjMBLaa9oQqCta8tW
+    internal partial class DisplayWindow
     {
         private const short WinTypeCheckBox = 2;
         private const short WinTypeRadioButton = 11;
@@ -11,9 +11,9 @@ namespace UWgOHSBLeewrulINRZrt
         /// Switches every check box and radio button of this window to the checked state; controls
         /// of any other type code are left untouched.
         /// </summary>
-        public void dVoBkIpZF1T()
+        public void CheckAllSwitches()
         {
-            foreach (CtrlWinClass ctrl in od4W9eW8DBoQXwnCcXYh.ewl65hW8jJQR9h6C0Qmm.qgSWKXTYkWd[TKjBzYq02hE].Values)
+            foreach (CtrlWinClass ctrl in AppState.DisplayState.ControlCache[WindowIndex].Values)
             {
                 var ctrlType = ctrl.tipo;
                 switch (ctrlType)
@@ -21,10 +21,10 @@ namespace UWgOHSBLeewrulINRZrt
                     case WinTypeCheckBox:
                     case WinTypeRadioButton:
                         {
-                            x7eBeIjyF0S(ctrl, AwcMHrWGjD99QBKOH2hX.TButtonCheckOn);
+                            UpdateCommandImage(ctrl, ButtonCheckState.TButtonCheckOn);
                             // The assigned state is recorded after it is applied, so the recorded
                             // state matches what the control shows.
-                            ctrl.LastAssignedSwitchStatus = (sbyte)AwcMHrWGjD99QBKOH2hX.TButtonCheckOn;
+                            ctrl.LastAssignedSwitchStatus = (sbyte)ButtonCheckState.TButtonCheckOn;
                             break;
                         }
                 }
