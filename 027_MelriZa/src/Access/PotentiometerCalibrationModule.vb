@@ -1407,7 +1407,7 @@ LBL_EXIT:
 
                     For Each myctrl In DisplayState.ControlCache(myindex).Values
 
-                        If myctrl.tipo = 6 Then
+                        If myctrl.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                             ' Only type-6 controls with a descriptor, a calibration password,
                             ' updating, store and map visibility enabled take part.
                             If Trim(myctrl.StoreDescriptorName) <> "" And DeviceLinkModule.HasCalibrationPassword(myctrl) And myctrl.CtrlAggiornabile And myctrl.StoreToCalibration1Enable And myctrl.StoreMapVisibility Then
@@ -1431,7 +1431,7 @@ LBL_EXIT:
                 For myindex = 0 To CShort(UBound(DisplayState.FormStates))
                     If DisplayState.FormStates(myindex).Loaded Then
                         For Each myctrl In DisplayState.ControlCache(myindex).Values
-                            If myctrl.tipo = 6 Then
+                            If myctrl.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                                 myctrl.LastF4ValorePotComeStringa_ING = Trim(Str(myctrl.CustomDatoDefaultInBinario_positivo))
                                 DeviceLinkModule.UpdatePotentiometerValue(myctrl)
                             End If
@@ -2562,7 +2562,7 @@ L0:
                     For Each myctrl As CtrlWinClass In DisplayState.ControlCache(myindex).Values
                         If myctrl.CtrlAggiornabile = True Then
 
-                            If myctrl.tipo = 6 Then
+                            If myctrl.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
 
                                 If DeviceLinkModule.HasCalibrationPassword(myctrl) Then
                                     Dim pot As Controllo_tipo_potenziometro = DisplayState.DisplayForms(myctrl.windowindex).GetPotentiometerControl(myctrl.MyKeyInCollection, errore_var)
@@ -3074,7 +3074,7 @@ close_disp_limit_AnyMsg:
 
             For Each windowControls As Dictionary(Of Integer, CtrlWinClass) In DisplayState.ControlCache.Values
                 For Each myctrl As CtrlWinClass In windowControls.Values
-                    If myctrl.tipo = 6 Then
+                    If myctrl.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                         For Each otherWindowControls As Dictionary(Of Integer, CtrlWinClass) In DisplayState.ControlCache.Values
                             For Each otherCtrl As CtrlWinClass In otherWindowControls.Values
                                 If otherCtrl.MyKeyInCollection <> myctrl.MyKeyInCollection Then
@@ -3127,7 +3127,7 @@ close_disp_limit_AnyMsg:
             For myindex = 0 To CShort(UBound(DisplayState.FormStates))
                 If DisplayState.FormStates(myindex).Loaded Then
                     For Each myctrl In DisplayState.ControlCache(myindex).Values
-                        If myctrl.tipo = 6 Then
+                        If myctrl.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                             hasPotentiometers = True
                             If DeviceLinkModule.HasCalibrationPassword(myctrl) And myctrl.CtrlAggiornabile And myctrl.RisultatoUltimaLettura And myctrl.StoreToCalibration1Enable And myctrl.StoreMapVisibility Then
                                 Dim pot As Controllo_tipo_potenziometro = DisplayState.DisplayForms(myctrl.windowindex).GetPotentiometerControl(myctrl.MyKeyInCollection, errore_var)
@@ -3149,7 +3149,7 @@ close_disp_limit_AnyMsg:
         ''' the window's data as modified.
         ''' </summary>
         Public Sub ResolveCalibrationType(ByVal window_index As Integer, ByVal ds As DataSet, ByRef ctrl As CtrlWinClass)
-            If ctrl.tipo = 6 And ctrl.StoreDescriptorName <> "" Then
+            If ctrl.tipo = CtrlTypeEnum.CTRL_TIPO_POT And ctrl.StoreDescriptorName <> "" Then
                 If ds.Tables.Contains("CalibrationTypes") Then
                     Dim typeRows As DataRow() = ds.Tables("CalibrationTypes").Select("ID='" & EscapeFilterValue(ctrl.StoreDescriptorName) & "'")
                     ' Nothing changes when the descriptor is already a known type.

@@ -102,7 +102,7 @@ Namespace BitSequenceConversion
                                 ' loop refresh them. Other types with a size of 0 or less are
                                 ' marked failed.
                                 If (c.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown) > 0) Or _
-                                    c.tipo = 104 Or c.tipo = 105 Then
+                                    c.tipo = CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA Or c.tipo = CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA Then
 
                                     ' Device data is always looked up on ServerNodes(0) by the
                                     ' channel's device name. If that device's static table start
@@ -186,7 +186,7 @@ Namespace BitSequenceConversion
                                                                 i_cyclecounter_read += c.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown) / 8
 
                                                             Else
-                                                                If c.tipo <> 13 Then
+                                                                If c.tipo <> CtrlTypeEnum.CTRL_TIPO_MEMDUMP Then
 
                                                                     myres = TryFillDeviceValues(obj_mydeviceinfosbuilist, liveData, Devicename, _
                                                                                              c.VarAddressAndSize.VarSource.FullAddressProperty _
@@ -332,7 +332,7 @@ Namespace BitSequenceConversion
                                                                         ' as the main value. This has to come after the main
                                                                         ' conversions, because each reference read
                                                                         ' overwrites buf.
-                                                                        If c.tipo = 6 Then
+                                                                        If c.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                                                                             Dim key3 As String
                                                                             key3 = c.MyKeyInCollection
                                                                             ' potenziometro is only used when Reading_value
@@ -452,7 +452,7 @@ Namespace BitSequenceConversion
                                                                 End If
                                                             End If
                                                         Else
-                                                            If c.tipo = 11 Then
+                                                            If c.tipo = CtrlTypeEnum.CTRL_TIPO_MEM Then
 
                                                                 myres = TryFillDeviceValues(obj_mydeviceinfosbuilist, liveData, Devicename, _
                                                                                          c.VarAddressAndSize.VarSource.FullAddressProperty _
@@ -559,7 +559,7 @@ Namespace BitSequenceConversion
                                                                     AllChannelsWorking = False
                                                                     DisplayState.DisplayForms(windowindex).NotifyReadFailed()
                                                                 End If
-                                                            ElseIf c.tipo = 13 Then
+                                                            ElseIf c.tipo = CtrlTypeEnum.CTRL_TIPO_MEMDUMP Then
                                                                 myres = TryFillDeviceValues(obj_mydeviceinfosbuilist, liveData, Devicename, _
                                                                                          c.VarAddressAndSize.VarSource.FullAddressProperty _
                                                                                         (DisplayState.IsTooltipShown).ReadOnlyAddressValue(), _
@@ -641,7 +641,7 @@ Namespace BitSequenceConversion
                         If c.RisultatoUltimaLettura = False Then
 
 
-                            If c.tipo = 6 Then
+                            If c.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                                 Dim key As String
 
                                 key = c.MyKeyInCollection
@@ -681,7 +681,7 @@ Namespace BitSequenceConversion
                                 End If
                             End If
                         Else
-                            If c.tipo = 6 Then
+                            If c.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                                 Dim key As String
                                 key = c.MyKeyInCollection
 

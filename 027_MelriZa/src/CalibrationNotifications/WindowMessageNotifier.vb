@@ -240,7 +240,7 @@ Module WindowMessageNotifier
                         Dim ctrl As CtrlWinClass
                         For Each ctrl In DisplayState.ControlCache(formIndex).Values
                             If ctrl.CtrlAggiornabile = True Then
-                                If ctrl.tipo = 6 Then
+                                If ctrl.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                                     If New String(ctrl.CalibrazionePassaggio.ECTObjectGUID).Trim() <> objectGuid Then
                                         ' Display forms react only when the change is in the first
                                         ' memory-map calibration and StoreMapVisibility is set.

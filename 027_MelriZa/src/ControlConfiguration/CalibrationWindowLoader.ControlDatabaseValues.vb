@@ -111,7 +111,7 @@ fine:
                 Dim ELF_oriented_control As Boolean = MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(c.DbMisBasePuro_get).ElfOriented
                 With DisplayState.FormStates(c.windowindex).Redraw_control_from_variable_DbDeviceDiverso
                     ' Type 5 controls keep their own colours.
-                    If c.tipo <> 5 Then
+                    If c.tipo <> CtrlTypeEnum.CTRL_TIPO_GAUGE Then
                         autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or ApplyTitleColors(.Dataset, c)
                         autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or ApplyValueColors(.Dataset, c)
                     End If
@@ -193,7 +193,7 @@ fine:
                                         If c.VarAddressAndSize.VarSource.Type = LandaVik.LorneNex.AddressType.DB_File Then _
                                             autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetIntIfChanged(c.VarAddressAndSize.VarSource.StaticTableIndex, c.DtbChannelIndex)
 
-                                        If c.tipo <> 4 Then autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomFormat, c.DtbFormat)
+                                        If c.tipo <> CtrlTypeEnum.CTRL_TIPO_LED Then autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomFormat, c.DtbFormat)
                                         If c.CustomScaling.IsEqual(c.DtbScaling) = False Then
                                             autorizzariscrizionedefaultfile = True
                                             c.CustomScaling = c.DtbScaling.Clone()
@@ -220,7 +220,7 @@ fine:
                                         autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetByteIfChanged(c.UMisEn, 1)
 
                                         'metto dentro ai controlli di grafica anche il valore default se disponibile
-                                        If c.tipo = 6 Then
+                                        If c.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                                             Dim numeroDiByteInUso As Integer = MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(c, MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(c.DbMisBasePuro_get()).ElfOriented)
                                             ' This must run after CustomScaling and
                                             ' RepresentationAndControlType are set above. The
@@ -515,7 +515,7 @@ fine:
                 ' controls are left out of the check.
                 If DisplayState.FormStates(c.windowindex).Loaded Then
                     If c.CtrlAggiornabile Then
-                        If c.tipo = 1 Then
+                        If c.tipo = CtrlTypeEnum.CTRL_TIPO_TESTO Then
                             'skip
                         Else
                             With c

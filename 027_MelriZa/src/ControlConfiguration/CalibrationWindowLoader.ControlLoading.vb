@@ -33,7 +33,7 @@ Partial Module CalibrationWindowLoader
             ctrl = New CtrlWinClass With {
                                          .MyKeyInCollection = key,
                                          .windowindex = windowIndex,
-                                         .tipo = 1,
+                                         .tipo = CtrlTypeEnum.CTRL_TIPO_TESTO,
                                          .ID = controlId
                                          }
 
@@ -68,7 +68,7 @@ Partial Module CalibrationWindowLoader
             ctrl = New CtrlWinClass With {
                                          .MyKeyInCollection = key,
                                          .windowindex = windowIndex,
-                                         .tipo = 2,
+                                         .tipo = CtrlTypeEnum.CTRL_TIPO_MIS,
                                          .ID = controlId,
                                          .SmoothingLevel = smoothingLevel
                                          }
@@ -119,7 +119,7 @@ Partial Module CalibrationWindowLoader
             ctrl = New CtrlWinClass With {
                                          .MyKeyInCollection = key,
                                          .windowindex = windowIndex,
-                                         .tipo = 11,
+                                         .tipo = CtrlTypeEnum.CTRL_TIPO_MEM,
                                          .ID = controlId,
                                          .SmoothingLevel = smoothingLevel
                                          }
@@ -161,7 +161,7 @@ Partial Module CalibrationWindowLoader
             ctrl = New CtrlWinClass With {
                                          .MyKeyInCollection = key,
                                          .windowindex = windowIndex,
-                                         .tipo = 13,
+                                         .tipo = CtrlTypeEnum.CTRL_TIPO_MEMDUMP,
                                          .ID = controlId,
                                          .SmoothingLevel = smoothingLevel
                                          }
@@ -222,7 +222,7 @@ Partial Module CalibrationWindowLoader
             ctrl = New CtrlWinClass With {
                                          .MyKeyInCollection = key,
                                          .windowindex = windowIndex,
-                                         .tipo = 4,
+                                         .tipo = CtrlTypeEnum.CTRL_TIPO_LED,
                                          .ID = controlId,
                                          .SmoothingLevel = smoothingLevel
                                          }
@@ -266,7 +266,7 @@ Partial Module CalibrationWindowLoader
             ctrl = New CtrlWinClass With {
                                          .MyKeyInCollection = key,
                                          .windowindex = windowIndex,
-                                         .tipo = 5,
+                                         .tipo = CtrlTypeEnum.CTRL_TIPO_GAUGE,
                                          .ID = controlId,
                                          .SmoothingLevel = smoothingLevel
                                          }
@@ -307,7 +307,7 @@ Partial Module CalibrationWindowLoader
             ctrl = New CtrlWinClass With {
                                          .MyKeyInCollection = key,
                                          .windowindex = windowIndex,
-                                         .tipo = 6,
+                                         .tipo = CtrlTypeEnum.CTRL_TIPO_POT,
                                          .LastF4ValorePotComeStringa_ING = "NONE",
                                          .ID = controlId,
                                          .SmoothingLevel = smoothingLevel

@@ -354,7 +354,7 @@ Partial Module CalibrationWindowLoader
                                                     ' The potentiometer control is reinitialised and
                                                     ' marked as not loaded before its channel is
                                                     ' rebound.
-                                                    If MyCondiviso.tipo = 6 Then 'se potenziometro
+                                                    If MyCondiviso.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then 'se potenziometro
                                                         Dim VarFoundCleared As Boolean
                                                         Dim Ctrl_pot_active As MelriZa.Controllo_tipo_potenziometro = DisplayState.DisplayForms(MyCondiviso.windowindex).GetPotentiometerControl(MyCondiviso.MyKeyInCollection, VarFoundCleared) ' cerca eventuale Ctrl_potenziometro su questo MisBase
                                                         If VarFoundCleared Then
@@ -453,7 +453,7 @@ Partial Module CalibrationWindowLoader
                                                                     ' Potentiometers (tipo 6) are looked up in the
                                                                     ' odd-Type Error view. All other control types use
                                                                     ' the even-Type Ok view.
-                                                                    If MyCondiviso.tipo = 6 Then 'se potenziometro
+                                                                    If MyCondiviso.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then 'se potenziometro
                                                                         ' Single quotes are doubled so the name stays inside
                                                                         ' the quoted literal of the DataView filter
                                                                         ' expression. For example, A'B becomes 'A''B'.
@@ -476,7 +476,7 @@ Partial Module CalibrationWindowLoader
                                                                     GallaNor.CommonModuleAC.RiduciRigheInBaseACase2(DataRowViewArray, "FactoryName", MyCondiviso.VarAddressAndSize.VarSource.FactoryName, False) ' funzione rimodellata per condiderare anche il riferimento a minimo
                                                                 Else
                                                                     Dim CustomRowFilter As String = ""
-                                                                    If MyCondiviso.tipo = 6 Then 'se potenziometro
+                                                                    If MyCondiviso.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then 'se potenziometro
                                                                         CustomRowFilter = "(TabAdr = " & MyCondiviso.VarAddressAndSize.VarSource.StaticTableIndex & ")"
                                                                         DtaViewErrorSorByAddresses.RowFilter = CustomRowFilter
                                                                         DtaViewErrorSorByAddresses.Sort = "TabAdr"
@@ -586,7 +586,7 @@ Partial Module CalibrationWindowLoader
 
                                                                     End Select
 
-                                                                    If MyCondiviso.tipo = 6 Then ' Ctrl_potenziometro
+                                                                    If MyCondiviso.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then ' Ctrl_potenziometro
                                                                         PotentiometerCalibrationModule.ResolveCalibrationType(MyCondiviso.windowindex, DisplayState.FormStates(MyCondiviso.windowindex).Redraw_control_from_variable_DbDeviceDiverso.Dataset, MyCondiviso)
                                                                     End If
 

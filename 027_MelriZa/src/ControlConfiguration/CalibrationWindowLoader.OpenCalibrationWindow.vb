@@ -666,7 +666,7 @@ Namespace ControlConfiguration
                     newCtrl = New CtrlWinClass With {
                         .MyKeyInCollection = MKey,
                         .windowindex = winIdx,
-                        .tipo = 103,
+                        .tipo = CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE,
                         .ID = WinIndexInCommCollections,
                         .CtrlAggiornabile = True
                     }
@@ -698,7 +698,7 @@ Namespace ControlConfiguration
                     newCtrl = New CtrlWinClass With {
                         .MyKeyInCollection = MKey,
                         .windowindex = winIdx,
-                        .tipo = 104,
+                        .tipo = CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA,
                         .ID = WinIndexInCommCollections,
                         .CtrlAggiornabile = True
                     }
@@ -724,7 +724,7 @@ Namespace ControlConfiguration
                     newCtrl = New CtrlWinClass With {
                         .MyKeyInCollection = MKey,
                         .windowindex = winIdx,
-                        .tipo = 105,
+                        .tipo = CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA,
                         .ID = WinIndexInCommCollections,
                         .CtrlAggiornabile = True
                     }

@@ -110,7 +110,7 @@ Partial Module CalibrationWindowLoader
                     DisplayState.Settings.LoadExistingDataBase = False
                     DisplayState.Settings.confirmStr = SearchToBeRemovedLinkedDevices
                     ' The linked-device search flag is set only for controls of tipo 6.
-                    DisplayState.Settings.SearchToBeRemovedLinkedDevices = CtrlWin.tipo = 6
+                    DisplayState.Settings.SearchToBeRemovedLinkedDevices = CtrlWin.tipo = CtrlTypeEnum.CTRL_TIPO_POT
                     ' The controller flag is saved and restored around the modal dialog so the
                     ' dialog's search mode does not leak into later work.
                     Dim StoreSearchToBeRemovedLinkedDevices As Boolean = App.Devices.MdiController.IsSearchingLinkedDevices
@@ -228,7 +228,7 @@ Partial Module CalibrationWindowLoader
         If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CtrlWin.DbMisBasePuro_get).ElfOriented = True Then
             'elf oriented
             'se indirizzo e' esadecimale allora un bit
-            If (address.ToUpper.StartsWith("0X")) And ((CtrlWin.tipo = 11) Or (CtrlWin.tipo = 13)) Then
+            If (address.ToUpper.StartsWith("0X")) And ((CtrlWin.tipo = CtrlTypeEnum.CTRL_TIPO_MEM) Or (CtrlWin.tipo = CtrlTypeEnum.CTRL_TIPO_MEMDUMP)) Then
                 'un bit specifico (tipo puntatore)
                 'modificata l'ottobre 2022, per fare lo STATS su ODSTR
                 If CtrlWin.VarAddressAndSize.VarSource.FactoryName = "" Then
@@ -248,7 +248,7 @@ Partial Module CalibrationWindowLoader
         Else
             'indirizzo assoluto " & "(not elf oriented)"
             'un bit specifico (tipo puntatore)
-            If (address.ToUpper.StartsWith("0X")) And ((CtrlWin.tipo = 11) Or (CtrlWin.tipo = 13)) Then
+            If (address.ToUpper.StartsWith("0X")) And ((CtrlWin.tipo = CtrlTypeEnum.CTRL_TIPO_MEM) Or (CtrlWin.tipo = CtrlTypeEnum.CTRL_TIPO_MEMDUMP)) Then
                 CtrlWin.VarAddressAndSize.VarSource.Type = LorneNex.AddressType.RealAddress
             Else
                 'con indirizzo assoluto

@@ -71,7 +71,7 @@ Partial Module CalibrationWindowLoader
               .MyKeyInCollection = key
               .windowindex = windowIndex
               .tipo = controlType
-              If .tipo = 6 Then
+              If .tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                 .LastF4ValorePotComeStringa_ING = "NONE"
               End If
 
@@ -97,13 +97,13 @@ Partial Module CalibrationWindowLoader
               TempFactoryBasePath = "" : TempFactoryFullPath = "" : TempFactoryDescPath = ""
               ' Labels skip the device lookup, so their DbMis is set from empty strings.
               ' File.Exists on the result is then False, and they never enter usedDevices.
-              If .tipo <> 1 Then
+              If .tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO Then
                 MdiController.DeviceXmlStore.Get_From_AnyFormDeviceName_the_BaseForm_WithoutELF_FullPath_AND_FullForm_WithELF_FullPath_AND_Description_OF_MAINDEVICEONLY_OR_DEFAULTFORM(deviceName, TempFactoryBasePath, TempFactoryFullPath, TempFactoryDescPath)
               End If
 
               .DbMis_set(TempFactoryBasePath, TempFactoryFullPath, TempFactoryDescPath)
 
-              If .tipo <> 1 Then
+              If .tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO Then
                 If firstDeviceBase = "" Then
                   firstDeviceBase = .DbMisBasePuro_get()
                 End If
@@ -144,7 +144,7 @@ Partial Module CalibrationWindowLoader
                         DisplayState.Settings.UseDepProp = False
                         DisplayState.Settings.EseguiDirect = False
                         DisplayState.Settings.TitolotabS = "Channels"
-                        DisplayState.Settings.ApriReportS = (.tipo = 6)
+                        DisplayState.Settings.ApriReportS = (.tipo = CtrlTypeEnum.CTRL_TIPO_POT)
                         ' Write permission is forced on only while the channel dialog is open, and
                         ' the previous value is restored after it returns.
                         Dim previousWritePermission As Boolean = MdiController.WritePermission
@@ -747,7 +747,7 @@ Partial Module CalibrationWindowLoader
                 .CommandHue = 360.0!
               End If
 
-              If .tipo = 1 Then 'Label
+              If .tipo = CtrlTypeEnum.CTRL_TIPO_TESTO Then 'Label
 
               Else 'tutti gli altri tipi
                 ' Address parsing from the title applies only to non-label controls. innerText
@@ -759,7 +759,7 @@ Partial Module CalibrationWindowLoader
                   ' On ELF-oriented devices, only types 11 and 13 with a title starting "0x" in
                   ' any case are parsed. Empty inner text means the whole title is read as a hex
                   ' address by ValEsa. Non-numeric inner text is taken as a factory variable name.
-                  If .CustomTitle.ToUpper.StartsWith("0X") And (.tipo = 11 Or .tipo = 13) Then
+                  If .CustomTitle.ToUpper.StartsWith("0X") And (.tipo = CtrlTypeEnum.CTRL_TIPO_MEM Or .tipo = CtrlTypeEnum.CTRL_TIPO_MEMDUMP) Then
                     If innerText = "" Then 'valore esadecimale vero e proprio
                       .VarAddressAndSize.VarSource.Type = LandaVik.LorneNex.AddressType.AddrSolverAbsElfV
                       .VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).SetAddress(ValEsa(.CustomTitle))
@@ -787,7 +787,7 @@ Partial Module CalibrationWindowLoader
                   ' On devices that are not ELF-oriented, a title containing "H(*" and ending with
                   ' ")" is also accepted. Non-numeric inner text gives no address here, and
                   ' FactoryName is ignored.
-                  If (.CustomTitle.ToUpper.StartsWith("0X") Or (.CustomTitle.ToUpper.Contains("H(*") And .CustomTitle.EndsWith(")"))) And (.tipo = 11 Or .tipo = 13) Then
+                  If (.CustomTitle.ToUpper.StartsWith("0X") Or (.CustomTitle.ToUpper.Contains("H(*") And .CustomTitle.EndsWith(")"))) And (.tipo = CtrlTypeEnum.CTRL_TIPO_MEM Or .tipo = CtrlTypeEnum.CTRL_TIPO_MEMDUMP) Then
                     If innerText = "" Then 'valore esadecimale vero e proprio
                       .VarAddressAndSize.VarSource.Type = LandaVik.LorneNex.AddressType.AddrSolverAbsElfV
                       .VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown).SetAddress(ValEsa(.CustomTitle))

@@ -555,7 +555,7 @@ errPORTA_NON_VALIDA2:
                     Dim SelectString As String
                     ' Slider controls match channels with an odd Type, and other controls match an
                     ' even Type.
-                    If controllo_potenziometro.tipo = 6 Then
+                    If controllo_potenziometro.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                         SelectString = "FactoryName = '" & nomeFiltro & "' AND (Type % 2 = 1)"
 
                     Else

@@ -257,7 +257,7 @@ Partial Public Class FrmProperties
 
         ' Always False when tipo is 11. Otherwise it is True when there is no bit sequence or the
         ' command is disabled. The flag below is the same test without the tipo condition.
-        Dim VisibilityDefaultWhenBitSequenceUndefined As Boolean = (DisplayWindowManager.CurrentWindow.tipo <> 11) And (DisplayWindowManager.CurrentWindow.BitSequence = "" Or Not DisplayWindowManager.CurrentWindow.CommandEnabled)
+        Dim VisibilityDefaultWhenBitSequenceUndefined As Boolean = (DisplayWindowManager.CurrentWindow.tipo <> CtrlTypeEnum.CTRL_TIPO_MEM) And (DisplayWindowManager.CurrentWindow.BitSequence = "" Or Not DisplayWindowManager.CurrentWindow.CommandEnabled)
 
         Dim VisibilityAlignSBDbWhenBitsequenceUndefined As Boolean = DisplayWindowManager.CurrentWindow.BitSequence = "" Or Not DisplayWindowManager.CurrentWindow.CommandEnabled
 
@@ -278,7 +278,7 @@ Partial Public Class FrmProperties
 
                 ScalingGrid.Rows(3).Visible = VisibilityDefaultWhenBitSequenceUndefined
                 ScalingGrid.Rows(7).Visible = VisibilityDefaultWhenBitSequenceUndefined
-                ScalingGrid.Rows(11).Visible = VisibilityDefaultWhenBitSequenceUndefined And DisplayWindowManager.CurrentWindow.tipo <> 4
+                ScalingGrid.Rows(11).Visible = VisibilityDefaultWhenBitSequenceUndefined And DisplayWindowManager.CurrentWindow.tipo <> CtrlTypeEnum.CTRL_TIPO_LED
                 ScalingGrid.Rows(9).Visible = VisibilityDefaultWhenBitSequenceUndefined
             Catch ex As Exception
                 Call SuperDebugPrint(ex.Message)
@@ -298,7 +298,7 @@ Partial Public Class FrmProperties
                 ScalingGrid.Rows(4).Visible = VisibilityAlignSBDbWhenBitsequenceUndefined
                 ScalingGrid.Rows(8).Visible = VisibilityAlignSBDbWhenBitsequenceUndefined
 
-                ScalingGrid.Rows(12).Visible = VisibilityAlignSBDbWhenBitsequenceUndefined And DisplayWindowManager.CurrentWindow.tipo <> 4
+                ScalingGrid.Rows(12).Visible = VisibilityAlignSBDbWhenBitsequenceUndefined And DisplayWindowManager.CurrentWindow.tipo <> CtrlTypeEnum.CTRL_TIPO_LED
 
                 ScalingGrid.Rows(10).Visible = VisibilityAlignSBDbWhenBitsequenceUndefined
             Catch ex As Exception

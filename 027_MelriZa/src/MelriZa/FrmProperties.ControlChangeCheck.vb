@@ -416,7 +416,7 @@ Partial Public Class FrmProperties
                     ' For tipo 6 the potentiometer object is fetched and its calibration is
                     ' refreshed after the properties above are set. The refresh therefore sees the
                     ' new values.
-                    If infocontrol.tipo = 6 Then
+                    If infocontrol.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                         'per tornare allo stato iniziale un istante e poi gestirla un piu' avanti
                         AppState.DisplayState.DisplayForms(CInt(infocontrol.windowindex)).RefreshView()
                         Dim dontaddnew As Boolean = False

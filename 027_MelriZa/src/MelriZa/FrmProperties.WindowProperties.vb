@@ -107,7 +107,7 @@ Partial Public Class FrmProperties
             End Select
         End If
         ' Set only for type 6, which also reloads its correction settings after a change.
-        DisplayState.Settings.IsLineVariable = (DisplayWindowManager.CurrentWindow.tipo = 6)
+        DisplayState.Settings.IsLineVariable = (DisplayWindowManager.CurrentWindow.tipo = CtrlTypeEnum.CTRL_TIPO_POT)
         previousDeviceName = DisplayState.Settings.SelectedDeviceName
         ' Captured after the Select so the later check only sees caption changes made inside the
         ' channel dialog.
@@ -204,7 +204,7 @@ Partial Public Class FrmProperties
                         DisplayWindowManager.CurrentWindow.DtbChannelIndex = DisplayState.PageRecords(0).Group
                         DisplayState.DisplayForms(windowIndex).ApplySettingsToSelection(DisplayWindowManager.CurrentWindow)
                         Aggiorna_interfaccia_properties_da_controdamodificare(windowIndex, False)
-                        If DisplayWindowManager.CurrentWindow.tipo = 6 Then RicaricaImpostazioniDicorrezionedaDtbesettaVisibilityTipoCorrezione(True, DisplayWindowManager.CurrentWindow)
+                        If DisplayWindowManager.CurrentWindow.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then RicaricaImpostazioniDicorrezionedaDtbesettaVisibilityTipoCorrezione(True, DisplayWindowManager.CurrentWindow)
                     Case Else
                         If rowIndex = 3 Then
                             Dim title As String

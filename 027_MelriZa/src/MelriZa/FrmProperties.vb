@@ -144,7 +144,7 @@ Partial Public Class FrmProperties
         DisplayState.DisplayForms(CalibrationWindowLoader.GetActiveWindowIndex()).ResetControlSlots()
         For Each oCtrlCmc As CtrlWinClass In DisplayState.ControlCache(CalibrationWindowLoader.GetActiveWindowIndex()).Values
             If oCtrlCmc.Selected = True Then
-                If oCtrlCmc.tipo = 6 Then
+                If oCtrlCmc.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                     DisplayState.DisplayForms(CalibrationWindowLoader.GetActiveWindowIndex()).PlaceControl(True, oCtrlCmc, -1, False, True, True, False)
                 End If
             End If

@@ -1463,7 +1463,7 @@ Public Class LogClass
                             If val Then
                                 ' Type 11 always uses its custom title; other types follow the
                                 ' channel name option.
-                                If VariabileConDatoProcessato.tipo = 11 Then
+                                If VariabileConDatoProcessato.tipo = CtrlTypeEnum.CTRL_TIPO_MEM Then
                                     NomeCanale = VariabileConDatoProcessato.CustomTitle
                                 Else
                                     If CustomTitleAsChannelNameValue = 0 Then
@@ -1548,7 +1548,7 @@ Public Class LogClass
                                 Dim ValoriFormato As String = Replace(VariabileConDatoProcessato.CustomFormat, ",", ".", 1, -1, CompareMethod.Binary)
                                 Dim dbBase As String = System.IO.Path.GetFileNameWithoutExtension(VariabileConDatoProcessato.DbMisBase_get())
                                 Dim DisplayName As String
-                                If VariabileConDatoProcessato.tipo = 11 Then
+                                If VariabileConDatoProcessato.tipo = CtrlTypeEnum.CTRL_TIPO_MEM Then
                                     DisplayName = VariabileConDatoProcessato.CustomTitle
                                     FactoryName = VariabileConDatoProcessato.CustomTitle
                                 Else
@@ -1575,7 +1575,7 @@ Public Class LogClass
 
                                 ' LED channels are fixed as one-byte and unsigned, with range 0 to
                                 ' 1 and format 0.
-                                If VariabileConDatoProcessato.tipo = 4 Then
+                                If VariabileConDatoProcessato.tipo = CtrlTypeEnum.CTRL_TIPO_LED Then
                                     VariablePhysicalsize = 1
                                     VariablePhysicalSizeString = "1"
                                     VariablePhysicalG = "N"

@@ -239,7 +239,7 @@ Public Class LoggerPartClass
         For vvv As Integer = 0 To conteggioCanaliLoggati - 2
             Dim CSize As Integer = CurrentPartControls(vvv).VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown)
             ' A control with tipo 4 is always stored as one byte, whatever CustomSize reports.
-            If CurrentPartControls(vvv).tipo = 4 Then
+            If CurrentPartControls(vvv).tipo = CtrlTypeEnum.CTRL_TIPO_LED Then
                 CSize = 1
             End If
             ' Row vvv describes control vvv. CreateChannelsTable adds no rows, so the caller must

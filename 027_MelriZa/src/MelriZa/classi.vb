@@ -153,7 +153,7 @@ Namespace MelriZa
                 ScalingGrid.Rows(8).Visible = Not DisplayControl.DisplayWindowManager.CurrentWindow.AlignToDB
                 ScalingGrid.Rows(10).Visible = Not DisplayControl.DisplayWindowManager.CurrentWindow.AlignToDB
                 ' Row 12 is also hidden when tipo is 4.
-                ScalingGrid.Rows(12).Visible = Not DisplayControl.DisplayWindowManager.CurrentWindow.AlignToDB And Not (DisplayControl.DisplayWindowManager.CurrentWindow.tipo = 4)
+                ScalingGrid.Rows(12).Visible = Not DisplayControl.DisplayWindowManager.CurrentWindow.AlignToDB And Not (DisplayControl.DisplayWindowManager.CurrentWindow.tipo = CtrlTypeEnum.CTRL_TIPO_LED)
                 ScalingGrid.Rows(14).Visible = Not DisplayControl.DisplayWindowManager.CurrentWindow.AlignToDB
             End If
             If ColorGrid IsNot Nothing Then

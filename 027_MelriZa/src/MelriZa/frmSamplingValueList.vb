@@ -30,7 +30,7 @@ Public Class frmSamplingValueList
         ' match the second loop, or Rows(r - 1) goes out of range.
         For Each CtrlWinClassobj As VallaLin.CtrlWinClass In AppState.DisplayState.ControlCache(LinkDisplay_index).Values
             With CtrlWinClassobj
-                If .CtrlAggiornabile And .tipo <> 1 Then ' solo variabili che trasferisco dal dispositivo
+                If .CtrlAggiornabile And .tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO Then ' solo variabili che trasferisco dal dispositivo
                     r = r + 1
 
                 End If
@@ -43,7 +43,7 @@ Public Class frmSamplingValueList
         r = 0
         For Each CtrlWinClassobj As VallaLin.CtrlWinClass In AppState.DisplayState.ControlCache(LinkDisplay_index).Values
             With CtrlWinClassobj
-                If .CtrlAggiornabile And .tipo <> 1 Then ' solo variabili che trasferisco dal dispositivo
+                If .CtrlAggiornabile And .tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO Then ' solo variabili che trasferisco dal dispositivo
                     r = r + 1
                     SamplingValueList.Rows(r - 1).Cells("VariableName").Value = .CustomTitle
                     ' Sampling types other than these three leave the Interval cell empty.

@@ -773,7 +773,7 @@ Module StripChartHost
             If canaleLog.CtrlAggiornabile = False Then
                 Exit Sub
             End If
-            If canaleLog.tipo = 6 Then
+            If canaleLog.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                 Exit Sub
             End If
             ' The Channels table must have MinGraph and MaxGraph before ComputeChartLimits reads
@@ -1079,7 +1079,7 @@ Module StripChartHost
                             Dim factoryNameFilter As String = Replace(canaleLog.VarAddressAndSize.VarSource.FactoryName, "'", "''")
                             ' tipo 6 looks only at rows with an odd Type; every other tipo looks
                             ' at rows with an even Type.
-                            If canaleLog.tipo = 6 Then
+                            If canaleLog.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                                 ffilterr = "(FactoryName = '" & factoryNameFilter & "') AND (Type % 2 = 1)"
                             Else
                                 ffilterr = "(FactoryName = '" & factoryNameFilter & "') AND ((Type % 2 = 0))"

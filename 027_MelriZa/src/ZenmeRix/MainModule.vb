@@ -687,7 +687,7 @@ EndRefresh:
                 If DisplayState.DisplayForms(activeIndex).ContentPanel.ActiveControl Is Nothing Then
                     For Each ctw As VallaLin.CtrlWinClass In DisplayState.ControlCache(activeIndex).Values
                         If ctw.Selected Then
-                            If ctw.tipo = 6 Then
+                            If ctw.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                                 DisplayState.DisplayForms(activeIndex).FocusPotentiometer(ctw)
                                 Exit For
                             End If

@@ -149,7 +149,7 @@ Partial Friend Class DisplayWindow
     ''' <summary>The linked side table of the window's potentiometers is emptied.</summary>
     Public Sub ClearLinkedTable()
         For Each ctrl As CtrlWinClass In DisplayState.ControlCache(WindowIndex).Values
-            If ctrl.tipo = 6 AndAlso ctrl.ComePotenziometroHaTabellaLaterale() Then
+            If ctrl.tipo = CtrlTypeEnum.CTRL_TIPO_POT AndAlso ctrl.ComePotenziometroHaTabellaLaterale() Then
                 Dim found As Boolean
                 Dim pot As Controllo_tipo_potenziometro = GetPotentiometerControl(ctrl.MyKeyInCollection, found)
                 If pot IsNot Nothing Then pot.MySideGrid.Rows.Clear()

@@ -36,7 +36,7 @@ Partial Friend Class DisplayWindow
             If CWCdevice.CtrlAggiornabile Then
                 'ESCLUDE LE VARIABILI DI TIPO LEGGI/SOSTITUISCI
                 '-----------------------------------------------------------------------------------------
-                If CWCdevice.tipo = 1 Then Continue For
+                If CWCdevice.tipo = CtrlTypeEnum.CTRL_TIPO_TESTO Then Continue For
                 If CWCdevice.DbMisBasePuro_get() <> "" Then
                     If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR.Item(CWCdevice.DbMisBasePuro_get()).StaticTableStartAddress.IsOK Then
                         ' VB gives And priority over Or and evaluates both sides of each operator.
@@ -92,7 +92,7 @@ Partial Friend Class DisplayWindow
                     ' case-sensitively against DbMisBasePuro, and controls that cannot be updated
                     ' are checked too.
                     If commid = "" Or commid = CommWinClass.DbMisBasePuro_get() Then
-                        If CommWinClass.tipo <> 1 Then
+                        If CommWinClass.tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO Then
                             If Not CommWinClass.VarAddressAndSize.AddressIsOk(DisplayState.IsTooltipShown) And Not CommWinClass.VarAddressAndSize.VarSource.Illeggibile Then
                                 'UNA O PIU' VARIABILI NON GESTITE SECONDO LA MAPPA ELF
                                 Return False

@@ -354,7 +354,7 @@ Partial Friend Class DisplayWindow
                     DisplayState.ControlCache(Me.WindowIndex).TryGetValue(k1, z)
 
                     If (z.CtrlAggiornabile = True) Then
-                        If (z.tipo = 6) Then
+                        If (z.tipo = CtrlTypeEnum.CTRL_TIPO_POT) Then
 
                             d.Add(z.OrdineScritturaPerLogStoreEChart, k1)
                         End If
@@ -495,7 +495,7 @@ Partial Friend Class DisplayWindow
                 ' tipo 6. Focus errors are printed, and the new selection is kept.
                 If (NextBase1 IsNot Nothing) Then
                     If (NextBase1.windowindex = Me.WindowIndex) Then
-                        If (NextBase1.tipo = 6) Then
+                        If (NextBase1.tipo = CtrlTypeEnum.CTRL_TIPO_POT) Then
 
                             V_CtrlWinClass.Selected = False
                             NextBase1.Selected = True

@@ -64,7 +64,7 @@ Partial Friend Class DisplayWindow
 
                 End If
 
-                If (ctrlwinItem.tipo = 5) Then
+                If (ctrlwinItem.tipo = CtrlTypeEnum.CTRL_TIPO_GAUGE) Then
 
                     gauge_selezionato = True
                     ctrlwincls = ctrlwinItem
@@ -113,7 +113,7 @@ Partial Friend Class DisplayWindow
 
                 End If
 
-                If (ctrlwinItem.tipo = 6) Then
+                If (ctrlwinItem.tipo = CtrlTypeEnum.CTRL_TIPO_POT) Then
 
                     gauge_selezionato = True
                     ctrlwincls = ctrlwinItem

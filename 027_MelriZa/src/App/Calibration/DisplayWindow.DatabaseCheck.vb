@@ -50,7 +50,7 @@ Partial Friend Class DisplayWindow
 
             If Not Tabella_Canali Is Nothing Then
                 If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented Then
-                    If b.tipo = 6 Then 'legge potenziometro
+                    If b.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then 'legge potenziometro
                         ' Single quotes are doubled to escape them inside the RowFilter literal.
                         ' For example, O'K becomes 'O''K'. Odd Type values are taken for
                         ' potentiometers (tipo 6) and even ones for every other control.

@@ -18,7 +18,7 @@ Partial Friend Class DisplayWindow
         Dim bFound As Boolean
         Dim bAtLeastOneFound As Boolean
         Dim Ctrl As System.Windows.Forms.Control
-        If CtrlObj.tipo = 6 And CtrlObj.CtrlAggiornabile = True Then
+        If CtrlObj.tipo = CtrlTypeEnum.CTRL_TIPO_POT And CtrlObj.CtrlAggiornabile = True Then
             DisplayState.FormStates(WindowIndex).Oggetto_focusato = CtrlObj.ID
         Else
             'Se ho premuto il tasto destro su un'oggetto selezionato e ho selezionato più di un'oggetto
@@ -27,7 +27,7 @@ Partial Friend Class DisplayWindow
             ' A right-click on one of several selected controls must not move focus, so an
             ' existing qualifying holder is kept.
             For Each SelectedObj In DisplayState.ControlCache(WindowIndex).Values
-                If SelectedObj.tipo = 6 And SelectedObj.CtrlAggiornabile = True Then
+                If SelectedObj.tipo = CtrlTypeEnum.CTRL_TIPO_POT And SelectedObj.CtrlAggiornabile = True Then
                     If DisplayState.FormStates(WindowIndex).Oggetto_focusato = SelectedObj.ID Then
                         bFound = True
                         Exit For
@@ -43,7 +43,7 @@ Partial Friend Class DisplayWindow
             For Each ChildCW In DisplayState.ControlCache(WindowIndex).Values
                 ' "First" is by ControlCache enumeration order, not nearest ID. With IDs 9 then 5
                 ' in the cache and CtrlObj ID 4, 9 is chosen.
-                If ChildCW.ID > CtrlObj.ID And ChildCW.tipo = 6 And ChildCW.CtrlAggiornabile = True Then
+                If ChildCW.ID > CtrlObj.ID And ChildCW.tipo = CtrlTypeEnum.CTRL_TIPO_POT And ChildCW.CtrlAggiornabile = True Then
                     bAtLeastOneFound = True
                     SelectedObj = ChildCW
                     Exit For
@@ -52,7 +52,7 @@ Partial Friend Class DisplayWindow
             ' If neither search matches, focus is left unchanged.
             If bAtLeastOneFound = False Then
                 For Each ChildCW In DisplayState.ControlCache(WindowIndex).Values
-                    If ChildCW.ID < CtrlObj.ID And ChildCW.tipo = 6 And ChildCW.CtrlAggiornabile = True Then
+                    If ChildCW.ID < CtrlObj.ID And ChildCW.tipo = CtrlTypeEnum.CTRL_TIPO_POT And ChildCW.CtrlAggiornabile = True Then
                         bAtLeastOneFound = True
                         SelectedObj = ChildCW
                         Exit For
@@ -424,7 +424,7 @@ Partial Friend Class DisplayWindow
         Dim arr_res() As FileUsage
         ReDim arr_res(-1)
         For Each CtrlObj As CtrlWinClass In DisplayState.ControlCache(WindowIndex).Values
-            If CtrlObj.tipo = 1 Then Continue For
+            If CtrlObj.tipo = CtrlTypeEnum.CTRL_TIPO_TESTO Then Continue For
             If CtrlObj.DbMisCompleto_get <> "" Then
                 Dim FileName As String
                 FileName = UCase(System.IO.Path.GetFileNameWithoutExtension(CtrlObj.DbMisCompleto_get))

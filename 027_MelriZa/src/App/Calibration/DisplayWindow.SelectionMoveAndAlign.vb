@@ -334,7 +334,7 @@ Partial Friend Class DisplayWindow
         ' A control with no variable, of tipo 1, with an empty line, with the line string of type
         ' code 4, or with a zero bit rate or data bit rate is accepted without comparison.
         If miocontrollo.DbMisBasePuro_get() <> "" _
-                And miocontrollo.tipo <> 1 _
+                And miocontrollo.tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO _
                 And LineaByVariable <> "" _
                 And LineaByVariable <> LorneNex.CommunicationLineTypeHelper.FromCodeToString(CType(4, LorneNex.CommunicationLineType)) _
                 And BitRateInBitPerSec_byVar <> 0 _
@@ -348,7 +348,7 @@ Partial Friend Class DisplayWindow
 
                 If miocontrollo2.CtrlAggiornabile Then
                     If miocontrollo2.DbMisBasePuro_get() <> "" Then
-                        If miocontrollo2.tipo <> 1 And miocontrollo2.DbMisBasePuro_get() <> "" Then
+                        If miocontrollo2.tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO And miocontrollo2.DbMisBasePuro_get() <> "" Then
                             If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(miocontrollo2.DbMisBasePuro_get()).LineString_Application <> "" _
                                     And MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(miocontrollo2.DbMisBasePuro_get()).BitRate_Application <> 0 Then
 

@@ -137,7 +137,7 @@ Namespace App.Calibration
             For Each Ctrlw In AppState.DisplayState.ControlCache(Me.WindowIndex).Values
                 ' Type 1 controls never count, and other controls count only when
                 ' DbMisCompleto_get is not empty.
-                If Ctrlw.tipo <> 1 Then
+                If Ctrlw.tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO Then
                     If Ctrlw.DbMisCompleto_get <> "" Then
                         Return True
                     End If
@@ -189,7 +189,7 @@ Namespace App.Calibration
             For Each wincfg In AppState.DisplayState.ControlCache(Me.WindowIndex).Values
                 If wincfg.Selected Then
                     nControls += 1
-                    If wincfg.tipo = 2 Then
+                    If wincfg.tipo = CtrlTypeEnum.CTRL_TIPO_MIS Then
                         If wincfg.CustomAuxiliaryText.ToUpper() = "RED" Then
                             RedAssigned = True
                             Try
@@ -242,7 +242,7 @@ Namespace App.Calibration
             Dim wincfg As CtrlWinClass
             For Each wincfg In AppState.DisplayState.ControlCache(Me.WindowIndex).Values
                 If wincfg.Selected Then
-                    If wincfg.tipo = 2 Then
+                    If wincfg.tipo = CtrlTypeEnum.CTRL_TIPO_MIS Then
                         If wincfg.CustomAuxiliaryText.ToUpper() = "RED" Then
                             ' Components are queued as decimal text, so (255, 128, 0) queues
                             ' "255", "128" and "0", and alpha is not written. Unlike

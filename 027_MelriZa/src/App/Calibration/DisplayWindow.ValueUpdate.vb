@@ -42,7 +42,7 @@ Namespace App.Calibration
 
                 ' Type 1 controls skip the whole refresh, but they still go through the editor
                 ' colour sync at the end of the loop.
-                If CTRL_WIN.tipo <> 1 Then
+                If CTRL_WIN.tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO Then
 
                     If AppState.DisplayState.FormStates(WindowIndex).Frozen Then
                         CTRL_WIN.Autorizzato = True 'visualiizzo cmq il dato e non metto il trattino che lo va a sovrascrivere
@@ -94,7 +94,7 @@ Namespace App.Calibration
                                                     If CTRL_WIN_Altro.MyKeyInCollection = CTRL_WIN.MyKeyInCollection Then
                                                         Continue For
                                                     End If
-                                                    If CTRL_WIN_Altro.tipo = 6 Then
+                                                    If CTRL_WIN_Altro.tipo = CtrlTypeEnum.CTRL_TIPO_POT Then
                                                         If CTRL_WIN_Altro.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue() = CTRL_WIN.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue() Then
                                                             If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CTRL_WIN_Altro.DbMisBasePuro_get()).AskBaseCANId_Application_IDEFI = App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(CTRL_WIN.DbMisBasePuro_get()).AskBaseCANId_Application_IDEFI Then 'UGUALE ID DBA
                                                                 If CTRL_WIN_Altro.windowindex = ControlConfiguration.CalibrationWindowLoader.CurrentWindowIndex And AppState.DisplayState.FormStates(CTRL_WIN_Altro.windowindex).Oggetto_focusato = CTRL_WIN_Altro.ID Then

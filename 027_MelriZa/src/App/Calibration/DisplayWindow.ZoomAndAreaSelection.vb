@@ -309,7 +309,7 @@ Partial Friend Class DisplayWindow
         For Each ctrl As CtrlWinClass In AppState.DisplayState.ControlCache(WindowIndex).Values
             ' Controls with tipo 1 or with no data file keep their current selection state rather
             ' than being cleared.
-            If ctrl.tipo <> 1 Then
+            If ctrl.tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO Then
                 If ctrl.DbMisCompleto_get() <> "" Then
                     Dim ctrlFileName As String = UCase(System.IO.Path.GetFileNameWithoutExtension(ctrl.DbMisCompleto_get()))
                     ' The comparison ignores case and extension, so a path ending in Probe.dat

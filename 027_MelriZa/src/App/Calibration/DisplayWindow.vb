@@ -333,7 +333,7 @@ Partial Friend Class DisplayWindow
         Dim LastVariableReadingTimeLongShortCustomCustomTimeInSeconds As Double = 0
         Dim Nchanged As Integer = 0
         For Each acc As VallaLin.CtrlWinClass In AppState.DisplayState.ControlCache(WindowIndex).Values
-            If acc.CtrlAggiornabile And (acc.Selected Or acc.tipo = 104 Or acc.tipo = 105) Then
+            If acc.CtrlAggiornabile And (acc.Selected Or acc.tipo = CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA Or acc.tipo = CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA) Then
                 Nchanged = Nchanged + 1
                 If Nchanged = 1 Then
                     LastVariableReadingType = acc.SamplingType
@@ -370,7 +370,7 @@ Partial Friend Class DisplayWindow
         For Each item As VallaLin.CtrlWinClass In AppState.DisplayState.ControlCache(WindowIndex).Values
             ' Same filter as the dialog's preselection, but type 1 controls are never changed
             ' here.
-            If item.CtrlAggiornabile And (item.Selected Or item.tipo = 104 Or item.tipo = 105) And item.tipo <> 1 Then
+            If item.CtrlAggiornabile And (item.Selected Or item.tipo = CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA Or item.tipo = CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA) And item.tipo <> CtrlTypeEnum.CTRL_TIPO_TESTO Then
                 If item.MinimumSamplingIntervalInSeconds <> c Then
                     item.MinimumSamplingIntervalInSeconds = c
                     DataModified = True
