@@ -175,7 +175,7 @@ Namespace BitSequenceConversion
                                                         ' interval of 2 s this reads; at exactly 2.0 s it
                                                         ' does not, because the test is strict. A negative
                                                         ' interval never reads by time.
-                                                        Dim tickdiff As Double = ((CLng(Environment.TickCount) - CLng(CtrlWinClass_var.LatestReadTime)) And &HFFFFFFFFL) / 1000
+                                                        Dim tickdiff As Double = ((CLng(Environment.TickCount) - CtrlWinClass_var.LatestReadTime) And &HFFFFFFFFL) / 1000
                                                         If tickdiff > CtrlWinClass_var.MinimumSamplingIntervalInSeconds Then
                                                             TimeToQueryDevice = True
                                                         End If

@@ -369,23 +369,23 @@ fine:
     Sub LoadColorSettings(ByVal b As DataSet)
         With b
 
-            If CBool((.Tables("TabCan").Columns.Contains("ColoreTestoMisure"))) Then
+            If (.Tables("TabCan").Columns.Contains("ColoreTestoMisure")) Then
                 DisplayState.MaxRows = CType(.Tables("TabCan").Rows(0)("ColoreTestoMisure"), Integer)
             Else
                 DisplayState.MaxRows = DisplayState.DefaultMeasureForeColor
             End If
-            If CBool((.Tables("TabCan").Columns.Contains("ColoreSfondoMisure"))) Then
+            If (.Tables("TabCan").Columns.Contains("ColoreSfondoMisure")) Then
                 DisplayState.MaxColumns = CType(.Tables("TabCan").Rows(0)("ColoreSfondoMisure"), Integer)
             Else
                 DisplayState.MaxColumns = DisplayState.OffsetY
             End If
 
-            If CBool((.Tables("TabCan").Columns.Contains("ColoreTestoValori"))) Then
+            If (.Tables("TabCan").Columns.Contains("ColoreTestoValori")) Then
                 DisplayState.RowSpacing = CType(.Tables("TabCan").Rows(0)("ColoreTestoValori"), Integer)
             Else
                 DisplayState.RowSpacing = DisplayState.TimerInterval
             End If
-            If CBool((.Tables("TabCan").Columns.Contains("ColoreSfondoValori"))) Then
+            If (.Tables("TabCan").Columns.Contains("ColoreSfondoValori")) Then
                 DisplayState.ColumnSpacing = CType(.Tables("TabCan").Rows(0)("ColoreSfondoValori"), Integer)
             Else
                 DisplayState.ColumnSpacing = DisplayState.RetryCount

@@ -35,7 +35,7 @@ Partial Module CalibrationWindowLoader
         newDs.WriteXml(writer)
         Dim xmlString = writer.ToString()
         ' Base64 over UTF-8 bytes keeps the stored value ASCII.
-        Dim bytes As Byte() = Encoding.UTF8.GetBytes(CStr(xmlString).ToCharArray())
+        Dim bytes As Byte() = Encoding.UTF8.GetBytes(xmlString.ToCharArray())
         Return Convert.ToBase64String(bytes)
     End Function
 

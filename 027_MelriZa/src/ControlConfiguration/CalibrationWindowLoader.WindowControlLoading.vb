@@ -360,11 +360,11 @@ Partial Module CalibrationWindowLoader
               .LarghezzaTestoV = ParseDouble(table.ELVENODtbTableRecordSet("ControlWidthTxtV"))
 
               .CustomTitleForeColor = Val(table.ELVENODtbTableRecordSet("ControlNameForeColor"))
-              temp = GetNETColorFromInt(CInt(.CustomTitleForeColor))
+              temp = GetNETColorFromInt(.CustomTitleForeColor)
               .CustomTitleForeColor = GetIntColorFromNET(temp)
 
               .CustomTitleBackColor = Val(table.ELVENODtbTableRecordSet("ControlNameBackColor"))
-              temp = GetNETColorFromInt(CInt(.CustomTitleBackColor))
+              temp = GetNETColorFromInt(.CustomTitleBackColor)
               .CustomTitleBackColor = GetIntColorFromNET(temp)
 
 

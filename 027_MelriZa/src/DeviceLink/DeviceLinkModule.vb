@@ -608,7 +608,7 @@ errPORTA_NON_VALIDA2:
 
                     ' No match, or more than one, clears the reference channel to the invalid
                     ' index.
-                    transp.DataRow_ReferenceChannel.InitAsChannel("", Nothing, "", False, CInt(DisplayState.LanguageIndex), False, "")
+                    transp.DataRow_ReferenceChannel.InitAsChannel("", Nothing, "", False, DisplayState.LanguageIndex, False, "")
                 End If
             End If
         End If

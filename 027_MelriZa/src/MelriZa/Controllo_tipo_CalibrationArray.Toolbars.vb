@@ -633,7 +633,7 @@ Partial Public Class Controllo_tipo_CalibrationArray
                     Dim elem() As String = b1.Split(ControlChars.Tab)
                     For elemento = 0 To elem.GetLength(0) - 1
                         ' Blank fields leave their cell untouched but still advance the column.
-                        If CStr(PULISCI_STRINGA(elem(elemento), False)) <> "" Then
+                        If PULISCI_STRINGA(elem(elemento), False) <> "" Then
                             Try
                                 ' A field is written only into a cell that is already selected.
                                 ' The first unselected target ends that line, and its remaining

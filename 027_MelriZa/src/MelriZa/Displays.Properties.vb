@@ -95,12 +95,12 @@ Partial Public Class FrmProperties
         ' The integer division keeps the high byte. For example, 512 \ 256 = 2 selects item 2,
         ' and 640 or 767 also give 2. The resulting index must exist in the combo's Items,
         ' otherwise Items() throws.
-        ScalingGrid.Rows(9).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(9).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(CurrentWindow.DtbRepresentationAndControlType \ 256)).ToString
+        ScalingGrid.Rows(9).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(9).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CurrentWindow.DtbRepresentationAndControlType \ 256).ToString
         ScalingGrid.Rows(9).Visible = True
 
         ' The same high-byte index rule applies to the custom type. ComboDifference then compares
         ' this row with the database row 9, so both must be filled first.
-        ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(CurrentWindow.RepresentationAndControlType \ 256)).ToString
+        ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CurrentWindow.RepresentationAndControlType \ 256).ToString
         ComboDifference(ScalingGrid, 10, 9)
         ScalingGrid.Rows(10).Visible = True
 
@@ -273,10 +273,10 @@ Partial Public Class FrmProperties
         ScalingGrid.Rows(8).Visible = True
 
         ' The index is the high byte, and it must be within the combo's Items.
-        ScalingGrid.Rows(9).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(9).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(CurrentWindow.DtbRepresentationAndControlType \ 256)).ToString
+        ScalingGrid.Rows(9).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(9).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CurrentWindow.DtbRepresentationAndControlType \ 256).ToString
         ScalingGrid.Rows(9).Visible = True
 
-        ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(CurrentWindow.RepresentationAndControlType \ 256)).ToString
+        ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CurrentWindow.RepresentationAndControlType \ 256).ToString
         ComboDifference(ScalingGrid, 10, 9)
         ScalingGrid.Rows(10).Visible = True
 

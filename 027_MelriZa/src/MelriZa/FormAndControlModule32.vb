@@ -151,10 +151,10 @@ Public Module FormAndControlModule32
 
             ' The low 3 bits select the buttons and match MessageBoxButtons values. Icon bits such
             ' as 48 sit in the low byte and are dropped; the icon comes from micona.
-            Mybuttons = CInt(U_buttons) And &H7
+            Mybuttons = U_buttons And &H7
             ' This strips the low byte and keeps the default-button bits. For example YesNo +
             ' DefaultButton2 = 4 + 256 = 260 gives buttons 4 and default 256, which is Button2.
-            Mydeault = CInt(U_buttons) And &H300
+            Mydeault = U_buttons And &H300
 
             ' MsgBoxResult and DialogResult share values for OK through No, so the cast keeps the
             ' answer.

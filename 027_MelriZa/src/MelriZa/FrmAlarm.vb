@@ -199,8 +199,8 @@ Public Class FrmAlarm
         Dim S As String
 
 
-        J = InStr(CInt(FormulaBox.GetCharIndexFromPosition(e.Location)) + 1, FormulaBox.Text, "}")
-        I = InStrRev(FormulaBox.Text, "{", CInt(FormulaBox.GetCharIndexFromPosition(e.Location)) + 1)
+        J = InStr(FormulaBox.GetCharIndexFromPosition(e.Location) + 1, FormulaBox.Text, "}")
+        I = InStrRev(FormulaBox.Text, "{", FormulaBox.GetCharIndexFromPosition(e.Location) + 1)
 
         ' The click is only handled between a "{" and a later "}". For "{A,B}", I = 1 and J = 5,
         ' so Par = Mid(text, 2, 3) = "A,B".

@@ -74,9 +74,9 @@ Partial Class FrmProperties
         ' The stored type is divided by 256 to pick the combo item. For example, 768 / 256 = 3
         ' selects the fourth item. The index must lie within Items, or Items.Item throws and the
         ' rest of the grid is left unfilled.
-        ScalingGrid.Rows.Item(9).Cells.Item(_valueColumnIndex).Value = CType(ScalingGrid.Rows.Item(9).Cells.Item(_valueColumnIndex), DataGridViewComboBoxCell).Items.Item(CInt(DisplayControl.DisplayWindowManager.CurrentWindow.DtbRepresentationAndControlType \ 256)).ToString
+        ScalingGrid.Rows.Item(9).Cells.Item(_valueColumnIndex).Value = CType(ScalingGrid.Rows.Item(9).Cells.Item(_valueColumnIndex), DataGridViewComboBoxCell).Items.Item(DisplayControl.DisplayWindowManager.CurrentWindow.DtbRepresentationAndControlType \ 256).ToString
         ScalingGrid.Rows.Item(9).Visible = True
-        ScalingGrid.Rows.Item(10).Cells.Item(_valueColumnIndex).Value = CType(ScalingGrid.Rows.Item(10).Cells.Item(_valueColumnIndex), DataGridViewComboBoxCell).Items.Item(CInt(DisplayControl.DisplayWindowManager.CurrentWindow.RepresentationAndControlType \ 256)).ToString
+        ScalingGrid.Rows.Item(10).Cells.Item(_valueColumnIndex).Value = CType(ScalingGrid.Rows.Item(10).Cells.Item(_valueColumnIndex), DataGridViewComboBoxCell).Items.Item(DisplayControl.DisplayWindowManager.CurrentWindow.RepresentationAndControlType \ 256).ToString
         ' Combo rows use ComboDifference rather than ValueDifference, comparing the item text
         ' written above.
         ComboDifference(ScalingGrid, 10, 9)

@@ -53,7 +53,7 @@ Partial Public Class FrmProperties
                     ' Raw addresses are shown in hexadecimal, so 255 is shown as "0xFF".
                     StrAddress = "0x" & Hex(DisplayControl.DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FullAddressProperty(AppState.DisplayState.IsTooltipShown).ReadOnlyAddressValue())
                 Case LorneNex.AddressType.ADDT_FACTORY
-                    StrAddress = CStr(DisplayControl.DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName)
+                    StrAddress = DisplayControl.DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName
             End Select
             ' Any other address type leaves the text empty, so the row shows a blank address.
             GeneralGrid.Rows(3).Cells(_valueColumnIndex).Value = StrAddress
@@ -119,7 +119,7 @@ Partial Public Class FrmProperties
         Try
             ' The representation type is the value divided by 256, so 512 selects item 2. An index
             ' outside the list throws, which is logged, and the row is still shown.
-            ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = DirectCast(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(DisplayControl.DisplayWindowManager.CurrentWindow.RepresentationAndControlType \ 256)).ToString
+            ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = DirectCast(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(DisplayControl.DisplayWindowManager.CurrentWindow.RepresentationAndControlType \ 256).ToString
         Catch ex As Exception
             CommonModuleAC.SuperDebugPrint(ex.Message)
         End Try

@@ -180,9 +180,9 @@ Partial Public Class FrmProperties
         ' The item index is the type divided by 256 and truncated, that is its high byte. For
         ' example, 768 gives 3, 896 gives 3 and 640 gives 2. The result must stay below the
         ' combo's item count.
-        ScalingGrid.Rows(9).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(9).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(DisplayWindowManager.CurrentWindow.DtbRepresentationAndControlType \ 256)).ToString
+        ScalingGrid.Rows(9).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(9).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(DisplayWindowManager.CurrentWindow.DtbRepresentationAndControlType \ 256).ToString
         ScalingGrid.Rows(9).Visible = True
-        ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(DisplayWindowManager.CurrentWindow.RepresentationAndControlType \ 256)).ToString
+        ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = CType(ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(DisplayWindowManager.CurrentWindow.RepresentationAndControlType \ 256).ToString
         ComboDifference(ScalingGrid, 10, 9)
         ScalingGrid.Rows(10).Visible = True
         ' Rows 11 and 12 are not used by the LED view.

@@ -117,11 +117,11 @@ Partial Public Class FrmProperties
         Me.ScalingGrid.Rows(12).Visible = True
 
         ' Riga 9 - Representation&Control_Type default DB
-        Me.ScalingGrid.Rows(9).Cells(_valueColumnIndex).Value = CType(Me.ScalingGrid.Rows(9).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(DisplayWindowManager.CurrentWindow.DtbRepresentationAndControlType \ 256)).ToString
+        Me.ScalingGrid.Rows(9).Cells(_valueColumnIndex).Value = CType(Me.ScalingGrid.Rows(9).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(DisplayWindowManager.CurrentWindow.DtbRepresentationAndControlType \ 256).ToString
         Me.ScalingGrid.Rows(9).Visible = True
 
         ' Riga 10 - Representation&Control_Type default opzione custom
-        Me.ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = CType(Me.ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(CInt(DisplayWindowManager.CurrentWindow.RepresentationAndControlType \ 256)).ToString
+        Me.ScalingGrid.Rows(10).Cells(_valueColumnIndex).Value = CType(Me.ScalingGrid.Rows(10).Cells(_valueColumnIndex), DataGridViewComboBoxCell).Items(DisplayWindowManager.CurrentWindow.RepresentationAndControlType \ 256).ToString
         ' Both combo rows must already hold their item text, because ComboDifference calls Equals
         ' on the custom value.
         ComboDifference(Me.ScalingGrid, 10, 9)

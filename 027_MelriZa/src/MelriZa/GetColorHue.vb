@@ -83,7 +83,7 @@ Public Class GetColorHue
         mOutBmp = GallaNor.CommonModuleAC.ChangeHue(mHue, mBmp)
 
         ' mHue comes from the trackbar here and is always a whole number.
-        If mHue <> CInt(hueValue.Value) Then
+        If mHue <> hueValue.Value Then
             hueValue.Value = CInt(mHue)
         End If
 
@@ -114,7 +114,7 @@ Public Class GetColorHue
 
 
     Private Sub hueValue_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles hueValue.ValueChanged
-        mHue = CInt(hueValue.Value)
+        mHue = hueValue.Value
 
         ' Make sure the trackbar shows the same value as the input box
         If TrackBar1.Value <> CInt(mHue) Then

@@ -1656,7 +1656,7 @@ EndRefresh:
         If Not ActiveTabTracker.IsEmbedded Then
             Return frmMDI.pazienza.ProgressBar.Maximum
         Else
-            Return CInt(MdiController.MdiForm.pazienza.Maximum)
+            Return MdiController.MdiForm.pazienza.Maximum
         End If
     End Function
     ''' <summary>

@@ -264,8 +264,8 @@ Partial Friend Class DisplayWindow
                 ActualCtrl.DtbTitle(1) = CStr(VarRows(0).Item("VarNameL" & Trim(Str(1))))
                 ActualCtrl.DtbDescription(1) = CStr(VarRows(0).Item("DescL" & Trim(Str(1))))
 
-                ActualCtrl.CustomTitle = ActualCtrl.DtbTitle(CInt(DisplayState.LanguageIndex))
-                ActualCtrl.CustomDescription = ActualCtrl.DtbDescription(CInt(DisplayState.LanguageIndex))
+                ActualCtrl.CustomTitle = ActualCtrl.DtbTitle(DisplayState.LanguageIndex)
+                ActualCtrl.CustomDescription = ActualCtrl.DtbDescription(DisplayState.LanguageIndex)
 
                 ActualCtrl.DtbFormat = CStr(VarRows(0)("Var_Format"))
 
@@ -337,8 +337,8 @@ Partial Friend Class DisplayWindow
                 ActualCtrl.DtbTitle(1) = CStr(VarRows(0).Item("VarNameL" & Trim(Str(1))))
                 ActualCtrl.DtbDescription(1) = CStr(VarRows(0).Item("DescL" & Trim(Str(1))))
 
-                ActualCtrl.CustomTitle = ActualCtrl.DtbTitle(CInt(DisplayState.LanguageIndex))
-                ActualCtrl.CustomDescription = ActualCtrl.DtbDescription(CInt(DisplayState.LanguageIndex))
+                ActualCtrl.CustomTitle = ActualCtrl.DtbTitle(DisplayState.LanguageIndex)
+                ActualCtrl.CustomDescription = ActualCtrl.DtbDescription(DisplayState.LanguageIndex)
 
                 ' A detached row that is a copy of the variable's values, so later edits do not
                 ' touch the row in DbTableP.
@@ -444,8 +444,8 @@ Partial Friend Class DisplayWindow
                 ActualCtrl.DtbTitle(1) = CStr(VarRows(0).Item("VarNameL" & Trim(Str(1))))
                 ActualCtrl.DtbDescription(1) = CStr(VarRows(0).Item("DescL" & Trim(Str(1))))
 
-                ActualCtrl.CustomTitle = ActualCtrl.DtbTitle(CInt(DisplayState.LanguageIndex))
-                ActualCtrl.CustomDescription = ActualCtrl.DtbDescription(CInt(DisplayState.LanguageIndex))
+                ActualCtrl.CustomTitle = ActualCtrl.DtbTitle(DisplayState.LanguageIndex)
+                ActualCtrl.CustomDescription = ActualCtrl.DtbDescription(DisplayState.LanguageIndex)
 
                 DisplayState.FormStates(WindowIndex).CalibrationArrayElementValuesDataRow = DbTableP.NewRow
                 DisplayState.FormStates(WindowIndex).CalibrationArrayElementValuesDataRow.ItemArray = CType(VarRows(0).ItemArray.Clone, Object())

@@ -256,7 +256,7 @@ Partial Friend Class DisplayWindow
 
                             Case 2
 
-                                If CBool(NewControlloWinClass.CommandEnabled) Then
+                                If NewControlloWinClass.CommandEnabled Then
                                     NewControlloWinClass.CommandSizeIsDefined = False
                                 End If
 

@@ -140,7 +140,7 @@ Friend Partial Class DisplayWindow
         End If
 
         _imageBox = New PictureBox With {
-            .Width = CInt(cpImage.Width),
+            .Width = cpImage.Width,
             .Height = cpImage.Height,
             .Image = cpImage
         }

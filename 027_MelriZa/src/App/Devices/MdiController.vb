@@ -138,7 +138,7 @@ Module MdiController
 
     ''' <summary>The text shown under a control for a communication error (DisplayErrorReason).</summary>
     Public Function CommandParameters(ByVal reason As Integer) As String
-        Return GetLocalizedText("frmWinEditor", "DISPLAYERRORREASON_" & CInt(reason).ToString())
+        Return GetLocalizedText("frmWinEditor", "DISPLAYERRORREASON_" & reason.ToString())
     End Function
 
     ''' <summary>Server state on the line button: 1 connected, 2 and 3 connecting, 4 disconnected.</summary>
