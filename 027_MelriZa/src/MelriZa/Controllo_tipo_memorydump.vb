@@ -162,8 +162,7 @@ Public Class Controllo_tipo_memorydump
         Get
             ' Returns a new Font on every read, which the caller must dispose. A 12.375 pt grid
             ' font at ratio 1.5 reads back as 8.25.
-            Dim f As System.Drawing.Font = New System.Drawing.Font(MyDump.Font.FontFamily, CSng(MyDump.Font.Size / SizeRatio), MyDump.Font.Style)
-            Return f
+            Return New System.Drawing.Font(MyDump.Font.FontFamily, CSng(MyDump.Font.Size / SizeRatio), MyDump.Font.Style)
         End Get
         Set(ByVal Value As System.Drawing.Font)
             Dialogs.CommonHelpers.ScaleFont(Value, m_SizeRatio)
@@ -177,8 +176,7 @@ Public Class Controllo_tipo_memorydump
 
     Public Property MyFont() As System.Drawing.Font
         Get
-            Dim f As System.Drawing.Font = New System.Drawing.Font(Me.Font.FontFamily, CSng(Me.Font.Size / SizeRatio), Me.Font.Style)
-            Return f
+            Return New System.Drawing.Font(Me.Font.FontFamily, CSng(Me.Font.Size / SizeRatio), Me.Font.Style)
         End Get
         Set(ByVal Value As System.Drawing.Font)
             Dialogs.CommonHelpers.ScaleFont(Value, m_SizeRatio)

@@ -407,8 +407,7 @@ Namespace App.Calibration
             rect.Right = ContentPanel.Width - 0
 
             rect.Bottom = ContentPanel.Height - GetTopOffset()
-            Dim availableHeight As Integer = rect.Bottom - rect.Top
-            Return availableHeight
+            Return rect.Bottom - rect.Top
         End Function
 
         Sub UpdateBackground()
