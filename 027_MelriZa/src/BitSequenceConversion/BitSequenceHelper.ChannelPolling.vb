@@ -117,7 +117,7 @@ Namespace BitSequenceConversion
                                                 ' only told the read went well, and their
                                                 ' RisultatoUltimaLettura is set by the last
                                                 ' calibration pass.
-                                                Case 104, 105
+                                                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
 
                                                     DisplayState.DisplayForms(windowindex).NotifyReadOk()
                                                 Case Else
@@ -134,7 +134,7 @@ Namespace BitSequenceConversion
                                                         Dim don_t_read_because_it_is_alarm_status As Boolean
                                                         don_t_read_because_it_is_alarm_status = False
                                                         Select Case c.tipo
-                                                            Case 11, 13
+                                                            Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
 
                                                                 If c.VarAddressAndSize.VarSource.Type = LandaVik.LorneNex.AddressType.Web Then
 
@@ -822,7 +822,7 @@ Namespace BitSequenceConversion
                             ' therefore reads them twice per cycle.
                             For Each c In DisplayState.ControlCache(windowindex).Values
                                 Select Case c.tipo
-                                    Case 104, 105
+                                    Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                         Dim CalibrazioneArray As MelriZa.Controllo_tipo_CalibrationArray
                                         Dim calibration_read_ok As Boolean
                                         CalibrazioneArray = DisplayState.DisplayForms(c.windowindex).GetCalibrationArrayControl(c.MyKeyInCollection, calibration_read_ok)
@@ -908,7 +908,7 @@ Namespace BitSequenceConversion
                             For Each c In DisplayState.ControlCache(windowindex).Values
                                 Select Case c.tipo
 
-                                    Case 104, 105
+                                    Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
 
                                         Dim CalibrazioneArray As MelriZa.Controllo_tipo_CalibrationArray
                                         Dim calibration_read_ok As Boolean
@@ -974,7 +974,7 @@ Namespace BitSequenceConversion
                                         End Select
 
 
-                                    Case 103
+                                    Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
 
                                 End Select
                             Next

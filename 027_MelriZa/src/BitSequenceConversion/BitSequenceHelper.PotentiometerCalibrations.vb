@@ -31,7 +31,7 @@ Partial Module BitSequenceHelper
                 For Each keyDevice In DisplayState.ControlCache(FinestraIndex).Values
                     If keyDevice.CtrlAggiornabile Then
                         Select Case keyDevice.tipo
-                            Case 6
+                            Case CtrlTypeEnum.CTRL_TIPO_POT
                                 With DisplayState.DisplayForms(keyDevice.windowindex).GetPotentiometerControl(keyDevice.MyKeyInCollection, keyFound)
 
                                     ' The GUID is a character array. Only a non-blank one marks a
@@ -79,7 +79,7 @@ Partial Module BitSequenceHelper
                 For Each keyDevice In DisplayState.ControlCache(FinestraIndex).Values
                     If keyDevice.CtrlAggiornabile Then
                         Select Case keyDevice.tipo
-                            Case 6
+                            Case CtrlTypeEnum.CTRL_TIPO_POT
                                 With DisplayState.DisplayForms(keyDevice.windowindex).GetPotentiometerControl(keyDevice.MyKeyInCollection, keyFound)
                                     If keyDevice.ComePotenziometroHaTabellaLaterale() Then
                                         ' Cleared before the refresh call, so the refresh runs
@@ -112,7 +112,7 @@ Partial Module BitSequenceHelper
                 For Each keyDevice In DisplayState.ControlCache(FinestraIndex).Values
                     If keyDevice.CtrlAggiornabile Then
                         Select Case keyDevice.tipo
-                            Case 104, 105
+                            Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                 ' Types 104 and 105 are calibration array controls. Both flags are
                                 ' set so the next run treats the layout as new.
                                 With DisplayState.DisplayForms(keyDevice.windowindex).GetCalibrationArrayControl(keyDevice.MyKeyInCollection, keyFound)
@@ -466,7 +466,7 @@ Partial Module BitSequenceHelper
         Dim CtrlKey_tipo_Potenziometro_Pulsante_cp As CtrlWinClass
 
         Select Case CtrlKey_tipo_Potenziometro_Pulsante.tipo
-            Case 2, 4, 103
+            Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_LED, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
                 CtrlKey_tipo_Potenziometro_Pulsante_cp = CtrlKey_tipo_Potenziometro_Pulsante
                 MdiController.ServerNodes(0).ECTCommObj.SCO_Get_Indirizzo_Reale_Da_Controllo_Di_Comunicazione_2(DisplayState.IsTooltipShown, CtrlKey_tipo_Potenziometro_Pulsante_cp)
                 CtrlKey_tipo_Potenziometro_Pulsante = CtrlKey_tipo_Potenziometro_Pulsante_cp
@@ -483,7 +483,7 @@ Partial Module BitSequenceHelper
 
                 End If
 
-            Case 6
+            Case CtrlTypeEnum.CTRL_TIPO_POT
                 Dim CtrlKey_tipo_Potenziometro_Pulsante_cp3 As CtrlWinClass
                 CtrlKey_tipo_Potenziometro_Pulsante_cp3 = CtrlKey_tipo_Potenziometro_Pulsante
                 MdiController.ServerNodes(0).ECTCommObj.SCO_Get_Indirizzo_Reale_Da_Controllo_Di_Comunicazione_2(DisplayState.IsTooltipShown, CtrlKey_tipo_Potenziometro_Pulsante_cp3)
@@ -500,7 +500,7 @@ Partial Module BitSequenceHelper
                     DeviceLinkModule.ConfigurePotRange(FinestraIndex, CtrlKey_tipo_Potenziometro_Pulsante)
                 End If
 
-            Case 5
+            Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                 Dim CtrlKey_tipo_Potenziometro_Pulsante_cp2 As CtrlWinClass
                 CtrlKey_tipo_Potenziometro_Pulsante_cp2 = CtrlKey_tipo_Potenziometro_Pulsante
                 MdiController.ServerNodes(0).ECTCommObj.SCO_Get_Indirizzo_Reale_Da_Controllo_Di_Comunicazione_2(DisplayState.IsTooltipShown, CtrlKey_tipo_Potenziometro_Pulsante_cp2)

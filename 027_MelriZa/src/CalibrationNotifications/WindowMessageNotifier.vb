@@ -419,7 +419,7 @@ Module WindowMessageNotifier
                             If ctrl.CtrlAggiornabile = True Then
                                 Select Case ctrl.tipo
 
-                                    Case 6
+                                    Case CtrlTypeEnum.CTRL_TIPO_POT
                                         '****************************************************************************************
                                         '
                                         '   Traghetto di dati editazione calibrazione

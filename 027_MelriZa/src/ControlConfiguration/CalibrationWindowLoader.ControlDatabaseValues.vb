@@ -94,7 +94,7 @@ fine:
         Dim PathDbUno As String = ""
 
         Select Case c.tipo
-            Case 1
+            Case CtrlTypeEnum.CTRL_TIPO_TESTO
                 Exit Sub
         End Select
 
@@ -118,7 +118,7 @@ fine:
 
                     Dim data_table_name As String = ""
                     Select Case c.tipo
-                        Case 2, 4, 5, 6
+                        Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_LED, CtrlTypeEnum.CTRL_TIPO_GAUGE, CtrlTypeEnum.CTRL_TIPO_POT
                             data_table_name = "Channels"
                             With .Dataset.Tables(data_table_name)
                                 Dim foundDataRowViewArray() As DataRowView = Nothing
@@ -126,7 +126,7 @@ fine:
                                 If ELF_oriented_control = True Then
                                     Dim filter_as_string As String
                                     Select Case c.tipo
-                                        Case 6
+                                        Case CtrlTypeEnum.CTRL_TIPO_POT
                                             ' The quote doubling keeps a name containing ' from
                                             ' breaking the DataView filter. Type 6 matches only
                                             ' odd Type values, every other kind only even ones.
@@ -200,7 +200,7 @@ fine:
                                         End If
 
                                         Select Case c.tipo
-                                            Case 2, 5
+                                            Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_GAUGE
                                                 ' For types 2 and 5 a limit change asks for the
                                                 ' default file to be rewritten. Other types take the
                                                 ' limits silently.
@@ -233,17 +233,17 @@ fine:
                                         End If
 
                                         Select Case c.tipo
-                                            Case 11
+                                            Case CtrlTypeEnum.CTRL_TIPO_MEM
                                                 autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomAuxiliaryText, c.DtbAuxiliaryText)
-                                            Case 2
+                                            Case CtrlTypeEnum.CTRL_TIPO_MIS
                                                 autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomAuxiliaryText, c.DtbAuxiliaryText)
-                                            Case 6
+                                            Case CtrlTypeEnum.CTRL_TIPO_POT
                                                 autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomAuxiliaryText, c.DtbAuxiliaryText)
-                                            Case 5
+                                            Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                                                 autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomAuxiliaryText, c.DtbAuxiliaryText)
                                             Case 3
 
-                                            Case 4
+                                            Case CtrlTypeEnum.CTRL_TIPO_LED
 
                                         End Select
                                     End If

@@ -763,11 +763,11 @@ Partial Module CalibrationWindowLoader
                             ' "CalibrationMap" from the table setup. Its row is filled in, but no
                             ' branch below adds it, so it never reaches the file.
                             Select Case myControl.tipo
-                                Case 103
+                                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
                                     tablename = "CalibrationValue"
-                                Case 104
+                                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA
                                     tablename = "CalibrationCurve"
-                                Case 105
+                                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                     tablename = "CalibrationMap"
 
                             End Select
@@ -825,10 +825,10 @@ Partial Module CalibrationWindowLoader
 
                             Select Case myControl.tipo
 
-                                Case 103
+                                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
                                     myDataSet.Tables(tablename).Rows.Add(myRow)
 
-                                Case 104
+                                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA
 
                                     myRow("TwoDChartType") = myControl.TwoDChartType
                                     myRow("TwoDChartSingleCurve") = myControl.TwoDChartSingleCurve
@@ -836,7 +836,7 @@ Partial Module CalibrationWindowLoader
 
                                     myDataSet.Tables(tablename).Rows.Add(myRow)
 
-                                Case 105
+                                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
 
                                     myRow("TwoDChartType") = myControl.TwoDChartType
                                     myRow("TwoDChartSingleCurve") = myControl.TwoDChartSingleCurve

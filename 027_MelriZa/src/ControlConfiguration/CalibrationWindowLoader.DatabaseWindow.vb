@@ -438,7 +438,7 @@ Closure:
 
             Select Case FnzCtrlWin.tipo
 
-                Case 6
+                Case CtrlTypeEnum.CTRL_TIPO_POT
                     Dim CtrlPot As Controllo_tipo_potenziometro = DisplayState.DisplayForms(FnzCtrlWin.windowindex).GetPotentiometerControl(FnzCtrlWin.MyKeyInCollection, trovato)
 
                     ' Calibration is resolved only when the control's database can be made

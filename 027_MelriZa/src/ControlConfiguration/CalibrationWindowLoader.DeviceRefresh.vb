@@ -189,7 +189,7 @@ Partial Module CalibrationWindowLoader
                                             Select Case MyCondiviso.tipo
 
 
-                                                Case 104, 105
+                                                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                                     DisplayState.DisplayForms(MyCondiviso.windowindex).PlaceControl(True, MyCondiviso, -1, False, True, True, False)
 
                                                     Dim ArrayControlFound As Boolean
@@ -342,7 +342,7 @@ Partial Module CalibrationWindowLoader
 
                                             Select Case MyCondiviso.tipo
 
-                                                Case 2, 4, 5, 6, 11, 13
+                                                Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_LED, CtrlTypeEnum.CTRL_TIPO_GAUGE, CtrlTypeEnum.CTRL_TIPO_POT, CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
 
                                                     ' Start from "matches database" with no size. The
                                                     ' rebinding below raises the value to 1 when the
@@ -555,10 +555,10 @@ Partial Module CalibrationWindowLoader
                                                                         MyCondiviso.DtbELFVarType = 0
                                                                     End If
                                                                     Select Case MyCondiviso.tipo
-                                                                        Case 11, 13 'default per ora
+                                                                        Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP 'default per ora
                                                                             ' pot iec per ora non esistente
 
-                                                                        Case 6
+                                                                        Case CtrlTypeEnum.CTRL_TIPO_POT
                                                                             If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(MyCondiviso.DbMisBasePuro_get()).ElfOriented Then
                                                                                 'questo banalmente resetta l'oggetto custom in modo da far ricostruire tutto
                                                                                 MyCondiviso.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown) = MyCondiviso.DtbNByte
@@ -654,7 +654,7 @@ Partial Module CalibrationWindowLoader
                                                                         End If
 
                                                                         Select Case MyCondiviso.tipo
-                                                                            Case 11, 13 'default per ora
+                                                                            Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP 'default per ora
                                                                                 ' pot iec per ora non esistente
 
                                                                             Case Else

@@ -521,7 +521,7 @@ Partial Module CalibrationWindowLoader
                                                 db.ELVENODtbTableRecordSet("SliderChangeImmediatelyApplied") = Trim(Str(CInt(obj.SliderChangeInstantlyApplied)))
 
                                                 Select Case obj.tipo
-                                                    Case 5
+                                                    Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                                                         db.ELVENODtbTableRecordSet("LimMax") = NUM_to_STRINGA_formato(obj.Custom_TEXTCONTROL_LimMaximum_ING_scaled, "R")
                                                         db.ELVENODtbTableRecordSet("LimMin") = NUM_to_STRINGA_formato(obj.Custom_TEXTCONTROL_LimMinimum_ING_scaled, "R")
                                                         db.ELVENODtbTableRecordSet("Led") = 0
@@ -550,14 +550,14 @@ Partial Module CalibrationWindowLoader
                                                         End If
 
 
-                                                    Case 6
+                                                    Case CtrlTypeEnum.CTRL_TIPO_POT
                                                         ' Type 6 limits are stored unscaled, whereas types
                                                         ' 4, 5 and the rest store scaled values.
                                                         db.ELVENODtbTableRecordSet("LimMax") = NUM_to_STRINGA_formato(CDec(obj.PotLimMaxCustom_NOT_scaled), "R")
                                                         db.ELVENODtbTableRecordSet("LimMin") = NUM_to_STRINGA_formato(CDec(obj.PotLimMinCustom_NOT_scaled), "R")
                                                         db.ELVENODtbTableRecordSet("Led") = obj.PotSliderID
                                                         db.ELVENODtbTableRecordSet("LedSize") = Trim(Str(0))
-                                                    Case 4
+                                                    Case CtrlTypeEnum.CTRL_TIPO_LED
                                                         db.ELVENODtbTableRecordSet("LimMax") = NUM_to_STRINGA_formato(obj.LedLimMaxIng, "R")
                                                         db.ELVENODtbTableRecordSet("LimMin") = NUM_to_STRINGA_formato(obj.LedLimMinIng, "R")
                                                         db.ELVENODtbTableRecordSet("Led") = obj.LedColorID ' argomento a blocco tutti gli estremi del mapping led

@@ -109,7 +109,7 @@ Partial Module CalibrationWindowLoader
                 End If
               End If
               Select Case .tipo
-                Case 1 'label
+                Case CtrlTypeEnum.CTRL_TIPO_TESTO 'label
                   .DbMisBasePuro_set("")
                 Case Else
                   'SE IL DATABASE ASSOCIATO NON ESISTE PROVA A TROVARLO CERCANDOLO TRA QUELLI CARICATI YA
@@ -339,7 +339,7 @@ Partial Module CalibrationWindowLoader
               .VarAddressAndSize.VarSource.FullAddressProperty(DisplayState.IsTooltipShown) = addr
 
               Select Case .tipo
-                Case 11, 13
+                Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                   ' Only types 11 and 13 get a size, the larger of ControlMin and ControlAlarm.
                   ' The sizes 4 and 8 then steer the representation below.
                   .VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown) = MaxOfInt(Val(table.ELVENODtbTableRecordSet("ControlMin")), Val(table.ELVENODtbTableRecordSet("ControlAlarm")))
@@ -486,9 +486,9 @@ Partial Module CalibrationWindowLoader
               End If
 
               Select Case .tipo
-                Case 13
+                Case CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                   .RepresentationAndControlType = 512
-                Case 11
+                Case CtrlTypeEnum.CTRL_TIPO_MEM
                   ' For type 11 the controlStep bits are tested in the fixed order 64, 4, 32, 8,
                   ' 16, and the first set bit wins. A step of 68 (64+4) therefore takes the 64
                   ' branch: sizes 4 and 8 give 0, all other sizes give 512.
@@ -544,7 +544,7 @@ Partial Module CalibrationWindowLoader
               End If
 
               Select Case .tipo
-                Case 6
+                Case CtrlTypeEnum.CTRL_TIPO_POT
                   Try
                     ' A negative, fractional-overflow or non-numeric limit makes CULng throw. The
                     ' catch then leaves the limit at the control's prior value.
@@ -562,7 +562,7 @@ Partial Module CalibrationWindowLoader
                   If .PotSliderID = 0 Then
                     .PotSliderID = 7
                   End If
-                Case 4
+                Case CtrlTypeEnum.CTRL_TIPO_LED
                   .LedLimMaxIng = ParseDouble(table.ELVENODtbTableRecordSet("LimMax"))
                   .LedLimMinIng = ParseDouble(table.ELVENODtbTableRecordSet("LimMin"))
                   .LowerBound = table.ELVENODtbTableRecordSet("LowerBound")
@@ -622,7 +622,7 @@ Partial Module CalibrationWindowLoader
               End If
 
               Select Case .tipo
-                Case 5 'Gauge
+                Case CtrlTypeEnum.CTRL_TIPO_GAUGE 'Gauge
                   If hasGaugeXmlField Then
                     Dim GaugeDataInXMLencoded As String = table.ELVENODtbTableRecordSet("Gauge")
                     ' Decoding sits outside the Try, so malformed Base64 throws out of this
@@ -690,7 +690,7 @@ Partial Module CalibrationWindowLoader
               ' 130..500, the divider and major to 0..10,000,000, and the delay to 0..1. Other
               ' types hold their size to 15..300.
               Select Case .tipo
-                Case 5
+                Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                   If .LedOrGaugeOrCustomControlSize < 130 Then
                     .LedOrGaugeOrCustomControlSize = 130
                   ElseIf .LedOrGaugeOrCustomControlSize > 500 Then

@@ -229,7 +229,7 @@ errPORTA_NON_VALIDA2:
                         If vrs.CtrlAggiornabile Then
                             Select Case vrs.tipo
 
-                                Case 6
+                                Case CtrlTypeEnum.CTRL_TIPO_POT
                                     ' Only slider IDs below 7 can be driven by knobs. The search
                                     ' stops at the first one found.
                                     If vrs.PotSliderID < 7 Then
@@ -265,7 +265,7 @@ errPORTA_NON_VALIDA2:
             If vrs.CtrlAggiornabile Then
                 Select Case vrs.tipo
 
-                    Case 6
+                    Case CtrlTypeEnum.CTRL_TIPO_POT
                         UpdatePotentiometerValue(vrs)
                     Case Else
                 End Select
@@ -413,7 +413,7 @@ errPORTA_NON_VALIDA2:
 
             Select Case ctrl.tipo
 
-                Case 6
+                Case CtrlTypeEnum.CTRL_TIPO_POT
                     ConfigurePotRange(wd, ctrl)
                 Case Else
             End Select
@@ -1163,7 +1163,7 @@ errPORTA_NON_VALIDA2:
                 For Each contr In DisplayState.ControlCache(cs).Values
                     Select Case contr.tipo
 
-                        Case 6
+                        Case CtrlTypeEnum.CTRL_TIPO_POT
                             ' Slider 7 takes its value from the F4 text and is never sent to the
                             ' box.
                             If contr.PotSliderID <> 7 Then

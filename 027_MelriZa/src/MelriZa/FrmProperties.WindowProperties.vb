@@ -54,21 +54,21 @@ Partial Public Class FrmProperties
                     DisplayState.Settings.ChannelSelectionEnabled = True
                     DisplayState.Settings.CalibrationSelectionEnabled = False
                     DisplayState.Settings.SelectionCategory = "Channels"
-                Case 103
+                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
                     DisplayState.PageRecords(0).Caption = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName
                     DisplayState.PageRecords(0).Group = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.StaticTableIndex
                     DisplayState.Settings.ChannelSelectionEnabled = True
                     DisplayState.Settings.CalibrationSelectionEnabled = True
                     DisplayState.Settings.CalibrationInfo = New DisplayState.SoftwareInfo(DisplayState.FormStates(DisplayWindowManager.CurrentWindow.windowindex).Base.CalibrationDescriptorName, DisplayState.FormStates(DisplayWindowManager.CurrentWindow.windowindex).Base.CalibrationCategory)
                     DisplayState.Settings.SelectionCategory = "CalibrationValues"
-                Case 104
+                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA
                     DisplayState.PageRecords(0).Caption = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName
                     DisplayState.PageRecords(0).Group = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.StaticTableIndex
                     DisplayState.Settings.ChannelSelectionEnabled = True
                     DisplayState.Settings.CalibrationSelectionEnabled = True
                     DisplayState.Settings.CalibrationInfo = New DisplayState.SoftwareInfo(DisplayState.FormStates(DisplayWindowManager.CurrentWindow.windowindex).Base.CalibrationDescriptorName, DisplayState.FormStates(DisplayWindowManager.CurrentWindow.windowindex).Base.CalibrationCategory)
                     DisplayState.Settings.SelectionCategory = "CalibrationCurves"
-                Case 105
+                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                     DisplayState.PageRecords(0).Caption = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.FactoryName
                     DisplayState.PageRecords(0).Group = DisplayWindowManager.CurrentWindow.VarAddressAndSize.VarSource.StaticTableIndex
                     DisplayState.Settings.ChannelSelectionEnabled = True

@@ -40,7 +40,7 @@ Partial Public Class FrmProperties
         For Each oCtrlCmc In DisplayState.ControlCache(CalibrationWindowLoader.GetActiveWindowIndex()).Values
             If oCtrlCmc.CtrlAggiornabile = True And oCtrlCmc.Selected = True Then
                 Select Case oCtrlCmc.tipo
-                    Case 6
+                    Case CtrlTypeEnum.CTRL_TIPO_POT
                         If DisplayState.FormStates(oCtrlCmc.windowIndex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, oCtrlCmc.DbMisCompleto_get(), MdiController.DeviceXmlStore) Then
                             ' A control is re-placed only when its database is set and more than
                             ' one control is selected; the range or tick setup after it runs in
@@ -50,7 +50,7 @@ Partial Public Class FrmProperties
                             End If
                         End If
                         DeviceLinkModule.ConfigurePotRange(CalibrationWindowLoader.GetActiveWindowIndex(), oCtrlCmc)
-                    Case 5
+                    Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                         If DisplayState.FormStates(oCtrlCmc.windowIndex).SetCurrentDtb(MdiController.ActiveChildForm, MdiController.RemoteDeviceManager, oCtrlCmc.DbMisCompleto_get(), MdiController.DeviceXmlStore) Then
                             If DisplayState.DisplayForms(CalibrationWindowLoader.GetActiveWindowIndex()).CountSelected() > 1 Then
                                 DisplayState.DisplayForms(CalibrationWindowLoader.GetActiveWindowIndex()).PlaceControl(True, oCtrlCmc, -1, False, True, True, False)
@@ -83,7 +83,7 @@ Partial Public Class FrmProperties
                             If MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(Dbname).ElfOriented Then
                                 Select Case oCtrlCmc.tipo
 
-                                    Case 11, 13
+                                    Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                                         ' The display mode comes from the fourth grid row in the
                                         ' value column, so the general grid must have at least
                                         ' four rows.
@@ -104,7 +104,7 @@ Partial Public Class FrmProperties
                             Else
                                 Select Case oCtrlCmc.tipo
 
-                                    Case 11, 13
+                                    Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                                         Dim Modo_visualizzazione As String = GeneralGrid.Rows(3).Cells(_valueColumnIndex).Value
                                         Dim OldDesignedSize As Integer = oCtrlCmc.VarAddressAndSize.VarSource.VariableDesignedSize(DisplayState.IsTooltipShown)
                                         Dim oldCustomsize As Integer = oCtrlCmc.VarAddressAndSize.VarSource.CustomSize(DisplayState.IsTooltipShown)

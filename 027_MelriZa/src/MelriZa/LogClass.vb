@@ -1097,7 +1097,7 @@ Public Class LogClass
                             ' position. Type 3, any type not listed, and type 4 with format T add
                             ' no column.
                             Select Case VariabileConDatoProcessato.tipo
-                                Case 5, 6
+                                Case CtrlTypeEnum.CTRL_TIPO_GAUGE, CtrlTypeEnum.CTRL_TIPO_POT
                                     'Allowed formats for REAL variables are:
                                     '4 bytes REAL
                                     '8 bytes REAL
@@ -1107,7 +1107,7 @@ Public Class LogClass
                                     Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Temp_ValoriDECU(index) = VariabileConDatoProcessato.Valore_FLOAT_DaDevice
                                     Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Temp_ValoriL(index) = ValEsa("0x" & VariabileConDatoProcessato.DatoHex_Interpretato)
                                     Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Temp_ValoriS(index) = NUM_to_STRINGA_formato(VariabileConDatoProcessato.Dato_ING_Scaled, VariabileConDatoProcessato.CustomFormat)
-                                Case 2, 103
+                                Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
                                     If VariabileConDatoProcessato.RepresentationAndControlType = 512 Or VariabileConDatoProcessato.RepresentationAndControlType = 1280 Then
                                         '0 is used to flag an unsigned integer number represented in HEXADECIMAL number (case
                                         '         sensitive, with no spaces).The hexadecimal number is written in the same number of
@@ -1137,7 +1137,7 @@ Public Class LogClass
                                         Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Temp_ValoriL(index) = ValEsa("0x" & VariabileConDatoProcessato.DatoHex_Interpretato)
                                         Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Temp_ValoriS(index) = NUM_to_STRINGA_formato(VariabileConDatoProcessato.Dato_ING_Scaled, VariabileConDatoProcessato.CustomFormat)
                                     End If
-                                Case 11
+                                Case CtrlTypeEnum.CTRL_TIPO_MEM
                                     If VariabileConDatoProcessato.RepresentationAndControlType = 512 Or VariabileConDatoProcessato.RepresentationAndControlType = 1280 Then
                                         index = index + 1
                                         Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Temp_ValoriDECU(index) = VariabileConDatoProcessato.Valore_FLOAT_DaDevice
@@ -1159,7 +1159,7 @@ Public Class LogClass
                                         Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Temp_ValoriS(index) = NUM_to_STRINGA_formato(VariabileConDatoProcessato.Dato_ING_Scaled, VariabileConDatoProcessato.CustomFormat)
                                     End If
 
-                                Case 4
+                                Case CtrlTypeEnum.CTRL_TIPO_LED
                                     If VariabileConDatoProcessato.CustomFormat <> "T" Then
                                         If VariabileConDatoProcessato.LedCondition Then
                                             'if any LED condition is occurred value will be recorded as 1 in any other case

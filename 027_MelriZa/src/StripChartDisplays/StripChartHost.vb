@@ -98,7 +98,7 @@ Module StripChartHost
 
                 If canale.CtrlAggiornabile = True Then
                     Select Case canale.tipo
-                        Case 2, 11
+                        Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_MEM
                             SetDefaultParametersForChart(canale)
                             ' The key is the order field followed by the ID, each passed through
                             ' StriZeri with width 4. The string sort below orders by the first
@@ -226,7 +226,7 @@ Module StripChartHost
             For Each dev As VallaLin.CtrlWinClass In AppState.DisplayState.ControlCache(Me.WindowID).Values
                 ' A single control of another tipo, updatable or not, ends the method.
                 Select Case dev.tipo
-                    Case 2, 11
+                    Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_MEM
 
                         If dev.CtrlAggiornabile Then
                             j = CShort(j + 1)
@@ -575,7 +575,7 @@ Module StripChartHost
             For Each canale As VallaLin.CtrlWinClass In AppState.DisplayState.ControlCache(Me.WindowID).Values
                 If canale.CtrlAggiornabile Then
                     Select Case canale.tipo
-                        Case 2, 11
+                        Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_MEM
                             ' Values are matched to their series by MyKeyInCollection, the same
                             ' key passed to AddChannel.
                             Me.MyStripChartControlContainerObject.UpdateValue(canale.MyKeyInCollection, canale.CanCommunicate(App.Devices.MdiController.ServerNodes(0)), canale.Dato_ING_Scaled)
@@ -669,9 +669,9 @@ Module StripChartHost
             Dim kkk As String = ""
 
             Select Case CDvv.tipo
-                Case 2
+                Case CtrlTypeEnum.CTRL_TIPO_MIS
                     kkk = CDvv.CustomTitle
-                Case 11
+                Case CtrlTypeEnum.CTRL_TIPO_MEM
                     kkk = CDvv.CustomTitle
             End Select
 

@@ -258,7 +258,7 @@ Module MainModule
                                     For Each win As VallaLin.CtrlWinClass In DisplayState.ControlCache(j1).Values
                                         If win.CtrlAggiornabile Then
                                             Select Case win.tipo
-                                                Case 6
+                                                Case CtrlTypeEnum.CTRL_TIPO_POT
                                                     If win.CalibrazionePassaggio.CalibrationCategory = ActiveTabTracker.SendPointsRequest.Category Then
                                                         MdiController.CalibrationEditor.SetCommonPassword(win.DbMisBasePuro_get(), 1, "")
                                                         Dim potFound As Boolean
@@ -285,7 +285,7 @@ Module MainModule
 
                                     For Each win As VallaLin.CtrlWinClass In DisplayState.ControlCache(j1).Values
                                         Select Case win.tipo
-                                            Case 104, 105
+                                            Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                                 Dim arrayFound As Boolean
                                                 Dim calibrationArray As Controllo_tipo_CalibrationArray = DisplayState.DisplayForms(win.windowindex).GetCalibrationArrayControl(win.MyKeyInCollection, arrayFound)
                                                 calibrationArray.Stability = LandaVik.LorneNex.ArrayStabilitylevels.Unspecified
@@ -319,7 +319,7 @@ Module MainModule
                                     For Each win As VallaLin.CtrlWinClass In DisplayState.ControlCache(j1).Values
                                         If win.CtrlAggiornabile Then
                                             Select Case win.tipo
-                                                Case 6
+                                                Case CtrlTypeEnum.CTRL_TIPO_POT
                                                     If win.CalibrazionePassaggio.CalibrationCategory = ActiveTabTracker.SendTargetsRequest.Category Then PotentiometerCalibrationModule.ResetPasswordPotentiometer(win)
                                             End Select
                                         End If
@@ -334,7 +334,7 @@ Module MainModule
                                     End If
                                     For Each win As VallaLin.CtrlWinClass In DisplayState.ControlCache(j1).Values
                                         Select Case win.tipo
-                                            Case 104, 105
+                                            Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                                 Dim arrayFound As Boolean
                                                 Dim calibrationArray As Controllo_tipo_CalibrationArray = DisplayState.DisplayForms(win.windowindex).GetCalibrationArrayControl(win.MyKeyInCollection, arrayFound)
                                                 calibrationArray.Stability = LandaVik.LorneNex.ArrayStabilitylevels.Unspecified

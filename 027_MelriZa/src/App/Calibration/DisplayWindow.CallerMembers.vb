@@ -40,9 +40,9 @@ Partial Friend Class DisplayWindow
     ''' <summary>A control placed on the window shows its current content at once.</summary>
     Private Sub DisegnaCurveCtl(ByVal ctrl As CtrlWinClass)
         Select Case ctrl.tipo
-            Case 104, 105
+            Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                 RefreshCalibrationArray(ctrl, False)
-            Case 6
+            Case CtrlTypeEnum.CTRL_TIPO_POT
                 RefreshPotentiometer(ctrl)
         End Select
     End Sub

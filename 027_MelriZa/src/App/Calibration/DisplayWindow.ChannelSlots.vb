@@ -301,7 +301,7 @@ Partial Friend Class DisplayWindow
                             ' a window that shows graphs only and gets no log icons.
                             For Each CWCdevice As CtrlWinClass In DisplayState.ControlCache(WindowIndex).Values
                                 Select Case CWCdevice.tipo
-                                    Case 104, 105
+                                    Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                         soloGrafici = True
                                         mostraLog = False
                                     Case Else
@@ -342,7 +342,7 @@ Partial Friend Class DisplayWindow
                             ' As above, only the first control in the cache is examined.
                             For Each CWCdevice As CtrlWinClass In DisplayState.ControlCache(WindowIndex).Values
                                 Select Case CWCdevice.tipo
-                                    Case 104, 105
+                                    Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                         mostraLog = False
                                     Case Else
                                         mostraLog = True

@@ -340,7 +340,7 @@ Partial Friend Class DisplayWindow
         ' Only tipo 6 controls take part, and Tab on any other type does nothing.
         Select Case V_CtrlWinClass.tipo
 
-            Case 6
+            Case CtrlTypeEnum.CTRL_TIPO_POT
 
 
                 Dim NextBase1 As CtrlWinClass = Nothing

@@ -30,7 +30,7 @@ Partial Class DisplayWindow
             ' Among updatable controls, only potentiometers (type 6) contribute a passage.
             If ctrl.CtrlAggiornabile = True Then
                 Select Case ctrl.tipo
-                    Case 6 '-------- potenziometro
+                    Case CtrlTypeEnum.CTRL_TIPO_POT '-------- potenziometro
                         If CStr(ctrl.CalibrazionePassaggio.ECTObjectGUID).Trim() <> "" Then
                             retList.Add(ctrl.CalibrazionePassaggio)
                         End If
@@ -47,7 +47,7 @@ Partial Class DisplayWindow
         ' Crea Controllo
         Select Case ctrlKey.tipo 'i controlli vengono creati "semilavorati" e verranno compilati in seconda battuta
             ' Unlike the other types, measure controls get no Left or Top here.
-            Case 1, 2, 11, 103 'measure text box
+            Case CtrlTypeEnum.CTRL_TIPO_TESTO, CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE 'measure text box
                 Dim UnionCntrl As New Controllo_tipo_misura(ctrlKey.MyKeyInCollection, DisplayState.FormStates(Me.WindowIndex).BackGroungControls_Ratio)
                 With UnionCntrl
                     .TabStop = False
@@ -66,7 +66,7 @@ Partial Class DisplayWindow
                     Me.ControlsByKey.Add(UnionCntrl, ctrlKey.MyKeyInCollection, Nothing, Nothing)
                     Me.ContentPanel.Controls.Add(UnionCntrl)
                 End With
-            Case 4 'led
+            Case CtrlTypeEnum.CTRL_TIPO_LED 'led
                 Dim UnionCntrl As New Controllo_tipo_led(ctrlKey.MyKeyInCollection, DisplayState.FormStates(Me.WindowIndex).BackGroungControls_Ratio)
                 With UnionCntrl
                     .coloreled_interno = -1
@@ -87,7 +87,7 @@ Partial Class DisplayWindow
                     Me.ControlsByKey.Add(UnionCntrl, ctrlKey.MyKeyInCollection, Nothing, Nothing)
                     Me.ContentPanel.Controls.Add(UnionCntrl)
                 End With
-            Case 13  ' GEST. MemoryDump
+            Case CtrlTypeEnum.CTRL_TIPO_MEMDUMP  ' GEST. MemoryDump
                 Dim UnionCntrl As New Controllo_tipo_memorydump(ctrlKey.MyKeyInCollection, DisplayState.FormStates(Me.WindowIndex).BackGroungControls_Ratio)
                 With UnionCntrl
                     .TabStop = False
@@ -108,7 +108,7 @@ Partial Class DisplayWindow
                     Me.ControlsByKey.Add(UnionCntrl, ctrlKey.MyKeyInCollection, Nothing, Nothing)
                     Me.ContentPanel.Controls.Add(UnionCntrl)
                 End With
-            Case 6  ' potenziometro
+            Case CtrlTypeEnum.CTRL_TIPO_POT  ' potenziometro
                 ' This is set on the description before the control exists.
                 ctrlKey.LastF4ValorePotComeStringa_ING = "NONE" ' valore inizialmente non definito
 
@@ -161,7 +161,7 @@ Partial Class DisplayWindow
                     End If
 
                 End With
-            Case 5  ' GEST. linear or circular gauge
+            Case CtrlTypeEnum.CTRL_TIPO_GAUGE  ' GEST. linear or circular gauge
                 If ctrlKey.GaugeType = CtrlWinClass.GaugeTypeEnum.LinearGauge Then
                     Dim UnionCntrl As New Controllo_tipo_LinearGauge(ctrlKey.MyKeyInCollection, DisplayState.FormStates(Me.WindowIndex).BackGroungControls_Ratio)
                     With UnionCntrl
@@ -208,7 +208,7 @@ Partial Class DisplayWindow
             Case 8 'ellissie
             Case 9 'bottone
             Case 12 ' GEST.  VxD Table
-            Case 104, 105 ' 25-11-2023   GEST.  Custom Control Bar Graph
+            Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA ' 25-11-2023   GEST.  Custom Control Bar Graph
                 ' The array is built from the window index, and its key is assigned afterwards.
                 ' Docking to the top overrides the Left and Top of 0.
                 Dim UnionCtrl As New Controllo_tipo_CalibrationArray(Me.WindowIndex, DisplayState.FormStates(Me.WindowIndex).BackGroungControls_Ratio)
@@ -547,7 +547,7 @@ Partial Class DisplayWindow
         ' Only types 2, 11 and 103 without a bit sequence can be edited inline. Type 1 is built as
         ' a measure control too, but it never gets an inline editor.
         Select Case Ctrl.tipo
-            Case 2, 11, 103  'caso del measure
+            Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE  'caso del measure
                 If Ctrl.BitSequence = "" Then
                     Return True
                 End If

@@ -576,7 +576,7 @@ Partial Friend Class DisplayWindow
 
         ' Every tipo except 1 goes through ConfigureNonBitControl; tipo 1 needs nothing more here.
         Select Case ctrlWin.tipo
-            Case 1 ' TIPO_BIT
+            Case CtrlTypeEnum.CTRL_TIPO_TESTO ' TIPO_BIT
             Case Else
                 ConfigureNonBitControl(ctrlWin)
         End Select

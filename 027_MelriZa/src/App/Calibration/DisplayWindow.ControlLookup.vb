@@ -526,7 +526,7 @@ Namespace App.Calibration
 
                         Dim Caption As String = ""
                         Select Case GtA.tipo
-                            Case 4
+                            Case CtrlTypeEnum.CTRL_TIPO_LED
                                 Caption = GtA.CustomDescription
                             Case Else
                                 Caption = BuildLabelText(GtA, GtA.CustomTitle)
@@ -596,20 +596,20 @@ Namespace App.Calibration
                     Call EnsureControlFont(MyCtl)
 
                     Select Case MyCtl.tipo
-                        Case 2, 11, 103
+                        Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
                             Call LayoutControlParts(MyCtl, Modalita, 0, 0, MaxControlSize, hdbautoscroll, wlsautoscroll)
                         Case 1, 123
                             Call LayoutTitleOnly(MyCtl, 0, 0, MaxControlSize)
                         ' Types 124 and 125 get no layout, but still get colors and the
                         ' calibration array refresh.
                         Case 124, 125
-                        Case 13
+                        Case CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                             Call ConfigureMemoryDump(MyCtl, ForceLettura, 0, MaxControlSize)
-                        Case 5
+                        Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                             Call ConfigureGauge(MyCtl, 0, MaxControlSize)
-                        Case 6
+                        Case CtrlTypeEnum.CTRL_TIPO_POT
                             Call ConfigurePotentiometer(MyCtl, Modalita, DumpTipoRefresh)
-                        Case 4
+                        Case CtrlTypeEnum.CTRL_TIPO_LED
                             Call ConfigureLed(MyCtl, 0, MaxControlSize, hdbautoscroll)
                     End Select
                     Call ApplyColors(MyCtl)

@@ -160,9 +160,9 @@ Partial Friend Class DisplayWindow
                         Select Case b.tipo
                             ' Memory controls are loaded from the row but never compared, so they
                             ' stay at 0.
-                            Case 11, 13
+                            Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                                 ' lunghezza su memoria non controllabile per il write
-                            Case 6
+                            Case CtrlTypeEnum.CTRL_TIPO_POT
                                 ' titolo,range e textauxiliary non verificato per il write... comunque non cambia il layout
                                 If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented Then
                                     b.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown) = b.DtbNByte
@@ -241,7 +241,7 @@ Partial Friend Class DisplayWindow
 
 
                         Select Case b.tipo
-                            Case 11, 13
+                            Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                             Case Else
                                 If App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented Then
                                     b.VarAddressAndSize.VarSource.CustomSize(AppState.DisplayState.IsTooltipShown) = b.DtbNByte
@@ -282,7 +282,7 @@ Partial Friend Class DisplayWindow
                     mycontrol.MyAuxiliaryTextFont(b.ControlFont)
                 End If
 
-            Case 13
+            Case CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                 myControl3 = Me.GetMemoryDumpControl(b.MyKeyInCollection, Controllo_trovato)
                 If Controllo_trovato Then
                     If Not (Me.GetChildKind() = ControlConfiguration.CalibrationWindowLoader.WindowResult.Standalone) Then
@@ -293,7 +293,7 @@ Partial Friend Class DisplayWindow
 
                     myControl3.MyTitleFont(b.ControlFont)
                 End If
-            Case 6
+            Case CtrlTypeEnum.CTRL_TIPO_POT
                 myControl2 = Me.GetPotentiometerControl(b.MyKeyInCollection, Controllo_trovato)
                 If Controllo_trovato Then
                     If Not (Me.GetChildKind() = ControlConfiguration.CalibrationWindowLoader.WindowResult.Standalone) Then
@@ -306,7 +306,7 @@ Partial Friend Class DisplayWindow
                     myControl2.MyValueFont(b.ControlFont)
                     myControl2.SetSideGridFont(b.ControlFont)
                 End If
-            Case 4
+            Case CtrlTypeEnum.CTRL_TIPO_LED
                 myControl4 = Me.GetLedc(b.MyKeyInCollection, Controllo_trovato)
                 If Controllo_trovato Then
                     If Not (Me.GetChildKind() = ControlConfiguration.CalibrationWindowLoader.WindowResult.Standalone) Then
@@ -346,7 +346,7 @@ Partial Friend Class DisplayWindow
             Exit Sub
         End If
         Select Case b.tipo
-            Case 11, 13
+            Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                 classe_specifica = ((App.Devices.MdiController.ServerNodes(0).ECTCommObj.DevIDVAR(b.DbMisBasePuro_get).ElfOriented = False) Or (b.VarAddressAndSize.VarSource.Type = LandaVik.LorneNex.AddressType.ECTAddressTable))
                 ' With And binding tighter than Or, an offline layout always recalculates. Online,
                 ' it recalculates only when the address is not OK and the source is readable.

@@ -433,9 +433,9 @@ Namespace App.Calibration
                         ctrl.LarghezzaTestoV = 0
 
                         Select Case ctrl.tipo
-                            Case 6
+                            Case CtrlTypeEnum.CTRL_TIPO_POT
                                 DeviceLink.DeviceLinkModule.ConfigurePotRange(WindowIndex, ctrl)
-                            Case 5
+                            Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                                 BitSequenceConversion.BitSequenceHelper.ComputeGaugeTicks(WindowIndex, ctrl)
                         End Select
 
@@ -443,7 +443,7 @@ Namespace App.Calibration
                         PlaceControl(True, ctrl, -1, esitoPosiziona, True, True, False)
 
                         Select Case ctrl.tipo
-                            Case 11, 13
+                            Case CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                                 UpdateAddressTitle(ctrl, False, f7wrwer)
                         End Select
                         PushRedoState(ctrl)

@@ -230,7 +230,7 @@ Partial Friend Class DisplayWindow
                     If NewControlloWinClass.CtrlAggiornabile Then
                         Select Case NewControlloWinClass.tipo
 
-                            Case 6
+                            Case CtrlTypeEnum.CTRL_TIPO_POT
 
                                 PotentiometerCalibrationModule.RefreshCalibrationWindow(False,
                                 NewControlloWinClass,
@@ -250,11 +250,11 @@ Partial Friend Class DisplayWindow
 
                                     End If
                                 End If
-                            Case 5
+                            Case CtrlTypeEnum.CTRL_TIPO_GAUGE
 
                                 BitSequenceHelper.ComputeGaugeTicks(NewControlloWinClass.windowindex, NewControlloWinClass)
 
-                            Case 2
+                            Case CtrlTypeEnum.CTRL_TIPO_MIS
 
                                 If NewControlloWinClass.CommandEnabled Then
                                     NewControlloWinClass.CommandSizeIsDefined = False
@@ -632,7 +632,7 @@ Partial Friend Class DisplayWindow
             ctrl_width = TempControl.Width * MdiController.DefaultPageRows
             Select Case miocontrollo.tipo
 
-                Case 5
+                Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                     Dim pm_temp As Integer
                     ' For tipo 5 and 4, only selected controls of the same tipo take the reference
                     ' size, and other tipi are left alone. Undo and redo are pushed even when the
@@ -642,7 +642,7 @@ Partial Friend Class DisplayWindow
 
                         If miocontrollo1.Selected Then
                             Select Case miocontrollo1.tipo
-                                Case 5
+                                Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                                     PushUndoState(miocontrollo1)
                                     If miocontrollo1.LedOrGaugeOrCustomControlSize <> pm_temp Then
                                         miocontrollo1.LedOrGaugeOrCustomControlSize = pm_temp
@@ -664,14 +664,14 @@ Partial Friend Class DisplayWindow
                         End If
                     Next
 
-                Case 4
+                Case CtrlTypeEnum.CTRL_TIPO_LED
                     Dim pm_temp As Integer
                     pm_temp = miocontrollo.LedOrGaugeOrCustomControlSize
                     For Each miocontrollo1 In DisplayState.ControlCache(WindowIndex).Values
 
                         If miocontrollo1.Selected Then
                             Select Case miocontrollo1.tipo
-                                Case 4
+                                Case CtrlTypeEnum.CTRL_TIPO_LED
                                     PushUndoState(miocontrollo1)
                                     If miocontrollo1.LedOrGaugeOrCustomControlSize <> pm_temp Then
                                         miocontrollo1.LedOrGaugeOrCustomControlSize = pm_temp
@@ -709,7 +709,7 @@ Partial Friend Class DisplayWindow
                     For Each miocontrollo1 In DisplayState.ControlCache(WindowIndex).Values
                         If miocontrollo1.Selected Then
                             Select Case miocontrollo1.tipo
-                                Case 2, 11, 13
+                                Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_MEM, CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                                     If miocontrollo1.LarghezzaTesto1 > Max_Larghezza_testo_1 Then
                                         Max_Larghezza_testo_1 = miocontrollo1.LarghezzaTesto1
                                     End If
@@ -725,7 +725,7 @@ Partial Friend Class DisplayWindow
                     For Each miocontrollo1 In DisplayState.ControlCache(WindowIndex).Values
                         If miocontrollo1.Selected Then
                             Select Case miocontrollo1.tipo
-                                Case 2, 11
+                                Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_MEM
                                     PushUndoState(miocontrollo1)
                                     miocontrollo1.ControlFont = Oldfont
 

@@ -438,7 +438,7 @@ Namespace App.Calibration
                         Me.PlaceControl(False, wincfg, -1, False, True, True, False)
                         AppState.DisplayState.FormStates(Me.WindowIndex).Redraw_control_from_variable_DbDeviceDiverso_Azzeramento()
                         Select Case wincfg.tipo
-                            Case 6
+                            Case CtrlTypeEnum.CTRL_TIPO_POT
                                 DeviceLink.DeviceLinkModule.ApplyPotScaling(Me.WindowIndex, wincfg)
 
                                 Me.InitChartControl(wincfg, True)
@@ -520,7 +520,7 @@ Namespace App.Calibration
                         AppState.DisplayState.FormStates(Me.WindowIndex).Redraw_control_from_variable_DbDeviceDiverso_Azzeramento()
 
                         Select Case wincfg.tipo
-                            Case 6
+                            Case CtrlTypeEnum.CTRL_TIPO_POT
                                 DeviceLink.DeviceLinkModule.ApplyPotScaling(Me.WindowIndex, wincfg)
 
                                 Me.InitChartControl(wincfg, True)

@@ -295,7 +295,7 @@ Partial Friend Class DisplayWindow
             STRING_TO_DECIMAL(val_DEC, val_trim)
 
             Select Case dtbctrl.tipo
-                Case 2  'analogico\analogica
+                Case CtrlTypeEnum.CTRL_TIPO_MIS  'analogico\analogica
 
                     ' A value outside the limits by less than one step is clamped to the limit
                     ' instead of being rejected, which covers rounding in the typed decimals.
@@ -547,7 +547,7 @@ Partial Friend Class DisplayWindow
         End If
 
         Select Case dtbctrl.tipo
-            Case 2  'analogico\analogica
+            Case CtrlTypeEnum.CTRL_TIPO_MIS  'analogico\analogica
                 If dtbctrl.DtbELFVarType = 3 Then
                     If (EvneZa.IsSigned(dtbctrl.DtbRepresentationAndControlType) Or dtbctrl.DtbRepresentationAndControlType = 0) And
                         (EvneZa.IsSigned(dtbctrl.RepresentationAndControlType) Or dtbctrl.RepresentationAndControlType = 0) Then

@@ -50,9 +50,9 @@ Namespace App.Calibration
                         ' Only command controls (11) and memory dumps (13) depend on user rights.
                         ' Every other type is always authorized.
                         Select Case CTRL_WIN.tipo
-                            Case 11
+                            Case CtrlTypeEnum.CTRL_TIPO_MEM
                                 CTRL_WIN.Autorizzato = hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanSendMail
-                            Case 13
+                            Case CtrlTypeEnum.CTRL_TIPO_MEMDUMP
                                 CTRL_WIN.Autorizzato = hMt90rerO9e4DGddxWvK.ManageAuthorizations.CanExportData
                             Case Else
                                 CTRL_WIN.Autorizzato = True
@@ -70,7 +70,7 @@ Namespace App.Calibration
                         Dim dato_ing_prov As Double
                         Select Case CTRL_WIN.tipo
 
-                            Case 6
+                            Case CtrlTypeEnum.CTRL_TIPO_POT
 
                                 Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
                                 ' This is computed for every potentiometer but only read on the
@@ -177,12 +177,12 @@ fine_scrittura_potenziometro_f4:
                         If CTRL_WIN.CanCommunicate(App.Devices.MdiController.ServerNodes(0)) And CTRL_WIN.Autorizzato Then
                             comunicazione_in_errore = False
                             Select Case CTRL_WIN.tipo
-                                Case 2, 103
+                                Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
                                     risp = FormatValue(CTRL_WIN)
-                                Case 11
+                                Case CtrlTypeEnum.CTRL_TIPO_MEM
                                     risp = FormatValueWithFallback(CTRL_WIN)
 
-                                Case 6
+                                Case CtrlTypeEnum.CTRL_TIPO_POT
                                     Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
 
                                     Dim limite_minimo_da_usare_potenziometro As Double
@@ -263,7 +263,7 @@ fine_scrittura_potenziometro_f4:
                                         End If
                                     End If
 
-                                Case 5
+                                Case CtrlTypeEnum.CTRL_TIPO_GAUGE
 
                                     If CTRL_WIN.DtbELFVarType = 3 Then
                                         dato_ing_prov = CTRL_WIN.Valore_FLOAT_DaDevice
@@ -278,7 +278,7 @@ fine_scrittura_potenziometro_f4:
                                     CTRL_WIN.Dato_ING_Scaled = dato_ing_prov
                                     risp = NUM_to_STRINGA_formato(CTRL_WIN.Dato_ING_Scaled, CTRL_WIN.CustomFormat)
 
-                                Case 4
+                                Case CtrlTypeEnum.CTRL_TIPO_LED
 
                                     If CTRL_WIN.DtbELFVarType = 3 Then
                                         dato_ing_prov = CTRL_WIN.Valore_FLOAT_DaDevice
@@ -317,7 +317,7 @@ fine_scrittura_potenziometro_f4:
                         'aggiornamento delle variabili numeriche (potenziometri inclusi: spin, analogici, bitmap, sliders graph Indicator)
                         If AppState.DisplayState.FormStates(WindowIndex).Sottomodalita_comunicazione = DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_DISPLAY Or AppState.DisplayState.FormStates(WindowIndex).Sottomodalita_comunicazione = DisplayFormStateClass.DISPLAYFORMMODE.MODALITA_COMUNICAZIONE_CALIBRAZIONE Then
                             Select Case CTRL_WIN.tipo
-                                Case 6
+                                Case CtrlTypeEnum.CTRL_TIPO_POT
                                     If test_power_output_vero_per_pot Or CustomPotSpedDefaultSeDisabAR = 1 Then
                                         Dim val_potenziometro_convertito_da_unsigned_a_signed_per_pot As Double = val_da_visualizzare_per_pot
                                         Dim NBytesVarPot As Integer = App.Devices.MdiController.ServerNodes(0).ECTCommObj.NumeroByteFiltratoPerVarPotenziometro(CTRL_WIN, IS_ELF_VAR)
@@ -410,7 +410,7 @@ fine_scrittura_potenziometro_f4:
                                     End If
                                     '------------------------------------------------------------------------------------------------------
 
-                                Case 11
+                                Case CtrlTypeEnum.CTRL_TIPO_MEM
                                     Dim trovato_bitmap As Boolean
                                     Dim TEXT_CONTROL_WIN_MIS3 As Controllo_tipo_misura = GetMeasureControl(CTRL_WIN.MyKeyInCollection, trovato_bitmap)
                                     SetMeasureText(TEXT_CONTROL_WIN_MIS3, PassThrough(risp))
@@ -424,7 +424,7 @@ fine_scrittura_potenziometro_f4:
                                     End If
                                     UpdateCommandVisibility(CTRL_WIN)
 
-                                Case 5
+                                Case CtrlTypeEnum.CTRL_TIPO_GAUGE
 
                                     Dim trovato_indicatore As Boolean
                                     Dim temp_indicator_gauge_newvalue_str As Control = GetPlainControl(CTRL_WIN.MyKeyInCollection, trovato_indicatore)
@@ -444,7 +444,7 @@ fine_scrittura_potenziometro_f4:
                                         Aggiorna_contenuto_features_var(CTRL_WIN)
                                     End If
 
-                                Case 2
+                                Case CtrlTypeEnum.CTRL_TIPO_MIS
 
                                     Dim trovato_spin As Boolean
                                     Dim TextCtrlWinSpin As Controllo_tipo_misura = GetMeasureControl(CTRL_WIN.MyKeyInCollection, trovato_spin)
@@ -452,7 +452,7 @@ fine_scrittura_potenziometro_f4:
                                     CTRL_WIN.LastAssignedSwitchStatus = EvaluateControlState(CTRL_WIN, risp, comunicazione_in_errore)
                                     UpdateCommandVisibility(CTRL_WIN)
 
-                                Case 103
+                                Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
 
                                     Dim trovato_spin_avanzato As Boolean
                                     Dim TextCtrlWinSpinAvanzato As Controllo_tipo_misura = GetMeasureControl(CTRL_WIN.MyKeyInCollection, trovato_spin_avanzato)
@@ -460,7 +460,7 @@ fine_scrittura_potenziometro_f4:
                                     CTRL_WIN.LastAssignedSwitchStatus = EvaluateControlState(CTRL_WIN, risp, comunicazione_in_errore)
                                     UpdateCommandVisibility(CTRL_WIN)
 
-                                Case 4
+                                Case CtrlTypeEnum.CTRL_TIPO_LED
 
                                     If comunicazione_in_errore Then
                                         SetLedState(CTRL_WIN, False, False)
@@ -582,7 +582,7 @@ fine_scrittura_potenziometro_f4:
                                         End If
                                     End If
 
-                                Case 13
+                                Case CtrlTypeEnum.CTRL_TIPO_MEMDUMP
 
                                     ' Unauthorized or offline dumps show "#", but the dump is
                                     ' refreshed in every case.

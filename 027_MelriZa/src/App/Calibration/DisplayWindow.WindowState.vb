@@ -42,7 +42,7 @@ Namespace App.Calibration
                         If DisplayState.FormStates(WindowIndex).QuantitaOggettiFinestra > 0 Then
                             For Each myctrlwc As CtrlWinClass In DisplayState.ControlCache(WindowIndex).Values
                                 Select Case myctrlwc.tipo
-                                    Case 104, 105
+                                    Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                                         local_controlli_disegnabili = True
                                 End Select
                                 ' Exit For is unconditional, so only the first control in the

@@ -397,7 +397,7 @@ Partial Friend Class DisplayWindow
                 For Each accessorio As VallaLin.CtrlWinClass In AppState.DisplayState.ControlCache(WindowIndex).Values
                     Select Case accessorio.tipo
 
-                        Case 104, 105
+                        Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA
                             ' ControlsByKey is a Collection, so index 1 is its first item; this
                             ' runs once for every type 104 or 105 control found, and only in
                             ' calibration submode.
@@ -455,11 +455,11 @@ Partial Friend Class DisplayWindow
                 Select Case MyControllo.tipo
                     ' Only types 2, 103 and 11 reformat the text; for any other type the editor
                     ' keeps its previous text, and that text is what gets queued below.
-                    Case 2, 103
+                    Case CtrlTypeEnum.CTRL_TIPO_MIS, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE
                         Dim mytext As String = FormatValue(MyControllo)
                         tempData.Text = mytext
                         tempData.SelectionStart = tempData.TextLength
-                    Case 11
+                    Case CtrlTypeEnum.CTRL_TIPO_MEM
                         Dim mytext As String = FormatValueWithFallback(MyControllo)
                         tempData.Text = mytext
                         tempData.SelectionStart = tempData.TextLength
