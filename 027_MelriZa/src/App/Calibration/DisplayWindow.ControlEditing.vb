@@ -402,10 +402,10 @@ Partial Class DisplayWindow
             If Ctrl.BitSequence = "" Then
                 Dim sDissembledValue As String
                 If Ctrl.CommandValue_ON <> "" And Ctrl.CommandValue_OFF <> "" Then
-                    If Ctrl.LastAssignedSwitchStatus = 1 Then
+                    If Ctrl.LastAssignedSwitchStatus = BitOperation.VOCE_ON Then
                         sDissembledValue = Ctrl.CommandValue_OFF
                         QueueWrite(Ctrl, sDissembledValue)
-                    ElseIf Ctrl.LastAssignedSwitchStatus = 0 Then
+                    ElseIf Ctrl.LastAssignedSwitchStatus = BitOperation.VOCE_OFF Then
                         sDissembledValue = Ctrl.CommandValue_ON
                         QueueWrite(Ctrl, sDissembledValue)
                     Else 'e' un bottone
@@ -416,9 +416,9 @@ Partial Class DisplayWindow
                 End If
             Else
                 Dim bitValues As String = Ctrl.BitSequence
-                If Ctrl.LastAssignedSwitchStatus = 1 Then
+                If Ctrl.LastAssignedSwitchStatus = BitOperation.VOCE_ON Then
                     WriteBitFlags(Ctrl, bitValues, BitOperation.ClearBits)
-                ElseIf Ctrl.LastAssignedSwitchStatus = 0 Then
+                ElseIf Ctrl.LastAssignedSwitchStatus = BitOperation.VOCE_OFF Then
                     WriteBitFlags(Ctrl, bitValues, BitOperation.SetBits)
                 End If
             End If
