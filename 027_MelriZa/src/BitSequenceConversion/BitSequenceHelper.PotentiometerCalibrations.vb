@@ -519,7 +519,7 @@ Partial Module BitSequenceHelper
                 ComputeGaugeTicks(FinestraIndex, CtrlKey_tipo_Potenziometro_Pulsante)
 
             ' Types 3 and all others are neither resolved nor counted.
-            Case 3
+            Case CtrlTypeEnum.FIXED_TEXT
 
             Case Else
 

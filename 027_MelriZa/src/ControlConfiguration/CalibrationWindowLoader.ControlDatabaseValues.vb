@@ -241,7 +241,7 @@ fine:
                                                 autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomAuxiliaryText, c.DtbAuxiliaryText)
                                             Case CtrlTypeEnum.CTRL_TIPO_GAUGE
                                                 autorizzariscrizionedefaultfile = autorizzariscrizionedefaultfile Or SetStringIfChanged(c.CustomAuxiliaryText, c.DtbAuxiliaryText)
-                                            Case 3
+                                            Case CtrlTypeEnum.FIXED_TEXT
 
                                             Case CtrlTypeEnum.CTRL_TIPO_LED
 

@@ -1175,7 +1175,7 @@ Public Class LogClass
                                             Me.LoggerSessione.SessionParts(Me.LoggerSessione.Sessione_ParteCorrente).Temp_ValoriS(index) = "0"
                                         End If
                                     End If
-                                Case 3
+                                Case CtrlTypeEnum.FIXED_TEXT
                             End Select
 
                         End If

@@ -202,12 +202,12 @@ Partial Class DisplayWindow
                 End If
             ' These types get no runtime control, so nothing is added to ControlsByKey or the
             ' panel for them. Types not listed in this Select are skipped the same way.
-            Case 10 'sxframe 
-            Case 3 'scritta fissa
-            Case 7 'rettangolo
-            Case 8 'ellissie
-            Case 9 'bottone
-            Case 12 ' GEST.  VxD Table
+            Case CtrlTypeEnum.FRAME 'sxframe 
+            Case CtrlTypeEnum.FIXED_TEXT 'scritta fissa
+            Case CtrlTypeEnum.RECTANGLE 'rettangolo
+            Case CtrlTypeEnum.ELLIPSE 'ellissie
+            Case CtrlTypeEnum.CTRL_PUSHBUTTON 'bottone
+            Case CtrlTypeEnum.VXD_TABLE ' GEST.  VxD Table
             Case CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_CURVA, CtrlTypeEnum.CTRL_TIPO_CALIBRAZIONE_MAPPA ' 25-11-2023   GEST.  Custom Control Bar Graph
                 ' The array is built from the window index, and its key is assigned afterwards.
                 ' Docking to the top overrides the Left and Top of 0.

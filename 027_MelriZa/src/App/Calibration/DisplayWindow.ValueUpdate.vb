@@ -300,7 +300,7 @@ fine_scrittura_potenziometro_f4:
                                         risp = NUM_to_STRINGA_formato(CTRL_WIN.Dato_ING_Scaled, CTRL_WIN.CustomFormat)
                                     End If
 
-                                Case 3
+                                Case CtrlTypeEnum.FIXED_TEXT
 
                                 Case Else
                                     'caso comunque non gestito, non faccio niente.
