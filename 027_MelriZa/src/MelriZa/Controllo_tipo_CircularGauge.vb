@@ -593,8 +593,7 @@ Partial Public Class Controllo_tipo_CircularGauge
 
         Dim step_actual_value = Me.DeltaAnalog
         If shift Then
-            Dim delta_actual = (Me.MyCircularGauge.CircularScales.Item(0).MaxValue - Me.MyCircularGauge.CircularScales.Item(0).MinValue) * Me.Divider / 100.0
-            step_actual_value = delta_actual
+            step_actual_value = (Me.MyCircularGauge.CircularScales.Item(0).MaxValue - Me.MyCircularGauge.CircularScales.Item(0).MinValue) * Me.Divider / 100.0
             If step_actual_value < Me.DeltaAnalog Then step_actual_value = Me.DeltaAnalog
         End If
         Me.MyCircularGauge.CircularScales.Item(0).Pointers.Item("MyChangePointer").Value += step_actual_value / Divider
@@ -612,8 +611,7 @@ Partial Public Class Controllo_tipo_CircularGauge
     Public Sub Decrementa(ByVal shift As Boolean)
         Dim step_actual_value = Me.DeltaAnalog
         If shift Then
-            Dim delta_actual = (Me.MyCircularGauge.CircularScales.Item(0).MaxValue - Me.MyCircularGauge.CircularScales.Item(0).MinValue) * Me.Divider / 100.0
-            step_actual_value = delta_actual
+            step_actual_value = (Me.MyCircularGauge.CircularScales.Item(0).MaxValue - Me.MyCircularGauge.CircularScales.Item(0).MinValue) * Me.Divider / 100.0
             If step_actual_value < Me.DeltaAnalog Then step_actual_value = Me.DeltaAnalog
         End If
         Me.MyCircularGauge.CircularScales.Item(0).Pointers.Item("MyChangePointer").Value -= step_actual_value / Divider
