@@ -15,8 +15,7 @@ namespace App.Calibration
         {
             foreach (CtrlWinClass ctrl in AppState.DisplayState.ControlCache[WindowIndex].Values)
             {
-                var ctrlType = ctrl.tipo;
-                switch (ctrlType)
+                switch (ctrl.tipo)
                 {
                     case WinTypeCheckBox:
                     case WinTypeRadioButton:
