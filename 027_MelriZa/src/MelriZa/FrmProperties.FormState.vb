@@ -10,7 +10,7 @@ Partial Public Class FrmProperties
     ''' Applies the scaled font, the title and the localized button captions. The title is set
     ''' before the buttons are relabelled.
     ''' </summary>
-    Private Sub TrovaFormat(ByVal benn As Object, ByVal e As System.EventArgs)
+    Private Sub TrovaFormat(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim FontSize As Single
         Dim t2 As Type, Ctl As Control
         Dim allcontrols As ControlsCollection
@@ -446,7 +446,7 @@ Partial Public Class FrmProperties
         Return True
     End Function
 
-    Private Sub HandleStatusChanged(ByVal benn As Object, ByVal e As System.EventArgs)
+    Private Sub HandleStatusChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Hides the display only while the form is suspended and it is resizing, in right-to-left
         ' mode or has no active tabs. The title is refreshed in every case.
         If AppState.DisplayState.IsFormSuspended = True And (AppState.DisplayState.IsResizing = True Or AppState.DisplayState.IsRightToLeft = True Or CalibrationOptions.ActiveTabTracker.GetCount() = 0) Then
