@@ -429,9 +429,9 @@ Namespace App.Calibration
         Private Sub UpdateControlTooltip(ByVal ctrl As CtrlWinClass)
             Dim text As String = ctrl.CustomDescription
             Dim reason As BRISATIXCommunicationModule.DisplayErrorReason = ctrl.NoCommunicationDictionaryID(DisplayState.IsTooltipShown, BitSequenceHelper.IsCommandPending, MdiController.ServerNodes(0), DisplayState.FormStates(WindowIndex).Base.Parola_Ok)
-            ' A reason above zero appends the matching CommandParameters text after a blank line.
+            ' A reason above zero appends the matching DisplayErrorReasonText after a blank line.
             If reason > 0 Then
-                text = text & Environment.NewLine & Environment.NewLine & MdiController.CommandParameters(reason)
+                text = text & Environment.NewLine & Environment.NewLine & MdiController.DisplayErrorReasonText(reason)
             End If
             ' The tooltip is written only when its text changes.
             If text <> GetTooltipText(ctrl) Then

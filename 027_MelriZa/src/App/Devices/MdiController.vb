@@ -137,7 +137,7 @@ Module MdiController
     End Sub
 
     ''' <summary>The text shown under a control for a communication error (DisplayErrorReason).</summary>
-    Public Function CommandParameters(ByVal reason As Integer) As String
+    Public Function DisplayErrorReasonText(ByVal reason As Integer) As String
         Return GetLocalizedText("frmWinEditor", "DISPLAYERRORREASON_" & reason.ToString())
     End Function
 
