@@ -23,7 +23,7 @@ Partial Module CalibrationWindowLoader
             ' And evaluates both sides, so CountLogDisplays runs even when IsVisible is False. The
             ' prompt appears only while the log is active and no display of that kind is open.
             ' Answering Yes toggles that log.
-            If IsVisible And DisplayLogging.LogManager.CountLogDisplays(0) = 0 Then
+            If IsVisible And DisplayLogging.LogManager.CountLogDisplays(LogModeEnum.GENERAL) = 0 Then
                 If Dialogs.CommonHelpers.ShowDataSetMessageBox(App.Devices.MdiController.ActiveChildForm, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, MsgBoxStyle.YesNo, 200, New String() {}) = MsgBoxResult.Yes Then
                     DisplayLogging.LogManager.ToggleGeneralLog()
                 End If
@@ -31,7 +31,7 @@ Partial Module CalibrationWindowLoader
         End If
 
         If DisplayLogging.LogManager.FixedAreaLogActive Then
-            If IsVisible And DisplayLogging.LogManager.CountLogDisplays(1) = 0 Then
+            If IsVisible And DisplayLogging.LogManager.CountLogDisplays(LogModeEnum.FIXEDAREA) = 0 Then
                 If Dialogs.CommonHelpers.ShowDataSetMessageBox(App.Devices.MdiController.ActiveChildForm, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, MsgBoxStyle.YesNo, 200, New String() {}) = MsgBoxResult.Yes Then
                     DisplayLogging.LogManager.ToggleFixedAreaLog()
                 End If
@@ -39,7 +39,7 @@ Partial Module CalibrationWindowLoader
         End If
 
         If DisplayLogging.LogManager.ManualLogActive Then
-            If IsVisible And DisplayLogging.LogManager.CountLogDisplays(4) = 0 Then
+            If IsVisible And DisplayLogging.LogManager.CountLogDisplays(LogModeEnum.MANUAL) = 0 Then
                 ' The manual log uses display kind 4 and message 202. The general and fixed-area
                 ' logs share message 200.
                 If Dialogs.CommonHelpers.ShowDataSetMessageBox(App.Devices.MdiController.ActiveChildForm, App.Devices.MdiController.LanguageDataSet, App.Devices.MdiController.MenuDataSet, AppState.DisplayState.TitleText, MsgBoxStyle.YesNo, 202, New String() {}) = MsgBoxResult.Yes Then

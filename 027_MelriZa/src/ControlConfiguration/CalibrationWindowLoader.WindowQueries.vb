@@ -38,13 +38,13 @@ Namespace ControlConfiguration
                 MdiController.MdiForm.PotCommandVisible = True
                 MdiController.MdiForm.PotSeparator.Visible = True
                 ' Or and And are not short-circuit, so every count below is always evaluated.
-                MdiController.MdiForm.LogF3CommandVisible = LogManager.CountLogDisplays(0) > 0 Or LogManager.GeneralLogActive
-                MdiController.MdiForm.LogManMainCommandVisible = LogManager.AutoLogIconsEnabled And (LogManager.CountLogDisplays(4) > 0 Or LogManager.ManualLogActive)
+                MdiController.MdiForm.LogF3CommandVisible = LogManager.CountLogDisplays(LogModeEnum.GENERAL) > 0 Or LogManager.GeneralLogActive
+                MdiController.MdiForm.LogManMainCommandVisible = LogManager.AutoLogIconsEnabled And (LogManager.CountLogDisplays(LogModeEnum.MANUAL) > 0 Or LogManager.ManualLogActive)
                 MdiController.MdiForm.WriteReadablePageCommandVisible = LogManager.CountUnmanagedLogs() > 0
                 ' IsExcelVersionSupported reads the registry on every refresh, even when there are
                 ' no unmanaged logs.
                 MdiController.MdiForm.WriteReadableXLSPageCommandVisible = LogManager.CountUnmanagedLogs() > 0 And IsExcelVersionSupported()
-                MdiController.MdiForm.LogFixedAreaCommand.Visible = LogManager.CountLogDisplays(1) > 0 Or LogManager.FixedAreaLogActive
+                MdiController.MdiForm.LogFixedAreaCommand.Visible = LogManager.CountLogDisplays(LogModeEnum.FIXEDAREA) > 0 Or LogManager.FixedAreaLogActive
             End If
             UpdateLearnCheckBox()
             UpdateEngineButton()

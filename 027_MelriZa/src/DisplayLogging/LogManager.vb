@@ -65,7 +65,7 @@ Module LogManager
     ''' logKind 0 sets the general log icon; any other value sets the fixed-area icon.
     ''' </summary>
     Public Sub SetLogAutoIcon(ByVal isRecording As Boolean, ByVal logKind As Integer)
-        If logKind = 0 Then
+        If logKind = LogModeEnum.GENERAL Then
             If isRecording = True Then
                 MdiController.MdiForm.SBL_LogAutoIco.Image = My.Resources.record
             Else
@@ -199,7 +199,7 @@ Module LogManager
         For i = 0 To UBound(DisplayState.FormStates)
             If DisplayState.FormStates(i).Loaded And DisplayState.FormStates(i).LogEnable Then
                 '8-3 trasformo .StatoLogEnable_StripChart in .LogEnable
-                If (DisplayState.DisplayForms(i).IsFixedArea And logKind = 1) Or ((Not DisplayState.DisplayForms(i).IsFixedArea) And (Not logKind = 1)) Then
+                If (DisplayState.DisplayForms(i).IsFixedArea And logKind = LogModeEnum.FIXEDAREA) Or ((Not DisplayState.DisplayForms(i).IsFixedArea) And (Not logKind = LogModeEnum.FIXEDAREA)) Then
 
                     Dim ln As Boolean = True
 
@@ -244,7 +244,7 @@ Module LogManager
     ''' <returns></returns>
     Public Function CountUnmanagedLogs() As Integer
         ' Counts loaded, log-enabled non-fixed displays without the calibration exclusion used by
-        ' CountLogDisplays, so the result can exceed CountLogDisplays(0).
+        ' CountLogDisplays, so the result can exceed CountLogDisplays(LogModeEnum.GENERAL).
         Dim count As Integer = 0
         Dim i As Integer
 
@@ -312,7 +312,7 @@ Module LogManager
         End If
 
         ' Counted before the toggle. The command visibility set below uses this count.
-        Dim cnt As Integer = CountLogDisplays(0)
+        Dim cnt As Integer = CountLogDisplays(LogModeEnum.GENERAL)
 
 
         If GeneralLogActive = True Then
@@ -372,7 +372,7 @@ Module LogManager
         If MdiController.IsStopwatchRecent() Then
             Return
         End If
-        Dim cnt As Integer = CountLogDisplays(1)
+        Dim cnt As Integer = CountLogDisplays(LogModeEnum.FIXEDAREA)
 
         If FixedAreaLogActive = True Then
 
@@ -413,7 +413,7 @@ Module LogManager
             Return
         End If
         ' Kind 4 counts the same non-fixed displays as kind 0.
-        Dim cnt As Integer = CountLogDisplays(4)
+        Dim cnt As Integer = CountLogDisplays(LogModeEnum.MANUAL)
 
         If ManualLogActive = True Then
             Dim sessionOpen As Boolean = MdiController.IsRemoteSessionOpen
@@ -666,7 +666,7 @@ Module LogManager
         ' One index covers every display with logKind 2 (non-fixed only), including strings and
         ' 64-bit values. The loop below takes each display's rows in turn, so the output is
         ' grouped by display.
-        BuildLogEntryIndex(LogEntryIndex, True, 0, UBound(DisplayState.FormStates), 2, False, True)
+        BuildLogEntryIndex(LogEntryIndex, True, 0, UBound(DisplayState.FormStates), LogModeEnum.ONE, False, True)
 
 
         For display = 0 To UBound(DisplayState.FormStates)
@@ -948,7 +948,7 @@ Module LogManager
         'prima calcolo la scrittura in parallelo per ogni singola sheet
 
         'trovo la lista dei dati da loggare
-        BuildLogEntryIndex(LogEntryIndex, True, 0, UBound(DisplayState.FormStates), 2, False, True)
+        BuildLogEntryIndex(LogEntryIndex, True, 0, UBound(DisplayState.FormStates), LogModeEnum.ONE, False, True)
 
         For display = 0 To UBound(DisplayState.FormStates)
             Select Case DisplayState.FormStates(display).Sottomodalita_comunicazione
@@ -1235,7 +1235,7 @@ Module LogManager
         For lb = firstDisplay To lastDisplay
             If DisplayState.FormStates(lb).Loaded = True And (DisplayState.FormStates(lb).LogEnable = True Or includeNotEnabled = True) Then
                 '8-3 trasformo .StatoLogEnable_StripChart in .LogEnable
-                If (DisplayState.DisplayForms(lb).IsFixedArea = True And (logKind = 1 Or logKind = 3)) Or (DisplayState.DisplayForms(lb).IsFixedArea = False And Not (logKind = 1)) Then
+                If (DisplayState.DisplayForms(lb).IsFixedArea = True And (logKind = LogModeEnum.FIXEDAREA Or logKind = LogModeEnum.STRIPCHARTSNAPSHOT)) Or (DisplayState.DisplayForms(lb).IsFixedArea = False And Not (logKind = LogModeEnum.FIXEDAREA)) Then
 
                     For Each item In DisplayState.ControlCache(lb).Values
                         If item.CtrlAggiornabile Then
@@ -1381,7 +1381,7 @@ Module LogManager
 
     Public Sub PrintFixedAreaLog()
 
-        If CountLogDisplays(1) > 0 Then
+        If CountLogDisplays(LogModeEnum.FIXEDAREA) > 0 Then
             FixedAreaLog.AddPartToSession(0, UBound(DisplayState.FormStates))
             'stampo le scale
             FixedAreaLog.Stampa_scale(0, UBound(DisplayState.FormStates))
@@ -1395,7 +1395,7 @@ Module LogManager
     Public Sub PrintGeneralLog()
 
 
-        If CountLogDisplays(0) > 0 Then
+        If CountLogDisplays(LogModeEnum.GENERAL) > 0 Then
             GeneralLog.AddPartToSession(0, UBound(DisplayState.FormStates))
             'stampo le scale
             GeneralLog.Stampa_scale(0, UBound(DisplayState.FormStates))
@@ -1408,7 +1408,7 @@ Module LogManager
 
     Public Sub PrintManualLog()
 
-        If CountLogDisplays(4) > 0 Then
+        If CountLogDisplays(LogModeEnum.MANUAL) > 0 Then
             ManualLog.AddPartToSession(0, UBound(DisplayState.FormStates))
             'stampo le scale
             ManualLog.Stampa_scale(0, UBound(DisplayState.FormStates))
@@ -1425,7 +1425,7 @@ Module LogManager
         ' advances only when that rounded second count passes LastLogSecond.
         If CLng((TicksToMilliseconds(tNowLog.Ticks) - TicksToMilliseconds(GeneralLog.InizioLog.Ticks)) / 1000) > GeneralLog.LastLogSecond Then
             Dim quantiSecondi As String = StringModule.NUM_to_STRINGA_decimali((TicksToMilliseconds(tNowLog.Ticks) - TicksToMilliseconds(GeneralLog.InizioLog.Ticks)) / 1000, 3)
-            Dim tempo As String = Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGTIME", Nothing)) & Str(CLng(Val(quantiSecondi))) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGROWS", Nothing)) & Str(GeneralLog.LogRows) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGDISPLAYS", Nothing)) & Str(CountLogDisplays(0))
+            Dim tempo As String = Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGTIME", Nothing)) & Str(CLng(Val(quantiSecondi))) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGROWS", Nothing)) & Str(GeneralLog.LogRows) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGDISPLAYS", Nothing)) & Str(CountLogDisplays(LogModeEnum.GENERAL))
             If GeneralLog.triggerModeLogging.Enabled Then tempo &= ", Working = " & GeneralLog.triggerModeLogging.currentResult
             tempo &= ", Current interval = " & GeneralLog.Interval_Condition_Current_Value
             ' The main strip is repainted only when the text or a visibility actually changed.
@@ -1455,7 +1455,7 @@ Module LogManager
 
         If CLng((TicksToMilliseconds(tNowLog.Ticks) - TicksToMilliseconds(FixedAreaLog.InizioLog.Ticks)) / 1000) > FixedAreaLog.LastLogSecond Then
             Dim quantiSecondi As String = StringModule.NUM_to_STRINGA_decimali((TicksToMilliseconds(tNowLog.Ticks) - TicksToMilliseconds(FixedAreaLog.InizioLog.Ticks)) / 1000, 3)
-            Dim tempo As String = Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGTIME", Nothing)) & Str(CLng(Val(quantiSecondi))) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGROWS", Nothing)) & Str(FixedAreaLog.LogRows) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGDISPLAYS", Nothing)) & Str(CountLogDisplays(1))
+            Dim tempo As String = Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGTIME", Nothing)) & Str(CLng(Val(quantiSecondi))) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGROWS", Nothing)) & Str(FixedAreaLog.LogRows) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_LOGDISPLAYS", Nothing)) & Str(CountLogDisplays(LogModeEnum.FIXEDAREA))
             If FixedAreaLog.triggerModeLogging.Enabled Then tempo &= ", Working = " & FixedAreaLog.triggerModeLogging.currentResult
             tempo &= ", Current interval = " & FixedAreaLog.Interval_Condition_Current_Value
             Dim mustUpdateStatusBar As Boolean = False
@@ -1498,7 +1498,7 @@ Module LogManager
     Public Sub UpdateManualLogStatus(tNowLog As Date)
         If CLng((TicksToMilliseconds(tNowLog.Ticks) - TicksToMilliseconds(ManualLog.InizioLog.Ticks)) / 1000) > ManualLog.LastLogSecond Then
             Dim quantiSecondi As String = StringModule.NUM_to_STRINGA_decimali((TicksToMilliseconds(tNowLog.Ticks) - TicksToMilliseconds(ManualLog.InizioLog.Ticks)) / 1000, 3)
-            Dim tempo As String = Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_MANLOGTIME", Nothing)) & Str(CLng(Val(quantiSecondi))) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_MANLOGROWS", Nothing)) & Str(ManualLog.LogRows) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_MANLOGDISPLAYS", Nothing)) & Str(CountLogDisplays(4))
+            Dim tempo As String = Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_MANLOGTIME", Nothing)) & Str(CLng(Val(quantiSecondi))) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_MANLOGROWS", Nothing)) & Str(ManualLog.LogRows) & ", " & Trim(MdiController.GetLocalizedText(My.Forms.frmMDI.Name, "STATUSBAR_MANLOGDISPLAYS", Nothing)) & Str(CountLogDisplays(LogModeEnum.MANUAL))
             Dim mustUpdateStatusBar As Boolean = False
             If MdiController.MdiForm.SBL_LogManualeInfo.Text <> tempo Then
                 MdiController.MdiForm.SBL_LogManualeInfo.Text = tempo

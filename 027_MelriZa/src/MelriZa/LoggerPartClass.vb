@@ -84,7 +84,7 @@ Public Class LoggerPartClass
 
 
         ' The boolean argument is true only when logMode is 3.
-        conteggioCanaliLoggati = DisplayLogging.LogManager.BuildLogEntryIndex(index_table_log, False, primafinestra, ultimafinestra, logMode, logMode = 3, False)
+        conteggioCanaliLoggati = DisplayLogging.LogManager.BuildLogEntryIndex(index_table_log, False, primafinestra, ultimafinestra, logMode, logMode = LogModeEnum.STRIPCHARTSNAPSHOT, False)
 
         ReDim Me.Temp_ValoriDECU(conteggioCanaliLoggati - 1)
         ReDim Me.Temp_ValoriL(conteggioCanaliLoggati - 1)

@@ -418,8 +418,8 @@ Namespace App.Calibration
 
             BitSequenceHelper.WaitForPendingCheck()
 
-            CalibrationWindowLoader.IsVisible = LogManager.CountLogDisplays(0) > 0
-            CalibrationWindowLoader.IsLocked = LogManager.CountLogDisplays(1) > 0
+            CalibrationWindowLoader.IsVisible = LogManager.CountLogDisplays(LogModeEnum.GENERAL) > 0
+            CalibrationWindowLoader.IsLocked = LogManager.CountLogDisplays(LogModeEnum.FIXEDAREA) > 0
 
             ' These two values are captured before the form state is reset further down, because
             ' they are still needed after that reset to request the log update.
