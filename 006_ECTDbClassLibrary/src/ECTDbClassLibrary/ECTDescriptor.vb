@@ -2553,7 +2553,7 @@ Namespace ECTDbClassLibrary
         ''' skipped, then a variable name and up to eight space-separated fields follow.
         ''' </summary>
         Private Sub LeggiRigaParametri(ByVal riga_testo As String, ByVal indriga As Int32, ByVal oggetto As OggettoDescrittoreClassProDesFile)
-            Dim Q6BH52 As String = ""
+            Dim resto_riga As String = ""
             Dim gestion0, gestion1 As Boolean
             With oggetto
 
@@ -2563,41 +2563,41 @@ Namespace ECTDbClassLibrary
                     .riga(indriga).Assoluto = False
                 End If
                 If (Len(riga_testo) > 2) Then
-                    Q6BH52 = Right(riga_testo, Len(riga_testo) - 2)
+                    resto_riga = Right(riga_testo, Len(riga_testo) - 2)
                 Else
-                    Q6BH52 = ""
+                    resto_riga = ""
                 End If
                 Dim tmp0parsati_massimo(0) As String
-                tmp0parsati_massimo = Split(Q6BH52, " ")
+                tmp0parsati_massimo = Split(resto_riga, " ")
                 ' A first token of up to 20 characters is read as a fixed 20-character name field,
                 ' so the name may contain spaces, which are turned into "_". A longer token is
                 ' taken whole.
                 If Len(tmp0parsati_massimo(0)) <= 20 Then
-                    .riga(indriga).VarName = Trim(Mid(Q6BH52, 1, 20))
-                    If Len(Q6BH52) > 20 Then
-                        Q6BH52 = Trim(Right(Q6BH52, Len(Q6BH52) - 20))
+                    .riga(indriga).VarName = Trim(Mid(resto_riga, 1, 20))
+                    If Len(resto_riga) > 20 Then
+                        resto_riga = Trim(Right(resto_riga, Len(resto_riga) - 20))
                     Else
-                        Q6BH52 = ""
+                        resto_riga = ""
                     End If
                 Else
                     .riga(indriga).VarName = tmp0parsati_massimo(0)
-                    If Len(Q6BH52) > Len(tmp0parsati_massimo(0)) Then
-                        Q6BH52 = Trim(Right(Q6BH52, Len(Q6BH52) - Len(tmp0parsati_massimo(0))))
+                    If Len(resto_riga) > Len(tmp0parsati_massimo(0)) Then
+                        resto_riga = Trim(Right(resto_riga, Len(resto_riga) - Len(tmp0parsati_massimo(0))))
                     Else
-                        Q6BH52 = ""
+                        resto_riga = ""
                     End If
                 End If
                 .riga(indriga).VarName = .riga(indriga).VarName.Replace(" ", "_")
 
                 Do
-                    Q6BH52 = Q6BH52.Replace("  ", " ")
+                    resto_riga = resto_riga.Replace("  ", " ")
 
-                Loop While Q6BH52.Contains("  ")
+                Loop While resto_riga.Contains("  ")
 
                 Dim d0parsati(0) As String
 
 
-                d0parsati = Split(Q6BH52, " ")
+                d0parsati = Split(resto_riga, " ")
 
                 ' Val stops at the first character it cannot read, gives 0 if there is none, and
                 ' always uses "." as the decimal point. "@ " + a name padded to 20 + "2 0.5 0 0 1"
