@@ -29,11 +29,11 @@ Module DeviceCalibrationBridge
     ''' <param name="UseExtendedInfo">Integrazione estesa delle info della mappa di programamzione (info di cotrollo)</param>
     ''' <param name="TargetDeviceExtendedInfo">Dataset in cui il processo folante mette le info ulteriori dell'assetto relativo al device direttamente acceduto</param>
     ''' <remarks></remarks>
-    Public Sub ReadMainDeviceProgrammingMemoryMap(ByRef CP3XMLData As DataSet, ByVal UseExtendedInfo As Boolean, ByVal TargetDeviceExtendedInfo As String, ByRef tr1Exception As String)
-        Dim RVMDC As Boolean = False
+    Public Sub ReadMainDeviceProgrammingMemoryMap(ByRef CP3XMLData As DataSet, ByVal UseExtendedInfo As Boolean, ByVal TargetDeviceExtendedInfo As String, ByRef DeviceKey As String)
+        Dim changed As Boolean = False
 
-        DeviceProperties.Get_MainDevice_Properties_ByDeviceName(DeviceSetupModule.Remotable32Agent, DeviceSetupModule.DevicesXml, DeviceSetupModule.ServerNodes(0).ECTCommObj, Constants.DeviceHelpers.ErrorMessages, False, RVMDC, False, False, CP3XMLData, UseExtendedInfo, TargetDeviceExtendedInfo, tr1Exception)
-        DeviceSetupModule.CurrentDeviceId = tr1Exception
+        DeviceProperties.Get_MainDevice_Properties_ByDeviceName(DeviceSetupModule.Remotable32Agent, DeviceSetupModule.DevicesXml, DeviceSetupModule.ServerNodes(0).ECTCommObj, Constants.DeviceHelpers.ErrorMessages, False, changed, False, False, CP3XMLData, UseExtendedInfo, TargetDeviceExtendedInfo, DeviceKey)
+        DeviceSetupModule.CurrentDeviceId = DeviceKey
 
     End Sub
 
