@@ -1,4 +1,4 @@
-Namespace Configuration2
+Namespace Configuration
 
 ''' <summary>
 ''' These fields stay at 0 and False until something assigns them.
