@@ -489,12 +489,12 @@ Public Module ZenbeDor
                     If db.Tables("TabCanFW").Columns.Contains("MaxShutDownTime") Then
                         ' When MaxShutDownTime is missing or reads as 0 through Val, 30 is used.
                         If Val(riga("MaxShutDownTime")) = 0 Then
-                            rmemorymap("MaxShutDownTime") = CInt(30)
+                            rmemorymap("MaxShutDownTime") = 30
                         Else
                             rmemorymap("MaxShutDownTime") = riga("MaxShutDownTime")
                         End If
                     Else
-                        rmemorymap("MaxShutDownTime") = CInt(30)
+                        rmemorymap("MaxShutDownTime") = 30
                     End If
                     rmemorymap("XA_ShutDownTimeAddress") = ContenutoCriticoStringa(riga, "XA_ShutDownTimeAddress")
                     rmemorymap("G1ScalingShutDownTime") = ContenutoCriticoDouble(riga, "G1ScalingShutDownTime")
@@ -583,7 +583,7 @@ Public Module ZenbeDor
                     rmemorymap("XA_AMMStartAddress_PermanentWrite") = riga("XA_MapStartAddress")
                     rmemorymap("XA_AMMStopAddress_PermanentWrite") = riga("XA_MapStopAddress")
                     rmemorymap("XAV_SizeValue_PermanentWrite") = riga("XAV_MapLengthValue")
-                    rmemorymap("Editable") = CBool(True)
+                    rmemorymap("Editable") = True
                     rmemorymap("XAV_PageSizeValue") = ContenutoCriticoStringa(riga, "XAV_PageLengthValue")
                     rmemorymap("XAV_PageSizeValue_PermanentWrite") = ContenutoCriticoStringa(riga, "XAV_PageLengthValue")
 
@@ -668,7 +668,7 @@ Public Module ZenbeDor
                     rmemorymap("XAV_SizeValue") = riga("XAV_MapLengthValue")
                     rmemorymap("XA_AMMStartAddress_PermanentWrite") = riga("XA_MapStartAddress")
                     rmemorymap("XAV_SizeValue_PermanentWrite") = riga("XAV_MapLengthValue")
-                    rmemorymap("Editable") = CBool(True)
+                    rmemorymap("Editable") = True
                     rmemorymap("XA_ResetECUAddress") = riga("XA_ResetECUAddress")
                     Dim cc As Long = ContenutoCriticoIntero(riga, "ByteUpdateDelay")
                     If cc > ByteUpdateDelay Then ByteUpdateDelay = cc
@@ -767,17 +767,17 @@ Public Module ZenbeDor
 
                         If MemoryMapRowsLearn.Length > k Then
                             rmemorymap = MemoryMapRowsLearn(k)
-                            rmemorymap("LearnEnable") = CBool(True)
+                            rmemorymap("LearnEnable") = True
 
                             If riga.Table.Columns.Contains("FuelLearnValueSize") Then
                                 rmemorymap("FuelLearnValueSize") = riga("FuelLearnValueSize")
                             Else
-                                rmemorymap("FuelLearnValueSize") = CInt(1)
+                                rmemorymap("FuelLearnValueSize") = 1
                             End If
                             If riga.Table.Columns.Contains("TInjValueSize") Then
                                 rmemorymap("TInjValueSize") = riga("TInjValueSize")
                             Else
-                                rmemorymap("TInjValueSize") = CInt(1)
+                                rmemorymap("TInjValueSize") = 1
                             End If
 
                             rmemorymap("XA_LearnStartAddress") = riga("XAV_MapStartAddress")
@@ -1093,19 +1093,19 @@ Public Module ZenbeDor
         ' row or value had to be added.
         If t1.Rows.Count = 0 Then
             MicrochipRow = t1.Rows.Add()
-            MicrochipRow("MC_LSBMSB") = CBool(False)
-            MicrochipRow("MC_ForceTSAddressToMSBLSB") = CBool(False)
+            MicrochipRow("MC_LSBMSB") = False
+            MicrochipRow("MC_ForceTSAddressToMSBLSB") = False
             Verifica_LSBMSB = False
         End If
 
         MicrochipRow = t1.Rows(0)
         If IsDBNull(MicrochipRow("MC_LSBMSB")) Then
-            MicrochipRow("MC_LSBMSB") = CBool(False)
+            MicrochipRow("MC_LSBMSB") = False
             Verifica_LSBMSB = False
 
         End If
         If IsDBNull(MicrochipRow("MC_ForceTSAddressToMSBLSB")) Then
-            MicrochipRow("MC_ForceTSAddressToMSBLSB") = CBool(False)
+            MicrochipRow("MC_ForceTSAddressToMSBLSB") = False
             Verifica_LSBMSB = False
 
         End If
