@@ -77,8 +77,7 @@ Namespace DatabaseComparison
         ''' </summary>
         Public Function GetTableName(ByVal tableName As String) As String
 
-            Dim NomeTabella As String = tableName
-            Return NomeTabella
+            Return tableName
 
         End Function
 
