@@ -53,11 +53,11 @@ Public Class ZipFile
                 Stream = New FileStream(archiveName, filemode, fileaccess)
                 writer = New ZipWriter(Stream)
                 reader = New ZipReader(Stream)
-                Using test1234 As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(archiveName)
+                Using zipArchive As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(archiveName)
                     Dim ent As ZipEntry
                     ent = New ZipEntry("maindir.tmp")
                     entryList.Add(ent)
-                    For Each x In test1234.Entries
+                    For Each x In zipArchive.Entries
                         CommonModuleAC.SuperDebugPrint(x.FileName)
                         If x.FileName.EndsWith("/") = False Then
                             Dim nzip As New ZipEntry(x.FileName.Replace("/", "\")) With {.Size = CInt(x.UncompressedSize),
@@ -128,10 +128,10 @@ Public Class ZipFile
             Return reader.Extract(entryList, entryList(index), GetEntryOffset(index + 1), mypath)
         ElseIf String.Compare(System.IO.Path.GetExtension(archiveName), ".ZIP", True) = 0 Then
             Dim pass As String = "ZIP_PASSWORD_PLACEHOLDER"
-            Using test1234 As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(archiveName)
+            Using zipArchive As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(archiveName)
                 Dim si As String = entryList(index).Name
                 Dim z As Ionic.Zip.ZipEntry
-                z = test1234.Item(si)
+                z = zipArchive.Item(si)
 
                 If z.Encryption = EncryptionAlgorithm.None Then
                     Return False
@@ -169,13 +169,13 @@ Public Class ZipFile
             Return reader.ExtractAll(entryList, mypath)
         ElseIf String.Compare(System.IO.Path.GetExtension(archiveName), ".ZIP", True) = 0 Then
             Dim pass As String = "ZIP_PASSWORD_PLACEHOLDER"
-            Using test1234 As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(archiveName)
+            Using zipArchive As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(archiveName)
                 Try
                     For Each ent In entryList
                         Dim si As String = ent.Name
                         If ent.Name <> "maindir.tmp" Then
                             Dim z As Ionic.Zip.ZipEntry
-                            z = test1234.Item(si)
+                            z = zipArchive.Item(si)
 
                             If z.Encryption = EncryptionAlgorithm.None Then
                                 Return False
