@@ -108,7 +108,7 @@ Namespace ECTDbClassLibrary
             Dim x As Byte
 
             Dim tmpstring As String = ""
-            Dim tmp0 As String = ""
+            Dim tipo_testo As String = ""
             Dim pos1, pos2, k2 As Int32
 
             Dim top_word As New ByteBitClass
@@ -347,10 +347,10 @@ Namespace ECTDbClassLibrary
                         k1 = k1 + 1
                         ' The type number is the first space-delimited token. Each description row
                         ' sets it again, so the last row's number wins.
-                        StringModule.EstrapolaStringaFraDelimitatori(1, tmpstring, " ", " ", tmp0, pos1, pos2, StringComparison.Ordinal)
+                        StringModule.EstrapolaStringaFraDelimitatori(1, tmpstring, " ", " ", tipo_testo, pos1, pos2, StringComparison.Ordinal)
 
                         'leggo il tipo
-                        DESCRIZIONE(ind_settato).tipo = CShort(Val(tmp0))
+                        DESCRIZIONE(ind_settato).tipo = CShort(Val(tipo_testo))
 
                         stringa = Trim(Right(tmpstring, Len(tmpstring) - pos2))
 
@@ -1058,7 +1058,7 @@ Namespace ECTDbClassLibrary
             ' goes into gruppi(k).nome(n). For example, a row with "A" "B" followed by a row with
             ' "A1" gives gruppi(1) = A / A1 and gruppi(2) = B at level 1 only, and returns 1.
             Dim livello As Int16 = 0
-            Dim tmp0 As String = ""
+            Dim nome_gruppo As String = ""
 
             ReDim gruppi(0)
             gruppi(0).Initialize()
@@ -1075,7 +1075,7 @@ Namespace ECTDbClassLibrary
                 k = 1
                 ultimo = 0
                 Do
-                    StringModule.EstrapolaStringaFraDelimitatori(k, prossima_stringa, StringModule.Virgolette(), StringModule.Virgolette(), tmp0, primo, posmassima, StringComparison.Ordinal)
+                    StringModule.EstrapolaStringaFraDelimitatori(k, prossima_stringa, StringModule.Virgolette(), StringModule.Virgolette(), nome_gruppo, primo, posmassima, StringComparison.Ordinal)
                     If primo > 0 And posmassima > primo Then
                         ultimo = CShort(ultimo + 1)
 
@@ -1086,11 +1086,11 @@ Namespace ECTDbClassLibrary
                         End If
 
                         'i gruppi che iniziano con ! non devono essere visualizzati
-                        gruppi(ultimo).GroupISVisible = (Not tmp0.StartsWith("!"))
+                        gruppi(ultimo).GroupISVisible = (Not nome_gruppo.StartsWith("!"))
 
                         ' Names are stored upper-cased. The visibility flag is set again on every
                         ' level, so the last group row that names this entry decides it.
-                        gruppi(ultimo).nome(livello) = StringModule.DesNormalizzaGeneraleConSpazi(Trim(tmp0)).ToUpper
+                        gruppi(ultimo).nome(livello) = StringModule.DesNormalizzaGeneraleConSpazi(Trim(nome_gruppo)).ToUpper
 
                         'continuo a cercare il prossimo gruppo nella stessa riga
                         k = posmassima + 2
