@@ -110,7 +110,7 @@ Again1:
             If strFileName <> "" Then
                 ' The watcher wrapper is scoped by Using, so it is disposed even if the save
                 ' throws.
-                Using obj1 As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
+                Using fsDis As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
 
                     ' The source file's extension is passed upper-cased, so "dev.bin" gives "BIN".
                     SaveMemoryBuffer(devicepath, fileContents, UCase(FileModule.GetFileExtWithoutDot(DeviceFileName)), False, strFileName)
