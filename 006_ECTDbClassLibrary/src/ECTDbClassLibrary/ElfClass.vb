@@ -1244,7 +1244,7 @@ Esci_da_cerca2:
         ' least one symbol.
         Dim IndirizzoTrovato As Integer
         Dim ParametroAnalisi As Integer
-        Dim KingTMP As Integer
+        Dim UltimoIndiceECT0 As Integer
         Dim PosizioneTMP As Integer
 
         '--------------------------------------------------------------------------------
@@ -1449,19 +1449,19 @@ Esci_da_cerca2:
                                             Dim PosizioneFinaleNumero As Integer = 0
 
 
-                                            ' KingTMP keeps the last _ECT0 index, and the base
+                                            ' UltimoIndiceECT0 keeps the last _ECT0 index, and the base
                                             ' name is recorded at index 0.
-                                            KingTMP = CInt(Val(EstrapolaStringaFraDelimitatoriSemplificato(NewElfObject.Name, "_ECT0[", "]", PosizionePartenzaNumero, PosizioneFinaleNumero)))
+                                            UltimoIndiceECT0 = CInt(Val(EstrapolaStringaFraDelimitatoriSemplificato(NewElfObject.Name, "_ECT0[", "]", PosizionePartenzaNumero, PosizioneFinaleNumero)))
 
 
                                             NewElfObject.Name = NewElfObject.Name.Replace("_ECT0[", "_ECT[")
 
-                                            If KingTMP = 0 Then
+                                            If UltimoIndiceECT0 = 0 Then
                                                 OldStringa = NewElfObject.Name.Substring(0, PosizionePartenzaNumero - 5 - 1)
                                             End If
 
 
-                                        ElseIf NewElfObject.Name.Contains("_ECT1[") And KingTMP > 0 Then  'su ECT1 e succesivi devo verificare che sia un array
+                                        ElseIf NewElfObject.Name.Contains("_ECT1[") And UltimoIndiceECT0 > 0 Then  'su ECT1 e succesivi devo verificare che sia un array
 
 
                                             Dim PosizionePartenzaNumero2 As Integer = 0
@@ -1475,15 +1475,15 @@ Esci_da_cerca2:
                                             If OldStringa = StringaTMP Then
 
                                                 ' _ECT1 indices continue after the _ECT0 ones. With
-                                                ' _ECT0[0..3] (KingTMP 3), _ECT1[2] becomes _ECT[6].
-                                                NewElfObject.Name = NewElfObject.Name.Substring(0, PosizionePartenzaNumero2 - 5 - 1) & "_ECT[" & Trim(Str(KingTMP + 1 + PosizioneTMP)) & "]"
+                                                ' _ECT0[0..3] (UltimoIndiceECT0 3), _ECT1[2] becomes _ECT[6].
+                                                NewElfObject.Name = NewElfObject.Name.Substring(0, PosizionePartenzaNumero2 - 5 - 1) & "_ECT[" & Trim(Str(UltimoIndiceECT0 + 1 + PosizioneTMP)) & "]"
                                             Else
-                                                KingTMP = 0
+                                                UltimoIndiceECT0 = 0
                                                 PosizioneTMP = 0
                                                 OldStringa = ""
                                             End If
 
-                                        ElseIf NewElfObject.Name.Contains("_ECT2[") And KingTMP > 0 And PosizioneTMP > 0 Then
+                                        ElseIf NewElfObject.Name.Contains("_ECT2[") And UltimoIndiceECT0 > 0 And PosizioneTMP > 0 Then
 
                                             Dim PosizionePartenzaNumero2 As Integer = 0
                                             Dim PosizioneFinaleNumero2 As Integer = 0
@@ -1500,9 +1500,9 @@ Esci_da_cerca2:
                                                 ' _ECT1[2], the next _ECT2 becomes _ECT[7]. They
                                                 ' merge only when the last _ECT1 index was above 0.
                                                 PosizioneTMP = PosizioneTMP + 1
-                                                NewElfObject.Name = NewElfObject.Name.Substring(0, PosizionePartenzaNumero2 - 5 - 1) & "_ECT[" & Trim(Str(KingTMP + 1 + PosizioneTMP)) & "]"
+                                                NewElfObject.Name = NewElfObject.Name.Substring(0, PosizionePartenzaNumero2 - 5 - 1) & "_ECT[" & Trim(Str(UltimoIndiceECT0 + 1 + PosizioneTMP)) & "]"
                                             Else
-                                                KingTMP = 0
+                                                UltimoIndiceECT0 = 0
                                                 PosizioneTMP = 0
                                                 OldStringa = ""
                                             End If
@@ -1511,13 +1511,13 @@ Esci_da_cerca2:
                                         End If
                                         'OR.12.850-----------------------------------------------------------------------------------------------------------------------------
                                     Else
-                                        KingTMP = 0
+                                        UltimoIndiceECT0 = 0
                                         PosizioneTMP = 0
                                         OldStringa = ""
                                     End If
                                     'OR.12.850 fine------------------------------------------------------------------------------------------------------------------------
                                 Else
-                                    KingTMP = 0
+                                    UltimoIndiceECT0 = 0
                                     PosizioneTMP = 0
                                     OldStringa = ""
                                 End If
