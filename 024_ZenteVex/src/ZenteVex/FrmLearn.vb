@@ -107,8 +107,8 @@ Public Class FrmLearn
                     v_apri_in_scrittura_display_lettura_false, setting_only_reading, deviceName, False,
                     sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
 
-                    Dim error1008Book As String = ""
-                    DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceSetupModule.ReferenceKey, error1008Book)
+                    Dim deviceKey As String = ""
+                    DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceSetupModule.ReferenceKey, deviceKey)
 
                     ' One ListaDestTab entry per learn-enabled row, in Select order; Reset_Learn
                     ' relies on that order.
@@ -536,9 +536,9 @@ Public Class FrmLearn
 
     Public Sub Ok_apprendimento_minimo(ByVal campochiave As String)
         'leggo gli oggetti collegati sulla riga analizzata
-        Dim funky As UShort
+        Dim sentCode As UShort
         Dim multiDeviceKey As Boolean
-        Dim hum As ULong
+        Dim readValue As ULong
         Dim indx As Integer
         Dim DescStruct_par As String
         DescStruct_par = ""
@@ -594,28 +594,28 @@ Public Class FrmLearn
                             Select Case campochiave
 
                                 ' The minimum codes are 1, 20 and 22; the maximum routine uses the
-                                ' next value of each. A key not listed here leaves funky at 0, so
+                                ' next value of each. A key not listed here leaves sentCode at 0, so
                                 ' 0 is written and 128 is expected.
                                 Case "XA_ThrottlePositionLearnAddress"
-                                    funky = 1
+                                    sentCode = 1
                                 Case "XA_ExhaustValvePositionAddress"
-                                    funky = 20
+                                    sentCode = 20
                                 Case "XA_PowerChamberPositionAddress"
-                                    funky = 22
+                                    sentCode = 22
 
                             End Select
 
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, funky, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
 
                             ' The reply is read 100 ms after the write, against 150 ms for the
                             ' resets.
                             TimeModule.msPause(100)
                             Dim Lowdata(-1) As Byte
-                            Call DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), indx, hum, Lowdata)
+                            Call DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), indx, readValue, Lowdata)
                             ' A calibration succeeds only when the read value equals the sent code
                             ' plus 128. Throttle minimum sends 1 and expects 129, exhaust valve 20
                             ' expects 148, power chamber 22 expects 150.
-                            If hum = funky + 128 Then
+                            If readValue = sentCode + 128 Then
 
                                 f = True
 
@@ -627,9 +627,9 @@ Public Class FrmLearn
                                 AppUtilities.ShowDataMessageBox(My.Forms.frmMDI, MenuItems.MainMenuData, MenuItems.ContextMenuData, DeviceSetupModule.LanguageCode, MsgBoxStyle.OkOnly, 66, Nothing)
 
                             End If
-                            funky = 0
+                            sentCode = 0
                             ' The address is set back to 0 whatever the reply.
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, funky, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
 
                             ' On success all calibration controls end enabled, whatever their
                             ' state when the command started.
@@ -657,7 +657,7 @@ Public Class FrmLearn
 
         Dim err As ULong
         Dim multiDeviceKey As Boolean
-        Dim funky As UShort
+        Dim sentCode As UShort
         Dim indx As Integer
         Dim DescStruct_par As String
         DescStruct_par = ""
@@ -710,17 +710,17 @@ Public Class FrmLearn
 
                                 Case "XA_ThrottlePositionLearnAddress"
 
-                                    funky = 2
+                                    sentCode = 2
 
                                 Case "XA_ExhaustValvePositionAddress"
-                                    funky = 21
+                                    sentCode = 21
 
                                 Case "XA_PowerChamberPositionAddress"
-                                    funky = 23
+                                    sentCode = 23
 
                             End Select
 
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, funky, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
 
                             TimeModule.msPause(100)
 
@@ -728,7 +728,7 @@ Public Class FrmLearn
                             Call DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), indx, err, Lowdata)
 
                             ' The maximum codes 2, 21 and 23 are acknowledged as 130, 149 and 151.
-                            If err = funky + 128 Then
+                            If err = sentCode + 128 Then
                                 f = True
                                 AppUtilities.ShowDataMessageBox(My.Forms.frmMDI, MenuItems.MainMenuData, MenuItems.ContextMenuData, DeviceSetupModule.LanguageCode, MsgBoxStyle.OkOnly, 67, Nothing)
                             Else
@@ -736,9 +736,9 @@ Public Class FrmLearn
                                 AppUtilities.ShowDataMessageBox(My.Forms.frmMDI, MenuItems.MainMenuData, MenuItems.ContextMenuData, DeviceSetupModule.LanguageCode, MsgBoxStyle.OkOnly, 68, Nothing)
 
                             End If
-                            funky = 0
+                            sentCode = 0
                             ' Set back to 0 whatever the reply, as in the minimum routine.
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, funky, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
                             If f = True Then
 
                                 'per evitare rischi li abilito al termine della routine
