@@ -168,12 +168,12 @@ Public Class FrmDiagSelection
         Dim DeviceMultiplo As Boolean = False
         Dim ChangeDataWindowLanguage As Boolean = False
         Dim OfficialDeviceDefinitionFileName As String = ""
-        Dim DeviceRichiestaIE9 As Boolean = False
+        Dim dbIsEncrypted As Boolean = False
         Dim UseExcludedDeviceIDAlso As Boolean = False
 
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
             Dim MyDeviceDescription As String = ""
-            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, MyDeviceDescription)
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, MyDeviceDescription)
 
             ' Selects the definition row by group (ShortCode) and Command. If nothing matches,
             ' nothing is saved.
@@ -193,7 +193,7 @@ Public Class FrmDiagSelection
                     Catch
                     End Try
                     DActionsGrid.Rows(rigaging).Cells(ConstantValues.FirstCode).Value = rows(0).Item("DiagONTimeBits")
-                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DefaultTitle), False, False, "", DevDatiFinestraCaricata, DeviceRichiestaIE9, UseExcludedDeviceIDAlso)
+                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DefaultTitle), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
                 End If
 
                 If CStr(rows(0).Item("DiagOFFTimeBits")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.SecondCode).Value) Then
@@ -202,7 +202,7 @@ Public Class FrmDiagSelection
                     Catch
                     End Try
                     DActionsGrid.Rows(rigaging).Cells(ConstantValues.SecondCode).Value = rows(0).Item("DiagOFFTimeBits")
-                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DefaultTitle), False, False, "", DevDatiFinestraCaricata, DeviceRichiestaIE9, UseExcludedDeviceIDAlso)
+                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DefaultTitle), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
                 End If
 
                 If CStr(rows(0).Item("DiagTimes")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.ThirdCode).Value) Then
@@ -211,7 +211,7 @@ Public Class FrmDiagSelection
                     Catch
                     End Try
                     DActionsGrid.Rows(rigaging).Cells(ConstantValues.ThirdCode).Value = rows(0).Item("DiagTimes")
-                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DefaultTitle), False, False, "", DevDatiFinestraCaricata, DeviceRichiestaIE9, UseExcludedDeviceIDAlso)
+                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DefaultTitle), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
                 End If
 
             End If
@@ -384,11 +384,11 @@ Public Class FrmDiagSelection
         Dim DeviceMultiplo As Boolean = False
         Dim ChangeDataWindowLanguage As Boolean = False
         Dim OfficialDeviceDefinitionFileName As String = ""
-        Dim DeviceRichiestaIE9 As Boolean = False
+        Dim dbIsEncrypted As Boolean = False
         Dim UseExcludedDeviceIDAlso As Boolean = False
 
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
-            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, deviceid)
 
             Dim DiagOutTable As DataTable
             DiagOutTable = DSDiagOut.Tables("TabDiagOUT")
@@ -450,7 +450,7 @@ Public Class FrmDiagSelection
                 TempoAttesaLettura = NumTimeON * Moltiplicatore * NumTimes
                 TempoAttesaLettura = TempoAttesaLettura + (NumTimeOFF * Moltiplicatore2 * (NumTimes - 1))
                 TempoAttesaLettura = TempoAttesaLettura + 200
-                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
+                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, deviceid)
                 Dim PorTotocolversion As Integer = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceid).CpVersion
 
                 Dim LetturaStatoFinale As Integer
@@ -701,13 +701,13 @@ Public Class FrmDiagSelection
             Dim DeviceMultiplo As Boolean = False
             Dim ChangeDataWindowLanguage As Boolean = False
             Dim OfficialDeviceDefinitionFileName As String = ""
-            Dim DeviceRichiestaIE9 As Boolean = False
+            Dim dbIsEncrypted As Boolean = False
             Dim UseExcludedDeviceIDAlso As Boolean = False
 
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
 
                 Dim MyDeviceDescription As String = ""
-                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, MyDeviceDescription)
+                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, MyDeviceDescription)
 
                 Dim DiagOutTable As DataTable
                 If DSDiagOut.Tables.Contains("TabDiagOUT") = True Then
@@ -798,13 +798,13 @@ Public Class FrmDiagSelection
         Dim DeviceMultiplo As Boolean = False
         Dim ChangeDataWindowLanguage As Boolean = False
         Dim OfficialDeviceDefinitionFileName As String = ""
-        Dim DeviceRichiestaIE9 As Boolean = False
+        Dim dbIsEncrypted As Boolean = False
         Dim UseExcludedDeviceIDAlso As Boolean = False
 
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
 
             Dim MyDeviceDescription As String = ""
-            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, MyDeviceDescription)
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, MyDeviceDescription)
 
             Dim DiagOutTable As DataTable
             Dim Rows() As DataRow = New DataRow() {}
@@ -890,12 +890,12 @@ Public Class FrmDiagSelection
                     Dim DeviceMultiplo As Boolean = False
                     Dim ChangeDataWindowLanguage As Boolean = False
                     Dim OfficialDeviceDefinitionFileName As String = ""
-                    Dim DeviceRichiestaIE9 As Boolean = False
+                    Dim dbIsEncrypted As Boolean = False
                     Dim UseExcludedDeviceIDAlso As Boolean = False
 
                     ' If the definition cannot be read, the row's visibility is left as the loader
                     ' set it.
-                    If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, CleanMultiDeviceSuffix(DeviceIDInForm), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
+                    If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, CleanMultiDeviceSuffix(DeviceIDInForm), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
 
                         'sto verificando che DIAG_OUT abbia necessariamente (o che che almeno una delle sue variabili)
                         'sia un IE9.
@@ -941,11 +941,11 @@ Public Class FrmDiagSelection
                 Dim DeviceMultiplo As Boolean = False
                 Dim ChangeDataWindowLanguage As Boolean = False
                 Dim OfficialDeviceDefinitionFileName As String = ""
-                Dim DeviceRichiestaIE9 As Boolean = False
+                Dim dbIsEncrypted As Boolean = False
                 Dim UseExcludedDeviceIDAlso As Boolean = False
 
-                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, DeviceRichiestaIE9, UseExcludedDeviceIDAlso, False, True) Then
-                    Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
+                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+                    Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, deviceid)
 
                     If DSDiagOut.Tables.Contains("TabDiagOUT") = True Then
                         Dim DiagOutTable As DataTable
@@ -955,7 +955,7 @@ Public Class FrmDiagSelection
                             Dim VarCOMMIndex As Integer
                             VarCOMMIndex = CInt(DiagOutTable.Rows(0).Item("CommandST"))
 
-                            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, DeviceRichiestaIE9, ConstantValues.DefaultTitle, deviceid)
+                            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, deviceid)
 
 
                             Dim PorTotocolversion As Integer = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceid).CpVersion
@@ -964,14 +964,14 @@ Public Class FrmDiagSelection
                             CommVarAddress.DbMisBasePuro_set(deviceid)
                             CommVarAddress.VarAddressAndSize.VarSource.Type = CType(2, LandaVik.LorneNex.AddressType)
                             CommVarAddress.VarAddressAndSize.VarSource.StaticTableIndex = VarCOMMIndex
-                            Dim IHM As System.Diagnostics.Stopwatch
-                            IHM = New System.Diagnostics.Stopwatch
-                            IHM.Start()
+                            Dim retryWatch As System.Diagnostics.Stopwatch
+                            retryWatch = New System.Diagnostics.Stopwatch
+                            retryWatch.Start()
                             ' Retries address resolution for up to 2000 ms before giving up with a
                             ' message.
                             Do
                                 DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_Get_Indirizzo_Reale_Da_Controllo_Di_Comunicazione_2(MainFormHelper.IsOnlineMode, CommVarAddress)
-                            Loop While Not CommVarAddress.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).IsOK() AndAlso IHM.ElapsedMilliseconds < 2000
+                            Loop While Not CommVarAddress.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).IsOK() AndAlso retryWatch.ElapsedMilliseconds < 2000
                             If Not CommVarAddress.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).IsOK() Then
                                 'msgbox (Indirizzo sorgente non valido)
                                 DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(deviceid, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_DiagCommand_Address", DeviceSetupModule.LanguageCode, Nothing), False)
