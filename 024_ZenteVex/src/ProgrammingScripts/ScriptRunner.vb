@@ -229,9 +229,9 @@ Partial Module ScriptRunner
 
                     Dim deviceid As String = clsCommand.SourceDeviceName
 
-                    Dim c3 As Integer = DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(deviceid)
+                    Dim deviceIndex As Integer = DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(deviceid)
 
-                    Dim localcalibrationdescriptor156 As String = ""
+                    Dim localcalibrationdescriptor As String = ""
 
                     Dim recipeFromXml1 As New DataSet
 
@@ -240,18 +240,18 @@ Partial Module ScriptRunner
                     Dim SearchSet1x As Boolean = False
                     If DeviceSetupModule.DevicesXml.MyRead_GENERAL_MACRO(DeviceSetupModule.RemoteDevice, 1, DeviceSetupModule.AlterDevice, recipeFromXml1, deviceid, RecipeSet1x, AssignmentSet1x, SearchSet1x) = True Then
 
-                        Dim listofdesc149 As New List(Of String)
-                        Dim c8 As Integer = 0
+                        Dim listofdesc As New List(Of String)
+                        Dim descriptorIndex As Integer = 0
 
                         ' Calibration IDs are looked up with the extension minus its leading dot,
                         ' e.g. ".hdp" becomes "hdp".
-                        CalibrationTransferModule.FillCalibrationIds(extensionWhichIsSendDirectlyWithoutModification, recipeFromXml1, clsCommand.CalibrationCategory, IO.Path.GetExtension(clsCommand.CalibrationFilePath).Trim(New Char() {"."c}), listofdesc149, c8)
+                        CalibrationTransferModule.FillCalibrationIds(extensionWhichIsSendDirectlyWithoutModification, recipeFromXml1, clsCommand.CalibrationCategory, IO.Path.GetExtension(clsCommand.CalibrationFilePath).Trim(New Char() {"."c}), listofdesc, descriptorIndex)
 
-                        For r As Integer = 0 To listofdesc149.Count - 1
+                        For r As Integer = 0 To listofdesc.Count - 1
 
-                            If listofdesc149.Item(r) = clsCommand.CalibrationDescriptor Then
+                            If listofdesc.Item(r) = clsCommand.CalibrationDescriptor Then
 
-                                localcalibrationdescriptor156 = listofdesc149.Item(r)
+                                localcalibrationdescriptor = listofdesc.Item(r)
                                 Exit For
 
                             End If
@@ -263,14 +263,14 @@ Partial Module ScriptRunner
 
                     ' The script descriptor must match one of the IDs the source device lists;
                     ' otherwise the copy is refused with 10412.
-                    If localcalibrationdescriptor156 = "" Then
+                    If localcalibrationdescriptor = "" Then
 
                         result.ReturnCode = 10412
 
                     Else
                         ' CalibrationIndex is stored 0-based, so it is converted back to 1-based
                         ' here. For example, a script value of 3 is stored as 2 and passed as 3.
-                        result.ReturnCode = CalibrationTransferModule.DownloadCalibration(extensionWhichIsSendDirectlyWithoutModification, False, c3, clsCommand.CalibrationCategory, clsCommand.CalibrationIndex + 1, clsCommand.CalibrationDescriptor, localcalibrationdescriptor156, deviceid, Nothing, Path.GetDirectoryName(clsCommand.CalibrationFilePath), Path.GetExtension(clsCommand.CalibrationFilePath))
+                        result.ReturnCode = CalibrationTransferModule.DownloadCalibration(extensionWhichIsSendDirectlyWithoutModification, False, deviceIndex, clsCommand.CalibrationCategory, clsCommand.CalibrationIndex + 1, clsCommand.CalibrationDescriptor, localcalibrationdescriptor, deviceid, Nothing, Path.GetDirectoryName(clsCommand.CalibrationFilePath), Path.GetExtension(clsCommand.CalibrationFilePath))
                     End If
 
                 End If
@@ -318,8 +318,8 @@ Partial Module ScriptRunner
                 .BasicCalibrationInfo.TabelType = 0
                 .BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsTreeLoaded
 
-                Dim calibrationfileextension161 As String = ""
-                ZenbeDor.GetDefaultCalibrationExtensionBasedOnDescriptorName(recipeLocalcalibrationsource, commandParameters.CalibrationCategory, commandParameters.CalibrationDescriptor, calibrationfileextension161)
+                Dim calibrationfileextension As String = ""
+                ZenbeDor.GetDefaultCalibrationExtensionBasedOnDescriptorName(recipeLocalcalibrationsource, commandParameters.CalibrationCategory, commandParameters.CalibrationDescriptor, calibrationfileextension)
 
                 Dim HDBbyte As Byte() = Nothing
 
@@ -329,7 +329,7 @@ Partial Module ScriptRunner
                     HDBbyte = HDBbyte1.Buffer
                 End Using
 
-                succeeded = .CreaFileBinarioCheContieneIDatiDellaCalibrazione(changeProgrammerClosurePolicy, Nothing, MainFormHelper.IsOnlineMode, commandParameters.TargetDeviceName, recipeLocalcalibrationsource, AssignmentSet3, commandParameters.CalibrationIndex, HDBbyte, calibrationfileextension161, Path.GetExtension(commandParameters.CalibrationFilePath), commandParameters.CalibrationDescriptor, binaryData, DeviceSetupModule.KeyFieldMode, 0)
+                succeeded = .CreaFileBinarioCheContieneIDatiDellaCalibrazione(changeProgrammerClosurePolicy, Nothing, MainFormHelper.IsOnlineMode, commandParameters.TargetDeviceName, recipeLocalcalibrationsource, AssignmentSet3, commandParameters.CalibrationIndex, HDBbyte, calibrationfileextension, Path.GetExtension(commandParameters.CalibrationFilePath), commandParameters.CalibrationDescriptor, binaryData, DeviceSetupModule.KeyFieldMode, 0)
 
                 ' Close releases the calibration object on the success path.
                 .Close()

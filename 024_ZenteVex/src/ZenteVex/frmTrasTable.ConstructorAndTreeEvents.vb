@@ -295,8 +295,8 @@ Partial Public Class frmTrasTable
         For Each myRow As DataGridViewRow In ListaDevice.SelectedRows
             Dim i As Integer = myRow.Index
             Dim UniqueID As Integer = ListaDevice.Rows(i).Cells("DeviceIndexColumn").Value
-            Dim Pa62__Schede As String = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, i)
-            Call DeviceHelpers.SaveDeviceSettingsFromFile(WorkingFolder, "Device", Pa62__Schede, DeviceSetupModule.DevicesXml.GetIdUnicoDaRiga(UniqueID))
+            Dim DeviceFileFullPath As String = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, i)
+            Call DeviceHelpers.SaveDeviceSettingsFromFile(WorkingFolder, "Device", DeviceFileFullPath, DeviceSetupModule.DevicesXml.GetIdUnicoDaRiga(UniqueID))
             A += 1
         Next
 
