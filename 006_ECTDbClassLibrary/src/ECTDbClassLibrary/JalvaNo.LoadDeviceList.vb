@@ -907,10 +907,10 @@ Partial Public Class JalvaNo
                             deviceListDataSet.Tables("Devices").Rows(jMain)("Main") = False
                         End If
 
-                        Dim Answer2 As Boolean = False
+                        Dim MainChildFound As Boolean = False
 
-                        Dim j3a2 As Integer
-                        j3a2 = -1
+                        Dim jFirstSameName As Integer
+                        jFirstSameName = -1
 
                         For j3 As Integer = 0 To deviceListDataSet.Tables("Devices").Rows.Count - 1
 
@@ -931,8 +931,8 @@ Partial Public Class JalvaNo
                                         ' The first child with the same DeviceName, in table
                                         ' order, is remembered as the fallback for when no child
                                         ' matches the primary's ELF name.
-                                        If j3a2 = -1 Then
-                                            j3a2 = j3
+                                        If jFirstSameName = -1 Then
+                                            jFirstSameName = j3
                                         End If
 
                                         If String.Compare(strELFName, cFile, True) = 0 Then
@@ -941,21 +941,21 @@ Partial Public Class JalvaNo
                                                 deviceListDataSet.Tables("Devices").Rows(j3)("Main") = True
 
                                                 ' eliminate from this same name any flag X... only ONE
-                                                For j3As As Integer = 0 To deviceListDataSet.Tables("Devices").Rows.Count - 1
+                                                For jOther As Integer = 0 To deviceListDataSet.Tables("Devices").Rows.Count - 1
                                                     Dim device_name_to_verify_As As String
                                                     Dim device_full_path_to_verify_base_As As String
-                                                    If Not deviceListDataSet.Tables("Devices").Rows(j3As).RowState = DataRowState.Deleted Then
-                                                        If CInt(deviceListDataSet.Tables("Devices").Rows(j3As)("ChildrenCount")) < 0 Then
+                                                    If Not deviceListDataSet.Tables("Devices").Rows(jOther).RowState = DataRowState.Deleted Then
+                                                        If CInt(deviceListDataSet.Tables("Devices").Rows(jOther)("ChildrenCount")) < 0 Then
 
-                                                            device_name_to_verify_As = StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(j3As), "DeviceName")
-                                                            device_full_path_to_verify_base_As = StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(j3As), ElfEstNameIndevices)
+                                                            device_name_to_verify_As = StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(jOther), "DeviceName")
+                                                            device_full_path_to_verify_base_As = StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(jOther), ElfEstNameIndevices)
 
                                                             ' Clears Main from every other same-named child with
                                                             ' a different ELF name, so that only one child of
                                                             ' the device holds it.
                                                             If String.Compare(strDeviceName, device_name_to_verify_As, True) = 0 AndAlso String.Compare(strELFName, device_full_path_to_verify_base_As, True) <> 0 Then
-                                                                If CBool(deviceListDataSet.Tables("Devices").Rows(j3As)("Main")) Then
-                                                                    deviceListDataSet.Tables("Devices").Rows(j3As)("Main") = False
+                                                                If CBool(deviceListDataSet.Tables("Devices").Rows(jOther)("Main")) Then
+                                                                    deviceListDataSet.Tables("Devices").Rows(jOther)("Main") = False
                                                                 End If
                                                             End If
 
@@ -964,11 +964,11 @@ Partial Public Class JalvaNo
                                                 Next
                                             End If
 
-                                            ' Answer2 records that a child with the primary's ELF
+                                            ' MainChildFound records that a child with the primary's ELF
                                             ' name holds Main. It stays False when no child
                                             ' matches.
                                             If CBool(deviceListDataSet.Tables("Devices").Rows(j3)("Main")) Then
-                                                Answer2 = True
+                                                MainChildFound = True
                                             End If
                                         End If
 
@@ -983,20 +983,20 @@ Partial Public Class JalvaNo
                         ' When no child matches, the first same-named child becomes Main, and its
                         ' Description and ELF name are copied onto the primary row. If no child
                         ' has the same DeviceName, the device ends up with no Main row.
-                        If Not Answer2 Then
+                        If Not MainChildFound Then
 
-                            If j3a2 >= 0 Then
+                            If jFirstSameName >= 0 Then
 
-                                deviceListDataSet.Tables("Devices").Rows(j3a2)("Main") = True
-                                deviceListDataSet.Tables("Devices").Rows(jMain)("Description") = StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(j3a2), "Description")
-                                deviceListDataSet.Tables("Devices").Rows(jMain)(ElfEstNameIndevices) = StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(j3a2), ElfEstNameIndevices)
+                                deviceListDataSet.Tables("Devices").Rows(jFirstSameName)("Main") = True
+                                deviceListDataSet.Tables("Devices").Rows(jMain)("Description") = StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(jFirstSameName), "Description")
+                                deviceListDataSet.Tables("Devices").Rows(jMain)(ElfEstNameIndevices) = StringModule.StringaNonNull(deviceListDataSet.Tables("Devices").Rows(jFirstSameName), ElfEstNameIndevices)
 
 
                                 Dim DeviceFullPath_Main As String
                                 Dim DeviceFullPath_Flagged As String
 
-                                DeviceFullPath_Main = GetDevice_FullPath_InBaseForm_WithoutELF_FromDeviceIndex(j3a2)
-                                DeviceFullPath_Flagged = GetDevice_FullPath_InFullForm_WihELF_FromDeviceIndex(j3a2)
+                                DeviceFullPath_Main = GetDevice_FullPath_InBaseForm_WithoutELF_FromDeviceIndex(jFirstSameName)
+                                DeviceFullPath_Flagged = GetDevice_FullPath_InFullForm_WihELF_FromDeviceIndex(jFirstSameName)
 
                             End If
 
@@ -1038,11 +1038,11 @@ Partial Public Class JalvaNo
         TickCount2 = My.Computer.Clock.TickCount : TickCount1 = TickCount2
 
         ' 03/04/2012
-        Dim Found01 As Boolean = False
+        Dim UnsupportedFlagChanged As Boolean = False
 
         ' A row whose version fails VersioneMaggioreOUguale_Main against
         ' DeviceDatabaseEvolutionVersion is flagged Unsupported, and a row that passes is cleared.
-        ' Found01 is set only when a flag actually changes, so the list is saved again only then.
+        ' UnsupportedFlagChanged is set only when a flag actually changes, so the list is saved again only then.
         ' This check runs only after the pass loop, never on the early exits.
         Dim vDeviceDatabaseEvolutionVersion As VersionModule.ECTVersion
         vDeviceDatabaseEvolutionVersion = BriraLix.DeviceDatabaseEvolutionVersion()
@@ -1050,28 +1050,28 @@ Partial Public Class JalvaNo
 
             If Not deviceListDataSet.Tables("Devices").Rows(j3).RowState = DataRowState.Deleted Then
 
-                Dim VV As VersionModule.ECTVersion
-                VV = New VersionModule.ECTVersion()
+                Dim versioneDevice As VersionModule.ECTVersion
+                versioneDevice = New VersionModule.ECTVersion()
 
                 'Version_Major, Version_Minor, Version_Build, Version_Revision
 
-                VV.Major = CInt(deviceListDataSet.Tables("Devices").Rows(j3)("Version_Major"))
-                VV.Minor = CInt(deviceListDataSet.Tables("Devices").Rows(j3)("Version_Minor"))
-                VV.Build = CInt(deviceListDataSet.Tables("Devices").Rows(j3)("Version_Build"))
-                VV.Revision = CInt(deviceListDataSet.Tables("Devices").Rows(j3)("Version_Revision"))
+                versioneDevice.Major = CInt(deviceListDataSet.Tables("Devices").Rows(j3)("Version_Major"))
+                versioneDevice.Minor = CInt(deviceListDataSet.Tables("Devices").Rows(j3)("Version_Minor"))
+                versioneDevice.Build = CInt(deviceListDataSet.Tables("Devices").Rows(j3)("Version_Build"))
+                versioneDevice.Revision = CInt(deviceListDataSet.Tables("Devices").Rows(j3)("Version_Revision"))
 
-                If Not VersionModule.VersioneMaggioreOUguale_Main(vDeviceDatabaseEvolutionVersion, VV) Then
+                If Not VersionModule.VersioneMaggioreOUguale_Main(vDeviceDatabaseEvolutionVersion, versioneDevice) Then
 
                     If Not CBool(deviceListDataSet.Tables("Devices").Rows(j3)("Unsupported")) Then
                         deviceListDataSet.Tables("Devices").Rows(j3)("Unsupported") = True
-                        Found01 = True
+                        UnsupportedFlagChanged = True
                     End If
 
                 Else
 
                     If CBool(deviceListDataSet.Tables("Devices").Rows(j3)("Unsupported")) Then
                         deviceListDataSet.Tables("Devices").Rows(j3)("Unsupported") = False
-                        Found01 = True
+                        UnsupportedFlagChanged = True
                     End If
 
                 End If
@@ -1079,7 +1079,7 @@ Partial Public Class JalvaNo
             End If
 
         Next
-        If Found01 Then
+        If UnsupportedFlagChanged Then
             SaveDevicesXML(AgentProxy)
         End If
 
