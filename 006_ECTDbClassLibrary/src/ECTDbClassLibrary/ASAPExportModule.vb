@@ -698,12 +698,12 @@ Public Module ASAPExportModule
                     End If
 
                 Else
-                    Dim ogp As New GroupClass(IN_UltimoIndicelingua,
+                    Dim FirstGroupWithThisSubname As New GroupClass(IN_UltimoIndicelingua,
                                               MyDeviceCurrentlyBeingModified,
                                               RootFullGroupName)
                     ' The first group seen with a given subgroup name becomes the reference for
                     ' all later occurrences.
-                    subnameVSfullname.Add(subgrouppartsname, ogp)
+                    subnameVSfullname.Add(subgrouppartsname, FirstGroupWithThisSubname)
                 End If
 
             Next

@@ -14,7 +14,7 @@ Partial Public Class JalvaNo
     Public Sub RicavaInsiemi_download_upload_editable_exportable(ByVal memoryMapTable As DataTable, ByVal Categoria As LorneNex.SoftwareCategory, ByVal CalibrationExtensionWithoutStartingDot As String, ByRef RigheCalibrazioni_totali() As DataRow, Optional ByRef CalibrationCount As CalibrationTypeCount = Nothing)
 
         Dim ppFileRow As DataRow
-        Dim qer As Byte
+        Dim viaDispositivo As Byte
         Dim E As Boolean
         Dim RigheCalibrazioni_Insieme_F As DataTable
         Dim UploadableColumn, DownLoadableColumn, EditableColumn, ExportableColumn As DataColumn
@@ -82,9 +82,9 @@ Partial Public Class JalvaNo
             riga("EditableCalibration") = False
             riga("ExportableCalibration") = False
 
-            qer = Convert.ToByte(riga("ToDeviceVia"))
+            viaDispositivo = Convert.ToByte(riga("ToDeviceVia"))
 
-            Select Case qer
+            Select Case viaDispositivo
                 Case LorneNex.ToDeviceVia.L5_flash ' CBoot     
                     If Not (IsNothing(CalibrationCount)) Then CalibrationCount.UploadableCalibrationCount += 1
                     riga("UploadableCalibration") = True
