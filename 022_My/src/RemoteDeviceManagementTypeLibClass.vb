@@ -119,7 +119,7 @@ Namespace RemoteDeviceManagementTypeLib
     ''' <summary>
     ''' The registry is built with a limit of 10, replacing the default of 20.
     ''' </summary>
-    Dim zz As New DatabaseCache.DatabaseRegistry(10)
+    Dim _cache As New DatabaseCache.DatabaseRegistry(10)
 
     Private ECT As New AlreTec.XMLClass
     Private commonDevice_Dictionary As New Dictionary(Of String, String())
@@ -203,7 +203,7 @@ Namespace RemoteDeviceManagementTypeLib
     Public Function GetStoredDatabaseDate(ByVal DatabaseFullName As String,
                                               ByRef DatabaseDate As DateTime) As Boolean Implements RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface.GetStoredDatabaseDate
 
-        Return zz.TryGetStoredDate(DatabaseFullName, DatabaseDate)
+        Return _cache.TryGetStoredDate(DatabaseFullName, DatabaseDate)
 
     End Function
 
@@ -312,9 +312,9 @@ Namespace RemoteDeviceManagementTypeLib
         ' one lock.
         Dim key = databaseFullName.ToUpper
 
-        If zz._entries.ContainsKey(key) Then
+        If _cache._entries.ContainsKey(key) Then
             Dim clsObj As CacheModels.CachedDatabase = Nothing
-            Dim retVal As Boolean = zz._entries.TryGetValue(key, clsObj)
+            Dim retVal As Boolean = _cache._entries.TryGetValue(key, clsObj)
 
             If retVal Then
                 isLocked = clsObj.DoLock
@@ -342,9 +342,9 @@ Namespace RemoteDeviceManagementTypeLib
         Dim key = databaseFullName.ToUpper
 
         ' Unlocking a name that is not cached does nothing.
-        If zz._entries.ContainsKey(key) Then
+        If _cache._entries.ContainsKey(key) Then
             Dim clsObj As CacheModels.CachedDatabase = Nothing
-            Dim retVal As Boolean = zz._entries.TryGetValue(key, clsObj)
+            Dim retVal As Boolean = _cache._entries.TryGetValue(key, clsObj)
 
             If retVal Then
                 clsObj.DoUnlock()
@@ -373,12 +373,12 @@ Namespace RemoteDeviceManagementTypeLib
             Try
                 ' Caching the written dataset with the file's new timestamp lets the next read
                 ' come from the cache instead of reloading the file just written.
-                Dim datadata As DateTime = FileSystem.FileDateTime(cleanDatabaseFullName)
+                Dim fileDate As DateTime = FileSystem.FileDateTime(cleanDatabaseFullName)
                 ' The signature is recorded as present and valid after every successful write.
                 SetDataset(cleanDatabaseFullName,
                                    databaseType,
                                    databaseDataset,
-                                   datadata,
+                                   fileDate,
                                    True,
                                    False,
                                    True,
@@ -519,7 +519,7 @@ Namespace RemoteDeviceManagementTypeLib
 
         ' READ DATE FROM CACHE AND DATABASE FILE
         If _
-            zz.TryGetStoredDate(cleanDatabaseFullName, databaseDate) _
+            _cache.TryGetStoredDate(cleanDatabaseFullName, databaseDate) _
             And
             Me.GetDatabaseFileDate(cleanDatabaseFullName, databaseDateFromFileSystem) Then
             databaseDateFromCacheReadCorrectly = True
@@ -578,9 +578,9 @@ Namespace RemoteDeviceManagementTypeLib
 
         Dim key = cleanDatabaseFullName.ToUpper
 
-        If zz._entries.ContainsKey(key) Then
+        If _cache._entries.ContainsKey(key) Then
             Dim clsObj As CacheModels.CachedDatabase = Nothing
-            Dim retVal As Boolean = zz._entries.TryGetValue(key, clsObj)
+            Dim retVal As Boolean = _cache._entries.TryGetValue(key, clsObj)
 
             If retVal Then
                 ' The fields are copied out whenever the entry exists, even when the function then
@@ -618,9 +618,9 @@ Namespace RemoteDeviceManagementTypeLib
         Dim retVal As Boolean = False
 
         Dim key = cleanDatabaseFullName.ToUpper
-        If zz._entries.ContainsKey(key) Then
+        If _cache._entries.ContainsKey(key) Then
             Dim clsObj As CacheModels.CachedDatabase = Nothing
-            retVal = zz._entries.TryGetValue(key, clsObj)
+            retVal = _cache._entries.TryGetValue(key, clsObj)
 
             If retVal Then
                 ' An existing entry object is reused and its fields are overwritten, so its lock
@@ -651,11 +651,11 @@ Namespace RemoteDeviceManagementTypeLib
 
         Try
             If retVal Then
-                zz._entries(key) = clsObj1
+                _cache._entries(key) = clsObj1
             Else
                 ' A failing Add is swallowed, and the entry stays out of the cache.
-                zz.TrimToLimit()
-                zz._entries.Add(key, clsObj1)
+                _cache.TrimToLimit()
+                _cache._entries.Add(key, clsObj1)
             End If
 
         Catch ex As Exception
@@ -666,7 +666,7 @@ Namespace RemoteDeviceManagementTypeLib
     Public Sub ClearDatasetDictionary() Implements RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface.ClearDatasetDictionary
 
         ' All entries are removed, including locked ones and their lock state.
-        zz._entries.Clear()
+        _cache._entries.Clear()
 
     End Sub
 
