@@ -100,12 +100,12 @@ Public Class FrmDiagSelection
         DActionsGrid.Rows.Add(2)
         DActionsGrid.Rows(0).Visible = False
 
-        ConstantValues.DefaultTitle = ""
+        ConstantValues.DiagDevicePath = ""
 
         ' Default group before SelezioneDevice, which may replace it with the lowest group the
         ' device has.
-        ConstantValues.ShortCode = 1
-        ConstantValues.LabelText = INJ.Text
+        ConstantValues.DiagGroupId = 1
+        ConstantValues.DiagGroupText = INJ.Text
         DActionsGrid.TopLeftHeaderCell.Value = INJ.Text
 
         SelezioneDevice()
@@ -146,11 +146,11 @@ Public Class FrmDiagSelection
         RaiseEvent CloseMe()
     End Sub
     Public Sub Controlla_tempi()
-        Dim NomeAzione As String = Trim(DActionsGrid.Rows(ConstantValues.PendingCount).Cells(ConstantValues.MaxCount).Value)
+        Dim NomeAzione As String = Trim(DActionsGrid.Rows(ConstantValues.ActionsGridRow).Cells(ConstantValues.ActionsGridColumn).Value)
 
         Dim numcolonna As Integer
-        numcolonna = ConstantValues.MaxCount
-        If numcolonna = ConstantValues.SecondCode Then
+        numcolonna = ConstantValues.ActionsGridColumn
+        If numcolonna = ConstantValues.OffTimeBitsColumn Then
             ' evidenzio in giallo il record dove il tempo è corretto
 
         End If
@@ -163,7 +163,7 @@ Public Class FrmDiagSelection
         Dim trovato As Boolean
 
         rigaging = DActionsGrid.CurrentCell.RowIndex
-        NumAzione = DActionsGrid.Rows(rigaging).Cells(ConstantValues.FourthCode).Value
+        NumAzione = DActionsGrid.Rows(rigaging).Cells(ConstantValues.CommandColumn).Value
         Dim DSDiagOut As New DataSet
         Dim DeviceMultiplo As Boolean = False
         Dim ChangeDataWindowLanguage As Boolean = False
@@ -171,13 +171,13 @@ Public Class FrmDiagSelection
         Dim dbIsEncrypted As Boolean = False
         Dim UseExcludedDeviceIDAlso As Boolean = False
 
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
             Dim MyDeviceDescription As String = ""
-            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, MyDeviceDescription)
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, MyDeviceDescription)
 
-            ' Selects the definition row by group (ShortCode) and Command. If nothing matches,
+            ' Selects the definition row by group (DiagGroupId) and Command. If nothing matches,
             ' nothing is saved.
-            Dim rows() As DataRow = DSDiagOut.Tables("TabDiagOUT").Select("(ID=" & CStr(ConstantValues.ShortCode) & ") AND (COMMAND=" & CStr(NumAzione) & ")")
+            Dim rows() As DataRow = DSDiagOut.Tables("TabDiagOUT").Select("(ID=" & CStr(ConstantValues.DiagGroupId) & ") AND (COMMAND=" & CStr(NumAzione) & ")")
             If rows.Count > 0 Then
                 trovato = True
             End If
@@ -185,33 +185,33 @@ Public Class FrmDiagSelection
             If trovato Then
                 ' Each field is written only when its text differs from the stored one. Up to
                 ' three separate writes of the whole dataset can happen per call.
-                If CStr(rows(0).Item("DiagONTimeBits")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.FirstCode).Value) Then
+                If CStr(rows(0).Item("DiagONTimeBits")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.OnTimeBitsColumn).Value) Then
                     Try
                         ' If the cell text cannot be converted, the stored value is kept. The next
                         ' line then puts the stored value back into the cell.
-                        rows(0).Item("DiagONTimeBits") = CStr(RiduciStringaAULong(DActionsGrid.Rows(rigaging).Cells(ConstantValues.FirstCode).Value))
+                        rows(0).Item("DiagONTimeBits") = CStr(RiduciStringaAULong(DActionsGrid.Rows(rigaging).Cells(ConstantValues.OnTimeBitsColumn).Value))
                     Catch
                     End Try
-                    DActionsGrid.Rows(rigaging).Cells(ConstantValues.FirstCode).Value = rows(0).Item("DiagONTimeBits")
-                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DefaultTitle), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
+                    DActionsGrid.Rows(rigaging).Cells(ConstantValues.OnTimeBitsColumn).Value = rows(0).Item("DiagONTimeBits")
+                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DiagDevicePath), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
                 End If
 
-                If CStr(rows(0).Item("DiagOFFTimeBits")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.SecondCode).Value) Then
+                If CStr(rows(0).Item("DiagOFFTimeBits")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.OffTimeBitsColumn).Value) Then
                     Try
-                        rows(0).Item("DiagOFFTimeBits") = CStr(RiduciStringaAULong(DActionsGrid.Rows(rigaging).Cells(ConstantValues.SecondCode).Value))
+                        rows(0).Item("DiagOFFTimeBits") = CStr(RiduciStringaAULong(DActionsGrid.Rows(rigaging).Cells(ConstantValues.OffTimeBitsColumn).Value))
                     Catch
                     End Try
-                    DActionsGrid.Rows(rigaging).Cells(ConstantValues.SecondCode).Value = rows(0).Item("DiagOFFTimeBits")
-                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DefaultTitle), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
+                    DActionsGrid.Rows(rigaging).Cells(ConstantValues.OffTimeBitsColumn).Value = rows(0).Item("DiagOFFTimeBits")
+                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DiagDevicePath), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
                 End If
 
-                If CStr(rows(0).Item("DiagTimes")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.ThirdCode).Value) Then
+                If CStr(rows(0).Item("DiagTimes")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.TimesColumn).Value) Then
                     Try
-                        rows(0).Item("DiagTimes") = CStr(RiduciStringaAULong(DActionsGrid.Rows(rigaging).Cells(ConstantValues.ThirdCode).Value))
+                        rows(0).Item("DiagTimes") = CStr(RiduciStringaAULong(DActionsGrid.Rows(rigaging).Cells(ConstantValues.TimesColumn).Value))
                     Catch
                     End Try
-                    DActionsGrid.Rows(rigaging).Cells(ConstantValues.ThirdCode).Value = rows(0).Item("DiagTimes")
-                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DefaultTitle), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
+                    DActionsGrid.Rows(rigaging).Cells(ConstantValues.TimesColumn).Value = rows(0).Item("DiagTimes")
+                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DiagDevicePath), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
                 End If
 
             End If
@@ -266,10 +266,10 @@ Public Class FrmDiagSelection
                 Dim n As Integer
                 n = ReportGrid.Rows.Add(1)
                 If Riga = 0 Then
-                    ReportGrid.Rows(n).Cells(0).Value = ConstantValues.LabelText & " (" & CStr(DActionsGrid.Rows(DActionsGrid.CurrentCell.RowIndex).Cells(ConstantValues.FourthCode).Value) & ")"
-                    ReportGrid.Rows(n).Cells(1).Value = CStr(DActionsGrid.Rows(DActionsGrid.CurrentCell.RowIndex).Cells(ConstantValues.FirstCode).Value)
-                    ReportGrid.Rows(n).Cells(2).Value = CStr(DActionsGrid.Rows(DActionsGrid.CurrentCell.RowIndex).Cells(ConstantValues.SecondCode).Value)
-                    ReportGrid.Rows(n).Cells(3).Value = CStr(DActionsGrid.Rows(DActionsGrid.CurrentCell.RowIndex).Cells(ConstantValues.ThirdCode).Value)
+                    ReportGrid.Rows(n).Cells(0).Value = ConstantValues.DiagGroupText & " (" & CStr(DActionsGrid.Rows(DActionsGrid.CurrentCell.RowIndex).Cells(ConstantValues.CommandColumn).Value) & ")"
+                    ReportGrid.Rows(n).Cells(1).Value = CStr(DActionsGrid.Rows(DActionsGrid.CurrentCell.RowIndex).Cells(ConstantValues.OnTimeBitsColumn).Value)
+                    ReportGrid.Rows(n).Cells(2).Value = CStr(DActionsGrid.Rows(DActionsGrid.CurrentCell.RowIndex).Cells(ConstantValues.OffTimeBitsColumn).Value)
+                    ReportGrid.Rows(n).Cells(3).Value = CStr(DActionsGrid.Rows(DActionsGrid.CurrentCell.RowIndex).Cells(ConstantValues.TimesColumn).Value)
                 End If
                 ReportGrid.Rows(n).Cells(4).Value = My.Resources.emptyimage
             End If
@@ -358,7 +358,7 @@ Public Class FrmDiagSelection
 
         ' Restarts report row numbering for AzioneTest, and serves as the "nothing reported yet"
         ' test after the status read.
-        ConstantValues.DefaultCount = 0
+        ConstantValues.ReportRowCount = 0
 
 
         Dim DevDatiFinestraCaricata As Boolean
@@ -369,9 +369,9 @@ Public Class FrmDiagSelection
         Dim NumStato As Integer
         rigaging = DActionsGrid.CurrentCell.RowIndex
         colonnaging = DActionsGrid.CurrentCell.ColumnIndex
-        NumAzione = DActionsGrid.Rows(rigaging).Cells(ConstantValues.FourthCode).Value
+        NumAzione = DActionsGrid.Rows(rigaging).Cells(ConstantValues.CommandColumn).Value
         NumStato = DActionsGrid.Rows(rigaging).HeaderCell.Value
-        ApriReport(ConstantValues.LabelText & " (" & Trim(Str(NumStato)) & ")", True)
+        ApriReport(ConstantValues.DiagGroupText & " (" & Trim(Str(NumStato)) & ")", True)
         ' Removes the hidden row ApriReport just added, so VoceReport creates row 0 itself and
         ' fills it with the selected action's times.
         ReportGrid.Rows.Clear()
@@ -387,13 +387,13 @@ Public Class FrmDiagSelection
         Dim dbIsEncrypted As Boolean = False
         Dim UseExcludedDeviceIDAlso As Boolean = False
 
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
-            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, deviceid)
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, deviceid)
 
             Dim DiagOutTable As DataTable
             DiagOutTable = DSDiagOut.Tables("TabDiagOUT")
             Dim rows() As DataRow
-            rows = DiagOutTable.Select("(ID=" & CStr(ConstantValues.ShortCode) & ") AND (COMMAND=" & CStr(NumAzione) & ")")
+            rows = DiagOutTable.Select("(ID=" & CStr(ConstantValues.DiagGroupId) & ") AND (COMMAND=" & CStr(NumAzione) & ")")
             If rows.Count > 0 Then
                 trovato = True
             End If
@@ -450,7 +450,7 @@ Public Class FrmDiagSelection
                 TempoAttesaLettura = NumTimeON * Moltiplicatore * NumTimes
                 TempoAttesaLettura = TempoAttesaLettura + (NumTimeOFF * Moltiplicatore2 * (NumTimes - 1))
                 TempoAttesaLettura = TempoAttesaLettura + 200
-                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, deviceid)
+                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, deviceid)
                 Dim PorTotocolversion As Integer = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceid).CpVersion
 
                 Dim LetturaStatoFinale As Integer
@@ -564,7 +564,7 @@ Public Class FrmDiagSelection
                                 ' If nothing was reported yet, because the status was zero or
                                 ' could not be read, a single green row is added with the message
                                 ' for the value read.
-                                If ConstantValues.DefaultCount = 0 Then AzioneTest(Trim(Textmsg(CShort(NumAzioneLettura))), extern_LedVerde, NumDiagResultST, LetturaStatoFinaleDiagValue, DiagResultResString)
+                                If ConstantValues.ReportRowCount = 0 Then AzioneTest(Trim(Textmsg(CShort(NumAzioneLettura))), extern_LedVerde, NumDiagResultST, LetturaStatoFinaleDiagValue, DiagResultResString)
                                 ' Closing row of every completed test. It has no led and -1, so
                                 ' the result column is left unchanged.
                                 AzioneTest(Trim(_Textmsg_6.Text), extern_noLed, -1, 0, "")
@@ -586,9 +586,9 @@ Public Class FrmDiagSelection
     Public Sub AzioneTest(ByVal stringa As String, ByVal Led As Short, ByVal DiagResultST As Integer, ByVal RisultatoIntero As ULong, ByVal DiagResultResString As String)
         ' The counter goes up before use, so the first call fills report row 0. IniziaTest resets
         ' it to 0 and clears the rows, so every test starts from an empty report.
-        ConstantValues.DefaultCount = ConstantValues.DefaultCount + 1
-        VoceReport((ConstantValues.DefaultCount - 1), stringa, True)
-        ValoreReport((ConstantValues.DefaultCount - 1), "", Led, DiagResultST, RisultatoIntero, DiagResultResString, True)
+        ConstantValues.ReportRowCount = ConstantValues.ReportRowCount + 1
+        VoceReport((ConstantValues.ReportRowCount - 1), stringa, True)
+        ValoreReport((ConstantValues.ReportRowCount - 1), "", Led, DiagResultST, RisultatoIntero, DiagResultResString, True)
     End Sub
 #End Region
 
@@ -675,11 +675,11 @@ Public Class FrmDiagSelection
             Dim IDPointer As Integer
             Dim FigliPresenti As Integer
             If DeviceHelpers.CountVisibleRows(ListaDevice) = 0 Then
-                ConstantValues.DefaultTitle = ""
+                ConstantValues.DiagDevicePath = ""
                 Exit Sub
             End If
             If ListaDevice.SelectedRows.Count = 0 Then
-                ConstantValues.DefaultTitle = ""
+                ConstantValues.DiagDevicePath = ""
                 Exit Sub
             End If
 
@@ -687,15 +687,15 @@ Public Class FrmDiagSelection
 
             FigliPresenti = CInt(DeviceSetupModule.DevicesXml.deviceListDataSet.Tables("Devices").Rows(IDPointer).Item("ChildrenCount"))
             m_DeviceFoglia = (FigliPresenti <= 0)
-            ' A node with children is a family, not a testable device. The empty DefaultTitle
+            ' A node with children is a family, not a testable device. The empty DiagDevicePath
             ' makes the action list load nothing.
             If FigliPresenti > 0 Then
-                ConstantValues.DefaultTitle = ""
+                ConstantValues.DiagDevicePath = ""
                 Exit Sub
             End If
-            ' DefaultTitle is the device path read by every later definition read and write in
+            ' DiagDevicePath is the device path read by every later definition read and write in
             ' this control.
-            ConstantValues.DefaultTitle = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, ListaDevice.SelectedRows(0).Index)
+            ConstantValues.DiagDevicePath = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, ListaDevice.SelectedRows(0).Index)
 
             Dim DSDiagOut As New DataSet
             Dim DeviceMultiplo As Boolean = False
@@ -704,33 +704,33 @@ Public Class FrmDiagSelection
             Dim dbIsEncrypted As Boolean = False
             Dim UseExcludedDeviceIDAlso As Boolean = False
 
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
 
                 Dim MyDeviceDescription As String = ""
-                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, MyDeviceDescription)
+                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, MyDeviceDescription)
 
                 Dim DiagOutTable As DataTable
                 If DSDiagOut.Tables.Contains("TabDiagOUT") = True Then
                     DiagOutTable = DSDiagOut.Tables("TabDiagOUT")
                     If DiagOutTable.Rows.Count > 0 Then
                         Dim rows() As DataRow
-                        ' Checked from 3 down to 1, so ShortCode ends on the lowest group present,
+                        ' Checked from 3 down to 1, so DiagGroupId ends on the lowest group present,
                         ' and INJ is preferred when it exists. Each button is enabled only if its
                         ' group has rows.
                         rows = DiagOutTable.Select("ID = 3")
                         If rows.Count > 0 Then
                             MFIO.Enabled = True
-                            ConstantValues.ShortCode = 3
+                            ConstantValues.DiagGroupId = 3
                         End If
                         rows = DiagOutTable.Select("ID = 2")
                         If rows.Count > 0 Then
                             IGN.Enabled = True
-                            ConstantValues.ShortCode = 2
+                            ConstantValues.DiagGroupId = 2
                         End If
                         rows = DiagOutTable.Select("ID = 1")
                         If rows.Count > 0 Then
                             INJ.Enabled = True
-                            ConstantValues.ShortCode = 1
+                            ConstantValues.DiagGroupId = 1
                         End If
                     End If
                 End If
@@ -791,8 +791,8 @@ Public Class FrmDiagSelection
         ' rely on this.
         DActionsGrid.Rows.Add(2)
         DActionsGrid.Rows(0).Visible = False
-        ConstantValues.PendingCount = 1
-        ConstantValues.MaxCount = 1
+        ConstantValues.ActionsGridRow = 1
+        ConstantValues.ActionsGridColumn = 1
 
         Dim DSDiagOut As New DataSet
         Dim DeviceMultiplo As Boolean = False
@@ -801,10 +801,10 @@ Public Class FrmDiagSelection
         Dim dbIsEncrypted As Boolean = False
         Dim UseExcludedDeviceIDAlso As Boolean = False
 
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
 
             Dim MyDeviceDescription As String = ""
-            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, MyDeviceDescription)
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, MyDeviceDescription)
 
             Dim DiagOutTable As DataTable
             Dim Rows() As DataRow = New DataRow() {}
@@ -813,7 +813,7 @@ Public Class FrmDiagSelection
                 ' With more than one row, only the current group is listed, ordered by Output. A
                 ' single row is used whatever its ID.
                 If DiagOutTable.Rows.Count > 1 Then
-                    Rows = DiagOutTable.Select("ID=" & Str(ConstantValues.ShortCode), "Output ASC")
+                    Rows = DiagOutTable.Select("ID=" & Str(ConstantValues.DiagGroupId), "Output ASC")
                 ElseIf DiagOutTable.Rows.Count = 1 Then
                     ReDim Rows(0)
                     Rows(0) = DiagOutTable.Rows(0)
@@ -825,9 +825,9 @@ Public Class FrmDiagSelection
                 Dim comando As String, DiagOFFtimeres As String
                 comando = CStr(Rows(0).Item("DiagONTimeRes"))
                 ' Column headers take the time resolution from the first row only.
-                DActionsGrid.Columns(ConstantValues.FirstCode).HeaderText = _Testo_102.Text & " (" & comando & ")"
+                DActionsGrid.Columns(ConstantValues.OnTimeBitsColumn).HeaderText = _Testo_102.Text & " (" & comando & ")"
                 DiagOFFtimeres = CStr(Rows(0).Item("DiagOFFTimeRes"))
-                DActionsGrid.Columns(ConstantValues.SecondCode).HeaderText = _Testo_103.Text & " (" & DiagOFFtimeres & ")"
+                DActionsGrid.Columns(ConstantValues.OffTimeBitsColumn).HeaderText = _Testo_103.Text & " (" & DiagOFFtimeres & ")"
 
                 For g As Integer = 1 To Rows.Count
                     NumAzione += 1
@@ -835,12 +835,12 @@ Public Class FrmDiagSelection
                     ' Str puts a leading space before positive numbers, for example Str(12) = "
                     ' 12", so every value is trimmed.
                     DActionsGrid.Rows(NumAzione).HeaderCell.Value = Trim(Str(Rows(g - 1).Item("Output")))
-                    DActionsGrid.Rows(NumAzione).Cells(ConstantValues.FirstCode).Value = Trim(Str(Rows(g - 1).Item("DiagONTimeBits")))
-                    DActionsGrid.Rows(NumAzione).Cells(ConstantValues.SecondCode).Value = Trim(Str(Rows(g - 1).Item("DiagOFFTimeBits")))
-                    DActionsGrid.Rows(NumAzione).Cells(ConstantValues.ThirdCode).Value = Trim(Str(Rows(g - 1).Item("DiagTimes")))
+                    DActionsGrid.Rows(NumAzione).Cells(ConstantValues.OnTimeBitsColumn).Value = Trim(Str(Rows(g - 1).Item("DiagONTimeBits")))
+                    DActionsGrid.Rows(NumAzione).Cells(ConstantValues.OffTimeBitsColumn).Value = Trim(Str(Rows(g - 1).Item("DiagOFFTimeBits")))
+                    DActionsGrid.Rows(NumAzione).Cells(ConstantValues.TimesColumn).Value = Trim(Str(Rows(g - 1).Item("DiagTimes")))
                     ' The Command stored here is the key Salva_record and IniziaTest use to find
                     ' the definition row again.
-                    DActionsGrid.Rows(NumAzione).Cells(ConstantValues.FourthCode).Value = CStr(Rows(g - 1).Item("Command"))
+                    DActionsGrid.Rows(NumAzione).Cells(ConstantValues.CommandColumn).Value = CStr(Rows(g - 1).Item("Command"))
                 Next
                 GoCommand.Enabled = True
                 DActionsGrid.Enabled = True
@@ -932,7 +932,7 @@ Public Class FrmDiagSelection
         Dim deviceid As String = ""
         Dim DevDatiFinestraCaricata As Boolean
 
-        If ConstantValues.DefaultTitle <> "" Then
+        If ConstantValues.DiagDevicePath <> "" Then
             ' No write was made while this control was open, so the ECU is left as it is.
             If NumeroScrittureEcu = 0 Then
 
@@ -944,8 +944,8 @@ Public Class FrmDiagSelection
                 Dim dbIsEncrypted As Boolean = False
                 Dim UseExcludedDeviceIDAlso As Boolean = False
 
-                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DefaultTitle), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
-                    Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, deviceid)
+                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+                    Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, deviceid)
 
                     If DSDiagOut.Tables.Contains("TabDiagOUT") = True Then
                         Dim DiagOutTable As DataTable
@@ -955,7 +955,7 @@ Public Class FrmDiagSelection
                             Dim VarCOMMIndex As Integer
                             VarCOMMIndex = CInt(DiagOutTable.Rows(0).Item("CommandST"))
 
-                            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DefaultTitle, deviceid)
+                            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, deviceid)
 
 
                             Dim PorTotocolversion As Integer = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceid).CpVersion
@@ -1001,7 +1001,7 @@ Public Class FrmDiagSelection
             ' Row 0 and rows without an Output number clear the label.
             If DActionsGrid.CurrentCell.RowIndex > 0 And Trim(DActionsGrid.Rows(rigaging).HeaderCell.Value) <> "" Then
                 NumStato = CInt(DActionsGrid.Rows(rigaging).HeaderCell.Value)
-                Device.Text = ConstantValues.LabelText & " (" & Trim(Str(NumStato)) & ")"
+                Device.Text = ConstantValues.DiagGroupText & " (" & Trim(Str(NumStato)) & ")"
             Else
                 Device.Text = ""
             End If
@@ -1067,12 +1067,12 @@ Public Class FrmDiagSelection
     End Sub
 
     Private Sub INJ_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles INJ.Click
-        If ConstantValues.ShortCode <> 1 Then
-            ' Saves the row being edited before ShortCode changes, so Salva_record looks the row
+        If ConstantValues.DiagGroupId <> 1 Then
+            ' Saves the row being edited before DiagGroupId changes, so Salva_record looks the row
             ' up in the group it belongs to.
             Salva_record()
-            ConstantValues.ShortCode = 1
-            ConstantValues.LabelText = INJ.Text
+            ConstantValues.DiagGroupId = 1
+            ConstantValues.DiagGroupText = INJ.Text
             DActionsGrid.TopLeftHeaderCell.Value = INJ.Text
             Device.Text = ""
             AGGIORNA_LISTA_AZIONI()
@@ -1082,11 +1082,11 @@ Public Class FrmDiagSelection
     End Sub
 
     Private Sub IGN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IGN.Click
-        If ConstantValues.ShortCode <> 2 Then
+        If ConstantValues.DiagGroupId <> 2 Then
             ' Saves under the old group before switching, as in INJ_Click.
             Salva_record()
-            ConstantValues.ShortCode = 2
-            ConstantValues.LabelText = IGN.Text
+            ConstantValues.DiagGroupId = 2
+            ConstantValues.DiagGroupText = IGN.Text
 
             DActionsGrid.TopLeftHeaderCell.Value = IGN.Text
             Device.Text = ""
@@ -1096,12 +1096,12 @@ Public Class FrmDiagSelection
     End Sub
 
     Private Sub MFIO_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MFIO.Click
-        If ConstantValues.ShortCode <> 3 Then
+        If ConstantValues.DiagGroupId <> 3 Then
             ' Saves under the old group before switching, as in INJ_Click.
             Salva_record()
-            ConstantValues.ShortCode = 3
+            ConstantValues.DiagGroupId = 3
 
-            ConstantValues.LabelText = MFIO.Text
+            ConstantValues.DiagGroupText = MFIO.Text
 
             DActionsGrid.TopLeftHeaderCell.Value = MFIO.Text
             Device.Text = ""
@@ -1118,8 +1118,8 @@ Public Class FrmDiagSelection
     Private Sub DActionsGrid_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DActionsGrid.CellEnter
         EvidenziaDevice()
         ' Keeps the current row and column for Controlla_tempi.
-        ConstantValues.PendingCount = DActionsGrid.CurrentCell.RowIndex
-        ConstantValues.MaxCount = DActionsGrid.CurrentCell.ColumnIndex
+        ConstantValues.ActionsGridRow = DActionsGrid.CurrentCell.RowIndex
+        ConstantValues.ActionsGridColumn = DActionsGrid.CurrentCell.ColumnIndex
     End Sub
 
     Private Sub DActionsGrid_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles DActionsGrid.Leave
