@@ -35,9 +35,9 @@ Module DeviceSetupModule
     Public AlterDevice As LandaVik.LorneNex.AlterDeviceEnum = LorneNex.AlterDeviceEnum.Nothing 'determina il tipo di device
     Public Initialized As Boolean = False
     Public ScaleFactor As Double = 1.0#
-    Public PendingCount As Integer
-    Public RetryCount As Integer
-    Public ConnectionTimeout As Integer
+    Public ScaledSize16 As Integer
+    Public RowHeight As Integer
+    Public ScaledSize20 As Integer
     Public IsLocalMode As Boolean = False
     Public IsOfflineMode As Boolean = False
     Public IsLoaded As Boolean = False

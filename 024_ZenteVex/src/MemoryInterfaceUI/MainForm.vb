@@ -280,11 +280,11 @@ Partial Friend Class frmMDI
         ' Ratio of the form's horizontal DPI to 96. For example, 144 DPI gives 1.5.
         DeviceSetupModule.ScaleFactor = g.DpiX / 96
         g.Dispose()
-        ' These three counts are taken before the clamp below, so they use the full ratio. At 1.5
+        ' These three sizes are taken before the clamp below, so they use the full ratio. At 1.5
         ' they come to 24, 27 and 30.
-        DeviceSetupModule.PendingCount = CInt(16 * DeviceSetupModule.ScaleFactor)
-        DeviceSetupModule.RetryCount = CInt(18 * DeviceSetupModule.ScaleFactor)
-        DeviceSetupModule.ConnectionTimeout = CInt(20 * DeviceSetupModule.ScaleFactor)
+        DeviceSetupModule.ScaledSize16 = CInt(16 * DeviceSetupModule.ScaleFactor)
+        DeviceSetupModule.RowHeight = CInt(18 * DeviceSetupModule.ScaleFactor)
+        DeviceSetupModule.ScaledSize20 = CInt(20 * DeviceSetupModule.ScaleFactor)
         ' The 1.3 cap only affects what reads ScaleFactor after this line, such as the icon sizes
         ' below. At 144 DPI the icons become CInt(16 * 1.3) = 21 pixels.
         If DeviceSetupModule.ScaleFactor > 1.3 Then DeviceSetupModule.ScaleFactor = 1.3

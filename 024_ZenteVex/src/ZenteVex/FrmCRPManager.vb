@@ -23,10 +23,10 @@ Public Class FrmCRPManager
         ' Fills the folder tree with drive rows before any folder can be selected.
         AppUtilities.AddDriveRows(TreeDirectoryControl)
 
-        ListaDevice.RowTemplate.Height = DeviceSetupModule.RetryCount
-        ListaBin.RowTemplate.Height = DeviceSetupModule.RetryCount
-        InfoFile.RowTemplate.Height = DeviceSetupModule.RetryCount
-        ListaCrp.RowTemplate.Height = DeviceSetupModule.RetryCount
+        ListaDevice.RowTemplate.Height = DeviceSetupModule.RowHeight
+        ListaBin.RowTemplate.Height = DeviceSetupModule.RowHeight
+        InfoFile.RowTemplate.Height = DeviceSetupModule.RowHeight
+        ListaCrp.RowTemplate.Height = DeviceSetupModule.RowHeight
 
         ' Text and tooltip get the same localized string. MoveUp and MoveDown show only their
         ' image, so the tooltip is their only label.

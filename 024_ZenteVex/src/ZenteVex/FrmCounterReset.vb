@@ -661,7 +661,7 @@ Public Class FrmCounterReset
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        ListaDevice.RowTemplate.Height = DeviceSetupModule.RetryCount
+        ListaDevice.RowTemplate.Height = DeviceSetupModule.RowHeight
 
     End Sub
 

@@ -325,7 +325,7 @@ Public Class FrmCustomTools
 
         ' Aggiungere le eventuali istruzioni di inizializzazione dopo la chiamata a InitializeComponent().
         Info.SizingGrip = SizeGripBarAllarmi
-        ListaDevice.RowTemplate.Height = DeviceSetupModule.RetryCount
+        ListaDevice.RowTemplate.Height = DeviceSetupModule.RowHeight
     End Sub
 
     Private Sub listaDevice_Mouseup(sender As Object, e As MouseEventArgs) Handles ListaDevice.MouseUp

@@ -1042,9 +1042,9 @@ Public Class FrmDiagSelection
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        ListaDevice.RowTemplate.Height = DeviceSetupModule.RetryCount
+        ListaDevice.RowTemplate.Height = DeviceSetupModule.RowHeight
         ' Set before any row exists, so every row added later takes this height.
-        DActionsGrid.RowTemplate.Height = DeviceSetupModule.RetryCount
+        DActionsGrid.RowTemplate.Height = DeviceSetupModule.RowHeight
 
     End Sub
 

@@ -930,7 +930,7 @@ Public Class FrmLearn
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        ListaDevice.RowTemplate.Height = DeviceSetupModule.RetryCount
+        ListaDevice.RowTemplate.Height = DeviceSetupModule.RowHeight
     End Sub
 
     Private Sub ListaDevice_MouseUp(sender As Object, e As MouseEventArgs) Handles ListaDevice.MouseUp

@@ -434,7 +434,7 @@ Public Class FrmMemoryDownload
     End Sub
     Public Sub New()
         InitializeComponent()
-        ListaDevice.RowTemplate.Height = DeviceSetupModule.RetryCount
+        ListaDevice.RowTemplate.Height = DeviceSetupModule.RowHeight
     End Sub
 
     Private Sub ListaDevice_MouseUp(sender As Object, e As MouseEventArgs) Handles ListaDevice.MouseUp

@@ -50,7 +50,7 @@ Public Class FrmReceive
 
         AppUtilities.AddDriveRows(TreeDirectoryControl)
 
-        ListaDevice.RowTemplate.Height = DeviceSetupModule.RetryCount
+        ListaDevice.RowTemplate.Height = DeviceSetupModule.RowHeight
 
     End Sub
 

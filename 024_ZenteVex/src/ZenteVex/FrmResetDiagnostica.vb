@@ -775,7 +775,7 @@ fine:
     Sub New()
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
-        ListaDevice.RowTemplate.Height = DeviceSetupModule.RetryCount
+        ListaDevice.RowTemplate.Height = DeviceSetupModule.RowHeight
     End Sub
 
 

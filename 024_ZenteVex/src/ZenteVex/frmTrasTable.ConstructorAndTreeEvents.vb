@@ -28,10 +28,10 @@ Partial Public Class frmTrasTable
         InitializeComponent()
 
         AppUtilities.AddDriveRows(TreeDirectoryControl)
-        ListaDevice.RowTemplate.Height = DeviceSetupModule.RetryCount
-        ListaBin.RowTemplate.Height = DeviceSetupModule.RetryCount
-        GeneralCalibrationList.RowTemplate.Height = DeviceSetupModule.RetryCount
-        SetupCalibrationList.RowTemplate.Height = DeviceSetupModule.RetryCount
+        ListaDevice.RowTemplate.Height = DeviceSetupModule.RowHeight
+        ListaBin.RowTemplate.Height = DeviceSetupModule.RowHeight
+        GeneralCalibrationList.RowTemplate.Height = DeviceSetupModule.RowHeight
+        SetupCalibrationList.RowTemplate.Height = DeviceSetupModule.RowHeight
     End Sub
 
 #Region "Memory Map"
