@@ -94,7 +94,7 @@ Module DeviceSetupModule
     Public NameAndDateChangeEnabled As Integer
     Public NameAndDateChangeConfirmation As Integer
     Public ConsistencyCheckEnabled As Integer
-    Public SpareSetting As Integer
+    Public AutoSelectSameDeviceInAllPages As Integer
     Public MemoryAreasReading As Integer
     Public RemovableDrivesDetection As Integer
     Public NetworkDrivesDetection As Integer
@@ -391,7 +391,7 @@ Module DeviceSetupModule
             End If
 
             '============================================================
-            SpareSetting = 0
+            AutoSelectSameDeviceInAllPages = 0
             '============================================================
             '=== Legge se deve chiedere la modifica della data e del nome
             If .Carica_SingoloSettaggio(RemoteDevice, AlterDevice, Constants.DeviceHelpers.SettingsSection, "NameAndDateChangeConfirmationRequest", "Enabled") <> "" Then

@@ -203,9 +203,9 @@ Module DeviceGridUtilities
 
     Sub OnGridMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
-        ' The right-click menu is offered only when SpareSetting is 0. AttachDeviceGrid handles
-        ' SpareSetting = 1 without a menu.
-        If DeviceSetupModule.SpareSetting <> 0 Then Exit Sub
+        ' The right-click menu is offered only when AutoSelectSameDeviceInAllPages is 0. AttachDeviceGrid handles
+        ' AutoSelectSameDeviceInAllPages = 1 without a menu.
+        If DeviceSetupModule.AutoSelectSameDeviceInAllPages <> 0 Then Exit Sub
         If Not e.Button = Windows.Forms.MouseButtons.Right Then Exit Sub
 
         ' A new menu is built on every right-click. The handler goes on the item just added, which
@@ -229,9 +229,9 @@ Module DeviceGridUtilities
 
     Sub AttachDeviceGrid(ByVal grid As AdvancedDataGridView.TreeGridView)
         If grid Is Nothing Then Exit Sub
-        ' With SpareSetting = 1, the selected device is applied to all pages as soon as the grid
+        ' With AutoSelectSameDeviceInAllPages = 1, the selected device is applied to all pages as soon as the grid
         ' is attached.
-        If DeviceSetupModule.SpareSetting = 1 Then
+        If DeviceSetupModule.AutoSelectSameDeviceInAllPages = 1 Then
             _MainGrid = grid
             UpdateDeviceMenuState()
         End If

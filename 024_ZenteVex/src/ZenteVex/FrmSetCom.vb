@@ -154,7 +154,7 @@ Public Class FrmSetCom
         VisualizzaStatoCifratura.Checked = (DeviceSetupModule.EncryptionFlag <> 0)
         RemovableDrivesDetectionCheckBox.Checked = (DeviceSetupModule.RemovableDrivesDetection <> 0)
         NetworkDrivesDetectionCheckBox.Checked = (DeviceSetupModule.NetworkDrivesDetection <> 0)
-        AutomaticallySelectTheSameDeviceInAllPages.Checked = (DeviceSetupModule.SpareSetting <> 0)
+        AutomaticallySelectTheSameDeviceInAllPages.Checked = (DeviceSetupModule.AutoSelectSameDeviceInAllPages <> 0)
         ' The flags from here on are already 0 or 1, so the test for exactly 1 matches the stored
         ' state.
         learnCalibrationOption.Checked = (DeviceSetupModule.LearnEnabled = 1)
@@ -407,13 +407,13 @@ Public Class FrmSetCom
                     False,
                     False)
 
-            DeviceSetupModule.SpareSetting = MathModule.BoolToInt01(AutomaticallySelectTheSameDeviceInAllPages.Checked)
+            DeviceSetupModule.AutoSelectSameDeviceInAllPages = MathModule.BoolToInt01(AutomaticallySelectTheSameDeviceInAllPages.Checked)
             DeviceSetupModule.DevicesXml.Salva_Settaggi(DeviceSetupModule.RemoteDevice,
                     DeviceSetupModule.AlterDevice,
                     DeviceHelpers.SettingsSection,
                     "AutomaticallySelectTheSameDeviceInAllPages",
                     "Enabled",
-                    CStr(DeviceSetupModule.SpareSetting),
+                    CStr(DeviceSetupModule.AutoSelectSameDeviceInAllPages),
                     False,
                     False)
 
