@@ -75,7 +75,7 @@ Module DeviceSetupModule
     Public CalculateMd5Enabled As Integer
     Public Md5CheckEnabled As Integer
     Public IsTraceEnabled As Boolean
-    Public ReferenceKey As String
+    Public LearnDevicePath As String
     '0 -> Exit, 1-> OK
     Public HdpCrpMode As Short
     '0 -> Device Name, 1-> Modello

@@ -69,7 +69,7 @@ Public Class FrmLearn
     End Sub
 
     ''' <summary>
-    ''' Rebuilds both combos and the control states for the selected row. ReferenceKey is cleared
+    ''' Rebuilds both combos and the control states for the selected row. LearnDevicePath is cleared
     ''' when nothing is selected, the value cell is blank or the row has children. Only a leaf
     ''' device has its file read.
     ''' </summary>
@@ -81,9 +81,9 @@ Public Class FrmLearn
         Dim multiDeviceKey As Boolean
 
         If ListaDevice.SelectedRows.Count = 0 Then
-            DeviceSetupModule.ReferenceKey = ""
+            DeviceSetupModule.LearnDevicePath = ""
         ElseIf Trim(CStr(ListaDevice.SelectedRows(0).Cells("ValueColumn").Value)) = "" Then
-            DeviceSetupModule.ReferenceKey = ""
+            DeviceSetupModule.LearnDevicePath = ""
         Else
             'La directory selezionata = al DeviceFileFullPath del device su windows
             Dim DeviceIndex = CInt(ListaDevice.Rows(ListaDevice.SelectedRows(0).Index).Cells("DeviceIndexColumn").Value)
@@ -92,9 +92,9 @@ Public Class FrmLearn
             isLeafDevice = ChildrenCount <= 0
 
             If ChildrenCount > 0 Then
-                DeviceSetupModule.ReferenceKey = ""
+                DeviceSetupModule.LearnDevicePath = ""
             Else
-                DeviceSetupModule.ReferenceKey = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, ListaDevice.SelectedRows(0).Index)
+                DeviceSetupModule.LearnDevicePath = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, ListaDevice.SelectedRows(0).Index)
 
                 Dim DataSet As New DataSet
                 Dim v_apri_in_scrittura_display_lettura_false As Boolean = False
@@ -103,12 +103,12 @@ Public Class FrmLearn
                 Dim sistema_di_caricamento_originale_e_DES As Boolean = False
                 Dim multiDevice As Boolean = False
 
-                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceSetupModule.ReferenceKey), multiDeviceKey,
+                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceSetupModule.LearnDevicePath), multiDeviceKey,
                     v_apri_in_scrittura_display_lettura_false, setting_only_reading, deviceName, False,
                     sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
 
                     Dim deviceKey As String = ""
-                    DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceSetupModule.ReferenceKey, deviceKey)
+                    DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceSetupModule.LearnDevicePath, deviceKey)
 
                     ' One ListaDestTab entry per learn-enabled row, in Select order; Reset_Learn
                     ' relies on that order.
