@@ -19,16 +19,16 @@ Module DeviceGridUtilities
 
 #Region "Proprieta"
     Public ScaleFactor As Single = 1
-    Public StoredIndex As Integer
+    Public TransmitPageMode As Integer
 
 
 #End Region
 
 #Region "Utility"
-    Public StoredText As String
+    Public TransmitMapLabel As String
     Public ActiveCategory As LandaVik.LorneNex.SoftwareCategory
     Public DeviceSubType As Short
-    Public MenuLanguage As String
+    Public ReceiveMapLabel As String
 
 
 #End Region

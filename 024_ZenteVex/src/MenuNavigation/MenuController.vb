@@ -227,12 +227,12 @@ Namespace MenuNavigation
 
                 Case "newkernelfilesflashingmenu" 'Non Setup rispetto ai files anche se sono files aperti distinguiamo attraverso questa label la mem applicazione
                     ' The transmit-table pages are told their mode through shared
-                    ' DeviceGridUtilities fields before construction. StoredIndex is 0 here, 1 for
-                    ' programmenu and 2 for the four transmit-map menus. StoredText is empty or
+                    ' DeviceGridUtilities fields before construction. TransmitPageMode is 0 here, 1 for
+                    ' programmenu and 2 for the four transmit-map menus. TransmitMapLabel is empty or
                     ' the map label.
-                    DeviceGridUtilities.StoredIndex = 0
+                    DeviceGridUtilities.TransmitPageMode = 0
                     DeviceGridUtilities.ActiveCategory = SoftwareCategory.None
-                    DeviceGridUtilities.StoredText = ""
+                    DeviceGridUtilities.TransmitMapLabel = ""
                     Dim Page As New frmTrasTable
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
                     Page.Dock = DockStyle.Fill
@@ -244,9 +244,9 @@ Namespace MenuNavigation
 
                 Case "programmenu" 'BRISATIX programming software always active
                     SendDebugMessage(6, "Mem Load 2 TF 1")
-                    DeviceGridUtilities.StoredIndex = 1
+                    DeviceGridUtilities.TransmitPageMode = 1
                     DeviceGridUtilities.ActiveCategory = SoftwareCategory.MainEngine
-                    DeviceGridUtilities.StoredText = ""
+                    DeviceGridUtilities.TransmitMapLabel = ""
                     Dim Page As New frmTrasTable
                     SendDebugMessage(6, "Mem Load 2 TF 2")
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
@@ -262,9 +262,9 @@ Namespace MenuNavigation
                     SendDebugMessage(6, "Mem Load 2 TF 6")
 
                 Case "transmitmainmapmenu"
-                    DeviceGridUtilities.StoredIndex = 2
+                    DeviceGridUtilities.TransmitPageMode = 2
                     DeviceGridUtilities.ActiveCategory = SoftwareCategory.MainEngine
-                    DeviceGridUtilities.StoredText = "MAIN"
+                    DeviceGridUtilities.TransmitMapLabel = "MAIN"
                     Dim Page As New frmTrasTable
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
                     Page.Dock = DockStyle.Fill
@@ -274,9 +274,9 @@ Namespace MenuNavigation
                     Page.Visible = True
                     Page.Select()
                 Case "transmitsetupmapmenu"
-                    DeviceGridUtilities.StoredIndex = 2
+                    DeviceGridUtilities.TransmitPageMode = 2
                     DeviceGridUtilities.ActiveCategory = SoftwareCategory.SetupEngine
-                    DeviceGridUtilities.StoredText = "SETUP"
+                    DeviceGridUtilities.TransmitMapLabel = "SETUP"
                     Dim Page As New frmTrasTable
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
                     Page.Dock = DockStyle.Fill
@@ -286,9 +286,9 @@ Namespace MenuNavigation
                     Page.Visible = True
                     Page.Select()
                 Case "transmitlearnmapmenu"
-                    DeviceGridUtilities.StoredIndex = 2
+                    DeviceGridUtilities.TransmitPageMode = 2
                     DeviceGridUtilities.ActiveCategory = SoftwareCategory.LearnEngine
-                    DeviceGridUtilities.StoredText = "LEARN"
+                    DeviceGridUtilities.TransmitMapLabel = "LEARN"
                     Dim Page As New frmTrasTable
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
                     Page.Dock = DockStyle.Fill
@@ -298,9 +298,9 @@ Namespace MenuNavigation
                     Page.Visible = True
                     Page.Select()
                 Case "transmitcustommapmenu"
-                    DeviceGridUtilities.StoredIndex = 2
+                    DeviceGridUtilities.TransmitPageMode = 2
                     DeviceGridUtilities.ActiveCategory = SoftwareCategory.CustomizationEngine
-                    DeviceGridUtilities.StoredText = "CUSTOM"
+                    DeviceGridUtilities.TransmitMapLabel = "CUSTOM"
                     Dim Page As New frmTrasTable
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
                     Page.Dock = DockStyle.Fill
@@ -311,10 +311,10 @@ Namespace MenuNavigation
                     Page.Select()
 
                 Case "receivemainmapmenu"
-                    ' Receive pages reset DeviceSubType to 0 and set MenuLanguage to the map
+                    ' Receive pages reset DeviceSubType to 0 and set ReceiveMapLabel to the map
                     ' label. The matching SoftwareCategory is passed to Load2 directly.
                     DeviceGridUtilities.DeviceSubType = 0
-                    DeviceGridUtilities.MenuLanguage = "MAIN"
+                    DeviceGridUtilities.ReceiveMapLabel = "MAIN"
                     Dim Page As New FrmReceive
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
                     Page.Dock = DockStyle.Fill
@@ -325,7 +325,7 @@ Namespace MenuNavigation
                     Page.Select()
                 Case "receivesetupmapmenu"
                     DeviceGridUtilities.DeviceSubType = 0
-                    DeviceGridUtilities.MenuLanguage = "SETUP"
+                    DeviceGridUtilities.ReceiveMapLabel = "SETUP"
                     Dim Page As New FrmReceive
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
                     Page.Dock = DockStyle.Fill
@@ -336,7 +336,7 @@ Namespace MenuNavigation
                     Page.Select()
                 Case "receivelearnmapmenu"
                     DeviceGridUtilities.DeviceSubType = 0
-                    DeviceGridUtilities.MenuLanguage = "LEARN"
+                    DeviceGridUtilities.ReceiveMapLabel = "LEARN"
                     Dim Page As New FrmReceive
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
                     Page.Dock = DockStyle.Fill
@@ -347,7 +347,7 @@ Namespace MenuNavigation
                     Page.Select()
                 Case "receivecustommapmenu"
                     DeviceGridUtilities.DeviceSubType = 0
-                    DeviceGridUtilities.MenuLanguage = "CUSTOM"
+                    DeviceGridUtilities.ReceiveMapLabel = "CUSTOM"
                     Dim Page As New FrmReceive
                     AddHandler Page.CloseMe, AddressOf ClearMainPanel
                     Page.Dock = DockStyle.Fill

@@ -37,7 +37,7 @@ Partial Public Class frmTrasTable
 #Region "Memory Map"
 
     Private Sub RefreshMemoryMap()
-        Dim index As Integer = DeviceGridUtilities.StoredIndex
+        Dim index As Integer = DeviceGridUtilities.TransmitPageMode
         ' A stored index of 0 skips the refresh. Otherwise the cached data set must already hold a
         ' MemoryMap table.
         If index <> 0 Then

@@ -51,9 +51,9 @@ Partial Public Class frmTrasTable
         Dim ColumnNames(0) As String
         Dim ColumnValues(0) As Object
 
-        ' Only StoredIndex 1 and 2 reload the grid. Any other value leaves ListaDevice with its
+        ' Only TransmitPageMode 1 and 2 reload the grid. Any other value leaves ListaDevice with its
         ' previous rows.
-        Select Case DeviceGridUtilities.StoredIndex
+        Select Case DeviceGridUtilities.TransmitPageMode
             Case 1
                 Call ECTDeviceListModule.CaricaListDeviceInExpandableDataGridView(frmMDI, _
                                           DeviceSetupModule.RemoteDevice, _
@@ -124,7 +124,7 @@ Partial Public Class frmTrasTable
             ' A ChildrenCount of 0 or -1 marks a row without children, and only such rows are
             ' filtered. Rows with children always stay visible.
             If NumeroFigli = 0 Or NumeroFigli = -1 Then
-                Select Case DeviceGridUtilities.StoredIndex
+                Select Case DeviceGridUtilities.TransmitPageMode
                     Case 1
                         ' Hide the device only when it has no binaries, no transmissible main
                         ' calibration and no transmissible setup calibration.

@@ -144,7 +144,7 @@ Partial Public Class frmTrasTable
         Dim defaultExtension As String
         defaultExtension = GetDefaultCalibrationExtensionBasedOnCategoryandExtraCustomExtension(ActiveCategory, calibrationTypeExtension)
 
-        If StoredIndex = 0 Then  'se sono nello stato "SOLO BINARIO"
+        If TransmitPageMode = 0 Then  'se sono nello stato "SOLO BINARIO"
             ' Each call sorts only the files it adds and appends them, so rows stay grouped in
             ' HDR, CPT, HDP, CRP order until RestoreGridSortOrder runs.
             FillFileList(folderPath, False, ".HDR", ListaBin, False, False)
@@ -159,7 +159,7 @@ Partial Public Class frmTrasTable
             TrasmettiFirmware.Visible = True
             ' In state 2 ListaBin stays empty, and TrasmettiFirmware stays disabled from the reset
             ' above even though it is visible.
-            If StoredIndex <> 2 Then
+            If TransmitPageMode <> 2 Then
 
                 Dim tableName As String = "MemoryMap"
 
@@ -193,12 +193,12 @@ Partial Public Class frmTrasTable
         ListaBin.Refresh()
 
 
-        If StoredIndex = 0 Then   'BINARIO
+        If TransmitPageMode = 0 Then   'BINARIO
             BinariETabelleSplitContainer.Panel2Collapsed = True
         Else    'TABELLA O SOLO BINARIO
             Dim showGeneral As Boolean
             showGeneral = False
-            If StoredIndex = 1 Or (StoredIndex = 2 And (ActiveCategory = LandaVik.LorneNex.SoftwareCategory.Firmware_C04 Or ActiveCategory = LandaVik.LorneNex.SoftwareCategory.Firmware_C73 Or ActiveCategory = LandaVik.LorneNex.SoftwareCategory.Firmware_C40_UniversalArch)) Then
+            If TransmitPageMode = 1 Or (TransmitPageMode = 2 And (ActiveCategory = LandaVik.LorneNex.SoftwareCategory.Firmware_C04 Or ActiveCategory = LandaVik.LorneNex.SoftwareCategory.Firmware_C73 Or ActiveCategory = LandaVik.LorneNex.SoftwareCategory.Firmware_C40_UniversalArch)) Then
                 If CachedDataSet IsNot Nothing Then
                     If CachedDataSet.Tables.Count > 0 Then
                         For Each memMapRow As DataRow In CachedDataSet.Tables("MemoryMap").Rows
@@ -227,7 +227,7 @@ SkipChkCal:
 
             Dim showSetup As Boolean = False
 
-            If StoredIndex = 1 Or (StoredIndex = 2 And ActiveCategory = LandaVik.LorneNex.SoftwareCategory.Firmware_C41) Then
+            If TransmitPageMode = 1 Or (TransmitPageMode = 2 And ActiveCategory = LandaVik.LorneNex.SoftwareCategory.Firmware_C41) Then
                 If CachedDataSet IsNot Nothing Then
                     If CachedDataSet.Tables.Count > 0 Then
                         For Each setupRow As DataRow In CachedDataSet.Tables("MemoryMap").Rows

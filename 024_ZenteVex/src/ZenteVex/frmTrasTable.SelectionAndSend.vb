@@ -28,9 +28,9 @@ Partial Public Class frmTrasTable
 
         Dim instructions(-1) As Instruction
         Dim deviceFilePath As String = ""
-        ' With StoredIndex 0 the device checks are skipped, deviceFilePath stays empty, and only
+        ' With TransmitPageMode 0 the device checks are skipped, deviceFilePath stays empty, and only
         ' the bin file is sent with no calibration.
-        If DeviceGridUtilities.StoredIndex <> 0 Then
+        If DeviceGridUtilities.TransmitPageMode <> 0 Then
             ' controlli sul device sono non scrittibile o visibile nell albero
             If DirectCast(ListaDevice, DataGridView).SelectedRows.Count = 0 Then Exit Sub
 
@@ -66,7 +66,7 @@ Partial Public Class frmTrasTable
             Dim binaryData As HybridData = Nothing
             Dim isConsistent As Boolean
 
-            If DeviceGridUtilities.StoredIndex <> 0 Then
+            If DeviceGridUtilities.TransmitPageMode <> 0 Then
                 Dim Nom_Cal_sel As String = GetSelectedFileName(GeneralCalibrationList)
                 ' Both operands are always evaluated. A calibration is used only when a file is
                 ' selected and the caller asked for it.

@@ -36,9 +36,9 @@ Partial Public Class frmTrasTable
             DeviceGridSelection.IsRefreshPending = False
             DeviceGridSelection.IsDeviceListReady = False
 
-            ' StoredIndex 0 collapses Panel1. The same index also picks the button set below and
+            ' TransmitPageMode 0 collapses Panel1. The same index also picks the button set below and
             ' the split layout at the end.
-            MainContainer.Panel1Collapsed = (DeviceGridUtilities.StoredIndex = 0)
+            MainContainer.Panel1Collapsed = (DeviceGridUtilities.TransmitPageMode = 0)
 
             UpdateSelectedBinInfo()
 
@@ -63,7 +63,7 @@ Partial Public Class frmTrasTable
 
             ClientHelpers.FillAddressCombo(indirizzo, Lista)
 
-            If DeviceGridUtilities.StoredIndex = 0 Then
+            If DeviceGridUtilities.TransmitPageMode = 0 Then
                 GroupBoxFirmware.Text = DeviceGridUtilities.GetLocalizedMenuItem("frmTrasTable", "TEXT5", Nothing)
 
                 TrasmettiEntrambi.Visible = False
@@ -512,13 +512,13 @@ con1:
                 End If
             End If
 
-            ' This layout runs on every path, including after the jump to con1. A StoredIndex
+            ' This layout runs on every path, including after the jump to con1. A TransmitPageMode
             ' other than 0, 1 or 2 leaves these containers as they were.
-            If DeviceGridUtilities.StoredIndex = 0 Then
+            If DeviceGridUtilities.TransmitPageMode = 0 Then
                 BinariETabelleSplitContainer.Panel2Collapsed = True
-            ElseIf (DeviceGridUtilities.StoredIndex = 1) Then
+            ElseIf (DeviceGridUtilities.TransmitPageMode = 1) Then
                 BinariETabelleSplitContainer.Panel1Collapsed = Not _isBinaryDevice
-            ElseIf (DeviceGridUtilities.StoredIndex = 2) Then
+            ElseIf (DeviceGridUtilities.TransmitPageMode = 2) Then
                 ' Collapsing one panel shows the other (Mono's SplitContainer leaves it collapsed).
                 BinariETabelleSplitContainer.Panel2Collapsed = False
                 BinariETabelleSplitContainer.Panel1Collapsed = True
