@@ -13,8 +13,8 @@ Friend Module DeviceGridSelection
     ''' These module-level fields are one shared copy for every caller.
     ''' </summary>
     Public CachedDataSet As DataSet
-    Public LastSearchText As String
-    Public IsTreeLoaded As Boolean
+    Public LoadedDeviceId As String
+    Public IsLoadedDeviceEncrypted As Boolean
     Public IsSelectionDone As Boolean
     Public IsRefreshPending As Boolean
     Public IsDeviceListReady As Boolean

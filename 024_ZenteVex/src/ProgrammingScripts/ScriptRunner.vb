@@ -316,7 +316,7 @@ Partial Module ScriptRunner
                 ' properties lookup, not the script's device name.
                 .BasicCalibrationInfo.Devicename = ProtocolSpecificDevicename2
                 .BasicCalibrationInfo.TabelType = 0
-                .BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsTreeLoaded
+                .BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsLoadedDeviceEncrypted
 
                 Dim calibrationfileextension As String = ""
                 ZenbeDor.GetDefaultCalibrationExtensionBasedOnDescriptorName(recipeLocalcalibrationsource, commandParameters.CalibrationCategory, commandParameters.CalibrationDescriptor, calibrationfileextension)

@@ -147,10 +147,10 @@ Partial Public Class frmTrasTable
                             CalibrationFile.BasicCalibrationInfo.Devicename = DeviceSetupModule.CurrentDeviceId
 
                             CalibrationFile.BasicCalibrationInfo.TabelType = 0
-                            CalibrationFile.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsTreeLoaded
+                            CalibrationFile.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsLoadedDeviceEncrypted
                             TmpCurrentModifiedInFileLCD = Nothing
 
-                            If CalibrationFile.CreaFileBinarioCheContieneIDatiDellaCalibrazione(False, My.Forms.frmMDI, MainFormHelper.IsOnlineMode, DeviceGridSelection.LastSearchText, DeviceGridSelection.CachedDataSet, DeviceGridSelection.IsTreeLoaded, CalibrationTypeWhereIToWantToListen, BufferFromFile, myCalibrationType, System.IO.Path.GetExtension(ImageFilecalibration2Download), "", TmpCurrentModifiedInFileLCD, DeviceSetupModule.KeyFieldMode, 0) Then
+                            If CalibrationFile.CreaFileBinarioCheContieneIDatiDellaCalibrazione(False, My.Forms.frmMDI, MainFormHelper.IsOnlineMode, DeviceGridSelection.LoadedDeviceId, DeviceGridSelection.CachedDataSet, DeviceGridSelection.IsLoadedDeviceEncrypted, CalibrationTypeWhereIToWantToListen, BufferFromFile, myCalibrationType, System.IO.Path.GetExtension(ImageFilecalibration2Download), "", TmpCurrentModifiedInFileLCD, DeviceSetupModule.KeyFieldMode, 0) Then
                                 ' The error message appears only when RunOmniProgram returns 0 and
                                 ' also sets ErrMessage.
                                 If DeviceGridSelection.RunOmniProgram(My.Forms.frmMDI, False, "", "", 0, "", 0, TmpCurrentModifiedInFileLCD, ImageFilecalibration2Download, mySoftwareCategory, CalibrationTypeWhereIToWantToListen, DeviceCalibrationFile, "", myInstructions, myKeyValues, 1, tmpCalibrationExportFileName, "0", ErrMessage, FileFromBigToBinary) = 0 Then

@@ -305,7 +305,7 @@ SkipMin:
         _currentDeviceId = deviceId
 
         Dim deviceIndex As Integer
-        Dim readOption1 As Boolean
+        Dim isLocked As Boolean
 
 
         deviceIndex = DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(deviceId)
@@ -318,29 +318,29 @@ SkipMin:
         CachedDataSet = New DataSet()
 
 
-        Dim readOption2 As Boolean
-        Dim readOption3 As Boolean
-        Dim readMessage As String
-        Dim treeLoaded As Boolean
-        Dim readOption4 As Boolean
+        Dim signatureExists As Boolean
+        Dim signatureIsOk As Boolean
+        Dim signatureValue As String
+        Dim databaseIsEncrypted As Boolean
+        Dim databaseIsPasswordProtected As Boolean
 
-        readOption2 = False
-        readOption3 = False
-        readMessage = ""
+        signatureExists = False
+        signatureIsOk = False
+        signatureValue = ""
 
-        readOption1 = False
-        treeLoaded = False
-        readOption4 = False
+        isLocked = False
+        databaseIsEncrypted = False
+        databaseIsPasswordProtected = False
 
         ' The read uses the ID without its multi-device suffix, while the full ID is kept in
         ' _currentDeviceId.
-        If DevicesXml.MyRead_DEVICE_MACRO(RemoteDevice, Remotable32Agent, AlterDevice, CachedDataSet, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(deviceId), readOption1, readOption2, readOption3, readMessage, False, treeLoaded, readOption4, False, True) Then
+        If DevicesXml.MyRead_DEVICE_MACRO(RemoteDevice, Remotable32Agent, AlterDevice, CachedDataSet, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(deviceId), isLocked, signatureExists, signatureIsOk, signatureValue, False, databaseIsEncrypted, databaseIsPasswordProtected, False, True) Then
             Dim sourceFile As String
 
             sourceFile = ""
-            DeviceCalibrationBridge.ReadDeviceProperties(CachedDataSet, treeLoaded, deviceId, sourceFile)
-            LastSearchText = _currentDeviceId
-            IsTreeLoaded = treeLoaded
+            DeviceCalibrationBridge.ReadDeviceProperties(CachedDataSet, databaseIsEncrypted, deviceId, sourceFile)
+            LoadedDeviceId = _currentDeviceId
+            IsLoadedDeviceEncrypted = databaseIsEncrypted
             ' The column is added before RefreshMemoryMap so the refreshed view can use it.
             AddBinaryFormatColumn(CachedDataSet)
 

@@ -121,7 +121,7 @@ Partial Public Class frmTrasTable
             Dim sourceFile As String
             Dim _fullpath As String
 
-            LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
+            LoadDeviceData(DeviceTools.DeviceGridSelection.LoadedDeviceId)
 
             sourceFile = GetSelectedBinName()
             _fullpath = UiHelpers.AppUtilities.UnescapeBackslashes(UiHelpers.AppUtilities.FindActiveRowTag(TreeDirectoryControl) & "\" & sourceFile)
@@ -149,8 +149,8 @@ Partial Public Class frmTrasTable
                     Using HybridRif As New GallaNor.HybridData(_fullpath)
                         If Constants.DeviceHelpers.ProgrammingContext.Gestione_frmTrasTable_SAVE_FIRMWARE_NK(My.Forms.frmMDI,
                                                                   0, DeviceTools.DeviceGridSelection.CachedDataSet,
-                                                                  DeviceTools.DeviceGridSelection.IsTreeLoaded,
-                                                                  DeviceTools.DeviceGridSelection.LastSearchText, HybridRif, AppSession.DeviceSetupModule.CrpOutputEnabled, DecryptedByte,
+                                                                  DeviceTools.DeviceGridSelection.IsLoadedDeviceEncrypted,
+                                                                  DeviceTools.DeviceGridSelection.LoadedDeviceId, HybridRif, AppSession.DeviceSetupModule.CrpOutputEnabled, DecryptedByte,
                                                                   filename_HEX,
                                                                   F_DATA_INTEL,
                                                                   F_DATA_SAMEFILE, False) = TalvaLor.Programming.MEMORYINTERFACEERRORS_enum.MEMINTERR_NONE_OK Then
@@ -174,10 +174,10 @@ Partial Public Class frmTrasTable
                                             End If
                                         End If
                                     Else
-                                        LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
+                                        LoadDeviceData(DeviceTools.DeviceGridSelection.LoadedDeviceId)
                                     End If
                                 Else
-                                    LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
+                                    LoadDeviceData(DeviceTools.DeviceGridSelection.LoadedDeviceId)
                                 End If
 
 
@@ -216,7 +216,7 @@ Partial Public Class frmTrasTable
         If FileInput.Length > 64 Then
             Dim _fullbyte_ecuid() As Byte = New Byte() {} : Array.Resize(_fullbyte_ecuid, FileInput.Length - 64) : Array.Copy(FileInput, 64, _fullbyte_ecuid, 0, FileInput.Length - 64)
             Dim s19_filename As String = IO.Path.Combine(IO.Path.GetDirectoryName(filename_src), IO.Path.GetFileNameWithoutExtension(filename_src)) & filename_dst & ".S19"
-            SaveMemoryBuffer(DeviceTools.DeviceGridSelection.LastSearchText, _fullbyte_ecuid, typeF, True, s19_filename)
+            SaveMemoryBuffer(DeviceTools.DeviceGridSelection.LoadedDeviceId, _fullbyte_ecuid, typeF, True, s19_filename)
         End If
     End Sub
 

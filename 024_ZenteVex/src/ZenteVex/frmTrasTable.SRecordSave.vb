@@ -220,7 +220,7 @@ Again:
 
                 InfoCalObj.BasicCalibrationInfo.TabelType = 0
 
-                InfoCalObj.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsTreeLoaded
+                InfoCalObj.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsLoadedDeviceEncrypted
                 Using objfscla As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
                     'LOAD NORMAL FILE
 
@@ -232,12 +232,12 @@ Again:
 
                     ' The converted buffer is read from objHybridData only when this call returns
                     ' True. Otherwise the user sees the failure box and nothing is written.
-                    If InfoCalObj.CreaFileBinarioCheContieneIDatiDellaCalibrazione(False, frmMDI, MainFormHelper.IsOnlineMode, DeviceGridSelection.LastSearchText, DeviceGridSelection.CachedDataSet, DeviceGridSelection.IsTreeLoaded, 0, InputFilebyteArray, GetFileExt, IO.Path.GetExtension(dispositivoCalibrazione), "", objHybridData, DeviceSetupModule.KeyFieldMode, 0) = True Then
+                    If InfoCalObj.CreaFileBinarioCheContieneIDatiDellaCalibrazione(False, frmMDI, MainFormHelper.IsOnlineMode, DeviceGridSelection.LoadedDeviceId, DeviceGridSelection.CachedDataSet, DeviceGridSelection.IsLoadedDeviceEncrypted, 0, InputFilebyteArray, GetFileExt, IO.Path.GetExtension(dispositivoCalibrazione), "", objHybridData, DeviceSetupModule.KeyFieldMode, 0) = True Then
 
 
                         Dim fileConvByteArray As Byte() = objHybridData.Buffer
 
-                        SaveSRecordCalibration(InfoCalObj, DeviceGridSelection.LastSearchText, fileConvByteArray, CalibrationType, GetFileExt, strFileName)
+                        SaveSRecordCalibration(InfoCalObj, DeviceGridSelection.LoadedDeviceId, fileConvByteArray, CalibrationType, GetFileExt, strFileName)
                         If objHybridData IsNot Nothing Then
                             objHybridData.Dispose()
                             objHybridData = Nothing

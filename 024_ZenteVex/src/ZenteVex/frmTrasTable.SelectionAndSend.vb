@@ -96,10 +96,10 @@ Partial Public Class frmTrasTable
 
                     binaryCalibration.BasicCalibrationInfo.Devicename = DeviceSetupModule.CurrentDeviceId
                     binaryCalibration.BasicCalibrationInfo.TabelType = 0
-                    binaryCalibration.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsTreeLoaded
+                    binaryCalibration.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceGridSelection.IsLoadedDeviceEncrypted
                     ' On failure any partly built binaryData is disposed here, because the later
                     ' dispose is never reached after Exit Sub.
-                    If Not binaryCalibration.CreaFileBinarioCheContieneIDatiDellaCalibrazione(False, frmMDI, MainFormHelper.IsOnlineMode, DeviceGridSelection.LastSearchText, DeviceGridSelection.CachedDataSet, DeviceGridSelection.IsTreeLoaded, 0, calibrationBuffer, "",
+                    If Not binaryCalibration.CreaFileBinarioCheContieneIDatiDellaCalibrazione(False, frmMDI, MainFormHelper.IsOnlineMode, DeviceGridSelection.LoadedDeviceId, DeviceGridSelection.CachedDataSet, DeviceGridSelection.IsLoadedDeviceEncrypted, 0, calibrationBuffer, "",
                         System.IO.Path.GetExtension(calibrationFilePath), "", binaryData, DeviceSetupModule.KeyFieldMode, 0) Then
 
                         If binaryData IsNot Nothing Then

@@ -38,7 +38,7 @@ Partial Public Class frmTrasTable
         GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - calibration extension: " & extension)
         If Not EcuInterfaceControl.MainFormHelper.AskResumeCommunication(False) = MsgBoxResult.Cancel Then
             GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - communication on")
-            LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
+            LoadDeviceData(DeviceTools.DeviceGridSelection.LoadedDeviceId)
             GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - transmission device: ")
             Dim fileName As String = Me.GetSelectedFileName(grid)
             Dim filePath As String = UiHelpers.AppUtilities.UnescapeBackslashes(UiHelpers.AppUtilities.FindActiveRowTag(TreeDirectoryControl) & "\" & fileName)
@@ -70,7 +70,7 @@ Partial Public Class frmTrasTable
                     GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - calibration object created")
                     calibrationObject.BasicCalibrationInfo.Devicename = AppSession.DeviceSetupModule.CurrentDeviceId
                     calibrationObject.BasicCalibrationInfo.TabelType = 0
-                    calibrationObject.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceTools.DeviceGridSelection.IsTreeLoaded
+                    calibrationObject.BasicCalibrationInfo.CurrentDatabaseIsEncrypted = DeviceTools.DeviceGridSelection.IsLoadedDeviceEncrypted
                     Dim conversion_temp_file_container As GallaNor.HybridData = Nothing
                     Dim burning_file_content() As Byte = Nothing
                     ' Only the Buffer array is kept. The container is disposed as soon as it has
@@ -80,7 +80,7 @@ Partial Public Class frmTrasTable
                     End Using
                     ' conversion_temp_file_container may be filled by this call. It is disposed
                     ' further down whether or not the conversion succeeds.
-                    If calibrationObject.CreaFileBinarioCheContieneIDatiDellaCalibrazione(False, My.Forms.frmMDI, EcuInterfaceControl.MainFormHelper.IsOnlineMode, DeviceTools.DeviceGridSelection.LastSearchText, DeviceTools.DeviceGridSelection.CachedDataSet, DeviceTools.DeviceGridSelection.IsTreeLoaded, targetIndex, burning_file_content, extension, System.IO.Path.GetExtension(filePath), "", conversion_temp_file_container, AppSession.DeviceSetupModule.KeyFieldMode, 0) Then
+                    If calibrationObject.CreaFileBinarioCheContieneIDatiDellaCalibrazione(False, My.Forms.frmMDI, EcuInterfaceControl.MainFormHelper.IsOnlineMode, DeviceTools.DeviceGridSelection.LoadedDeviceId, DeviceTools.DeviceGridSelection.CachedDataSet, DeviceTools.DeviceGridSelection.IsLoadedDeviceEncrypted, targetIndex, burning_file_content, extension, System.IO.Path.GetExtension(filePath), "", conversion_temp_file_container, AppSession.DeviceSetupModule.KeyFieldMode, 0) Then
                         GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - binary file created")
                         Dim outputMessages As New List(Of String)
                         Dim resultFlag As Boolean
@@ -90,7 +90,7 @@ Partial Public Class frmTrasTable
                             GallaNor.MessageModule.SendDebugMessage(6, "frmTrasTable - file system watcher disabled")
                             ' A return of 0 means success. outputFilePath and calibrationBytes are
                             ' only written to disk when it is 0.
-                            If Constants.DeviceHelpers.ProgrammingContext.Gestione_frmTrasTable_SAVE_MAP_NK(My.Forms.frmMDI, 0, DeviceTools.DeviceGridSelection.CachedDataSet, DeviceTools.DeviceGridSelection.IsTreeLoaded, DeviceTools.DeviceGridSelection.LastSearchText, conversion_temp_file_container, category, targetIndex, calibrationBytes, outputFilePath, resultFlag, outputMessages, AppSession.DeviceSetupModule.CrpOutputEnabled, False) = 0 Then
+                            If Constants.DeviceHelpers.ProgrammingContext.Gestione_frmTrasTable_SAVE_MAP_NK(My.Forms.frmMDI, 0, DeviceTools.DeviceGridSelection.CachedDataSet, DeviceTools.DeviceGridSelection.IsLoadedDeviceEncrypted, DeviceTools.DeviceGridSelection.LoadedDeviceId, conversion_temp_file_container, category, targetIndex, calibrationBytes, outputFilePath, resultFlag, outputMessages, AppSession.DeviceSetupModule.CrpOutputEnabled, False) = 0 Then
                                 Try
                                     IO.File.WriteAllBytes(outputFilePath, calibrationBytes)
                                     Constants.DeviceHelpers.ShowSuccessToast(outputFilePath)
@@ -181,7 +181,7 @@ Partial Public Class frmTrasTable
                 Using controlsDisabled As New ControlDisabling(Me, GetRefreshTimer())
                     Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                         AppStartup.MainFormState.DisableMainForm()
-                        LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
+                        LoadDeviceData(DeviceTools.DeviceGridSelection.LoadedDeviceId)
                         SendCalibrationToDevice(False)
                         AppStartup.MainFormState.EnableMainForm()
                     End Using
@@ -206,7 +206,7 @@ Partial Public Class frmTrasTable
                 Using controlsDisabled As New ControlDisabling(Me, GetRefreshTimer())
                     Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                         AppStartup.MainFormState.DisableMainForm()
-                        LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
+                        LoadDeviceData(DeviceTools.DeviceGridSelection.LoadedDeviceId)
                         SendCalibrationToDevice(True)
                         AppStartup.MainFormState.EnableMainForm()
                     End Using
@@ -268,7 +268,7 @@ Partial Public Class frmTrasTable
             Using controlsDisabled As New ControlDisabling(Me, GetRefreshTimer())
                 Using watcherDisabled As New FileSystemWatcherDisabling(My.Forms.frmMDI.MyFileSystemWatcher)
                     AppStartup.MainFormState.DisableMainForm()
-                    LoadDeviceData(DeviceTools.DeviceGridSelection.LastSearchText)
+                    LoadDeviceData(DeviceTools.DeviceGridSelection.LoadedDeviceId)
                     ConvertAndSendCalibration(grid)
                     AppStartup.MainFormState.EnableMainForm()
                 End Using

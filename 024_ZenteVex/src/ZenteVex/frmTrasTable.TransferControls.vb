@@ -85,7 +85,7 @@ Partial Public Class frmTrasTable
                 Else
                     Dim deviceSelezionato As Integer
 
-                    deviceSelezionato = DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(DeviceGridSelection.LastSearchText)
+                    deviceSelezionato = DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(DeviceGridSelection.LoadedDeviceId)
 
                     ' The S-record save for binaries is shown only when the device has at least
                     ' one exportable binary. Whether it is enabled is decided at 348–365.
