@@ -188,7 +188,7 @@ Partial Public Class frmTrasTable
                     If perTipoSelectedRow.Length > 0 Then
                         ' IsRefreshPending is True only when the active category's row has
                         ' ToDeviceVia 3.
-                        DeviceGridSelection.IsRefreshPending = (CInt((perTipoSelectedRow(0))("ToDeviceVia")) = 3)
+                        DeviceGridSelection.IsRefreshPending = (CInt((perTipoSelectedRow(0))("ToDeviceVia")) = ToDeviceVia.ServicesFromAppProcess)
                     End If
 
                     ' With no binaries but a BIN or TES entry in the map, the jump to con1 skips
@@ -288,7 +288,7 @@ Partial Public Class frmTrasTable
                         If selectedGeneralRow.Length > 0 Then
                             ' ToDeviceVia 2 without the PrgProgrammerHeader table blocks sending.
                             ' The same rule applies to the binary at 353.
-                            If CInt((selectedGeneralRow(0))("ToDeviceVia")) = 2 And Not DeviceGridSelection.CachedDataSet.Tables.Contains("PrgProgrammerHeader") Then
+                            If CInt((selectedGeneralRow(0))("ToDeviceVia")) = ToDeviceVia.Bootloader And Not DeviceGridSelection.CachedDataSet.Tables.Contains("PrgProgrammerHeader") Then
                                 SendGeneralCalibration.Enabled = False
                             End If
 
@@ -327,7 +327,7 @@ Partial Public Class frmTrasTable
                         End Select
                         Dim selectedSetupRow As DataRow() = DeviceGridSelection.CachedDataSet.Tables("MemoryMap").Select("ID='" & SetupExtension & "'")
                         If selectedSetupRow.Length > 0 Then
-                            If CInt(selectedSetupRow(0)("ToDeviceVia")) = 2 Then
+                            If CInt(selectedSetupRow(0)("ToDeviceVia")) = ToDeviceVia.Bootloader Then
                                 SaveSetupCalibrationNK.Visible = True
                                 If DeviceGridSelection.CachedDataSet.Tables.Contains("PrgProgrammerHeader") Then
                                     ' This replaces the FeatureExport value set above. With
@@ -406,7 +406,7 @@ Partial Public Class frmTrasTable
                             If dipendeDaPc Then
                                 Dim selectedRows As DataRow() = TabMemoryMap.Select("ID='" & estensioneInMaiuscolo & "'")
                                 If selectedRows.Length > 0 Then
-                                    If CInt((selectedRows(0))("ToDeviceVia")) = 2 And Not DeviceGridSelection.CachedDataSet.Tables.Contains("PrgProgrammerHeader") Then
+                                    If CInt((selectedRows(0))("ToDeviceVia")) = ToDeviceVia.Bootloader And Not DeviceGridSelection.CachedDataSet.Tables.Contains("PrgProgrammerHeader") Then
                                         TrasmettiFirmware.Enabled = False
                                         TrasmettiEntrambi.Enabled = False
                                     Else
@@ -417,7 +417,7 @@ Partial Public Class frmTrasTable
                                     End If
 
                                     ' IsSelectionDone is True only for ToDeviceVia 1 or 3.
-                                    DeviceGridSelection.IsSelectionDone = (CInt((selectedRows(0))("ToDeviceVia")) = 1 Or CInt((selectedRows(0))("ToDeviceVia")) = 3)
+                                    DeviceGridSelection.IsSelectionDone = (CInt((selectedRows(0))("ToDeviceVia")) = ToDeviceVia.L5_flash Or CInt((selectedRows(0))("ToDeviceVia")) = ToDeviceVia.ServicesFromAppProcess)
 
                                     If selectedRows(0).Table.Columns.Contains("SRecordStartAddress") And selectedRows(0).Table.Columns.Contains("SRecordMaxSize") And selectedRows(0).Table.Columns.Contains("SRecordFill") Then
                                         If (Convert.ToString(selectedRows(0)("SRecordStartAddress")) <> "" And Convert.ToString(selectedRows(0)("SRecordMaxSize")) <> "" And Convert.ToString(selectedRows(0)("SRecordFill")) <> "") Then
@@ -486,7 +486,7 @@ Partial Public Class frmTrasTable
                                 End If
 
                                 Dim usaNorFlash As Boolean
-                                usaNorFlash = (CInt((InGenCalList(SubsetSelectedIndexActive))("ToDeviceVia")) = 2)
+                                usaNorFlash = (CInt((InGenCalList(SubsetSelectedIndexActive))("ToDeviceVia")) = ToDeviceVia.Bootloader)
 
                                 SaveGeneralCalibrationNK.Visible = usaNorFlash
                                 SaveGeneralCalibrationNK.Enabled = (GeneralCalibrationList.Rows.Count > 0 And DeviceSetupModule.IsEcuServerInstalled)
