@@ -80,7 +80,7 @@ Partial Public Class ReadVersionAndCheckDevice
 				' ToDeviceVia 3. This loop runs on every call, not only after a column was added.
 				If cty = 1 And Trim(tog) <> "" Then
 					'verifica per evitare crash al reinserimento dei valori calibrabili
-					If CInt(r("ToDeviceVia")) <> 3 Then
+					If CInt(r("ToDeviceVia")) <> LorneNex.ToDeviceVia.ServicesFromAppProcess Then
 						r("ToDeviceVia") = CByte(3)
 						retval = True
 						_device.ModificaInizialeStruttura = True
