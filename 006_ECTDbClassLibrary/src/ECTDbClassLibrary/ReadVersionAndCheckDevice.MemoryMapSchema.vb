@@ -81,7 +81,7 @@ Partial Public Class ReadVersionAndCheckDevice
 				If cty = 1 And Trim(tog) <> "" Then
 					'verifica per evitare crash al reinserimento dei valori calibrabili
 					If CInt(r("ToDeviceVia")) <> LorneNex.ToDeviceVia.ServicesFromAppProcess Then
-						r("ToDeviceVia") = CByte(3)
+						r("ToDeviceVia") = CByte(LorneNex.ToDeviceVia.ServicesFromAppProcess)
 						retval = True
 						_device.ModificaInizialeStruttura = True
 						_device.ModificaInizialeStruttura_string = _device.ModificaInizialeStruttura_string & vbCrLf & "MemoryMap  ToDeviceVia"

@@ -404,7 +404,7 @@ Public Module ZenbeDor
                     End If
                     ' ToDeviceVia and CalibrationType are overwritten even on a reused row. The
                     ' TabCanFW branch sets them only on rows it creates.
-                    rmemorymap("ToDeviceVia") = CByte(2)
+                    rmemorymap("ToDeviceVia") = CByte(LorneNex.ToDeviceVia.Bootloader)
                     rmemorymap("CalibrationType") = LorneNex.SoftwareCategory.ApplicativeSoftware
                     If db.Tables.Contains("PrgProgrammerHeader") AndAlso db.Tables("PrgProgrammerHeader").Rows.Count > 0 Then
                         If Not db.Tables("PrgProgrammerHeader").Columns.Contains("EcuInfo") Then
@@ -469,7 +469,7 @@ Public Module ZenbeDor
                         Counter = Counter + 1
                         rmemorymap("Counter") = Counter
                         rmemorymap("ID") = extField
-                        rmemorymap("ToDeviceVia") = CByte(1)
+                        rmemorymap("ToDeviceVia") = CByte(LorneNex.ToDeviceVia.L5_flash)
                         rmemorymap("CalibrationType") = LorneNex.SoftwareCategory.ApplicativeSoftware
                     End If
 
@@ -565,9 +565,9 @@ Public Module ZenbeDor
                         ' XA_FlashMapStartAddress is empty, otherwise 1. Reused rows keep their
                         ' value.
                         If ContenutoCriticoStringa(riga, "XA_FlashMapStartAddress") = "" Then
-                            rmemorymap("ToDeviceVia") = CByte(0)
+                            rmemorymap("ToDeviceVia") = CByte(LorneNex.ToDeviceVia.l5_fram)
                         Else
-                            rmemorymap("ToDeviceVia") = CByte(1)
+                            rmemorymap("ToDeviceVia") = CByte(LorneNex.ToDeviceVia.L5_flash)
                         End If
                         rmemorymap("CalibrationType") = LorneNex.SoftwareCategory.LookupCalibration
                     End If
@@ -660,7 +660,7 @@ Public Module ZenbeDor
                         Counter = Counter + 1
                         rmemorymap("Counter") = Counter
                         rmemorymap("ID") = extField
-                        rmemorymap("ToDeviceVia") = CByte(0)
+                        rmemorymap("ToDeviceVia") = CByte(LorneNex.ToDeviceVia.l5_fram)
                         rmemorymap("CalibrationType") = LorneNex.SoftwareCategory.MachineCalibration
                     End If
                     rmemorymap("XA_FlashStartAddress") = ""
@@ -744,7 +744,7 @@ Public Module ZenbeDor
                             Counter = Counter + 1
                             rmemorymap("Counter") = Counter
                             rmemorymap("ID") = extField
-                            rmemorymap("ToDeviceVia") = CByte(0)
+                            rmemorymap("ToDeviceVia") = CByte(LorneNex.ToDeviceVia.l5_fram)
                             rmemorymap("CalibrationType") = LorneNex.SoftwareCategory.NonVolatile
                         End If
                         rmemorymap("XA_FlashStartAddress") = ""
