@@ -201,7 +201,7 @@ Namespace ECTDbClassLibrary
                 End If
             End If
             'imposto l'indice della prima riga sullo schermo
-            If OldFirstOnScreenRowIndex >= 0 AndAlso CType(ListaDeviceSuperGrid.PrimaryGrid.Rows.Count, Integer) > OldFirstOnScreenRowIndex Then
+            If OldFirstOnScreenRowIndex >= 0 AndAlso ListaDeviceSuperGrid.PrimaryGrid.Rows.Count > OldFirstOnScreenRowIndex Then
                 ' The old top row is restored only if it still exists. For example, an old index
                 ' of 40 with 30 rows left leaves the scroll position as it is.
                 ListaDeviceSuperGrid.PrimaryGrid.FirstOnScreenRowIndex = OldFirstOnScreenRowIndex

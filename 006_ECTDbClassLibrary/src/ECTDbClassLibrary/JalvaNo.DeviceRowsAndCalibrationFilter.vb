@@ -313,17 +313,17 @@ Partial Public Class JalvaNo
                 End If
 
             Else
-                datarow_Devices("MainCalibrationDescriptorsCount") = CType(0, Integer)
-                datarow_Devices("SetupCalibrationDescriptorsCount") = CType(0, Integer)
-                datarow_Devices("LearnCalibrationDescriptorsCount") = CType(0, Integer)
+                datarow_Devices("MainCalibrationDescriptorsCount") = 0
+                datarow_Devices("SetupCalibrationDescriptorsCount") = 0
+                datarow_Devices("LearnCalibrationDescriptorsCount") = 0
                 If dataset_tabelle.Tables("Devices").Columns.Contains("CustomCalibrationDescriptorsCount") Then
-                    datarow_Devices("CustomCalibrationDescriptorsCount") = CType(0, Integer)
+                    datarow_Devices("CustomCalibrationDescriptorsCount") = 0
                 End If
             End If
             If Not IsNothing(datarowcalibrazioni_main) Then
-                datarow_Devices("MainCalibrationsCount") = CType(datarowcalibrazioni_main.Length, Integer)
+                datarow_Devices("MainCalibrationsCount") = datarowcalibrazioni_main.Length
             Else
-                datarow_Devices("MainCalibrationsCount") = CType(0, Integer)
+                datarow_Devices("MainCalibrationsCount") = 0
             End If
 
 
@@ -340,7 +340,7 @@ Partial Public Class JalvaNo
                 ' before the call that receives them.
                 datarowcalibrazioni_setup = dataset_tabella.Tables("MemoryMap").Select("CalibrationType=" & Str(LorneNex.SoftwareCategory.Setup), "Counter ASC")
             End If
-            datarow_Devices("SetupCalibrationsCount") = CType(datarowcalibrazioni_setup.Length, Integer)
+            datarow_Devices("SetupCalibrationsCount") = datarowcalibrazioni_setup.Length
 
             Dim calibTypeCountSetupSW As New CalibrationTypeCount
             ' ".ECF".Trim("."c) yields "ECF", and ".LRN".Trim("."c) below yields "LRN". Main and
@@ -358,7 +358,7 @@ Partial Public Class JalvaNo
             If dataset_tabella.Tables.Contains("MemoryMap") Then
                 datarowcalibrazioni_learn = dataset_tabella.Tables("MemoryMap").Select("CalibrationType=" & Str(LorneNex.SoftwareCategory.Learn), "Counter ASC")
             End If
-            datarow_Devices("LearnCalibrationsCount") = CType(datarowcalibrazioni_learn.Length, Integer)
+            datarow_Devices("LearnCalibrationsCount") = datarowcalibrazioni_learn.Length
 
             Dim calibTypeCountLearnSw As New CalibrationTypeCount
             RicavaInsiemi_download_upload_editable_exportable(dataset_tabella.Tables("MemoryMap"), CType(LorneNex.SoftwareCategory.Learn, LorneNex.SoftwareCategory), ".LRN".Trim("."c), datarowcalibrazioni_learn, calibTypeCountLearnSw)
@@ -375,7 +375,7 @@ Partial Public Class JalvaNo
                     If dataset_tabella.Tables.Contains("MemoryMap") Then
                         datarowcalibrazioni_custom = dataset_tabella.Tables("MemoryMap").Select("CalibrationType=" & Str(LorneNex.SoftwareCategory.Custom), "Counter ASC")
                     End If
-                    datarow_Devices("CustomCalibrationsCount") = CType(datarowcalibrazioni_custom.Length, Integer)
+                    datarow_Devices("CustomCalibrationsCount") = datarowcalibrazioni_custom.Length
 
                     Dim calibTypeCountCustomSw As New CalibrationTypeCount
                     RicavaInsiemi_download_upload_editable_exportable(dataset_tabella.Tables("MemoryMap"), CType(LorneNex.SoftwareCategory.Custom, LorneNex.SoftwareCategory), String.Empty, datarowcalibrazioni_custom, calibTypeCountCustomSw)
@@ -403,7 +403,7 @@ Partial Public Class JalvaNo
                 datarowbinari = dataset_tabella.Tables("MemoryMap").Select("(CalibrationType=0)")
             End If
 
-            datarow_Devices("BinariesCount") = CType(datarowbinari.Length, Integer)
+            datarow_Devices("BinariesCount") = datarowbinari.Length
 
             Dim S19HEXExportableBinaryCount As Integer = 0
 
