@@ -274,7 +274,7 @@ Partial Friend Class frmMDI
     End Sub
 
     Public Sub UpdateDpiScaling()
-        DeviceGridUtilities.ScaleFactor = TorriRix.ScreenInfo.GetScreenBasedMultiplier(DirectCast(Me, Control))
+        DeviceGridUtilities.ScaleFactor = TorriRix.ScreenInfo.GetScreenBasedMultiplier(Me)
 
         Dim g As System.Drawing.Graphics = Me.CreateGraphics
         ' Ratio of the form's horizontal DPI to 96. For example, 144 DPI gives 1.5.
