@@ -135,7 +135,7 @@ Partial Public Class JalvaNo
                     If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then AppliedBitRateSent = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate"), Integer)
                     devdataset.Tables("CommunicationLineSettings").Columns.Remove("Applied_BitRate")
                     devdataset.Tables("CommunicationLineSettings").Columns.Add(CommonModuleAC.AggiungiCampo("Applied_BitRate", 4, Nothing))
-                    If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate") = CInt(AppliedBitRateSent)
+                    If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate") = AppliedBitRateSent
                 End If
             End If
 
@@ -149,7 +149,7 @@ Partial Public Class JalvaNo
                     If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then AppliedBitRateKernelSent = CType(devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate_Kernel"), Integer)
                     devdataset.Tables("CommunicationLineSettings").Columns.Remove("Applied_BitRate_Kernel")
                     devdataset.Tables("CommunicationLineSettings").Columns.Add(CommonModuleAC.AggiungiCampo("Applied_BitRate_Kernel", 4, Nothing))
-                    If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate_Kernel") = CInt(AppliedBitRateKernelSent)
+                    If devdataset.Tables("CommunicationLineSettings").Rows.Count > 0 Then devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate_Kernel") = AppliedBitRateKernelSent
                 End If
             End If
 

@@ -422,7 +422,7 @@ Partial Public Class JalvaNo
                 End If
             Next datarowbin
 
-                datarow_Devices("S19HEXExportableBinaryCount") = CType(S19HEXExportableBinaryCount, Integer)
+                datarow_Devices("S19HEXExportableBinaryCount") = S19HEXExportableBinaryCount
 
                 Dim PotentiometerEnable As Boolean = False
 
