@@ -96,7 +96,7 @@ Module DeviceHelpers
         DeviceSetupModule.DevicesXml.Salva_Settaggi(DeviceSetupModule.RemoteDevice, DeviceSetupModule.AlterDevice, SettingsSection, moduleName, keyName & "Name", fileName, False, False)
         ' The numeric index is stored as well, because it is the fallback when the name cannot be
         ' resolved.
-        DeviceSetupModule.DevicesXml.Salva_Settaggi(DeviceSetupModule.RemoteDevice, DeviceSetupModule.AlterDevice, SettingsSection, moduleName, keyName, CInt(deviceIndex).ToString.Trim, False, False)
+        DeviceSetupModule.DevicesXml.Salva_Settaggi(DeviceSetupModule.RemoteDevice, DeviceSetupModule.AlterDevice, SettingsSection, moduleName, keyName, deviceIndex.ToString.Trim, False, False)
 
         Dim deviceKey As String
         ' The base key comes from the full path, while the complete entry below uses the name
