@@ -271,7 +271,7 @@ Partial Public Class JalvaNo
             If (devdataset.Tables("CommunicationLineSettings").Columns("Applied_BitRate").DataType Is GetType(Short)) Then
                 devdataset.Tables("CommunicationLineSettings").Columns.Remove("Applied_BitRate")
                 devdataset.Tables("CommunicationLineSettings").Columns.Add(CommonModuleAC.AggiungiCampo("Applied_BitRate", 4, Nothing))
-                devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate") = CInt(Applied_BitRate_Application)
+                devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate") = Applied_BitRate_Application
 
                 modified = True
             End If
@@ -289,7 +289,7 @@ Partial Public Class JalvaNo
             If (devdataset.Tables("CommunicationLineSettings").Columns("Applied_BitRate_Kernel").DataType Is GetType(Short)) Then
                 devdataset.Tables("CommunicationLineSettings").Columns.Remove("Applied_BitRate_Kernel")
                 devdataset.Tables("CommunicationLineSettings").Columns.Add(CommonModuleAC.AggiungiCampo("Applied_BitRate_Kernel", 4, Nothing))
-                devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate_Kernel") = CInt(Applied_BitRate_Kernel)
+                devdataset.Tables("CommunicationLineSettings").Rows(0)("Applied_BitRate_Kernel") = Applied_BitRate_Kernel
 
                 modified = True
             End If
