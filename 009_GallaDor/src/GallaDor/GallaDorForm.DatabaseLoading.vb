@@ -34,13 +34,13 @@ Partial Public Class GallaDorForm
         DefaultCellBackColor = MyDataGrid.DefaultCellStyle.BackColor
         _defaultCellBackColorValue = GetIntColorFromNET(DefaultCellBackColor)
         RedColor = Color.Red
-        _negativeOneDiffIndex = GetIntColorFromNET(RedColor)
+        _redColorValue = GetIntColorFromNET(RedColor)
         MoccasinColor = Color.Moccasin
-        _lastRowIndex = GetIntColorFromNET(MoccasinColor)
+        _moccasinColorValue = GetIntColorFromNET(MoccasinColor)
         GoldColor = Color.Gold
         _goldColorValue = GetIntColorFromNET(GoldColor)
         GrayColor = Color.Gray
-        _fourDiffIndex = GetIntColorFromNET(GrayColor)
+        _grayColorValue = GetIntColorFromNET(GrayColor)
         ' These are the wildcards of the VB Like operator used by SearchTableOnKeyDown.
         Dim TestoSuggerimento As String = "? Any single character" & vbCrLf & "* zero or more characters" & vbCrLf & "# Any single digit (0-9)"
         AddHandler RICERCATO_Testo.Control.PreviewKeyDown, AddressOf RICERCATO_Testo_PreviewKeyDown

@@ -242,14 +242,14 @@ Partial Public Class GallaDorForm
                     ColoriLoc(Ic, Ir) = Me._defaultCellBackColorValue
                 End If
             Case -1 'ALTRO ALLIAS
-                If ColoriLoc(Ic, Ir) <> Me._negativeOneDiffIndex Then
+                If ColoriLoc(Ic, Ir) <> Me._redColorValue Then
                     MyDataGrid.Rows(Ir).Cells(Ic).Style.BackColor = Me.RedColor
-                    ColoriLoc(Ic, Ir) = Me._negativeOneDiffIndex
+                    ColoriLoc(Ic, Ir) = Me._redColorValue
                 End If
             Case 3
-                If ColoriLoc(Ic, Ir) <> Me._lastRowIndex Then
+                If ColoriLoc(Ic, Ir) <> Me._moccasinColorValue Then
                     MyDataGrid.Rows(Ir).Cells(Ic).Style.BackColor = Me.MoccasinColor
-                    ColoriLoc(Ic, Ir) = Me._lastRowIndex
+                    ColoriLoc(Ic, Ir) = Me._moccasinColorValue
                 End If
             Case 1, 2
                 If ColoriLoc(Ic, Ir) <> Me._goldColorValue Then
@@ -257,9 +257,9 @@ Partial Public Class GallaDorForm
                     ColoriLoc(Ic, Ir) = Me._goldColorValue
                 End If
             Case 4
-                If ColoriLoc(Ic, Ir) <> Me._fourDiffIndex Then
+                If ColoriLoc(Ic, Ir) <> Me._grayColorValue Then
                     MyDataGrid.Rows(Ir).Cells(Ic).Style.BackColor = Me.GrayColor
-                    ColoriLoc(Ic, Ir) = Me._fourDiffIndex
+                    ColoriLoc(Ic, Ir) = Me._grayColorValue
                 End If
         End Select
     End Sub

@@ -7,23 +7,23 @@ Partial Public Class GallaDorForm
     Inherits System.Windows.Forms.UserControl
 
     ''' <summary>
-    ''' Saves the current cell in _pendingIndex/_pendingColumn and the first visible cell in
-    ''' _pendingCount (row) and _pendingOffset (column). When either cell is Nothing, its saved pair
+    ''' Saves the current cell in _savedCurrentRow/_savedCurrentColumn and the first visible cell in
+    ''' _savedFirstRow (row) and _savedFirstColumn (column). When either cell is Nothing, its saved pair
     ''' keeps its previous value.
     ''' </summary>
     Public Sub MemoPosizione(ByVal Grid As DataGridView)
         If Not Grid.CurrentCell Is Nothing Then
             Try
-                _pendingIndex = Grid.CurrentCell.RowIndex
-                _pendingColumn = Grid.CurrentCell.ColumnIndex
+                _savedCurrentRow = Grid.CurrentCell.RowIndex
+                _savedCurrentColumn = Grid.CurrentCell.ColumnIndex
 
             Catch
             End Try
         End If
         If Not Grid.FirstDisplayedCell Is Nothing Then
             Try
-                _pendingCount = Grid.FirstDisplayedCell.RowIndex
-                _pendingOffset = Grid.FirstDisplayedCell.ColumnIndex
+                _savedFirstRow = Grid.FirstDisplayedCell.RowIndex
+                _savedFirstColumn = Grid.FirstDisplayedCell.ColumnIndex
 
             Catch
             End Try
@@ -39,31 +39,31 @@ Partial Public Class GallaDorForm
     ''' </summary>
     Public Sub RestorePosizione(ByVal Grid As DataGridView)
         Try
-            If Grid.Columns.Count > _pendingColumn Then
-                If Grid.Columns.Item(_pendingColumn).Visible Then
-                    If Grid.Rows.Count > _pendingIndex Then
+            If Grid.Columns.Count > _savedCurrentColumn Then
+                If Grid.Columns.Item(_savedCurrentColumn).Visible Then
+                    If Grid.Rows.Count > _savedCurrentRow Then
                         If Grid.CurrentCell Is Nothing Then
-                            Grid.CurrentCell = Grid.Rows.Item(_pendingIndex).Cells(_pendingColumn)
+                            Grid.CurrentCell = Grid.Rows.Item(_savedCurrentRow).Cells(_savedCurrentColumn)
 
                         Else
-                            If CBool(Grid.CurrentCell.RowIndex <> _pendingIndex) Or _
-                                    CBool(Grid.CurrentCell.ColumnIndex <> _pendingColumn) Then
-                                Grid.CurrentCell = Grid.Rows.Item(_pendingIndex).Cells(_pendingColumn)
+                            If CBool(Grid.CurrentCell.RowIndex <> _savedCurrentRow) Or _
+                                    CBool(Grid.CurrentCell.ColumnIndex <> _savedCurrentColumn) Then
+                                Grid.CurrentCell = Grid.Rows.Item(_savedCurrentRow).Cells(_savedCurrentColumn)
                             End If
                         End If
                     End If
                 End If
 
-                If Grid.Columns.Count > _pendingOffset Then
-                    If Grid.Columns.Item(_pendingOffset).Visible Then
-                        If Grid.Rows.Count > _pendingCount Then
+                If Grid.Columns.Count > _savedFirstColumn Then
+                    If Grid.Columns.Item(_savedFirstColumn).Visible Then
+                        If Grid.Rows.Count > _savedFirstRow Then
                             If Grid.FirstDisplayedCell Is Nothing Then
-                                Grid.FirstDisplayedCell = Grid.Rows.Item(_pendingCount).Cells(_pendingOffset)
+                                Grid.FirstDisplayedCell = Grid.Rows.Item(_savedFirstRow).Cells(_savedFirstColumn)
 
                             Else
-                                If CBool(Grid.FirstDisplayedCell.RowIndex <> _pendingCount) Or _
-                                        CBool(Grid.FirstDisplayedCell.ColumnIndex <> _pendingOffset) Then
-                                    Grid.FirstDisplayedCell = Grid.Rows.Item(_pendingCount).Cells(_pendingOffset)
+                                If CBool(Grid.FirstDisplayedCell.RowIndex <> _savedFirstRow) Or _
+                                        CBool(Grid.FirstDisplayedCell.ColumnIndex <> _savedFirstColumn) Then
+                                    Grid.FirstDisplayedCell = Grid.Rows.Item(_savedFirstRow).Cells(_savedFirstColumn)
                                 End If
                             End If
                         End If

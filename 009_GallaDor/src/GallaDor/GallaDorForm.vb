@@ -52,10 +52,10 @@ Partial Public Class GallaDorForm
     ''' These start at 0, which is also a valid index, so a value of 0 cannot tell a pending
     ''' undo/redo entry from one that was never set.
     ''' </summary>
-    Private _pendingIndex As Integer
-    Private _pendingColumn As Integer
-    Private _pendingCount As Integer
-    Private _pendingOffset As Integer
+    Private _savedCurrentRow As Integer
+    Private _savedCurrentColumn As Integer
+    Private _savedFirstRow As Integer
+    Private _savedFirstColumn As Integer
 
 #Region "DBFUNCTIONS"
     '***************************************************************************************************************************************
@@ -110,10 +110,10 @@ Partial Public Class GallaDorForm
 
 #Region "INDICI_DELLE_LIBRERIE"
     Private _defaultCellBackColorValue As Integer
-    Private _negativeOneDiffIndex As Integer
-    Private _lastRowIndex As Integer
+    Private _redColorValue As Integer
+    Private _moccasinColorValue As Integer
     Private _goldColorValue As Integer
-    Private _fourDiffIndex As Integer
+    Private _grayColorValue As Integer
 #End Region
 
 #Region "Colori"
