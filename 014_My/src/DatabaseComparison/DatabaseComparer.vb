@@ -9,7 +9,7 @@ Imports Utilities
 Namespace DatabaseComparison
     Partial Friend Module DatabaseComparer
 
-        Public PendingCount As Integer
+        Public CurrentRowIndex As Integer
         ''' <summary>
         ''' Set False at the start of CompareTables and RefreshTables, and True only when
         ''' CompareTables runs a full row diff.

@@ -697,9 +697,9 @@ Public Class XdbEditor
                                     Dim indice_riga_selezionata As Integer = DatabaseComparer.GetDbControls()(index).MyDataGrid.CurrentCell.RowIndex
                                     Dim indice_colonna_selezionata As Integer = DatabaseComparer.GetDbControls()(index).MyDataGrid.CurrentCell.ColumnIndex
 
-                                    ' PendingCount holds the row of the current cell. The Up and
+                                    ' CurrentRowIndex holds the row of the current cell. The Up and
                                     ' Down arrow steps search the difference list relative to it.
-                                    DatabaseComparer.PendingCount = indice_riga_selezionata
+                                    DatabaseComparer.CurrentRowIndex = indice_riga_selezionata
                                     If DatabaseComparer.GetDbControls()(index_seconda_mappa_colori).Attivo Then
                                         If DatabaseComparer.GetDbControls()(index_seconda_mappa_colori).TabellaValida() Then
                                             If DatabaseComparer.HasDifferences Then
@@ -1687,7 +1687,7 @@ Public Class XdbEditor
             DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.CurrentCell = DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.Rows.Item(DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList(0)).Cells(0)
 
             ' The explicit call mirrors the new selection onto the other side and updates
-            ' PendingCount for the next step.
+            ' CurrentRowIndex for the next step.
             DbControls_X_Tabella_SelectionChanged(DatabaseComparer.ActiveIndex)
         End If
 
@@ -1704,10 +1704,10 @@ Public Class XdbEditor
     Public Sub Up1button_Click_Code()
         If DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList.Count > 0 Then
             For index As Integer = DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList.Count - 1 To 0 Step -1
-                ' Scanning from the end, the first listed row strictly smaller than PendingCount
-                ' is taken. With {2, 7, 12} and PendingCount 9 that is row 7. If no entry
+                ' Scanning from the end, the first listed row strictly smaller than CurrentRowIndex
+                ' is taken. With {2, 7, 12} and CurrentRowIndex 9 that is row 7. If no entry
                 ' qualifies, nothing changes.
-                If DatabaseComparer.PendingCount > DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList(index) Then
+                If DatabaseComparer.CurrentRowIndex > DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList(index) Then
                     DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.ClearSelection()
                     DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.Rows(DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList(index)).Selected = True
                     DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.CurrentCell = DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.Rows(DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList(index)).Cells(0)
@@ -1729,9 +1729,9 @@ Public Class XdbEditor
     Public Sub Down1button_Click_Code()
         If DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList.Count > 0 Then
             For index As Integer = 0 To DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList.Count - 1
-                ' The first listed row strictly greater than PendingCount is taken. With {2, 7,
-                ' 12} and PendingCount 7 that is row 12, so the current row is never chosen again.
-                If DatabaseComparer.PendingCount < DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList(index) Then
+                ' The first listed row strictly greater than CurrentRowIndex is taken. With {2, 7,
+                ' 12} and CurrentRowIndex 7 that is row 12, so the current row is never chosen again.
+                If DatabaseComparer.CurrentRowIndex < DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList(index) Then
                     DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.ClearSelection()
                     DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.Rows(DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList(index)).Selected = True
                     DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.CurrentCell = DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).MyDataGrid.Rows(DatabaseComparer.GetDbControls()(DatabaseComparer.ActiveIndex).DifferentRowsList(index)).Cells(0)
