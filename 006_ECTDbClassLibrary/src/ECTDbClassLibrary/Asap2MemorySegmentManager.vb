@@ -63,7 +63,7 @@ Public Class Asap2MemorySegmentManager
         End Get
     End Property
 
-    Private Sale As String
+    Private ModParSourceFile As String
 
     Public Sub New()
 
@@ -103,7 +103,7 @@ Public Class Asap2MemorySegmentManager
                             ' Everything after the first "=" is kept, with surrounding whitespace trimmed.
                             line = line.Substring(i + 1, line.Length - i - 1).Trim
                             'Nella string line è contenuto tutto quello che c'è dopo il simbolo =
-                            Sale = line
+                            ModParSourceFile = line
 
                             Exit For
 
@@ -121,16 +121,16 @@ Public Class Asap2MemorySegmentManager
 
             ' The SOURCE value is taken relative to the ini file's folder. Path.Combine keeps it
             ' unchanged when it is already rooted.
-            If Sale IsNot Nothing Then Sale = Path.Combine(Path.GetDirectoryName(inifile), Sale)
+            If ModParSourceFile IsNot Nothing Then ModParSourceFile = Path.Combine(Path.GetDirectoryName(inifile), ModParSourceFile)
 
             'Leggo il file .a2l
-            If File.Exists(Sale) Then
+            If File.Exists(ModParSourceFile) Then
 
                 ' Any exception during parsing is swallowed. SegmentsInitialized then stays False,
                 ' and segments added before the failure stay in the list.
                 Try
                     'Leggo l'intero file .a2l
-                    Dim allLines As List(Of String) = File.ReadAllLines(Sale).Where(Function(s) Not String.IsNullOrEmpty(s)).ToList
+                    Dim allLines As List(Of String) = File.ReadAllLines(ModParSourceFile).Where(Function(s) Not String.IsNullOrEmpty(s)).ToList
 
                     'Devo trovare la lista dei memory segments
                     '/begin MEMORY_SEGMENT
