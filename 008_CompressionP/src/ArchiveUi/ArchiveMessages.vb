@@ -152,11 +152,11 @@ r=FileReplaceFormat.Replace("{0}",o)
 If ConfigurationOptions.Options.Enabled Then
 Return DialogResult.Yes
 Else
-' With RetryCount above zero the prompt gains Cancel, and a Yes leads to the "replace all"
+' With FilesToCome above zero the prompt gains Cancel, and a Yes leads to the "replace all"
 ' question.
-If ConfigurationOptions.Options.RetryCount>0 Then t=MessageBoxButtons.YesNoCancel Else t=MessageBoxButtons.YesNo
+If ConfigurationOptions.Options.FilesToCome>0 Then t=MessageBoxButtons.YesNoCancel Else t=MessageBoxButtons.YesNo
 s=MessageBox.Show(r,ReplaceCaption,t,MessageBoxIcon.None,MessageBoxDefaultButton.Button1,q)
-If s=DialogResult.Yes And ConfigurationOptions.Options.RetryCount>0 Then
+If s=DialogResult.Yes And ConfigurationOptions.Options.FilesToCome>0 Then
 u=MessageBox.Show(FileReplaceAllText,ReplaceAllCaption,MessageBoxButtons.YesNoCancel,MessageBoxIcon.None,MessageBoxDefaultButton.Button1,q)
 ' Yes turns on replace-all for later calls. No still replaces this file only. Cancel overrides the
 ' first Yes.

@@ -1,14 +1,14 @@
 Namespace ArchiveUi
 ''' <summary>
 ''' The replace choices of the extraction under way: Enabled once "replace all" was accepted,
-''' RetryCount the files still to come after the current one.
+''' FilesToCome the files still to come after the current one.
 ''' </summary>
 Friend Module ConfigurationOptions
     Friend ReadOnly Options As New ReplaceOptions
 
     Friend Class ReplaceOptions
         Public Enabled As Boolean
-        Public RetryCount As Integer
+        Public FilesToCome As Integer
     End Class
 End Module
 End Namespace

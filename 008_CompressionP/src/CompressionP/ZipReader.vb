@@ -204,7 +204,7 @@ Public Class ZipReader
                 iJump = 30 + entry.NameLength
                 archiveStream.Seek(iJump, SeekOrigin.Current)
                 If i > 0 Then
-                    ConfigurationOptions.Options.RetryCount = zipEntries.Count - 1 - i
+                    ConfigurationOptions.Options.FilesToCome = zipEntries.Count - 1 - i
 
 
                     If Not ExtractEntry(entry, startPath & "\" & FileName & "\", bCancelPressed) Then
@@ -263,7 +263,7 @@ Public Class ZipReader
             archiveStream.Seek(jump, SeekOrigin.Begin)
             jump = 30 + entry.NameLength
             archiveStream.Seek(jump, SeekOrigin.Current)
-            ConfigurationOptions.Options.RetryCount = 0
+            ConfigurationOptions.Options.FilesToCome = 0
             If Not ExtractEntry(entry, startPath & "\" & FileName & "\", bCancelPressed) Then
                 bContinue = False
             End If
