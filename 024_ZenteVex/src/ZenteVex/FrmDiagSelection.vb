@@ -159,21 +159,21 @@ Public Class FrmDiagSelection
     Public Sub Salva_record()
         Dim NumAzione As Integer
         Dim rigaging As Integer
-        Dim DevDatiFinestraCaricata As Boolean
+        Dim isLocked As Boolean
         Dim trovato As Boolean
 
         rigaging = DActionsGrid.CurrentCell.RowIndex
         NumAzione = DActionsGrid.Rows(rigaging).Cells(ConstantValues.CommandColumn).Value
         Dim DSDiagOut As New DataSet
-        Dim DeviceMultiplo As Boolean = False
-        Dim ChangeDataWindowLanguage As Boolean = False
-        Dim OfficialDeviceDefinitionFileName As String = ""
+        Dim signatureExists As Boolean = False
+        Dim signatureIsOk As Boolean = False
+        Dim signatureValue As String = ""
         Dim dbIsEncrypted As Boolean = False
-        Dim UseExcludedDeviceIDAlso As Boolean = False
+        Dim isPasswordProtected As Boolean = False
 
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
-            Dim MyDeviceDescription As String = ""
-            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, MyDeviceDescription)
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
+            Dim deviceKey As String = ""
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, deviceKey)
 
             ' Selects the definition row by group (DiagGroupId) and Command. If nothing matches,
             ' nothing is saved.
@@ -193,7 +193,7 @@ Public Class FrmDiagSelection
                     Catch
                     End Try
                     DActionsGrid.Rows(rigaging).Cells(ConstantValues.OnTimeBitsColumn).Value = rows(0).Item("DiagONTimeBits")
-                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DiagDevicePath), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
+                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DiagDevicePath), False, False, "", isLocked, dbIsEncrypted, isPasswordProtected)
                 End If
 
                 If CStr(rows(0).Item("DiagOFFTimeBits")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.OffTimeBitsColumn).Value) Then
@@ -202,7 +202,7 @@ Public Class FrmDiagSelection
                     Catch
                     End Try
                     DActionsGrid.Rows(rigaging).Cells(ConstantValues.OffTimeBitsColumn).Value = rows(0).Item("DiagOFFTimeBits")
-                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DiagDevicePath), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
+                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DiagDevicePath), False, False, "", isLocked, dbIsEncrypted, isPasswordProtected)
                 End If
 
                 If CStr(rows(0).Item("DiagTimes")) <> CStr(DActionsGrid.Rows(rigaging).Cells(ConstantValues.TimesColumn).Value) Then
@@ -211,7 +211,7 @@ Public Class FrmDiagSelection
                     Catch
                     End Try
                     DActionsGrid.Rows(rigaging).Cells(ConstantValues.TimesColumn).Value = rows(0).Item("DiagTimes")
-                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DiagDevicePath), False, False, "", DevDatiFinestraCaricata, dbIsEncrypted, UseExcludedDeviceIDAlso)
+                    DeviceSetupModule.DevicesXml.MyWrite_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DSDiagOut, DeviceSetupModule.DevicesXml.GetDevice_DeviceIndex_FromDeviceIDInAnyForm(ConstantValues.DiagDevicePath), False, False, "", isLocked, dbIsEncrypted, isPasswordProtected)
                 End If
 
             End If
@@ -361,7 +361,7 @@ Public Class FrmDiagSelection
         ConstantValues.ReportRowCount = 0
 
 
-        Dim DevDatiFinestraCaricata As Boolean
+        Dim isLocked As Boolean
         Dim trovato As Boolean
         Dim rigaging As Integer
         Dim colonnaging As Integer
@@ -381,13 +381,13 @@ Public Class FrmDiagSelection
         Semaforo.Refresh()
 
         Dim DSDiagOut As New DataSet
-        Dim DeviceMultiplo As Boolean = False
-        Dim ChangeDataWindowLanguage As Boolean = False
-        Dim OfficialDeviceDefinitionFileName As String = ""
+        Dim signatureExists As Boolean = False
+        Dim signatureIsOk As Boolean = False
+        Dim signatureValue As String = ""
         Dim dbIsEncrypted As Boolean = False
-        Dim UseExcludedDeviceIDAlso As Boolean = False
+        Dim isPasswordProtected As Boolean = False
 
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
             Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, deviceid)
 
             Dim DiagOutTable As DataTable
@@ -669,7 +669,7 @@ Public Class FrmDiagSelection
         IGN.Enabled = False
         MFIO.Enabled = False
         DActionsGrid.Enabled = False
-        Dim DevDatiFinestraCaricata As Boolean
+        Dim isLocked As Boolean
         If ListaDevice.Enabled = True Then
 
             Dim IDPointer As Integer
@@ -698,16 +698,16 @@ Public Class FrmDiagSelection
             ConstantValues.DiagDevicePath = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, ListaDevice.SelectedRows(0).Index)
 
             Dim DSDiagOut As New DataSet
-            Dim DeviceMultiplo As Boolean = False
-            Dim ChangeDataWindowLanguage As Boolean = False
-            Dim OfficialDeviceDefinitionFileName As String = ""
+            Dim signatureExists As Boolean = False
+            Dim signatureIsOk As Boolean = False
+            Dim signatureValue As String = ""
             Dim dbIsEncrypted As Boolean = False
-            Dim UseExcludedDeviceIDAlso As Boolean = False
+            Dim isPasswordProtected As Boolean = False
 
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
 
-                Dim MyDeviceDescription As String = ""
-                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, MyDeviceDescription)
+                Dim deviceKey As String = ""
+                Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, deviceKey)
 
                 Dim DiagOutTable As DataTable
                 If DSDiagOut.Tables.Contains("TabDiagOUT") = True Then
@@ -780,7 +780,7 @@ Public Class FrmDiagSelection
         DActionsGrid.Columns.Add("3", "")
 
         DActionsGrid.Columns(3).Visible = False
-        Dim DevDatiFinestraCaricata As Boolean
+        Dim isLocked As Boolean
         Dim NumAzione As Short
         For Each col As DataGridViewColumn In DActionsGrid.Columns
             col.SortMode = DataGridViewColumnSortMode.NotSortable
@@ -795,16 +795,16 @@ Public Class FrmDiagSelection
         ConstantValues.ActionsGridColumn = 1
 
         Dim DSDiagOut As New DataSet
-        Dim DeviceMultiplo As Boolean = False
-        Dim ChangeDataWindowLanguage As Boolean = False
-        Dim OfficialDeviceDefinitionFileName As String = ""
+        Dim signatureExists As Boolean = False
+        Dim signatureIsOk As Boolean = False
+        Dim signatureValue As String = ""
         Dim dbIsEncrypted As Boolean = False
-        Dim UseExcludedDeviceIDAlso As Boolean = False
+        Dim isPasswordProtected As Boolean = False
 
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
 
-            Dim MyDeviceDescription As String = ""
-            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, MyDeviceDescription)
+            Dim deviceKey As String = ""
+            Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, deviceKey)
 
             Dim DiagOutTable As DataTable
             Dim Rows() As DataRow = New DataRow() {}
@@ -866,7 +866,7 @@ Public Class FrmDiagSelection
             New Object() {False}, False, Nothing)
 
         Dim DeviceHaDiagOut As Boolean
-        Dim DevDatiFinestraCaricata As Boolean
+        Dim isLocked As Boolean
         Dim i As Integer, DeviceIndex As Integer, DevRelatedProgrammID As Integer
         'scorro tutta la lista ed evidenzio i device (e le famiglie) disponibili
         For i = 0 To ListaDevice.Rows.Count - 1
@@ -887,15 +887,15 @@ Public Class FrmDiagSelection
                     Dim DeviceName As String = CStr(DeviceSetupModule.DevicesXml.deviceListDataSet.Tables("Devices").Rows(DeviceIndex).Item("DeviceName"))
                     Dim DeviceIDInForm As String = DeviceSetupModule.DevicesXml.GetDevice_SPECIFICDEVICE_OR_MAINDEVICE_OR_DEFAULTFORM_FullPath_InFullForm_FromDeviceIDInAnyForm(DeviceName)
 
-                    Dim DeviceMultiplo As Boolean = False
-                    Dim ChangeDataWindowLanguage As Boolean = False
-                    Dim OfficialDeviceDefinitionFileName As String = ""
+                    Dim signatureExists As Boolean = False
+                    Dim signatureIsOk As Boolean = False
+                    Dim signatureValue As String = ""
                     Dim dbIsEncrypted As Boolean = False
-                    Dim UseExcludedDeviceIDAlso As Boolean = False
+                    Dim isPasswordProtected As Boolean = False
 
                     ' If the definition cannot be read, the row's visibility is left as the loader
                     ' set it.
-                    If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, CleanMultiDeviceSuffix(DeviceIDInForm), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+                    If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, CleanMultiDeviceSuffix(DeviceIDInForm), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
 
                         'sto verificando che DIAG_OUT abbia necessariamente (o che che almeno una delle sue variabili)
                         'sia un IE9.
@@ -930,7 +930,7 @@ Public Class FrmDiagSelection
     End Sub
     Public Sub Reset_ECU_dopo_Diag()
         Dim deviceid As String = ""
-        Dim DevDatiFinestraCaricata As Boolean
+        Dim isLocked As Boolean
 
         If ConstantValues.DiagDevicePath <> "" Then
             ' No write was made while this control was open, so the ECU is left as it is.
@@ -938,13 +938,13 @@ Public Class FrmDiagSelection
 
             Else
                 Dim DSDiagOut As New DataSet
-                Dim DeviceMultiplo As Boolean = False
-                Dim ChangeDataWindowLanguage As Boolean = False
-                Dim OfficialDeviceDefinitionFileName As String = ""
+                Dim signatureExists As Boolean = False
+                Dim signatureIsOk As Boolean = False
+                Dim signatureValue As String = ""
                 Dim dbIsEncrypted As Boolean = False
-                Dim UseExcludedDeviceIDAlso As Boolean = False
+                Dim isPasswordProtected As Boolean = False
 
-                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), DevDatiFinestraCaricata, DeviceMultiplo, ChangeDataWindowLanguage, OfficialDeviceDefinitionFileName, False, dbIsEncrypted, UseExcludedDeviceIDAlso, False, True) Then
+                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DSDiagOut, CleanMultiDeviceSuffix(ConstantValues.DiagDevicePath), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
                     Call DeviceCalibrationBridge.ReadDeviceProperties(DSDiagOut, dbIsEncrypted, ConstantValues.DiagDevicePath, deviceid)
 
                     If DSDiagOut.Tables.Contains("TabDiagOUT") = True Then
