@@ -45,17 +45,17 @@ Namespace CalibrationTransfer
             ' 10411: errore calcolo checksum
 
             Dim calibration_dataset_H As New DataSet
-            Dim golden_boot_found As Boolean = False
-            Dim cmd_for_calibration As Boolean = False
-            Dim command_input_string As String = ""
+            Dim signatureExists As Boolean = False
+            Dim signatureIsOk As Boolean = False
+            Dim signatureValue As String = ""
             Dim calibration_flag As Boolean = False
-            Dim structured As Boolean = False
-            Dim Download_RX_CRC_Error As Boolean
+            Dim isPasswordProtected As Boolean = False
+            Dim isLocked As Boolean
             Dim working_path As String = ""
 
             If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice,
-                calibration_dataset_H, ECTDeviceFunctions.CleanMultiDeviceSuffix(device_id), Download_RX_CRC_Error, golden_boot_found, cmd_for_calibration,
-                command_input_string, False, calibration_flag, structured, False, True) Then
+                calibration_dataset_H, ECTDeviceFunctions.CleanMultiDeviceSuffix(device_id), isLocked, signatureExists, signatureIsOk,
+                signatureValue, False, calibration_flag, isPasswordProtected, False, True) Then
                 ' verify_only arrives as ECU_need_boot_macro_enabled_for_write_operation. When
                 ' True, the read data is only compared with a reference digest; when False, it is
                 ' saved to a file.

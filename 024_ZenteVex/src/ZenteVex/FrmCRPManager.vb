@@ -681,15 +681,15 @@ Public Class FrmCRPManager
             device_folder_data.Dispose()
         End If
         device_folder_data = New System.Data.DataSet
-        Dim OkCodificato As Boolean
-        Dim DeviceIDFound As Boolean = False
-        Dim SubDeviceMD5 As Boolean = False
-        Dim CodifiedFileName As String = ""
-        Dim SubDeviceATML As Boolean = False
-        Dim ExtractPureDataFromSubDeviceATML As Boolean = False
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, device_folder_data, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(folderfile), OkCodificato, DeviceIDFound, SubDeviceMD5, CodifiedFileName, False, SubDeviceATML, ExtractPureDataFromSubDeviceATML, False, True) Then
+        Dim isLocked As Boolean
+        Dim signatureExists As Boolean = False
+        Dim signatureIsOk As Boolean = False
+        Dim signatureValue As String = ""
+        Dim dbIsEncrypted As Boolean = False
+        Dim isPasswordProtected As Boolean = False
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, device_folder_data, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(folderfile), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
             Dim foundCode As String = ""
-            DeviceCalibrationBridge.ReadDeviceProperties(device_folder_data, SubDeviceATML, Lastidurl, foundCode)
+            DeviceCalibrationBridge.ReadDeviceProperties(device_folder_data, dbIsEncrypted, Lastidurl, foundCode)
             FindIDCode = foundCode
         End If
 

@@ -111,7 +111,7 @@ Public Class FrmCounterReset
         ' them off.
         enable_read_param = False
         GoCommand.Enabled = False
-        Dim LetturaAbilitata As Boolean
+        Dim isLocked As Boolean
         If ListaDevice.Enabled AndAlso Not (DeviceHelpers.CountVisibleRows(ListaDevice) = 0) Then
             Dim k As Integer = 0
             Try
@@ -131,12 +131,12 @@ Public Class FrmCounterReset
                     Dim DeviceFileFullPathWithMultiDeviceIDIFRequired As String = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, ListaDevice.SelectedRows(0).Index)
 
                     Dim dsx As New DataSet
-                    Dim DownloadEnabled As Boolean = False
-                    Dim UploadEnabled As Boolean = False
-                    Dim DeviceID As String = ""
+                    Dim signatureExists As Boolean = False
+                    Dim signatureIsOk As Boolean = False
+                    Dim signatureValue As String = ""
                     Dim dbIsEncrypted As Boolean = False
-                    Dim MaskedDataOrPasswordProtected As Boolean = False
-                    If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), LetturaAbilitata, DownloadEnabled, UploadEnabled, DeviceID, False, dbIsEncrypted, MaskedDataOrPasswordProtected, False, True) Then
+                    Dim isPasswordProtected As Boolean = False
+                    If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
                         Dim CampoReset As String = ""
                         DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, CampoReset)
                         Dim lettura As DataTable
@@ -243,7 +243,7 @@ Public Class FrmCounterReset
     End Sub
 
     Public Sub Reset_CounterReset(ByRef campo_reset As String)
-        Dim dummy As Boolean
+        Dim isLocked As Boolean
         Dim i As ULong
         Dim StValueWhereFound As String = ""
         Dim dsx As DataSet
@@ -257,12 +257,12 @@ Public Class FrmCounterReset
 
             dsx = New DataSet
 
-            Dim DownloadEnabled As Boolean = False
-            Dim UploadEnabled As Boolean = False
-            Dim DeviceID As String = ""
+            Dim signatureExists As Boolean = False
+            Dim signatureIsOk As Boolean = False
+            Dim signatureValue As String = ""
             Dim dbIsEncrypted As Boolean = False
-            Dim MaskedDataOrPasswordProtected As Boolean = False
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), dummy, DownloadEnabled, UploadEnabled, DeviceID, False, dbIsEncrypted, MaskedDataOrPasswordProtected, False, True) Then
+            Dim isPasswordProtected As Boolean = False
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
 
 
                 DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, StValueWhereFound)
@@ -397,7 +397,7 @@ Public Class FrmCounterReset
     ''' Sub_ReferenceSTR and Sub_ReferenceValue are kept.
     ''' </summary>
     Public Sub Aggiorna_Parametri_Lettura()
-        Dim LetturaAbilitata As Boolean
+        Dim isLocked As Boolean
         Dim Sub_reference As String = ""
         Dim StTb() As Byte
         Dim StTbC As String
@@ -408,12 +408,12 @@ Public Class FrmCounterReset
                 Dim DeviceFileFullPathWithMultiDeviceIDIFRequired As String = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, ListaDevice.SelectedRows(0).Index)
 
                 Dim dsx As New DataSet
-                Dim downEnb As Boolean = False
-                Dim upload_En As Boolean = False
-                Dim dev_ID As String = ""
+                Dim signatureExists As Boolean = False
+                Dim signatureIsOk As Boolean = False
+                Dim signatureValue As String = ""
                 Dim dbIsEncrypted As Boolean = False
-                Dim MaskedDataOrPasswordProtected As Boolean = False
-                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), LetturaAbilitata, downEnb, upload_En, dev_ID, False, dbIsEncrypted, MaskedDataOrPasswordProtected, False, True) Then
+                Dim isPasswordProtected As Boolean = False
+                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
                     DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, Sub_reference)
                     Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(Sub_reference).CpVersion
 

@@ -78,7 +78,7 @@ Public Class FrmLearn
         TipoDiRegolazione.Items.Clear()
         isLeafDevice = False
 
-        Dim multiDeviceKey As Boolean
+        Dim isLocked As Boolean
 
         If ListaDevice.SelectedRows.Count = 0 Then
             DeviceSetupModule.LearnDevicePath = ""
@@ -97,18 +97,18 @@ Public Class FrmLearn
                 DeviceSetupModule.LearnDevicePath = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, ListaDevice.SelectedRows(0).Index)
 
                 Dim DataSet As New DataSet
-                Dim v_apri_in_scrittura_display_lettura_false As Boolean = False
-                Dim setting_only_reading As Boolean = False
-                Dim deviceName As String = ""
-                Dim sistema_di_caricamento_originale_e_DES As Boolean = False
-                Dim multiDevice As Boolean = False
+                Dim signatureExists As Boolean = False
+                Dim signatureIsOk As Boolean = False
+                Dim signatureValue As String = ""
+                Dim dbIsEncrypted As Boolean = False
+                Dim isPasswordProtected As Boolean = False
 
-                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceSetupModule.LearnDevicePath), multiDeviceKey,
-                    v_apri_in_scrittura_display_lettura_false, setting_only_reading, deviceName, False,
-                    sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
+                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceSetupModule.LearnDevicePath), isLocked,
+                    signatureExists, signatureIsOk, signatureValue, False,
+                    dbIsEncrypted, isPasswordProtected, False, True) Then
 
                     Dim deviceKey As String = ""
-                    DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceSetupModule.LearnDevicePath, deviceKey)
+                    DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceSetupModule.LearnDevicePath, deviceKey)
 
                     ' One ListaDestTab entry per learn-enabled row, in Select order; Reset_Learn
                     ' relies on that order.
@@ -363,7 +363,7 @@ Public Class FrmLearn
     ''' children is skipped without any message.
     ''' </summary>
     Public Sub Reset_Learn(ByVal campochiave As String)
-        Dim multiDeviceKey As Boolean
+        Dim isLocked As Boolean
         Dim valx As ULong
         Dim qualeIntervento As UInteger
         Dim indx As Integer
@@ -384,17 +384,17 @@ Public Class FrmLearn
             Dim DataSet As New DataSet
 
             'dati in ingresso alla routine di incapsulamento messaggi
-            Dim v_apri_in_scrittura_display_lettura_false As Boolean = False
-            Dim setting_only_reading As Boolean = False
-            Dim deviceName As String = ""
-            Dim sistema_di_caricamento_originale_e_DES As Boolean = False
-            Dim multiDevice As Boolean = False
+            Dim signatureExists As Boolean = False
+            Dim signatureIsOk As Boolean = False
+            Dim signatureValue As String = ""
+            Dim dbIsEncrypted As Boolean = False
+            Dim isPasswordProtected As Boolean = False
 
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPath), multiDeviceKey,
-                v_apri_in_scrittura_display_lettura_false, setting_only_reading, deviceName, False,
-                sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPath), isLocked,
+                signatureExists, signatureIsOk, signatureValue, False,
+                dbIsEncrypted, isPasswordProtected, False, True) Then
 
-                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceFileFullPath, DescStruct_par)
+                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceFileFullPath, DescStruct_par)
 
                 ' The expected reply text comes from the first row of TabCan and is checked only
                 ' for the generic reset.
@@ -537,7 +537,7 @@ Public Class FrmLearn
     Public Sub Ok_apprendimento_minimo(ByVal campochiave As String)
         'leggo gli oggetti collegati sulla riga analizzata
         Dim sentCode As UShort
-        Dim multiDeviceKey As Boolean
+        Dim isLocked As Boolean
         Dim readValue As ULong
         Dim indx As Integer
         Dim DescStruct_par As String
@@ -554,17 +554,17 @@ Public Class FrmLearn
 
             Dim DataSet As New DataSet
 
-            Dim v_apri_in_scrittura_display_lettura_false As Boolean = False
-            Dim setting_only_reading As Boolean = False
-            Dim deviceName As String = ""
-            Dim sistema_di_caricamento_originale_e_DES As Boolean = False
-            Dim multiDevice As Boolean = False
+            Dim signatureExists As Boolean = False
+            Dim signatureIsOk As Boolean = False
+            Dim signatureValue As String = ""
+            Dim dbIsEncrypted As Boolean = False
+            Dim isPasswordProtected As Boolean = False
 
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPath), multiDeviceKey,
-                v_apri_in_scrittura_display_lettura_false, setting_only_reading, deviceName, False,
-                sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPath), isLocked,
+                signatureExists, signatureIsOk, signatureValue, False,
+                dbIsEncrypted, isPasswordProtected, False, True) Then
 
-                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceFileFullPath, DescStruct_par)
+                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceFileFullPath, DescStruct_par)
 
 
                 Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).CpVersion
@@ -656,7 +656,7 @@ Public Class FrmLearn
     Public Sub Ok_apprendimento_massimo(ByVal campochiave As String)
 
         Dim err As ULong
-        Dim multiDeviceKey As Boolean
+        Dim isLocked As Boolean
         Dim sentCode As UShort
         Dim indx As Integer
         Dim DescStruct_par As String
@@ -673,17 +673,17 @@ Public Class FrmLearn
 
             Dim DataSet As New DataSet
 
-            Dim v_apri_in_scrittura_display_lettura_false As Boolean = False
-            Dim setting_only_reading As Boolean = False
-            Dim deviceName As String = ""
-            Dim sistema_di_caricamento_originale_e_DES As Boolean = False
-            Dim multiDevice As Boolean = False
+            Dim signatureExists As Boolean = False
+            Dim signatureIsOk As Boolean = False
+            Dim signatureValue As String = ""
+            Dim dbIsEncrypted As Boolean = False
+            Dim isPasswordProtected As Boolean = False
 
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPath), multiDeviceKey,
-                v_apri_in_scrittura_display_lettura_false, setting_only_reading, deviceName, False,
-                sistema_di_caricamento_originale_e_DES, multiDevice, False, True) Then
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DataSet, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPath), isLocked,
+                signatureExists, signatureIsOk, signatureValue, False,
+                dbIsEncrypted, isPasswordProtected, False, True) Then
 
-                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, sistema_di_caricamento_originale_e_DES, DeviceFileFullPath, DescStruct_par)
+                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceFileFullPath, DescStruct_par)
 
                 Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).CpVersion
 

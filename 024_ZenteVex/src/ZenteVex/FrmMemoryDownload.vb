@@ -137,15 +137,15 @@ Public Class FrmMemoryDownload
         Dim MyDataSet As DataSet
         Dim DevicePosit As Integer
         Dim k As Integer
-        Dim DeletedNodesCount As Boolean
+        Dim isLocked As Boolean
         Dim TabDownloadInd As System.Data.DataTable
         Dim CurrentDeviceFile As String
         Dim CurrentDeviceID As Integer
         Dim ChildCount As Integer
-        Dim NomiDispositiviOrdinati As String
+        Dim signatureValue As String
         Dim NdvOrd As Integer
-        Dim Az As Boolean
-        Dim EncryptionIfCan As Boolean
+        Dim isPasswordProtected As Boolean
+        Dim dbIsEncrypted As Boolean
         Dim ArrRowsMemoryAddr As DataRow()
 
         DownloadCommand.Enabled = False
@@ -164,14 +164,14 @@ Public Class FrmMemoryDownload
             Exit Sub
         End If
         MyDataSet = New DataSet
-        DeletedNodesCount = False
-        Az = False
-        NomiDispositiviOrdinati = ""
-        EncryptionIfCan = False
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, MyDataSet, CleanMultiDeviceSuffix(CurrentDeviceFile), DeletedNodesCount, False, False, NomiDispositiviOrdinati, False, EncryptionIfCan, Az, False, True) Then
+        isLocked = False
+        isPasswordProtected = False
+        signatureValue = ""
+        dbIsEncrypted = False
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, MyDataSet, CleanMultiDeviceSuffix(CurrentDeviceFile), isLocked, False, False, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
             Dim myKey As String = ""
             'carica in .Frntdecider le colonne correzte con i nomi anagr/dati
-            DeviceCalibrationBridge.ReadDeviceProperties(MyDataSet, EncryptionIfCan, CurrentDeviceFile, myKey)
+            DeviceCalibrationBridge.ReadDeviceProperties(MyDataSet, dbIsEncrypted, CurrentDeviceFile, myKey)
 
             If MyDataSet.Tables.Contains("TabDownloadAddresses") Then
                 TabDownloadInd = MyDataSet.Tables("TabDownloadAddresses")
@@ -194,23 +194,23 @@ Public Class FrmMemoryDownload
     ''' table.
     ''' </summary>
     Sub RicavoImpostazioniDeviceDaDatabase(ByRef CpVersion As Integer, ByRef DeviceKey As String, ByRef Indirizzo_assoluto As AddressS, ByRef LenT As Int64, ByRef ComparisonFlag As Boolean, ByRef EsisteCampoASCII As Boolean, ByRef NomeDiDefault As String, ByRef bytes As Integer, ByRef MaxDownloadBuffer As Integer, ByRef LowSpeed As Boolean)
-        Dim Az As Boolean
+        Dim isLocked As Boolean
         Dim Tipo As Integer
         Dim CurrentChildNum As Integer
         Dim CurrentTipo As String
         Dim CurrentDeviceID As Integer
         Dim CurrentDeviceFile As String
         Dim MyDataSet As DataSet
-        Dim EncryptionIfCan As Boolean
+        Dim dbIsEncrypted As Boolean
         Dim Tipo2 As String
-        Dim Dispositivi As String
+        Dim signatureValue As String
         Dim ChildCount As Integer
         Dim TabDownloader As DataTable
         Dim Selez As ListBox
         Dim i As Integer
         Dim ASCII As Boolean
         Dim kk As Int32
-        Dim Encryptata As Boolean
+        Dim isPasswordProtected As Boolean
 
         ' A selected row is required here. SelectedRows(0) throws when the grid has none.
         CurrentChildNum = ListaDevice.SelectedRows(0).Index
@@ -220,11 +220,11 @@ Public Class FrmMemoryDownload
         If ChildCount <= 0 Then
             CurrentDeviceFile = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, CurrentChildNum)
             MyDataSet = New DataSet
-            Az = False
-            Dispositivi = ""
-            EncryptionIfCan = False
-            Encryptata = False
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, MyDataSet, CleanMultiDeviceSuffix(CurrentDeviceFile), Az, False, False, Dispositivi, False, EncryptionIfCan, Encryptata, False, True) Then
+            isLocked = False
+            signatureValue = ""
+            dbIsEncrypted = False
+            isPasswordProtected = False
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, MyDataSet, CleanMultiDeviceSuffix(CurrentDeviceFile), isLocked, False, False, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
                 TabDownloader = MyDataSet.Tables("TabCan")
                 ' Older device files lack LowSpeedDownload. The column is added to the in-memory
                 ' DataSet with False in row 0, so the read below always finds a value.
@@ -235,7 +235,7 @@ Public Class FrmMemoryDownload
                 LowSpeed = TabDownloader.Rows(0)("LowSpeedDownload")
 
                 'carica in .Frntdecider le colonne correzte con i nomi anagrafici
-                DeviceCalibrationBridge.ReadDeviceProperties(MyDataSet, EncryptionIfCan, CurrentDeviceFile, DeviceKey)
+                DeviceCalibrationBridge.ReadDeviceProperties(MyDataSet, dbIsEncrypted, CurrentDeviceFile, DeviceKey)
                 ' DeviceKey is filled in by SetFrontDecider just above, so this lookup must come
                 ' after that call.
                 CpVersion = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR.Item(DeviceKey).CpVersion

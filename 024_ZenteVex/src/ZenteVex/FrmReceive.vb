@@ -562,7 +562,7 @@ Public Class FrmReceive
     End Sub
     Sub Gestione_frmReceive_aggiorna_settaggi(ByVal SelectedDescriptorCategory As SoftwareCategory)
 
-        Dim EmptyFlagDevices As Boolean
+        Dim isLocked As Boolean
         Dim ListaF As List(Of String)
         Dim sFolder As String
 
@@ -611,16 +611,16 @@ Public Class FrmReceive
 
         Dim SelDevice As String = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, i)
         Dim db2 As New DataSet
-        Dim upload_da_device As Boolean = False
-        Dim NoWarning As Boolean = False
-        Dim Password As String = ""
-        Dim EncryptionRequired As Boolean = False
-        Dim DeviceInMemoryDbHasBeenModified As Boolean = False
+        Dim signatureExists As Boolean = False
+        Dim signatureIsOk As Boolean = False
+        Dim signatureValue As String = ""
+        Dim dbIsEncrypted As Boolean = False
+        Dim isPasswordProtected As Boolean = False
         ' If the device data cannot be read, the lower panel collapses. db2 is disposed on both
         ' paths.
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, db2, CleanMultiDeviceSuffix(SelDevice), EmptyFlagDevices, upload_da_device, NoWarning, Password, False, EncryptionRequired, DeviceInMemoryDbHasBeenModified, False, True) Then
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, db2, CleanMultiDeviceSuffix(SelDevice), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
             Dim anotherfilename As String = ""
-            DeviceCalibrationBridge.ReadDeviceProperties(db2, EncryptionRequired, SelDevice, anotherfilename)
+            DeviceCalibrationBridge.ReadDeviceProperties(db2, dbIsEncrypted, SelDevice, anotherfilename)
             'Selezione Automatica Descrittore
             Call Gestione_frmReceive_aggiorna_lista_descrittori(SelectedDescriptorCategory, db2)
 
@@ -862,21 +862,21 @@ Public Class FrmReceive
         ' Restores the device saved for this menu entry under the "Device" key.
         Call DeviceGridSelection.SelectDeviceInTree(ListaDevice, ID_Menu, "Device")
 
-        Dim EmptyFlagDevices As Boolean
+        Dim isLocked As Boolean
         If ListaDevice.SelectedRows.Count > 0 Then
             Dim iSel As Integer = ListaDevice.SelectedRows(0).Index
             Dim nSelNumDevice As Integer = CInt(ListaDevice.Rows(iSel).Cells("DeviceIndexColumn").Value)
             Dim sDeviceAddress As String = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, iSel)
             Dim db As New DataSet
-            Dim upload_da_device As Boolean = False
-            Dim NoWarning As Boolean = False
-            Dim PasswordCrypt As String = ""
-            Dim CryptionRequired As Boolean = False
-            Dim DeviceInMemoryDbHasBeenModified As Boolean = False
+            Dim signatureExists As Boolean = False
+            Dim signatureIsOk As Boolean = False
+            Dim signatureValue As String = ""
+            Dim dbIsEncrypted As Boolean = False
+            Dim isPasswordProtected As Boolean = False
             ' The selected device's data is read once here for the category step, then disposed.
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, db, CleanMultiDeviceSuffix(sDeviceAddress), EmptyFlagDevices, upload_da_device, NoWarning, PasswordCrypt, False, CryptionRequired, DeviceInMemoryDbHasBeenModified, False, True) Then
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, db, CleanMultiDeviceSuffix(sDeviceAddress), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
                 Dim anotherFilename As String = ""
-                DeviceCalibrationBridge.ReadDeviceProperties(db, CryptionRequired, sDeviceAddress, anotherFilename)
+                DeviceCalibrationBridge.ReadDeviceProperties(db, dbIsEncrypted, sDeviceAddress, anotherFilename)
             End If
             db.Dispose()
         End If

@@ -133,23 +133,23 @@ Public Class FrmResetDiagnostica
     ''' or empty.
     ''' </summary>
     Function ResetDiag_Main(ByVal DeviceFileFullPathWithMultiDeviceIDIFRequired As String) As Boolean
-        Dim DeviceExist As Boolean
+        Dim isLocked As Boolean
         Dim ModeValue As String = ""
 
         ResetDiag_Main = False
 
         Dim ds As New DataSet
-        Dim RestoreData As Boolean = False
-        Dim DevFoundNotRestorable As Boolean = False
-        Dim IdDevice As String = ""
-        Dim DevOldFirmwareRelease As Boolean = False
-        Dim VxGuest As Boolean = False
+        Dim signatureExists As Boolean = False
+        Dim signatureIsOk As Boolean = False
+        Dim signatureValue As String = ""
+        Dim dbIsEncrypted As Boolean = False
+        Dim isPasswordProtected As Boolean = False
         Dim DeviceFileFullPath As String = ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired)
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, DeviceFileFullPath, DeviceExist, RestoreData, DevFoundNotRestorable, IdDevice, False, DevOldFirmwareRelease, VxGuest, False, True) Then
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, DeviceFileFullPath, isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
 
             'read ChParam data from dataset 
             Dim DevID As String = ""
-            DeviceCalibrationBridge.ReadDeviceProperties(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+            DeviceCalibrationBridge.ReadDeviceProperties(ds, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
 
             If (ds.Tables.Contains("TabDiagReset")) Then
                 Dim MyTable As DataTable
@@ -251,7 +251,7 @@ Public Class FrmResetDiagnostica
         Dim SelectedRowIndex As Integer
         Dim DeviceCollectionIndex As Integer
         Dim DeviceChildrenCount As Integer
-        Dim DeviceExist As Boolean
+        Dim isLocked As Boolean
         Dim DeviceFileFullPathWithMultiDeviceIDIFRequired As String
         Dim DeviceFileFullPath As String
 
@@ -276,16 +276,16 @@ Public Class FrmResetDiagnostica
             If IO.File.Exists(DeviceFileFullPath) Then
 
                 Dim DsDati As New DataSet
-                Dim RestoreData As Boolean = False
-                Dim DevFoundNotRestorable As Boolean = False
-                Dim IdDevice As String = ""
-                Dim DevOldFirmwareRelease As Boolean = False
-                Dim VxGuest As Boolean = False
+                Dim signatureExists As Boolean = False
+                Dim signatureIsOk As Boolean = False
+                Dim signatureValue As String = ""
+                Dim dbIsEncrypted As Boolean = False
+                Dim isPasswordProtected As Boolean = False
 
 
-                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DsDati, DeviceFileFullPath, DeviceExist, RestoreData, DevFoundNotRestorable, IdDevice, False, DevOldFirmwareRelease, VxGuest, False, True) Then
+                If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, DsDati, DeviceFileFullPath, isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
                     Dim DevID As String = ""
-                    DeviceCalibrationBridge.ReadDeviceProperties(DsDati, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+                    DeviceCalibrationBridge.ReadDeviceProperties(DsDati, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
                 End If
                 DsDati.Dispose()
             End If
@@ -304,7 +304,7 @@ Public Class FrmResetDiagnostica
     ''' read back. Items still not zero after the retries are listed in message 97.
     ''' </summary>
     Public Sub ResetDiag_Euro96(ByVal DeviceFileFullPathWithMultiDeviceIDIFRequired As String)
-        Dim DeviceExist As Boolean
+        Dim isLocked As Boolean
         Dim index As Integer
         Dim cpversion As String
         Dim cp_addressingmode_eeprom As Boolean
@@ -330,17 +330,17 @@ Public Class FrmResetDiagnostica
         If AppUtilities.ShowDataMessageBox(frmMDI, MenuItems.MainMenuData, MenuItems.ContextMenuData, DeviceSetupModule.LanguageCode, MsgBoxStyle.YesNo, 96, Nothing) <> MsgBoxResult.Yes Then Exit Sub
 
         Dim ds As New DataSet
-        Dim RestoreData As Boolean = False
-        Dim DevFoundNotRestorable As Boolean = False
-        Dim IdDevice As String = ""
-        Dim DevOldFirmwareRelease As Boolean = False
-        Dim VxGuest As Boolean = False
+        Dim signatureExists As Boolean = False
+        Dim signatureIsOk As Boolean = False
+        Dim signatureValue As String = ""
+        Dim dbIsEncrypted As Boolean = False
+        Dim isPasswordProtected As Boolean = False
         Dim DeviceFileFullPath As String = ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired)
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, DeviceFileFullPath, DeviceExist, RestoreData, DevFoundNotRestorable, IdDevice, False, DevOldFirmwareRelease, VxGuest, False, True) Then 'legge dati da dispositivo o , se non possibile, da file
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, DeviceFileFullPath, isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then 'legge dati da dispositivo o , se non possibile, da file
 
 
             'read ChParam data from dataset 
-            DeviceCalibrationBridge.ReadDeviceProperties(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+            DeviceCalibrationBridge.ReadDeviceProperties(ds, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
 
             cpversion = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DevID).CpVersion
 
@@ -483,7 +483,7 @@ fine:
     ''' to 2000 ms until it reads 2. Message 101 reports success, 102 a timeout.
     ''' </summary>
     Public Sub ResetDiag_012(ByVal DeviceFileFullPathWithMultiDeviceIDIFRequired As String)
-        Dim DeviceExist As Boolean
+        Dim isLocked As Boolean
         Dim cpversion As String
         Dim cp_addressingmode_eeprom As Boolean
         Dim DevID As String = ""
@@ -500,16 +500,16 @@ fine:
         If AppUtilities.ShowDataMessageBox(frmMDI, MenuItems.MainMenuData, MenuItems.ContextMenuData, DeviceSetupModule.LanguageCode, MsgBoxStyle.YesNo, 96, Nothing) <> MsgBoxResult.Yes Then Exit Sub
 
         Dim ds As New DataSet
-        Dim RestoreData As Boolean = False
-        Dim DevFoundNotRestorable As Boolean = False
-        Dim IdDevice As String = ""
-        Dim DevOldFirmwareRelease As Boolean = False
-        Dim VxGuest As Boolean = False
+        Dim signatureExists As Boolean = False
+        Dim signatureIsOk As Boolean = False
+        Dim signatureValue As String = ""
+        Dim dbIsEncrypted As Boolean = False
+        Dim isPasswordProtected As Boolean = False
         Dim DeviceFileFullPath As String = ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired)
-        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, DeviceFileFullPath, DeviceExist, RestoreData, DevFoundNotRestorable, IdDevice, False, DevOldFirmwareRelease, VxGuest, False, True) Then 'legge dati da dispositivo o , se non possibile, da file
+        If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, DeviceFileFullPath, isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then 'legge dati da dispositivo o , se non possibile, da file
 
             'read ChParam data from dataset 
-            DeviceCalibrationBridge.ReadDeviceProperties(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+            DeviceCalibrationBridge.ReadDeviceProperties(ds, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
 
             cpversion = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DevID).CpVersion
 
@@ -573,7 +573,7 @@ fine:
     ''' missing or wrong field shows a "Db Error!" message before anything is written.
     ''' </summary>
     Public Sub ResetDiag_X(ByVal DeviceFileFullPathWithMultiDeviceIDIFRequired As String)
-        Dim DeviceExist As Boolean
+        Dim isLocked As Boolean
         Dim DevID As String = ""
         Dim cpversion As Integer
         Dim AddressAbs As New AddressS
@@ -591,17 +591,17 @@ fine:
         If AppUtilities.ShowDataMessageBox(frmMDI, MenuItems.MainMenuData, MenuItems.ContextMenuData, DeviceSetupModule.LanguageCode, MsgBoxStyle.YesNo, 96, Nothing) = MsgBoxResult.Yes Then
 
             Dim ds As New DataSet
-            Dim RestoreData As Boolean = False
-            Dim DevFoundNotRestorable As Boolean = False
-            Dim IdDevice As String = ""
-            Dim DevOldFirmwareRelease As Boolean = False
-            Dim VxGuest As Boolean = False
+            Dim signatureExists As Boolean = False
+            Dim signatureIsOk As Boolean = False
+            Dim signatureValue As String = ""
+            Dim dbIsEncrypted As Boolean = False
+            Dim isPasswordProtected As Boolean = False
             Dim DeviceFileFullPath As String = ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired)
-            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, DeviceFileFullPath, DeviceExist, RestoreData, DevFoundNotRestorable, IdDevice, False, DevOldFirmwareRelease, VxGuest,
+            If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, ds, DeviceFileFullPath, isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected,
                                                                  False, True) Then  'legge dati da dispositivo o , se non possibile, da file
 
                 'read ChParam data from dataset 
-                DeviceCalibrationBridge.ReadDeviceProperties(ds, DevOldFirmwareRelease, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
+                DeviceCalibrationBridge.ReadDeviceProperties(ds, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, DevID)
 
                 cpversion = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DevID).CpVersion
 

@@ -109,22 +109,22 @@ Partial Public Class frmTrasTable
     Private Function PromptForAddressRange(ByVal BinaryDataDescription As String, ByVal PcFilePath As String, ByVal FullPagesFlag As Boolean, ByVal BufferLength As Integer, ByRef ImageStartAddress As ULong, ByRef ImageEndAddress As ULong, ByRef ImageFill As Byte, ByRef UserCancelled As Boolean) As Boolean
 
         Dim InvalidRange As Boolean
-        Dim MacroFound As Boolean
+        Dim isLocked As Boolean
         Dim Result As Boolean = False
 
         Dim BinaryDataDescriptionTemp As String = BinaryDataDescription
 
         Dim DataSetGenerale As New System.Data.DataSet
-        Dim DirectoryFlag As Boolean = False
-        Dim Trovato As Boolean = False
-        Dim PcPath As String = ""
-        Dim MyFullPagesFlag As Boolean = False
-        Dim ReadOnlyFlag As Boolean = False
+        Dim signatureExists As Boolean = False
+        Dim signatureIsOk As Boolean = False
+        Dim signatureValue As String = ""
+        Dim dbIsEncrypted As Boolean = False
+        Dim isPasswordProtected As Boolean = False
 
-        If AppSession.DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(AppSession.DeviceSetupModule.RemoteDevice, AppSession.DeviceSetupModule.Remotable32Agent, AppSession.DeviceSetupModule.AlterDevice, DataSetGenerale, CleanMultiDeviceSuffix(BinaryDataDescriptionTemp), MacroFound, DirectoryFlag, Trovato, PcPath, False, MyFullPagesFlag, ReadOnlyFlag, False, True) = True Then
+        If AppSession.DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(AppSession.DeviceSetupModule.RemoteDevice, AppSession.DeviceSetupModule.Remotable32Agent, AppSession.DeviceSetupModule.AlterDevice, DataSetGenerale, CleanMultiDeviceSuffix(BinaryDataDescriptionTemp), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) = True Then
 
             Dim tmpFilePath As String = ""
-            CalibrationUtilities.DeviceCalibrationBridge.ReadDeviceProperties(DataSetGenerale, MyFullPagesFlag, BinaryDataDescription, tmpFilePath)
+            CalibrationUtilities.DeviceCalibrationBridge.ReadDeviceProperties(DataSetGenerale, dbIsEncrypted, BinaryDataDescription, tmpFilePath)
 
             Dim MemoryMap As System.Data.DataTable = DataSetGenerale.Tables("MemoryMap")
 
