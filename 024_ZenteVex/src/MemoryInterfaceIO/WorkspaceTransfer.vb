@@ -112,9 +112,9 @@ Module WorkspaceTransfer
   ' Execution:	Call ImportWindowState()
   ' ********************************************************************************************
   Public Sub ImportWindowState()
-    Dim readStatus1                As Boolean = False
-    Dim readStatus2                As Boolean = False
-    Dim readStatus3                As Boolean = False
+    Dim isLocked                   As Boolean = False
+    Dim dbIsEncrypted              As Boolean = False
+    Dim isPasswordProtected        As Boolean = False
     Dim workspaceDir               As String
     Dim importPath                 As String
     Dim workspace                  As DataSet
@@ -130,7 +130,7 @@ Module WorkspaceTransfer
         workspace = New DataSet
         ' Nothing is restored unless the read returns True. The DataSet is still disposed
         ' afterwards.
-        If AppSession.DeviceSetupModule.DevicesXml.MyRead_GENERAL_MACRO(AppSession.DeviceSetupModule.RemoteDevice, 5, AppSession.DeviceSetupModule.AlterDevice, workspace, importPath, readStatus1, readStatus2, readStatus3) = True Then
+        If AppSession.DeviceSetupModule.DevicesXml.MyRead_GENERAL_MACRO(AppSession.DeviceSetupModule.RemoteDevice, 5, AppSession.DeviceSetupModule.AlterDevice, workspace, importPath, isLocked, dbIsEncrypted, isPasswordProtected) = True Then
           Try
             'Tools Settings
             If workspace.Tables.Contains("Tools") = True AndAlso workspace.Tables("Tools").Rows.Count > 0 Then
