@@ -3,8 +3,8 @@ Friend Module ConstantValues
     '-----------------------------------------------------------------
     Public DiagDevicePath As String
     ''' <summary>
-    ''' These four column indexes hold the consecutive values 0 to 3 but are writable fields, so any code can
-    ''' reassign them.
+    ''' These four column indexes hold the consecutive values 0 to 3 but are writable fields, so any
+    ''' code can reassign them.
     ''' </summary>
     Public OnTimeBitsColumn As Integer = 0
     Public OffTimeBitsColumn As Integer = 1
