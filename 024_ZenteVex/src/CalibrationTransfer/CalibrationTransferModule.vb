@@ -1217,14 +1217,14 @@ SkipSave:
 
         End Function
 
-        Private Sub OpenDeviceDatabase(ByVal device_id As String, ByRef dataset As DataSet, ByVal calibration_flag As Boolean, ByRef PrmworkingPath As String, ByRef MapSwitchFieldContent As String, ByRef cp_version As Short, ByRef DescriptorMapContent As String)
+        Private Sub OpenDeviceDatabase(ByVal device_id As String, ByRef dataset As DataSet, ByVal calibration_flag As Boolean, ByRef deviceKey As String, ByRef MapSwitchFieldContent As String, ByRef cp_version As Short, ByRef DescriptorMapContent As String)
 
-            DeviceCalibrationBridge.ReadDeviceProperties(dataset, calibration_flag, device_id, PrmworkingPath)
+            DeviceCalibrationBridge.ReadDeviceProperties(dataset, calibration_flag, device_id, deviceKey)
             MapSwitchFieldContent = DeviceSetupModule.ServerNodes(0).ECTCommObj.GetMapSwitchFieldContent(dataset)
 
-            ' The version is looked up with PrmworkingPath as it stands after LoadDeviceDataset,
+            ' The version is looked up with deviceKey as it stands after LoadDeviceDataset,
             ' so the dataset must be loaded first.
-            cp_version = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(PrmworkingPath).CpVersion
+            cp_version = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).CpVersion
 
             DescriptorMapContent = DeviceSetupModule.ServerNodes(0).ECTCommObj.ContenutoCampoMapDcpFromOpenedDatabase(dataset)
 

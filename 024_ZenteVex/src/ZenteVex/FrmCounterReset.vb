@@ -137,8 +137,8 @@ Public Class FrmCounterReset
                     Dim dbIsEncrypted As Boolean = False
                     Dim isPasswordProtected As Boolean = False
                     If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
-                        Dim CampoReset As String = ""
-                        DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, CampoReset)
+                        Dim deviceKey As String = ""
+                        DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, deviceKey)
                         Dim lettura As DataTable
                         lettura = dsx.Tables("TabCounterReset")
                         CaricaTipiDiCounterResetDisponibili(lettura)
@@ -245,7 +245,7 @@ Public Class FrmCounterReset
     Public Sub Reset_CounterReset(ByRef campo_reset As String)
         Dim isLocked As Boolean
         Dim i As ULong
-        Dim StValueWhereFound As String = ""
+        Dim deviceKey As String = ""
         Dim dsx As DataSet
         Dim StTb() As Byte = {}
         Dim StTbC As String
@@ -265,10 +265,10 @@ Public Class FrmCounterReset
             If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
 
 
-                DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, StValueWhereFound)
+                DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, deviceKey)
 
                 DeviceSetupModule.ServerNodes(0).ECTCommObj.GetMapSwitchFieldContent(dsx)
-                Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(StValueWhereFound).CpVersion
+                Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).CpVersion
 
                 Dim lettura As DataTable
                 lettura = dsx.Tables("TabCounterReset")
@@ -312,13 +312,13 @@ Public Class FrmCounterReset
                                 ' Enable-write, write, disable-write must stay in this order. The
                                 ' value written is 0.
                                 DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_EnWren()
-                                DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_WriteCAN_St_Versioni(MainFormHelper.IsOnlineMode, StValueWhereFound, StValue, 0UL)
+                                DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_WriteCAN_St_Versioni(MainFormHelper.IsOnlineMode, deviceKey, StValue, 0UL)
                                 DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_DisWren()
 
                                 ' Waits one second before reading the counter back.
                                 GallaNor.TimeModule.msPause(1000)
 
-                                If DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_get_valore_da_posizione_tab_statica(MainFormHelper.IsOnlineMode, StValueWhereFound, StValue, i) Then
+                                If DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_get_valore_da_posizione_tab_statica(MainFormHelper.IsOnlineMode, deviceKey, StValue, i) Then
 
 
                                     ' Message 181 is shown only when the read-back value is
@@ -398,7 +398,7 @@ Public Class FrmCounterReset
     ''' </summary>
     Public Sub Aggiorna_Parametri_Lettura()
         Dim isLocked As Boolean
-        Dim Sub_reference As String = ""
+        Dim deviceKey As String = ""
         Dim StTb() As Byte
         Dim StTbC As String
         Dim sp As New GallaNor.BlowFishEncryptionWith1252Encoding
@@ -414,8 +414,8 @@ Public Class FrmCounterReset
                 Dim dbIsEncrypted As Boolean = False
                 Dim isPasswordProtected As Boolean = False
                 If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, dsx, ECTDeviceFunctions.CleanMultiDeviceSuffix(DeviceFileFullPathWithMultiDeviceIDIFRequired), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
-                    DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, Sub_reference)
-                    Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(Sub_reference).CpVersion
+                    DeviceCalibrationBridge.ReadDeviceProperties(dsx, dbIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, deviceKey)
+                    Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).CpVersion
 
                     Dim lettura As DataTable
                     lettura = dsx.Tables("TabCounterReset")
@@ -445,7 +445,7 @@ Public Class FrmCounterReset
 
                             If sp.Sproteggi(StTb) Then
                                 sp.ConvertiBufferInStringaASCII(StTb, StTbC)
-                                Sub_ReferenceSTR = Sub_reference
+                                Sub_ReferenceSTR = deviceKey
                                 Sub_ReferenceValue = StTbC
 
                                 ' Reads immediately so the value appears without waiting for the
@@ -486,16 +486,16 @@ Public Class FrmCounterReset
         ' inizializzazione
         IndagaPswtabella = False
 
-        Dim CampoReset As String = ""
-        DeviceCalibrationBridge.ReadDeviceProperties(db, databaseIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, CampoReset)
+        Dim deviceKey As String = ""
+        DeviceCalibrationBridge.ReadDeviceProperties(db, databaseIsEncrypted, DeviceFileFullPathWithMultiDeviceIDIFRequired, deviceKey)
         Dim ObjectCalibration As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.GetMapSwitchFieldContent(db)
-        Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(CampoReset).CpVersion
+        Dim cpVersion As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).CpVersion
         Dim Codice_DCP As String = DeviceSetupModule.ServerNodes(0).ECTCommObj.ContenutoCampoMapDcpFromOpenedDatabase(db)
         ' recupera l'indirizzo assoluto di inizio tabella di Calibration
-        If DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_get_indirizzo_inizio_tab_statica(MainFormHelper.IsOnlineMode, CampoReset, False, True).IsOK Then
+        If DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_get_indirizzo_inizio_tab_statica(MainFormHelper.IsOnlineMode, deviceKey, False, True).IsOK Then
 
             ' indirizzo assoluto di inizio tabella Calibration
-            Dim indirizzo_inizio_calibrazione As AddressS = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssoluto(MainFormHelper.IsOnlineMode, CampoReset, "", "", RigheMainCalibrazioniTOT(0), "XA_AMMStartAddress", indirizzo_relativo)
+            Dim indirizzo_inizio_calibrazione As AddressS = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssoluto(MainFormHelper.IsOnlineMode, deviceKey, "", "", RigheMainCalibrazioniTOT(0), "XA_AMMStartAddress", indirizzo_relativo)
 
             If indirizzo_inizio_calibrazione.IsOK Then
 
@@ -511,11 +511,11 @@ Public Class FrmCounterReset
                     NumeroCalibrazionePerCalcoloPsw = indiceProgressivoCalibrazione
                 End If
                 ' recupera indirizzo assoluto del campo Password in oggetto Calibration
-                Dim indirizzo_assoluto_PSW_tav As AddressS = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssoluto(MainFormHelper.IsOnlineMode, CampoReset, "", "", RigheMainCalibrazioniTOT(NumeroCalibrazionePerCalcoloPsw - 1), "XA_AMMStartAddress", indirizzo_relativo)
+                Dim indirizzo_assoluto_PSW_tav As AddressS = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssoluto(MainFormHelper.IsOnlineMode, deviceKey, "", "", RigheMainCalibrazioniTOT(NumeroCalibrazionePerCalcoloPsw - 1), "XA_AMMStartAddress", indirizzo_relativo)
 
                 If indirizzo_assoluto_PSW_tav.IsOK Then
                     Dim indirizzoPSWpresenteNelTSDS As New AddressS
-                    Dim NoDCPInfo As Boolean = DeviceSetupModule.ServerNodes(0).ECTCommObj.CheckEuroCondition(RigheMainCalibrazioniTOT(NumeroCalibrazionePerCalcoloPsw - 1), CampoReset, GallaNor.EvneZa.GetMapDcpOrLegacyDefault(Codice_DCP), indirizzoPSWpresenteNelTSDS)
+                    Dim NoDCPInfo As Boolean = DeviceSetupModule.ServerNodes(0).ECTCommObj.CheckEuroCondition(RigheMainCalibrazioniTOT(NumeroCalibrazionePerCalcoloPsw - 1), deviceKey, GallaNor.EvneZa.GetMapDcpOrLegacyDefault(Codice_DCP), indirizzoPSWpresenteNelTSDS)
                     Dim PswCoincide As Boolean
                     If NoDCPInfo Then
                         If Not indirizzoPSWpresenteNelTSDS.IsOK Then
@@ -545,10 +545,10 @@ Public Class FrmCounterReset
                     ' The signature is checked only when NoDCPInfo is True. Without DCP-free info
                     ' the check is skipped and the function still returns True, leaving
                     ' indirizzo_inizio_tabella at its default.
-                    If NoDCPInfo AndAlso DeviceVerifier.VerifyDeviceSignature(CampoReset, indirizzo_inizio_tabella.ReadOnlyAddressValue, CShort(indiceProgressivoCalibrazione)) Then
+                    If NoDCPInfo AndAlso DeviceVerifier.VerifyDeviceSignature(deviceKey, indirizzo_inizio_tabella.ReadOnlyAddressValue, CShort(indiceProgressivoCalibrazione)) Then
                         PswCoincide = True
 
-                        DeviceSetupModule.ServerNodes(0).ECTCommObj.ApriMappa(CampoReset, ObjectCalibration, indiceProgressivoCalibrazione, MainFormHelper.IsOnlineMode)
+                        DeviceSetupModule.ServerNodes(0).ECTCommObj.ApriMappa(deviceKey, ObjectCalibration, indiceProgressivoCalibrazione, MainFormHelper.IsOnlineMode)
 
                     End If
                     If (Not NoDCPInfo) Or PswCoincide Then

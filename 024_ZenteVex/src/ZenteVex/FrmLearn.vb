@@ -367,8 +367,8 @@ Public Class FrmLearn
         Dim valx As ULong
         Dim qualeIntervento As UInteger
         Dim indx As Integer
-        Dim DescStruct_par As String
-        DescStruct_par = ""
+        Dim deviceKey As String
+        deviceKey = ""
         Dim rispo As VallaLin.CtrlWinClass
         rispo = New VallaLin.CtrlWinClass
         Dim answerToLearnReset As String
@@ -394,13 +394,13 @@ Public Class FrmLearn
                 signatureExists, signatureIsOk, signatureValue, False,
                 dbIsEncrypted, isPasswordProtected, False, True) Then
 
-                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceFileFullPath, DescStruct_par)
+                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceFileFullPath, deviceKey)
 
                 ' The expected reply text comes from the first row of TabCan and is checked only
                 ' for the generic reset.
                 answerToLearnReset = CStr(DataSet.Tables("TabCan").Rows(0)("AnswerToLearnReset"))
 
-                Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).CpVersion
+                Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).CpVersion
 
                 'se la tab non ha righe con learn abilitato non faccio proseguire
                 Dim tabRows() As DataRow = DataSet.Tables("MemoryMap").Select("LearnEnable = true")
@@ -425,13 +425,13 @@ Public Class FrmLearn
 
                             'controllo se l'address è valido
                             '---------------------------------------------------------->>
-                            rispo.DbMisBasePuro_set(DescStruct_par)
+                            rispo.DbMisBasePuro_set(deviceKey)
                             ' The text in the address cell is resolved to an absolute address. The
                             ' command is sent only when that result is OK; otherwise a detailed
                             ' communication error is shown and nothing is written.
-                            rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode) = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssolutoDaContenuto(MainFormHelper.IsOnlineMode, DescStruct_par, "", "", CStr(DataRow(campochiave)), rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode))
+                            rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode) = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssolutoDaContenuto(MainFormHelper.IsOnlineMode, deviceKey, "", "", CStr(DataRow(campochiave)), rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode))
                             If Not rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).IsOK Then
-                                DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(DescStruct_par, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_LearnReset_Address", DeviceSetupModule.LanguageCode, Nothing), False)
+                                DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(deviceKey, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_LearnReset_Address", DeviceSetupModule.LanguageCode, Nothing), False)
                             Else
                                 '----------------------------------------------------------<<
 
@@ -441,7 +441,7 @@ Public Class FrmLearn
                                         ' characters, the first in the high byte and the second in
                                         ' the low byte. It is sized to the variable and ordered by
                                         ' the device's LSBMSB setting.
-                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, StringModule.ASCASCII("S") * 256 + StringModule.ASCASCII("R"), rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, StringModule.ASCASCII("S") * 256 + StringModule.ASCASCII("R"), rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).LSBMSB)
                                     Case "XA_ResetFuelLearnAddress"
                                         ' Fuel learn resets use one command code per learn-enabled
                                         ' table, starting at 3: table 1 sends 3 and table 2 sends
@@ -449,20 +449,20 @@ Public Class FrmLearn
                                         ' stay apart only while the selected index is 0 to 2;
                                         ' index 3 on fuel would send 6, the first boost code.
                                         qualeIntervento = 3 + ListaDestTab.SelectedIndex
-                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, qualeIntervento, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, qualeIntervento, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).LSBMSB)
                                     Case "XA_ResetBoostLearnAddress"
                                         qualeIntervento = 6 + ListaDestTab.SelectedIndex
-                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, qualeIntervento, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, qualeIntervento, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).LSBMSB)
                                     Case "XA_ResetKnockLearnAddress"
                                         qualeIntervento = 9 + ListaDestTab.SelectedIndex
-                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, qualeIntervento, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, qualeIntervento, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).LSBMSB)
                                 End Select
 
                                 ' The reply is read from the same address 150 ms after the write.
                                 TimeModule.msPause(150)
 
                                 Dim Lowdata(-1) As Byte
-                                Call DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), indx, valx, Lowdata)
+                                Call DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), indx, valx, Lowdata)
 
                                 Select Case campochiave
                                     Case "XA_ResetAddress"
@@ -522,7 +522,7 @@ Public Class FrmLearn
                                         ' 0 is written back to the same address whatever the
                                         ' reply. Only the coded resets do this; the generic reset
                                         ' leaves its word in place.
-                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, qualeIntervento, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                                        DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, qualeIntervento, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).LSBMSB)
 
                                 End Select
                             End If
@@ -540,8 +540,8 @@ Public Class FrmLearn
         Dim isLocked As Boolean
         Dim readValue As ULong
         Dim indx As Integer
-        Dim DescStruct_par As String
-        DescStruct_par = ""
+        Dim deviceKey As String
+        deviceKey = ""
         Dim rispo As VallaLin.CtrlWinClass
         rispo = New VallaLin.CtrlWinClass
         Dim f As Boolean
@@ -564,10 +564,10 @@ Public Class FrmLearn
                 signatureExists, signatureIsOk, signatureValue, False,
                 dbIsEncrypted, isPasswordProtected, False, True) Then
 
-                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceFileFullPath, DescStruct_par)
+                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceFileFullPath, deviceKey)
 
 
-                Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).CpVersion
+                Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).CpVersion
 
                 Dim tableMemoryMapRighe() As DataRow
                 Dim tableMemoryMap As DataTable = DataSet.Tables("MemoryMap")
@@ -583,10 +583,10 @@ Public Class FrmLearn
                     If CStr(tableMemoryMapRighe(0)(campochiave)) <> "" Then
                         'controllo se l'address è valido
                         '---------------------------------------------------------->>
-                        rispo.DbMisBasePuro_set(DescStruct_par)
-                        rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode) = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssolutoDaContenuto(MainFormHelper.IsOnlineMode, DescStruct_par, "", "", CStr(tableMemoryMapRighe(0)(campochiave)), rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode))
+                        rispo.DbMisBasePuro_set(deviceKey)
+                        rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode) = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssolutoDaContenuto(MainFormHelper.IsOnlineMode, deviceKey, "", "", CStr(tableMemoryMapRighe(0)(campochiave)), rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode))
                         If Not rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).IsOK Then
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(DescStruct_par, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_MinLearn_Address", DeviceSetupModule.LanguageCode, Nothing), False)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(deviceKey, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_MinLearn_Address", DeviceSetupModule.LanguageCode, Nothing), False)
 
                         Else
                             '----------------------------------------------------------<<
@@ -605,13 +605,13 @@ Public Class FrmLearn
 
                             End Select
 
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).LSBMSB)
 
                             ' The reply is read 100 ms after the write, against 150 ms for the
                             ' resets.
                             TimeModule.msPause(100)
                             Dim Lowdata(-1) As Byte
-                            Call DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), indx, readValue, Lowdata)
+                            Call DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), indx, readValue, Lowdata)
                             ' A calibration succeeds only when the read value equals the sent code
                             ' plus 128. Throttle minimum sends 1 and expects 129, exhaust valve 20
                             ' expects 148, power chamber 22 expects 150.
@@ -629,7 +629,7 @@ Public Class FrmLearn
                             End If
                             sentCode = 0
                             ' The address is set back to 0 whatever the reply.
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).LSBMSB)
 
                             ' On success all calibration controls end enabled, whatever their
                             ' state when the command started.
@@ -659,8 +659,8 @@ Public Class FrmLearn
         Dim isLocked As Boolean
         Dim sentCode As UShort
         Dim indx As Integer
-        Dim DescStruct_par As String
-        DescStruct_par = ""
+        Dim deviceKey As String
+        deviceKey = ""
         Dim rispo As VallaLin.CtrlWinClass
         rispo = New VallaLin.CtrlWinClass
         Dim f As Boolean
@@ -683,9 +683,9 @@ Public Class FrmLearn
                 signatureExists, signatureIsOk, signatureValue, False,
                 dbIsEncrypted, isPasswordProtected, False, True) Then
 
-                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceFileFullPath, DescStruct_par)
+                DeviceCalibrationBridge.ReadDeviceProperties(DataSet, dbIsEncrypted, DeviceFileFullPath, deviceKey)
 
-                Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).CpVersion
+                Dim revNumCode = DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).CpVersion
 
                 Dim tableMemoryMapRighe() As DataRow
                 Dim tableMemoryMap As DataTable = DataSet.Tables("MemoryMap")
@@ -698,10 +698,10 @@ Public Class FrmLearn
                     If CStr(tableMemoryMapRighe(0)(campochiave)) <> "" Then
                         'controllo se l'address è valido
                         '---------------------------------------------------------->>
-                        rispo.DbMisBasePuro_set(DescStruct_par)
-                        rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode) = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssolutoDaContenuto(MainFormHelper.IsOnlineMode, DescStruct_par, "", "", CStr(tableMemoryMapRighe(0)(campochiave)), rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode))
+                        rispo.DbMisBasePuro_set(deviceKey)
+                        rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode) = DeviceSetupModule.ServerNodes(0).ECTCommObj.IndirizzoSToAssolutoDaContenuto(MainFormHelper.IsOnlineMode, deviceKey, "", "", CStr(tableMemoryMapRighe(0)(campochiave)), rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode))
                         If Not rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).IsOK Then
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(DescStruct_par, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_MaxLearn_Address", DeviceSetupModule.LanguageCode, Nothing), False)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.MessaggioProblemaComunicazione(deviceKey, MenuItems.ContextMenuData, DeviceSetupModule.DefaultLanguage, VoceDiDatabaseMenu(MenuItems.ContextMenuData, "CommunicationErrorMessages", "DETAILED_ERROR_MaxLearn_Address", DeviceSetupModule.LanguageCode, Nothing), False)
 
                         Else
                             '----------------------------------------------------------<<
@@ -720,12 +720,12 @@ Public Class FrmLearn
 
                             End Select
 
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).LSBMSB)
 
                             TimeModule.msPause(100)
 
                             Dim Lowdata(-1) As Byte
-                            Call DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), indx, err, Lowdata)
+                            Call DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadDataCAN(MainFormHelper.IsOnlineMode, deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), indx, err, Lowdata)
 
                             ' The maximum codes 2, 21 and 23 are acknowledged as 130, 149 and 151.
                             If err = sentCode + 128 Then
@@ -738,7 +738,7 @@ Public Class FrmLearn
                             End If
                             sentCode = 0
                             ' Set back to 0 whatever the reply, as in the minimum routine.
-                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(DescStruct_par, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(DescStruct_par).LSBMSB)
+                            DeviceSetupModule.ServerNodes(0).ECTCommObj.WriteCAN_numero_versioni(deviceKey, rispo.VarAddressAndSize.VarSource.FullAddressProperty(MainFormHelper.IsOnlineMode).ReadOnlyAddressValue, sentCode, rispo.VarAddressAndSize.VarSource.VariableDesignedSize(MainFormHelper.IsOnlineMode), DeviceSetupModule.ServerNodes(0).ECTCommObj.DevIDVAR(deviceKey).LSBMSB)
                             If f = True Then
 
                                 'per evitare rischi li abilito al termine della routine

@@ -619,8 +619,8 @@ Public Class FrmReceive
         ' If the device data cannot be read, the lower panel collapses. db2 is disposed on both
         ' paths.
         If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, db2, CleanMultiDeviceSuffix(SelDevice), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
-            Dim anotherfilename As String = ""
-            DeviceCalibrationBridge.ReadDeviceProperties(db2, dbIsEncrypted, SelDevice, anotherfilename)
+            Dim deviceKey As String = ""
+            DeviceCalibrationBridge.ReadDeviceProperties(db2, dbIsEncrypted, SelDevice, deviceKey)
             'Selezione Automatica Descrittore
             Call Gestione_frmReceive_aggiorna_lista_descrittori(SelectedDescriptorCategory, db2)
 
@@ -875,8 +875,8 @@ Public Class FrmReceive
             Dim isPasswordProtected As Boolean = False
             ' The selected device's data is read once here for the category step, then disposed.
             If DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(DeviceSetupModule.RemoteDevice, DeviceSetupModule.Remotable32Agent, DeviceSetupModule.AlterDevice, db, CleanMultiDeviceSuffix(sDeviceAddress), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) Then
-                Dim anotherFilename As String = ""
-                DeviceCalibrationBridge.ReadDeviceProperties(db, dbIsEncrypted, sDeviceAddress, anotherFilename)
+                Dim deviceKey As String = ""
+                DeviceCalibrationBridge.ReadDeviceProperties(db, dbIsEncrypted, sDeviceAddress, deviceKey)
             End If
             db.Dispose()
         End If

@@ -123,8 +123,8 @@ Partial Public Class frmTrasTable
 
         If AppSession.DeviceSetupModule.DevicesXml.MyRead_DEVICE_MACRO(AppSession.DeviceSetupModule.RemoteDevice, AppSession.DeviceSetupModule.Remotable32Agent, AppSession.DeviceSetupModule.AlterDevice, DataSetGenerale, CleanMultiDeviceSuffix(BinaryDataDescriptionTemp), isLocked, signatureExists, signatureIsOk, signatureValue, False, dbIsEncrypted, isPasswordProtected, False, True) = True Then
 
-            Dim tmpFilePath As String = ""
-            CalibrationUtilities.DeviceCalibrationBridge.ReadDeviceProperties(DataSetGenerale, dbIsEncrypted, BinaryDataDescription, tmpFilePath)
+            Dim deviceKey As String = ""
+            CalibrationUtilities.DeviceCalibrationBridge.ReadDeviceProperties(DataSetGenerale, dbIsEncrypted, BinaryDataDescription, deviceKey)
 
             Dim MemoryMap As System.Data.DataTable = DataSetGenerale.Tables("MemoryMap")
 
@@ -145,7 +145,7 @@ Partial Public Class frmTrasTable
                 Dim ImageFillString As String
                 Dim AddressInfo As GallaNor.AddressS
 
-                AddressInfo = AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj.Get_XA_AMMStartAddress(EcuInterfaceControl.MainFormHelper.IsOnlineMode, tmpFilePath, zone(JxA), "SRecordStartAddress")
+                AddressInfo = AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj.Get_XA_AMMStartAddress(EcuInterfaceControl.MainFormHelper.IsOnlineMode, deviceKey, zone(JxA), "SRecordStartAddress")
                 ImageStartAddress = AddressInfo.ReadOnlyAddressValue()
 
 

@@ -335,10 +335,10 @@ SkipMin:
         ' The read uses the ID without its multi-device suffix, while the full ID is kept in
         ' _currentDeviceId.
         If DevicesXml.MyRead_DEVICE_MACRO(RemoteDevice, Remotable32Agent, AlterDevice, CachedDataSet, LandaVik.ECTDeviceFunctions.CleanMultiDeviceSuffix(deviceId), isLocked, signatureExists, signatureIsOk, signatureValue, False, databaseIsEncrypted, databaseIsPasswordProtected, False, True) Then
-            Dim sourceFile As String
+            Dim deviceKey As String
 
-            sourceFile = ""
-            DeviceCalibrationBridge.ReadDeviceProperties(CachedDataSet, databaseIsEncrypted, deviceId, sourceFile)
+            deviceKey = ""
+            DeviceCalibrationBridge.ReadDeviceProperties(CachedDataSet, databaseIsEncrypted, deviceId, deviceKey)
             LoadedDeviceId = _currentDeviceId
             IsLoadedDeviceEncrypted = databaseIsEncrypted
             ' The column is added before RefreshMemoryMap so the refreshed view can use it.
