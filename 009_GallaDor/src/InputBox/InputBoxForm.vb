@@ -6,8 +6,7 @@ Namespace InputBox
 Friend Class InputBoxForm
     Inherits System.Windows.Forms.Form
     Private Sub custominputform_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
-        Dim eventArgs_keyeventargs As System.Windows.Forms.KeyEventArgs = eventArgs
-        Select Case eventArgs_keyeventargs.KeyCode
+        Select Case eventArgs.KeyCode
             Case System.Windows.Forms.Keys.Escape
                 ' This fires from any control because the form has KeyPreview set.
                 InputContext.Request.Cancelled = True
