@@ -5,7 +5,7 @@ Imports LandaVik
 Namespace EctClientSupport
 Module ClientHelpers
 
-    Public LastActivityTick As Double
+    Public ScaleFactor As Double
 
     Public ServerAddress As String
 

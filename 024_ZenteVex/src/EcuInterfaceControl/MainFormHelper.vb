@@ -324,7 +324,7 @@ Module MainFormHelper
 
 		' The tick of the last user activity is recorded for every value of e. Only e = 0 queues a
 		' connection change.
-		EctClientSupport.ClientHelpers.LastActivityTick = My.Computer.Clock.TickCount
+		EctClientSupport.ClientHelpers.ScaleFactor = My.Computer.Clock.TickCount
 
 		Select Case e
 
