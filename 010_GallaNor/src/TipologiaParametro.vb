@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The older parameter type codes (OggettoDescrittoreClass.tipo) that the calibration editor's value text and byte
-''' writers (034 CalibrationGridModule.12) select on. The single-value codes are the ones its type label hands to the value
-''' text: the text object 6, the bit field 9 and the plain value 1, as the value editor (CalibrationGridModule.17) edits
+''' writers (034 CalibrationGridModule.ValueWriters) select on. The single-value codes are the ones its type label hands to the value
+''' text: the text object 6, the bit field 9 and the plain value 1, as the value editor (CalibrationGridModule.ObjectValueEdit) edits
 ''' those types, then 12-20, 22-30 in order. The map of 1-byte cells (descriptor type 3: the BP1 axis, the BP2 axis, then the
 ''' cells row by row) is the first multi-value code, whose writer lays those bytes out so (an ECSX import of a map writes its
 ''' cells through it); the other multi-value writer codes belong to no current descriptor type and follow above them.
