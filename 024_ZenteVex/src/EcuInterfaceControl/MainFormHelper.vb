@@ -654,7 +654,7 @@ Module MainFormHelper
 					Dim bMidOrFinalValue As Boolean
 					' Message 301 is shown on scan failure. Otherwise message 302 or 303 is shown
 					' with the CAN id found, depending on bMidOrFinalValue.
-					If AppSession.DeviceSetupModule.ScanForDevice.ScanForDevices2(AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj, AppSession.DeviceSetupModule.DevicesXml, MainMenuMessaging.MainMenuMessenger.GetProgrammerWindowName(), AppSession.DeviceSetupModule.AlterDevice, sDevname, eCanID, eParameter, bMidOrFinalValue) = False Then
+					If AppSession.DeviceSetupModule.ScanForDevice.ScanForDevices(AppSession.DeviceSetupModule.ServerNodes(0).ECTCommObj, AppSession.DeviceSetupModule.DevicesXml, MainMenuMessaging.MainMenuMessenger.GetProgrammerWindowName(), AppSession.DeviceSetupModule.AlterDevice, sDevname, eCanID, eParameter, bMidOrFinalValue) = False Then
 
 						Call UiHelpers.AppUtilities.ShowDataMessageBox(My.Forms.frmMDI, MenuData.MenuItems.MainMenuData, MenuData.MenuItems.ContextMenuData, AppSession.DeviceSetupModule.LanguageCode, MsgBoxStyle.Exclamation, 301, Nothing)
 

@@ -53,7 +53,7 @@ Partial Public Class CalibC
                     Dim result As Boolean
                     ' A failed scan gives message 301. Otherwise the result flag selects message
                     ' 302 or 303, both showing the archive found.
-                    If Not StartupModule.DeviceScanner.ScanForDevices2(ApplicationState.Calibrations(myWin).ECTCommObj, StartupModule.DeviceXmlStore, CalibrationBridge.GetCalibrationWindowName(), StartupModule.AlterDeviceMode, nCode, archivio, num, result) Then
+                    If Not StartupModule.DeviceScanner.ScanForDevices(ApplicationState.Calibrations(myWin).ECTCommObj, StartupModule.DeviceXmlStore, CalibrationBridge.GetCalibrationWindowName(), StartupModule.AlterDeviceMode, nCode, archivio, num, result) Then
                         GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 301, Nothing)
                     Else
                         If result Then

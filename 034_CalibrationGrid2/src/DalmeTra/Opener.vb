@@ -1287,7 +1287,7 @@ Public Class Opener
                 Dim unselecteddeviceFound As Boolean
                 ' Message 301 reports a failed scan. Messages 302 and 303 show the scan's error
                 ' text, 302 when a device that is not selected was found.
-                If Not StartupModule.DeviceScanner.ScanForDevices2(ApplicationState.Calibrations(finestra).ECTCommObj, StartupModule.DeviceXmlStore, CalibrationMessaging.CalibrationBridge.GetCalibrationWindowName(), StartupModule.AlterDeviceMode, CStr(keypreso), MessaggioErrore, resultoci, unselecteddeviceFound) Then
+                If Not StartupModule.DeviceScanner.ScanForDevices(ApplicationState.Calibrations(finestra).ECTCommObj, StartupModule.DeviceXmlStore, CalibrationMessaging.CalibrationBridge.GetCalibrationWindowName(), StartupModule.AlterDeviceMode, CStr(keypreso), MessaggioErrore, resultoci, unselecteddeviceFound) Then
                     App.Messages.GeneralUtilities.ShowDatabaseMessage(My.Forms.MainForm, StartupModule.SettingsDataSet, StartupModule.ResourceDataSet, ApplicationState.LanguageCode, MsgBoxStyle.Exclamation, 301, Nothing)
                 Else
                     If unselecteddeviceFound Then

@@ -29,7 +29,7 @@ Namespace TalvaLor
         'gestisce la scansione delle ecu 
         'restituisce le ecu trovate 
         'AlterParameter controls of the recognition alter resume query this function retrieve a "similar" SA without CheckSum e.g. a PF recognition call must found SA from PF database only
-        Public Function ScanForDevices2(ByVal ECTCommObj As SyneBex, ByVal JalvaNoObj As JalvaNo,
+        Public Function ScanForDevices(ByVal ECTCommObj As SyneBex, ByVal JalvaNoObj As JalvaNo,
                               ByVal MyTitle As String, ByVal AlterParameter As AlterDeviceEnum,
                               ByVal DeviceKey As String, ByRef FoundSourceIDValue As String, ByRef FoundDeviceIndex As Integer,
                               ByRef EcuInfoIsValid As Boolean) As Boolean
@@ -434,7 +434,7 @@ Namespace TalvaLor
 #Region "IDisposable Support"
 
         ''' <summary>
-        ''' ScanForDevices2 calls the agent interface without a check, so both interfaces must be
+        ''' ScanForDevices calls the agent interface without a check, so both interfaces must be
         ''' set before scanning.
         ''' </summary>
         Public Sub New(ByVal in_MyRemotableDatabaseManagementInterfaceObj As RemoteDeviceManagementInterface.IRemoteDeviceManagementInterface, in_MyRemotable32AgentInterfaceObj As Remotable32AgentInterface.IRemotable32AgentInterface)

@@ -80,7 +80,7 @@ Partial Friend Class DisplayWindow
 
                     ' RetMsg, LocAddr and IsMainDevice are read after this call, so the values the
                     ' scan leaves in them decide the next message and the reset address.
-                    Dim Ris As Boolean = MdiController.DeviceScanner.ScanForDevices2(MdiController.ServerNodes(0).ECTCommObj, MdiController.DeviceXmlStore, WindowMessageNotifier.DisplayMessageManagerName(), MdiController.CurrentAlterDeviceMode, VarTag, RetMsg, LocAddr, IsMainDevice)
+                    Dim Ris As Boolean = MdiController.DeviceScanner.ScanForDevices(MdiController.ServerNodes(0).ECTCommObj, MdiController.DeviceXmlStore, WindowMessageNotifier.DisplayMessageManagerName(), MdiController.CurrentAlterDeviceMode, VarTag, RetMsg, LocAddr, IsMainDevice)
 
                     ' The lock is released right after the scan, before any further message box,
                     ' so it is never held while waiting for the user, whatever the scan result.
