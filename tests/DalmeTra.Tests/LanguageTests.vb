@@ -108,7 +108,7 @@ Public Class LanguageTests
     End Sub
 
     ''' <summary>
-    ''' Texts the editor's file lacked (issue 55), each read where the program shows it: message 172 of 037's descriptor load
+    ''' Texts the editor's file lacked, each read where the program shows it: message 172 of 037's descriptor load
     ''' (IDLE_SPEED's scaling relative to limit type 12, which descriptor T has no object of), the truncate button's tooltip (a
     ''' 40-byte table over the 38-byte descriptor) and the S-record area list's title.
     ''' </summary>
