@@ -33,7 +33,7 @@ namespace ElneTix
             _stream = stream;
             _bigEndian = bigEndian;
             _version = version;
-            _objectType = TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s.objectisInvalid;
+            _objectType = TDMS_Static_class.TDMSObjectType.objectisInvalid;
             _objectPath = "";
             _objectName = "";
             _rawDataIndexLength = 0u;
@@ -43,7 +43,7 @@ namespace ElneTix
             _totalSize = 0uL;
             _daqmxDataType = TDMS_Static_class.tdsDataType.tdsTypeVoid;
             _scalerCount = 0u;
-            _scalers = new List<WrPOfoeDAG7efkkMIHI1.rZ7pAeeDhsD7d7pICbra>();
+            _scalers = new List<WrPOfoeDAG7efkkMIHI1.DaqmxScaler>();
             _rawDataWidthCount = 0u;
             _rawDataWidths = new List<uint>();
             _properties = new Dictionary<string, TDMS_Object_Property_Class>();
@@ -55,7 +55,7 @@ namespace ElneTix
         private Stream _stream;
         private bool _bigEndian;
         private int _version;
-        private TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s _objectType;
+        private TDMS_Static_class.TDMSObjectType _objectType;
         private string _objectPath;
         private string _objectName;
 
@@ -84,7 +84,7 @@ namespace ElneTix
         /// </summary>
         /// <returns></returns>
         /// <remarks></remarks>
-        internal TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s ObjectType()
+        internal TDMS_Static_class.TDMSObjectType ObjectType()
         {
             return _objectType;
         }
@@ -146,8 +146,8 @@ namespace ElneTix
             return _scalerCount;
         }
 
-        private List<WrPOfoeDAG7efkkMIHI1.rZ7pAeeDhsD7d7pICbra> _scalers;
-        internal List<WrPOfoeDAG7efkkMIHI1.rZ7pAeeDhsD7d7pICbra> Scalers()
+        private List<WrPOfoeDAG7efkkMIHI1.DaqmxScaler> _scalers;
+        internal List<WrPOfoeDAG7efkkMIHI1.DaqmxScaler> Scalers()
         {
             return _scalers;
         }
@@ -222,21 +222,21 @@ namespace ElneTix
                 // index word, then the index body chosen by that word, then the property count and
                 // properties. Each read advances the stream, so reordering any read misaligns
                 // every later field.
-                stringLength = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                stringLength = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                 // The path length comes straight from the file, so it is checked against the bytes
                 // left before any buffer is read; a corrupt length throws here and is caught
                 // below, returning false.
                 EnsureAvailable(stringLength, 1uL);
-                _objectPath = TDMS_Static_class.aTBeBtiRyTR(_stream, stringLength);
+                _objectPath = TDMS_Static_class.ReadString(_stream, stringLength);
                 if (_objectPath == "/")
                 {
-                    _objectType = TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s.tdmsRootObject;
+                    _objectType = TDMS_Static_class.TDMSObjectType.tdmsRootObject;
                     _objectName = _objectPath;
                 }
                 else if (_objectPath.Count(x => x == '/') == 1)
                 {
                     // Group
-                    _objectType = TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s.tdmsGroupObject;
+                    _objectType = TDMS_Static_class.TDMSObjectType.tdmsGroupObject;
                     _objectName = _objectPath.Replace("/", "");
                     // Doubled quotes stand for a literal apostrophe. They are swapped for a marker
                     // first so the next step can strip the single quotes around each name, and
@@ -248,7 +248,7 @@ namespace ElneTix
                 else if (_objectPath.Count(x => x == '/') == 2)
                 {
                     // Channel
-                    _objectType = TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s.tdmsChannelObject;
+                    _objectType = TDMS_Static_class.TDMSObjectType.tdmsChannelObject;
                     string[] sP = _objectPath.Split('/');
                     // The channel display name joins the group part and the channel part with a
                     // dot. sP[0] is the empty text before the leading '/'.
@@ -268,7 +268,7 @@ namespace ElneTix
                     previousObjects.TryGetValue(_objectPath, out preElm);
                 }
 
-                _rawDataIndexLength = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                _rawDataIndexLength = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
 
                 uint rawdatasize = default;
                 // The index word picks the layout. Zero reuses the previous segment's index,
@@ -319,7 +319,7 @@ namespace ElneTix
                                     _properties.Add(eL.Key, eL.Value);
                                 }
                             }
-                            rawdatasize = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            rawdatasize = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             ReadProperties(rawdatasize);
                             break;
                         }
@@ -327,11 +327,11 @@ namespace ElneTix
                     case 0x69120000u:
                         {
                             // with raw data
-                            _daqmxDataType = (TDMS_Static_class.tdsDataType)TDMS_Static_class.gAxeBAnjv0x(_stream, _bigEndian);
-                            _dimension = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
-                            _valueCount = TDMS_Static_class.l9VeBwZ86Zt(_stream, _bigEndian);
+                            _daqmxDataType = (TDMS_Static_class.tdsDataType)TDMS_Static_class.ReadInt32(_stream, _bigEndian);
+                            _dimension = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
+                            _valueCount = TDMS_Static_class.ReadUInt64(_stream, _bigEndian);
 
-                            _scalerCount = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            _scalerCount = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             // Each scaler entry is taken as 20 bytes: one 32-bit type and four
                             // 32-bit values. The count is checked against the remaining bytes
                             // before the loop, so a corrupt count fails fast instead of allocating
@@ -341,17 +341,17 @@ namespace ElneTix
                             // that matches the field order in the file.
                             for (int vIndexLength = 0; vIndexLength < _scalerCount; vIndexLength++)
                             {
-                                WrPOfoeDAG7efkkMIHI1.rZ7pAeeDhsD7d7pICbra element = new WrPOfoeDAG7efkkMIHI1.rZ7pAeeDhsD7d7pICbra((TDMS_Static_class.tdsDataType)TDMS_Static_class.gAxeBAnjv0x(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian));
+                                WrPOfoeDAG7efkkMIHI1.DaqmxScaler element = new WrPOfoeDAG7efkkMIHI1.DaqmxScaler((TDMS_Static_class.tdsDataType)TDMS_Static_class.ReadInt32(_stream, _bigEndian), TDMS_Static_class.ReadUInt32(_stream, _bigEndian), TDMS_Static_class.ReadUInt32(_stream, _bigEndian), TDMS_Static_class.ReadUInt32(_stream, _bigEndian), TDMS_Static_class.ReadUInt32(_stream, _bigEndian));
                                 _scalers.Add(element);
                             }
 
-                            _rawDataWidthCount = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            _rawDataWidthCount = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             // Each width is one 32-bit value, so the check uses 4 bytes per entry.
                             EnsureAvailable(_rawDataWidthCount, 4uL);
                             for (int raw = 0; raw < _rawDataWidthCount; raw++)
-                                _rawDataWidths.Add(TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian));
+                                _rawDataWidths.Add(TDMS_Static_class.ReadUInt32(_stream, _bigEndian));
 
-                            rawdatasize = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            rawdatasize = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             ReadProperties(rawdatasize);
                             break;
                         }
@@ -359,24 +359,24 @@ namespace ElneTix
                     case 0x69130000u:
                         {
                             // with raw data
-                            _daqmxDataType = (TDMS_Static_class.tdsDataType)TDMS_Static_class.gAxeBAnjv0x(_stream, _bigEndian);
-                            _dimension = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
-                            _valueCount = TDMS_Static_class.l9VeBwZ86Zt(_stream, _bigEndian);
+                            _daqmxDataType = (TDMS_Static_class.tdsDataType)TDMS_Static_class.ReadInt32(_stream, _bigEndian);
+                            _dimension = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
+                            _valueCount = TDMS_Static_class.ReadUInt64(_stream, _bigEndian);
 
-                            _scalerCount = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            _scalerCount = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             EnsureAvailable(_scalerCount, 20uL);
                             for (int vIndexLength = 0; vIndexLength < _scalerCount; vIndexLength++)
                             {
-                                WrPOfoeDAG7efkkMIHI1.rZ7pAeeDhsD7d7pICbra element = new WrPOfoeDAG7efkkMIHI1.rZ7pAeeDhsD7d7pICbra((TDMS_Static_class.tdsDataType)TDMS_Static_class.gAxeBAnjv0x(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian), TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian));
+                                WrPOfoeDAG7efkkMIHI1.DaqmxScaler element = new WrPOfoeDAG7efkkMIHI1.DaqmxScaler((TDMS_Static_class.tdsDataType)TDMS_Static_class.ReadInt32(_stream, _bigEndian), TDMS_Static_class.ReadUInt32(_stream, _bigEndian), TDMS_Static_class.ReadUInt32(_stream, _bigEndian), TDMS_Static_class.ReadUInt32(_stream, _bigEndian), TDMS_Static_class.ReadUInt32(_stream, _bigEndian));
                                 _scalers.Add(element);
                             }
 
-                            _rawDataWidthCount = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            _rawDataWidthCount = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             EnsureAvailable(_rawDataWidthCount, 4uL);
                             for (int raw = 0; raw < _rawDataWidthCount; raw++)
-                                _rawDataWidths.Add(TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian));
+                                _rawDataWidths.Add(TDMS_Static_class.ReadUInt32(_stream, _bigEndian));
 
-                            rawdatasize = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            rawdatasize = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             ReadProperties(rawdatasize);
                             break;
                         }
@@ -384,25 +384,25 @@ namespace ElneTix
                     case 0xFFFFFFFFu:
                         {
                             // no raw data
-                            rawdatasize = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            rawdatasize = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             ReadProperties(rawdatasize);
                             break;
                         }
 
                     default:
                         {
-                            _dataType = (TDMS_Static_class.tdsDataType)TDMS_Static_class.gAxeBAnjv0x(_stream, _bigEndian);
-                            _dimension = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
-                            _valueCount = TDMS_Static_class.l9VeBwZ86Zt(_stream, _bigEndian);
+                            _dataType = (TDMS_Static_class.tdsDataType)TDMS_Static_class.ReadInt32(_stream, _bigEndian);
+                            _dimension = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
+                            _valueCount = TDMS_Static_class.ReadUInt64(_stream, _bigEndian);
 
                             // Only string channels store a total byte size after the value count.
                             // For other types, _totalSize stays zero.
                             if (_dataType == TDMS_Static_class.tdsDataType.tdsTypeString)
                             {
-                                _totalSize = TDMS_Static_class.l9VeBwZ86Zt(_stream, _bigEndian);
+                                _totalSize = TDMS_Static_class.ReadUInt64(_stream, _bigEndian);
                             }
 
-                            rawdatasize = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            rawdatasize = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             ReadProperties(rawdatasize);
                             break;
                         }
@@ -423,12 +423,12 @@ namespace ElneTix
                 if (Convert.ToString(vDef.Value) != _objectPath)
                 {
                     // Exists.
-                    if ((int)_objectType == (int)TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s.tdmsRootObject)
+                    if ((int)_objectType == (int)TDMS_Static_class.TDMSObjectType.tdmsRootObject)
                     {
                         _objectPath = Convert.ToString(vDef.Value);
                         _objectName = Convert.ToString(vDef.Value);
                     }
-                    else if (_objectType == TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s.tdmsGroupObject)
+                    else if (_objectType == TDMS_Static_class.TDMSObjectType.tdmsGroupObject)
                     {
                         _objectPath = Convert.ToString(vDef.Value);
                         _objectName = _objectPath.Replace("/", "");
@@ -436,7 +436,7 @@ namespace ElneTix
                         _objectName = _objectName.Replace("'", "");
                         _objectName = _objectName.Replace("<_apostrophe_>", "'");
                     }
-                    else if (_objectType == TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s.tdmsChannelObject)
+                    else if (_objectType == TDMS_Static_class.TDMSObjectType.tdmsChannelObject)
                     {
                         _objectPath = Convert.ToString(vDef.Value);
                         string[] sP = _objectPath.Split('/');
@@ -459,7 +459,7 @@ namespace ElneTix
 
 
             // Skip Root Information and group
-            if (_objectType != TDMS_Static_class.aNrqFieQHgAtH1bE3Q7s.tdmsChannelObject)
+            if (_objectType != TDMS_Static_class.TDMSObjectType.tdmsChannelObject)
             {
                 reVal = true;
             }
@@ -477,7 +477,7 @@ namespace ElneTix
                 else
                 {
                     // Read file
-                    reVal = ((d != "") || (GetPropertyDouble("wf_increment") > 0.0d && TDMS_Static_class.w1keB9ZbkYx(_dataType) > 0));
+                    reVal = ((d != "") || (GetPropertyDouble("wf_increment") > 0.0d && TDMS_Static_class.Length(_dataType) > 0));
                 }
             }
 
@@ -517,12 +517,12 @@ namespace ElneTix
             for (int i = 0; i < h; i++)
             {
                 var v = new TDMS_Object_Property_Class();
-                uint pnameLength = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                uint pnameLength = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                 EnsureAvailable(pnameLength, 1uL);
-                v.Name = TDMS_Static_class.aTBeBtiRyTR(_stream, pnameLength);
+                v.Name = TDMS_Static_class.ReadString(_stream, pnameLength);
                 // The type id must be read right after the name, because the switch below decides
                 // how many value bytes follow.
-                v.M8WenU2ofCi((TDMS_Static_class.tdsDataType)TDMS_Static_class.gAxeBAnjv0x(_stream, _bigEndian)); // TypeID
+                v.SetDataType((TDMS_Static_class.tdsDataType)TDMS_Static_class.ReadInt32(_stream, _bigEndian)); // TypeID
 
                 uint lengthstring;
                 double timestampFraction, timestampSecond;
@@ -531,73 +531,73 @@ namespace ElneTix
                 // A type not listed here reads no value bytes. In that case, Value keeps the
                 // default from TDMS_Object_Property_Class and the next property is read from this
                 // position.
-                switch (v.LCXenZ78ko1())
+                switch (v.GetDataType())
                 {
                     case TDMS_Static_class.tdsDataType.tdsTypeI8:
                         {
-                            v.Value = TDMS_Static_class.aOweBv1T33w(_stream);
+                            v.Value = TDMS_Static_class.ReadInt8(_stream);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeI16:
                         {
-                            v.Value = TDMS_Static_class.xSWeBTapZvj(_stream, _bigEndian);
+                            v.Value = TDMS_Static_class.ReadInt16(_stream, _bigEndian);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeI32:
                         {
-                            v.Value = TDMS_Static_class.gAxeBAnjv0x(_stream, _bigEndian);
+                            v.Value = TDMS_Static_class.ReadInt32(_stream, _bigEndian);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeI64:
                         {
-                            v.Value = TDMS_Static_class.i0ueBpRCBvV(_stream, _bigEndian);
+                            v.Value = TDMS_Static_class.ReadInt64(_stream, _bigEndian);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeU8:
                         {
-                            v.Value = TDMS_Static_class.HRDeB22I5p6(_stream);
+                            v.Value = TDMS_Static_class.ReadUInt8(_stream);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeU16:
                         {
-                            v.Value = TDMS_Static_class.Ld7eBhKZ9T7(_stream, _bigEndian);
+                            v.Value = TDMS_Static_class.ReadUInt16(_stream, _bigEndian);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeU32:
                         {
-                            v.Value = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            v.Value = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeU64:
                         {
-                            v.Value = TDMS_Static_class.l9VeBwZ86Zt(_stream, _bigEndian);
+                            v.Value = TDMS_Static_class.ReadUInt64(_stream, _bigEndian);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeSingleFloat:
                         {
-                            v.Value = TDMS_Static_class.RGNeBmr1SwE(_stream, _bigEndian);
+                            v.Value = TDMS_Static_class.ReadRealSingle32(_stream, _bigEndian);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeDoubleFloat:
                         {
-                            v.Value = TDMS_Static_class.wRheBHG3Gv1(_stream, _bigEndian);
+                            v.Value = TDMS_Static_class.ReadRealDouble64(_stream, _bigEndian);
                             break;
                         }
 
                     case TDMS_Static_class.tdsDataType.tdsTypeString:
                         {
-                            lengthstring = TDMS_Static_class.ul5eBogEmnb(_stream, _bigEndian);
+                            lengthstring = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
                             EnsureAvailable(lengthstring, 1uL);
-                            v.Value = TDMS_Static_class.aTBeBtiRyTR(_stream, lengthstring);
+                            v.Value = TDMS_Static_class.ReadString(_stream, lengthstring);
                             break;
                         }
 
@@ -605,7 +605,7 @@ namespace ElneTix
                         {
                             // Only a byte of exactly 1 is true. Any other nonzero byte gives
                             // false.
-                            v.Value = TDMS_Static_class.HRDeB22I5p6(_stream) == 1;
+                            v.Value = TDMS_Static_class.ReadUInt8(_stream) == 1;
                             break;
                         }
 
@@ -615,19 +615,19 @@ namespace ElneTix
 
                             if (!_bigEndian)
                             {
-                                timestampFraction = TDMS_Static_class.l9VeBwZ86Zt(_stream, _bigEndian);
-                                timestampSecond = TDMS_Static_class.i0ueBpRCBvV(_stream, _bigEndian);
+                                timestampFraction = TDMS_Static_class.ReadUInt64(_stream, _bigEndian);
+                                timestampSecond = TDMS_Static_class.ReadInt64(_stream, _bigEndian);
                             }
                             else
                             {
-                                timestampSecond = TDMS_Static_class.i0ueBpRCBvV(_stream, _bigEndian);
-                                timestampFraction = TDMS_Static_class.l9VeBwZ86Zt(_stream, _bigEndian);
+                                timestampSecond = TDMS_Static_class.ReadInt64(_stream, _bigEndian);
+                                timestampFraction = TDMS_Static_class.ReadUInt64(_stream, _bigEndian);
                             }
 
-                            // The fraction is scaled by lXpeBI2uXqU before it is added to the
+                            // The fraction is scaled by TwoPowerMinus64 before it is added to the
                             // seconds. The result has the Unspecified DateTime kind, and
                             // AddSeconds throws for values outside the DateTime range.
-                            timestampSecond += timestampFraction * TDMS_Static_class.lXpeBI2uXqU;
+                            timestampSecond += timestampFraction * TDMS_Static_class.TwoPowerMinus64;
                             dt = new DateTime(1904, 1, 1, 0, 0, 0).AddSeconds(timestampSecond);
                             v.Value = dt;
                             break;
