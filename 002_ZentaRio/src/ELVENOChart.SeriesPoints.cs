@@ -260,8 +260,8 @@ namespace ZentaRio
         /// Muove una curva lungo la X
         /// </summary>
         /// <param name="GUIDs">La cuva del grafico considerata</param>
-        /// <param name="LongInMMTo2Offset">L'offset di cui spostare la curva</param>
-        private void OffsetXValues(string GUIDs, double LongInMMTo2Offset)
+        /// <param name="XOffset">L'offset di cui spostare la curva</param>
+        private void OffsetXValues(string GUIDs, double XOffset)
         {
             int index;
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
@@ -278,7 +278,7 @@ namespace ZentaRio
                         {
                             // Each point is rewritten by index, so the X array read from the chart
                             // must line up one to one with the series' points.
-                            mainChart.ViewXY.PointLineSeries[index].SetXValue(i, XValues[i] + LongInMMTo2Offset);
+                            mainChart.ViewXY.PointLineSeries[index].SetXValue(i, XValues[i] + XOffset);
                         }
                     }
                     index = GetSeriesIndex(overviewChart, GUIDs);
@@ -286,7 +286,7 @@ namespace ZentaRio
                     double[] XValues2 = GetChartXValuesFromGUID(overviewChart, GUIDs);
                     for (int i = 0; i < XValues2.Length; i++)
                     {
-                        overviewChart.ViewXY.PointLineSeries[index].SetXValue(i, XValues2[i] + LongInMMTo2Offset);
+                        overviewChart.ViewXY.PointLineSeries[index].SetXValue(i, XValues2[i] + XOffset);
                     }
                     break;
                 case ((int)LineType.FilledLine):
@@ -301,7 +301,7 @@ namespace ZentaRio
                         LightningChartLib.WinForms.Charting.AreaSeriesPoint[] Values = mainChart.ViewXY.AreaSeries[index].Points;
                         for (int i = 0; i < Values.Length; i++)
                         {
-                            Values[i].X = Values[i].X + LongInMMTo2Offset;
+                            Values[i].X = Values[i].X + XOffset;
                         }
                         // Clear comes before AddValues; adding without clearing would append the
                         // shifted copy after the original points.
@@ -313,7 +313,7 @@ namespace ZentaRio
                     LightningChartLib.WinForms.Charting.AreaSeriesPoint[] Values2 = overviewChart.ViewXY.AreaSeries[index].Points;
                     for (int i = 0; i < Values2.Length; i++)
                     {
-                        Values2[i].X = Values2[i].X + LongInMMTo2Offset;
+                        Values2[i].X = Values2[i].X + XOffset;
                     }
                     overviewChart.ViewXY.AreaSeries[index].Clear();
                     overviewChart.ViewXY.AreaSeries[index].AddValues(Values2);

@@ -100,7 +100,7 @@ namespace ZentaRio {
         /// among them and takes whatever the constructor gives it. Throws if dict_in is null.
         /// </summary>
         private Dictionary<string, SimpleSeriesDataClass> CopyTheDictionaryInAProperWayBecauseOtherwiseItIsNot(Dictionary<string, SimpleSeriesDataClass> dict_in) {
-            Dictionary<string, SimpleSeriesDataClass> HoldOnToBecauseThisSet = new Dictionary<string, SimpleSeriesDataClass>();
+            Dictionary<string, SimpleSeriesDataClass> copy = new Dictionary<string, SimpleSeriesDataClass>();
 
             foreach (var element in dict_in) {
                 SimpleSeriesDataClass ssdc = new SimpleSeriesDataClass(element.Value.OriginalPartIndex, element.Value.Side, element.Value.ZeroBasedSegment, element.Value.ChannelFactoryName,
@@ -112,10 +112,10 @@ namespace ZentaRio {
                                 element.Value.MinimumBetweenCursorsIndex, element.Value.MaximumBetweenCursors, element.Value.MaximumBetweenCursorsIndex,
                                 element.Value.AverageBetweenCursors, element.Value.DifferenceBetweenCursors);
 
-                HoldOnToBecauseThisSet.Add(element.Key, ssdc);
+                copy.Add(element.Key, ssdc);
             }
 
-            return HoldOnToBecauseThisSet;
+            return copy;
         }
 
 
