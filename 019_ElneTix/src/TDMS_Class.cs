@@ -18,7 +18,7 @@ namespace ElneTix
 
         public object Clone()
         {
-            return (TDMS_Object_Property_Class)MemberwiseClone();
+            return MemberwiseClone();
         }
         public string Name
         {
