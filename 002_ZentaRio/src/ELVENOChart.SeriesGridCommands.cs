@@ -66,25 +66,25 @@ namespace ZentaRio
                 EventsSuspendCount--;
             }
         }
-        private void OnCellMouseDown(object e, DataGridViewCellMouseEventArgs o)
+        private void OnCellMouseDown(object sender, DataGridViewCellMouseEventArgs e)
         {
-            ShowContextMenu(o.Button, o.RowIndex, o.ColumnIndex);
+            ShowContextMenu(e.Button, e.RowIndex, e.ColumnIndex);
         }
 
         /// <summary>
-        /// e is the mouse button, o the row index and r the column index of the clicked cell. The
+        /// rowIndex and columnIndex are those of the clicked cell. The
         /// menu is rebuilt from scratch on every right click.
         /// </summary>
-        private void ShowContextMenu(MouseButtons e, int o, int r)
+        private void ShowContextMenu(MouseButtons button, int rowIndex, int columnIndex)
         {
-            if (e == MouseButtons.Right)
+            if (button == MouseButtons.Right)
             {
                 // CREATE CONTEXTUAL MENU FOR DATAGRID
 
-                var s = GetSelectedVisibleRowIndices().ToList();
+                var selectedRows = GetSelectedVisibleRowIndices().ToList();
                 // With no selected visible rows there is nothing for any menu entry to act on, so
                 // no menu is shown.
-                if (s.Count == 0)
+                if (selectedRows.Count == 0)
                 {
                     return;
                 }
@@ -97,9 +97,9 @@ namespace ZentaRio
 
                 // The copy-to-all entry only makes sense with two or more selected channels.
                 // Header clicks have a column index of -1 and are excluded here.
-                if (s.Count > 1 && r >= 0)
+                if (selectedRows.Count > 1 && columnIndex >= 0)
                 {
-                    switch (seriesDataGrid.Columns[r].Name ?? "")
+                    switch (seriesDataGrid.Columns[columnIndex].Name ?? "")
                     {
                         case "VisibleC":
                         case "MinimumC":
@@ -111,14 +111,14 @@ namespace ZentaRio
                         case "LineTypeC":
                             {
                                 // Right Click in a cell that supports copy to all
-                                if (o >= 0 && r >= 0)
+                                if (rowIndex >= 0 && columnIndex >= 0)
                                 {
                                     // The clicked cell is remembered here because by the time the
                                     // menu item is clicked, the mouse position and current cell
                                     // may have moved.
-                                    contextColumnIndex = r;
-                                    contextRowIndex = o;
-                                    channelContextMenuStrip.Items.Add(LanguageAndUIStaticClass.Tr("ApplyCellValueToAllSelectedChannels") + " (" + seriesDataGrid.Columns[r].HeaderText + " = " + seriesDataGrid.Rows[o].Cells[r].Value + ")").Click += ApplyCellValueToAllSelectedChannels;
+                                    contextColumnIndex = columnIndex;
+                                    contextRowIndex = rowIndex;
+                                    channelContextMenuStrip.Items.Add(LanguageAndUIStaticClass.Tr("ApplyCellValueToAllSelectedChannels") + " (" + seriesDataGrid.Columns[columnIndex].HeaderText + " = " + seriesDataGrid.Rows[rowIndex].Cells[columnIndex].Value + ")").Click += ApplyCellValueToAllSelectedChannels;
                                 }
                                 break;
                             }
@@ -137,8 +137,8 @@ namespace ZentaRio
         /// </summary>
         private void ApplyCellValueToAllSelectedChannels(object Sender, EventArgs e)
         {
-            var o = GetSelectedVisibleRowIndices().ToList();
-            if (o.Count == 0)
+            var selectedRows = GetSelectedVisibleRowIndices().ToList();
+            if (selectedRows.Count == 0)
             {
                 return;
             }
@@ -147,20 +147,20 @@ namespace ZentaRio
             // This guard covers the -1 case only.
             if (contextColumnIndex >= 0 && contextRowIndex >= 0)
             {
-                string r = seriesDataGrid.Columns[contextColumnIndex].Name;
-                object s = seriesDataGrid.Rows[contextRowIndex].Cells[contextColumnIndex].Value;
+                string columnName = seriesDataGrid.Columns[contextColumnIndex].Name;
+                object value = seriesDataGrid.Rows[contextRowIndex].Cells[contextColumnIndex].Value;
 
-                ApplyGridValueToSeries(o, r, s);
+                ApplyGridValueToSeries(selectedRows, columnName, value);
             }
         }
         /// <summary>
-        /// e holds the row indices, o the column name and r the value to write. Grid events stay
+        /// Writes value into the column columnName of the rows rowIndices. Grid events stay
         /// locked for the whole batch, so the chart is updated once by the per-column code below,
         /// not once per cell by the grid handlers.
         /// </summary>
-        private void ApplyGridValueToSeries(List<int> e, string o, object r)
+        private void ApplyGridValueToSeries(List<int> rowIndices, string columnName, object value)
         {
-            if (e.Count == 0)
+            if (rowIndices.Count == 0)
             {
                 return;
             }
@@ -169,36 +169,36 @@ namespace ZentaRio
 
             BeginChartUpdate();
 
-            // The != here compares object references, because r is typed object. Boxed values that
+            // The != here compares object references, because value is typed object. Boxed values that
             // are equal can still count as different, so the write may happen even when the values
             // match; that is harmless.
-            foreach (int t in e)
+            foreach (int rowIndex in rowIndices)
             {
                 //  If the values are not equal, so don't update the same values
-                if (seriesDataGrid.Rows[t].Visible && seriesDataGrid.Rows[t].Cells[o].Value != r)
+                if (seriesDataGrid.Rows[rowIndex].Visible && seriesDataGrid.Rows[rowIndex].Cells[columnName].Value != value)
                 {
-                    seriesDataGrid.Rows[t].Cells[o].Value = r;
+                    seriesDataGrid.Rows[rowIndex].Cells[columnName].Value = value;
                 }
             }
 
             // Magari non è elegante ma per tutte quelle che serve fare un update del grafico con un update del generale setting on value commit
             // ho semplicemente scritto lo stesso codice che ho scritto negli eventi value changed delle datagridview
-            switch (o ?? "")
+            switch (columnName ?? "")
             {
                 case "VisibleC":
                     {
                         // grafici rigenerati per aggiornamenti dati sui gridevents
                         ResetActiveSegment();
                         // ------------------------------------------------------
-                        foreach (int t in e)
+                        foreach (int rowIndex in rowIndices)
                         {
-                            DataGridViewRow i = seriesDataGrid.Rows[t];
-                            if (i.Visible)
+                            DataGridViewRow row = seriesDataGrid.Rows[rowIndex];
+                            if (row.Visible)
                             {
                                 // The GUID in the hidden GUIDC column is the key for every
                                 // SeriesData call.
-                                string GUIDs = Convert.ToString(i.Cells["GUIDC"].Value);
-                                bool q = Convert.ToBoolean(i.Cells["VisibleC"].Value);
+                                string GUIDs = Convert.ToString(row.Cells["GUIDC"].Value);
+                                bool q = Convert.ToBoolean(row.Cells["VisibleC"].Value);
                                 SeriesData.SetSeriesVisible(GUIDs, q);
 
                                 if (!q)
@@ -208,8 +208,8 @@ namespace ZentaRio
                                     // skip it.
                                     if (ListaCanaliCompattata)
                                     {
-                                        i.Visible = false;
-                                        i.Selected = false;
+                                        row.Visible = false;
+                                        row.Selected = false;
                                     }
                                 }
                                 else
@@ -237,13 +237,13 @@ namespace ZentaRio
                         // grafici rigenerati per aggiornamenti dati sui gridevents
                         ResetActiveSegment();
                         // ------------------------------------------------------
-                        foreach (int t in e)
+                        foreach (int rowIndex in rowIndices)
                         {
-                            DataGridViewRow i = seriesDataGrid.Rows[t];
-                            if (i.Visible)
+                            DataGridViewRow row = seriesDataGrid.Rows[rowIndex];
+                            if (row.Visible)
                             {
-                                string GUIDs = Convert.ToString(i.Cells["GUIDC"].Value);
-                                bool a = Convert.ToBoolean(i.Cells["AxisIsVisibleC"].Value);
+                                string GUIDs = Convert.ToString(row.Cells["GUIDC"].Value);
+                                bool a = Convert.ToBoolean(row.Cells["AxisIsVisibleC"].Value);
                                 SeriesData.SetAxisVisible(GUIDs, a);
                             }
                         }
@@ -259,16 +259,16 @@ namespace ZentaRio
                     {
                         // The value is parsed once, then re-rendered per row using that row's own
                         // format, so each channel keeps its own display precision.
-                        double c = ToDoubleValue(r);
-                        foreach (int t in e)
+                        double c = ToDoubleValue(value);
+                        foreach (int rowIndex in rowIndices)
                         {
-                            DataGridViewRow i = seriesDataGrid.Rows[t];
-                            if (i.Visible)
+                            DataGridViewRow row = seriesDataGrid.Rows[rowIndex];
+                            if (row.Visible)
                             {
-                                i.Cells[o].Value = c.ToString(Convert.ToString(i.Cells["FormatC"].Value));
+                                row.Cells[columnName].Value = c.ToString(Convert.ToString(row.Cells["FormatC"].Value));
                                 // Each Min/Max cell goes through the normal single-cell edit path.
                                 // The grid handlers are locked, so that path is called by hand.
-                                ApplyGridCellEdit(i.Cells[o].RowIndex, i.Cells[o].ColumnIndex);
+                                ApplyGridCellEdit(row.Cells[columnName].RowIndex, row.Cells[columnName].ColumnIndex);
                             }
                         }
 
@@ -277,12 +277,12 @@ namespace ZentaRio
 
                 case "FormatC":
                     {
-                        foreach (int t in e)
+                        foreach (int rowIndex in rowIndices)
                         {
-                            if (seriesDataGrid.Rows[t].Visible)
+                            if (seriesDataGrid.Rows[rowIndex].Visible)
                             {
-                                string GUIDs = Convert.ToString(seriesDataGrid.Rows[t].Cells["GUIDC"].Value);
-                                string Format = Convert.ToString(seriesDataGrid.Rows[t].Cells["FormatC"].Value);
+                                string GUIDs = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["GUIDC"].Value);
+                                string Format = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["FormatC"].Value);
 
                                 if (SeriesData.GetFormat(GUIDs) != Format)
                                 {
@@ -303,16 +303,16 @@ namespace ZentaRio
                         // grafici rigenerati per aggiornamenti dati sui gridevents
                         ResetActiveSegment();
                         // ------------------------------------------------------
-                        foreach (int t in e)
+                        foreach (int rowIndex in rowIndices)
                         {
-                            DataGridViewRow i = seriesDataGrid.Rows[t];
-                            if (i.Visible)
+                            DataGridViewRow row = seriesDataGrid.Rows[rowIndex];
+                            if (row.Visible)
                             {
                                 // The grid shows segments starting at 1, while SeriesData stores
                                 // them starting at 0. For example, a cell value of 3 becomes
                                 // segment 2.
-                                int k = Convert.ToInt32(i.Cells["SegmentC"].Value) - 1;
-                                string GUIDs = Convert.ToString(i.Cells["GUIDC"].Value);
+                                int k = Convert.ToInt32(row.Cells["SegmentC"].Value) - 1;
+                                string GUIDs = Convert.ToString(row.Cells["GUIDC"].Value);
                                 ResetActiveSegment();
                                 // The stored segment is clamped before the comparison, so an
                                 // out-of-range stored value that clamps to the target is not
@@ -332,12 +332,12 @@ namespace ZentaRio
 
                 case "ThicknessC":
                     {
-                        foreach (int t in e)
+                        foreach (int rowIndex in rowIndices)
                         {
-                            if (seriesDataGrid.Rows[t].Visible)
+                            if (seriesDataGrid.Rows[rowIndex].Visible)
                             {
-                                string GUIDs = Convert.ToString(seriesDataGrid.Rows[t].Cells["GUIDC"].Value);
-                                int Thickness = Convert.ToInt32(seriesDataGrid.Rows[t].Cells["ThicknessC"].Value);
+                                string GUIDs = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["GUIDC"].Value);
+                                int Thickness = Convert.ToInt32(seriesDataGrid.Rows[rowIndex].Cells["ThicknessC"].Value);
                                 if (SeriesData.GetThickness(GUIDs) != Thickness)
                                 {
                                     SeriesData.SetThickness(GUIDs, Thickness);
@@ -352,22 +352,22 @@ namespace ZentaRio
 
                 case "LineTypeC":
                     {
-                        foreach (int t in e)
+                        foreach (int rowIndex in rowIndices)
                         {
-                            if (seriesDataGrid.Rows[t].Visible)
+                            if (seriesDataGrid.Rows[rowIndex].Visible)
                             {
-                                string GUIDs = Convert.ToString(seriesDataGrid.Rows[t].Cells["GUIDC"].Value);
-                                string LineType = Convert.ToString(seriesDataGrid.Rows[t].Cells["LineTypeC"].Value);
+                                string GUIDs = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["GUIDC"].Value);
+                                string LineType = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["LineTypeC"].Value);
                                 int ni = -1;
                                 // The line type is stored as the position of the text within the
                                 // combo cell's item list. If the text is not found, ni stays -1
                                 // and the series is left unchanged.
-                                var c = (DataGridViewComboBoxCell)seriesDataGrid.Rows[t].Cells["LineTypeC"];
-                                for (int i = 0, loopTo1 = c.Items.Count - 1; i <= loopTo1; i++)
+                                var c = (DataGridViewComboBoxCell)seriesDataGrid.Rows[rowIndex].Cells["LineTypeC"];
+                                for (int row = 0, loopTo1 = c.Items.Count - 1; row <= loopTo1; row++)
                                 {
-                                    if (c.Items[i].ToString() == LineType)
+                                    if (c.Items[row].ToString() == LineType)
                                     {
-                                        ni = i;
+                                        ni = row;
                                         break;
                                     }
                                 }
@@ -403,8 +403,8 @@ namespace ZentaRio
         }
         private void AutoMinMax(object Sender, EventArgs e)
         {
-            var o = GetSelectedVisibleRowIndices().ToList();
-            if (o.Count == 0)
+            var selectedRows = GetSelectedVisibleRowIndices().ToList();
+            if (selectedRows.Count == 0)
             {
                 return;
             }
@@ -415,19 +415,19 @@ namespace ZentaRio
             BeginOverviewUpdate();
 
             // This check is always true after the early return above.
-            if (o.Count >= 1)
+            if (selectedRows.Count >= 1)
             {
-                foreach (int s in o)
+                foreach (int rowIndex in selectedRows)
                 {
-                    string t = Convert.ToString(seriesDataGrid.Rows[s].Cells["GUIDC"].Value);
-                    if (t != "")
+                    string guid = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["GUIDC"].Value);
+                    if (guid != "")
                     {
                         // A failure on one channel is swallowed, so the others still get their
                         // range.
                         try
                         {
                             var noYAxisRangeChangeEvent = false;
-                            AutoMinMaxGuids(t, noYAxisRangeChangeEvent);
+                            AutoMinMaxGuids(guid, noYAxisRangeChangeEvent);
                         }
                         catch
                         {
@@ -503,50 +503,50 @@ namespace ZentaRio
         /// Builds a plain-text report for every selected visible channel and shows it in an
         /// external viewer.
         /// </summary>
-        private void ShowChannelDetails(object e, EventArgs o)
+        private void ShowChannelDetails(object sender, EventArgs e)
         {
-            var r = GetSelectedVisibleRowIndices().ToList();
-            if (r.Count == 0)
+            var selectedRows = GetSelectedVisibleRowIndices().ToList();
+            if (selectedRows.Count == 0)
             {
                 return;
             }
 
-            string s = "";
-            foreach (int t in r)
+            string details = "";
+            foreach (int rowIndex in selectedRows)
             {
-                string u = Convert.ToString(seriesDataGrid.Rows[t].Cells["GUIDC"].Value);
-                if (u != "")
+                string guid = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["GUIDC"].Value);
+                if (guid != "")
                 {
                     try
                     {
-                        int Count = SeriesData.GetXValuesCount(u);
-                        s += LanguageAndUIStaticClass.Tr("ChName") + ": " + SeriesData.GetChannelDisplayName(u) + "\r\n" + LanguageAndUIStaticClass.Tr("ChFactoryName") + ": " + SeriesData.GetChannelFactoryName(u) + "\r\n" + LanguageAndUIStaticClass.Tr("ChDeviceName") + ": " + SeriesData.GetDeviceName(u) + "\r\n" + LanguageAndUIStaticClass.Tr("ChIDSymbol") + ": " + SeriesData.GetIDSymbol(u) + "\r\n" + LanguageAndUIStaticClass.Tr("Unit") + ": " + SeriesData.GetUnit(u) + "\r\n\r\n";
+                        int Count = SeriesData.GetXValuesCount(guid);
+                        details += LanguageAndUIStaticClass.Tr("ChName") + ": " + SeriesData.GetChannelDisplayName(guid) + "\r\n" + LanguageAndUIStaticClass.Tr("ChFactoryName") + ": " + SeriesData.GetChannelFactoryName(guid) + "\r\n" + LanguageAndUIStaticClass.Tr("ChDeviceName") + ": " + SeriesData.GetDeviceName(guid) + "\r\n" + LanguageAndUIStaticClass.Tr("ChIDSymbol") + ": " + SeriesData.GetIDSymbol(guid) + "\r\n" + LanguageAndUIStaticClass.Tr("Unit") + ": " + SeriesData.GetUnit(guid) + "\r\n\r\n";
                         // The file index is shown only when two files are loaded; with one file it
                         // tells the user nothing.
                         if (LoadedFileCount == 2)
                         {
-                            s += LanguageAndUIStaticClass.Tr("FileIndex") + ": " + CommonEnums.SideName(SeriesData.GetSide(u)) + "\r\n\r\n";
+                            details += LanguageAndUIStaticClass.Tr("FileIndex") + ": " + CommonEnums.SideName(SeriesData.GetSide(guid)) + "\r\n\r\n";
                         }
 
-                        s += LanguageAndUIStaticClass.Tr("Sample_Count") + ": " + Count + "\r\n";
+                        details += LanguageAndUIStaticClass.Tr("Sample_Count") + ": " + Count + "\r\n";
 
-                        var iSIDE = SeriesData.GetSide(u);
+                        var iSIDE = SeriesData.GetSide(guid);
                         // Sampling-rate and value statistics need samples and a positive duration
                         // for the channel's side.
                         if (Count > 0 && Duration[(int)iSIDE] > 0d)
                         {
-                            if (SeriesData.GetSamplingRateIsVariable(u))
+                            if (SeriesData.GetSamplingRateIsVariable(guid))
                             {
-                                s += LanguageAndUIStaticClass.Tr("Average_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetAverageSamplingRate(u), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n" + LanguageAndUIStaticClass.Tr("Minimum_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMinimumSamplingRate(u), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n" + LanguageAndUIStaticClass.Tr("Maximum_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMaximumSamplingRate(u), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n";
+                                details += LanguageAndUIStaticClass.Tr("Average_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetAverageSamplingRate(guid), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n" + LanguageAndUIStaticClass.Tr("Minimum_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMinimumSamplingRate(guid), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n" + LanguageAndUIStaticClass.Tr("Maximum_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMaximumSamplingRate(guid), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n";
                             }
                             else
                             {
-                                s += LanguageAndUIStaticClass.Tr("Constant_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMaximumSamplingRate(u), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n";
+                                details += LanguageAndUIStaticClass.Tr("Constant_SR") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMaximumSamplingRate(guid), TimeAndFrequencyStaticClass.tolleranzaTempiCifre, ".") + "\r\n";
                             }
 
-                            s += "\r\n";
-                            s += LanguageAndUIStaticClass.Tr("Minimum_Value") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMinimumValue(u), 6, ".") + "\r\n" + LanguageAndUIStaticClass.Tr("Maximum_Value") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMaximumValue(u), 6, ".") + "\r\n";
-                            s += "\r\n";
+                            details += "\r\n";
+                            details += LanguageAndUIStaticClass.Tr("Minimum_Value") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMinimumValue(guid), 6, ".") + "\r\n" + LanguageAndUIStaticClass.Tr("Maximum_Value") + ": " + StringModule.NUM_to_STRINGA_decimali_significativi(SeriesData.GetMaximumValue(guid), 6, ".") + "\r\n";
+                            details += "\r\n";
                         }
                     }
                     catch
@@ -554,26 +554,26 @@ namespace ZentaRio
                     }
                 }
 
-                s += "\r\n";
+                details += "\r\n";
             }
 
             // The owner form is disabled while the viewer is open, so the grid cannot change under
             // the report. It is re-enabled after the viewer exits.
             OwnerForm.Enabled = false;
-            EvneZa.ShowTemporaryTextContentInDefaultApplicationOrECTRTFEditorAndWaitForExit(s);
+            EvneZa.ShowTemporaryTextContentInDefaultApplicationOrECTRTFEditorAndWaitForExit(details);
             OwnerForm.Enabled = true;
         }
-        private void OnCellContentClick(object e, DataGridViewCellEventArgs o)
+        private void OnCellContentClick(object sender, DataGridViewCellEventArgs e)
         {
-            HandleColorCellClick(o.RowIndex, o.ColumnIndex);
+            HandleColorCellClick(e.RowIndex, e.ColumnIndex);
         }
 
-        private void HandleColorCellClick(int e, int o)
+        private void HandleColorCellClick(int rowIndex, int columnIndex)
         {
             // In case of color cell clicked
-            if (o == seriesDataGrid.Columns["ColorC"].Index)
+            if (columnIndex == seriesDataGrid.Columns["ColorC"].Index)
             {
-                string GUIDs = Convert.ToString(seriesDataGrid.Rows[e].Cells["GUIDC"].Value);
+                string GUIDs = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["GUIDC"].Value);
                 Color c = SeriesData.GetColor(GUIDs);
                 var colorDialog = new ColorDialog() { Color = c };
                 if (colorDialog.ShowDialog(this) == DialogResult.OK)
@@ -590,9 +590,9 @@ namespace ZentaRio
                         mainChart.ViewXY.YAxes[nIndex].AxisColor = AdaptColorToBackground(c);
                     }
 
-                    if (seriesDataGrid.Rows[e].Cells["ColorC"].Style.BackColor != AdaptColorToBackground(c))
+                    if (seriesDataGrid.Rows[rowIndex].Cells["ColorC"].Style.BackColor != AdaptColorToBackground(c))
                     {
-                        seriesDataGrid.Rows[e].Cells["ColorC"].Style.BackColor = AdaptColorToBackground(c);
+                        seriesDataGrid.Rows[rowIndex].Cells["ColorC"].Style.BackColor = AdaptColorToBackground(c);
                     }
                 }
             }
@@ -607,22 +607,22 @@ namespace ZentaRio
         /// Only exact White or Black is swapped. Near-white colours pass through unchanged. The
         /// setting defaults to a white background when it is missing.
         /// </summary>
-        private Color AdaptColorToBackground(Color e)
+        private Color AdaptColorToBackground(Color color)
         {
-            Color o = e;
+            Color adapted = color;
             if (SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("WhiteBackground", bool.TrueString).settingValue == bool.TrueString)
             {
-                if (o == Color.White)
+                if (adapted == Color.White)
                 {
-                    o = Color.Black;
+                    adapted = Color.Black;
                 }
             }
-            else if (o == Color.Black)
+            else if (adapted == Color.Black)
             {
-                o = Color.White;
+                adapted = Color.White;
             }
 
-            return o;
+            return adapted;
         }
         public void RegenChartSeriesAndAxesVisibility_WithChartUpdate()
         {
@@ -670,9 +670,9 @@ namespace ZentaRio
             }
         }
 
-        private void OnCellValueChanged(object e, DataGridViewCellEventArgs o)
+        private void OnCellValueChanged(object sender, DataGridViewCellEventArgs e)
         {
-            ApplyGridCellEdit(o.RowIndex, o.ColumnIndex);
+            ApplyGridCellEdit(e.RowIndex, e.ColumnIndex);
         }
     }
 }
