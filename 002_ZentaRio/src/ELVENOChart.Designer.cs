@@ -26,18 +26,18 @@ namespace ZentaRio
 {
     public partial class ELVENOChart : System.Windows.Forms.UserControl
     {
-        private void OnFirstCursorClick(Object e, System.Windows.Forms.MouseEventArgs o)
+        private void OnFirstCursorClick(Object sender, System.Windows.Forms.MouseEventArgs e)
         {
             SetLastUsedCursorIndex(0);
         }
 
-        private void OnSecondCursorPositionChanged(Object e, LightningChartLib.WinForms.Charting.Views.ViewXY.PositionChangedEventArgs o)
+        private void OnSecondCursorPositionChanged(Object sender, LightningChartLib.WinForms.Charting.Views.ViewXY.PositionChangedEventArgs e)
         {
-            o.CancelRendering = true;
+            e.CancelRendering = true;
             SyncCursorsFromOverview(1);
         }
 
-        private void OnSecondCursorClick(Object e, System.Windows.Forms.MouseEventArgs o)
+        private void OnSecondCursorClick(Object sender, System.Windows.Forms.MouseEventArgs e)
         {
             SetLastUsedCursorIndex(1);
         }

@@ -106,13 +106,13 @@ namespace ZentaRio
 
         }
 
-        private void OnChartPreviewKeyDown(object e, PreviewKeyDownEventArgs o)
+        private void OnChartPreviewKeyDown(object sender, PreviewKeyDownEventArgs e)
         {
 
             double Width;
             double MiddlePosition;
 
-            switch (o.KeyCode)
+            switch (e.KeyCode)
             {
                 case Keys.Right:
                     Width = mainChart.ViewXY.XAxes[0].Maximum - mainChart.ViewXY.XAxes[0].Minimum;
@@ -148,10 +148,10 @@ namespace ZentaRio
 
         }
 
-        private void OnMouseSeek(object e, MouseEventArgs o)
+        private void OnMouseSeek(object sender, MouseEventArgs e)
         {
             int[] Points = new int[1];
-            Points[0] =  o.Location.X;
+            Points[0] =  e.Location.X;
 
             double[] PositionX;
             // The click's X pixel on the overview chart is converted to an X value, and the main
@@ -244,7 +244,7 @@ namespace ZentaRio
 
 
 
-        private void OnZoomRangeMouse(object e, MouseEventArgs o)
+        private void OnZoomRangeMouse(object sender, MouseEventArgs e)
         {
             // The range the mouse zoom has already applied to the axis is recorded as a zoom step,
             // then listeners are notified.
@@ -254,7 +254,7 @@ namespace ZentaRio
 
 
 
-        private void OnZoomRangeMouseUp(object e, MouseEventArgs o)
+        private void OnZoomRangeMouseUp(object sender, MouseEventArgs e)
         {
 
             ZoomHandler.AddZoom(mainChart.ViewXY.XAxes[0].Minimum, mainChart.ViewXY.XAxes[0].Maximum);
@@ -265,7 +265,7 @@ namespace ZentaRio
 
 
 
-        private void OnMouseNoOp(object e, MouseEventArgs o)
+        private void OnMouseNoOp(object sender, MouseEventArgs e)
         {
         }
 

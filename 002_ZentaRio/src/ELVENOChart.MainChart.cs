@@ -194,13 +194,13 @@ namespace ZentaRio
         }
 
         //Ensures LC's default X axis range is hidden and only the top left X axis range is shown when inspecting the chart.
-        private void OnXAxisRangeChanged(object e, RangeChangedEventArgs o)
+        private void OnXAxisRangeChanged(object sender, RangeChangedEventArgs e)
         {
             // Stops the default X axis from drawing its own range, so only the extra top-left axis
             // shows values while the chart is inspected.
-            o.CancelRendering = true;
+            e.CancelRendering = true;
             // The extra axis copies the new range of XAxes[0], so both always cover the same span.
-            this.XAxis.SetRange(o.NewMin, o.NewMax);
+            this.XAxis.SetRange(e.NewMin, e.NewMax);
         }
 
         private void CreateSegmentConstantLines()
