@@ -125,18 +125,18 @@ namespace ValnoTix
         /// "ClearCommand" from the designer). The value is always the current label text, for all
         /// three buttons.
         /// </summary>
-        private void EditCommand_Click(object o, EventArgs p)
+        private void EditCommand_Click(object sender, EventArgs e)
         {
             // Mandiamo un evento alla classe interna
-            MyEventFirer(((Control)o).Name, "Click", this.VariableName.Text);
+            MyEventFirer(((Control)sender).Name, "Click", this.VariableName.Text);
         }
-        private void SelectCommand_Click(object o, EventArgs p)
+        private void SelectCommand_Click(object sender, EventArgs e)
         {
-            MyEventFirer(((Control)o).Name, "Click", this.VariableName.Text);
+            MyEventFirer(((Control)sender).Name, "Click", this.VariableName.Text);
         }
-        private void ClearCommand_Click(object o, EventArgs p)
+        private void ClearCommand_Click(object sender, EventArgs e)
         {
-            MyEventFirer(((Control)o).Name, "Click", this.VariableName.Text);
+            MyEventFirer(((Control)sender).Name, "Click", this.VariableName.Text);
         }
 
 
@@ -200,7 +200,7 @@ namespace ValnoTix
         /// </summary>
         /// <param name="o"></param>
         /// <param name="p"></param>
-        private void EditSelectControlLayout_VisibleChanged(object o, EventArgs p)
+        private void EditSelectControlLayout_VisibleChanged(object sender, EventArgs e)
         {
             // Column indices follow the designer layout: 0 is Edit, 1 is the label (percent), 2 is
             // Select, 3 is Clear. A zero-width column frees its 35 pixels for the label column.
@@ -216,7 +216,7 @@ namespace ValnoTix
             }
         }
 
-        private void EditSelectControlLayout_VisibleChanged_1(object o, EventArgs p)
+        private void EditSelectControlLayout_VisibleChanged_1(object sender, EventArgs e)
         {
             if (SelectCommand.Visible)
             {
@@ -228,7 +228,7 @@ namespace ValnoTix
             }
         }
 
-        private void EditSelectControlLayout_VisibleChanged_2(object o, EventArgs p)
+        private void EditSelectControlLayout_VisibleChanged_2(object sender, EventArgs e)
         {
             if (ClearCommand.Visible)
             {

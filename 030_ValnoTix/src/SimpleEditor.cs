@@ -29,18 +29,18 @@ namespace ValnoTix
         }
 
         //Se viene premuto ESC esco dall'applicazione come se avessi premuto il pulsante ANNULLA
-        private void EditorTextBox_KeyDown(object o, KeyEventArgs p)
+        private void EditorTextBox_KeyDown(object sender, KeyEventArgs e)
         {
             // The form has KeyPreview set and this handler is attached to the form, so Escape is
             // caught even while the multiline text box has focus.
-            if (p.KeyCode == Keys.Escape)
+            if (e.KeyCode == Keys.Escape)
             {
                 this.DialogResult = DialogResult.Cancel;
                 this.Close();
             }
         }
 
-        private void MyOkButton_Click(object o, EventArgs p)
+        private void MyOkButton_Click(object sender, EventArgs e)
         {
             // The button's DialogResult is already OK in the designer. Setting it here and closing
             // gives the same result explicitly.
@@ -48,7 +48,7 @@ namespace ValnoTix
             this.Close();
         }
 
-        private void MyCancelButton_Click(object o, EventArgs p)
+        private void MyCancelButton_Click(object sender, EventArgs e)
         {
             this.DialogResult = DialogResult.Cancel;
             this.Close();
