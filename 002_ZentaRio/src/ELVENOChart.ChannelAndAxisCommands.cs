@@ -363,7 +363,7 @@ namespace ZentaRio
         {
             // Only the left side repositions cursors; any other side leaves all four cursors where
             // they are.
-            if (side == SIDE.sx)
+            if (side == SIDE.MAIN)
             {
                 string sGUID = "";
                 double[] xvals = null;

@@ -30,7 +30,7 @@ namespace ZentaRio
             // column for every exported channel; the other channels are read at those X values.
             foreach (string dict_GUID_est in SeriesData.GetACopyOfPrivateDictionary().Keys)
             {
-                if (SeriesData.GetManaged(dict_GUID_est) && SeriesData.GetSeriesVisible(dict_GUID_est) && SeriesData.GetSide(dict_GUID_est) == ElneTix.CommonEnums.SIDE.SIDELEFT)
+                if (SeriesData.GetManaged(dict_GUID_est) && SeriesData.GetSeriesVisible(dict_GUID_est) && SeriesData.GetSide(dict_GUID_est) == ElneTix.CommonEnums.SIDE.MAIN)
                 {
                     GUID_xcandida = dict_GUID_est;
                     XValues = GetChartXValuesFromGUID(mainChart, dict_GUID_est);
@@ -182,7 +182,7 @@ namespace ZentaRio
                 // columns and the value columns would not line up.
                 foreach (string dict_GUID_outer in SeriesData.GetACopyOfPrivateDictionary().Keys)
                 {
-                    if (SeriesData.GetManaged(dict_GUID_outer) && SeriesData.GetSeriesVisible(dict_GUID_outer) && SeriesData.GetSide(dict_GUID_outer) == ElneTix.CommonEnums.SIDE.SIDELEFT)
+                    if (SeriesData.GetManaged(dict_GUID_outer) && SeriesData.GetSeriesVisible(dict_GUID_outer) && SeriesData.GetSide(dict_GUID_outer) == ElneTix.CommonEnums.SIDE.MAIN)
                     {
                         string tempString = "";
 
@@ -277,7 +277,7 @@ namespace ZentaRio
 
                         foreach (string dict_GUID_outer in SeriesData.GetACopyOfPrivateDictionary().Keys)
                         {
-                            if (SeriesData.GetManaged(dict_GUID_outer) && SeriesData.GetSeriesVisible(dict_GUID_outer) && SeriesData.GetSide(dict_GUID_outer) == ElneTix.CommonEnums.SIDE.SIDELEFT)
+                            if (SeriesData.GetManaged(dict_GUID_outer) && SeriesData.GetSeriesVisible(dict_GUID_outer) && SeriesData.GetSide(dict_GUID_outer) == ElneTix.CommonEnums.SIDE.MAIN)
                             {
                                 double VY_interpoled;
                                 // Each channel's Y value is solved at the reference channel's X;

@@ -421,7 +421,7 @@ namespace ZentaRio
             if (LoadedFileCount > 0)
             {
                 text.Append(ElneTix.LanguageAndUIStaticClass.Tr("MainFileProperties") + "\r\n\r\n");
-                AppendPartProperties(text, SIDE.left, true);
+                AppendPartProperties(text, SIDE.MAIN, true);
             }
             // With two files loaded, the compared file is reported with durations of zero or below
             // included, while the main file only shows a positive duration.
@@ -429,7 +429,7 @@ namespace ZentaRio
             {
                 text.Append("\r\n\r\n");
                 text.Append(ElneTix.LanguageAndUIStaticClass.Tr("ComparedFileProperties") + "\r\n\r\n");
-                AppendPartProperties(text, SIDE.right, false);
+                AppendPartProperties(text, SIDE.COMPARED, false);
             }
             // The owner form stays disabled while the viewer is open, so the user cannot change
             // the chart while the report is shown; the call blocks until the viewer exits.

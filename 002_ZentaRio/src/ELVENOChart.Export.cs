@@ -204,7 +204,7 @@ namespace ZentaRio
             {
                 if ((this.SeriesData.GetManaged(k) && this.SeriesData.GetSeriesVisible(k)))
                 {
-                    if (SeriesData.GetSide(k) == ElneTix.CommonEnums.SIDE.Left)
+                    if (SeriesData.GetSide(k) == ElneTix.CommonEnums.SIDE.MAIN)
                     {
                         variableSampleRate = this.SeriesData.GetSamplingRateIsVariable(k);
                         break;
@@ -379,7 +379,7 @@ namespace ZentaRio
             {
                 if ((this.SeriesData.GetManaged(GUID) && this.SeriesData.GetSeriesVisible(GUID)))
                 {
-                    if (SeriesData.GetSide(GUID) == ElneTix.CommonEnums.SIDE.Left)
+                    if (SeriesData.GetSide(GUID) == ElneTix.CommonEnums.SIDE.MAIN)
                     {
                         if (firstgoodchannelGUID == "")
                         {
@@ -473,7 +473,7 @@ namespace ZentaRio
                 if ((this.SeriesData.GetManaged(GUID) && this.SeriesData.GetSeriesVisible(GUID)))
                 {
 
-                    if (SeriesData.GetSide(GUID) == ElneTix.CommonEnums.SIDE.Left)
+                    if (SeriesData.GetSide(GUID) == ElneTix.CommonEnums.SIDE.MAIN)
                     {
 
 
@@ -748,7 +748,7 @@ namespace ZentaRio
             {
                 // Each band tag is cast to SIDE, so every band must carry one; only left-side
                 // bands are exported.
-                if ((ElneTix.CommonEnums.SIDE)mainChart.ViewXY.Bands[i].Tag == ElneTix.CommonEnums.SIDE.Left)
+                if ((ElneTix.CommonEnums.SIDE)mainChart.ViewXY.Bands[i].Tag == ElneTix.CommonEnums.SIDE.MAIN)
                 {
                     ElneTix.BandClass item = new ElneTix.BandClass(mainChart.ViewXY.Bands[i].ValueBegin, mainChart.ViewXY.Bands[i].ValueEnd, i);
                     discreteList.Add(item);

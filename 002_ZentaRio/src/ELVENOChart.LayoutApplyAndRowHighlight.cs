@@ -211,7 +211,7 @@ namespace ZentaRio
                                 oleColor = ColorTranslator.ToOle(Color.Black);
                             }
                             Color color = ColorTranslator.FromOle(oleColor);
-                            if (SeriesData.GetSide(guid) == CommonEnums.SIDE.Compared)
+                            if (SeriesData.GetSide(guid) == CommonEnums.SIDE.COMPARED)
                             {
                                 // Series from the compared side are darkened by 50 so they stand
                                 // apart from main-side series of the same saved colour.
@@ -653,7 +653,7 @@ namespace ZentaRio
                 // again.
                 double[] times = new double[0];
                 double[] values = new double[0];
-                if (SeriesData.GetSide(GUIDs) == CommonEnums.SIDE.Main)
+                if (SeriesData.GetSide(GUIDs) == CommonEnums.SIDE.MAIN)
                 {
                     string formula = SeriesData.GetFormula(GUIDs);
                     if (formula != "")

@@ -304,13 +304,13 @@ namespace ZentaRio
 			dtx.Rows.Add(appVersion.Major, appVersion.Minor, appVersion.Build, appVersion.Revision);
 			#endregion
 			
-			// Only managed channels on SIDE_A are stored. Comparison-file channels are never part
+			// Only managed channels on the MAIN side are stored. Comparison-file channels are never part
 			// of a layout.
 			foreach (string wFileName in SeriesData.GetACopyOfPrivateDictionary().Keys)
 			{
 				if (SeriesData.GetManaged(wFileName))
 				{
-					if (SeriesData.GetSide(wFileName) == CommonEnums.SIDE.SIDE_A)
+					if (SeriesData.GetSide(wFileName) == CommonEnums.SIDE.MAIN)
 					{
 						// 通道颜色
 						Color seriesColor = SeriesData.GetColor(wFileName);
@@ -871,7 +871,7 @@ namespace ZentaRio
 		public void CloseComparisonFile()
 		{
 			// 清除对比文件的通道, 文件路径为空
-			ClearSeriesGroupWithNotifications(CommonEnums.SIDE.SIDE_B, "");
+			ClearSeriesGroupWithNotifications(CommonEnums.SIDE.COMPARED, "");
 
 			// 已加载文件个数
 			LoadedFileCount = 1;
@@ -977,7 +977,7 @@ namespace ZentaRio
 			try
 			{
 				// 偏移更新
-				OffsettaGrafico(offset, CommonEnums.SIDE.SIDE_B);
+				OffsettaGrafico(offset, CommonEnums.SIDE.COMPARED);
 			}
 			catch
 			{ }
@@ -992,9 +992,9 @@ namespace ZentaRio
 		public void OffsettaGrafico(double offset, CommonEnums.SIDE side)
 		{
 			// 试验文件记录累计偏移量
-			if (side == CommonEnums.SIDE.SIDE_A)
+			if (side == CommonEnums.SIDE.MAIN)
 			{
-				// Only SIDE_A accumulates the offset in lastCursorX.
+				// Only the MAIN side accumulates the offset in lastCursorX.
 				lastCursorX += offset;
 			}
 			

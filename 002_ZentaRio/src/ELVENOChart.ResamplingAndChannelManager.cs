@@ -418,7 +418,7 @@ namespace ZentaRio
             string maxSamplingRateSeriesGUID = "";
             foreach (string seriesGUID in seriesDataList.Keys)
             {
-                if (SeriesData.GetManaged(seriesGUID) && SeriesData.GetSeriesVisible(seriesGUID) && SeriesData.GetSide(seriesGUID) == SIDE.ASSE_MAIN)
+                if (SeriesData.GetManaged(seriesGUID) && SeriesData.GetSeriesVisible(seriesGUID) && SeriesData.GetSide(seriesGUID) == SIDE.MAIN)
                 {
                     double actValue = SeriesData.GetMaximumSamplingRate(seriesGUID);
                     if (actValue > maxSamplingRate)
@@ -444,7 +444,7 @@ namespace ZentaRio
             // Controllo che i primi valori dei tempi dii ogni serie combacino con i tempi del canale a sampling rate massimo
             foreach (string seriesGUID in seriesDataList.Keys)
             {
-                if (SeriesData.GetManaged(seriesGUID) && SeriesData.GetSeriesVisible(seriesGUID) && SeriesData.GetSide(seriesGUID) == SIDE.ASSE_MAIN && seriesGUID != maxSamplingRateSeriesGUID)
+                if (SeriesData.GetManaged(seriesGUID) && SeriesData.GetSeriesVisible(seriesGUID) && SeriesData.GetSide(seriesGUID) == SIDE.MAIN && seriesGUID != maxSamplingRateSeriesGUID)
                 {
                     double[] currentSerieTimes = GetChartXValuesFromGUID(mainChart, seriesGUID);
                     int fromStartMaxSerieTimesLength = 3;
@@ -528,7 +528,7 @@ namespace ZentaRio
             string maxSamplingRateSeriesGUID = "";
             foreach (string seriesGUID in seriesDataList.Keys)
             {
-                if (SeriesData.GetManaged(seriesGUID) && SeriesData.GetSeriesVisible(seriesGUID) && SeriesData.GetSide(seriesGUID) == SIDE.ASSE_MAIN)
+                if (SeriesData.GetManaged(seriesGUID) && SeriesData.GetSeriesVisible(seriesGUID) && SeriesData.GetSide(seriesGUID) == SIDE.MAIN)
                 {
                     double actValue = SeriesData.GetMaximumSamplingRate(seriesGUID);
                     if (actValue > maxSamplingRate)
@@ -576,7 +576,7 @@ namespace ZentaRio
             try {
                 foreach (string seriesGUID in seriesDataList.Keys)
                 {
-                    if (SeriesData.GetManaged(seriesGUID) && SeriesData.GetSeriesVisible(seriesGUID) && SeriesData.GetSide(seriesGUID) == SIDE.ASSE_MAIN)
+                    if (SeriesData.GetManaged(seriesGUID) && SeriesData.GetSeriesVisible(seriesGUID) && SeriesData.GetSide(seriesGUID) == SIDE.MAIN)
                     {
                         double srAveValue = SeriesData.GetMaximumSamplingRate(seriesGUID);
                         if (System.Math.Abs(maxSamplingRate - srAveValue) > TimeAndFrequencyStaticClass.GetTolleranzaTempi())
@@ -649,8 +649,8 @@ namespace ZentaRio
             RecalcActiveChannelCount();
             UpdateSeriesDataGrid(true);
             RisistemazioneAssiY(); // Sistema layout grafiche
-            RicalcoloLimitiX(SIDE.ASSE_MAIN);
-            RisistemazioneCursoriAlCentroDellAsseX(SIDE.ASSE_MAIN);
+            RicalcoloLimitiX(SIDE.MAIN);
+            RisistemazioneCursoriAlCentroDellAsseX(SIDE.MAIN);
             FixYAxesPositionMainChart_WithoutMainChartUpdate();
             SuperPostSeriesChange();
             RegenChartSeriesAndAxesVisibility_WithChartUpdate();
@@ -760,7 +760,7 @@ namespace ZentaRio
                 {
                     if (!seriesManager.GetModifiedSeriesDataList().Keys.Contains(seriesGUID))
                     {
-                        ClearSeriesGroup(SIDE.SIDE_MULTIPLE, seriesGUID);
+                        ClearSeriesGroup(SIDE.NONE, seriesGUID);
                         firstCancelGo = true;
                         break;
                     }
@@ -812,7 +812,7 @@ namespace ZentaRio
                         double[] newTimesArray = new double[0];
                         double[] newValuesArray = new double[0];
 
-                        if (seriesManager.GetModifiedSeriesDataList()[seriesGUID].Side == SIDE.ASSE_MAIN)
+                        if (seriesManager.GetModifiedSeriesDataList()[seriesGUID].Side == SIDE.MAIN)
                         {
                             MainPart.CanaleTempi[propPartIndex].GetValues(ref newTimesArray);
                             MainPart.CoordinatePuntiCanale[propPartIndex].GetValues(ref newValuesArray);
@@ -903,8 +903,8 @@ namespace ZentaRio
 
             RecalcActiveChannelCount();
             UpdateSeriesDataGrid(true);
-            RicalcoloLimitiX(SIDE.ASSE_MAIN);
-            RisistemazioneCursoriAlCentroDellAsseX(SIDE.ASSE_MAIN);
+            RicalcoloLimitiX(SIDE.MAIN);
+            RisistemazioneCursoriAlCentroDellAsseX(SIDE.MAIN);
             FixYAxesPositionMainChart_WithoutMainChartUpdate();
             SuperPostSeriesChange();
             RegenChartSeriesAndAxesVisibility_WithChartUpdate();
@@ -945,7 +945,7 @@ namespace ZentaRio
                 // Series with a formula are calculated and are not counted as channels.
                 if (SeriesData.GetFormula(seriesGUID) == "")
                 {
-                    if (SeriesData.GetSide(seriesGUID) == SIDE.ASSE_MAIN)
+                    if (SeriesData.GetSide(seriesGUID) == SIDE.MAIN)
                     {
                         MainLogFilePartActiveChanellCount++;
                     }

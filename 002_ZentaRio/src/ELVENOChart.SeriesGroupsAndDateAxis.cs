@@ -56,7 +56,7 @@ namespace ZentaRio
                 // Shifts the data on the right side by the start date of the main part. A failure
                 // here is swallowed, so the axis type has already switched even if the data did
                 // not move.
-                OffsettaGrafico(shiftChartX, CommonEnums.SIDE.SIDE_DX);
+                OffsettaGrafico(shiftChartX, CommonEnums.SIDE.MAIN);
 
                 // only if 2 sides
                 if (LoadedFileCount == 2)
@@ -64,7 +64,7 @@ namespace ZentaRio
                     // The left side moves by the same amount as the right side, so two compared
                     // files stay aligned to the start of the main part and not to their own
                     // starts.
-                    OffsettaGrafico(shiftChartX, CommonEnums.SIDE.SIDE_SX);
+                    OffsettaGrafico(shiftChartX, CommonEnums.SIDE.COMPARED);
                 }
             }
             catch
@@ -144,11 +144,11 @@ namespace ZentaRio
             
             try
             {
-                OffsettaGrafico(shiftChartX, CommonEnums.SIDE.SIDE_DX);
+                OffsettaGrafico(shiftChartX, CommonEnums.SIDE.MAIN);
                 // only if 2 sides
                 if (LoadedFileCount == 2)
                 {
-                    OffsettaGrafico(shiftChartX, CommonEnums.SIDE.SIDE_SX);
+                    OffsettaGrafico(shiftChartX, CommonEnums.SIDE.COMPARED);
                 }
             }
             catch
@@ -595,7 +595,7 @@ namespace ZentaRio
             } while (restart_cleaning);
 
             seriesCount = SeriesData.Count();
-            if (side == CommonEnums.SIDE.SIDE_DX | side == CommonEnums.SIDE.SIDE_SX)
+            if (side == CommonEnums.SIDE.MAIN | side == CommonEnums.SIDE.COMPARED)
             {
                 // Duration is reset only for the right and left sides. Any other side value leaves
                 // the array unchanged.

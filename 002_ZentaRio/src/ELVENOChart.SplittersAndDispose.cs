@@ -196,7 +196,7 @@ namespace ZentaRio
                 {
                     textContent += LanguageAndUIStaticClass.Tr("MainFileDeviceInfo") + "\r\n\r\n";
                 }
-                side = CommonEnums.SIDE.Main;
+                side = CommonEnums.SIDE.MAIN;
                 textContent += PartPRBlockTextContent[(int)side];
             }
 
@@ -204,7 +204,7 @@ namespace ZentaRio
             {
                 textContent += "\r\n\r\n\r\n";
                 textContent += LanguageAndUIStaticClass.Tr("ComparedFileDeviceInfo") + "\r\n\r\n";
-                side = CommonEnums.SIDE.Compared;
+                side = CommonEnums.SIDE.COMPARED;
                 textContent += PartPRBlockTextContent[(int)side];
             }
 
@@ -220,7 +220,7 @@ namespace ZentaRio
         /// </summary>
         private void CollectManagedChannels(CommonEnums.SIDE side, PartClass part, int maxGlobalChIndex, ref List<int> chanellsIdxOrd)
         {
-            if (side == CommonEnums.SIDE.Main)
+            if (side == CommonEnums.SIDE.MAIN)
             {
                 MainLogFilePartActiveChanellCount = 0;
                 for (int i = 0; i < maxGlobalChIndex; i++)

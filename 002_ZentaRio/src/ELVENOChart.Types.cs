@@ -355,7 +355,7 @@ namespace ZentaRio
             // sign of a negative value.
             int progressiveIndex = index % 16;
             Color c = DefaultColors.SeriesForBlackBackground[progressiveIndex];
-            if (side == CommonEnums.SIDE.IMPORT_EXPORT)
+            if (side == CommonEnums.SIDE.COMPARED)
             {
                 // The import/export side uses a darker shade of the same palette colour.
                 c = ControlPaint.Dark(c, 50);

@@ -315,7 +315,7 @@ namespace ZentaRio
             PossibleType[6] = LanguageAndUIStaticClass.Tr("LineType_Area_Stairs_VO");
             PossibleType[7] = LanguageAndUIStaticClass.Tr("LineType_Area_Stairs_Midpoint");
 
-            CommonEnums.SIDE sb_Side = CommonEnums.SIDE.LEFT;
+            CommonEnums.SIDE sb_Side = CommonEnums.SIDE.MAIN;
 
             try
             {

@@ -323,7 +323,7 @@ namespace ZentaRio
                 string Key = usefulKeyList[index];
                 // Only managed, visible, left-side channels are compared; with none of them the
                 // method returns true.
-                if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.Left)
+                if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.MAIN)
                 {
                     // A reference rate of zero means none has been taken yet, so the first
                     // qualifying channel sets it; a channel whose own maximum rate is zero is
@@ -376,7 +376,7 @@ namespace ZentaRio
 
             foreach (var Key in usefulKeyList.Keys)
             {
-                if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.Left)
+                if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.MAIN)
                 {
                     double MaximumSamplingRate = SeriesData.GetMaximumSamplingRate(Key);
                     if (MaximumSamplingRate > HighestSamplingRate)
@@ -403,7 +403,7 @@ namespace ZentaRio
             //Add only valid series
             foreach (var Key in usefulKeyList.Keys)
             {
-                if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.Left)
+                if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.MAIN)
                 {
                     var YValuesChannelTemp = new ElneTix.MemoryBasedChannel(NewTotalcount);
                     YValuesChannelTemp.SetValues(GetYValuesFromGUID(mainChart, Key));
@@ -448,7 +448,7 @@ namespace ZentaRio
                 // never holds old and resampled points of the same channel at once.
                 foreach (var Key in usefulKeyList.Keys)
                 {
-                    if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.Left)
+                    if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.MAIN)
                     {
                         ClearSeriesData(Key);
                     }
@@ -456,7 +456,7 @@ namespace ZentaRio
 
                 foreach (var Key in usefulKeyList.Keys)
                 {
-                    if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.Left)
+                    if (SeriesData.GetManaged(Key) && SeriesData.GetSeriesVisible(Key) && SeriesData.GetSide(Key) == ElneTix.CommonEnums.SIDE.MAIN)
                     {
                         double[] NewTimesChannelInterplValues = new double[0];
                         // If the resampled times or values cannot be read, a message is shown and

@@ -657,7 +657,7 @@ namespace ZentaRio
 				seriesYAxis.SetRange(Convert.ToDouble(this._partClass.Channels.Rows[index]["Minimum"]), Convert.ToDouble(this._partClass.Channels.Rows[index]["Maximum"]));
 				seriesYAxis.Units.Visible = false;
 				this.PreviewChart.ViewXY.YAxes.Add(seriesYAxis);
-				Color color = ProjectLibrary.GetColorFromIndex(index, ElneTix.CommonEnums.SIDE.SX_RIGHT);
+				Color color = ProjectLibrary.GetColorFromIndex(index, ElneTix.CommonEnums.SIDE.MAIN);
 				PointLineSeries pointLineSeries = null;
 				try
 				{

@@ -15,11 +15,8 @@ namespace ElneTix
         public enum SIDE
         {
             MAIN, COMPARED, NONE,
-            // The names the charting parts use for the same three sides.
-            Main = MAIN, Left = MAIN, left = MAIN, LEFT = MAIN, sx = MAIN, SIDELEFT = MAIN, SIDE_DX = MAIN, SIDE_A = MAIN, ASSE_MAIN = MAIN, SX_RIGHT = MAIN,
-            Compared = COMPARED, right = COMPARED, SIDE_SX = COMPARED, SIDE_B = COMPARED, IMPORT_EXPORT = COMPARED,
-            SIDE0 = MAIN, SIDE1 = COMPARED, SX = MAIN, Undefined = NONE,
-            SIDE_MULTIPLE = NONE
+            // The names the oscilloscope (044) uses for two of the sides.
+            SX = MAIN, Undefined = NONE
         };
 
         /// <summary>A side's own name: ToString may give any of its aliases.</summary>

@@ -89,7 +89,7 @@ namespace ZentaRio.Tests
         public void PartLoadedShowsItsChannelsAndTheCursorsGiveTheStatisticsBetweenThem()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n1.5;900;21.5\n2;1000;22\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             Assert.Equal(2, chart.GetSeriesCount());
             chart.ResetFullView(false);
@@ -114,7 +114,7 @@ namespace ZentaRio.Tests
         public void ExpandingTheDetailsShowsTheStatisticsBetweenTheCursorsAlreadyPlaced()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n1.5;900;21.5\n2;1000;22\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.ResetFullView(false);
             // Cursors placed while the details are compacted (the statistics columns hidden), then the
@@ -134,7 +134,7 @@ namespace ZentaRio.Tests
         public void CursorsOnNegativeSamplesGiveTheirValuesAndTheStatistics()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;-12\n0.5;1100;-8\n1.25;1250.5;-3\n2;1000;5\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.ResetFullView(false);
             chart.EspandiDettagli();
@@ -151,7 +151,7 @@ namespace ZentaRio.Tests
         public void CursorOneRightOfCursorTwoGivesTheSamplesOfTheMinimumAndMaximum()
         {
             SessionClass session = LoadCsv("Time;Speed\n0;1000\n0.5;1100\n1;1250.5\n1.5;900\n2;1000\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.ResetFullView(false);
             chart.EspandiDettagli();
@@ -167,7 +167,7 @@ namespace ZentaRio.Tests
         public void AChannelMovedToASecondSegmentGetsOneDivider()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.SeriesData.SetSegment(SeriesKey("Temp"), 1);
             chart.SetSeriesSegment();
@@ -178,7 +178,7 @@ namespace ZentaRio.Tests
         public void OnANarrowChartCursorTwoReadsTheSampleNearestInTime()
         {
             SessionClass session = LoadCsv("Time;Temp\n0;5\n0.4;-4\n1;3\n1.5;8\n1.6;-10\n2.5;26\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.ResetFullView(false);
             chart.EspandiDettagli();
@@ -198,7 +198,7 @@ namespace ZentaRio.Tests
         public void ACursorMidwayBetweenTwoSamplesReadsTheSameTimeInEveryChannel()
         {
             SessionClass session = LoadCsv("Time;Flow;Level\n0;2;0.3\n3.5;1.1;0.1\n4.5;2.7;0.7\n6;3;0.2\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.ResetFullView(false);
             chart.EspandiDettagli();
@@ -215,7 +215,7 @@ namespace ZentaRio.Tests
         public void DetailsExpandedFirstThenTwoCursorsShowTheStatisticsAtOnce()
         {
             SessionClass session = LoadCsv("Time;Speed\n0;1000\n1;1000\n2;1000\n3;1100\n4;900\n5;1000\n6;1000\n7;1000\n8;1000\n9;1000\n10;1000\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.ResetFullView(false);
             chart.AdjustCursorPositionOnActuallyUsedX(0, 3, false);
@@ -230,7 +230,7 @@ namespace ZentaRio.Tests
         public void TheOverviewsSecondCursorFollowsCursorTwoAndBack()
         {
             SessionClass session = LoadCsv("Time;Speed\n0;1000\n0.5;1100\n1;1250.5\n1.5;900\n2;1000\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.SetCursorsCount(2);
             var charts = Descendants(chart).OfType<LightningChartLib.WinForms.Charting.LightningChart>().ToList();
@@ -253,7 +253,7 @@ namespace ZentaRio.Tests
         public void ChannelsExportedAsCsvLoadBackWithTheirValues()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             string export = Path.Combine(dir, "export.csv");
             Assert.True(chart.ExportToCSVFile(false, export, true));
@@ -272,7 +272,7 @@ namespace ZentaRio.Tests
         public void ChannelsExportedAsMdfLoadBackWithTheirValues()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             string export = Path.Combine(dir, "export.mdf");
             Assert.Equal(export, chart.ExportToMDFFile(export, true));
@@ -291,7 +291,7 @@ namespace ZentaRio.Tests
         public void AViewBetweenTwoSamplesExportsNoMdfFile()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             // Zoomed in between the 0.5 s and 1 s samples: no sample in view, nothing to export.
             chart.PerformProgrammaticMainChartXRange(0.6, 0.9);
@@ -304,7 +304,7 @@ namespace ZentaRio.Tests
         public void DateAxisShiftsTheMainFileToItsStartDateAndBack()
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             // As the tool's "Date axis" menu does with one file loaded.
             chart.OffsetTimeFromSecondsToDateForAllParts();
@@ -323,10 +323,10 @@ namespace ZentaRio.Tests
         public void SecondFileComparedAddsItsChannelsOnTheComparedSide()
         {
             SessionClass main = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
-            Assert.True(chart.LoadPartData(owner, main, 0, main.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, main, 0, main.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             SessionClass compared = LoadCsv("Time;Speed\n0;900.25\n0.5;950.25\n1;990.5\n1.5;1000.75\n2;1010.5\n");
-            Assert.True(chart.LoadPartData(owner, compared, 0, compared.parti[0], 0, CommonEnums.SIDE.SIDE1, false));
+            Assert.True(chart.LoadPartData(owner, compared, 0, compared.parti[0], 0, CommonEnums.SIDE.COMPARED, false));
             chart.SetSideCount(2);
             var series = chart.SeriesData.GetACopyOfPrivateDictionary().Values.ToList();
             Assert.Equal(3, chart.GetSeriesCount());
@@ -338,9 +338,9 @@ namespace ZentaRio.Tests
         public void TheFileColumnNamesTheMainAndTheComparedFile()
         {
             SessionClass main = LoadCsv("Time;Speed\n0;1000\n1;1100\n");
-            Assert.True(chart.LoadPartData(owner, main, 0, main.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, main, 0, main.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             SessionClass compared = LoadCsv("Time;Temp\n0;20\n1;21\n");
-            Assert.True(chart.LoadPartData(owner, compared, 0, compared.parti[0], 0, CommonEnums.SIDE.SIDE1, false));
+            Assert.True(chart.LoadPartData(owner, compared, 0, compared.parti[0], 0, CommonEnums.SIDE.COMPARED, false));
             chart.SetSideCount(2);
             DataGridView grid = (DataGridView)chart.Controls.Find("SeriesDataGrid", true).Single();
             Assert.Equal("MAIN", grid.Rows[chart.GetDataGridRowIndexFromGUID(SeriesKey("Speed"))].Cells["SideC"].Value);
@@ -355,7 +355,7 @@ namespace ZentaRio.Tests
             File.WriteAllText(file, "Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
             SessionClass session = LoadFile(file);
             chart.SetApplySavedChannelProperties(true);
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.StartLayouts(true);
             chart.ClickDefaultChannelButton();
@@ -375,7 +375,7 @@ namespace ZentaRio.Tests
             {
                 next.SetApplySavedChannelProperties(true);
                 session = LoadFile(file);
-                Assert.True(next.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+                Assert.True(next.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
                 next.SetSideCount(1);
                 next.StartLayouts(true);
                 next.ClickDefaultChannelButton();
@@ -397,7 +397,7 @@ namespace ZentaRio.Tests
         {
             SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
             chart.SetApplySavedChannelProperties(false);
-            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
             chart.SetSideCount(1);
             chart.StartLayouts(true);
             chart.ClickDefaultChannelButton();
@@ -417,7 +417,7 @@ namespace ZentaRio.Tests
             try
             {
                 SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
-                Assert.True(served.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.SIDE0, false));
+                Assert.True(served.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
                 served.SetSideCount(1);
                 served.AdjustCursorPositionOnActuallyUsedX(0, 0.5, false);
                 double value = double.NaN;

@@ -367,7 +367,7 @@ namespace ECTChartingTool
         /// </summary>
         private void OpenMenu_Quick_Click(object sender, EventArgs e)
         {
-            ClearSide(ElneTix.CommonEnums.SIDE.SIDE0);
+            ClearSide(ElneTix.CommonEnums.SIDE.MAIN);
             OpenMainFile("", fromstartup: false, out var _, out var _);
             chart.SetSplitter();
         }
@@ -380,7 +380,7 @@ namespace ECTChartingTool
         private void ClearSide(ElneTix.CommonEnums.SIDE side)
         {
             chart.Visible = false;
-            if (side == ElneTix.CommonEnums.SIDE.SIDE0)
+            if (side == ElneTix.CommonEnums.SIDE.MAIN)
             {
                 // The layout must be saved before the series are cleared, or changes since the
                 // last save are lost.
@@ -397,7 +397,7 @@ namespace ECTChartingTool
             chart.LockSeriesDataGridEvents(lockFlag: true);
             chart.ClearSeriesGroup(side, "");
             chart.LockSeriesDataGridEvents(lockFlag: false);
-            if (side == ElneTix.CommonEnums.SIDE.SIDE0)
+            if (side == ElneTix.CommonEnums.SIDE.MAIN)
             {
                 // The control is removed and its events are unsubscribed before Dispose, so no
                 // handler runs against a disposed chart.
@@ -447,7 +447,7 @@ namespace ECTChartingTool
                     ElneTix.SessionAndPartStaticClass.Sessioni_Apertura_Main = sessions_found;
                     ElneTix.SessionAndPartStaticClass.Parte_Main = sessions_found[iSessionIndex].parti[iPartIndex];
                     Cursor.Current = Cursors.WaitCursor;
-                    if (chart.LoadPartData(this, ElneTix.SessionAndPartStaticClass.Sessioni_Apertura_Main[iSessionIndex], iSessionIndex, ElneTix.SessionAndPartStaticClass.Parte_Main, iPartIndex, ElneTix.CommonEnums.SIDE.SIDE0, fromstartup))
+                    if (chart.LoadPartData(this, ElneTix.SessionAndPartStaticClass.Sessioni_Apertura_Main[iSessionIndex], iSessionIndex, ElneTix.SessionAndPartStaticClass.Parte_Main, iPartIndex, ElneTix.CommonEnums.SIDE.MAIN, fromstartup))
                     {
                         // A side count below 1 after a successful load is raised to 1. A count
                         // that is already 2 is kept.
@@ -750,7 +750,7 @@ namespace ECTChartingTool
             string channelFileId = chart.ChannelFileId;
             if (chart.GetSideCount() == 2)
             {
-                if (channelFileId == ElneTix.CommonEnums.SideName(ElneTix.CommonEnums.SIDE.SIDE0))
+                if (channelFileId == ElneTix.CommonEnums.SideName(ElneTix.CommonEnums.SIDE.MAIN))
                 {
                     if (Text != text + " [" + chart.ChartName[0] + "]")
                     {
@@ -1515,7 +1515,7 @@ namespace ECTChartingTool
 
         private void OpenMenu_Quick_Select_Channels_Click(object sender, EventArgs e)
         {
-            ClearSide(ElneTix.CommonEnums.SIDE.SIDE0);
+            ClearSide(ElneTix.CommonEnums.SIDE.MAIN);
             OpenMainFile("", fromstartup: true, out var _, out var _);
             chart.SetSplitter();
         }
@@ -1542,7 +1542,7 @@ namespace ECTChartingTool
             int misc_flag = 1;
             it_is_forbidden_to_select_mainform_controls = true;
             pendingMessagesTimer.Enabled = false;
-            ClearSide(ElneTix.CommonEnums.SIDE.SIDE1);
+            ClearSide(ElneTix.CommonEnums.SIDE.COMPARED);
             bool SingleSelectSession = true;
             string fileName = "";
             List<ElneTix.SessionClass> sessions_found = new List<ElneTix.SessionClass>();
@@ -1559,7 +1559,7 @@ namespace ECTChartingTool
                     ElneTix.SessionAndPartStaticClass.Sessioni_Apertura_Compare = sessions_found;
                     ElneTix.SessionAndPartStaticClass.Parte_Compare = sessions_found[iSessionIndex].parti[iPartIndex];
                     Cursor.Current = Cursors.WaitCursor;
-                    if (chart.LoadPartData(this, ElneTix.SessionAndPartStaticClass.Sessioni_Apertura_Compare[iSessionIndex], iSessionIndex, ElneTix.SessionAndPartStaticClass.Parte_Compare, iPartIndex, ElneTix.CommonEnums.SIDE.SIDE1, SecondYfile_Select_Channels))
+                    if (chart.LoadPartData(this, ElneTix.SessionAndPartStaticClass.Sessioni_Apertura_Compare[iSessionIndex], iSessionIndex, ElneTix.SessionAndPartStaticClass.Parte_Compare, iPartIndex, ElneTix.CommonEnums.SIDE.COMPARED, SecondYfile_Select_Channels))
                     {
                         // The grid is refreshed before the side count changes to 2, so settings
                         // then apply to both sides.
