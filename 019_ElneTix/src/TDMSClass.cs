@@ -28,14 +28,14 @@ namespace ElneTix
     public class TDMSClass
     {
         List<TDMS_Segment_Class> segmentList;
-        Dictionary<string, TDMS_Channel_Class> channelDictionary;
+        Dictionary<string, TDMS_Object_Class> channelDictionary;
         TDMS_HighLevelObject_Class rootObject;
         Dictionary<string, TDMS_HighLevelObject_Class> groupDictionary;
 
 
         public TDMSClass()
         {
-            this.channelDictionary = new Dictionary<string, TDMS_Channel_Class>();
+            this.channelDictionary = new Dictionary<string, TDMS_Object_Class>();
             this.groupDictionary = new Dictionary<string, TDMS_HighLevelObject_Class>();
             this.segmentList = new List<TDMS_Segment_Class>();
         }
@@ -304,7 +304,7 @@ namespace ElneTix
             Int32 sampleSizeOfAllChannelsDeprecated = 0;
             foreach (String channelName in tdmssegment.ChannelNameList)
             {
-                TDMS_Channel_Class currentchannel;
+                TDMS_Object_Class currentchannel;
                 channelDictionary.TryGetValue(channelName, out currentchannel);
                 if (currentchannel != null)
                 {
@@ -364,7 +364,7 @@ namespace ElneTix
                dataChosenChannel = -1;
                 foreach (String channelName in tdmssegment.ChannelNameList)
                 {
-                    TDMS_Channel_Class currentchannel;
+                    TDMS_Object_Class currentchannel;
                     channelDictionary.TryGetValue(channelName, out currentchannel);
                     if (currentchannel != null)
                     {
@@ -396,7 +396,7 @@ namespace ElneTix
                     dataChosenChannel = -1;
                     foreach (String channelName in tdmssegment.ChannelNameList)
                     {
-                        TDMS_Channel_Class currentchannel;
+                        TDMS_Object_Class currentchannel;
                         channelDictionary.TryGetValue(channelName, out currentchannel);
                         if (currentchannel != null)
                         {
@@ -504,7 +504,7 @@ namespace ElneTix
                     dataChosenChannel = -1;
                     foreach (String channelName in tdmssegment.ChannelNameList)
                     {
-                        TDMS_Channel_Class currentchannel;
+                        TDMS_Object_Class currentchannel;
                         channelDictionary.TryGetValue(channelName, out currentchannel);
                         if (currentchannel != null)
                         {
@@ -524,7 +524,7 @@ namespace ElneTix
             int index = -1;
             foreach (String channelName in channelnames)
             {
-                TDMS_Channel_Class otherChannel;
+                TDMS_Object_Class otherChannel;
                 channelDictionary.TryGetValue(channelName, out otherChannel);           
                 if (otherChannel != null)
                 {

@@ -199,7 +199,7 @@ namespace ElneTix
                     if (objectList.ContainsKey(newObject.objPath()))
                     {
                         ((TDMS_Object_Class)(objectList[newObject.objPath()])).objDataIndexLengthSet(newObject.objDataIndexLength());
-                        ((TDMS_Object_Class)(objectList[newObject.objPath()])).NumberOfRawDataValueInObjectSet(newObject.NumberOfRawDataValueInObject());
+                        ((TDMS_Object_Class)(objectList[newObject.objPath()])).SetArrayDimension(newObject.ArrayDimension);
                         ((TDMS_Object_Class)(objectList[newObject.objPath()])).TotOBjectRawDataSizeSet(newObject.TotOBjectRawDataSize());
 
                         foreach (var item in newObject.Properties)
@@ -224,11 +224,11 @@ namespace ElneTix
                             if (newObj)
                             {
                                 activeObjectName = newObject.objPath();
-                                newObject.RaedRawDataYes(true);
+                                newObject.SetIsTimeChannel(true);
                             }
                             else
                             {
-                                newObject.RaedRawDataYesSet(activeObjectName);
+                                newObject.SetTimeChannelName(activeObjectName);
                             }
                         }
                         else if (newObject.objType() == 0)
@@ -293,10 +293,10 @@ namespace ElneTix
 
                 if (channel != null)
                 {
-                    int lenCh = TDMS_Static_class.Length(channel.ObjectDataType());
+                    int lenCh = TDMS_Static_class.Length(channel.DataType);
                     // Bytes one chunk of this channel occupies: value size times value count times
                     // index length; channels with a zero-length type contribute nothing.
-                    long totLenIx = lenCh * (long)channel.NumberOfRawDataValueInObject() * channel.objDataIndexLength();
+                    long totLenIx = lenCh * (long)channel.ArrayDimension * channel.objDataIndexLength();
                     if (totLenIx > 0)
                     {
                         toBeReadThisValues = toBeReadThisValues + totLenIx;
@@ -318,7 +318,7 @@ namespace ElneTix
 
                     if (channel != null)
                     {
-                        if (channel.ValueUnit() =="" & !channel.Non_Media_Channel)
+                        if (channel.TimeChannelName =="" & !channel.IsTimeChannel)
                         {
                             // The start time is taken only from the first eligible channel; with
                             // more than one channel it is replaced by GTT plus one increment.
@@ -327,17 +327,17 @@ namespace ElneTix
                                 ch_t = channel.StartTimeValue("wf_start_time");
                                 if (numberOfChannelToBeRead > 1)
                                 {
-                                    ch_t = GTT.AddSeconds(channel.MediaticValue("wf_increment"));
+                                    ch_t = GTT.AddSeconds(channel.GetPropertyValueAsDouble("wf_increment"));
                                 } //' if numberOfChannelToBeRead > 1
                             } //' if ch_t = NULL
               
                             // Keeps the longest waveform span among the channels, increment times
                             // samples minus one, e.g. 0.001 s times 1000 samples gives 0.999 s; without the
                             // optional wf_samples the samples are the values the segment's index holds.
-                            double samples = channel.Properties.ContainsKey("wf_samples") ? channel.DoubleValueValue("wf_samples") : channel.objDataIndexLength();
-                            if (channel.MediaticValue("wf_increment") * (samples - 1.0) > clockValue)
+                            double samples = channel.Properties.ContainsKey("wf_samples") ? channel.GetPropertyValueAsDouble("wf_samples") : channel.objDataIndexLength();
+                            if (channel.GetPropertyValueAsDouble("wf_increment") * (samples - 1.0) > clockValue)
                             {
-                                clockValue = channel.MediaticValue("wf_increment") * (samples - 1.0);
+                                clockValue = channel.GetPropertyValueAsDouble("wf_increment") * (samples - 1.0);
                             } //'if
                         }
                     } //' if channel
@@ -405,8 +405,8 @@ namespace ElneTix
                     // Position of this channel within the first chunk; x stays 0, so only the
                     // first chunk is examined.
                     reader.Position = (long)RawDataAbsoluteAddress + x * block + y;
-                    int lenCh = TDMS_Static_class.Length(channel.ObjectDataType());
-                    if (channel.Non_Media_Channel)
+                    int lenCh = TDMS_Static_class.Length(channel.DataType);
+                    if (channel.IsTimeChannel)
                     {
                         DateTime y0 = DateTime.MinValue;
                         y0 = TDMS_Static_class.ReadRawReal64Timestamp_for_extreme_routine(KTocBigEndian, reader);
@@ -418,7 +418,7 @@ namespace ElneTix
                         }
                         // Jumps to the last timestamp of the channel, one value size before the
                         // end of its value array.
-                        reader.Position = (long)RawDataAbsoluteAddress + x * block + y + ((long)channel.NumberOfRawDataValueInObject() * channel.objDataIndexLength() - 1) * lenCh;
+                        reader.Position = (long)RawDataAbsoluteAddress + x * block + y + ((long)channel.ArrayDimension * channel.objDataIndexLength() - 1) * lenCh;
                         deltaC = (TDMS_Static_class.ReadRawReal64Timestamp_for_extreme_routine(KTocBigEndian, reader) - y0).TotalSeconds;
                     } // ' end of width timestamp
 
@@ -430,7 +430,7 @@ namespace ElneTix
                         // ' The size must be multiplied for positioning since the pointer MUST be set at the beginning 
                         // ' of the channel array
                         // ' index of the channel number x the length of the data value (counts in bytes) x  the number of samples
-                        ulong intStep = (ulong)lenCh * channel.NumberOfRawDataValueInObject() * channel.objDataIndexLength();
+                        ulong intStep = (ulong)lenCh * channel.ArrayDimension * channel.objDataIndexLength();
                         y = y + (long)intStep;
                     }
                     else

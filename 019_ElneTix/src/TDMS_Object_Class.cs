@@ -32,8 +32,8 @@ namespace ElneTix
 
     /// <summary>
     /// One object of a segment's metadata (the file, a group or a channel), read as the TDMS format lays it out: its path,
-    /// its raw data index and its properties. The reader keeps one per path across segments; TDMSClass calls it
-    /// TDMS_Channel_Class (the same class, joined by the project's alias).
+    /// its raw data index and its properties. The reader keeps one per path across segments; TDMSClass and the segment
+    /// reading (TDMS_Class.cs) pass one dictionary of them.
     /// </summary>
     public class TDMS_Object_Class
     {
@@ -154,11 +154,9 @@ namespace ElneTix
         internal Dictionary<string, TDMS_Object_Property_Class> Properties { get { return properties; } }
 
         internal TDMS_Static_class.tdsDataType DataType { get { return dataType; } }
-        internal TDMS_Static_class.tdsDataType ObjectDataType() { return dataType; }
 
         internal uint ArrayDimension { get { return dimension; } }
-        internal uint NumberOfRawDataValueInObject() { return dimension; }
-        internal void NumberOfRawDataValueInObjectSet(uint value) { dimension = value; }
+        internal void SetArrayDimension(uint value) { dimension = value; }
 
         internal ulong NumberOfValues { get { return valueCount; } }
         internal uint objDataIndexLength() { return (uint)valueCount; }
@@ -169,22 +167,18 @@ namespace ElneTix
 
         // a timestamp channel: the time axis of the channels read after it
         internal bool IsTimeChannel { get { return isTimeChannel; } }
-        internal bool Non_Media_Channel { get { return isTimeChannel; } }
-        internal void RaedRawDataYes(bool value) { isTimeChannel = value; }
+        internal void SetIsTimeChannel(bool value) { isTimeChannel = value; }
         internal TDMS_Static_class.ChannelRole Role { get { return isTimeChannel ? TDMS_Static_class.ChannelRole.TimeAxis : TDMS_Static_class.ChannelRole.Data; } }
 
         // the path of the time channel whose timestamps this channel's values follow; empty for a waveform channel
         internal string TimeChannelName { get { return timeChannelName; } }
-        internal string ValueUnit() { return timeChannelName; }
-        internal void RaedRawDataYesSet(string value) { timeChannelName = value; }
+        internal void SetTimeChannelName(string value) { timeChannelName = value; }
 
         internal double GetPropertyValueAsDouble(string name)
         {
             TDMS_Object_Property_Class property;
             return properties.TryGetValue(name, out property) ? property.DoubleValue() : 0.0;
         }
-        internal double MediaticValue(string name) { return GetPropertyValueAsDouble(name); }
-        internal double DoubleValueValue(string name) { return GetPropertyValueAsDouble(name); }
 
         internal DateTime StartTimeValue(string name)
         {
