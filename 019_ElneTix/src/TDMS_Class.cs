@@ -198,20 +198,20 @@ namespace ElneTix
                     // property values overwriting old ones of the same key.
                     if (objectList.ContainsKey(newObject.objPath()))
                     {
-                        ((TDMS_Object_Class)(objectList[newObject.objPath()])).objDataIndexLengthSet(newObject.objDataIndexLength());
-                        ((TDMS_Object_Class)(objectList[newObject.objPath()])).SetArrayDimension(newObject.ArrayDimension);
-                        ((TDMS_Object_Class)(objectList[newObject.objPath()])).TotOBjectRawDataSizeSet(newObject.TotOBjectRawDataSize());
+                        objectList[newObject.objPath()].objDataIndexLengthSet(newObject.objDataIndexLength());
+                        objectList[newObject.objPath()].SetArrayDimension(newObject.ArrayDimension);
+                        objectList[newObject.objPath()].TotOBjectRawDataSizeSet(newObject.TotOBjectRawDataSize());
 
                         foreach (var item in newObject.Properties)
                         {
                             
-                            if (((TDMS_Object_Class)(objectList[newObject.objPath()])).Properties.ContainsKey(item.Key))
+                            if (objectList[newObject.objPath()].Properties.ContainsKey(item.Key))
                             {
-                                ((TDMS_Object_Class)(objectList[newObject.objPath()])).Properties[item.Key] = item.Value;
+                                objectList[newObject.objPath()].Properties[item.Key] = item.Value;
                             }
                             else
                             {
-                                ((TDMS_Object_Class)(objectList[newObject.objPath()])).Properties.Add(item.Key, item.Value);
+                                objectList[newObject.objPath()].Properties.Add(item.Key, item.Value);
                             }
                         }
                     } //' if contains key
