@@ -907,14 +907,14 @@ namespace ZentaRio
 
         private void RemoveSelectedSeries()
         {
-            if (FileSelectorComboBox.SelectedItem == null) return;
+            if (LayOutComboBox.SelectedItem == null) return;
             // Index 0 cannot be removed; it is also the layout that is selected when the active
             // one is deleted.
-            if (FileSelectorComboBox.SelectedIndex == 0) return;
+            if (LayOutComboBox.SelectedIndex == 0) return;
 
             try
             {
-                int SelectedIndex = FileSelectorComboBox.SelectedIndex;
+                int SelectedIndex = LayOutComboBox.SelectedIndex;
 
                 ClearSeriesBinding(false, SelectedIndex);
 
@@ -931,7 +931,7 @@ namespace ZentaRio
 
                 // The combo box items and snapshots are parallel lists and must be removed
                 // at the same index to stay aligned.
-                this.FileSelectorComboBox.Items.RemoveAt(SelectedIndex);
+                this.LayOutComboBox.Items.RemoveAt(SelectedIndex);
                 this.snapshots.RemoveAt(SelectedIndex);
 
                 SaveLayoutList();

@@ -245,12 +245,12 @@ namespace ZentaRio
                         if (relative2)
                             uno3 += " (" + dummy2 + ")";
                     }
-                    this.EndLabel.Text = uno3;
+                    this.dtime.Text = uno3;
                 }
                 else
                 {
                     this.SecondCursorLabel.Text = "";
-                    this.EndLabel.Text = "";
+                    this.dtime.Text = "";
                 }
             }
             else
@@ -263,9 +263,9 @@ namespace ZentaRio
                 {
                     this.SecondCursorLabel.Text = "";
                 }
-                if (this.EndLabel.Text != "")
+                if (this.dtime.Text != "")
                 {
-                    this.EndLabel.Text = "";
+                    this.dtime.Text = "";
                 }
             }
 

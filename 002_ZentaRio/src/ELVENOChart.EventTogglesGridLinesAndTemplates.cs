@@ -312,7 +312,7 @@ namespace ZentaRio
             BuildLayoutSchema(ref layout);
             int existingIndex = 0;
             // Throws if the selector has no selected item.
-            string fileName = FileSelectorComboBox.SelectedItem.ToString();
+            string fileName = LayOutComboBox.SelectedItem.ToString();
             string extension = TemplateExtension.Replace(".", "");
             string filter = extension + " (*" + TemplateExtension + ")|*" + TemplateExtension;
             string templateDirectory = ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.GetGeneralSetting("TemplateDirectory", "").settingValue;
@@ -321,9 +321,9 @@ namespace ZentaRio
 
             // Starts at 1, so item 0 is never matched, and existingIndex 0 is read as "no match".
             // The file name without its extension is compared with each item, ignoring case.
-            for (int i = 1; i < FileSelectorComboBox.Items.Count; i++)
+            for (int i = 1; i < LayOutComboBox.Items.Count; i++)
             {
-                if (Path.GetFileNameWithoutExtension(fileName).ToUpper() == FileSelectorComboBox.Items[i].ToString().ToUpper())
+                if (Path.GetFileNameWithoutExtension(fileName).ToUpper() == LayOutComboBox.Items[i].ToString().ToUpper())
                 {
                     existingIndex = i;
                     break;

@@ -29,7 +29,7 @@ namespace ZentaRio
                 CursorsCount = 1;
                 this.secondaryCursor.Visible = false;
                 this.OverviewCursorB.Visible = false;
-                this.EndLabel.Text = "";
+                this.dtime.Text = "";
                 this.SecondCursorLabel.Text = "";
 
                 SetLastUsedCursorIndex(0);

@@ -47,68 +47,68 @@ namespace ZentaRio
             System.Windows.Forms.DataGridViewCellStyle samplingRateCellStyle = new System.Windows.Forms.DataGridViewCellStyle();
             System.Windows.Forms.DataGridViewCellStyle deviceNameCellStyle = new System.Windows.Forms.DataGridViewCellStyle();
             System.Windows.Forms.DataGridViewCellStyle idSymbolCellStyle = new System.Windows.Forms.DataGridViewCellStyle();
-            this.mainLayoutPanel = new System.Windows.Forms.TableLayoutPanel();
+            this.ChannelListLayout = new System.Windows.Forms.TableLayoutPanel();
             this.detailsToolStrip = new System.Windows.Forms.ToolStrip();
-            this.OpenButton = new System.Windows.Forms.ToolStripButton();
-            this.SaveButton = new System.Windows.Forms.ToolStripButton();
-            this.ExportButton = new System.Windows.Forms.ToolStripButton();
+            this.HideAll = new System.Windows.Forms.ToolStripButton();
+            this.ShowAll = new System.Windows.Forms.ToolStripButton();
+            this.manage = new System.Windows.Forms.ToolStripButton();
             this.FirstSeparator = new System.Windows.Forms.ToolStripSeparator();
             this.ChannelCompactButton = new System.Windows.Forms.ToolStripButton();
             this.DetailsCompactButton = new System.Windows.Forms.ToolStripButton();
             this.SecondSeparator = new System.Windows.Forms.ToolStripSeparator();
             this.ThirdSeparator = new System.Windows.Forms.ToolStripSeparator();
-            this.ToggleChannelsButton = new System.Windows.Forms.ToolStripButton();
-            this.HelpButton = new System.Windows.Forms.ToolStripButton();
+            this.ConfigureToolStripButton = new System.Windows.Forms.ToolStripButton();
+            this.PropertiesButton = new System.Windows.Forms.ToolStripButton();
             this.deviceInfoButton = new System.Windows.Forms.ToolStripButton();
-            this.zoomButton = new System.Windows.Forms.ToolStripButton();
-            this.channelGroupBox = new System.Windows.Forms.GroupBox();
+            this.Test = new System.Windows.Forms.ToolStripButton();
+            this.LayoutGroup = new System.Windows.Forms.GroupBox();
             this.layoutTablePanel = new System.Windows.Forms.TableLayoutPanel();
-            this.ChannelLayoutPanel = new System.Windows.Forms.TableLayoutPanel();
+            this.SearchLayout = new System.Windows.Forms.TableLayoutPanel();
             this.SearchTextBox = new System.Windows.Forms.TextBox();
             this.footerToolStrip = new System.Windows.Forms.ToolStrip();
             this.searchIconButton = new System.Windows.Forms.ToolStripButton();
             this.layoutToolStrip = new System.Windows.Forms.ToolStrip();
-            this.ToggleDetailsButton = new System.Windows.Forms.ToolStripButton();
+            this.EsportaInModello = new System.Windows.Forms.ToolStripButton();
             this.importTemplateButton = new System.Windows.Forms.ToolStripButton();
             this.layoutSeparator1 = new System.Windows.Forms.ToolStripSeparator();
-            this.detailsButton = new System.Windows.Forms.ToolStripButton();
+            this.EliminaModello = new System.Windows.Forms.ToolStripButton();
             this.layoutSeparator2 = new System.Windows.Forms.ToolStripSeparator();
-            this.FileSelectorComboBox = new System.Windows.Forms.ToolStripComboBox();
-            this.detailsPanel = new DevComponents.DotNetBar.PanelEx();
+            this.LayOutComboBox = new System.Windows.Forms.ToolStripComboBox();
+            this.GridAndCommonPropertiesPanel = new DevComponents.DotNetBar.PanelEx();
             this.seriesDataGrid = new DevComponents.DotNetBar.Controls.DataGridViewX();
             this.fileColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.visibleColumn = new System.Windows.Forms.DataGridViewCheckBoxColumn();
-            this.unitColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.ManagedC = new System.Windows.Forms.DataGridViewCheckBoxColumn();
+            this.ChannelDisplayNameC = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.channelNameColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.actionColumn = new System.Windows.Forms.DataGridViewButtonColumn();
-            this.selectedColumn = new System.Windows.Forms.DataGridViewCheckBoxColumn();
-            this.enabledColumn = new System.Windows.Forms.DataGridViewCheckBoxColumn();
+            this.ColorC = new System.Windows.Forms.DataGridViewButtonColumn();
+            this.VisibleC = new System.Windows.Forms.DataGridViewCheckBoxColumn();
+            this.AxisIsVisibleC = new System.Windows.Forms.DataGridViewCheckBoxColumn();
             this.minColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.maxColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.scaleColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.offsetColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.sideColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.indexColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.descriptionColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.startColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.MinimumValueC = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.Value1C = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.MinimumBetweenCursorsC = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.DifferenceC = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.AverageBetweenCursorsC = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.MaximumBetweenCursorsC = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.Value2C = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.maximumValueColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.durationColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.valueColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.unitComboColumn = new System.Windows.Forms.DataGridViewComboBoxColumn();
+            this.MaximumC = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.UnitC = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.SegmentC = new System.Windows.Forms.DataGridViewComboBoxColumn();
             this.thicknessColumn = new System.Windows.Forms.DataGridViewComboBoxColumn();
             this.styleComboColumn = new System.Windows.Forms.DataGridViewComboBoxColumn();
-            this.commentColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.FormatC = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.formulaColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.sourceColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.SamplingRateC = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.deviceNameColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.stateColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
-            this.rankColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.IDSymbolC = new System.Windows.Forms.DataGridViewTextBoxColumn();
+            this.GUIDC = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.commonPropertiesSplitter = new DevComponents.DotNetBar.ExpandableSplitter();
             this.channelProperties = new ZentaRio.ChannelPropertiesControl2();
             this.headerLayoutPanel = new System.Windows.Forms.TableLayoutPanel();
             this.InfoLayoutPanel = new System.Windows.Forms.TableLayoutPanel();
             this.SecondCursorLabel = new System.Windows.Forms.Label();
-            this.EndLabel = new System.Windows.Forms.Label();
+            this.dtime = new System.Windows.Forms.Label();
             this.firstCursorLabel = new System.Windows.Forms.Label();
             this.SplitOrientationButton = new System.Windows.Forms.Button();
             this.chartSplitContainer = new System.Windows.Forms.SplitContainer();
@@ -117,14 +117,14 @@ namespace ZentaRio
             this.channelContextMenuStrip = new System.Windows.Forms.ContextMenuStrip(this.components);
             this.channelGridPanel = new DevComponents.DotNetBar.PanelEx();
             this.ChannelSplitter = new DevComponents.DotNetBar.ExpandableSplitter();
-            this.mainLayoutPanel.SuspendLayout();
+            this.ChannelListLayout.SuspendLayout();
             this.detailsToolStrip.SuspendLayout();
-            this.channelGroupBox.SuspendLayout();
+            this.LayoutGroup.SuspendLayout();
             this.layoutTablePanel.SuspendLayout();
-            this.ChannelLayoutPanel.SuspendLayout();
+            this.SearchLayout.SuspendLayout();
             this.footerToolStrip.SuspendLayout();
             this.layoutToolStrip.SuspendLayout();
-            this.detailsPanel.SuspendLayout();
+            this.GridAndCommonPropertiesPanel.SuspendLayout();
             ((System.ComponentModel.ISupportInitialize)(this.seriesDataGrid)).BeginInit();
             this.headerLayoutPanel.SuspendLayout();
             this.InfoLayoutPanel.SuspendLayout();
@@ -135,41 +135,41 @@ namespace ZentaRio
             // 
             // ChannelListLayout
             // 
-            this.mainLayoutPanel.ColumnCount = 1;
-            this.mainLayoutPanel.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
-            this.mainLayoutPanel.Controls.Add(this.detailsToolStrip, 0, 0);
-            this.mainLayoutPanel.Controls.Add(this.channelGroupBox, 0, 1);
-            this.mainLayoutPanel.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.mainLayoutPanel.Location = new System.Drawing.Point(0, 0);
-            this.mainLayoutPanel.Margin = new System.Windows.Forms.Padding(4);
-            this.mainLayoutPanel.Name = "ChannelListLayout";
-            this.mainLayoutPanel.RowCount = 2;
-            this.mainLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 40F));
-            this.mainLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
-            this.mainLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30F));
-            this.mainLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30F));
-            this.mainLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30F));
-            this.mainLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30F));
-            this.mainLayoutPanel.Size = new System.Drawing.Size(450, 852);
-            this.mainLayoutPanel.TabIndex = 1;
+            this.ChannelListLayout.ColumnCount = 1;
+            this.ChannelListLayout.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.ChannelListLayout.Controls.Add(this.detailsToolStrip, 0, 0);
+            this.ChannelListLayout.Controls.Add(this.LayoutGroup, 0, 1);
+            this.ChannelListLayout.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.ChannelListLayout.Location = new System.Drawing.Point(0, 0);
+            this.ChannelListLayout.Margin = new System.Windows.Forms.Padding(4);
+            this.ChannelListLayout.Name = "ChannelListLayout";
+            this.ChannelListLayout.RowCount = 2;
+            this.ChannelListLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 40F));
+            this.ChannelListLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.ChannelListLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30F));
+            this.ChannelListLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30F));
+            this.ChannelListLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30F));
+            this.ChannelListLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30F));
+            this.ChannelListLayout.Size = new System.Drawing.Size(450, 852);
+            this.ChannelListLayout.TabIndex = 1;
             // 
             // fileToolStrip
             // 
             this.detailsToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden;
             this.detailsToolStrip.ImageScalingSize = new System.Drawing.Size(24, 24);
             this.detailsToolStrip.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.OpenButton,
-            this.SaveButton,
-            this.ExportButton,
+            this.HideAll,
+            this.ShowAll,
+            this.manage,
             this.FirstSeparator,
             this.ChannelCompactButton,
             this.DetailsCompactButton,
             this.SecondSeparator,
             this.ThirdSeparator,
-            this.ToggleChannelsButton,
-            this.HelpButton,
+            this.ConfigureToolStripButton,
+            this.PropertiesButton,
             this.deviceInfoButton,
-            this.zoomButton});
+            this.Test});
             this.detailsToolStrip.Location = new System.Drawing.Point(0, 0);
             this.detailsToolStrip.Name = "fileToolStrip";
             this.detailsToolStrip.Padding = new System.Windows.Forms.Padding(0, 0, 3, 0);
@@ -178,35 +178,35 @@ namespace ZentaRio
             // 
             // HideAll
             // 
-            this.OpenButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
-            this.OpenButton.Image = ((System.Drawing.Image)(resources.GetObject("HideAll.Image")));
-            this.OpenButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.OpenButton.Name = "HideAll";
-            this.OpenButton.Size = new System.Drawing.Size(51, 28);
-            this.OpenButton.Text = "Hide all";
-            this.OpenButton.Visible = false;
-            this.OpenButton.Click += new System.EventHandler(this.OnPlaceholderEventA);
+            this.HideAll.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
+            this.HideAll.Image = ((System.Drawing.Image)(resources.GetObject("HideAll.Image")));
+            this.HideAll.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.HideAll.Name = "HideAll";
+            this.HideAll.Size = new System.Drawing.Size(51, 28);
+            this.HideAll.Text = "Hide all";
+            this.HideAll.Visible = false;
+            this.HideAll.Click += new System.EventHandler(this.OnPlaceholderEventA);
             // 
             // ShowAll
             // 
-            this.SaveButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
-            this.SaveButton.Image = ((System.Drawing.Image)(resources.GetObject("ShowAll.Image")));
-            this.SaveButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.SaveButton.Name = "ShowAll";
-            this.SaveButton.Size = new System.Drawing.Size(55, 28);
-            this.SaveButton.Text = "Show all";
-            this.SaveButton.Visible = false;
-            this.SaveButton.Click += new System.EventHandler(this.OnPlaceholderEventB);
+            this.ShowAll.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
+            this.ShowAll.Image = ((System.Drawing.Image)(resources.GetObject("ShowAll.Image")));
+            this.ShowAll.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.ShowAll.Name = "ShowAll";
+            this.ShowAll.Size = new System.Drawing.Size(55, 28);
+            this.ShowAll.Text = "Show all";
+            this.ShowAll.Visible = false;
+            this.ShowAll.Click += new System.EventHandler(this.OnPlaceholderEventB);
             // 
             // manage
             // 
-            this.ExportButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
-            this.ExportButton.Image = ((System.Drawing.Image)(resources.GetObject("manage.Image")));
-            this.ExportButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.ExportButton.Name = "manage";
-            this.ExportButton.Size = new System.Drawing.Size(54, 28);
-            this.ExportButton.Text = "Manage";
-            this.ExportButton.Visible = false;
+            this.manage.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
+            this.manage.Image = ((System.Drawing.Image)(resources.GetObject("manage.Image")));
+            this.manage.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.manage.Name = "manage";
+            this.manage.Size = new System.Drawing.Size(54, 28);
+            this.manage.Text = "Manage";
+            this.manage.Visible = false;
             // 
             // ToolStripSeparator3
             // 
@@ -247,22 +247,22 @@ namespace ZentaRio
             // 
             // ConfigureToolStripButton
             // 
-            this.ToggleChannelsButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
-            this.ToggleChannelsButton.Image = ((System.Drawing.Image)(resources.GetObject("ConfigureToolStripButton.Image")));
-            this.ToggleChannelsButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.ToggleChannelsButton.Name = "ConfigureToolStripButton";
-            this.ToggleChannelsButton.Size = new System.Drawing.Size(28, 28);
-            this.ToggleChannelsButton.Click += new System.EventHandler(this.OpenConfigurationForm);
+            this.ConfigureToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
+            this.ConfigureToolStripButton.Image = ((System.Drawing.Image)(resources.GetObject("ConfigureToolStripButton.Image")));
+            this.ConfigureToolStripButton.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.ConfigureToolStripButton.Name = "ConfigureToolStripButton";
+            this.ConfigureToolStripButton.Size = new System.Drawing.Size(28, 28);
+            this.ConfigureToolStripButton.Click += new System.EventHandler(this.OpenConfigurationForm);
             // 
             // PropertiesButton
             // 
-            this.HelpButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText;
-            this.HelpButton.Image = ((System.Drawing.Image)(resources.GetObject("PropertiesButton.Image")));
-            this.HelpButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.HelpButton.Name = "PropertiesButton";
-            this.HelpButton.Size = new System.Drawing.Size(28, 28);
-            this.HelpButton.ToolTipText = "P";
-            this.HelpButton.Click += new System.EventHandler(this.ShowFileProperties);
+            this.PropertiesButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText;
+            this.PropertiesButton.Image = ((System.Drawing.Image)(resources.GetObject("PropertiesButton.Image")));
+            this.PropertiesButton.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.PropertiesButton.Name = "PropertiesButton";
+            this.PropertiesButton.Size = new System.Drawing.Size(28, 28);
+            this.PropertiesButton.ToolTipText = "P";
+            this.PropertiesButton.Click += new System.EventHandler(this.ShowFileProperties);
             // 
             // DeviceInfoButton
             // 
@@ -276,36 +276,36 @@ namespace ZentaRio
             // 
             // Test
             // 
-            this.zoomButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
-            this.zoomButton.Image = ((System.Drawing.Image)(resources.GetObject("Test.Image")));
-            this.zoomButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.zoomButton.Name = "Test";
-            this.zoomButton.Size = new System.Drawing.Size(32, 28);
-            this.zoomButton.Text = "Test";
-            this.zoomButton.Visible = false;
-            this.zoomButton.Click += new System.EventHandler(this.HandleUnusedEvent);
+            this.Test.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text;
+            this.Test.Image = ((System.Drawing.Image)(resources.GetObject("Test.Image")));
+            this.Test.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.Test.Name = "Test";
+            this.Test.Size = new System.Drawing.Size(32, 28);
+            this.Test.Text = "Test";
+            this.Test.Visible = false;
+            this.Test.Click += new System.EventHandler(this.HandleUnusedEvent);
             // 
             // LayoutGroup
             // 
-            this.channelGroupBox.Controls.Add(this.layoutTablePanel);
-            this.channelGroupBox.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.channelGroupBox.Location = new System.Drawing.Point(4, 44);
-            this.channelGroupBox.Margin = new System.Windows.Forms.Padding(4);
-            this.channelGroupBox.Name = "LayoutGroup";
-            this.channelGroupBox.Padding = new System.Windows.Forms.Padding(4);
-            this.channelGroupBox.Size = new System.Drawing.Size(442, 804);
-            this.channelGroupBox.TabIndex = 6;
-            this.channelGroupBox.TabStop = false;
-            this.channelGroupBox.Tag = "LayoutGroup";
-            this.channelGroupBox.Text = "Layout";
+            this.LayoutGroup.Controls.Add(this.layoutTablePanel);
+            this.LayoutGroup.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.LayoutGroup.Location = new System.Drawing.Point(4, 44);
+            this.LayoutGroup.Margin = new System.Windows.Forms.Padding(4);
+            this.LayoutGroup.Name = "LayoutGroup";
+            this.LayoutGroup.Padding = new System.Windows.Forms.Padding(4);
+            this.LayoutGroup.Size = new System.Drawing.Size(442, 804);
+            this.LayoutGroup.TabIndex = 6;
+            this.LayoutGroup.TabStop = false;
+            this.LayoutGroup.Tag = "LayoutGroup";
+            this.LayoutGroup.Text = "Layout";
             // 
             // LayoutTableLayout
             // 
             this.layoutTablePanel.ColumnCount = 1;
             this.layoutTablePanel.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
-            this.layoutTablePanel.Controls.Add(this.ChannelLayoutPanel, 0, 1);
+            this.layoutTablePanel.Controls.Add(this.SearchLayout, 0, 1);
             this.layoutTablePanel.Controls.Add(this.layoutToolStrip, 0, 0);
-            this.layoutTablePanel.Controls.Add(this.detailsPanel, 0, 2);
+            this.layoutTablePanel.Controls.Add(this.GridAndCommonPropertiesPanel, 0, 2);
             this.layoutTablePanel.Dock = System.Windows.Forms.DockStyle.Fill;
             this.layoutTablePanel.Location = new System.Drawing.Point(4, 23);
             this.layoutTablePanel.Margin = new System.Windows.Forms.Padding(4);
@@ -321,19 +321,19 @@ namespace ZentaRio
             // 
             // SearchLayout
             // 
-            this.ChannelLayoutPanel.ColumnCount = 2;
-            this.ChannelLayoutPanel.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 44F));
-            this.ChannelLayoutPanel.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50F));
-            this.ChannelLayoutPanel.Controls.Add(this.SearchTextBox, 1, 0);
-            this.ChannelLayoutPanel.Controls.Add(this.footerToolStrip, 0, 0);
-            this.ChannelLayoutPanel.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.ChannelLayoutPanel.Location = new System.Drawing.Point(4, 46);
-            this.ChannelLayoutPanel.Margin = new System.Windows.Forms.Padding(4);
-            this.ChannelLayoutPanel.Name = "SearchLayout";
-            this.ChannelLayoutPanel.RowCount = 1;
-            this.ChannelLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
-            this.ChannelLayoutPanel.Size = new System.Drawing.Size(426, 37);
-            this.ChannelLayoutPanel.TabIndex = 1;
+            this.SearchLayout.ColumnCount = 2;
+            this.SearchLayout.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 44F));
+            this.SearchLayout.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50F));
+            this.SearchLayout.Controls.Add(this.SearchTextBox, 1, 0);
+            this.SearchLayout.Controls.Add(this.footerToolStrip, 0, 0);
+            this.SearchLayout.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.SearchLayout.Location = new System.Drawing.Point(4, 46);
+            this.SearchLayout.Margin = new System.Windows.Forms.Padding(4);
+            this.SearchLayout.Name = "SearchLayout";
+            this.SearchLayout.RowCount = 1;
+            this.SearchLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.SearchLayout.Size = new System.Drawing.Size(426, 37);
+            this.SearchLayout.TabIndex = 1;
             // 
             // Ricercato
             // 
@@ -373,12 +373,12 @@ namespace ZentaRio
             this.layoutToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden;
             this.layoutToolStrip.ImageScalingSize = new System.Drawing.Size(24, 24);
             this.layoutToolStrip.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.ToggleDetailsButton,
+            this.EsportaInModello,
             this.importTemplateButton,
             this.layoutSeparator1,
-            this.detailsButton,
+            this.EliminaModello,
             this.layoutSeparator2,
-            this.FileSelectorComboBox});
+            this.LayOutComboBox});
             this.layoutToolStrip.Location = new System.Drawing.Point(4, 0);
             this.layoutToolStrip.Margin = new System.Windows.Forms.Padding(4, 0, 4, 0);
             this.layoutToolStrip.Name = "ToolStripRighe";
@@ -390,13 +390,13 @@ namespace ZentaRio
             // 
             // EsportaInModello
             // 
-            this.ToggleDetailsButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
-            this.ToggleDetailsButton.Image = ((System.Drawing.Image)(resources.GetObject("EsportaInModello.Image")));
-            this.ToggleDetailsButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.ToggleDetailsButton.Name = "EsportaInModello";
-            this.ToggleDetailsButton.Size = new System.Drawing.Size(28, 28);
-            this.ToggleDetailsButton.ToolTipText = "-> CTT";
-            this.ToggleDetailsButton.Click += new System.EventHandler(this.ExportTemplate);
+            this.EsportaInModello.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
+            this.EsportaInModello.Image = ((System.Drawing.Image)(resources.GetObject("EsportaInModello.Image")));
+            this.EsportaInModello.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.EsportaInModello.Name = "EsportaInModello";
+            this.EsportaInModello.Size = new System.Drawing.Size(28, 28);
+            this.EsportaInModello.ToolTipText = "-> CTT";
+            this.EsportaInModello.Click += new System.EventHandler(this.ExportTemplate);
             // 
             // ImportaDaModello
             // 
@@ -415,12 +415,12 @@ namespace ZentaRio
             // 
             // EliminaModello
             // 
-            this.detailsButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
-            this.detailsButton.Image = ((System.Drawing.Image)(resources.GetObject("EliminaModello.Image")));
-            this.detailsButton.ImageTransparentColor = System.Drawing.Color.Magenta;
-            this.detailsButton.Name = "EliminaModello";
-            this.detailsButton.Size = new System.Drawing.Size(28, 28);
-            this.detailsButton.Click += new System.EventHandler(this.HandleLayoutRefresh);
+            this.EliminaModello.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image;
+            this.EliminaModello.Image = ((System.Drawing.Image)(resources.GetObject("EliminaModello.Image")));
+            this.EliminaModello.ImageTransparentColor = System.Drawing.Color.Magenta;
+            this.EliminaModello.Name = "EliminaModello";
+            this.EliminaModello.Size = new System.Drawing.Size(28, 28);
+            this.EliminaModello.Click += new System.EventHandler(this.HandleLayoutRefresh);
             // 
             // toolStripSeparator2
             // 
@@ -429,33 +429,33 @@ namespace ZentaRio
             // 
             // LayOutComboBox
             // 
-            this.FileSelectorComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
-            this.FileSelectorComboBox.Items.AddRange(new object[] {
+            this.LayOutComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
+            this.LayOutComboBox.Items.AddRange(new object[] {
             "-"});
-            this.FileSelectorComboBox.Name = "LayOutComboBox";
-            this.FileSelectorComboBox.Size = new System.Drawing.Size(180, 31);
-            this.FileSelectorComboBox.SelectedIndexChanged += new System.EventHandler(this.PartComboSelectionChanged);
+            this.LayOutComboBox.Name = "LayOutComboBox";
+            this.LayOutComboBox.Size = new System.Drawing.Size(180, 31);
+            this.LayOutComboBox.SelectedIndexChanged += new System.EventHandler(this.PartComboSelectionChanged);
             // 
             // GridAndCommonPropertiesPanel
             // 
-            this.detailsPanel.CanvasColor = System.Drawing.SystemColors.Control;
-            this.detailsPanel.ColorSchemeStyle = DevComponents.DotNetBar.eDotNetBarStyle.StyleManagerControlled;
-            this.detailsPanel.Controls.Add(this.seriesDataGrid);
-            this.detailsPanel.Controls.Add(this.commonPropertiesSplitter);
-            this.detailsPanel.Controls.Add(this.channelProperties);
-            this.detailsPanel.DisabledBackColor = System.Drawing.Color.Empty;
-            this.detailsPanel.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.detailsPanel.Location = new System.Drawing.Point(4, 91);
-            this.detailsPanel.Margin = new System.Windows.Forms.Padding(4);
-            this.detailsPanel.Name = "GridAndCommonPropertiesPanel";
-            this.detailsPanel.Size = new System.Drawing.Size(426, 682);
-            this.detailsPanel.Style.Alignment = System.Drawing.StringAlignment.Center;
-            this.detailsPanel.Style.BackColor1.ColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBackground;
-            this.detailsPanel.Style.Border = DevComponents.DotNetBar.eBorderType.SingleLine;
-            this.detailsPanel.Style.BorderColor.ColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
-            this.detailsPanel.Style.ForeColor.ColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelText;
-            this.detailsPanel.Style.GradientAngle = 90;
-            this.detailsPanel.TabIndex = 4;
+            this.GridAndCommonPropertiesPanel.CanvasColor = System.Drawing.SystemColors.Control;
+            this.GridAndCommonPropertiesPanel.ColorSchemeStyle = DevComponents.DotNetBar.eDotNetBarStyle.StyleManagerControlled;
+            this.GridAndCommonPropertiesPanel.Controls.Add(this.seriesDataGrid);
+            this.GridAndCommonPropertiesPanel.Controls.Add(this.commonPropertiesSplitter);
+            this.GridAndCommonPropertiesPanel.Controls.Add(this.channelProperties);
+            this.GridAndCommonPropertiesPanel.DisabledBackColor = System.Drawing.Color.Empty;
+            this.GridAndCommonPropertiesPanel.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.GridAndCommonPropertiesPanel.Location = new System.Drawing.Point(4, 91);
+            this.GridAndCommonPropertiesPanel.Margin = new System.Windows.Forms.Padding(4);
+            this.GridAndCommonPropertiesPanel.Name = "GridAndCommonPropertiesPanel";
+            this.GridAndCommonPropertiesPanel.Size = new System.Drawing.Size(426, 682);
+            this.GridAndCommonPropertiesPanel.Style.Alignment = System.Drawing.StringAlignment.Center;
+            this.GridAndCommonPropertiesPanel.Style.BackColor1.ColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBackground;
+            this.GridAndCommonPropertiesPanel.Style.Border = DevComponents.DotNetBar.eBorderType.SingleLine;
+            this.GridAndCommonPropertiesPanel.Style.BorderColor.ColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelBorder;
+            this.GridAndCommonPropertiesPanel.Style.ForeColor.ColorSchemePart = DevComponents.DotNetBar.eColorSchemePart.PanelText;
+            this.GridAndCommonPropertiesPanel.Style.GradientAngle = 90;
+            this.GridAndCommonPropertiesPanel.TabIndex = 4;
             // 
             // SeriesDataGrid
             // 
@@ -476,32 +476,32 @@ namespace ZentaRio
             this.seriesDataGrid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
             this.seriesDataGrid.Columns.AddRange(new System.Windows.Forms.DataGridViewColumn[] {
             this.fileColumn,
-            this.visibleColumn,
-            this.unitColumn,
+            this.ManagedC,
+            this.ChannelDisplayNameC,
             this.channelNameColumn,
-            this.actionColumn,
-            this.selectedColumn,
-            this.enabledColumn,
+            this.ColorC,
+            this.VisibleC,
+            this.AxisIsVisibleC,
             this.minColumn,
-            this.maxColumn,
-            this.scaleColumn,
-            this.offsetColumn,
-            this.sideColumn,
-            this.indexColumn,
-            this.descriptionColumn,
-            this.startColumn,
+            this.MinimumValueC,
+            this.Value1C,
+            this.MinimumBetweenCursorsC,
+            this.DifferenceC,
+            this.AverageBetweenCursorsC,
+            this.MaximumBetweenCursorsC,
+            this.Value2C,
             this.maximumValueColumn,
-            this.durationColumn,
-            this.valueColumn,
-            this.unitComboColumn,
+            this.MaximumC,
+            this.UnitC,
+            this.SegmentC,
             this.thicknessColumn,
             this.styleComboColumn,
-            this.commentColumn,
+            this.FormatC,
             this.formulaColumn,
-            this.sourceColumn,
+            this.SamplingRateC,
             this.deviceNameColumn,
-            this.stateColumn,
-            this.rankColumn});
+            this.IDSymbolC,
+            this.GUIDC});
             defaultCellStyle.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft;
             defaultCellStyle.BackColor = System.Drawing.Color.White;
             defaultCellStyle.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
@@ -542,21 +542,21 @@ namespace ZentaRio
             // 
             // ManagedC
             // 
-            this.visibleColumn.HeaderText = "ManagedC";
-            this.visibleColumn.MinimumWidth = 8;
-            this.visibleColumn.Name = "ManagedC";
-            this.visibleColumn.Visible = false;
-            this.visibleColumn.Width = 150;
+            this.ManagedC.HeaderText = "ManagedC";
+            this.ManagedC.MinimumWidth = 8;
+            this.ManagedC.Name = "ManagedC";
+            this.ManagedC.Visible = false;
+            this.ManagedC.Width = 150;
             // 
             // ChannelDisplayNameC
             // 
             displayNameCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
-            this.unitColumn.DefaultCellStyle = displayNameCellStyle;
-            this.unitColumn.HeaderText = "ChannelDisplayNameC";
-            this.unitColumn.MinimumWidth = 8;
-            this.unitColumn.Name = "ChannelDisplayNameC";
-            this.unitColumn.ReadOnly = true;
-            this.unitColumn.Width = 71;
+            this.ChannelDisplayNameC.DefaultCellStyle = displayNameCellStyle;
+            this.ChannelDisplayNameC.HeaderText = "ChannelDisplayNameC";
+            this.ChannelDisplayNameC.MinimumWidth = 8;
+            this.ChannelDisplayNameC.Name = "ChannelDisplayNameC";
+            this.ChannelDisplayNameC.ReadOnly = true;
+            this.ChannelDisplayNameC.Width = 71;
             // 
             // ChannelNameC
             // 
@@ -571,34 +571,34 @@ namespace ZentaRio
             // 
             // ColorC
             // 
-            this.actionColumn.FlatStyle = System.Windows.Forms.FlatStyle.Flat;
-            this.actionColumn.HeaderText = "ColorC";
-            this.actionColumn.MinimumWidth = 8;
-            this.actionColumn.Name = "ColorC";
-            this.actionColumn.Width = 30;
+            this.ColorC.FlatStyle = System.Windows.Forms.FlatStyle.Flat;
+            this.ColorC.HeaderText = "ColorC";
+            this.ColorC.MinimumWidth = 8;
+            this.ColorC.Name = "ColorC";
+            this.ColorC.Width = 30;
             // 
             // VisibleC
             // 
             visibleCellStyle.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter;
             visibleCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
             visibleCellStyle.NullValue = false;
-            this.selectedColumn.DefaultCellStyle = visibleCellStyle;
-            this.selectedColumn.HeaderText = "VisibleC";
-            this.selectedColumn.MinimumWidth = 8;
-            this.selectedColumn.Name = "VisibleC";
-            this.selectedColumn.Width = 43;
+            this.VisibleC.DefaultCellStyle = visibleCellStyle;
+            this.VisibleC.HeaderText = "VisibleC";
+            this.VisibleC.MinimumWidth = 8;
+            this.VisibleC.Name = "VisibleC";
+            this.VisibleC.Width = 43;
             // 
             // AxisIsVisibleC
             // 
             axisVisibleCellStyle.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter;
             axisVisibleCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
             axisVisibleCellStyle.NullValue = false;
-            this.enabledColumn.DefaultCellStyle = axisVisibleCellStyle;
-            this.enabledColumn.HeaderText = "AxisIsVisibleC";
-            this.enabledColumn.MinimumWidth = 8;
-            this.enabledColumn.Name = "AxisIsVisibleC";
-            this.enabledColumn.Resizable = System.Windows.Forms.DataGridViewTriState.False;
-            this.enabledColumn.Width = 48;
+            this.AxisIsVisibleC.DefaultCellStyle = axisVisibleCellStyle;
+            this.AxisIsVisibleC.HeaderText = "AxisIsVisibleC";
+            this.AxisIsVisibleC.MinimumWidth = 8;
+            this.AxisIsVisibleC.Name = "AxisIsVisibleC";
+            this.AxisIsVisibleC.Resizable = System.Windows.Forms.DataGridViewTriState.False;
+            this.AxisIsVisibleC.Width = 48;
             // 
             // MinimumC
             // 
@@ -614,78 +614,78 @@ namespace ZentaRio
             // 
             minimumValueCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
             minimumValueCellStyle.Format = "0.####";
-            this.maxColumn.DefaultCellStyle = minimumValueCellStyle;
-            this.maxColumn.HeaderText = "MinimumValueC";
-            this.maxColumn.MinimumWidth = 8;
-            this.maxColumn.Name = "MinimumValueC";
-            this.maxColumn.ReadOnly = true;
-            this.maxColumn.Width = 150;
+            this.MinimumValueC.DefaultCellStyle = minimumValueCellStyle;
+            this.MinimumValueC.HeaderText = "MinimumValueC";
+            this.MinimumValueC.MinimumWidth = 8;
+            this.MinimumValueC.Name = "MinimumValueC";
+            this.MinimumValueC.ReadOnly = true;
+            this.MinimumValueC.Width = 150;
             // 
             // Value1C
             // 
             value1CellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
             value1CellStyle.Format = "0.####";
-            this.scaleColumn.DefaultCellStyle = value1CellStyle;
-            this.scaleColumn.HeaderText = "Value1C";
-            this.scaleColumn.MinimumWidth = 40;
-            this.scaleColumn.Name = "Value1C";
-            this.scaleColumn.ReadOnly = true;
-            this.scaleColumn.Width = 65;
+            this.Value1C.DefaultCellStyle = value1CellStyle;
+            this.Value1C.HeaderText = "Value1C";
+            this.Value1C.MinimumWidth = 40;
+            this.Value1C.Name = "Value1C";
+            this.Value1C.ReadOnly = true;
+            this.Value1C.Width = 65;
             // 
             // MinimumBetweenCursorsC
             // 
             minimumBetweenCursorsCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
             minimumBetweenCursorsCellStyle.Format = "0.####";
-            this.offsetColumn.DefaultCellStyle = minimumBetweenCursorsCellStyle;
-            this.offsetColumn.HeaderText = "MinimumBetweenCursorsC";
-            this.offsetColumn.MinimumWidth = 40;
-            this.offsetColumn.Name = "MinimumBetweenCursorsC";
-            this.offsetColumn.ReadOnly = true;
-            this.offsetColumn.Width = 65;
+            this.MinimumBetweenCursorsC.DefaultCellStyle = minimumBetweenCursorsCellStyle;
+            this.MinimumBetweenCursorsC.HeaderText = "MinimumBetweenCursorsC";
+            this.MinimumBetweenCursorsC.MinimumWidth = 40;
+            this.MinimumBetweenCursorsC.Name = "MinimumBetweenCursorsC";
+            this.MinimumBetweenCursorsC.ReadOnly = true;
+            this.MinimumBetweenCursorsC.Width = 65;
             // 
             // DifferenceC
             // 
             differenceCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
             differenceCellStyle.Format = "0.####";
-            this.sideColumn.DefaultCellStyle = differenceCellStyle;
-            this.sideColumn.HeaderText = "DifferenceC";
-            this.sideColumn.MinimumWidth = 40;
-            this.sideColumn.Name = "DifferenceC";
-            this.sideColumn.ReadOnly = true;
-            this.sideColumn.Width = 65;
+            this.DifferenceC.DefaultCellStyle = differenceCellStyle;
+            this.DifferenceC.HeaderText = "DifferenceC";
+            this.DifferenceC.MinimumWidth = 40;
+            this.DifferenceC.Name = "DifferenceC";
+            this.DifferenceC.ReadOnly = true;
+            this.DifferenceC.Width = 65;
             // 
             // AverageBetweenCursorsC
             // 
             averageBetweenCursorsCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
             averageBetweenCursorsCellStyle.Format = "0.####";
-            this.indexColumn.DefaultCellStyle = averageBetweenCursorsCellStyle;
-            this.indexColumn.HeaderText = "AverageBetweenCursorsC";
-            this.indexColumn.MinimumWidth = 40;
-            this.indexColumn.Name = "AverageBetweenCursorsC";
-            this.indexColumn.ReadOnly = true;
-            this.indexColumn.Width = 65;
+            this.AverageBetweenCursorsC.DefaultCellStyle = averageBetweenCursorsCellStyle;
+            this.AverageBetweenCursorsC.HeaderText = "AverageBetweenCursorsC";
+            this.AverageBetweenCursorsC.MinimumWidth = 40;
+            this.AverageBetweenCursorsC.Name = "AverageBetweenCursorsC";
+            this.AverageBetweenCursorsC.ReadOnly = true;
+            this.AverageBetweenCursorsC.Width = 65;
             // 
             // MaximumBetweenCursorsC
             // 
             maximumBetweenCursorsCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
             maximumBetweenCursorsCellStyle.Format = "0.####";
-            this.descriptionColumn.DefaultCellStyle = maximumBetweenCursorsCellStyle;
-            this.descriptionColumn.HeaderText = "MaximumBetweenCursorsC";
-            this.descriptionColumn.MinimumWidth = 40;
-            this.descriptionColumn.Name = "MaximumBetweenCursorsC";
-            this.descriptionColumn.ReadOnly = true;
-            this.descriptionColumn.Width = 65;
+            this.MaximumBetweenCursorsC.DefaultCellStyle = maximumBetweenCursorsCellStyle;
+            this.MaximumBetweenCursorsC.HeaderText = "MaximumBetweenCursorsC";
+            this.MaximumBetweenCursorsC.MinimumWidth = 40;
+            this.MaximumBetweenCursorsC.Name = "MaximumBetweenCursorsC";
+            this.MaximumBetweenCursorsC.ReadOnly = true;
+            this.MaximumBetweenCursorsC.Width = 65;
             // 
             // Value2C
             // 
             value2CellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
             value2CellStyle.Format = "0.####";
-            this.startColumn.DefaultCellStyle = value2CellStyle;
-            this.startColumn.HeaderText = "Value2C";
-            this.startColumn.MinimumWidth = 40;
-            this.startColumn.Name = "Value2C";
-            this.startColumn.ReadOnly = true;
-            this.startColumn.Width = 65;
+            this.Value2C.DefaultCellStyle = value2CellStyle;
+            this.Value2C.HeaderText = "Value2C";
+            this.Value2C.MinimumWidth = 40;
+            this.Value2C.Name = "Value2C";
+            this.Value2C.ReadOnly = true;
+            this.Value2C.Width = 65;
             // 
             // MaximumValueC
             // 
@@ -701,35 +701,35 @@ namespace ZentaRio
             // MaximumC
             // 
             maximumCellStyle.Format = "0.####";
-            this.durationColumn.DefaultCellStyle = maximumCellStyle;
-            this.durationColumn.HeaderText = "MaximumC";
-            this.durationColumn.MinimumWidth = 40;
-            this.durationColumn.Name = "MaximumC";
-            this.durationColumn.Width = 65;
+            this.MaximumC.DefaultCellStyle = maximumCellStyle;
+            this.MaximumC.HeaderText = "MaximumC";
+            this.MaximumC.MinimumWidth = 40;
+            this.MaximumC.Name = "MaximumC";
+            this.MaximumC.Width = 65;
             // 
             // UnitC
             // 
             unitCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
-            this.valueColumn.DefaultCellStyle = unitCellStyle;
-            this.valueColumn.HeaderText = "UnitC";
-            this.valueColumn.MinimumWidth = 50;
-            this.valueColumn.Name = "UnitC";
-            this.valueColumn.ReadOnly = true;
-            this.valueColumn.Width = 51;
+            this.UnitC.DefaultCellStyle = unitCellStyle;
+            this.UnitC.HeaderText = "UnitC";
+            this.UnitC.MinimumWidth = 50;
+            this.UnitC.Name = "UnitC";
+            this.UnitC.ReadOnly = true;
+            this.UnitC.Width = 51;
             // 
             // SegmentC
             // 
-            this.unitComboColumn.FlatStyle = System.Windows.Forms.FlatStyle.Flat;
-            this.unitComboColumn.HeaderText = "SegmentC";
-            this.unitComboColumn.Items.AddRange(new object[] {
+            this.SegmentC.FlatStyle = System.Windows.Forms.FlatStyle.Flat;
+            this.SegmentC.HeaderText = "SegmentC";
+            this.SegmentC.Items.AddRange(new object[] {
             "1",
             "2",
             "3",
             "4",
             "5"});
-            this.unitComboColumn.MinimumWidth = 8;
-            this.unitComboColumn.Name = "SegmentC";
-            this.unitComboColumn.Width = 65;
+            this.SegmentC.MinimumWidth = 8;
+            this.SegmentC.Name = "SegmentC";
+            this.SegmentC.Width = 65;
             // 
             // ThicknessC
             // 
@@ -765,10 +765,10 @@ namespace ZentaRio
             // 
             // FormatC
             // 
-            this.commentColumn.HeaderText = "FormatC";
-            this.commentColumn.MinimumWidth = 50;
-            this.commentColumn.Name = "FormatC";
-            this.commentColumn.Width = 150;
+            this.FormatC.HeaderText = "FormatC";
+            this.FormatC.MinimumWidth = 50;
+            this.FormatC.Name = "FormatC";
+            this.FormatC.Width = 150;
             // 
             // FormulaC
             // 
@@ -783,12 +783,12 @@ namespace ZentaRio
             // SamplingRateC
             // 
             samplingRateCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
-            this.sourceColumn.DefaultCellStyle = samplingRateCellStyle;
-            this.sourceColumn.HeaderText = "Hz";
-            this.sourceColumn.MinimumWidth = 30;
-            this.sourceColumn.Name = "SamplingRateC";
-            this.sourceColumn.ReadOnly = true;
-            this.sourceColumn.Width = 50;
+            this.SamplingRateC.DefaultCellStyle = samplingRateCellStyle;
+            this.SamplingRateC.HeaderText = "Hz";
+            this.SamplingRateC.MinimumWidth = 30;
+            this.SamplingRateC.Name = "SamplingRateC";
+            this.SamplingRateC.ReadOnly = true;
+            this.SamplingRateC.Width = 50;
             // 
             // DeviceNameC
             // 
@@ -804,22 +804,22 @@ namespace ZentaRio
             // IDSymbolC
             // 
             idSymbolCellStyle.BackColor = System.Drawing.Color.WhiteSmoke;
-            this.stateColumn.DefaultCellStyle = idSymbolCellStyle;
-            this.stateColumn.HeaderText = "IDSymbolC";
-            this.stateColumn.MinimumWidth = 8;
-            this.stateColumn.Name = "IDSymbolC";
-            this.stateColumn.ReadOnly = true;
-            this.stateColumn.Visible = false;
-            this.stateColumn.Width = 150;
+            this.IDSymbolC.DefaultCellStyle = idSymbolCellStyle;
+            this.IDSymbolC.HeaderText = "IDSymbolC";
+            this.IDSymbolC.MinimumWidth = 8;
+            this.IDSymbolC.Name = "IDSymbolC";
+            this.IDSymbolC.ReadOnly = true;
+            this.IDSymbolC.Visible = false;
+            this.IDSymbolC.Width = 150;
             // 
             // GUIDC
             // 
-            this.rankColumn.HeaderText = "GUIDC";
-            this.rankColumn.MinimumWidth = 8;
-            this.rankColumn.Name = "GUIDC";
-            this.rankColumn.ReadOnly = true;
-            this.rankColumn.Visible = false;
-            this.rankColumn.Width = 150;
+            this.GUIDC.HeaderText = "GUIDC";
+            this.GUIDC.MinimumWidth = 8;
+            this.GUIDC.Name = "GUIDC";
+            this.GUIDC.ReadOnly = true;
+            this.GUIDC.Visible = false;
+            this.GUIDC.Width = 150;
             // 
             // CommonPropertiesSplitter
             // 
@@ -905,7 +905,7 @@ namespace ZentaRio
             this.InfoLayoutPanel.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333F));
             this.InfoLayoutPanel.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333F));
             this.InfoLayoutPanel.Controls.Add(this.SecondCursorLabel, 3, 0);
-            this.InfoLayoutPanel.Controls.Add(this.EndLabel, 2, 0);
+            this.InfoLayoutPanel.Controls.Add(this.dtime, 2, 0);
             this.InfoLayoutPanel.Controls.Add(this.firstCursorLabel, 1, 0);
             this.InfoLayoutPanel.Controls.Add(this.SplitOrientationButton, 0, 0);
             this.InfoLayoutPanel.Dock = System.Windows.Forms.DockStyle.Fill;
@@ -935,18 +935,18 @@ namespace ZentaRio
             // 
             // dtime
             // 
-            this.EndLabel.AutoSize = true;
-            this.EndLabel.BackColor = System.Drawing.Color.Black;
-            this.EndLabel.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.EndLabel.Font = new System.Drawing.Font("Microsoft Sans Serif", 9.75F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.EndLabel.ForeColor = System.Drawing.Color.White;
-            this.EndLabel.Location = new System.Drawing.Point(321, 0);
-            this.EndLabel.Margin = new System.Windows.Forms.Padding(4, 0, 4, 0);
-            this.EndLabel.Name = "dtime";
-            this.EndLabel.Size = new System.Drawing.Size(264, 36);
-            this.EndLabel.TabIndex = 1;
-            this.EndLabel.Text = "T2-T1";
-            this.EndLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.dtime.AutoSize = true;
+            this.dtime.BackColor = System.Drawing.Color.Black;
+            this.dtime.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.dtime.Font = new System.Drawing.Font("Microsoft Sans Serif", 9.75F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.dtime.ForeColor = System.Drawing.Color.White;
+            this.dtime.Location = new System.Drawing.Point(321, 0);
+            this.dtime.Margin = new System.Windows.Forms.Padding(4, 0, 4, 0);
+            this.dtime.Name = "dtime";
+            this.dtime.Size = new System.Drawing.Size(264, 36);
+            this.dtime.TabIndex = 1;
+            this.dtime.Text = "T2-T1";
+            this.dtime.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // currentPositionX1
             // 
@@ -1012,7 +1012,7 @@ namespace ZentaRio
             // 
             this.channelGridPanel.CanvasColor = System.Drawing.SystemColors.Control;
             this.channelGridPanel.ColorSchemeStyle = DevComponents.DotNetBar.eDotNetBarStyle.StyleManagerControlled;
-            this.channelGridPanel.Controls.Add(this.mainLayoutPanel);
+            this.channelGridPanel.Controls.Add(this.ChannelListLayout);
             this.channelGridPanel.DisabledBackColor = System.Drawing.Color.Empty;
             this.channelGridPanel.Dock = System.Windows.Forms.DockStyle.Left;
             this.channelGridPanel.Location = new System.Drawing.Point(0, 0);
@@ -1078,20 +1078,20 @@ namespace ZentaRio
             this.Load += new System.EventHandler(this.HandleIgnoredGridEvent);
             this.Paint += new System.Windows.Forms.PaintEventHandler(this.OnFirstPaint);
             this.Resize += new System.EventHandler(this.OnLayoutChanged);
-            this.mainLayoutPanel.ResumeLayout(false);
-            this.mainLayoutPanel.PerformLayout();
+            this.ChannelListLayout.ResumeLayout(false);
+            this.ChannelListLayout.PerformLayout();
             this.detailsToolStrip.ResumeLayout(false);
             this.detailsToolStrip.PerformLayout();
-            this.channelGroupBox.ResumeLayout(false);
+            this.LayoutGroup.ResumeLayout(false);
             this.layoutTablePanel.ResumeLayout(false);
             this.layoutTablePanel.PerformLayout();
-            this.ChannelLayoutPanel.ResumeLayout(false);
-            this.ChannelLayoutPanel.PerformLayout();
+            this.SearchLayout.ResumeLayout(false);
+            this.SearchLayout.PerformLayout();
             this.footerToolStrip.ResumeLayout(false);
             this.footerToolStrip.PerformLayout();
             this.layoutToolStrip.ResumeLayout(false);
             this.layoutToolStrip.PerformLayout();
-            this.detailsPanel.ResumeLayout(false);
+            this.GridAndCommonPropertiesPanel.ResumeLayout(false);
             ((System.ComponentModel.ISupportInitialize)(this.seriesDataGrid)).EndInit();
             this.headerLayoutPanel.ResumeLayout(false);
             this.InfoLayoutPanel.ResumeLayout(false);

@@ -37,7 +37,7 @@ namespace ZentaRio
             }
             // The binding of every file entry is cleared, the first entry being flagged as the
             // main one.
-            for (int i = 0; i < FileSelectorComboBox.Items.Count; i++)
+            for (int i = 0; i < LayOutComboBox.Items.Count; i++)
             {
                 ClearSeriesBinding(i == 0, i);
             }

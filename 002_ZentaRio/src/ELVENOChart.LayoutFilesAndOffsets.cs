@@ -396,7 +396,7 @@ namespace ZentaRio
 						if (! isExisting)
 						{
 							// 布局文件名添加到显示选择框
-							layoutIndex = FileSelectorComboBox.Items.Add(Path.GetFileNameWithoutExtension(fileName.ToUpper()));
+							layoutIndex = LayOutComboBox.Items.Add(Path.GetFileNameWithoutExtension(fileName.ToUpper()));
 
 							// 为选择框中每项指定布局信息
 							snapshots.Add(snapshot);
@@ -408,13 +408,13 @@ namespace ZentaRio
 							if (layoutIndex > 0)
 							{
 								// 更新显示选择框
-								FileSelectorComboBox.Items[layoutIndex] = Path.GetFileNameWithoutExtension(fileName.ToUpper());
+								LayOutComboBox.Items[layoutIndex] = Path.GetFileNameWithoutExtension(fileName.ToUpper());
 							}
 							// 当前图表的默认布局
 							else 
 							{
 								// 更新列表框
-								FileSelectorComboBox.Items[0] = ElneTix.LanguageAndUIStaticClass.Tr("DefaultChannelList");
+								LayOutComboBox.Items[0] = ElneTix.LanguageAndUIStaticClass.Tr("DefaultChannelList");
 							}
 							// 图表布局集合中的布局信息更新
 							snapshots[layoutIndex] = snapshot;
@@ -660,7 +660,7 @@ namespace ZentaRio
 			}
 			
 			// 设置显示选择框当前索引
-			FileSelectorComboBox.SelectedIndex = layoutIndex;
+			LayOutComboBox.SelectedIndex = layoutIndex;
 
 			// 重新保存布局列表
 			if (saveList)
@@ -689,7 +689,7 @@ namespace ZentaRio
 			}
 
 			// 当只有一个图表布局选项时,清除布局文件
-			if (FileSelectorComboBox.Items.Count == 1)
+			if (LayOutComboBox.Items.Count == 1)
 			{
 				// 布局文件存在
 				if (File.Exists(catalogPath))
@@ -710,7 +710,7 @@ namespace ZentaRio
 				List<string> layoutPaths = new List<string>();
 
 				// 第一个图表布局选项对应默认布局,不需要保存
-				for (int i = 1; i < FileSelectorComboBox.Items.Count; i++)
+				for (int i = 1; i < LayOutComboBox.Items.Count; i++)
 				{
 					string layoutPath;
 					try
@@ -787,12 +787,12 @@ namespace ZentaRio
 		public void StartLayouts(bool hideGridDuringUpdate)
 		{
 			// 默认加载布局文件,删除所有的布局对象信息
-			while (FileSelectorComboBox.Items.Count > 1)
+			while (LayOutComboBox.Items.Count > 1)
 			{
 				// The last item is removed first. After that removal the item count equals the
 				// index of the matching snapshot, which keeps both lists aligned.
-				FileSelectorComboBox.Items.RemoveAt(FileSelectorComboBox.Items.Count - 1);
-				snapshots.RemoveAt(FileSelectorComboBox.Items.Count);
+				LayOutComboBox.Items.RemoveAt(LayOutComboBox.Items.Count - 1);
+				snapshots.RemoveAt(LayOutComboBox.Items.Count);
 			}
 			
 			LoadStartupLayouts(hideGridDuringUpdate);
@@ -859,7 +859,7 @@ namespace ZentaRio
 			}
 
 			// 选择框选择之前的项目
-			FileSelectorComboBox.SelectedItem = FileSelectorComboBox.Items[layoutIndex];
+			LayOutComboBox.SelectedItem = LayOutComboBox.Items[layoutIndex];
 
 			// 更新布局对象索引
 			lastSelectedIndex = layoutIndex;

@@ -913,7 +913,7 @@ namespace ZentaRio
             SetSeriesSegment();
 
             // Aggiunta file gruppo
-            for (int fileIndex = 1; fileIndex < FileSelectorComboBox.Items.Count; fileIndex++)
+            for (int fileIndex = 1; fileIndex < LayOutComboBox.Items.Count; fileIndex++)
             {
                 string groupFilePathName = ((ChartLayout.DataSnapshot)(snapshots[fileIndex])).TableName;
                 if (System.IO.File.Exists(groupFilePathName))

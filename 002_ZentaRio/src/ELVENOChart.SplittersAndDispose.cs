@@ -78,28 +78,28 @@ namespace ZentaRio
 
         private void PartComboSelectionChanged(object sender, EventArgs e)
         {
-            if (FileSelectorComboBox.SelectedItem == null)
+            if (LayOutComboBox.SelectedItem == null)
             {
                 return;
             }
 
-            // detailsButton is enabled only when the selected index is above 0.
-            SelectLayout(FileSelectorComboBox.SelectedIndex, true, false, true);
-            detailsButton.Enabled = FileSelectorComboBox.SelectedIndex > 0;
+            // EliminaModello is enabled only when the selected index is above 0.
+            SelectLayout(LayOutComboBox.SelectedIndex, true, false, true);
+            EliminaModello.Enabled = LayOutComboBox.SelectedIndex > 0;
         }
 
         private void eventMarkerChartToolStrip_Resize(object sender, EventArgs e)
         {
             // Width taken by the other toolbar items plus a 10 px margin. The combo gets whatever
             // is left of the strip width and drops to 0 when nothing is left.
-            int gapBefore_CB_TreeViewMode = importTemplateButton.Width + ToggleDetailsButton.Width + detailsButton.Width + layoutSeparator1.Width + layoutSeparator2.Width + 10;
+            int gapBefore_CB_TreeViewMode = importTemplateButton.Width + EsportaInModello.Width + EliminaModello.Width + layoutSeparator1.Width + layoutSeparator2.Width + 10;
             if (layoutToolStrip.Width > gapBefore_CB_TreeViewMode)
             {
-                FileSelectorComboBox.Size = new Size(layoutToolStrip.Width - gapBefore_CB_TreeViewMode, FileSelectorComboBox.Height);
+                LayOutComboBox.Size = new Size(layoutToolStrip.Width - gapBefore_CB_TreeViewMode, LayOutComboBox.Height);
             }
             else
             {
-                FileSelectorComboBox.Width = 0;
+                LayOutComboBox.Width = 0;
             }
 
             layoutToolStrip.PerformLayout();

@@ -360,15 +360,15 @@ namespace ZentaRio
 
         private System.ComponentModel.IContainer components;
 
-        private TableLayoutPanel mainLayoutPanel;
+        private TableLayoutPanel ChannelListLayout;
 
         internal ToolStrip layoutToolStrip;
 
-        internal ToolStripButton OpenButton;
+        internal ToolStripButton HideAll;
 
-        internal ToolStripButton SaveButton;
+        internal ToolStripButton ShowAll;
 
-        internal ToolStripButton ExportButton;
+        internal ToolStripButton manage;
 
         internal ToolStripSeparator FirstSeparator;
 
@@ -378,19 +378,19 @@ namespace ZentaRio
 
         internal ToolStripSeparator SecondSeparator;
 
-        internal ToolStripButton ToggleChannelsButton;
+        internal ToolStripButton ConfigureToolStripButton;
 
         internal ToolStripSeparator ThirdSeparator;
 
-        internal ToolStripButton ToggleDetailsButton;
+        internal ToolStripButton EsportaInModello;
 
         internal ToolStripButton deviceInfoButton;
 
-        internal ToolStripButton HelpButton;
+        internal ToolStripButton PropertiesButton;
 
         private DataGridViewX seriesDataGrid;
 
-        internal TableLayoutPanel ChannelLayoutPanel;
+        internal TableLayoutPanel SearchLayout;
 
         internal TextBox SearchTextBox;
 
@@ -402,7 +402,7 @@ namespace ZentaRio
 
         internal Label SecondCursorLabel;
 
-        internal Label EndLabel;
+        internal Label dtime;
 
         internal Label firstCursorLabel;
 
@@ -422,19 +422,19 @@ namespace ZentaRio
 
         private ToolStripSeparator layoutSeparator2;
 
-        private ToolStripButton detailsButton;
+        private ToolStripButton EliminaModello;
 
-        private GroupBox channelGroupBox;
+        private GroupBox LayoutGroup;
 
         private TableLayoutPanel layoutTablePanel;
 
-        private ToolStripButton zoomButton;
+        private ToolStripButton Test;
 
         private ToolStripSeparator layoutSeparator1;
 
-        private ToolStripComboBox FileSelectorComboBox;
+        private ToolStripComboBox LayOutComboBox;
 
-        private PanelEx detailsPanel;
+        private PanelEx GridAndCommonPropertiesPanel;
 
         private ExpandableSplitter commonPropertiesSplitter;
 
@@ -442,57 +442,57 @@ namespace ZentaRio
 
         private DataGridViewTextBoxColumn fileColumn;
 
-        private DataGridViewCheckBoxColumn visibleColumn;
+        private DataGridViewCheckBoxColumn ManagedC;
 
-        private DataGridViewTextBoxColumn unitColumn;
+        private DataGridViewTextBoxColumn ChannelDisplayNameC;
 
         private DataGridViewTextBoxColumn channelNameColumn;
 
-        private DataGridViewButtonColumn actionColumn;
+        private DataGridViewButtonColumn ColorC;
 
-        private DataGridViewCheckBoxColumn selectedColumn;
+        private DataGridViewCheckBoxColumn VisibleC;
 
-        private DataGridViewCheckBoxColumn enabledColumn;
+        private DataGridViewCheckBoxColumn AxisIsVisibleC;
 
         private DataGridViewTextBoxColumn minColumn;
 
-        private DataGridViewTextBoxColumn maxColumn;
+        private DataGridViewTextBoxColumn MinimumValueC;
 
-        private DataGridViewTextBoxColumn scaleColumn;
+        private DataGridViewTextBoxColumn Value1C;
 
-        private DataGridViewTextBoxColumn offsetColumn;
+        private DataGridViewTextBoxColumn MinimumBetweenCursorsC;
 
-        private DataGridViewTextBoxColumn sideColumn;
+        private DataGridViewTextBoxColumn DifferenceC;
 
-        private DataGridViewTextBoxColumn indexColumn;
+        private DataGridViewTextBoxColumn AverageBetweenCursorsC;
 
-        private DataGridViewTextBoxColumn descriptionColumn;
+        private DataGridViewTextBoxColumn MaximumBetweenCursorsC;
 
-        private DataGridViewTextBoxColumn startColumn;
+        private DataGridViewTextBoxColumn Value2C;
 
         private DataGridViewTextBoxColumn maximumValueColumn;
 
-        private DataGridViewTextBoxColumn durationColumn;
+        private DataGridViewTextBoxColumn MaximumC;
 
-        private DataGridViewTextBoxColumn valueColumn;
+        private DataGridViewTextBoxColumn UnitC;
 
-        private DataGridViewComboBoxColumn unitComboColumn;
+        private DataGridViewComboBoxColumn SegmentC;
 
         private DataGridViewComboBoxColumn thicknessColumn;
 
         private DataGridViewComboBoxColumn styleComboColumn;
 
-        private DataGridViewTextBoxColumn commentColumn;
+        private DataGridViewTextBoxColumn FormatC;
 
         private DataGridViewTextBoxColumn formulaColumn;
 
-        private DataGridViewTextBoxColumn sourceColumn;
+        private DataGridViewTextBoxColumn SamplingRateC;
 
         private DataGridViewTextBoxColumn deviceNameColumn;
 
-        private DataGridViewTextBoxColumn stateColumn;
+        private DataGridViewTextBoxColumn IDSymbolC;
 
-        private DataGridViewTextBoxColumn rankColumn;
+        private DataGridViewTextBoxColumn GUIDC;
 
         private ToolStripButton searchIconButton;
 
@@ -796,15 +796,15 @@ namespace ZentaRio
             // scaled displays; at a scale of 1.25 a 10pt font becomes 8pt.
             firstCursorLabel.Font = new Font(firstCursorLabel.Font.FontFamily, firstCursorLabel.Font.Size / fontScale);
             SecondCursorLabel.Font = new Font(SecondCursorLabel.Font.FontFamily, SecondCursorLabel.Font.Size / fontScale);
-            EndLabel.Font = new Font(EndLabel.Font.FontFamily, EndLabel.Font.Size / fontScale);
-            channelGroupBox.Font = new Font(channelGroupBox.Font.FontFamily, channelGroupBox.Font.Size / fontScale);
-            FileSelectorComboBox.Font = new Font(FileSelectorComboBox.Font.FontFamily, 10f / fontScale);
+            dtime.Font = new Font(dtime.Font.FontFamily, dtime.Font.Size / fontScale);
+            LayoutGroup.Font = new Font(LayoutGroup.Font.FontFamily, LayoutGroup.Font.Size / fontScale);
+            LayOutComboBox.Font = new Font(LayOutComboBox.Font.FontFamily, 10f / fontScale);
             LanguageAndUIStaticClass.MacroCaricaLinguaForm(this, Name, DoNotStretch: false, ProjectLibrary.screenBasedMultiplier);
             ApplyLocalizedTexts();
             channelProperties.SetTexts();
             seriesDataGrid.ColumnHeadersHeight = (int)(seriesDataGrid.Font.Size * 2f) + 3;
-            // Hides the fifth row of mainLayoutPanel by giving it zero height.
-            mainLayoutPanel.RowStyles[4].Height = 0f;
+            // Hides the fifth row of ChannelListLayout by giving it zero height.
+            ChannelListLayout.RowStyles[4].Height = 0f;
             SeriesData = new SeriesDataClass();
             SegmentCount = 1;
             CursorsCount = 1;

@@ -114,7 +114,7 @@ namespace ZentaRio
             }
             // The grid height adds the visible rows, the group box offset, the two upper table
             // rows and 30 pixels of margin above and below.
-            DataGridViewHeightTemp += this.channelGroupBox.Location.Y;
+            DataGridViewHeightTemp += this.LayoutGroup.Location.Y;
             DataGridViewHeightTemp += 30;
             //Height of the upper grid rows
             DataGridViewHeightTemp += (int)this.layoutTablePanel.RowStyles[0].Height;
@@ -251,21 +251,21 @@ namespace ZentaRio
         private void ApplyLocalizedTexts()
         {
             // Item 0 of the selector must already exist; assigning it on an empty list throws.
-            FileSelectorComboBox.Items[0] = ElneTix.LanguageAndUIStaticClass.Tr("DefaultChannelList");
-            HelpButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("Properties");
+            LayOutComboBox.Items[0] = ElneTix.LanguageAndUIStaticClass.Tr("DefaultChannelList");
+            PropertiesButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("Properties");
             // Its image is a blank placeholder here: the button shows its name.
-            HelpButton.Text = HelpButton.ToolTipText;
+            PropertiesButton.Text = PropertiesButton.ToolTipText;
             deviceInfoButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("DeviceInfo");
-            channelGroupBox.Text = ElneTix.LanguageAndUIStaticClass.Tr("LayoutGroup");
-            OpenButton.Text = ElneTix.LanguageAndUIStaticClass.Tr("Hide_all");
-            SaveButton.Text = ElneTix.LanguageAndUIStaticClass.Tr("Show_all");
-            ExportButton.Text = ElneTix.LanguageAndUIStaticClass.Tr("Manage");
+            LayoutGroup.Text = ElneTix.LanguageAndUIStaticClass.Tr("LayoutGroup");
+            HideAll.Text = ElneTix.LanguageAndUIStaticClass.Tr("Hide_all");
+            ShowAll.Text = ElneTix.LanguageAndUIStaticClass.Tr("Show_all");
+            manage.Text = ElneTix.LanguageAndUIStaticClass.Tr("Manage");
             ChannelCompactButton.Text = ElneTix.LanguageAndUIStaticClass.Tr("Compact");
             DetailsCompactButton.Text = ElneTix.LanguageAndUIStaticClass.Tr("CompactDetails");
-            ToggleChannelsButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("ColumnConfiguration");
-            ToggleDetailsButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("ExportCTT");
+            ConfigureToolStripButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("ColumnConfiguration");
+            EsportaInModello.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("ExportCTT");
             importTemplateButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("ImportCTT");
-            detailsButton.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("RemoveLayout");
+            EliminaModello.ToolTipText = ElneTix.LanguageAndUIStaticClass.Tr("RemoveLayout");
 
             // column name and translation key; a null key leaves the header empty
             string[,] columnHeaders = new string[,]
