@@ -905,7 +905,7 @@ namespace ZentaRio
             }
         }
 
-        private void RemoveSelectedSeries()
+        private void RemoveSelectedLayout()
         {
             if (LayOutComboBox.SelectedItem == null) return;
             // Index 0 cannot be removed; it is also the layout that is selected when the active
@@ -916,7 +916,7 @@ namespace ZentaRio
             {
                 int SelectedIndex = LayOutComboBox.SelectedIndex;
 
-                ClearSeriesBinding(false, SelectedIndex);
+                MergeLayoutSnapshot(false, SelectedIndex);
 
                 // If the active layout is being removed, layout 0 is selected first so the active
                 // index is never left pointing at a removed entry.
@@ -946,7 +946,7 @@ namespace ZentaRio
         /// dynamic layout table instead, and does nothing when dynamic layouts are disabled. Index
         /// -1 or an empty slot does nothing.
         /// </summary>
-        private void ClearSeriesBinding(bool _Dynamic, int index)
+        private void MergeLayoutSnapshot(bool _Dynamic, int index)
         {
             if (index != -1)
             {

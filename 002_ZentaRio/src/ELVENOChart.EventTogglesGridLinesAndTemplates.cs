@@ -488,11 +488,11 @@ namespace ZentaRio
             }
         }
 
-        private void OnPlaceholderEventA(object sender, EventArgs e)
+        private void HideAll_Click(object sender, EventArgs e)
         {
         }
 
-        private void OnPlaceholderEventB(object sender, EventArgs e)
+        private void ShowAll_Click(object sender, EventArgs e)
         {
         }
 
@@ -538,7 +538,7 @@ namespace ZentaRio
         /// Flips the stored splitter orientation between 1 and 0, remembering the splitter position
         /// for the orientation being left, then reapplies the layout.
         /// </summary>
-        private void OnSplitterLoaded(object sender, EventArgs e)
+        private void SplitOrientationButton_Click(object sender, EventArgs e)
         {
             // The ExpandedChanged handler is removed before Expanded is restored below, so
             // restoring the saved state does not fire it; it is added back afterwards.

@@ -185,7 +185,7 @@ namespace ZentaRio
             this.HideAll.Size = new System.Drawing.Size(51, 28);
             this.HideAll.Text = "Hide all";
             this.HideAll.Visible = false;
-            this.HideAll.Click += new System.EventHandler(this.OnPlaceholderEventA);
+            this.HideAll.Click += new System.EventHandler(this.HideAll_Click);
             // 
             // ShowAll
             // 
@@ -196,7 +196,7 @@ namespace ZentaRio
             this.ShowAll.Size = new System.Drawing.Size(55, 28);
             this.ShowAll.Text = "Show all";
             this.ShowAll.Visible = false;
-            this.ShowAll.Click += new System.EventHandler(this.OnPlaceholderEventB);
+            this.ShowAll.Click += new System.EventHandler(this.ShowAll_Click);
             // 
             // manage
             // 
@@ -283,7 +283,7 @@ namespace ZentaRio
             this.Test.Size = new System.Drawing.Size(32, 28);
             this.Test.Text = "Test";
             this.Test.Visible = false;
-            this.Test.Click += new System.EventHandler(this.HandleUnusedEvent);
+            this.Test.Click += new System.EventHandler(this.Test_Click);
             // 
             // LayoutGroup
             // 
@@ -386,7 +386,7 @@ namespace ZentaRio
             this.layoutToolStrip.Size = new System.Drawing.Size(426, 31);
             this.layoutToolStrip.TabIndex = 1;
             this.layoutToolStrip.Text = "ToolStrip1";
-            this.layoutToolStrip.SizeChanged += new System.EventHandler(this.eventMarkerChartToolStrip_Resize);
+            this.layoutToolStrip.SizeChanged += new System.EventHandler(this.layoutToolStrip_SizeChanged);
             // 
             // EsportaInModello
             // 
@@ -420,7 +420,7 @@ namespace ZentaRio
             this.EliminaModello.ImageTransparentColor = System.Drawing.Color.Magenta;
             this.EliminaModello.Name = "EliminaModello";
             this.EliminaModello.Size = new System.Drawing.Size(28, 28);
-            this.EliminaModello.Click += new System.EventHandler(this.HandleLayoutRefresh);
+            this.EliminaModello.Click += new System.EventHandler(this.EliminaModello_Click);
             // 
             // toolStripSeparator2
             // 
@@ -434,7 +434,7 @@ namespace ZentaRio
             "-"});
             this.LayOutComboBox.Name = "LayOutComboBox";
             this.LayOutComboBox.Size = new System.Drawing.Size(180, 31);
-            this.LayOutComboBox.SelectedIndexChanged += new System.EventHandler(this.PartComboSelectionChanged);
+            this.LayOutComboBox.SelectedIndexChanged += new System.EventHandler(this.LayOutComboBox_SelectedIndexChanged);
             // 
             // GridAndCommonPropertiesPanel
             // 
@@ -973,7 +973,7 @@ namespace ZentaRio
             this.SplitOrientationButton.Size = new System.Drawing.Size(45, 36);
             this.SplitOrientationButton.TabIndex = 3;
             this.SplitOrientationButton.UseVisualStyleBackColor = true;
-            this.SplitOrientationButton.Click += new System.EventHandler(this.OnSplitterLoaded);
+            this.SplitOrientationButton.Click += new System.EventHandler(this.SplitOrientationButton_Click);
             // 
             // MainAndOverview
             // 
@@ -1075,7 +1075,7 @@ namespace ZentaRio
             this.Margin = new System.Windows.Forms.Padding(4);
             this.Name = "ELVENOChart";
             this.Size = new System.Drawing.Size(1320, 852);
-            this.Load += new System.EventHandler(this.HandleIgnoredGridEvent);
+            this.Load += new System.EventHandler(this.ELVENOChart_Load);
             this.Paint += new System.Windows.Forms.PaintEventHandler(this.OnFirstPaint);
             this.Resize += new System.EventHandler(this.OnLayoutChanged);
             this.ChannelListLayout.ResumeLayout(false);

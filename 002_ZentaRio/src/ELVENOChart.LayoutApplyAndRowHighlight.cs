@@ -35,11 +35,11 @@ namespace ZentaRio
                 }
                 CaptureLayout(lastSelectedIndex, tableName);
             }
-            // The binding of every file entry is cleared, the first entry being flagged as the
-            // main one.
+            // Every layout's snapshot is merged back into its file, the first one (layout 0) into
+            // the saved channel properties.
             for (int i = 0; i < LayOutComboBox.Items.Count; i++)
             {
-                ClearSeriesBinding(i == 0, i);
+                MergeLayoutSnapshot(i == 0, i);
             }
         }
 

@@ -32,9 +32,9 @@ namespace ZentaRio
             }
         }
 
-        private void HandleLayoutRefresh(object sender, EventArgs e)
+        private void EliminaModello_Click(object sender, EventArgs e)
         {
-            RemoveSelectedSeries();
+            RemoveSelectedLayout();
         }
 
         public bool ShowMarkerBands
@@ -71,12 +71,12 @@ namespace ZentaRio
             }
         }
 
-        private void HandleUnusedEvent(object sender, EventArgs e)
+        private void Test_Click(object sender, EventArgs e)
         {
 
         }
 
-        private void PartComboSelectionChanged(object sender, EventArgs e)
+        private void LayOutComboBox_SelectedIndexChanged(object sender, EventArgs e)
         {
             if (LayOutComboBox.SelectedItem == null)
             {
@@ -88,7 +88,7 @@ namespace ZentaRio
             EliminaModello.Enabled = LayOutComboBox.SelectedIndex > 0;
         }
 
-        private void eventMarkerChartToolStrip_Resize(object sender, EventArgs e)
+        private void layoutToolStrip_SizeChanged(object sender, EventArgs e)
         {
             // Width taken by the other toolbar items plus a 10 px margin. The combo gets whatever
             // is left of the strip width and drops to 0 when nothing is left.

@@ -138,7 +138,7 @@ namespace ZentaRio
             }
         }
 
-        private void HandleIgnoredGridEvent(object sender, EventArgs e)
+        private void ELVENOChart_Load(object sender, EventArgs e)
         {
         }
 
