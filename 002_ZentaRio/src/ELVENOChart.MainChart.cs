@@ -507,7 +507,7 @@ namespace ZentaRio
             }
         }
 
-        private void OnChartMouseMoveIdle(object sender, MouseEventArgs e)
+        private void OnSeriesTitleMouseDown(object sender, MouseEventArgs e)
         {
         }
 

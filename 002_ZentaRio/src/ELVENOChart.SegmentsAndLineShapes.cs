@@ -701,7 +701,7 @@ namespace ZentaRio
 		/// </summary>
 		/// <param name="sender"></param>
 		/// <param name="e"></param>
-		private void OnLineMouseSelectRowSecondary(object sender, MouseEventArgs e)
+		private void OnLineMouseDeselectRow(object sender, MouseEventArgs e)
 		{
 			var guid = GetGUIDFromObject(sender);
 			if (guid == "")

@@ -371,7 +371,7 @@ namespace ZentaRio
                     PolySeries.Title.Highlight = LightningChartLib.WinForms.Charting.Highlight.None;
                     PolySeries.Title.MouseOverOn += new System.Windows.Forms.MouseEventHandler(OnSeriesTitleMouseEnter);
                     PolySeries.Title.MouseOverOff += new System.Windows.Forms.MouseEventHandler(OnSeriesTitleMouseLeave);
-                    PolySeries.Title.MouseDown += new MouseEventHandler(OnChartMouseMoveIdle);
+                    PolySeries.Title.MouseDown += new MouseEventHandler(OnSeriesTitleMouseDown);
                     PolySeries.Title.MouseUp += new MouseEventHandler(OnChartMouseUpResetTitles);
                     mainChart.ViewXY.PointLineSeries.Add(PolySeries);
                     break;
@@ -386,7 +386,7 @@ namespace ZentaRio
                     AreaSeries.Title.Highlight = LightningChartLib.WinForms.Charting.Highlight.None;
                     AreaSeries.Title.MouseOverOn += new System.Windows.Forms.MouseEventHandler(OnSeriesTitleMouseEnter);
                     AreaSeries.Title.MouseOverOff += new System.Windows.Forms.MouseEventHandler(OnSeriesTitleMouseLeave);
-                    AreaSeries.Title.MouseDown += new MouseEventHandler(OnChartMouseMoveIdle);
+                    AreaSeries.Title.MouseDown += new MouseEventHandler(OnSeriesTitleMouseDown);
                     AreaSeries.Title.MouseUp += new MouseEventHandler(OnChartMouseUpResetTitles);
                     // The area is filled down to the curve's minimum value taken from SeriesData,
                     // not down to zero.

@@ -38,8 +38,8 @@ namespace ZentaRio
                         series.Visible = visible;
                         series.MouseOverOn -= OnLineMouseSelectRow;
                         series.MouseOverOn += OnLineMouseSelectRow;
-                        series.MouseOverOff -= OnLineMouseSelectRowSecondary;
-                        series.MouseOverOff += OnLineMouseSelectRowSecondary;
+                        series.MouseOverOff -= OnLineMouseDeselectRow;
+                        series.MouseOverOff += OnLineMouseDeselectRow;
                         break;
                     }
                 case (int)LineType.Band:
@@ -70,8 +70,8 @@ namespace ZentaRio
                             areaSeries.Visible = visible;
                             areaSeries.MouseOverOn -= OnLineMouseSelectRow;
                             areaSeries.MouseOverOn += OnLineMouseSelectRow;
-                            areaSeries.MouseOverOff -= OnLineMouseSelectRowSecondary;
-                            areaSeries.MouseOverOff += OnLineMouseSelectRowSecondary;
+                            areaSeries.MouseOverOff -= OnLineMouseDeselectRow;
+                            areaSeries.MouseOverOff += OnLineMouseDeselectRow;
                         }
                         break;
                     }
