@@ -28,18 +28,18 @@ namespace ZentaRio
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     int cpIndex = GetSeriesIndex(mainChart, GUIDs);
 
                     if (cpIndex >= 0)
                         result = mainChart.ViewXY.PointLineSeries[cpIndex].SolveYValueAtXValue(Xvalue);
                     break;
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     int aIndex = GetCachedAreaSeriesIndex(mainChart, GUIDs);
 
                     if (aIndex >= 0)
@@ -65,9 +65,9 @@ namespace ZentaRio
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     index = GetSeriesIndex(mainChart, GUIDs);
                     if (index >= 0)
                         mainChart.ViewXY.PointLineSeries[index].Clear();
@@ -75,10 +75,10 @@ namespace ZentaRio
                     if (index >= 0)
                         overviewChart.ViewXY.PointLineSeries[index].Clear();
                     break;
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     index = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (index >= 0)
                         mainChart.ViewXY.AreaSeries[index].Clear();
@@ -107,19 +107,19 @@ namespace ZentaRio
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     int cpIndex = GetSeriesIndex(mainChart, GUIDs);
                     if (cpIndex < 0) return;
                     // For point-line curves the point nearest to XValue in X is taken (of two times equally near,
                     // the earlier); of points at that time, the one nearer to MaxRange (the Y value solved at XValue).
                     mainChart.ViewXY.PointLineSeries[cpIndex].SolveNearestDataPointByValue(XValue, MaxRange, out NearestX, out YValue, out PointIndex);
                     break;
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     int aIndex = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (aIndex >= 0)
                     {
@@ -148,17 +148,17 @@ namespace ZentaRio
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     index = GetSeriesIndex(Chart, GUIDs);
                     if (index < 0) return;
                     Chart.ViewXY.PointLineSeries[index].InvalidateData();
                     break;
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     index = GetCachedAreaSeriesIndex(Chart, GUIDs);
                     if (index >= 0)
                         Chart.ViewXY.AreaSeries[index].InvalidateData();
@@ -171,17 +171,17 @@ namespace ZentaRio
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     index = GetSeriesIndex(Chart, GUIDs);
                     if (index < 0) return;
                     Chart.ViewXY.PointLineSeries[index].SetHighlight();
                     break;
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     index = GetCachedAreaSeriesIndex(Chart, GUIDs);
                     if (index >= 0)
                         Chart.ViewXY.AreaSeries[index].SetHighlight();
@@ -194,17 +194,17 @@ namespace ZentaRio
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     index = GetSeriesIndex(Chart, GUIDs);
                     if (index < 0) return;
                     Chart.ViewXY.PointLineSeries[index].RemoveHighlight();
                     break;
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     index = GetCachedAreaSeriesIndex(Chart, GUIDs);
                     if (index >= 0)
                         Chart.ViewXY.AreaSeries[index].RemoveHighlight();
@@ -223,9 +223,9 @@ namespace ZentaRio
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     index = GetSeriesIndex(mainChart, GUIDs);
                     if (index >= 0)
                         mainChart.ViewXY.PointLineSeries[index].AddPoints(XValues, YValues, false);
@@ -235,10 +235,10 @@ namespace ZentaRio
                     if (index < 0) return;
                     overviewChart.ViewXY.PointLineSeries[index].AddPoints(XValues, YValues, false);
                     break;
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     // AreaSeries takes AreaSeriesPoint values, so the pairs are built once and
                     // reused for both charts.
                     LightningChartLib.WinForms.Charting.AreaSeriesPoint[] AreaPoints = new LightningChartLib.WinForms.Charting.AreaSeriesPoint[XValues.Length];
@@ -267,9 +267,9 @@ namespace ZentaRio
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     index = GetSeriesIndex(mainChart, GUIDs);
                     if (index >= 0)
                     {
@@ -289,10 +289,10 @@ namespace ZentaRio
                         overviewChart.ViewXY.PointLineSeries[index].SetXValue(i, XValues2[i] + XOffset);
                     }
                     break;
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     index = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (index >= 0)
                     {
@@ -331,17 +331,17 @@ namespace ZentaRio
             switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     int cpIndex = GetSeriesIndex(mainChart, GUIDs);
                     if (cpIndex < 0) break;
                     Res = mainChart.ViewXY.PointLineSeries[cpIndex].SolveYValueAtXValue(XValues);
                     break;
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     int aIndex = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (aIndex >= 0)
                         Res = mainChart.ViewXY.AreaSeries[aIndex].SolveYValueAtXValue(XValues);
@@ -360,9 +360,9 @@ namespace ZentaRio
             switch (lineType)
             {
                 case ((int)LineType.Line):
-                case ((int)LineType.BRISATIXLine):
-                case ((int)LineType.MonthlyLayer):
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairs):
+                case ((int)LineType.LineStairsInverted):
+                case ((int)LineType.LineStairsMidpoint):
                     LightningChartLib.WinForms.Charting.SeriesXY.PointLineSeries PolySeries = new LightningChartLib.WinForms.Charting.SeriesXY.PointLineSeries(mainChart.ViewXY, mainChart.ViewXY.XAxes[0], YAxis);
                     PolySeries.LineStyle.AntiAliasing = LightningChartLib.WinForms.Charting.LineAntialias.None;
                     PolySeries.Visible = false;
@@ -375,10 +375,10 @@ namespace ZentaRio
                     PolySeries.Title.MouseUp += new MouseEventHandler(OnChartMouseUpResetTitles);
                     mainChart.ViewXY.PointLineSeries.Add(PolySeries);
                     break;
-                case ((int)LineType.BRISATIXArea):
-                case ((int)LineType.FilledLine):
-                case ((int)LineType.BRISATIXMonthlyLayer):
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.AreaStairs):
+                case ((int)LineType.Area):
+                case ((int)LineType.AreaStairsInverted):
+                case ((int)LineType.AreaStairsMidpoint):
                     LightningChartLib.WinForms.Charting.SeriesXY.AreaSeries AreaSeries = new LightningChartLib.WinForms.Charting.SeriesXY.AreaSeries(mainChart.ViewXY, mainChart.ViewXY.XAxes[0], YAxis);
                     AreaSeries.Visible = false;
                     AreaSeries.Tag = GUIDs;
@@ -480,7 +480,7 @@ namespace ZentaRio
                         SeriesData.SetXValuesCount(GUIDs, mainChart.ViewXY.PointLineSeries[cpIndex].Points.Length);
                     }
                     break;
-                case ((int)LineType.BRISATIXLine):
+                case ((int)LineType.LineStairs):
                     int cpIndex2 = GetSeriesIndex(mainChart, GUIDs);
                     if (cpIndex2 >= 0)
                     {
@@ -488,7 +488,7 @@ namespace ZentaRio
                         SeriesData.SetXValuesCount(GUIDs, mainChart.ViewXY.PointLineSeries[cpIndex2].Points.Length);
                     }
                     break;
-                case ((int)LineType.MonthlyLayer):
+                case ((int)LineType.LineStairsInverted):
                     int cpIndex3 = GetSeriesIndex(mainChart, GUIDs);
                     if (cpIndex3 >= 0)
                     {
@@ -496,7 +496,7 @@ namespace ZentaRio
                         SeriesData.SetXValuesCount(GUIDs, mainChart.ViewXY.PointLineSeries[cpIndex3].Points.Length);
                     }
                     break;
-                case ((int)LineType.BarChart):
+                case ((int)LineType.LineStairsMidpoint):
                     int cpIndex4 = GetSeriesIndex(mainChart, GUIDs);
                     if (cpIndex4 >= 0)
                     {
@@ -504,7 +504,7 @@ namespace ZentaRio
                         SeriesData.SetXValuesCount(GUIDs, mainChart.ViewXY.PointLineSeries[cpIndex4].Points.Length);
                     }
                     break;
-                case ((int)LineType.FilledLine):
+                case ((int)LineType.Area):
                     int aIndex = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (aIndex >= 0)
                     {
@@ -523,7 +523,7 @@ namespace ZentaRio
                         mainChart.ViewXY.AreaSeries[aIndex].Points = aPoints2;
                     }
                     break;
-                case ((int)LineType.BRISATIXArea):
+                case ((int)LineType.AreaStairs):
                     int aIndex2 = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (aIndex2 >= 0)
                     {
@@ -541,7 +541,7 @@ namespace ZentaRio
                         mainChart.ViewXY.AreaSeries[aIndex2].Points = aPoints2;
                     }
                     break;
-                case ((int)LineType.BRISATIXMonthlyLayer):
+                case ((int)LineType.AreaStairsInverted):
                     int aIndex3 = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (aIndex3 >= 0)
                     {
@@ -557,7 +557,7 @@ namespace ZentaRio
                         mainChart.ViewXY.AreaSeries[aIndex3].Points = aPoints2;
                     }
                     break;
-                case ((int)LineType.BRISATIXBarChart):
+                case ((int)LineType.AreaStairsMidpoint):
                     int aIndex4 = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (aIndex4 >= 0)
                     {

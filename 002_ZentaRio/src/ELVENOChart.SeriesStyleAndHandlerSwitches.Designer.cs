@@ -11,9 +11,9 @@ namespace ZentaRio
             switch (lineType)
             {
                 case (int)LineType.Line:
-                case (int)LineType.LineSpline:
-                case (int)LineType.ConstantLine:
-                case (int)LineType.ConstantSpline:
+                case (int)LineType.LineStairs:
+                case (int)LineType.LineStairsInverted:
+                case (int)LineType.LineStairsMidpoint:
                     {
                         int seriesIndex = GetSeriesIndex(mainChart, seriesGuid);
                         if (seriesIndex < 0) { break; }
@@ -42,10 +42,10 @@ namespace ZentaRio
                         series.MouseOverOff += OnLineMouseDeselectRow;
                         break;
                     }
-                case (int)LineType.Band:
-                case (int)LineType.BandSpline:
-                case (int)LineType.Stick:
-                case (int)LineType.Column:
+                case (int)LineType.Area:
+                case (int)LineType.AreaStairs:
+                case (int)LineType.AreaStairsInverted:
+                case (int)LineType.AreaStairsMidpoint:
                     {
                         int areaIndex = GetCachedAreaSeriesIndex(mainChart, seriesGuid);
                         if (areaIndex >= 0)
@@ -85,9 +85,9 @@ namespace ZentaRio
             switch (lineType)
             {
                 case (int)LineType.Line:
-                case (int)LineType.LineSpline:
-                case (int)LineType.ConstantLine:
-                case (int)LineType.ConstantSpline:
+                case (int)LineType.LineStairs:
+                case (int)LineType.LineStairsInverted:
+                case (int)LineType.LineStairsMidpoint:
                     {
                         RemoveSeriesFromChart(overviewChart, GUIDs);
                         int index = GetSeriesIndex(mainChart, GUIDs);
@@ -144,10 +144,10 @@ namespace ZentaRio
                         }
                         break;
                     }
-                case (int)LineType.Band:
-                case (int)LineType.BandSpline:
-                case (int)LineType.Stick:
-                case (int)LineType.Column:
+                case (int)LineType.Area:
+                case (int)LineType.AreaStairs:
+                case (int)LineType.AreaStairsInverted:
+                case (int)LineType.AreaStairsMidpoint:
                     {
                         RemoveSeriesFromChart(overviewChart, GUIDs);
 

@@ -2,17 +2,18 @@ namespace ZentaRio
 {
     /// <summary>
     /// A channel's line type as kept in the channel table ("LineType") and chosen in the channel properties, in the
-    /// order of that list (LINETYPES): lines 0-3, areas 4-7. The code names each value in two generations.
+    /// order of that list (LINETYPES): lines 0-3, areas 4-7, each drawn straight, in steps, in steps held back to the
+    /// previous sample, or in steps at the midpoint.
     /// </summary>
     public enum LineType
     {
         Line = 0,
-        LineSpline = 1, BRISATIXLine = 1,
-        ConstantLine = 2, MonthlyLayer = 2,
-        ConstantSpline = 3, BarChart = 3,
-        Band = 4, FilledLine = 4,
-        BandSpline = 5, BRISATIXArea = 5,
-        Stick = 6, BRISATIXMonthlyLayer = 6,
-        Column = 7, BRISATIXBarChart = 7,
+        LineStairs = 1,
+        LineStairsInverted = 2,
+        LineStairsMidpoint = 3,
+        Area = 4,
+        AreaStairs = 5,
+        AreaStairsInverted = 6,
+        AreaStairsMidpoint = 7,
     }
 }
