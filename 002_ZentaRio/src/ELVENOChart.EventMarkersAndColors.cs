@@ -51,10 +51,10 @@ namespace ZentaRio
 
             overviewChart.ViewXY.ChartEventMarkers.Add(EventMarker1);
 
-            // FirstMarkerState and SecondMarkerIndex (0 and 1) match the order in which the
+            // FirstMarkerIndex and SecondMarkerIndex (0 and 1) match the order in which the
             // markers are added to ChartEventMarkers. Changing the add order without changing
             // these would point the handlers at the wrong marker.
-            FirstMarkerState = 0;
+            FirstMarkerIndex = 0;
 
             ToggleSelectedMarkerPositionChanged(true);
 

@@ -145,15 +145,15 @@ namespace ZentaRio
         }
 
         /// <summary>
-        /// FirstMarkerState is used as an index into ChartEventMarkers, so it must be a valid
+        /// FirstMarkerIndex is used as an index into ChartEventMarkers, so it must be a valid
         /// marker index whenever this runs, including on detach.
         /// </summary>
         private void ToggleSelectedMarkerPositionChanged(bool attach)
         {
             if (!attach)
-                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerState].PositionChanged -= new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
+                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerIndex].PositionChanged -= new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
             else if (!SelectedMarkerPositionAttached)
-                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerState].PositionChanged += new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
+                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerIndex].PositionChanged += new ChartEventMarker.PositionChangedEventHandler(OnEventMarkerPositionChanged);
             SelectedMarkerPositionAttached = attach;
         }
 
@@ -177,9 +177,9 @@ namespace ZentaRio
         private void ToggleSelectedMarkerMouseClick(bool attach)
         {
             if (!attach)
-                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerState].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
+                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerIndex].MouseClick -= new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
             else if (!SelectedMarkerClickAttached)
-                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerState].MouseClick += new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
+                overviewChart.ViewXY.ChartEventMarkers[FirstMarkerIndex].MouseClick += new System.Windows.Forms.MouseEventHandler(OnZoomRangeMouseUp);
             SelectedMarkerClickAttached = attach;
         }
 

@@ -143,7 +143,7 @@ namespace ZentaRio
 
         private double lastCursorX;
 
-        private int FirstMarkerState;
+        private int FirstMarkerIndex;
 
         private int SecondMarkerIndex;
 
