@@ -51,7 +51,7 @@ namespace ZentaRio {
 
         private void SetLineWidth(string guid, int width)
         {
-            int num = Convert.ToInt32(SeriesData.GetLineType(guid));
+            int num = SeriesData.GetLineType(guid);
 			switch (num)
 			{
 			case 0:
@@ -102,7 +102,7 @@ namespace ZentaRio {
 
 		private void SetLineColor(string guid, Color color)
 		{
-            int num = Convert.ToInt32(SeriesData.GetLineType(guid));
+            int num = SeriesData.GetLineType(guid);
 			switch (num)
 			{
 			case 0:
@@ -183,7 +183,7 @@ namespace ZentaRio {
 		public double GetXValueFromGUID(LightningChart lochart, string GUIDs, int index)
         {
 			double result = 0.0;
-            int num = Convert.ToInt32(SeriesData.GetLineType(GUIDs));
+            int num = SeriesData.GetLineType(GUIDs);
 			switch (num)
 			{
 			case 0:
@@ -217,7 +217,7 @@ namespace ZentaRio {
 		public double[] GetChartXValuesFromGUID(LightningChart lochart, string GUIDs)
 		{
 			double[] array = new double[0];
-            int num = Convert.ToInt32(SeriesData.GetLineType(GUIDs));
+            int num = SeriesData.GetLineType(GUIDs);
 			switch (num)
 			{
 			case 0:
@@ -255,7 +255,7 @@ namespace ZentaRio {
 			double result = 0.0;
 			if (index >= 0)
 			{
-				int num = Convert.ToInt32(SeriesData.GetLineType(GUIDs));
+				int num = SeriesData.GetLineType(GUIDs);
 				switch (num)
 				{
 				case 0:
@@ -297,7 +297,7 @@ namespace ZentaRio {
         public double[] GetYValuesFromGUID(LightningChart lochart, string GUIDs, int indmin, int indmax)
         {
             double[] array = new double[0];
-            int num = Convert.ToInt32(SeriesData.GetLineType(GUIDs));
+            int num = SeriesData.GetLineType(GUIDs);
             switch (num)
             {
                 case 0:
@@ -367,7 +367,7 @@ namespace ZentaRio {
 
 		private int GetAssignYAxisIndex(LightningChart chart, string guid)
 		{
-			int num = Convert.ToInt32(SeriesData.GetLineType(guid));
+			int num = SeriesData.GetLineType(guid);
 			switch (num)
 			{
 			case 0:
@@ -406,7 +406,7 @@ namespace ZentaRio {
 		private bool RemoveSeriesFromChart(LightningChart chart, string guid)
 		{
 			bool result = false;
-			int num = Convert.ToInt32(SeriesData.GetLineType(guid));
+			int num = SeriesData.GetLineType(guid);
 			switch (num)
 			{
 			case 0:
@@ -442,7 +442,7 @@ namespace ZentaRio {
 
 		private Color GetSeriesColor(LightningChart chart, string guid)
 		{
-			int num = Convert.ToInt32(SeriesData.GetLineType(guid));
+			int num = SeriesData.GetLineType(guid);
 			switch (num)
 			{
 			case 0:
@@ -475,7 +475,7 @@ namespace ZentaRio {
 
 		private bool GetSeriesVisible(LightningChart chart, string guid)
 		{
-			int num = Convert.ToInt32(SeriesData.GetLineType(guid));
+			int num = SeriesData.GetLineType(guid);
 			switch (num)
 			{
 			case 0:
@@ -508,7 +508,7 @@ namespace ZentaRio {
 
 		private void SetSeriesVisible(LightningChart chart, string guid, bool visible)
 		{
-			int num = Convert.ToInt32(SeriesData.GetLineType(guid));
+			int num = SeriesData.GetLineType(guid);
 			switch (num)
 			{
 			case 0:
@@ -543,7 +543,7 @@ namespace ZentaRio {
 
 		private SeriesTitle GetSeriesTitle(string guid)
 		{
-			int num = Convert.ToInt32(SeriesData.GetLineType(guid));
+			int num = SeriesData.GetLineType(guid);
 			switch (num)
 			{
 			case 0:

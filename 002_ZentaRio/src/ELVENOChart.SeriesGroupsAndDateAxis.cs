@@ -311,7 +311,7 @@ namespace ZentaRio
             }
             try
             {
-                int compositeframework_lineType = System.Convert.ToInt32(SeriesData.GetLineType(GUID));
+                int compositeframework_lineType = SeriesData.GetLineType(GUID);
                 CreateSeries(GUID, v_axisChartY, compositeframework_lineType);
             }
             catch

@@ -25,7 +25,7 @@ namespace ZentaRio
             result.YMin = 0;
             // Point-line types are looked up among PointLineSeries and area types among
             // AreaSeries; the same GUID routed to the wrong list would not be found.
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                 case ((int)LineType.LineStairs):
@@ -62,7 +62,7 @@ namespace ZentaRio
         private void ClearSeriesData(string GUIDs)
         {
             int index;
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                 case ((int)LineType.LineStairs):
@@ -104,7 +104,7 @@ namespace ZentaRio
             NearestX = 0;
             YValue = 0;
             PointIndex = 0;
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                 case ((int)LineType.LineStairs):
@@ -145,7 +145,7 @@ namespace ZentaRio
         private void InvalidateSeries(LightningChartLib.WinForms.Charting.LightningChart Chart, string GUIDs)
         {
             int index;
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                 case ((int)LineType.LineStairs):
@@ -168,7 +168,7 @@ namespace ZentaRio
         private void HighlightSeries(LightningChartLib.WinForms.Charting.LightningChart Chart, string GUIDs)
         {
             int index;
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                 case ((int)LineType.LineStairs):
@@ -191,7 +191,7 @@ namespace ZentaRio
         private void UnhighlightSeries(LightningChartLib.WinForms.Charting.LightningChart Chart, string GUIDs)
         {
             int index;
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                 case ((int)LineType.LineStairs):
@@ -220,7 +220,7 @@ namespace ZentaRio
         private void AppendPoints(string GUIDs, double[] XValues, double[] YValues)
         {
             int index;
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                 case ((int)LineType.LineStairs):
@@ -264,7 +264,7 @@ namespace ZentaRio
         private void OffsetXValues(string GUIDs, double XOffset)
         {
             int index;
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                 case ((int)LineType.LineStairs):
@@ -328,7 +328,7 @@ namespace ZentaRio
             // When the curve is not found a default result is returned, so callers must check
             // SolveStatus before using its values.
             LightningChartLib.WinForms.Charting.LineSeriesValueSolveResult Res = new LightningChartLib.WinForms.Charting.LineSeriesValueSolveResult();
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                 case ((int)LineType.LineStairs):
@@ -468,7 +468,7 @@ namespace ZentaRio
             // Each line type turns the same input points into a different shape: plain line, step,
             // step-after or midpoint step. The stored X count follows the converted length, which
             // can differ from the input length.
-            switch (Convert.ToInt32(SeriesData.GetLineType(GUIDs)))
+            switch (SeriesData.GetLineType(GUIDs))
             {
                 case ((int)LineType.Line):
                     int cpIndex = GetSeriesIndex(mainChart, GUIDs);

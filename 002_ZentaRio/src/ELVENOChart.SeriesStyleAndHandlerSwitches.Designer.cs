@@ -7,7 +7,7 @@ namespace ZentaRio
     {
         private void ApplySeriesStyle(string seriesGuid, string title, System.Drawing.Color color, int width, bool visible)
         {
-            var lineType = System.Convert.ToInt32(SeriesData.GetLineType(seriesGuid));
+            var lineType = SeriesData.GetLineType(seriesGuid);
             switch (lineType)
             {
                 case (int)LineType.Line:
@@ -81,7 +81,7 @@ namespace ZentaRio
         public void ClonedSeriesToZoomChartOnCurrentZoomXAxis(string GUIDs, LightningChartLib.WinForms.Charting.Axes.AxisY axisY2, bool Visible)
         {
             var axisX = overviewChart.ViewXY.XAxes[0];
-            var lineType = System.Convert.ToInt32(SeriesData.GetLineType(GUIDs));
+            var lineType = SeriesData.GetLineType(GUIDs);
             switch (lineType)
             {
                 case (int)LineType.Line:
