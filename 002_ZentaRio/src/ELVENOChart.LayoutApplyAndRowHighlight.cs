@@ -763,7 +763,7 @@ namespace ZentaRio
         private int GetSeriesIndex(LightningChart chart, string guid)
         {
             // A negative temporary index falls back to searching the chart for the series.
-            int index = Convert.ToInt32(SeriesData.GetTemporarySeriesIndex(guid));
+            int index = SeriesData.GetTemporarySeriesIndex(guid);
             if (index < 0)
             {
                 index = FindPointLineSeriesIndex(chart, guid);

@@ -336,9 +336,9 @@ namespace ZentaRio
 			// Auto assign Yax the right segment
 			foreach (var chiave in SeriesData.GetACopyOfPrivateDictionary().Keys)
 			{
-				var segmentInt = ClampSegment(chiave, Convert.ToInt32(SeriesData.GetSegment(chiave)));
+				var segmentInt = ClampSegment(chiave, SeriesData.GetSegment(chiave));
 
-				var seriesVisible = Convert.ToBoolean(SeriesData.GetSeriesVisible(chiave));
+				var seriesVisible = SeriesData.GetSeriesVisible(chiave);
 				var index = GetAssignYAxisIndex(mainChart, chiave);
 				// Hidden series, or a segment beyond the current count, fall back to segment 0.
 				mainChart.ViewXY.YAxes[index].SegmentIndex = seriesVisible && (segmentInt < SegmentCount) ? segmentInt : 0;
@@ -429,8 +429,8 @@ namespace ZentaRio
 			for (var rowIndex = 0; rowIndex < num; rowIndex++)
 			{
 				var GUIDx = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["GUIDC"].Value);
-				var seriesVisible = Convert.ToBoolean(SeriesData.GetSeriesVisible(GUIDx));
-				var segmentInt = ClampSegment(GUIDx, Convert.ToInt32(SeriesData.GetSegment(GUIDx)));
+				var seriesVisible = SeriesData.GetSeriesVisible(GUIDx);
+				var segmentInt = ClampSegment(GUIDx, SeriesData.GetSegment(GUIDx));
 				var ii = GetAssignYAxisIndex(mainChart, GUIDx);
 				if (ii >= 0)
 				{
@@ -459,8 +459,8 @@ namespace ZentaRio
 			for (var i = 0; i < seriesDataGrid.Rows.Count; ++i)
 			{
 				var guid = Convert.ToString(seriesDataGrid.Rows[i].Cells["GUIDC"].Value);
-				var visible = Convert.ToBoolean(SeriesData.GetSeriesVisible(guid));
-				var segmentInt = ClampSegment(guid, Convert.ToInt32(SeriesData.GetSegment(guid)));
+				var visible = SeriesData.GetSeriesVisible(guid);
+				var segmentInt = ClampSegment(guid, SeriesData.GetSegment(guid));
 				if (visible)
 				{
 					if (segmentInt + 1 > SegmentCountNew)
@@ -511,7 +511,7 @@ namespace ZentaRio
 			for (var rowIndex = 0; rowIndex < num; rowIndex++)
 			{
 				var guid = Convert.ToString(seriesDataGrid.Rows[rowIndex].Cells["GUIDC"].Value);
-				var thickness = Convert.ToInt32(SeriesData.GetThickness(guid));
+				var thickness = SeriesData.GetThickness(guid);
 				if (guid != "")
 				{
 					SetLineWidth(guid, thickness);

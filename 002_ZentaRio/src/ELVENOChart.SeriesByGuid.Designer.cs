@@ -26,7 +26,7 @@ namespace ZentaRio {
 
 		private int GetCachedAreaSeriesIndex(LightningChart chart, string guid)
 		{
-			int num = Convert.ToInt32(SeriesData.GetTemporarySeriesIndex(guid));
+			int num = SeriesData.GetTemporarySeriesIndex(guid);
 			if (num < 0)
 			{
 				num = FindAreaSeriesIndex(chart, guid);
