@@ -83,7 +83,7 @@ namespace ElneTix
             bool appisappw = isapplicationwrapper;
             isapplicationwrapper = true;
             string title = AppTitle;    // riferimento alla lingua globale agli oggetti del programma
-            MsgBoxResult result = FormAndControlModule.Gestione_MsgBox(owner, title, (DataSet)ApplicationMenu, (DataSet)CommonMenu, LinguaSel, tipo, ID, Arg);
+            MsgBoxResult result = FormAndControlModule.Gestione_MsgBox(owner, title, ApplicationMenu, CommonMenu, LinguaSel, tipo, ID, Arg);
             isapplicationwrapper = appisappw;
             return result;
         }
@@ -97,7 +97,7 @@ namespace ElneTix
             isapplicationwrapper = true;
             string title = AppTitle;    // riferimento alla lingua globale agli oggetti del programma
             int skipbuttonclicked = 0;
-            string result = Dialogs.Gestione_InputBox(owner, title, (DataSet)ApplicationMenu, (DataSet)CommonMenu, LinguaSel,
+            string result = Dialogs.Gestione_InputBox(owner, title, ApplicationMenu, CommonMenu, LinguaSel,
                                     ID, Arg3, defo, goodkey, ref cancelinout, Parolamode, false, ref skipbuttonclicked).Trim();
             isapplicationwrapper = appisappw;
             return result;

@@ -397,7 +397,7 @@ namespace ElneTix
                         startTimeInNanoSeconds = br.ReadUInt64();
                         // The stored value is multiplied by 60 before it is kept as minutes; e.g.
                         // 2 becomes 120.
-                        utcTimeOffsetInMinutes = (int)(br.ReadInt16() * 60); // in minutes
+                        utcTimeOffsetInMinutes = br.ReadInt16() * 60; // in minutes
                         timeQuality = br.ReadUInt16();
 
                         timerIdentification = Encoding.GetEncoding(codePageNumber).GetString(br.ReadBytes(32)).Clean0();

@@ -269,7 +269,7 @@ namespace ElneTix
                             string s = ((V4.HDBLOCKV4)m.Header).Comment;
 
                             string ts = "";
-                            programBlockTextContent = (string)ts;
+                            programBlockTextContent = ts;
                             //Decode TX field if present
                             if (s != "" && s.StartsWith("<"))
                             {
@@ -293,19 +293,19 @@ namespace ElneTix
                                                     {
                                                         if (att.Value == "subject")
                                                         {
-                                                            partInfo.measurementObj = (string)n2.InnerText;
+                                                            partInfo.measurementObj = n2.InnerText;
                                                         }
                                                         if (att.Value == "author")
                                                         {
-                                                            partInfo.author = (string)n2.InnerText;
+                                                            partInfo.author = n2.InnerText;
                                                         }
                                                         if (att.Value == "project")
                                                         {
-                                                            partInfo.project = (string)n2.InnerText;
+                                                            partInfo.project = n2.InnerText;
                                                         }
                                                         if (att.Value == "department")
                                                         {
-                                                            partInfo.organization = (string)n2.InnerText;
+                                                            partInfo.organization = n2.InnerText;
                                                         }
                                                     }
                                                 }
@@ -377,7 +377,7 @@ namespace ElneTix
                         {
                             foreach (IntPtr ptr in d)
                                 Marshal.FreeHGlobal(ptr);
-                            errorCode = (MDFReaderEXEWrapperCClass.JNMDFReadError)JNMDFReadError.dataReading;
+                            errorCode = JNMDFReadError.dataReading;
                             return false;
                         }
 
@@ -495,7 +495,7 @@ namespace ElneTix
                                     {
                                         row["DeviceName"] = RemoveControlCharacters(ce.DIM.ECUId);
                                         string IDSymbolBase64 = Convert.ToBase64String(System.Text.Encoding.GetEncoding(codePageNumber).GetBytes(RemoveControlCharacters(ce.DIM.Description).ToCharArray()));
-                                        row["IDSymbolBase64"] = (string)IDSymbolBase64;
+                                        row["IDSymbolBase64"] = IDSymbolBase64;
                                     };
                                 }
                                 else
@@ -516,12 +516,12 @@ namespace ElneTix
                                                     {
                                                         if (n2.Name == "display")
                                                         {
-                                                            row["DisplayName"] = (string)n2.InnerText;
+                                                            row["DisplayName"] = n2.InnerText;
                                                         }
                                                         else if (n2.Name == "description")
                                                         {
                                                             string id = Convert.ToBase64String(System.Text.Encoding.GetEncoding(codePageNumber).GetBytes(GetTextFromXmlComment(n2.InnerText).ToCharArray()));
-                                                            row["IDSymbolBase64"] = (string)id;
+                                                            row["IDSymbolBase64"] = id;
                                                         }
                                                     }
                                                 }
@@ -535,8 +535,8 @@ namespace ElneTix
                                     // For MDF 4 these two fields are always blank. They overwrite
                                     // any IDSymbolBase64 that was decoded from the XML comment
                                     // above.
-                                    row["DeviceName"] = (string)"";
-                                    row["IDSymbolBase64"] = (string)"";
+                                    row["DeviceName"] = "";
+                                    row["IDSymbolBase64"] = "";
                                 }
                                 row["Unit"] = cn.Unit;
                                 row["Formula"] = "";
@@ -773,7 +773,7 @@ namespace ElneTix
                     {
                         if (n1.Name == "TX")
                         {
-                            outStr = (string)n1.InnerText;
+                            outStr = n1.InnerText;
                         }
                     }
                 }

@@ -1127,7 +1127,7 @@ namespace ElneTix
                 double v3 = 0;
                 WriteDouble(v3, ref rClass, ref nPos);
 
-                v1 = (double)bands[j].EndValue;
+                v1 = bands[j].EndValue;
                 WriteDouble(v1, ref rClass, ref nPos);
                 v2 = 0;
                 WriteDouble(v2, ref rClass, ref nPos);

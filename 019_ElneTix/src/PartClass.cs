@@ -402,7 +402,7 @@ namespace ElneTix
             {
                 bool enab = tdmbr.ReadBoolean();
                 int etlcNumvalues = tdmbr.ReadInt32();
-                CoordinatePuntiCanale[etlch] = new MemoryBasedChannel((int)etlcNumvalues);
+                CoordinatePuntiCanale[etlch] = new MemoryBasedChannel(etlcNumvalues);
                 double[] values = new double[0];
                 if (!(CoordinatePuntiCanale[etlch].ResizeArray(ref values)))
                 {
@@ -412,12 +412,12 @@ namespace ElneTix
                 }
                 CoordinatePuntiCanale[etlch].SetEnabled(enab);
 
-                CanaleTempi[etlch] = new MemoryBasedChannel((int)etlcNumvalues);
+                CanaleTempi[etlch] = new MemoryBasedChannel(etlcNumvalues);
                 bool savetimes = tdmbr.ReadBoolean();
                 if (savetimes)
                 {
                     Lunghmatrice = tdmbr.ReadInt32();
-                    TempCoordinate = new MemoryBasedChannel((int)etlcNumvalues);
+                    TempCoordinate = new MemoryBasedChannel(etlcNumvalues);
                     double[] valuesTc = new double[0];
                     if (!(TempCoordinate.ResizeArray(ref valuesTc)))
                     {
@@ -425,7 +425,7 @@ namespace ElneTix
                         LanguageAndUIStaticClass.Filtered_Gestione_MsgBox(ownerform, MsgBoxStyle.OkOnly, 63, etlMsg865);
                         return false;
                     }
-                    for (int etlcelem = 0; etlcelem <= (int)etlcNumvalues - 1; etlcelem++)
+                    for (int etlcelem = 0; etlcelem <= etlcNumvalues - 1; etlcelem++)
                     {
                         double dbl = tdmbr.ReadDouble();
                         valuesTc[etlcelem] = dbl;
@@ -488,7 +488,7 @@ namespace ElneTix
                 if (etlcIsFloat)
                 {
                     double dbl = default(double);
-                    for (int etlcelem = 0; etlcelem <= (int)etlcNumvalues - 1; etlcelem++)
+                    for (int etlcelem = 0; etlcelem <= etlcNumvalues - 1; etlcelem++)
                     {
                         switch (etlcSize1)
                         {
@@ -523,7 +523,7 @@ namespace ElneTix
                 else
                 {
                     ulong ulng = default(int);
-                    for (int etlcelem = 0; etlcelem <= (int)etlcNumvalues - 1; etlcelem++)
+                    for (int etlcelem = 0; etlcelem <= etlcNumvalues - 1; etlcelem++)
                     {
                         switch (etlcSize1)
                         {
@@ -2296,7 +2296,7 @@ namespace ElneTix
                     int tempi = 0;
                     Int32 etlk = 0;
                     {
-                        var endValue = (int)(CoordinatePuntiCanale[i].GetArrayLength() - 1);
+                        var endValue = CoordinatePuntiCanale[i].GetArrayLength() - 1;
                         int stepValue = 1;
                         if (etlk <= endValue)
                         {

@@ -347,7 +347,7 @@ namespace ElneTix
 
             if (sampleSizeOfAllChannels > 0)
             {
-                UInt64 rawDataNumberOfChunk = (UInt64)nextsegmentoffset / sampleSizeOfAllChannels;
+                UInt64 rawDataNumberOfChunk = nextsegmentoffset / sampleSizeOfAllChannels;
 
                 double[] followingmintimeChannels = new double[] { };
                 Array.Resize<double>(ref followingmintimeChannels, tdmssegment.GetChannelCount());
