@@ -383,7 +383,7 @@ namespace ZentaRio
                     // The cursors go to the sample at the middle index of the first channel that
                     // has X values, not the midpoint of the X range; with 101 samples the index is
                     // 50. With no such channel they go to 0.
-                    int ixmiddle = (int)xvals.Length / 2;
+                    int ixmiddle = xvals.Length / 2;
                     xmiddle = xvals[ixmiddle];
                 }
 

@@ -554,11 +554,11 @@ settingValue, out i);
             {
                 // The vertical distance is saved only while the splitter is expanded, since a
                 // collapsed splitter's position is not a useful distance to restore.
-                if (((DevComponents.DotNetBar.ExpandableSplitter)ChannelSplitter).Expanded)
+                if (ChannelSplitter.Expanded)
                 {
                     ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.
                         SetGeneralSetting("SplitContainerPropChart_VSplitterDistance",
-                                          new AppLevelECTSetting(((DevComponents.DotNetBar.ExpandableSplitter)ChannelSplitter).SplitPosition.
+                                          new AppLevelECTSetting(ChannelSplitter.SplitPosition.
                                                                      ToString()));
                 }
                 string newOrientation = "0";
@@ -569,7 +569,7 @@ settingValue, out i);
             {
                 ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.
                     SetGeneralSetting("SplitContainerPropChart_HSplitterDistance",
-                                      new AppLevelECTSetting(((DevComponents.DotNetBar.ExpandableSplitter)ChannelSplitter).SplitPosition.
+                                      new AppLevelECTSetting(ChannelSplitter.SplitPosition.
                                                                  ToString()));
                 string newOrientation = "1";
                 ElneTix.SettingsStaticClass.ApplicationLevelSettingsObj.

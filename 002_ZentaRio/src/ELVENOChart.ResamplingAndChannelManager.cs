@@ -184,7 +184,7 @@ namespace ZentaRio
             {
                 for (int bandIndex = 0; bandIndex < firstBands.Count; bandIndex++)
                 {
-                    ElneTix.BandClass band = (ElneTix.BandClass)(firstBands[bandIndex]);
+                    ElneTix.BandClass band = firstBands[bandIndex];
                     // Band edges are rounded to the nearest grid point and clamped to the last
                     // grid time so that no band extends past the resampled data.
                     band.StartValue = startTime + (System.Math.Round((band.StartValue - startTime) / step) * step);
@@ -204,7 +204,7 @@ namespace ZentaRio
             {
                 for (int bandIndex = 0; bandIndex < secondBands.Count; bandIndex++)
                 {
-                    ElneTix.BandClass band = (ElneTix.BandClass)(secondBands[bandIndex]);
+                    ElneTix.BandClass band = secondBands[bandIndex];
                     band.StartValue = startTime + (System.Math.Round((band.StartValue - startTime) / step) * step);
                     if (band.StartValue > startTime + lastOffset)
                     {
@@ -261,8 +261,8 @@ namespace ZentaRio
                                 {
                                     gapEndTime = (System.Double)newTimes.GetValue(targetIndex);
                                     gapStartTime = (System.Double)newTimes.GetValue(gapStart - 1);
-                                    System.Double gapEndValue = (System.Double)newValues[channelIndex, targetIndex];
-                                    gapStartValue = (System.Double)newValues[channelIndex, gapStart - 1];
+                                    System.Double gapEndValue = newValues[channelIndex, targetIndex];
+                                    gapStartValue = newValues[channelIndex, gapStart - 1];
                                     slope = (gapEndValue - gapStartValue) / (gapEndTime - gapStartTime);
                                     intercept = gapStartValue - (gapStartTime * slope);
                                     newValues[channelIndex, gapIndex] = (slope * ((System.Double)(newTimes.GetValue(gapIndex)))) + intercept;
@@ -302,8 +302,8 @@ namespace ZentaRio
                                 {
                                     gapEndTime = (System.Double)times.GetValue(timeChannel.GetArrayLength() - 1);
                                     gapStartTime = (System.Double)newTimes.GetValue(gapStart - 1);
-                                    System.Double gapEndValue = (System.Double)values[channelIndex, timeChannel.GetArrayLength() - 1];
-                                    gapStartValue = (System.Double)newValues[channelIndex, gapStart - 1];
+                                    System.Double gapEndValue = values[channelIndex, timeChannel.GetArrayLength() - 1];
+                                    gapStartValue = newValues[channelIndex, gapStart - 1];
                                     slope = (gapEndValue - gapStartValue) / (gapEndTime - gapStartTime);
                                     intercept = gapStartValue - (gapStartTime * slope);
                                     newValues[channelIndex, gapIndex] = (slope * (System.Double)(newTimes.GetValue(gapIndex))) + intercept;

@@ -205,7 +205,7 @@ namespace ZentaRio
                 if (MatriceOriginaleValori.Length != 0) { seriesStartValue = MatriceOriginaleValori[0] + ValoreOffset; }
                 if (MatriceOriginaleValori.Length != 0) { seriesEndValue = MatriceOriginaleValori[MatriceOriginaleValori.Length - 1] + ValoreOffset; }
                 
-                SimpleSeriesDataClass v_addittional_data = new SimpleSeriesDataClass((int)eqProcessingApplied,
+                SimpleSeriesDataClass v_addittional_data = new SimpleSeriesDataClass(eqProcessingApplied,
                                                                        side,
                                                                        partIndex,
                                                                        ChannelGroupID,
@@ -280,7 +280,7 @@ namespace ZentaRio
                 // Registration fails when the GUID is already present, for example on a duplicate.
                 // In that case nothing has been added to the charts yet, so there is nothing to
                 // undo.
-                SeriesData.Add(v_addittional_data, (string)GUID);
+                SeriesData.Add(v_addittional_data, GUID);
             }
             catch
             {
