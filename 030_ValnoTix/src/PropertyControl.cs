@@ -243,7 +243,7 @@ namespace ValnoTix {
                         // For combo items, the data object is the list of choices and the value is
                         // the selected text.
                         tmpitem.Value.SetassignedControlIndex(this.AddComboBoxRowWithStrings(tmpitem.Value.getDescription(),
-                                (List<string>)ObjectUtilities.NotNullStringList(tmpitem.Value.GetDataObject()),
+                                ObjectUtilities.NotNullStringList(tmpitem.Value.GetDataObject()),
                                 ObjectUtilities.NotNullString(tmpitem.Value.getValue()),
                                 tmpitem.Value.Enabled,
                                 tmpitem.Value.Logicallyvisible,
@@ -1944,7 +1944,7 @@ namespace ValnoTix {
                     //'
                     if(Convert.ToString(fItem.getValue())==Convert.ToString(txtboxcell.Value)) {
                         this.SetHeaderFontStyle(this.DataGridView.Rows[intRowIndex], FontStyle.Regular);
-                        ((DataGridViewRow)this.DataGridView.Rows[intRowIndex]).HeaderCell.Style.ForeColor = this.DataGridView.DefaultCellStyle.ForeColor;
+                        this.DataGridView.Rows[intRowIndex].HeaderCell.Style.ForeColor = this.DataGridView.DefaultCellStyle.ForeColor;
                     } else {
                         //'
                         Color headercolor = Color.Navy;
@@ -1960,7 +1960,7 @@ namespace ValnoTix {
                         }
                         //'
                         this.SetHeaderFontStyle(this.DataGridView.Rows[intRowIndex], FontStyle.Bold);
-                        ((DataGridViewRow)this.DataGridView.Rows[intRowIndex]).HeaderCell.Style.ForeColor = headercolor;
+                        this.DataGridView.Rows[intRowIndex].HeaderCell.Style.ForeColor = headercolor;
                         //'
                     }
                 }
