@@ -552,21 +552,21 @@ namespace ZentaRio
 
             foreach (string seriesGUID in seriesDataList.Keys)
             {
-                if (SeriesData.GetLineType(seriesGUID) == (int)SeriesDataClass.LINE_TYPES.STEP_MINIMUM ||
-                    SeriesData.GetLineType(seriesGUID) == (int)SeriesDataClass.LINE_TYPES.STEP_MEDIUM ||
-                    SeriesData.GetLineType(seriesGUID) == (int)SeriesDataClass.LINE_TYPES.STEP_MAXIMUM)
+                if (SeriesData.GetLineType(seriesGUID) == (int)LineType.LineStairs ||
+                    SeriesData.GetLineType(seriesGUID) == (int)LineType.LineStairsMidpoint ||
+                    SeriesData.GetLineType(seriesGUID) == (int)LineType.LineStairsInverted)
                 {
                     int actualLineType = SeriesData.GetLineType(seriesGUID);
-                    ApplySeriesLineType(seriesGUID, actualLineType, (int)SeriesDataClass.LINE_TYPES.CONNECT);
+                    ApplySeriesLineType(seriesGUID, actualLineType, (int)LineType.Line);
                 }
                 else
                 {
-                    if (SeriesData.GetLineType(seriesGUID) == (int)SeriesDataClass.LINE_TYPES.DISCRETE_MINIMUM ||
-                        SeriesData.GetLineType(seriesGUID) == (int)SeriesDataClass.LINE_TYPES.DISCRETE_MEDIUM ||
-                        SeriesData.GetLineType(seriesGUID) == (int)SeriesDataClass.LINE_TYPES.DISCRETE_MAXIMUM)
+                    if (SeriesData.GetLineType(seriesGUID) == (int)LineType.AreaStairs ||
+                        SeriesData.GetLineType(seriesGUID) == (int)LineType.AreaStairsMidpoint ||
+                        SeriesData.GetLineType(seriesGUID) == (int)LineType.AreaStairsInverted)
                     {
                         int actualLineType = SeriesData.GetLineType(seriesGUID);
-                        ApplySeriesLineType(seriesGUID, actualLineType, (int)SeriesDataClass.LINE_TYPES.POINTS);
+                        ApplySeriesLineType(seriesGUID, actualLineType, (int)LineType.Area);
                     }
                 }
             }

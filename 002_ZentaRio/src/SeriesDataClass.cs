@@ -14,12 +14,6 @@ namespace ZentaRio {
     /// place.
     /// </summary>
     public class SeriesDataClass {
-        /// <summary>
-        /// The line types by how the points are joined, valued as LineType: joined lines and the three stair forms,
-        /// then the areas ("discrete").
-        /// </summary>
-        public enum LINE_TYPES { CONNECT = 0, STEP_MINIMUM = 1, STEP_MAXIMUM = 2, STEP_MEDIUM = 3, POINTS = 4, DISCRETE_MINIMUM = 5, DISCRETE_MAXIMUM = 6, DISCRETE_MEDIUM = 7 }
-
         private Dictionary<string, SimpleSeriesDataClass> SeriesDataList;
 
         public SeriesDataClass() {
