@@ -70,7 +70,6 @@ namespace ZentaRio
         public enum ChartMode
         {
             FILEMODE,
-            Multichannel = FILEMODE,
             OSCILLOSCOPEMODE,
             V4 = OSCILLOSCOPEMODE
         }

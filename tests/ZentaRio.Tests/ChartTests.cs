@@ -26,7 +26,7 @@ namespace ZentaRio.Tests
             SettingsStaticClass.ApplicationLevelSettingsObj = new LandaVik.ECTGPSettings(Environment.SpecialFolder.ApplicationData, "ZentaRio.Tests");
             LanguageAndUIStaticClass.IndividuaLingua(0);
             LanguageAndUIStaticClass.InizializzaDizionario("ECTChartingTool");
-            chart = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.Multichannel, owner, null, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
+            chart = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.FILEMODE, owner, null, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
             // The background refresh of the current values (a thread that reports them to the main
             // menu's chart-value store) stays off here: it would outlive the test's form.
             chart.itIsForbiddenToStartNewUpdateCurrentValuesWorkerBecauseTheApplicationIsClosing = true;
@@ -369,7 +369,7 @@ namespace ZentaRio.Tests
             chart.SaveAllLayoutIfChanged();
             Assert.True(File.Exists(Path.Combine(dir, "Common", "DefaultChannelProperties.CTTX")));
 
-            ELVENOChart next = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.Multichannel, owner, null, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
+            ELVENOChart next = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.FILEMODE, owner, null, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
             owner.Controls.Add(next);
             try
             {
@@ -412,7 +412,7 @@ namespace ZentaRio.Tests
         {
             // The main menu's chart-value server (018), as the tool's remoting start hands it to the chart.
             var server = new RemotableChartValueGetSetTypeLib.RemotableChartValueGetSetTypeLibClass();
-            ELVENOChart served = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.Multichannel, owner, server, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
+            ELVENOChart served = new ELVENOChart(Process.GetCurrentProcess().Id, ELVENOChart.ChartMode.FILEMODE, owner, server, new GallaNor.ECTSharedChartingTooolChannelValueClass(), new ProgressBar()) { Dock = DockStyle.Fill };
             owner.Controls.Add(served);
             try
             {

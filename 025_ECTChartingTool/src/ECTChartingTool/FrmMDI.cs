@@ -291,7 +291,7 @@ namespace ECTChartingTool
         /// </summary>
         private void CreateChart()
         {
-            chart = new ZentaRio.ELVENOChart(Process.GetCurrentProcess().Id, ZentaRio.ELVENOChart.ChartMode.Multichannel, this, remotableChartValueGetSet, sharedChannelValues, progressBarX1);
+            chart = new ZentaRio.ELVENOChart(Process.GetCurrentProcess().Id, ZentaRio.ELVENOChart.ChartMode.FILEMODE, this, remotableChartValueGetSet, sharedChannelValues, progressBarX1);
             chart.Resize += new EventHandler(Chart_Resize);
             chart.CompactExpandChannelsEvent += new EventHandler(Chart_CompactExpandEvent);
             chart.CompactExpandDetailsEvent += new EventHandler(Chart_CompactExpandEvent);
