@@ -99,15 +99,15 @@ namespace ZentaRio
             var items = new Dictionary<int, ValnoTix.Types.propertyItem>();
             // Key 100 lies outside the ITEM range so the header row can never clash with a setting
             // row.
-            items.Add(100, new propertyItem("Header", LanguageAndUIStaticClass.Tr("Property"), PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_NONE, null, LanguageAndUIStaticClass.Tr("Value"), null, true, true, Color.Black, Color.Gold, -1, double.NaN, double.NaN, "", false, false));
-            items.Add((int)ITEM.CHANNELISVISIBLE, new propertyItem("ChannelIsVisible", LanguageAndUIStaticClass.Tr("Column_Visible"), PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_CHECKBOX, null, CheckState.Unchecked, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
-            items.Add((int)ITEM.AXISISVISIBLE, new propertyItem("AxisIsVisible", LanguageAndUIStaticClass.Tr("AxisIsVisible"), PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_CHECKBOX, null, CheckState.Unchecked, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
-            items.Add((int)ITEM.MINIMUMYAXIS, new propertyItem("Minimum_YAxis", LanguageAndUIStaticClass.Tr("Minimum_YAxis"), PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_TEXTBOX, null, null, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
-            items.Add((int)ITEM.MAXIMUMYAXIS, new propertyItem("Maximum_YAxis", LanguageAndUIStaticClass.Tr("Maximum_YAxis"), PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_TEXTBOX, null, null, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
-            items.Add((int)ITEM.FORMAT, new propertyItem("FormatValue", LanguageAndUIStaticClass.Tr("Format"), PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_TEXTBOX, null, null, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
-            items.Add((int)ITEM.SEGMENT, new propertyItem("Segment", LanguageAndUIStaticClass.Tr("Segment"), PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_COMBOBOX, null, null, SegmentValues_, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
-            items.Add((int)ITEM.LINETHICKNESS, new propertyItem("Thickness", LanguageAndUIStaticClass.Tr("Thickness"), PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_COMBOBOX, null, null, ThicknessValues_, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
-            items.Add((int)ITEM.LINETYPE, new propertyItem("LineType", LanguageAndUIStaticClass.Tr("LineType"), PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_COMBOBOX, null, null, LineTypes_, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
+            items.Add(100, new propertyItem("Header", LanguageAndUIStaticClass.Tr("Property"), PROPERTYCONTROL_ITEMTYPE.LABEL, null, LanguageAndUIStaticClass.Tr("Value"), null, true, true, Color.Black, Color.Gold, -1, double.NaN, double.NaN, "", false, false));
+            items.Add((int)ITEM.CHANNELISVISIBLE, new propertyItem("ChannelIsVisible", LanguageAndUIStaticClass.Tr("Column_Visible"), PROPERTYCONTROL_ITEMTYPE.TRUEFALSECHECKBOX, null, CheckState.Unchecked, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
+            items.Add((int)ITEM.AXISISVISIBLE, new propertyItem("AxisIsVisible", LanguageAndUIStaticClass.Tr("AxisIsVisible"), PROPERTYCONTROL_ITEMTYPE.TRUEFALSECHECKBOX, null, CheckState.Unchecked, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
+            items.Add((int)ITEM.MINIMUMYAXIS, new propertyItem("Minimum_YAxis", LanguageAndUIStaticClass.Tr("Minimum_YAxis"), PROPERTYCONTROL_ITEMTYPE.TEXT, null, null, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
+            items.Add((int)ITEM.MAXIMUMYAXIS, new propertyItem("Maximum_YAxis", LanguageAndUIStaticClass.Tr("Maximum_YAxis"), PROPERTYCONTROL_ITEMTYPE.TEXT, null, null, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
+            items.Add((int)ITEM.FORMAT, new propertyItem("FormatValue", LanguageAndUIStaticClass.Tr("Format"), PROPERTYCONTROL_ITEMTYPE.TEXT, null, null, null, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
+            items.Add((int)ITEM.SEGMENT, new propertyItem("Segment", LanguageAndUIStaticClass.Tr("Segment"), PROPERTYCONTROL_ITEMTYPE.COMBOBOX_WITH_STRING_ITEMS, null, null, SegmentValues_, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
+            items.Add((int)ITEM.LINETHICKNESS, new propertyItem("Thickness", LanguageAndUIStaticClass.Tr("Thickness"), PROPERTYCONTROL_ITEMTYPE.COMBOBOX_WITH_STRING_ITEMS, null, null, ThicknessValues_, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
+            items.Add((int)ITEM.LINETYPE, new propertyItem("LineType", LanguageAndUIStaticClass.Tr("LineType"), PROPERTYCONTROL_ITEMTYPE.COMBOBOX_WITH_STRING_ITEMS, null, null, LineTypes_, true, true, Color.Empty, Color.Empty, -1, double.NaN, double.NaN, "", false, false));
             // The item names given above, such as "ChannelIsVisible" and "Segment", are the
             // strings OnSomethingHappened compares against. Both places must be renamed together.
             groups.Add((int)GROUP.ALL, new ValnoTix.Types.propertyGroup("", items, true, true));
@@ -133,7 +133,7 @@ namespace ZentaRio
             if (item.Name == "" || !item.Enabled) return;
             switch (item.PropertyItemType)
             {
-                case PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_CHECKBOX:
+                case PROPERTYCONTROL_ITEMTYPE.TRUEFALSECHECKBOX:
                     typeName = item.Name;
                     if (typeName == "ChannelIsVisible")
                     {
@@ -168,7 +168,7 @@ namespace ZentaRio
                     }
                     break;
                     
-                case PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_TEXTBOX:
+                case PROPERTYCONTROL_ITEMTYPE.TEXT:
                     typeName = item.Name;
                     if (typeName == "Minimum_YAxis")
                     {
@@ -198,7 +198,7 @@ namespace ZentaRio
                     }
                     break;
 
-                case PROPERTYCONTROL_ITEMTYPE.PROPERTYCONTROL_ITEMTYPE_COMBOBOX:
+                case PROPERTYCONTROL_ITEMTYPE.COMBOBOX_WITH_STRING_ITEMS:
                     typeName = item.Name;
                     if (typeName == "Segment")
                     {

@@ -343,12 +343,7 @@ namespace ValnoTix
             CheckBox = TRUEFALSECHECKBOX, CheckEdit = TRUEFALSECHECKBOX, CheckedComboBoxValue = TRUEFALSECHECKBOX, EditableFlag = TRUEFALSECHECKBOX, STANDARD_LOGIC = TRUEFALSECHECKBOX, comboBoxBoleano = TRUEFALSECHECKBOX,
             ComboBox = COMBOBOX_WITH_STRING_ITEMS, comboBoxString = COMBOBOX_WITH_STRING_ITEMS, ValueInList = COMBOBOX_WITH_STRING_ITEMS, OPTION_COMBO_TEXT = COMBOBOX_WITH_STRING_ITEMS, EditableStaticStringList = COMBOBOX_WITH_STRING_ITEMS,
             Button = CUSTOM, ButtonEdit = CUSTOM, ComplexControl = CUSTOM, editselectrow = CUSTOM, SCALING_OR_FORMULA = CUSTOM, DYNAMIC = CUSTOM,
-            SetButton = COMMAND,
-            // The names the charting control (002) gives the same kinds.
-            PROPERTYCONTROL_ITEMTYPE_NONE = LABEL,
-            PROPERTYCONTROL_ITEMTYPE_TEXTBOX = TEXT,
-            PROPERTYCONTROL_ITEMTYPE_CHECKBOX = TRUEFALSECHECKBOX,
-            PROPERTYCONTROL_ITEMTYPE_COMBOBOX = COMBOBOX_WITH_STRING_ITEMS
+            SetButton = COMMAND
         };
     }
 }
