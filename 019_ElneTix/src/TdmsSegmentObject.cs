@@ -107,9 +107,9 @@ namespace ElneTix
             return _dimension;
         }
 
-        internal void SetDimension(uint o)
+        internal void SetDimension(uint value)
         {
-            _dimension = o;
+            _dimension = value;
         }
 
         private UInt64 _valueCount;
@@ -118,9 +118,9 @@ namespace ElneTix
             return _valueCount;
         }
 
-        internal void SetValueCount(UInt64 d)
+        internal void SetValueCount(UInt64 value)
         {
-            _valueCount = d;
+            _valueCount = value;
         }
 
         private UInt64 _totalSize;
@@ -129,9 +129,9 @@ namespace ElneTix
             return _totalSize;
         }
 
-        internal void SetTotalSize(UInt64 d)
+        internal void SetTotalSize(UInt64 value)
         {
-            _totalSize = d;
+            _totalSize = value;
         }
 
         private TDMS_Static_class.tdsDataType _daqmxDataType;
@@ -206,10 +206,10 @@ namespace ElneTix
         // Methods
 
         /// <param name="previousObjects"></param>
-        /// <param name="d">Object Name</param>
+        /// <param name="activeObjectName">Object Name</param>
         /// <param name="hasSpecialRule"></param>
         /// <returns></returns>
-        internal bool ReadMetadata(Dictionary<string, TdmsSegmentObject> previousObjects, string d, out bool hasSpecialRule)
+        internal bool ReadMetadata(Dictionary<string, TdmsSegmentObject> previousObjects, string activeObjectName, out bool hasSpecialRule)
         {
             bool reVal = false;
             hasSpecialRule = false;
@@ -477,7 +477,7 @@ namespace ElneTix
                 else
                 {
                     // Read file
-                    reVal = ((d != "") || (GetPropertyDouble("wf_increment") > 0.0d && TDMS_Static_class.Length(_dataType) > 0));
+                    reVal = ((activeObjectName != "") || (GetPropertyDouble("wf_increment") > 0.0d && TDMS_Static_class.Length(_dataType) > 0));
                 }
             }
 
@@ -509,12 +509,12 @@ namespace ElneTix
             }
         }
 
-        private void ReadProperties(uint h)
+        private void ReadProperties(uint propertyCount)
         {
             // Each property needs at least 8 bytes (a 32-bit name length and a 32-bit type id), so
             // this is a lower bound on the size of the list.
-            EnsureAvailable(h, 8uL);
-            for (int i = 0; i < h; i++)
+            EnsureAvailable(propertyCount, 8uL);
+            for (int i = 0; i < propertyCount; i++)
             {
                 var v = new TDMS_Object_Property_Class();
                 uint pnameLength = TDMS_Static_class.ReadUInt32(_stream, _bigEndian);
@@ -652,11 +652,11 @@ namespace ElneTix
         /// A missing property or a failed conversion gives 0, so callers cannot tell those cases
         /// apart from a stored zero.
         /// </summary>
-        public double GetPropertyDouble(string _d)
+        public double GetPropertyDouble(string name)
         {
             TDMS_Object_Property_Class Vdef;
 
-            if (!_properties.TryGetValue(_d, out Vdef))
+            if (!_properties.TryGetValue(name, out Vdef))
             {
                 return 0.0d;
             }
@@ -675,11 +675,11 @@ namespace ElneTix
         /// This converts the value with Convert.ToInt32 but returns a double, and returns 0 when
         /// the property is missing or the conversion fails.
         /// </summary>
-        public double GetPropertyInteger(string _d)
+        public double GetPropertyInteger(string name)
         {
             TDMS_Object_Property_Class Vdef;
 
-            if (!_properties.TryGetValue(_d, out Vdef))
+            if (!_properties.TryGetValue(name, out Vdef))
             {
                 return 0.0d;
             }
@@ -701,11 +701,11 @@ namespace ElneTix
         /// <summary>
         /// DateTime.MinValue stands for a missing or unconvertible property.
         /// </summary>
-        public DateTime GetPropertyDateTime(string _d)
+        public DateTime GetPropertyDateTime(string name)
         {
             TDMS_Object_Property_Class Vdef;
 
-            if (!_properties.TryGetValue(_d, out Vdef))
+            if (!_properties.TryGetValue(name, out Vdef))
             {
                 return DateTime.MinValue;
             }
