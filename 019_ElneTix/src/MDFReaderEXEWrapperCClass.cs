@@ -268,8 +268,7 @@ namespace ElneTix
                         {
                             string s = ((V4.HDBLOCKV4)m.Header).Comment;
 
-                            string ts = "";
-                            programBlockTextContent = ts;
+                            programBlockTextContent = "";
                             //Decode TX field if present
                             if (s != "" && s.StartsWith("<"))
                             {
