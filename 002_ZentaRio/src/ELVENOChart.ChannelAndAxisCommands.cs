@@ -555,14 +555,14 @@ namespace ZentaRio
 
             // Status 2 means working: if there has been no update for 500 ms and playback is not
             // running, the worker is stopped as timed out.
-            if (UpdateCurrentValuesWorkerStatus == 2) // working
+            if (UpdateCurrentValuesWorkerStatus == (int)WORKERSTATUS.RUNNING) // working
             {
                 if (Environment.TickCount - lastUpdateTick > 500 && !PlayTask)
                 {
                     StopUpdateCurrentValuesWorker("TIMEOUT");
                 }
             }
-            else if (UpdateCurrentValuesWorkerStatus == 0) // stopped
+            else if (UpdateCurrentValuesWorkerStatus == (int)WORKERSTATUS.STILL) // stopped
             {
                 // Status 0 means stopped: it restarts only after 250 ms of quiet and when no
                 // refresh is pending, so rapid cursor moves do not restart it on every tick.

@@ -158,12 +158,12 @@ namespace ZentaRio
             // lastUpdateTick, whether or not a thread is started.
             lastUpdateTick = Environment.TickCount;
 
-            if (UpdateCurrentValuesWorkerStatus == 0)
+            if (UpdateCurrentValuesWorkerStatus == (int)WORKERSTATUS.STILL)
             {
                 isRefreshPending = true;
 
                 // avvio del worker (se è già avviato non è necessario avviarlo un altra volta)
-                UpdateCurrentValuesWorkerStatus = 1;
+                UpdateCurrentValuesWorkerStatus = (int)WORKERSTATUS.BOOKED;
                 // The exit flag has to be cleared before the thread starts. Otherwise a flag left
                 // set by an earlier stop would make the new worker exit at once.
                 DoExitUpdateCurrentValuesWorkerNow = false;
@@ -179,7 +179,7 @@ namespace ZentaRio
         {
             // A stop is requested only when the status is 2 and the thread is still alive. In any
             // other state this call does nothing.
-            if (UpdateCurrentValuesWorkerStatus == 2)
+            if (UpdateCurrentValuesWorkerStatus == (int)WORKERSTATUS.RUNNING)
             {
                 if (updateValuesThread.IsAlive)
                 {

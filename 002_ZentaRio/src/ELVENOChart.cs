@@ -869,7 +869,7 @@ namespace ZentaRio
             // fresh worker does not read values left from earlier.
             isValuesUpdatePaused = false;
             DoExitUpdateCurrentValuesWorkerNow = false;
-            UpdateCurrentValuesWorkerStatus = 0;
+            UpdateCurrentValuesWorkerStatus = (int)WORKERSTATUS.STILL;
             lastUpdateTick = Environment.TickCount;
             StartUpdateCurrentValuesWorker("START");
         }
