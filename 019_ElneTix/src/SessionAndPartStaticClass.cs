@@ -60,7 +60,7 @@ namespace ElneTix
             errorString = "";
 
 
-            if (side == 0)
+            if (side == (int)CommonEnums.SIDE.MAIN)
             {
                 Sessioni_Apertura = Sessioni_Apertura_Main;
             }
