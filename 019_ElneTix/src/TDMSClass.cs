@@ -52,7 +52,7 @@ namespace ElneTix
         public bool Read(string filename, Int32 maxSegmentCount, ref double overallduration, ref ElneTix.MemoryBasedChannel[] OverAllChannelsYValues, ref ElneTix.MemoryBasedChannel[] OverAllTimeChannels, ref System.Data.DataTable Channels, ref System.DateTime acquisitionStartDate, ref string description, ref System.Collections.Generic.Dictionary<string, object> mainProperties, ref System.Collections.Generic.Dictionary<string, object> groupProperties, ref Int32 errorCode, ref string errorString)
         {
             bool returnValue = false;
-            errorCode = 0;
+            errorCode = (int)TDMS_Static_class.TDMSError.noerror;
             errorString = "";
 
 
@@ -85,7 +85,7 @@ namespace ElneTix
             {
                 GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message);
                 returnValue = false;
-                errorCode = 1;
+                errorCode = (int)TDMS_Static_class.TDMSError.unableToCopyFIleContentToMemory;
                 errorString = "Unable to copy file content to memory";
                 return returnValue;
             }
@@ -264,7 +264,7 @@ namespace ElneTix
             catch (Exception ex)
             {
                 returnValue = false;
-                errorCode = 100;
+                errorCode = (int)TDMS_Static_class.TDMSError.unhandledError;
                 errorString = "Unhandled error. " + ex.Message;
                 return returnValue;
             }
@@ -275,7 +275,7 @@ namespace ElneTix
             else
             {
                 returnValue = false;
-                errorCode = 2;
+                errorCode = (int)TDMS_Static_class.TDMSError.noSegmentFound_or_noValidChannelInSegments;
                 errorString = "There are no segments with valid channels";
             }
 
