@@ -720,31 +720,30 @@ namespace ElneTix
         /// </summary>
         public string GetErrorString(JNMDFReadError error)
         {
-            string str;
             switch (error)
             {
                 case JNMDFReadError.ok:
-                    return str = "Ok!";
+                    return "Ok!";
                 case JNMDFReadError.fileDoesNotExist:
-                    return str = "File does not exist";
+                    return "File does not exist";
                 case JNMDFReadError.fileReadError:
-                    return str = "File reading error";
+                    return "File reading error";
                 case JNMDFReadError.generalReadError:
-                    return str = "General reading error";
+                    return "General reading error";
                 case JNMDFReadError.unsupportedVersion:
-                    return str = "Unsupported MDF version";
+                    return "Unsupported MDF version";
                 case JNMDFReadError.mdfIsUnfinalized:
-                    return str = "MDF is unfinalized";
+                    return "MDF is unfinalized";
                 case JNMDFReadError.unsupportedConversionFormula:
-                    return str = "Unsupported conversion formula";
+                    return "Unsupported conversion formula";
                 case JNMDFReadError.dataReading:
-                    return str = "Error while trying to extract and convert data";
+                    return "Error while trying to extract and convert data";
                 case JNMDFReadError.noDataGroupBlock:
-                    return str = "No data group block";
+                    return "No data group block";
                 case JNMDFReadError.noTimeChannel:
-                    return str = "No time channel";
+                    return "No time channel";
                 default:
-                    return str = "Unhandled error";
+                    return "Unhandled error";
             }
         }
 
