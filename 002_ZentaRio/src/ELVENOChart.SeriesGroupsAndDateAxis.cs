@@ -189,10 +189,10 @@ namespace ZentaRio
         {
         }
 
-        private bool AddSeries(string GUID, double[] MatriceOriginaleValori, double[] MatriceFinaleValori, double ValoreOffset, int eqProcessingApplied, CommonEnums.SIDE side, int partIndex, string ChannelGroupID, string ChannelID, string ChannelName, string ChannelDescription, string ChannelLabel, string ChannelUnits, int ChannelType00011F, int chnCode, double ChnSampleRateToUse, double SensMin, double SensMax, double DataGranunarty, double LocalZeroOffsetOfValues, double AuxiliaryValue, bool Visualizza, bool Attivo, double FS_From, double FS_To, double rangeMin, double rangeMax, bool isEuValidated, double HistoMin, double HistoMax, double MaxLowpassFrequency, int COLORE, int SPESSORE_LINEA, bool AsseX_da_DispA, bool AsseX_a_DispA, bool AsseY_vis, Color DispAAsseXCol, string Operazione, double DispAAsseXSx, int DispAAsseXSxMode, double DispAAsseXDx, int DispAAsseXDxMode, double CH_Y_MIN_FS, int CH_Y_MIN_Mode, double CH_Y_MAX_FS, int CH_Y_MAX_Mode, double AsseX_TS_Start, double AsseX_TS_End)
+        private bool AddSeries(string GUID, double[] MatriceOriginaleValori, double[] MatriceFinaleValori, double ValoreOffset, int originalPartIndex, CommonEnums.SIDE side, int zeroBasedSegment, string channelFactoryName, string channelDisplayName, string deviceName, string idSymbol, string unit, string format, int efiId, int size, double g1, double o1, double g2, double o2, double g3, double o3, bool signed, bool isFloat, double minimum, double maximum, double minimumValue, double maximumValue, bool variableSamplingRate, double averageSamplingRate, double minimumSamplingRate, double maximumSamplingRate, int linePenWidth, int lineType, bool managed, bool seriesVisible, bool axisVisible, Color seriesColor, string formula, double currentValues1, int currentValues1XIndex, double currentValues2, int currentValues2XIndex, double minimumBetweenCursors, int minimumBetweenCursorsIndex, double maximumBetweenCursors, int maximumBetweenCursorsIndex, double averageBetweenCursors, double differenceBetweenCursors)
         {
-            if (TimeAndFrequencyStaticClass.MaxFrequency < MaxLowpassFrequency)
-                TimeAndFrequencyStaticClass.MaxFrequency = MaxLowpassFrequency;
+            if (TimeAndFrequencyStaticClass.MaxFrequency < maximumSamplingRate)
+                TimeAndFrequencyStaticClass.MaxFrequency = maximumSamplingRate;
 
             try
             {
@@ -205,60 +205,59 @@ namespace ZentaRio
                 if (MatriceOriginaleValori.Length != 0) { seriesStartValue = MatriceOriginaleValori[0] + ValoreOffset; }
                 if (MatriceOriginaleValori.Length != 0) { seriesEndValue = MatriceOriginaleValori[MatriceOriginaleValori.Length - 1] + ValoreOffset; }
                 
-                SimpleSeriesDataClass v_addittional_data = new SimpleSeriesDataClass(eqProcessingApplied,
+                SimpleSeriesDataClass v_addittional_data = new SimpleSeriesDataClass(originalPartIndex,
                                                                        side,
-                                                                       partIndex,
-                                                                       ChannelGroupID,
-                                                                       ChannelID,
-                                                                       ChannelName,
-                                                                       ChannelDescription,
-                                                                       ChannelLabel,
-                                                                       ChannelUnits,
-                                                                       ChannelType00011F,
-                                                                       chnCode,
-                                                                       ChnSampleRateToUse,
-                                                                       SensMin,
-                                                                       SensMax,
-                                                                       DataGranunarty,
-                                                                       LocalZeroOffsetOfValues,
-                                                                       AuxiliaryValue,
-                                                                       Visualizza,
-                                                                       Attivo,
-                                                                       FS_From,
-                                                                       FS_To,
-                                                                       rangeMin,
-                                                                       rangeMax,
-                                                                       isEuValidated,
-                                                                       HistoMin,
-                                                                       HistoMax,
-                                                                       MaxLowpassFrequency,
+                                                                       zeroBasedSegment,
+                                                                       channelFactoryName,
+                                                                       channelDisplayName,
+                                                                       deviceName,
+                                                                       idSymbol,
+                                                                       unit,
+                                                                       format,
+                                                                       efiId,
+                                                                       size,
+                                                                       g1,
+                                                                       o1,
+                                                                       g2,
+                                                                       o2,
+                                                                       g3,
+                                                                       o3,
+                                                                       signed,
+                                                                       isFloat,
+                                                                       minimum,
+                                                                       maximum,
+                                                                       minimumValue,
+                                                                       maximumValue,
+                                                                       variableSamplingRate,
+                                                                       averageSamplingRate,
+                                                                       minimumSamplingRate,
+                                                                       maximumSamplingRate,
                                                                        seriesStartValue,
                                                                        seriesEndValue,
                                                                        MatriceOriginaleValori.Length,
-                                                                       COLORE,
-                                                                       SPESSORE_LINEA,
-                                                                       AsseX_da_DispA,
-                                                                       AsseX_a_DispA,
-                                                                       AsseY_vis,
-                                                                       DispAAsseXCol,
-                                                                       Operazione,
-                                                                       DispAAsseXSx,
-                                                                       DispAAsseXSxMode,
-                                                                       DispAAsseXDx,
-                                                                       DispAAsseXDxMode,
+                                                                       linePenWidth,
+                                                                       lineType,
+                                                                       managed,
+                                                                       seriesVisible,
+                                                                       axisVisible,
+                                                                       seriesColor,
+                                                                       formula,
+                                                                       currentValues1,
+                                                                       currentValues1XIndex,
+                                                                       currentValues2,
+                                                                       currentValues2XIndex,
 
-                                                                       CH_Y_MIN_FS,
-                                                                       CH_Y_MIN_Mode,
-                                                                       CH_Y_MAX_FS,
-                                                                       CH_Y_MAX_Mode,
+                                                                       minimumBetweenCursors,
+                                                                       minimumBetweenCursorsIndex,
+                                                                       maximumBetweenCursors,
+                                                                       maximumBetweenCursorsIndex,
 
-                                                                       AsseX_TS_Start,
-                                                                       AsseX_TS_End);
+                                                                       averageBetweenCursors,
+                                                                       differenceBetweenCursors);
 
-                // The order of these arguments does not match the parameter names of
-                // AddSeriesToCharts. ChannelGroupID is passed into ChannelName, ChannelLabel into
-                // ChannelID, and FS_From and FS_To into SensMin and SensMax.
-                return AddSeriesToCharts(side, GUID, MatriceOriginaleValori, MatriceFinaleValori, ValoreOffset,v_addittional_data, ChannelGroupID, ChannelLabel, FS_From, FS_To, DispAAsseXCol,COLORE, partIndex);
+                // The Y axes take the channel's factory name as title, its unit and its minimum and
+                // maximum as range.
+                return AddSeriesToCharts(side, GUID, MatriceOriginaleValori, MatriceFinaleValori, ValoreOffset,v_addittional_data, channelFactoryName, unit, minimum, maximum, seriesColor,linePenWidth, zeroBasedSegment);
             }
             catch (Exception ex)
             {
@@ -272,7 +271,7 @@ namespace ZentaRio
             }
         }
 
-        private bool AddSeriesToCharts(ElneTix.CommonEnums.SIDE side, string GUID, double[] MatriceOriginaleValori, double[] MatriceFinaleValori, double ValoreOffset, SimpleSeriesDataClass v_addittional_data, string ChannelName, string ChannelID, double SensMin, double SensMax, Color DispAAsseXCol, int COLORE, int partIndex)
+        private bool AddSeriesToCharts(ElneTix.CommonEnums.SIDE side, string GUID, double[] MatriceOriginaleValori, double[] MatriceFinaleValori, double ValoreOffset, SimpleSeriesDataClass v_addittional_data, string channelFactoryName, string unit, double minimum, double maximum, Color seriesColor, int linePenWidth, int zeroBasedSegment)
         {
 
             try
@@ -294,7 +293,7 @@ namespace ZentaRio
             AxisY v_axisZoomY = default(AxisY);
             try
             {
-                v_axisChartY = CreateYAxis(mainChart, SensMin, SensMax, ChannelName, ChannelID, DispAAsseXCol, partIndex, false, true);
+                v_axisChartY = CreateYAxis(mainChart, minimum, maximum, channelFactoryName, unit, seriesColor, zeroBasedSegment, false, true);
             }
             catch
             {
@@ -341,14 +340,14 @@ namespace ZentaRio
                 return false;
             }
             
-            this.ApplySeriesStyle(GUID, ChannelName, DispAAsseXCol, COLORE, false);
+            this.ApplySeriesStyle(GUID, channelFactoryName, seriesColor, linePenWidth, false);
 
             try
             {
                 // The overview axis is created with index 0 and a final argument that differs from
                 // the main chart axis. If it fails, only the main chart objects exist, so only
                 // those are removed.
-                v_axisZoomY = CreateYAxis(overviewChart, SensMin, SensMax, ChannelName, ChannelID, DispAAsseXCol, 0, false, false);
+                v_axisZoomY = CreateYAxis(overviewChart, minimum, maximum, channelFactoryName, unit, seriesColor, 0, false, false);
             }
             catch
             {
