@@ -297,39 +297,39 @@ namespace ZentaRio
                 int idx = GetAssignYAxisIndex(mainChart, GUID);
                 if (idx >= 0)
                 {
-                    double xValue;
+                    double solvedY;
 
-                    double xValueFloor;
-                    int xIndex;
-                    double yValue;
+                    double nearestY;
+                    int nearestIndex;
+                    double nearestX;
 
 
                     if (type != 1)
                     {
-                        bool solved = TrySolveYValue(GUID, primaryCursor.ValueAtXAxis, out xValue);
+                        bool solved = TrySolveYValue(GUID, primaryCursor.ValueAtXAxis, out solvedY);
 
 
-                        SolveNearestDataPoint(GUID, primaryCursor.ValueAtXAxis, xValue, out yValue, out xValueFloor, out xIndex);
-                        SeriesData.SetCurrentValues1XIndex(GUID, xIndex);
+                        SolveNearestDataPoint(GUID, primaryCursor.ValueAtXAxis, solvedY, out nearestX, out nearestY, out nearestIndex);
+                        SeriesData.SetCurrentValues1XIndex(GUID, nearestIndex);
 
-                        if (solved && (xIndex >= 0))
+                        if (solved && (nearestIndex >= 0))
                         {
                             if (firstCurSegment == -1)
                             {
                                 firstCurSegment = idx;
                             }
-                            double yValue2;
+                            double shownValue;
 
                             if (MostraSolodicifra)
                             {
-                                yValue2 = xValue;
+                                shownValue = solvedY;
                             }
                             else
                             {
-                                yValue2 = xValueFloor;
+                                shownValue = nearestY;
                             }
-                            res1 = yValue2.ToString(gotValue);
-                            SeriesData.SetCurrentValues1(GUID, yValue2);
+                            res1 = shownValue.ToString(gotValue);
+                            SeriesData.SetCurrentValues1(GUID, shownValue);
                         }
                         else
                         {
@@ -344,29 +344,29 @@ namespace ZentaRio
                     {
                         if ((type != 0))
                         {
-                            bool solved2 = TrySolveYValue(GUID, secondaryCursor.ValueAtXAxis, out xValue);
-                            SolveNearestDataPoint(GUID, secondaryCursor.ValueAtXAxis, xValue, out yValue, out xValueFloor, out xIndex);
+                            bool solved2 = TrySolveYValue(GUID, secondaryCursor.ValueAtXAxis, out solvedY);
+                            SolveNearestDataPoint(GUID, secondaryCursor.ValueAtXAxis, solvedY, out nearestX, out nearestY, out nearestIndex);
 
-                            SeriesData.SetCurrentValues2XIndex(GUID, xIndex);
+                            SeriesData.SetCurrentValues2XIndex(GUID, nearestIndex);
 
-                            if (solved2 && (xIndex >= 0))
+                            if (solved2 && (nearestIndex >= 0))
                             {
                                 if (firstCurSegment == -1)
                                 {
                                     firstCurSegment = idx;
                                 }
-                                double yValue2;
+                                double shownValue;
 
                                 if (MostraSolodicifra)
                                 {
-                                    yValue2 = xValue;
+                                    shownValue = solvedY;
                                 }
                                 else
                                 {
-                                    yValue2 = xValueFloor;
+                                    shownValue = nearestY;
                                 }
-                                res2 = yValue2.ToString(gotValue);
-                                SeriesData.SetCurrentValues2(GUID, yValue2);
+                                res2 = shownValue.ToString(gotValue);
+                                SeriesData.SetCurrentValues2(GUID, shownValue);
                             }
                             else
                             {

@@ -93,11 +93,11 @@ namespace ZentaRio
         /// </summary>
         /// <param name="GUIDs">La curva del grafico considerata</param>
         /// <param name="XValue">Il valore in ingresso</param>
-        /// <param name="MaxRange">Il valore Y della curva in XValue: tra punti allo stesso istante più vicino a XValue vale il più vicino a MaxRange</param>
+        /// <param name="YValueAtX">Il valore Y della curva in XValue: tra punti allo stesso istante più vicino a XValue vale il più vicino a YValueAtX</param>
         /// <param name="NearestX">Il valore nel grafico trovato</param>
         /// <param name="YValue">Il valore Y trovato</param>
         /// <param name="PointIndex">L'indice del punto trovato</param>
-        private void SolveNearestDataPoint(string GUIDs, double XValue, double MaxRange, out double NearestX, out double YValue, out int PointIndex)
+        private void SolveNearestDataPoint(string GUIDs, double XValue, double YValueAtX, out double NearestX, out double YValue, out int PointIndex)
         {
             // The outputs start at 0, so a missing series leaves NearestX, YValue and PointIndex
             // at 0, and a PointIndex of 0 can then be mistaken for the first point.
@@ -113,8 +113,8 @@ namespace ZentaRio
                     int cpIndex = GetSeriesIndex(mainChart, GUIDs);
                     if (cpIndex < 0) return;
                     // For point-line curves the point nearest to XValue in X is taken (of two times equally near,
-                    // the earlier); of points at that time, the one nearer to MaxRange (the Y value solved at XValue).
-                    mainChart.ViewXY.PointLineSeries[cpIndex].SolveNearestDataPointByValue(XValue, MaxRange, out NearestX, out YValue, out PointIndex);
+                    // the earlier); of points at that time, the one nearer to YValueAtX (the Y value solved at XValue).
+                    mainChart.ViewXY.PointLineSeries[cpIndex].SolveNearestDataPointByValue(XValue, YValueAtX, out NearestX, out YValue, out PointIndex);
                     break;
                 case ((int)LineType.Area):
                 case ((int)LineType.AreaStairs):
@@ -123,7 +123,7 @@ namespace ZentaRio
                     int aIndex = GetCachedAreaSeriesIndex(mainChart, GUIDs);
                     if (aIndex >= 0)
                     {
-                        // Area curves ignore MaxRange: the nearest point comes from the Y solve at
+                        // Area curves ignore YValueAtX: the nearest point comes from the Y solve at
                         // XValue, so no distance limit applies.
                         LightningChartLib.WinForms.Charting.LineSeriesValueSolveResult result = mainChart.ViewXY.AreaSeries[aIndex].SolveYValueAtXValue(XValue);
                         YValue = result.YMax;
