@@ -942,8 +942,8 @@ namespace ZentaRio
         }
 
         /// <summary>
-        /// Merges the stored snapshot of a layout back into its table. A dynamic merge goes to the
-        /// dynamic layout table instead, and does nothing when dynamic layouts are disabled. Index
+        /// Merges the stored snapshot of a layout back into its file. A dynamic merge goes to the
+        /// saved channel properties file instead, and does nothing when they are not applied. Index
         /// -1 or an empty slot does nothing.
         /// </summary>
         private void MergeLayoutSnapshot(bool _Dynamic, int index)
@@ -953,7 +953,7 @@ namespace ZentaRio
                 if (this.snapshots[index] != null)
                 {
                     DataSnapshot snapshot = (DataSnapshot)this.snapshots[index];
-                    string tableName = snapshot.TableName;
+                    string fileName = snapshot.FileName;
 
                     if (_Dynamic)
                     {
@@ -962,10 +962,10 @@ namespace ZentaRio
                             return;
                         }
 
-                        tableName = defaultChannelPropertiesPath;
+                        fileName = defaultChannelPropertiesPath;
                     }
 
-                    MergeLayoutFile(snapshot.DataCopy, tableName, index);
+                    MergeLayoutFile(snapshot.DataCopy, fileName, index);
                 }
             }
         }

@@ -341,7 +341,7 @@ namespace ZentaRio
                 // The layout was disposed just above, yet it is still stored as the snapshot's
                 // data copy.
                 DataSnapshot snapshot = (DataSnapshot)snapshots[existingIndex];
-                snapshot.TableName = fileName;
+                snapshot.FileName = fileName;
                 snapshot.DataCopy = layout;
                 snapshots[existingIndex] = snapshot;
                 SaveLayoutList();

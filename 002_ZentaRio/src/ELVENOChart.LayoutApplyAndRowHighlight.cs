@@ -21,19 +21,19 @@ namespace ZentaRio
         public void SaveAllLayoutIfChanged()
         {
             // -1 means no layout is selected, and then nothing is saved; a snapshot that cannot be
-            // read gives an empty table name instead of stopping the save.
+            // read gives an empty file name instead of stopping the save.
             if (lastSelectedIndex != -1)
             {
-                string tableName;
+                string fileName;
                 try
                 {
-                    tableName = ((ChartLayout.DataSnapshot)snapshots[lastSelectedIndex]).TableName;
+                    fileName = ((ChartLayout.DataSnapshot)snapshots[lastSelectedIndex]).FileName;
                 }
                 catch
                 {
-                    tableName = "";
+                    fileName = "";
                 }
-                CaptureLayout(lastSelectedIndex, tableName);
+                CaptureLayout(lastSelectedIndex, fileName);
             }
             // Every layout's snapshot is merged back into its file, the first one (layout 0) into
             // the saved channel properties.

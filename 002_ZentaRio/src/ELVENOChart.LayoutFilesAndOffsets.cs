@@ -48,7 +48,7 @@ namespace ZentaRio
 
 					// 更新布局对象信息
 					ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)snapshots[layoutIndex];
-					snapshot.TableName = fileName;
+					snapshot.FileName = fileName;
 					snapshots[layoutIndex] = snapshot;
 					
 					// 重新写入布局列表文件
@@ -228,7 +228,7 @@ namespace ZentaRio
 							// 更新布局对象的对象信息
 							ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)snapshots[layoutIndex];
 							snapshot.DataCopy = fileLayout;
-							snapshot.TableName = fileName;
+							snapshot.FileName = fileName;
 							snapshots[layoutIndex] = snapshot;
 						} 
 						catch
@@ -252,7 +252,7 @@ namespace ZentaRio
 						// 更新布局对象的对象信息
 						ChartLayout.DataSnapshot snapshot = (ChartLayout.DataSnapshot)snapshots[layoutIndex];
 						snapshot.DataCopy = layoutData;
-						snapshot.TableName = fileName;
+						snapshot.FileName = fileName;
 						snapshots[layoutIndex] = snapshot;
 					} 
 					catch
@@ -485,7 +485,7 @@ namespace ZentaRio
 				// without regard to case.
 				for (int i = 1; i < snapshots.Count; i++)
 				{
-					if (fileName.ToUpper() == ((ChartLayout.DataSnapshot)snapshots[i]).TableName.ToUpper())
+					if (fileName.ToUpper() == ((ChartLayout.DataSnapshot)snapshots[i]).FileName.ToUpper())
 					{
 						// An unconfirmed load of an already listed file shows a message and stops
 						// without reloading it.
@@ -555,7 +555,7 @@ namespace ZentaRio
 			{
 				try
 				{
-					layoutPath = ((ChartLayout.DataSnapshot)snapshots[layoutIndex]).TableName;
+					layoutPath = ((ChartLayout.DataSnapshot)snapshots[layoutIndex]).FileName;
 				}
 				catch
 				{
@@ -578,7 +578,7 @@ namespace ZentaRio
 				string previousPath;
 				try
 				{
-					previousPath = ((ChartLayout.DataSnapshot)snapshots[lastSelectedIndex]).TableName;
+					previousPath = ((ChartLayout.DataSnapshot)snapshots[lastSelectedIndex]).FileName;
 				}
 				catch
 				{
@@ -715,7 +715,7 @@ namespace ZentaRio
 					string layoutPath;
 					try
 					{
-						layoutPath = ((ChartLayout.DataSnapshot)snapshots[i]).TableName;
+						layoutPath = ((ChartLayout.DataSnapshot)snapshots[i]).FileName;
 					}
 					catch
 					{
@@ -764,7 +764,7 @@ namespace ZentaRio
 				snapshot = new ChartLayout.DataSnapshot(layoutData, fileName);
 			}
 			// 之前未保存布局文件,保存布局文件路径并更新布局文件信息
-			else if (((ChartLayout.DataSnapshot)snapshots[layoutIndex]).TableName == "")
+			else if (((ChartLayout.DataSnapshot)snapshots[layoutIndex]).FileName == "")
 			{
 				snapshot = new ChartLayout.DataSnapshot(layoutData, fileName);
 			}

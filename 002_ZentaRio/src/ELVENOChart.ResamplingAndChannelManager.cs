@@ -915,7 +915,7 @@ namespace ZentaRio
             // Aggiunta file gruppo
             for (int fileIndex = 1; fileIndex < LayOutComboBox.Items.Count; fileIndex++)
             {
-                string groupFilePathName = ((ChartLayout.DataSnapshot)(snapshots[fileIndex])).TableName;
+                string groupFilePathName = ((ChartLayout.DataSnapshot)(snapshots[fileIndex])).FileName;
                 if (System.IO.File.Exists(groupFilePathName))
                 {
                     int toCheck = fileIndex;

@@ -80,18 +80,18 @@ namespace ChartLayout
     internal class DataSnapshot
     {
         // fields
-        public string TableName;
+        public string FileName;
         public DataSet DataCopy;
 
         // constructors
-        public DataSnapshot(DataSet source, string tableName)
+        public DataSnapshot(DataSet source, string fileName)
         {
-            TableName = "";
+            FileName = "";
             // The snapshot keeps its own copy of the whole DataSet, structure and rows, so later
             // edits to the source do not show in it.
             DataCopy = new DataSet();
             DataCopy = source.Copy();
-            TableName = tableName;
+            FileName = fileName;
         }
 
     }
