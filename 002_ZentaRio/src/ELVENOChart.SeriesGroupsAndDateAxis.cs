@@ -310,8 +310,8 @@ namespace ZentaRio
             }
             try
             {
-                int compositeframework_lineType = SeriesData.GetLineType(GUID);
-                CreateSeries(GUID, v_axisChartY, compositeframework_lineType);
+                int lineType = SeriesData.GetLineType(GUID);
+                CreateSeries(GUID, v_axisChartY, lineType);
             }
             catch
             {
