@@ -205,7 +205,7 @@ namespace ZentaRio
                 if (MatriceOriginaleValori.Length != 0) { seriesStartValue = MatriceOriginaleValori[0] + ValoreOffset; }
                 if (MatriceOriginaleValori.Length != 0) { seriesEndValue = MatriceOriginaleValori[MatriceOriginaleValori.Length - 1] + ValoreOffset; }
                 
-                SimpleSeriesDataClass v_addittional_data = new SimpleSeriesDataClass(originalPartIndex,
+                SimpleSeriesDataClass newSeriesData = new SimpleSeriesDataClass(originalPartIndex,
                                                                        side,
                                                                        zeroBasedSegment,
                                                                        channelFactoryName,
@@ -257,7 +257,7 @@ namespace ZentaRio
 
                 // The Y axes take the channel's factory name as title, its unit and its minimum and
                 // maximum as range.
-                return AddSeriesToCharts(side, GUID, MatriceOriginaleValori, MatriceFinaleValori, ValoreOffset,v_addittional_data, channelFactoryName, unit, minimum, maximum, seriesColor,linePenWidth, zeroBasedSegment);
+                return AddSeriesToCharts(side, GUID, MatriceOriginaleValori, MatriceFinaleValori, ValoreOffset,newSeriesData, channelFactoryName, unit, minimum, maximum, seriesColor,linePenWidth, zeroBasedSegment);
             }
             catch (Exception ex)
             {
@@ -271,7 +271,7 @@ namespace ZentaRio
             }
         }
 
-        private bool AddSeriesToCharts(ElneTix.CommonEnums.SIDE side, string GUID, double[] MatriceOriginaleValori, double[] MatriceFinaleValori, double ValoreOffset, SimpleSeriesDataClass v_addittional_data, string channelFactoryName, string unit, double minimum, double maximum, Color seriesColor, int linePenWidth, int zeroBasedSegment)
+        private bool AddSeriesToCharts(ElneTix.CommonEnums.SIDE side, string GUID, double[] MatriceOriginaleValori, double[] MatriceFinaleValori, double ValoreOffset, SimpleSeriesDataClass newSeriesData, string channelFactoryName, string unit, double minimum, double maximum, Color seriesColor, int linePenWidth, int zeroBasedSegment)
         {
 
             try
@@ -279,7 +279,7 @@ namespace ZentaRio
                 // Registration fails when the GUID is already present, for example on a duplicate.
                 // In that case nothing has been added to the charts yet, so there is nothing to
                 // undo.
-                SeriesData.Add(v_addittional_data, GUID);
+                SeriesData.Add(newSeriesData, GUID);
             }
             catch
             {
