@@ -349,12 +349,12 @@ namespace ZentaRio
             // the base colour.
             for (int i = 2; i < mainChart.ViewXY.LineSeriesCursors.Count; i++)
             {
-                mainChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = GetBaseColor();
+                mainChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = GetCursorLineColor();
             }
 
             for (int i = 2; i < overviewChart.ViewXY.LineSeriesCursors.Count; i++)
             {
-                overviewChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = GetBaseColor();
+                overviewChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = GetCursorLineColor();
             }
 
 

@@ -130,9 +130,9 @@ namespace ZentaRio
         /// Ritorna il colore dello sfondo del grafico 	
         /// </summary>	
         /// <returns></returns>	
-        private Color GetBaseColor()
+        private Color GetCursorLineColor()
         {
-            return this.BaseColor;
+            return this.cursorLineColor;
         }
 
         /// <summary>	

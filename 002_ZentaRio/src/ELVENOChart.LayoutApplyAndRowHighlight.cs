@@ -448,7 +448,7 @@ namespace ZentaRio
             {
                 mainChart.ViewXY.LineSeriesCursors[i].LineStyle.Width = (double)eventLineWidth;
                 mainChart.ViewXY.LineSeriesCursors[i].LineStyle.Pattern = cursorLinePattern;
-                mainChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = BaseColor;
+                mainChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = cursorLineColor;
             }
             for (int fileIndex = 0; fileIndex < LoadedFileCount; fileIndex++)
             {
@@ -494,7 +494,7 @@ namespace ZentaRio
             {
                 overviewChart.ViewXY.LineSeriesCursors[i].LineStyle.Width = (double)eventLineWidth;
                 overviewChart.ViewXY.LineSeriesCursors[i].LineStyle.Pattern = cursorLinePattern;
-                overviewChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = BaseColor;
+                overviewChart.ViewXY.LineSeriesCursors[i].LineStyle.Color = cursorLineColor;
             }
             EndOverviewUpdate();
         }

@@ -51,11 +51,11 @@ namespace ZentaRio
         { 
             get
             { 
-                return BaseColor;
+                return cursorLineColor;
             }
             set
             {
-                BaseColor = value;
+                cursorLineColor = value;
             }
         }
 

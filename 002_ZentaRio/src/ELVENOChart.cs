@@ -121,7 +121,7 @@ namespace ZentaRio
 
         private LinePattern cursorLinePattern;
 
-        private Color BaseColor;
+        private Color cursorLineColor;
 
         private double[] XValuesBuffer;
 
@@ -711,7 +711,7 @@ namespace ZentaRio
             SessionHeader = new string[3];
             mainOverviewRatio = 75;
             cursorLinePattern = LightningChartLib.WinForms.Charting.LinePattern.Undefined;
-            BaseColor = Color.Green;
+            cursorLineColor = Color.Green;
             fontScalePercent = 100;
             snapshots = new List<object>();
             fontScale = 1f;
