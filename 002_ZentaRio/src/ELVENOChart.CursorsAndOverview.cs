@@ -551,8 +551,8 @@ namespace ZentaRio
             ToggleFirstCursorPositionChanged(true);
             ToggleFirstCursorMouseClick(true);
             this.OverviewCursorA.LineStyle.Color = GetSeriesColor(0);
-            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorA.TrackPoint).Color1 = GetBackgroundColor();
-            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorA.TrackPoint).Color2 = GetBackgroundColor();
+            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorA.TrackPoint).Color1 = GetForegroundColor();
+            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorA.TrackPoint).Color2 = GetForegroundColor();
             // Snapping to points follows isLayoutSuspended on both overview cursors.
             this.OverviewCursorA.SnapToPoints = isLayoutSuspended;
             this.OverviewCursorB = new LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor(overviewChart.ViewXY, ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Axes.AxisX>)overviewChart.ViewXY.XAxes)[0])
@@ -561,8 +561,8 @@ namespace ZentaRio
             };
             ((System.Collections.Generic.List<LightningChartLib.WinForms.Charting.Views.ViewXY.LineSeriesCursor>)overviewChart.ViewXY.LineSeriesCursors).Add(this.OverviewCursorB);
             this.OverviewCursorB.LineStyle.Color = GetSeriesColor(1);
-            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorB.TrackPoint).Color1 = GetBackgroundColor();
-            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorB.TrackPoint).Color2 = GetBackgroundColor();
+            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorB.TrackPoint).Color1 = GetForegroundColor();
+            ((LightningChartLib.WinForms.Charting.PointShapeStyleBase<LightningChartLib.WinForms.Charting.Shape>)this.OverviewCursorB.TrackPoint).Color2 = GetForegroundColor();
             this.OverviewCursorB.SnapToPoints = isLayoutSuspended;
         }
 

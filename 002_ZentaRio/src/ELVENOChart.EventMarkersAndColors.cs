@@ -332,17 +332,17 @@ namespace ZentaRio
             }
 
             primaryCursor.LineStyle.Color = GetSeriesColor(0);
-            primaryCursor.TrackPoint.Color1 = GetBackgroundColor();
-            primaryCursor.TrackPoint.Color2 = GetBackgroundColor();
+            primaryCursor.TrackPoint.Color1 = GetForegroundColor();
+            primaryCursor.TrackPoint.Color2 = GetForegroundColor();
             secondaryCursor.LineStyle.Color = GetSeriesColor(1);
-            secondaryCursor.TrackPoint.Color1 = GetBackgroundColor();
-            secondaryCursor.TrackPoint.Color2 = GetBackgroundColor();
+            secondaryCursor.TrackPoint.Color1 = GetForegroundColor();
+            secondaryCursor.TrackPoint.Color2 = GetForegroundColor();
             OverviewCursorA.LineStyle.Color = GetSeriesColor(0);
-            OverviewCursorA.TrackPoint.Color1 = GetBackgroundColor();
-            OverviewCursorA.TrackPoint.Color2 = GetBackgroundColor();
+            OverviewCursorA.TrackPoint.Color1 = GetForegroundColor();
+            OverviewCursorA.TrackPoint.Color2 = GetForegroundColor();
             OverviewCursorB.LineStyle.Color = GetSeriesColor(1);
-            OverviewCursorB.TrackPoint.Color1 = GetBackgroundColor();
-            OverviewCursorB.TrackPoint.Color2 = GetBackgroundColor();
+            OverviewCursorB.TrackPoint.Color1 = GetForegroundColor();
+            OverviewCursorB.TrackPoint.Color2 = GetForegroundColor();
 
             // Loops start at 2 because cursor indexes 0 and 1 on each chart are the primary and
             // secondary cursors, which were coloured by series colour above. Any extra cursors get

@@ -127,7 +127,7 @@ namespace ZentaRio
         }
 
         /// <summary>	
-        /// Ritorna il colore dello sfondo del grafico 	
+        /// Ritorna il colore delle linee dei cursori 	
         /// </summary>	
         /// <returns></returns>	
         private Color GetCursorLineColor()
@@ -139,7 +139,7 @@ namespace ZentaRio
         /// Ritorna il colore dei caratteri del grafico.	
         /// </summary>	
         /// <returns>Colore dei caratteri</returns>	
-        private Color GetBackgroundColor()
+        private Color GetForegroundColor()
         {
             // Text is black on a white background and white otherwise; the setting defaults to
             // true.

@@ -271,8 +271,8 @@ namespace ZentaRio
             this.SetCursor0MouseDownHandler(true);
             this.SetCursor0MouseUpHandler(true);
             this.primaryCursor.LineStyle.Color = this.GetSeriesColor(0);
-            this.primaryCursor.TrackPoint.Color1 = this.GetBackgroundColor();
-            this.primaryCursor.TrackPoint.Color2 = this.GetBackgroundColor();
+            this.primaryCursor.TrackPoint.Color1 = this.GetForegroundColor();
+            this.primaryCursor.TrackPoint.Color2 = this.GetForegroundColor();
             // Snapping to data points follows isLayoutSuspended, and the same rule applies to both
             // cursors.
             this.primaryCursor.SnapToPoints = this.isLayoutSuspended;
@@ -284,8 +284,8 @@ namespace ZentaRio
             this.SetCursor1MouseDownHandler(true);
             this.ToggleCursorMouseUp(true);
             this.secondaryCursor.LineStyle.Color = this.GetSeriesColor(1);
-            this.secondaryCursor.TrackPoint.Color1 = this.GetBackgroundColor();
-            this.secondaryCursor.TrackPoint.Color2 = this.GetBackgroundColor();
+            this.secondaryCursor.TrackPoint.Color1 = this.GetForegroundColor();
+            this.secondaryCursor.TrackPoint.Color2 = this.GetForegroundColor();
             this.secondaryCursor.SnapToPoints = this.isLayoutSuspended;
         }
 
