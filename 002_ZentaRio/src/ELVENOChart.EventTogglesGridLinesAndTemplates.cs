@@ -520,7 +520,7 @@ namespace ZentaRio
                 ChannelListToggled(this, EventArgs.Empty);
         }
 
-        private void hlistaDettagli_DoubleClick(object sender, EventArgs e)
+        private void OnDetailsToggleClicked(object sender, EventArgs e)
         {
             if (ListaDettagliCompattata)
             {

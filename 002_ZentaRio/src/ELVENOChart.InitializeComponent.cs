@@ -232,7 +232,7 @@ namespace ZentaRio
             this.DetailsCompactButton.Name = "CompactExpandDetailsToolStripButton";
             this.DetailsCompactButton.Size = new System.Drawing.Size(24, 28);
             this.DetailsCompactButton.Text = "cd";
-            this.DetailsCompactButton.Click += new System.EventHandler(this.hlistaDettagli_DoubleClick);
+            this.DetailsCompactButton.Click += new System.EventHandler(this.OnDetailsToggleClicked);
             // 
             // CompactExpandComboBox
             // 
