@@ -70,8 +70,7 @@ namespace ZentaRio
         public enum ChartMode
         {
             FILEMODE,
-            OSCILLOSCOPEMODE,
-            V4 = OSCILLOSCOPEMODE
+            OSCILLOSCOPEMODE
         }
     }
 }

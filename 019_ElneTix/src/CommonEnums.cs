@@ -14,12 +14,10 @@ namespace ElneTix
 
         public enum SIDE
         {
-            MAIN, COMPARED, NONE,
-            // The names the oscilloscope (044) uses for two of the sides.
-            SX = MAIN, Undefined = NONE
+            MAIN, COMPARED, NONE
         };
 
-        /// <summary>A side's own name: ToString may give any of its aliases.</summary>
+        /// <summary>A side's name: MAIN, COMPARED or NONE.</summary>
         public static string SideName(SIDE side) { return new[] { "MAIN", "COMPARED", "NONE" }[(int)side]; }
 
     }

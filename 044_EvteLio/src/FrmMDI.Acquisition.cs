@@ -504,7 +504,7 @@ namespace EvteLio
             // new range afterwards.
             double ySxMinALC = 0;
             double ySxMaxALC = 0;
-            chart.GeSideCalculatedXLimits(CommonEnums.SIDE.SX, ref ySxMinALC, ref ySxMaxALC);
+            chart.GeSideCalculatedXLimits(CommonEnums.SIDE.MAIN, ref ySxMinALC, ref ySxMaxALC);
 
             double cSX = chart.GetCursorOnViewX(0);
             double cDX = chart.GetCursorOnViewX(1);
@@ -556,12 +556,12 @@ namespace EvteLio
                 chart.SeriesDataGrid_SelectionChanged_ForQuickGrid_Code();
             }
 
-            chart.RicalcoloLimitiX(CommonEnums.SIDE.SX);
+            chart.RicalcoloLimitiX(CommonEnums.SIDE.MAIN);
             double ySxMin = 0;
             double ySxMax = bufferLists.TimeStep;
             // The X axis spans 0 to the capture duration.
             chart.Duration[0] = ySxMax;
-            chart.GeSideCalculatedXLimits(CommonEnums.SIDE.SX, ref ySxMin, ref ySxMax);
+            chart.GeSideCalculatedXLimits(CommonEnums.SIDE.MAIN, ref ySxMin, ref ySxMax);
 
             //tolleranza = 0.000001 secondi (1 uSec ovvero 5 campioni su una forma d'onda campionata a 5 MSamples/Sec ovvero un campione ogni 0.2 uSec)
             if (!MathModule.UguaglianzaTollerante(ySxMin, ySxMinALC, 1e-06) ||
@@ -572,8 +572,8 @@ namespace EvteLio
                 chart.UpdateSeriesDataGrid(false);
 
                 chart.RisistemazioneAssiY();
-                chart.RicalcoloLimitiX(CommonEnums.SIDE.SX);
-                chart.RisistemazioneCursoriAlCentroDellAsseX(CommonEnums.SIDE.SX);
+                chart.RicalcoloLimitiX(CommonEnums.SIDE.MAIN);
+                chart.RisistemazioneCursoriAlCentroDellAsseX(CommonEnums.SIDE.MAIN);
             }
             else
             {

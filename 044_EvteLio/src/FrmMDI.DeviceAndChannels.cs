@@ -134,7 +134,7 @@ namespace EvteLio
             if (chart == null)
             {
                 progressBar = new ProgressBar();
-                chart = new ELVENOChart(Process.GetCurrentProcess().Id, ZentaRio.ELVENOChart.ChartMode.V4, this, ProjectLibrary.MyRemotableInterfaceAC, ProjectLibrary.ECTSharedDataClassACObj, progressBar);
+                chart = new ELVENOChart(Process.GetCurrentProcess().Id, ZentaRio.ELVENOChart.ChartMode.OSCILLOSCOPEMODE, this, ProjectLibrary.MyRemotableInterfaceAC, ProjectLibrary.ECTSharedDataClassACObj, progressBar);
                 // Any resize of the chart reapplies the layout through the same handler that the
                 // layout menu uses.
                 chart.Resize += new EventHandler(OnChartResize);
@@ -520,7 +520,7 @@ namespace EvteLio
             if (InitializeChartSession(this, ProjectLibrary.ActiveConfigurationChannelTable))
             {
                 // Only the first part of the session is loaded.
-                if (chart.LoadPartData(this, ProjectLibrary.MyOscilloscope.chartSession, 0, ProjectLibrary.MyOscilloscope.chartSession.parti[0], 0, ElneTix.CommonEnums.SIDE.Undefined, false))
+                if (chart.LoadPartData(this, ProjectLibrary.MyOscilloscope.chartSession, 0, ProjectLibrary.MyOscilloscope.chartSession.parti[0], 0, ElneTix.CommonEnums.SIDE.NONE, false))
                 {
                     // The chart is given at least one side, so the later layout and series calls
                     // always have a side to work with.
