@@ -36,6 +36,24 @@ Public Class ArchiveTests
     End Sub
 
     <Fact>
+    Public Sub DeflateArchiveTakesFilesAndGivesThemBack()
+        Dim source = DataFolder("deflate")
+        File.WriteAllText(source & "\MAINDIR.TMP", "")
+        Directory.CreateDirectory(source & "\DEVICE")
+        File.WriteAllText(source & "\DEVICE\ECU.WDB", "deflated content")
+        Dim xip = Path.Combine(DataFolder("deflateout"), "D.XIP")
+        Dim archive As New ZipFile(xip, 4, FileMode.CreateNew, FileAccess.ReadWrite, True)
+        archive.Add(source & "\MAINDIR.TMP")
+        archive.Add(source & "\DEVICE\ECU.WDB")
+        archive.Close()
+        Dim target = DataFolder("deflatein")
+        Dim reopened As New ZipFile(xip, FileMode.Open, FileAccess.Read, True)
+        Assert.True(reopened.ExtractAll(target))
+        reopened.Close()
+        Assert.Equal("deflated content", File.ReadAllText(target & "\DEVICE\ECU.WDB"))
+    End Sub
+
+    <Fact>
     Public Sub PasswordZipIsExtractedAndAPlainOneRefused()
         Dim made = DataFolder("zips")
         Dim zip = Path.Combine(made, "P.ZIP")

@@ -154,14 +154,16 @@ Public Class ZipWriter
         Try
 
             If (Method = 6) Then
-                ' A compression stream is created only when Method is 6.
+                ' A new compression stream for each file, of the kind the reader opens: GZip for Method 6, Deflate for 4.
                 co_strm = New System.IO.Compression.GZipStream(lMemoryStream, IO.Compression.CompressionMode.Compress, True)
+            ElseIf (Method = 4) Then
+                co_strm = New System.IO.Compression.DeflateStream(lMemoryStream, IO.Compression.CompressionMode.Compress, True)
             End If
 
             Dim buffer(fileStream.Length - 1) As Byte
             fileStream.Read(buffer, 0, buffer.Length)
             co_strm.Write(buffer, 0, buffer.Length)
-            ' leaveOpen is True, so closing the GZip stream writes its footer into the memory
+            ' leaveOpen is True, so closing the compression stream writes its end into the memory
             ' stream without closing it. Its length is read only after this.
             co_strm.Close()
 
