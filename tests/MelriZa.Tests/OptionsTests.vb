@@ -24,4 +24,18 @@ Public Class OptionsTests
             DisplayState.PotSideGridColumnCount = before
         End Try
     End Sub
+
+    <Fact>
+    Public Sub KnobRestoreOptionOffersItsThreeChoices()
+        Dim offered As Integer = -1
+        ' the options dialog: the drop-down of the knobs' restore-after-store setting
+        DialogDriver.WhenShown(Function(c) c.Name = "ApplicationPropertyGrid" AndAlso c.Visible,
+                               Sub(c)
+                                   Dim o = CType(c, PropertyGrid).SelectedObject
+                                   offered = ComponentModel.TypeDescriptor.GetProperties(o)("RestoreSoftwarePotDefaultValueAfterStore").Converter.GetStandardValues().Count
+                                   c.FindForm().Close()
+                               End Sub)
+        ZenmeRix.MainModule.ShowOptionsDialog()
+        Assert.Equal(3, offered)
+    End Sub
 End Class

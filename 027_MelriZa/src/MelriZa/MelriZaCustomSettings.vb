@@ -525,9 +525,9 @@ Public Class CustomClass
         End Function
         Public Overrides Function GetStandardValues(ByVal context As ITypeDescriptorContext) As StandardValuesCollection
             Dim SliderNames As New List(Of String)
-            ' The list is copied from DisplayState.RestoreAfterPotList each time the drop-down
+            ' The list is copied from DisplayState.RestoreSoftwarePotDefalutValueList each time the drop-down
             ' opens. A stored value that has since left that list is still kept in the property.
-            For Each Slider As String In DisplayState.RestoreAfterPotList
+            For Each Slider As String In DisplayState.RestoreSoftwarePotDefalutValueList
                 SliderNames.Add(Slider)
             Next
             Return New StandardValuesCollection(SliderNames)
