@@ -328,13 +328,27 @@ namespace ElneTix
             return output;
         }
 
+        /// <summary>
+        /// The channel table as WriteToEBLFile writes it holds a DataTable and its remoting Version
+        /// only; any other type in the bytes is refused, not built.
+        /// </summary>
+        private sealed class ChannelTableBinder : System.Runtime.Serialization.SerializationBinder
+        {
+            public override Type BindToType(string assemblyName, string typeName)
+            {
+                if (typeName == typeof(DataTable).FullName) return typeof(DataTable);
+                if (typeName == typeof(Version).FullName) return typeof(Version);
+                throw new System.Runtime.Serialization.SerializationException(typeName);
+            }
+        }
+
         internal bool ReadEBLFromFile(System.Windows.Forms.Form ownerform, BinaryReader tdmbr, int version)
         {
             bool output = true;
             // Carico i CoordinatePuntiCanale
             int Lunghmatrice = tdmbr.ReadInt32();
             MemoryStream msTemp = new MemoryStream(tdmbr.ReadBytes(Lunghmatrice));
-            BinaryFormatter formatta2 = new BinaryFormatter();
+            BinaryFormatter formatta2 = new BinaryFormatter() { Binder = new ChannelTableBinder() };
             msTemp.Seek(0L, SeekOrigin.Begin);
             Channels = (DataTable)formatta2.Deserialize(msTemp);
             msTemp.Close();
