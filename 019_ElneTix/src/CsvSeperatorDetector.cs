@@ -197,7 +197,7 @@ namespace ElneTix
 
                 // The row counts here are taken before the quote rules, so a separator seen only
                 // inside quotes still passes this check.
-                if (testline.Contains(maxSeparator))
+                if (maxCount == 0 || testline.Contains(maxSeparator))
                 {
                     break;
                 }

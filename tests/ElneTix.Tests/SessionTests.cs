@@ -98,6 +98,16 @@ namespace ElneTix.Tests
         }
 
         [Fact]
+        public void CsvSeparatorDetectorEndsOnAFileWithNoSeparator()
+        {
+            // A single-column file: no candidate separator is counted, so there is none to give.
+            int length = 0;
+            var detect = System.Threading.Tasks.Task.Run(() => CsvSeperatorDetector.DetectSeparatorCode(new StringReader("Time\n0\n1\n"), 50, ref length));
+            Assert.True(detect.Wait(5000), "the detector did not end");
+            Assert.Equal('\0', detect.Result);
+        }
+
+        [Fact]
         public void DuplicateChannelOfTheSameConversionIsLeftOut()
         {
             string file = Csv("dup.csv", "Time;Speed;Speed\n0;1000;1000\n0.5;1100;1100\n1;1250.5;1250.5\n");
