@@ -100,6 +100,8 @@ public class GeneratorTests
             // Type 3 is a MAP with its own axes, type 73 a VAL_BLK, both in group Engine; "Gain" is not among the scalings.
             maps.Rows.Add("GainMap", "Engine", "Gain", "00.0", "Gain_Map", "Gain", "000.", "Gain", "000.", 3, 4, 2, 2);
             maps.Rows.Add("GainBlk", "Engine", "Gain", "00.0", "Gain_Blk", "", "", "", "", 73, 4, 2, 2);
+            // Type 8 is a byte MAP of thresholds, written with the byte record layout as type 3.
+            maps.Rows.Add("GainThr", "Engine", "Gain", "00.0", "Gain_Thr", "Gain", "000.", "Gain", "000.", 8, 4, 2, 2);
         });
         var output = Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(Path.GetRandomFileName()) + ".a2l");
         int code = new Lib_a2lgen_DN().A2lgenDoA2L(Data("device.ini"), device, output, 1, 0, false);
@@ -110,6 +112,7 @@ public class GeneratorTests
         Assert.True(parser.parse(output));
         Assert.Equal(0, parser.CountErrors);
         Assert.True(parser.Project.CharDict.ContainsKey("GainMap") && parser.Project.CharDict.ContainsKey("GainBlk"));
+        Assert.Equal("MapByte", parser.Project.CharDict["GainThr"].RecordLayout);
     }
 
     [Fact]

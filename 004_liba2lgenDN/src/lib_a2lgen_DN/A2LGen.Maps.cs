@@ -32,14 +32,14 @@ namespace lib_a2lgen_DN
             output.Append(indent).Append("\t").Append("MAP").Append(NewLine);
             output.Append(indent).Append("\t").Append("0x").Append(map.Address.ToString("X")).Append(NewLine);
 
-            // The record layout depends only on Type and IsEquiSpaced. Size 3 arrays use the
-            // equidistant byte layout, size 3 scalars use byte or signed byte, and size 5 uses
-            // word or signed word. Any other size, such as 8, leaves the layout empty.
-            if (map.Type == 3 && map.IsEquiSpaced)
+            // The record layout depends only on Type and IsEquiSpaced. Size 3 and 8 arrays use the
+            // equidistant byte layout, size 3 and 8 scalars use byte or signed byte, and size 5 uses
+            // word or signed word. Any other size leaves the layout empty.
+            if ((map.Type == 3 || map.Type == 8) && map.IsEquiSpaced)
             {
                 recordLayout = "MapByteEqui";
             }
-            else if (map.Type == 3 && !map.IsEquiSpaced)
+            else if ((map.Type == 3 || map.Type == 8) && !map.IsEquiSpaced)
             {
                 recordLayout = !map.IsSigned ? "MapByte" : "MapSignedByte";
             }
@@ -89,10 +89,10 @@ namespace lib_a2lgen_DN
                 strFormerAXis = "NO_INPUT_QUANTITY";
             }
 
-            // The size 3 array case uses FIX_AXIS so it matches the MapByteEqui layout chosen
+            // The size 3 and 8 array case uses FIX_AXIS so it matches the MapByteEqui layout chosen
             // above. Its axis points are then listed in FIX_AXIS_PAR_LIST instead of being read
             // from memory.
-            if (map.Type == 3 && map.IsEquiSpaced)
+            if ((map.Type == 3 || map.Type == 8) && map.IsEquiSpaced)
             {
                 output.Append(indent).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
             }
@@ -112,7 +112,7 @@ namespace lib_a2lgen_DN
             output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint1Max)).Append(NewLine);
 
             output.Append(indent).Append("\t").Append("\t").Append("FORMAT ").Append(xFormat).Append(NewLine);
-            if (map.Type == 3 && map.IsEquiSpaced)
+            if ((map.Type == 3 || map.Type == 8) && map.IsEquiSpaced)
             {
                 output.Append(indent).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
                 // The points are clamped to the integer range that GetIntegerBounds derives from
@@ -174,7 +174,7 @@ namespace lib_a2lgen_DN
                 strFormerAXis = "NO_INPUT_QUANTITY";
             }
 
-            if (map.Type == 3 && map.IsEquiSpaced)
+            if ((map.Type == 3 || map.Type == 8) && map.IsEquiSpaced)
             {
                 output.Append(indent).Append("\t").Append("\t").Append("FIX_AXIS ").Append(strFormerAXis).Append(NewLine);
             }
@@ -197,7 +197,7 @@ namespace lib_a2lgen_DN
             output.Append(indent).Append("\t").Append("\t").Append(FormatDouble(map.BreakPoint2Max)).Append(NewLine);
 
             output.Append(indent).Append("\t").Append("\t").Append("FORMAT ").Append(yFormat).Append(NewLine);
-            if (map.Type == 3 && map.IsEquiSpaced)
+            if ((map.Type == 3 || map.Type == 8) && map.IsEquiSpaced)
             {
                 output.Append(indent).Append("\t").Append("\t").Append("/begin FIX_AXIS_PAR_LIST").Append(NewLine);
                 GetIntegerBounds((int)map.ElementSize, map.IsSigned, out double lowerBound, out double upperBound);
