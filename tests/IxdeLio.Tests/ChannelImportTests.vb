@@ -156,6 +156,17 @@ Public Class ChannelImportTests
         Assert.Equal({"engine.rpm True"}, rows)
     End Sub
 
+    ' an array's first element typed (table[0] of uint16_t table[3]): the size offered spans its three elements
+    <Fact>
+    Public Sub TypedArrayElementOffersTheWholeArraySize()
+        Dim size As String = Nothing
+        InSymbolCheck(Sub(check)
+                          Search(check, "table[0]")
+                          size = check.SizeLab.Text
+                      End Sub)
+        Assert.Equal("6", size)
+    End Sub
+
     ' the same lists after their searches (Structured two, then Complete one): each column as wide as its heading and its cells' text
     <Fact>
     Public Sub FoundSymbolsColumnsFitTheirCells()

@@ -271,7 +271,7 @@ Partial Public Class FrmELFSymbolsCheck
                                 End If
                                 If Not elfo.ListaVariabiliElfOriginaleCompatta(i).LastName Is Nothing Then
                                     FiglioNavigato.LastName = elfo.ListaVariabiliElfOriginaleCompatta(i).LastName
-                                    FiglioNavigato.LastNameAddress = elfo.ListaVariabiliElfOriginaleCompatta(i).oggettobase.DaDll.Address
+                                    FiglioNavigato.LastNameAddress = elfo.ListaVariabiliElfOriginale(elfo.VariableMap(FiglioNavigato.LastName)).DaDll.Address
 
                                 Else
                                     ' Without a last element the symbol is its own last element,
