@@ -215,9 +215,8 @@ Partial Public Class ScalingsControl
                 Next
             ElseIf tableName = "VirtualChannels" Then
                 Dim tb1 As DataTable = DeviceContext.ActiveDevice.CurrentDevice.DeviceDataSet.Tables("VirtualChannels")
-                ' Virtual channels are matched on the scaling ID alone, so every virtual channel
-                ' using the old scaling is moved.
-                Dim drs1() As DataRow = tb1.Select("VirtualChannel_ScalingID = '" & oldScalingId & "'")
+                ' Virtual channels are matched on FactoryName together with the old scaling ID.
+                Dim drs1() As DataRow = tb1.Select("FactoryName = '" & factoryName.Replace("'", "''") & "' AND VirtualChannel_ScalingID = '" & oldScalingId & "'")
                 For Each dr1 In drs1
                     If StringaNonNull(dr1, "VirtualChannel_ScalingID") = oldScalingId Then
                         dr1.BeginEdit()
