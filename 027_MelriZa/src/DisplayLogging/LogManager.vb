@@ -1336,9 +1336,9 @@ Module LogManager
         ReDim entries(MyList.Count, 2)
 
         For s = 1 To MyList.Count
-            ' Column 1 receives the ID from characters 7–10, not the write order from 1–4. Column
-            ' 2 receives the display index from characters 5–6.
-            quanti = Val(Mid(MyList(s - 1), 7, 4))
+            ' Column 1 receives the write order from characters 1–4, which callers pass to
+            ' GetCtrlByOrder. Column 2 receives the display index from characters 5–6.
+            quanti = Val(Mid(MyList(s - 1), 1, 4))
             lb = Val(Mid(MyList(s - 1), 5, 2))
             entries(s, 1) = quanti
             entries(s, 2) = lb
