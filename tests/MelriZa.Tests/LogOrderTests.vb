@@ -24,3 +24,39 @@ Public Class LogOrderTests
         Assert.Same(rpm, CalibrationWindowLoader.GetCtrlByOrder(CShort(entries(2, 2)), entries(2, 1), found))
     End Sub
 End Class
+
+<Collection("Displays")>
+Public Class EditorLinkTests
+
+    ''' <summary>
+    ''' With the knob box's link on (TCP/IP), the properties editor pauses it while open; clicking
+    ''' another box with the editor open and then closing the editor leaves the link on again.
+    ''' </summary>
+    <Fact>
+    Public Sub KnobLinkPausedByTheEditorIsOnAgainWhenTheEditorClosesAfterASecondBox()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("LINKED", 800UL, rpm)
+        Dim window = DisplayState.DisplayForms(w)
+        DisplaySession.PickChannel("coolant")
+        window.BuildChannelControls(MelriZa.CtrlTypeEnum._NUMERIC)
+        Dim coolant = DisplayState.ControlCache(w).Values.Single(Function(c) c IsNot rpm)
+        Try
+            DisplaySession.SetInterfaceRights(&HFF)
+            ' the knob box over TCP/IP (on any free port: each opening of the link takes a new one)
+            DeviceLink.DeviceLinkModule.InterfaceActive = True : DeviceLink.DeviceLinkModule.ConnectionMode = 1 : DeviceLink.DeviceLinkModule.TcpPort = 0
+            BitSequenceConversion.BitSequenceHelper.RunPeriodicUpdate()
+            Assert.True(DeviceLink.DeviceLinkModule.LinkEnabled)
+            window.HandleControlClick(rpm)
+            window.ExecuteMenuCommand("WINEDITOR_POPUP_PROPERTIES")
+            Assert.True(DisplayState.IsFormSuspended)
+            Assert.False(DeviceLink.DeviceLinkModule.LinkEnabled)
+            window.HandleControlClick(coolant)
+            DisplayControl.DisplayWindowManager.HideDisplay(True)
+            Assert.True(DeviceLink.DeviceLinkModule.LinkEnabled)
+        Finally
+            If DeviceLink.DeviceLinkModule.LinkEnabled Then BitSequenceConversion.BitSequenceHelper.RunPeriodicUpdate()
+            DeviceLink.DeviceLinkModule.InterfaceActive = False : DeviceLink.DeviceLinkModule.ConnectionMode = 0
+            DisplaySession.SetInterfaceRights(0)
+        End Try
+    End Sub
+End Class

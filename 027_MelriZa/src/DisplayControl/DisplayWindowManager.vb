@@ -55,19 +55,19 @@ Namespace DisplayControl
         ''' </summary>
         Public Function ShowDisplay(ByVal IDKey As Integer) As Boolean
 
-            ' The link state is captured before anything changes so HideDisplay can run the
-            ' matching update on exit.
+            ' Ripristina le modifiche attive sull'oggetto associato
+            If AppState.DisplayState.IsFormSuspended Then
+                ' Effettua la restituzione
+                HideDisplay(True)
+            End If
+
+            ' The link state is captured after the previous editor has run its exit update, so
+            ' HideDisplay can run the matching update on this editor's exit.
             WasLinkEnabled = DeviceLink.DeviceLinkModule.LinkEnabled
             If DeviceLink.DeviceLinkModule.LinkEnabled Then
                 If DeviceLink.DeviceLinkModule.ConnectionMode = 1 Then ' Indica lo stato di modifica della tabella
                     BitSequenceConversion.BitSequenceHelper.RunPeriodicUpdate()
                 End If
-            End If
-
-            ' Ripristina le modifiche attive sull'oggetto associato
-            If AppState.DisplayState.IsFormSuspended Then
-                ' Effettua la restituzione
-                HideDisplay(True)
             End If
 
             ' Verifica la possibilità di effettuare il cambiamento
