@@ -226,9 +226,9 @@ Partial Public Module ECTCalibrationMethods
                             BinaryValuesMatrix(0, index + 1) = SegnaBinario(valore_binario, ArrayDescriptorObject)
                         Next
                     End If
-                    ' Unlike 2/62/72, these types always read the values from byte_inizio +
-                    ' Bp1Count, whether the axis is shared or not.
-                    OffsetC = .Bp1Count
+                    ' The values follow this object's own Bp1Count axis bytes; with a shared
+                    ' axis (type 67) they start at byte_inizio.
+                    OffsetC = If(.ArrayConAssiCondivisi, 0, .Bp1Count)
                     For index = 0 To .Bp1Count - 1
                         valore_binario = CalibrationContent(.byte_inizio.QByte + index + OffsetC)
                         valore_ing = .riga(2).Scaling.BintoingDouble_X(valore_binario, .BytesSingolaVar, .Signed)

@@ -235,9 +235,9 @@ Partial Public Module ECTCalibrationMethods
                             BinaryValuesMatrix(0, nColonna + 1) = SegnaBinario(ValoreBIN, ArrayDescriptorObject)
                         Next
                     End If
-                    ' Here the data always starts Bp1Count bytes after QByte, whether or not the
-                    ' axis is shared.
-                    OffsetAssi = .Bp1Count
+                    ' The data starts Bp1Count bytes after QByte, behind this object's own axis;
+                    ' with a shared axis (type 67) it starts at QByte.
+                    OffsetAssi = If(.ArrayConAssiCondivisi, 0, .Bp1Count)
 
                     For nColonna As Integer = 0 To .Bp1Count - 1
                         Dim ValoreReale As Double = ValuesMatrix(1, nColonna + 1)

@@ -31,6 +31,33 @@ Public Class PrintTests
             Assert.Matches("<td>500</td>\s*<td>900</td>\s*<td>1500</td>", IO.File.ReadAllText(page.FullName))
         End Using
     End Sub
+    ''' <summary>IDLE_CURVE as a curve on FUEL_MAP's axis (type 67): both reports take its values from its own bytes (7, 8, 9).</summary>
+    <Fact>
+    Public Sub ReportsReadACurveOnASharedAxisFromItsOwnBytes()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, 7, 8, 9})
+            With window.Calibration.OGGETTI_ARRAY(window.Calibration.FactoryNameDictionary("IDLE_CURVE"))
+                .tipo = 67
+                .ArrayConAssiCondivisi = True
+                .Bp1SharedAxes_Index = window.Calibration.FactoryNameDictionary("FUEL_MAP")
+            End With
+            Dim prt = IO.Path.Combine(window.Data, "REPORT.PRT")
+            App.Data.StartupModule.DeviceXmlStore.DisableSettingWriteProperty = False
+            For Each output In {"_Option1_1", "_Option1_2"}
+                DialogDriver.WhenShown(Function(c) c.Name = "PrintData",
+                                       Sub(c)
+                                           Dim form = c.FindForm()
+                                           CType(DialogDriver.AllControls(form).First(Function(o) o.Name = output), RadioButton).Checked = True
+                                           DialogDriver.AllControls(form).First(Function(o) o.Name = "nome_file_testo").Text = prt
+                                           DialogDriver.WhenShown(Function(b) TypeOf b Is Button AndAlso b.Text = "No", Sub(b) CType(b, Button).PerformClick())
+                                           CType(c, Button).PerformClick()
+                                           form.Close()
+                                       End Sub)
+                CalibrationExport.CalibrationReportWriter.ShowPrintDialog(0, "")
+            Next
+            Assert.Matches(" 10 +\S* *7 .*\r?\n 20 +\S* *8 .*\r?\n 30 +\S* *9 ", IO.File.ReadAllText(prt))
+            Assert.Contains("<Values>7; 8; 9</Values>", IO.File.ReadAllText(IO.Path.Combine(window.Data, "DEFAULT.XML")))
+        End Using
+    End Sub
     ''' <summary>With an object chosen in the tree the print window offers the object's group (MAX_LOAD, object 2, is in group 1).</summary>
     <Fact>
     Public Sub PrintWindowOffersTheChosenObjectsGroup()

@@ -68,6 +68,21 @@ Public Class CalibrationTests
     End Sub
 
     <Fact>
+    Public Sub CurveOnASharedAxisKeepsItsValuesAtItsStart()
+        ' a type 67 curve at byte 5 whose axis is the 3 points of the curve at byte 2
+        Dim c As New OggettoDescrittoreClassFromDatabase With {.tipo = 67, .Bp1Count = 3, .BytesSingolaVar = 1, .ArrayConAssiCondivisi = True, .Bp1SharedAxes_Index = 0}
+        c.byte_inizio.QByte = 5
+        c.riga(2).Scaling = New ScaleConverter(2, 0, 0, 1)
+        Dim memory As Byte() = {0, 0, 10, 20, 30, 1, 2, 3, 0, 0, 0}
+        Dim values(,) As Double = Nothing, texts(,) As String = Nothing, raws(,) As Long = Nothing
+        ECTCalibrationMethods.GetIngMatrixOfCalibrationArray(c, {Curve()}, memory, True, values, texts, raws)
+        Assert.Equal({20.0, 40.0, 60.0, 2.0, 4.0, 6.0}, {values(0, 1), values(0, 2), values(0, 3), values(1, 1), values(1, 2), values(1, 3)})
+        values(1, 2) = 50
+        ECTCalibrationMethods.SetIngMatrixOfCalibrationArray(c, {Curve()}, memory, True, values, texts, raws)
+        Assert.Equal(New Byte() {0, 0, 10, 20, 30, 1, 25, 3, 0, 0, 0}, memory)
+    End Sub
+
+    <Fact>
     Public Sub OneByteMapAxesSitOneByteApart()
         ' a 2 x 2 map (type 5) of one-byte elements: the first axis, the second, then the body
         Dim m As New OggettoDescrittoreClassFromDatabase With {.tipo = 5, .Bp1Count = 2, .Bp2Count = 2, .BytesSingolaVar = 1}

@@ -512,9 +512,9 @@ Namespace CalibrationExport
 
 						End If
 
-						' Unlike 2/62/72, the values always start after Bp1Count cells here, even
-						' when the axis is shared and its points were read from the other object.
-						AssoluteStart = .Bp1Count
+						' The values start after this object's own Bp1Count axis cells; with a shared
+						' axis (type 67) they start at byte_inizio.
+						AssoluteStart = If(.ArrayConAssiCondivisi, 0, .Bp1Count)
 
 						For j = 0 To .Bp1Count - 1
 

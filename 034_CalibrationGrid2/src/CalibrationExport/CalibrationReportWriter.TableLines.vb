@@ -367,9 +367,9 @@ Namespace CalibrationExport
 
                         End If
 
-                        ' The values always sit Bp1Count elements after byte_inizio, even when the
-                        ' axis headings were taken from a shared object.
-                        offset = .Bp1Count
+                        ' The values sit Bp1Count elements after byte_inizio, behind this object's
+                        ' own axis; with a shared axis (type 67) they start at byte_inizio.
+                        offset = If(.ArrayConAssiCondivisi, 0, .Bp1Count)
 
                         For i = 0 To .Bp1Count - 1
                             rawValue = ApplicationState.Calibrations(calibrationIndex).Calibration_0based_Array(.byte_inizio.QByte + i + offset)
