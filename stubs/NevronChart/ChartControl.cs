@@ -162,7 +162,7 @@ namespace Nevron.Chart.WinForm
                 }
         }
 
-        /// <summary>A data point of the first chart's first series within 5 pixels, else the plot (with the point at or left of x) or nothing.</summary>
+        /// <summary>A data point of the first chart's first series within 5 pixels, else the plot (no data point: -1) or nothing.</summary>
         public NHitTestResult HitTest(int x, int y)
         {
             var result = new NHitTestResult();
@@ -178,8 +178,6 @@ namespace Nevron.Chart.WinForm
                 {
                     float px = xAxis.TransformScaleToModel(false, xy.XValues[i]), py = yAxis.TransformScaleToModel(false, xy.Values[i]);
                     if (Math.Abs(px - x) <= 5 && Math.Abs(py - y) <= 5) { result.ChartElement = ChartElement.DataPoint; result.DataPointIndex = i; result.Object = new NDataPointNode(xy); break; }
-                    // In the plot elsewhere: the point at or left of the mouse (the first when left of all).
-                    if (result.ChartElement == ChartElement.Plot && (i == 0 || px <= x)) result.DataPointIndex = i;
                 }
             }
             return result;

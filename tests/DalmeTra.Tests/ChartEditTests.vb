@@ -14,12 +14,13 @@ Public Class ChartEditTests
             CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
             BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON12")
             Dim chart = editor.StripGrafico
-            ' Under the third point (rpm 30, value 9), low in the plot.
+            ' On the third point (rpm 30, value 9), after a click on the empty plot (top left), which picks nothing.
             ' (drawn once, as the window shows it)
             chart.DrawToBitmap(New Drawing.Bitmap(chart.Width, chart.Height), New Drawing.Rectangle(0, 0, chart.Width, chart.Height))
             Dim c = chart.Charts(0)
-            Dim at As New Drawing.Point(CInt(c.Axis(Nevron.Chart.StandardAxis.PrimaryX).TransformScaleToModel(False, 30)), CInt(c.Axis(Nevron.Chart.StandardAxis.PrimaryY).TransformScaleToModel(False, 7.5)))
+            Dim at As New Drawing.Point(CInt(c.Axis(Nevron.Chart.StandardAxis.PrimaryX).TransformScaleToModel(False, 30)), CInt(c.Axis(Nevron.Chart.StandardAxis.PrimaryY).TransformScaleToModel(False, 9)))
             Dim click As New MouseEventArgs(MouseButtons.Left, 1, at.X - 3, at.Y, 0)
+            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chart, {New MouseEventArgs(MouseButtons.Left, 1, CInt(c.PlotBounds.Left) + 2, CInt(c.PlotBounds.Top) + 2, 0)})
             GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chart, {click})
             GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chart, {click})
             GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chart, {New KeyEventArgs(Keys.Add)})

@@ -434,10 +434,11 @@ Partial Public Class CalibC
 
         Select Case hitTestResult.ChartElement
 
-            ' Only clicks on the plot background move the cell; a hit on the series or any other
-            ' element changes nothing.
-            Case ChartElement.ChartAreaBackground
-                ' when the user clicks inside the chart area we compute the nearest data point
+            ' Only a hit on the series moves the cell: it carries the data point index the
+            ' nearest-point lookup starts from. The background and other elements carry none
+            ' (-1) and change nothing.
+            Case ChartElement.DataPoint
+                ' when the user clicks on the series we compute the nearest data point
                 Me.GetNearest2dVertext(e, hitTestResult, SurfaceDataPointX)
                 Dim current_x_value As Double = CType(CType(StripGrafico.Charts(0).Series(0), NLineSeries).XValues(SurfaceDataPointX), Double)
                 Dim grid_x_index As Integer = CalibrationGridModule.GetFirstVisibleBp2Index(sourceform, indice)
