@@ -12,7 +12,7 @@ namespace Nevron.Chart
     public enum AxisOrientation { Horizontal, Vertical }
     public enum AxisDockZone { FrontLeft, FrontRight, FrontBottom, FrontTop }
     public enum ChartWallType { Back, Left, Floor }
-    public enum ChartElement { None, Plot, DataPoint, SurfaceDataPoint, ChartAreaBackground = Plot }
+    public enum ChartElement { None, Plot, DataPoint, SurfaceDataPoint }
     public enum LegendMode { Disabled, Automatic, Manual }
     public enum LegendExpandMode { RowsOnly, ColsOnly, RowsFixed, ColsFixed, HorzWrap }
     public enum LegendMarkShape { None, Rectangle, Line }

@@ -87,7 +87,6 @@ Partial Module DisplayState
     ' Options
     Public PotSideGridColumnCount As Integer = 2
     Public RestoreSoftwarePotDefalutValueList As List(Of String)
-    Public RestoreAfterPotList As New List(Of String)
     Public ExpertOnlineEnabled As Boolean
     Public MaxSideColumns As Integer = 4
     Public ColumnScrollStep As Integer = 1
