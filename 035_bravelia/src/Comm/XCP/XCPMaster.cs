@@ -63,8 +63,8 @@ namespace bravelia.Comm.XCP
             get
             {
                 var response = ConnectResponse;
-                // A set BYTEORDER bit means Intel byte order. NONE is reported until connected.
-                return response == null ? BYTEORDER_TYPE.NotSet : ((response.CommModeBasic & CommModeBasic.BYTEORDER) > 0 ? BYTEORDER_TYPE.LITTLE_ENDIAN : BYTEORDER_TYPE.BIG_ENDIAN);
+                // A set BYTEORDER bit means Motorola byte order. NotSet is reported until connected.
+                return response == null ? BYTEORDER_TYPE.NotSet : ((response.CommModeBasic & CommModeBasic.BYTEORDER) > 0 ? BYTEORDER_TYPE.BIG_ENDIAN : BYTEORDER_TYPE.LITTLE_ENDIAN);
             }
         }
 
