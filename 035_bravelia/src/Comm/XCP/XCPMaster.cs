@@ -923,7 +923,7 @@ namespace bravelia.Comm.XCP
             int odtEntryOffset = dataOffset + cl.FTB;
             int dataLen = Math.Max(xcpFrame.Data.Length - odtEntryOffset, 0);
 
-            daqList.Response.ExtractAndConvert(xcpFrame.Data, dataOffset, dataLen);
+            daqList.Response.ExtractAndConvert(xcpFrame.Data, odtEntryOffset, dataLen);
         }
         #endregion
 
