@@ -564,7 +564,7 @@ namespace bravelia.Diagnose.Comm.UDS
                 // that carry no payload.
                 case ReportDTCType.ReportDTCByStatusMask:
                 case ReportDTCType.ReportMirrorMemoryDTCByStatusMask:
-                case ReportDTCType.ReportNumberOfEmissionsOBDDTCByStatusMask:
+                case ReportDTCType.ReportEmissionsOBDDTCByStatusMask:
                     lst.Add((byte)statusMask);
                     goto case ReportDTCType.ReportSupportedDTC;
                 case ReportDTCType.ReportSupportedDTC:
