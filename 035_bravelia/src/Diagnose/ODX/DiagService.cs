@@ -203,14 +203,16 @@ namespace bravelia.Diagnose.ODX
         /// <param name="data"></param>
         private static void ParseParamContainer(ParamContainer c, IList<ParamDataInfo> data, ref int pos, string parentName = null)
         {
-            // pos is a running byte offset shared across the recursion and is never restored. A
-            // structure at byte 1 holding one at byte 3 gives the inner leaves pos 4. A sibling
-            // structure after them keeps adding to that offset.
+            // pos is the byte offset of c. A structure's leaves count from its own offset, so a
+            // structure at byte 1 holding one at byte 3 gives the inner leaves 4, and siblings keep
+            // the offset of c.
             if (c.PARAMS == null) return;
+            int basePos = pos;
             foreach (ParBase p in c.PARAMS)
             {
-                // Table structures only move the offset and add no entries.
-                if (p is ParTableStruct pt) { pos += (int)pt.BYTE_POSITION; continue; }
+                // Table structures add no entries; their offset is handed back in pos for the
+                // table key's rows.
+                if (p is ParTableStruct pt) { pos = basePos + (int)pt.BYTE_POSITION; continue; }
                 // Other non-value parameters, such as coded constants, add no entry and do not
                 // move the offset.
                 if (!(p is ParValue v)) continue;
@@ -219,12 +221,12 @@ namespace bravelia.Diagnose.ODX
                 // Values whose DOP is neither a structure nor a DataObjectProp are dropped.
                 if (v.DopRef is Structure s)
                 {
-                    pos += (int)v.BYTE_POSITION;
-                    ParseParamContainer(s, data, ref pos, pName);
+                    int structPos = basePos + (int)v.BYTE_POSITION;
+                    ParseParamContainer(s, data, ref structPos, pName);
                 }
                 else if (v.DopRef is DataObjectProp)
                 {
-                    var pdi = new ParamDataInfo(pName, v, pos);
+                    var pdi = new ParamDataInfo(pName, v, basePos);
                     data.Add(pdi);
                 }
             }
@@ -303,8 +305,8 @@ namespace bravelia.Diagnose.ODX
                         // Needs Identifiers to exist, so the SID constant must come before the
                         // table key in PARAMS order.
                         if (pr.TableRef?.ROWS == null || Identifiers == null) continue;
-                        // A copy, so the response offset stays unchanged. The copy is not reset
-                        // per row, so structure offsets of one row carry into the next.
+                        // A copy, so the response offset stays unchanged. Only a table structure
+                        // inside a row moves the copy for the rows after it.
                         int responsePos = responseDataBytePos;
                         foreach (TableRow tr in pr.TableRef.ROWS)
                         {
