@@ -11,8 +11,9 @@ using System.Linq;
 namespace bravelia.Diagnose.ODX
 {
     /// <summary>
-    /// Communication settings for one protocol, filled from its COMPARAM refs and then its spec
-    /// defaults. uint.MaxValue in an identifier means it was never set.
+    /// Communication settings for one protocol, filled from its spec defaults and then its
+    /// COMPARAM refs in Parameters, which override them. uint.MaxValue in an identifier means it
+    /// was never set.
     /// </summary>
     public sealed class Protocol : EcuSharedData, ODXInterfaces.IODXRefBuilder, Internal.IOdxResolvable
     {
@@ -214,6 +215,9 @@ namespace bravelia.Diagnose.ODX
         /// </summary>
         void Internal.IOdxResolvable.resolve(ODXRoot odx)
         {
+            // Runs before the refs below, so a ref value replaces the spec default.
+            this.evaluateComParams(COMParamSpecRef?.COMPARAMS);
+            bool baudrateFromRef = false;
             foreach (COMParamRef cp in this.Parameters)
             {
                 if (ReferenceEquals(cp.Protocol, this))
@@ -247,9 +251,10 @@ namespace bravelia.Diagnose.ODX
                     {
                         this.PhysRespCANId = ConvertStringToHexOrDecimal(simr, false);
                     }
-                    else if (this.Baudrate == CANBaudrate.Unknown && cpname.EndsWith("baudrate", StringComparison.OrdinalIgnoreCase) && Enum.TryParse(simr, out CANBaudrate e2))
+                    else if (!baudrateFromRef && cpname.EndsWith("baudrate", StringComparison.OrdinalIgnoreCase) && Enum.TryParse(simr, out CANBaudrate e2))
                     {
                         this.Baudrate = e2;
+                        baudrateFromRef = true;
                     }
                     else if (cpname.EndsWith("fillerbyte", StringComparison.OrdinalIgnoreCase) && byte.TryParse(simr, System.Globalization.NumberStyles.HexNumber, CultureInfo.InvariantCulture, out byte b))
                     {
@@ -272,9 +277,6 @@ namespace bravelia.Diagnose.ODX
                     }
                 }
             }
-            // Runs after the loop above, so a spec default for the same parameter replaces the ref
-            // value.
-            this.evaluateComParams(COMParamSpecRef?.COMPARAMS);
             adjustProperties();
         }
 
