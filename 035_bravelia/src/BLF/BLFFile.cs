@@ -183,9 +183,6 @@ namespace bravelia.BLF
                 File.Delete(path);
                 File.Move(_tempFilenameOutput, path);
             }
-            catch
-            {
-            }
             finally
             {
                 freeRecords();
