@@ -32,7 +32,7 @@ Public Class OggettoDescrittoreClassFromDatabase
       tempogg.riga(3) = CType(Me.riga(3).Clone, RigaClassFromDatabase)
       tempogg.riga(2) = CType(Me.riga(2).Clone, RigaClassFromDatabase)
       tempogg.riga(4) = CType(Me.riga(4).Clone, RigaClassFromDatabase)
-      tempogg.Places.AddRange(Me.Places)
+      tempogg.Places = New List(Of String)(Me.Places)
       ' Each array is reallocated at the source's size before copying, so the copy no longer
       ' shares it.
       ReDim tempogg.groupNList(UBound(Me.groupNList))

@@ -37,7 +37,7 @@ Public Class OggettoDescrittoreClassProDesFile
       ' The history gets its own copy, so changes to the clone's history do not reach the
       ' source.
       tempogg.history = CType(Me.history.Clone, CalibrationHistoryClass)
-      tempogg.Places.AddRange(Me.Places)
+      tempogg.Places = New List(Of String)(Me.Places)
       ReDim tempogg.groupNList(UBound(Me.groupNList))
       Array.Copy(Me.groupNList, tempogg.groupNList, UBound(Me.groupNList) + 1)
       ReDim tempogg.DisplayIdentifierOggetto(UBound(Me.DisplayIdentifierOggetto))

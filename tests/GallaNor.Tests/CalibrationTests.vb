@@ -112,6 +112,19 @@ Public Class CalibrationTests
     End Sub
 
     <Fact>
+    Public Sub CloneKeepsItsOwnPlaces()
+        Dim source As New OggettoDescrittoreClassFromDatabase
+        source.Places.Add("1;A")
+        Dim copy = CType(source.Clone(), OggettoDescrittoreClassFromDatabase)
+        source.Places.Add("2;B")
+        Assert.Equal({"1;A"}, copy.Places.ToArray())
+        Assert.Equal({"1;A", "2;B"}, source.Places.ToArray())
+        Dim fileSource As New OggettoDescrittoreClassProDesFile
+        fileSource.Places.Add("1;A")
+        Assert.Equal({"1;A"}, CType(fileSource.Clone(), OggettoDescrittoreClassProDesFile).Places.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub SRecordsAreConvertedToTheChosenRange()
         ' S1 records at 0x1000 and 0x1004, a header and an end record.
         Dim s19 = "S00600004844521B" & vbCrLf & "S1071000DEADBEEFB0" & vbCrLf & "S1051004AA55E7" & vbCrLf & "S9031000EC" & vbCrLf
