@@ -123,4 +123,16 @@ public class A2LTests
         Assert.Equal(5u, module.getNode<bravelia.ASAP2.KWP.A2LKWP_SOURCE>(true).QPBlob.CANId);
         Assert.Equal(new byte[] { 1, 2 }, module.getNode<bravelia.ASAP2.KWP.A2LKWP_ROUTINE_PARA>(true).RNC_RESULT);
     }
+
+    [Fact]
+    public void An_Object_Without_Conversion_Is_Written_With_Its_Own_Format()
+    {
+        var parser = Parse(DataFile("engine.a2l"));
+        var meas = parser.Project.MeasDict["CoolantTemp"];
+        meas.Conversion = "";
+        meas.Format = "%6.2";
+        var copy = Path.GetTempFileName();
+        Assert.True(parser.write(copy));
+        Assert.Contains("FORMAT \"%6.2\"", File.ReadAllText(copy));
+    }
 }

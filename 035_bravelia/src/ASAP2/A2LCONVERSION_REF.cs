@@ -257,12 +257,12 @@ namespace bravelia.ASAP2
             // method's values, so inherited values are not repeated.
             if (!string.IsNullOrEmpty(this.mFormat))
             {
-                if (!string.Equals(mFormat, this.RefCompuMethod.Format, StringComparison.OrdinalIgnoreCase))
+                if (!string.Equals(mFormat, this.RefCompuMethod?.Format, StringComparison.OrdinalIgnoreCase))
                     A2LNODE.write(wr, indent, true, A2LC_Format, mFormat);
             }
             if (!string.IsNullOrEmpty(this.mPhysUnit))
             {
-                if (!string.Equals(this.mPhysUnit, this.RefCompuMethod.Unit, StringComparison.OrdinalIgnoreCase))
+                if (!string.Equals(this.mPhysUnit, this.RefCompuMethod?.Unit, StringComparison.OrdinalIgnoreCase))
                     A2LNODE.write(wr, indent, true, A2LC_PhysUnit, this.mPhysUnit);
             }
             if (this.mByteOrder != 0)
