@@ -135,4 +135,13 @@ public class A2LTests
         Assert.True(parser.write(copy));
         Assert.Contains("FORMAT \"%6.2\"", File.ReadAllText(copy));
     }
+
+    [Fact]
+    public void A_Value_Of_An_Object_Without_Conversion_Is_Formatted_By_Its_Own_Format()
+    {
+        var meas = Parse(DataFile("engine.a2l")).Project.MeasDict["CoolantTemp"];
+        meas.Conversion = "";
+        meas.Format = "%6.1";
+        Assert.Equal("12.5", meas.toStringValue(12.5, bravelia.Helpers.ValueObjectFormat.Physical));
+    }
 }

@@ -335,7 +335,7 @@ namespace bravelia.ASAP2
             decimalCount = Math.Min(15, decimalCount);	// maximum 15
             lowerLimitViolated = upperLimitViolated = false;
 			// VTAB
-			if (compuMethod.ConversionType == CONVERSION_TYPE.TAB_VERB && format == ValueObjectFormat.Physical)
+			if (compuMethod?.ConversionType == CONVERSION_TYPE.TAB_VERB && format == ValueObjectFormat.Physical)
 			{
 				switch(compuMethod.RefCompuTab)
                 {
