@@ -144,4 +144,17 @@ public class A2LTests
         meas.Format = "%6.1";
         Assert.Equal("12.5", meas.toStringValue(12.5, bravelia.Helpers.ValueObjectFormat.Physical));
     }
+
+    [Fact]
+    public void Frame_Lists_Its_Measurements_In_Order_And_Keeps_A_Name_Not_In_The_Project()
+    {
+        // engine.a2l with a second measurement and a frame naming both and one the project lacks
+        var file = Path.GetTempFileName();
+        File.WriteAllText(file, File.ReadAllText(DataFile("engine.a2l")).Replace("    /begin GROUP",
+            "    /begin MEASUREMENT Rpm \"\" UWORD Temp 0 0 0 8000\n      ECU_ADDRESS 0x2002\n    /end MEASUREMENT\n" +
+            "    /begin FRAME Fast \"\" 3 10\n      FRAME_MEASUREMENT CoolantTemp Later Rpm\n    /end FRAME\n    /begin GROUP"));
+        var frame = Parse(file).Project.enumChildNodes<A2LFRAME>().Single();
+        Assert.Equal(new[] { "CoolantTemp", "Rpm" }, frame.ReferencedNodes.Select(n => n.Name));
+        Assert.Equal(new[] { "CoolantTemp", "Later", "Rpm" }, frame.References);
+    }
 }

@@ -88,16 +88,13 @@ namespace bravelia.ASAP2
                 if (null == this.References)
                     return nodes.ToArray();
                 A2LPROJECT project = this.getParent<A2LPROJECT>();
-                // Iterating backwards keeps the indices valid while removing entries. Every name
-                // not found in the project's measurement dictionary is deleted from References.
-                // Reading this property therefore changes References.
-                for (int i = this.References.Count - 1; i >= 0; i--)
+                // The nodes follow the order of References. A name not found in the project's
+                // measurement dictionary is skipped and stays in References.
+                for (int i = 0; i < this.References.Count; i++)
                 {
                     A2LMEASUREMENT m;
                     if (project.MeasDict.TryGetValue(this.References[i], out m))
                         nodes.Add(m);
-                    else
-                        this.References.RemoveAt(i);
                 }
                 return nodes.ToArray();
             }
