@@ -157,4 +157,14 @@ public class A2LTests
         Assert.Equal(new[] { "CoolantTemp", "Rpm" }, frame.ReferencedNodes.Select(n => n.Name));
         Assert.Equal(new[] { "CoolantTemp", "Later", "Rpm" }, frame.References);
     }
+
+    [Fact]
+    public void XCP_Preset_Event_Added_To_A_Measurement_Without_One_Reads_Back_As_Written()
+    {
+        var parser = Parse(DataFile("engine.a2l"));
+        parser.Project.MeasDict["CoolantTemp"].addPresetDAQEvent(DAQEventType.XCP, 5);
+        var copy = Path.GetTempFileName();
+        Assert.True(parser.write(copy));
+        Assert.Equal((ushort)5, Parse(copy).Project.MeasDict["CoolantTemp"].getPresetDAQEvent(DAQEventType.XCP));
+    }
 }

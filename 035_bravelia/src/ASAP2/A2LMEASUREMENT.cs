@@ -402,12 +402,13 @@ namespace bravelia.ASAP2
             {
                 case DAQEventType.XCP:
                     var xcpEvent = getNode<A2LXCP_DAQ_EVENT>(true);
-                    if (xcpEvent != null)
+                    if (xcpEvent == null)
                     {
-                        var ifData = getNode<A2LIF_DATA>(false);
+                        xcpEvent = new A2LXCP_DAQ_EVENT() { Name = A2LC_FIXED_EVENT_LIST };
+                        var ifData = getNodeList<A2LIF_DATA>(false).Find(d => d.Name == A2LC_XCP);
                         if (ifData == null)
                         {
-                            ifData = new A2LIF_DATA(-1) { Name = A2LC_XCP };
+                            ifData = new A2LIF_DATA() { Name = A2LC_XCP };
                             addChild(ifData, true);
                         }
                         ifData.addChild(xcpEvent, true);
