@@ -34,6 +34,25 @@ public class MDFTests
         }
     }
 
+    [Fact]
+    public void Group_Data_Reads_Numbers_After_A_Text_Channel()
+    {
+        var path = Path.GetTempFileName();
+        using (var writer = new MDFWriter("tester"))
+        {
+            int handle = writer.addRawData("group", 2, "Gear", null, SignalType.STRING);
+            writer.addMeasurement(handle, "CoolantTemp", "degC", -40, 200, DATA_TYPE.UWORD, BYTEORDER_TYPE.MSB_LAST, "coolant");
+            for (int i = 0; i < 3; i++)
+                Assert.True(writer.addDataEntry(handle, i, new byte[] { (byte)'N', 0, (byte)(100 + i), 0 }));
+            Assert.True(writer.save(path));
+        }
+        using (var reader = MDFReader.open(path))
+        {
+            Assert.True(reader.getData(reader.OpenChannels.Single(c => c.Name == "CoolantTemp").CGBlock, out double[][] values));
+            Assert.Equal(new[] { 100.0, 101.0, 102.0 }, values[2]);
+        }
+    }
+
     [Theory]
     [InlineData(MDFType.V3)]
     [InlineData(MDFType.V4)]

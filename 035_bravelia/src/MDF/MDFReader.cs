@@ -246,7 +246,7 @@ namespace bravelia.MDF {
                 for (int i = 0; i < cgBlock.CNBlocks.Count; ++i) {
                     var c = cgBlock.CNBlocks[i];
                     if (c.SignalType >= SignalType.STRING)
-                        break;
+                        continue;
                     double value = double.NaN;
                     if (c.SignalType < SignalType.STRING)
                         value = c == cnMaster && c.NoOfBits == 0 ? getValueDouble(cnMaster, j) : convertAsDouble(c, c == cnMaster ? ValueObjectFormat.Physical : format, mathParser, rec);
