@@ -109,4 +109,26 @@ public class MDFTests
             reader.save(copy);
         Assert.Equal(File.ReadAllBytes(path), File.ReadAllBytes(copy));
     }
+
+    [Fact]
+    public void Saving_An_Opened_File_Keeps_Its_Record_ID()
+    {
+        var path = Path.GetTempFileName();
+        using (var writer = new MDFWriter("tester"))
+        {
+            int handle = writer.createChannelGroup("group");
+            writer.addMeasurement(handle, "Oil_Temp", "degC", -40, 200, DATA_TYPE.UWORD, BYTEORDER_TYPE.MSB_LAST, "oil");
+            Assert.True(writer.addDataEntry(handle, 0, BitConverter.GetBytes((ushort)100)));
+            Assert.True(writer.save(path));
+        }
+        // The channel group's record ID (8 bytes at 72 in its block) is 2.
+        var bytes = File.ReadAllBytes(path);
+        bytes[System.Text.Encoding.ASCII.GetString(bytes).IndexOf("##CG") + 72] = 2;
+        File.WriteAllBytes(path, bytes);
+        var copy = Path.GetTempFileName();
+        File.Copy(path, copy, true);
+        using (var reader = MDFReader.open(path))
+            reader.save(copy);
+        Assert.Equal(bytes, File.ReadAllBytes(copy));
+    }
 }

@@ -238,9 +238,8 @@ namespace bravelia.MDF.V4
                 bw.Write(srPos);
                 bw.Write(commentPos);
             }
-            // Written as 1 whenever RecordCount is above 0, so the stored RecordID is written only
-            // for an empty group.
-            bw.Write(RecordCount > 0 ? 1UL : RecordID);
+            // The group's own record ID, which assigns its records in an unsorted data group.
+            bw.Write(RecordID);
             bw.Write(RecordCount);
             bw.Write((ushort)Flags);
             bw.Write((ushort)PathSeparator);
