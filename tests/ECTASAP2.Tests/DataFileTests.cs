@@ -112,6 +112,17 @@ public class DataFileTests
     }
 
     [Fact]
+    public void Difference_Deposited_Axis_Adds_Raw_Steps()
+    {
+        var (parser, s19) = Load(DataFile("engine.s19"));
+        var curve = (A2LCHARACTERISTIC)parser.Project.CharDict["WarmupCurve"];
+        // Stored 80, 120, 160 as differences give raw 80, 200, 360: 0, 60, 140 degC.
+        curve.getNodeList<A2LAXIS_DESCR>()[0].Deposit = DEPOSIT_TYPE.DIFFERENCE;
+        ICharValue value = CharacteristicValue.getValue<CurveValue>(s19, curve);
+        Assert.Equal(new[] { 0.0, 60.0, 140.0 }, value.AxisValue[0]);
+    }
+
+    [Fact]
     public void PAR_Curve_Reads_Back_With_Its_Axis()
     {
         var (parser, s19) = Load(DataFile("engine.s19"));

@@ -95,17 +95,15 @@ namespace bravelia.ASAP2.Values
             objData.align();
 
             int size = objData.DataType.getSizeInByte();
+            double prev = double.NaN;
             for (int i = 0; i < count; i++)
             {
                 double raw = readRaw(objData);
+                // For DIFFERENCE deposit, the raw value of the element decoded in the previous
+                // step is added, before the conversion.
                 if (deposit == DEPOSIT_TYPE.DIFFERENCE && i > 0)
-                {
-                    // For DIFFERENCE deposit, the element decoded in the previous step is added.
-                    // With INDEX_DECR that element sits one index higher (count - i), otherwise
-                    // one lower (i - 1).
-                    int idx = (indexOrder == INDEX_ORDER.INDEX_DECR) ? count - i : i - 1;
-                    raw = raw + values[idx];
-                }
+                    raw = raw + prev;
+                prev = raw;
 
                 // INDEX_DECR fills the array from its end, so values[0] always holds the lowest
                 // index in axis order.
