@@ -120,6 +120,8 @@ public class DataFileTests
         curve.getNodeList<A2LAXIS_DESCR>()[0].Deposit = DEPOSIT_TYPE.DIFFERENCE;
         ICharValue value = CharacteristicValue.getValue<CurveValue>(s19, curve);
         Assert.Equal(new[] { 0.0, 60.0, 140.0 }, value.AxisValue[0]);
+        Assert.True(CharacteristicValue.setValue(s19, value));
+        Assert.Equal(new[] { 0.0, 60.0, 140.0 }, ((ICharValue)CharacteristicValue.getValue<CurveValue>(s19, curve)).AxisValue[0]);
     }
 
     [Fact]

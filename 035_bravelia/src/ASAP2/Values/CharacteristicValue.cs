@@ -78,10 +78,8 @@ namespace bravelia.ASAP2.Values
                 int idx = (indexOrder == INDEX_ORDER.INDEX_INCR) ? i : values.Length - 1 - i;
                 double raw = f.CompuMethod.toRaw(f.DataType, values[idx]);
                 // For DIFFERENCE deposit, every element after the first stores its raw value minus
-                // the value written in the previous step.
-                if (deposit == DEPOSIT_TYPE.DIFFERENCE && i > 0)
-                    raw -= prev;
-                writeRaw(f, raw);
+                // the raw value of the element stored in the previous step.
+                writeRaw(f, (deposit == DEPOSIT_TYPE.DIFFERENCE && i > 0) ? raw - prev : raw);
                 prev = raw;
                 f.Offset += size;
             }
