@@ -112,6 +112,16 @@ public class DataFileTests
     }
 
     [Fact]
+    public void A_Physical_Value_Stops_At_Its_Upper_Limit()
+    {
+        var (parser, s19) = Load(DataFile("engine.s19"));
+        ICharValue value = CharacteristicValue.getValue<SingleValue>(s19, (A2LCHARACTERISTIC)parser.Project.CharDict["IdleTemp"]);
+        value.Value = 200.0;
+        Assert.False(value.increment(s19, 1, null));
+        Assert.Equal(200.0, (double)value.Value);
+    }
+
+    [Fact]
     public void Difference_Deposited_Axis_Adds_Raw_Steps()
     {
         var (parser, s19) = Load(DataFile("engine.s19"));

@@ -33,8 +33,8 @@ namespace bravelia.ASAP2.Values
                     for (int i = 0; i < count; i++) value = increment ? value + minIncrement : value - minIncrement;
                     break;
             }
-            // Limits are applied only to internal-format values, so at a limit the value stops
-            // moving.
+            // Only physical values are clamped to the characteristic limits, so at a limit the
+            // value stops moving. Raw values are stored as stepped.
             if (mValueFormat == bravelia.Helpers.ValueObjectFormat.Physical)
             {
                 value = Math.Min(mCharacteristic.UpperLimit, Math.Max(mCharacteristic.LowerLimit, value));
