@@ -24,4 +24,22 @@ Public Class CurveEditTests
             Assert.Equal(New Byte() {10, 20, 30, 7, 150, 9}, window.Calibration.Calibration_0based_Array.Skip(17).Take(6).ToArray())
         End Using
     End Sub
+
+    ''' <summary>IDLE_CURVE as a curve of 2-byte values on FUEL_MAP's axis (type 62): the grid holds each value from its own two bytes.</summary>
+    <Fact>
+    Public Sub CurveOfTwoByteValuesOnASharedAxisShowsEachValue()
+        ' FUEL_MAP's rpm 10 20 30, then at byte 17 the values 1000 2000 3000, low byte first.
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, &HE8, &H3, &HD0, &H7, &HB8, &HB})
+            With window.Calibration.OGGETTI_ARRAY(window.Calibration.FactoryNameDictionary("IDLE_CURVE"))
+                .tipo = 62
+                .BytesSingolaVar = 2
+                .ArrayConAssiCondivisi = True
+                .Bp1SharedAxes_Index = window.Calibration.FactoryNameDictionary("FUEL_MAP")
+            End With
+            Dim tree = App.State.ApplicationState.CalibrationEditors(0).ElencoGruppiEOggettiTreeDEV
+            tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary("IDLE_CURVE"))
+            CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
+            Assert.Equal({1000, 2000, 3000}, Enumerable.Range(1, 3).Select(Function(j) App.Data.StartupModule.ContentArray.Vettore_visualizzato(0, 1, j)).ToArray())
+        End Using
+    End Sub
 End Class

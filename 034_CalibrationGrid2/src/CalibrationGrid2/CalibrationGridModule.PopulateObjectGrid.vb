@@ -28,7 +28,6 @@ Partial Module CalibrationGridModule
 
         Dim ClsVariabile As String
         Dim j As Integer           ' indici su var e valore
-        Dim ByteValue As Byte
         Dim LinearVarValue As Double
         Dim k As Integer
         Dim ComparisonFlag As Boolean
@@ -103,9 +102,9 @@ Partial Module CalibrationGridModule
             LinearVarValue = ScaleRawValue(IndirizzoSupAssoluto, DescrBloccoRiferimento.riga(3), CType(DescrBloccoRiferimento, OggettoDescrittoreClass).BytesSingolaVar, CType(DescrBloccoRiferimento, OggettoDescrittoreClass).Signed)
 
             ' Displayed and default get the same raw value, so a freshly loaded axis compares as
-            ' unmodified. CInt throws OverflowException for raw values above Int32.MaxValue.
-            StartupModule.ContentArray.Vettore_visualizzato(FormIndex, 0, j + 1) = CInt(IndirizzoSupAssoluto)
-            StartupModule.ContentArray.Vettore_default(FormIndex, 0, j + 1) = CInt(IndirizzoSupAssoluto)
+            ' unmodified. A raw value above Int32.MaxValue keeps its low 32-bit pattern.
+            StartupModule.ContentArray.Vettore_visualizzato(FormIndex, 0, j + 1) = RawToInt32(IndirizzoSupAssoluto)
+            StartupModule.ContentArray.Vettore_default(FormIndex, 0, j + 1) = RawToInt32(IndirizzoSupAssoluto)
 
             WriteCellValue(FormIndex, 0, j + 1, LinearVarValue, ID_Tabella, 3)
 
@@ -114,22 +113,22 @@ Partial Module CalibrationGridModule
         'bit su Y
         For j = 0 To CType(CurDescrBlocco, OggettoDescrittoreClass).Bp1Count - 1
             Try
-                ' k stays 0, so values are read one byte per point whatever BytesSingolaVar is: a
-                ' start of 200 reads point 4 at byte 204. An index outside the array is caught and
+                ' k stays 0, so values are read one every BytesSingolaVar bytes, as the axis above:
+                ' a start of 200 with 2-byte values reads point 4 at byte 206. A failed read is
                 ' shown as 0.
-                ByteValue = ApplicationState.Calibrations(FormIndex).Calibration_0based_Array(CType(CurDescrBlocco, OggettoDescrittoreClass).byte_inizio.QByte + j + k)
+                If Not ReadValueFromBytes(FormIndex, CurDescrBlocco, CType(CurDescrBlocco, OggettoDescrittoreClass).byte_inizio.QByte + j * CType(CurDescrBlocco, OggettoDescrittoreClass).BytesSingolaVar + k, ApplicationState.Calibrations(FormIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(FormIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), IndirizzoSupAssoluto, True) Then IndirizzoSupAssoluto = 0
             Catch ex As Exception
                 CommonModuleAC.SuperDebugPrint(ex.Message)
-                ByteValue = 0
+                IndirizzoSupAssoluto = 0
             End Try
 
             'contiene il dato significativo che poi verrà salvato
-            LinearVarValue = ScaleRawValue(ByteValue, CurDescrBlocco.riga(2), CType(CurDescrBlocco, OggettoDescrittoreClass).BytesSingolaVar, CType(CurDescrBlocco, OggettoDescrittoreClass).Signed)
+            LinearVarValue = ScaleRawValue(IndirizzoSupAssoluto, CurDescrBlocco.riga(2), CType(CurDescrBlocco, OggettoDescrittoreClass).BytesSingolaVar, CType(CurDescrBlocco, OggettoDescrittoreClass).Signed)
 
-            ' Row 1 keeps the raw byte, while the cell shows the scaled value.
-            StartupModule.ContentArray.Vettore_visualizzato(FormIndex, 1, j + 1) = ByteValue
+            ' Row 1 keeps the raw value, while the cell shows the scaled value.
+            StartupModule.ContentArray.Vettore_visualizzato(FormIndex, 1, j + 1) = RawToInt32(IndirizzoSupAssoluto)
 
-            StartupModule.ContentArray.Vettore_default(FormIndex, 1, j + 1) = ByteValue
+            StartupModule.ContentArray.Vettore_default(FormIndex, 1, j + 1) = RawToInt32(IndirizzoSupAssoluto)
 
             WriteCellValue(FormIndex, 1, j + 1, LinearVarValue, ID_Tabella, 2)
 
