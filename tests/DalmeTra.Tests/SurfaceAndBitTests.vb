@@ -46,6 +46,35 @@ Public Class SurfaceAndBitTests
         End Using
     End Sub
 
+    ''' <summary>A point picked on SPARK_MAP's surface, then FUEL_MAP opened in the 3D view: a click on its plot off the surface leaves its cell.</summary>
+    <Fact>
+    Public Sub ClickOffTheSurfaceOfTheNextMapKeepsItsCell()
+        Using window As New EngineWindow(Table)
+            window.Calibration.FormLoaded = True
+            Dim editor = App.State.ApplicationState.CalibrationEditors(0)
+            Dim tree = editor.ElencoGruppiEOggettiTreeDEV
+            Dim chart3d = editor.Chart3d
+            chart3d.Size = New Drawing.Size(400, 300)
+            Dim at As New NPointF
+            Dim bp2, bp1 As Integer
+            For Each map In {"SPARK_MAP", "FUEL_MAP"}
+                tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary(map))
+                CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
+                If Not CalibrationGrid2.CalibrationGridModule.Is3dVisualization(0) Then BpGridLayout.CalibrationCommands.HandleToolbarButton(0, "BUTTON14")
+                chart3d.DrawToBitmap(New Drawing.Bitmap(400, 300), New Drawing.Rectangle(0, 0, 400, 300))
+                Dim c = chart3d.Charts(0)
+                ' SPARK_MAP: near rpm 30 / load 40 (its cell 2, 3); FUEL_MAP: the plot's top left corner, off the surface.
+                Call New NModel3DToViewTransformation(chart3d.View.Context, c.Projection).Transform(New NVector3DF With {
+                    .X = c.Axis(StandardAxis.PrimaryX).TransformScaleToModel(False, 30), .Y = c.Axis(StandardAxis.PrimaryY).TransformScaleToModel(False, 6),
+                    .Z = c.Axis(StandardAxis.Depth).TransformScaleToModel(False, 40)}, at)
+                If map = "FUEL_MAP" Then at.X = c.PlotBounds.Left + 5 : at.Y = c.PlotBounds.Top - 1
+                Raise(chart3d, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, CInt(at.X) - 3, CInt(at.Y) + 3, 0))
+            Next
+            editor.Grid_Filter.GetCurrentCellBPsIndexes(bp2, bp1)
+            Assert.Equal({1, 1}, {bp2, bp1})
+        End Using
+    End Sub
+
     ''' <summary>
     ''' FAN_MODE of data/ENGINE.XML's setup descriptor S: a bit field of 3 bits from bit 2 of byte 4 (edit limits 0..5), edited from the tree with
     ''' the typed text; returns the table's byte 4 (its other bits set) and the field read back from the table.

@@ -228,8 +228,8 @@ Partial Public Class CalibC
             Me.Chart3d.Watermarks(nCount).Visible = False
         Next nCount
         ' This call also sets extern_current_x_index and extern_current_z_index to the nearest
-        ' vertex of the clicked quad. If the click is not on a surface data point, they keep the
-        ' values from the previous click, and the comparison below uses those.
+        ' vertex of the clicked quad. A click that is not on a surface data point gets no text and
+        ' moves no cell (the fields still hold an earlier click's vertex).
         detresult_label = BuildSurfaceHitText(e.X, e.Y, Me.Chart3d.HitTest(e.X, e.Y))
 
         grid_x_index_local = CalibrationGridModule.GetFirstVisibleBp2Index(sourceform, indice)
@@ -240,7 +240,7 @@ Partial Public Class CalibC
         ' visible Bp2 index 5 and nearest vertex Z 2, the first coordinate is 7. Nothing happens
         ' when the clicked vertex is already the current cell, so a Ctrl-click there does not
         ' toggle it.
-        If grid_x_index_local + extern_current_z_index <> current_x_index Or grid_z_index_local + extern_current_x_index <> current_z_index Then
+        If detresult_label <> "" And (grid_x_index_local + extern_current_z_index <> current_x_index Or grid_z_index_local + extern_current_x_index <> current_z_index) Then
             ' MouseEventArgs carries no modifier keys, so Ctrl is read from the live keyboard
             ' state.
             If My.Computer.Keyboard.CtrlKeyDown Then
