@@ -29,6 +29,22 @@ Public Class ProfileTests
     End Sub
 
     <Fact>
+    Public Sub SelectedProfileShowsItsStoredDescription()
+        Using manager As New ProfileManager.ProfileManagerForm
+            manager.CreateProfile("NOTES")
+        End Using
+        UserProfiles.ProfileManagement.UpdateProfileDescription("NOTES", "Bench rig")
+        ' Opening the manager selects the active profile, which loads its description.
+        Using manager As New ProfileManager.ProfileManagerForm
+            manager.Show()
+            Assert.Equal("Bench rig", manager.Descrizione.Text)
+        End Using
+        Dim description As String = "", used As Long
+        UserProfiles.ProfileManagement.TryGetProfileInfo("NOTES", description, used)
+        Assert.Equal("Bench rig", description)
+    End Sub
+
+    <Fact>
     Public Sub ReassignDialogExplainsItsRowColours()
         Using manager As New ProfileManager.ProfileManagerForm
             manager.CreateProfile("LEGEND")

@@ -520,6 +520,7 @@ Partial Friend Class ProfileManagerForm
         '  Visualizza la lista delle description
         Dim Name_STR As String
         Dim CP2_Description_Str As String
+        Dim CP2_DateTime As Long
 
         Name_STR = ListaNomi.Text
         Name_STR = UCase(Trim(LandaVik.StringModule.PULISCI_STRINGA(Name_STR, False, False)))
@@ -528,7 +529,7 @@ Partial Friend Class ProfileManagerForm
         End If
 
         CP2_Description_Str = ""
-        UserProfiles.ProfileManagement.UpdateProfileDescription(Name_STR, CP2_Description_Str)
+        UserProfiles.ProfileManagement.TryGetProfileInfo(Name_STR, CP2_Description_Str, CP2_DateTime)
         Descrizione.Text = CP2_Description_Str
 
         ' The form is disabled while device and workspace lists load, so no other button can act
