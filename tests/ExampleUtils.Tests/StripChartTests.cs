@@ -35,5 +35,23 @@ namespace ExampleUtils.Tests
                 Assert.Equal(new[] { 1000d, 1500, 2000 }, points.Select(p => p.Y).ToArray());
             }
         }
+
+        [Fact]
+        public void PausedChartSwitchesFromSeveralTracksToOne()
+        {
+            using (Form form = new Form { Width = 800, Height = 500 })
+            {
+                StripChartControlContainer strip = new StripChartControlContainer { Dock = DockStyle.Fill };
+                form.Controls.Add(strip);
+                form.Show();
+                strip.InizializzaControlloChart(true, 2, 10, "Arial", 8f);
+                strip.AddChannel("rpm", "Rpm", "engine", true, true, 0xFF, "0.0", 0, 5000, true, true, false, false, 0);
+                strip.Attiva_multiplo_track(true, 2);
+                strip.InPauseMode = true;
+                strip.Attiva_singolo_track(false, 1);
+                // The channel built for several tracks is kept, with its plotted series.
+                Assert.Equal(1, strip.TotCanaliVisualizzati());
+            }
+        }
     }
 }

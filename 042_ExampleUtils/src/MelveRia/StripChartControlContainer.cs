@@ -382,7 +382,8 @@ namespace MelveRia
             this.stripChart_LightningChart.ViewXY.LegendBoxes[0].Visible = true;
 
             // While paused the series are not rebuilt, so the plotted data stays intact. The axis
-            // loop below still uses the existing channels.
+            // loop below still uses the existing channels, which have no right axis when they were
+            // built for several tracks.
             if (this.InPauseMode == false)
             {
                 CreateGraphicSeries();
@@ -397,7 +398,10 @@ namespace MelveRia
                 // leftAxis visibility is taken from rightAxisIsVisible and rightAxis from
                 // leftAxisIsVisible. With more than one track, both are always shown.
                 this.ChartingRollingStripChartSeries[i].leftAxis.Visible = c_strct.rightAxisIsVisible || (multiple_track_count > 1);
-                this.ChartingRollingStripChartSeries[i].rightAxis.Visible = c_strct.leftAxisIsVisible || (multiple_track_count > 1);
+                if (this.ChartingRollingStripChartSeries[i].rightAxis != null)
+                {
+                    this.ChartingRollingStripChartSeries[i].rightAxis.Visible = c_strct.leftAxisIsVisible || (multiple_track_count > 1);
+                }
             }
             ExampleUtils.LightningChartGeneral.SetLightFlatStyle(this.stripChart_LightningChart, ExampleUtils.MinorTicks.Both);
         }
