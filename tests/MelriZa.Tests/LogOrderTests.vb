@@ -23,6 +23,24 @@ Public Class LogOrderTests
         Assert.Same(coolant, CalibrationWindowLoader.GetCtrlByOrder(CShort(entries(1, 2)), entries(1, 1), found))
         Assert.Same(rpm, CalibrationWindowLoader.GetCtrlByOrder(CShort(entries(2, 2)), entries(2, 1), found))
     End Sub
+
+    ''' <summary>
+    ''' Sorting by description leaves a window that counts objects but has no entry in the control
+    ''' cache as it is, with no missing-key error.
+    ''' </summary>
+    <Fact>
+    Public Sub SortByDescriptionLeavesAWindowWithoutCachedControlsAsItIs()
+        Dim rpm As VallaLin.CtrlWinClass = Nothing
+        Dim w = DisplaySession.OpenRpmDisplay("UNCACHED", 1234UL, rpm)
+        Dim controls = DisplayState.ControlCache(w)
+        DisplayState.ControlCache.Remove(w)
+        Try
+            GetType(CalibrationWindowLoader).GetMethod("SortControlsByDescription", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {CShort(w)})
+            Assert.False(DisplayState.ControlCache.ContainsKey(w))
+        Finally
+            DisplayState.ControlCache(w) = controls
+        End Try
+    End Sub
 End Class
 
 <Collection("Displays")>

@@ -15,8 +15,8 @@ Partial Module CalibrationWindowLoader
         Dim sortedCollection As New Dictionary(Of Integer, VallaLin.CtrlWinClass)
         sortedCollection.Clear()
 
-        ' A window with no objects keeps its cache unchanged.
-        If DisplayState.FormStates(indexDisp).QuantitaOggettiFinestra = 0 Then Exit Sub
+        ' A window with no objects, or with no entry in the cache, keeps its cache unchanged.
+        If DisplayState.FormStates(indexDisp).QuantitaOggettiFinestra = 0 OrElse Not DisplayState.ControlCache.ContainsKey(indexDisp) Then Exit Sub
         visibleCnt = 0
 
         If DisplayState.ControlCache.ContainsKey(indexDisp) Then
