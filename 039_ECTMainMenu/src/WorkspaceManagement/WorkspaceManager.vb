@@ -645,8 +645,8 @@ Namespace WorkspaceManagement
 
             dtTemp = Nothing
 
-            ' Each export file that exists is merged. ExportGuiState has deleted the file of a tool
-            ' whose window was not found this time.
+            ' Each export file that exists is merged, including one left by an earlier save when
+            ' that tool's window was not found this time.
             Dim sFileNameExportDisplay As String = sWorkspaceDirectory & "\~Export_Display"
             If IO.File.Exists(sFileNameExportDisplay) Then
                 Dim dtsMyReadOut_Tool As New DataSet
@@ -703,6 +703,9 @@ Namespace WorkspaceManagement
         Private Sub ExportGuiState(ByVal sWorkspaceDirectory As String, ByVal sInternFormString As String, ByVal sTool As String)
 
             Dim hWind = GallaNor.ProcessAndWindowModule.GetWindowHandleFromWindowName(Nothing, sInternFormString)
+            ' A zero handle means no window with this name exists. No request is sent and any
+            ' earlier export file for this tool is left in place.
+            If hWind.ToInt32 = 0 Then Exit Sub
             Dim sFileName As String = sWorkspaceDirectory & "\~Export_" & sTool
             ' The old file is deleted first so that its existence afterwards means the tool
             ' replied. If the delete fails, the old file satisfies the wait at once.
@@ -712,9 +715,6 @@ Namespace WorkspaceManagement
                 Catch ex As Exception
                 End Try
             End If
-            ' A zero handle means no window with this name exists. No request is sent, so a tool
-            ' that is not running leaves no export file to merge.
-            If hWind.ToInt32 = 0 Then Exit Sub
 
             ' The tool is expected to answer this message by writing its state to ~Export_<tool>.
             ' The loop below treats the file's existence as the reply.
