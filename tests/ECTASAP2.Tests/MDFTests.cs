@@ -1,6 +1,8 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
+using System.Text;
 using bravelia.ASAP2;
 using bravelia.Helpers;
 using bravelia.MDF;
@@ -130,5 +132,33 @@ public class MDFTests
         using (var reader = MDFReader.open(path))
             reader.save(copy);
         Assert.Equal(bytes, File.ReadAllBytes(copy));
+    }
+
+    // Three records (times 0, 0.1, 0.2) of one UWORD channel holding raw; patch gets the file's bytes and
+    // where its first two "CN" (V3: time and data channel; bit offset at 186, bit count at 188, rate at 210).
+    static MDFReader OpenPatched(MDFType type, ushort raw, Action<byte[], int, int> patch)
+    {
+        var path = Path.GetTempFileName();
+        using (var writer = new MDFWriter("tester", type: type))
+        {
+            int handle = writer.createChannelGroup("group");
+            writer.addMeasurement(handle, "Oil_Temp", "degC", -40, 200, DATA_TYPE.UWORD, BYTEORDER_TYPE.MSB_LAST, "oil");
+            for (int i = 0; i < 3; i++)
+                Assert.True(writer.addDataEntry(handle, 0.1 * i, BitConverter.GetBytes(raw)));
+            Assert.True(writer.save(path));
+        }
+        var bytes = File.ReadAllBytes(path);
+        var text = Encoding.ASCII.GetString(bytes);
+        int time = text.IndexOf("CN");
+        patch(bytes, time, text.IndexOf("CN", time + 1));
+        File.WriteAllBytes(path, bytes);
+        return MDFReader.open(path);
+    }
+
+    [Fact]
+    public void A_12_Bit_Channel_Across_A_Byte_Boundary_Reads_All_Its_Bits()
+    {
+        using (var reader = OpenPatched(MDFType.V3, 0xABC0, (b, time, cn) => { b[cn + 186] += 4; b[cn + 188] = 12; }))
+            Assert.Equal(0xABC, reader.enumSamples(reader.OpenChannels.Single(c => c.Name == "Oil_Temp")).First().Y);
     }
 }

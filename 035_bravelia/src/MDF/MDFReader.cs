@@ -452,8 +452,8 @@ namespace bravelia.MDF {
             int absOffs = (int)cn.AddOffset + cn.BitOffset / 8;
             absOffs += byteOffset;
             if (cn.BitmaskCache == 0)
-                cn.BitmaskCache = (ulong)(cn.NoOfBits % 8 > 0 ? (long)bravelia.Helpers.Extensions.buildBitmask((int)cn.NoOfBits) : -1);
-            int len = Math.Max(1, (int)cn.NoOfBits / 8);
+                cn.BitmaskCache = (ulong)(cn.NoOfBits % 64 > 0 ? (long)bravelia.Helpers.Extensions.buildBitmask((int)cn.NoOfBits) : -1);
+            int len = Math.Max(1, Math.Min(8, (bitOffs + (int)cn.NoOfBits + 7) / 8));
             bool swapBytes = len > 1 && isBytesNeedFlip(cn.ChannelType == ChannelType.VirtualData ? SignalType.UINT_LE : cn.SignalType);
             byte[] arr = new byte[len];
             Buffer.BlockCopy(bytes, absOffs, arr, 0, len);
@@ -467,7 +467,7 @@ namespace bravelia.MDF {
                     var lbu = new BigInteger(arr);
                     if (bitOffs > 0)
                         lbu >>= bitOffs;
-                    retVal = (long)lbu;
+                    retVal = (long)lbu << (64 - (int)cn.NoOfBits) >> (64 - (int)cn.NoOfBits);
                     break;
                 case SignalType.FLOAT_BE:
                 case SignalType.FLOAT_LE:
