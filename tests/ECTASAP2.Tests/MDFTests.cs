@@ -161,4 +161,14 @@ public class MDFTests
         using (var reader = OpenPatched(MDFType.V3, 0xABC0, (b, time, cn) => { b[cn + 186] += 4; b[cn + 188] = 12; }))
             Assert.Equal(0xABC, reader.enumSamples(reader.OpenChannels.Single(c => c.Name == "Oil_Temp")).First().Y);
     }
+
+    [Fact]
+    public void Float_Export_Times_A_Master_Without_Bits_By_Its_Rate()
+    {
+        using (var reader = OpenPatched(MDFType.V3, 100, (b, time, cn) => { b[time + 188] = 0; BitConverter.GetBytes(0.5).CopyTo(b, time + 210); }))
+        {
+            reader.getDataF(reader.OpenChannels.Where(c => c.Name == "Oil_Temp").ToList(), out var values);
+            Assert.Equal(new[] { 0f, 0.5f, 1f }, values[0].Select(p => p.X));
+        }
+    }
 }

@@ -218,7 +218,7 @@ namespace bravelia.MDF {
                 for (long i = mStart; i < (long)master.CGBlock.RecordCount && i <= mEnd; i++) {
                     long pos = master.getReadPosition(i);
                     master.CGBlock.DGBlock.readData(pos, rec);
-                    float valueM = Convert.ToSingle(convertAsDouble(master, ValueObjectFormat.Physical, mathParser, rec));
+                    float valueM = Convert.ToSingle(master.NoOfBits == 0 ? getValueDouble(master, i) : convertAsDouble(master, ValueObjectFormat.Physical, mathParser, rec));
                     foreach (var cn in candidates) {
                         float value = Convert.ToSingle((double)convertAsDouble(cn.Value, format, mathParser, rec));
                         if (Values[cn.Key] is null)
