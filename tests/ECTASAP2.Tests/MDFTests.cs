@@ -171,4 +171,22 @@ public class MDFTests
             Assert.Equal(new[] { 0f, 0.5f, 1f }, values[0].Select(p => p.X));
         }
     }
+
+    [Fact]
+    public void V3_Text_Range_Conversion_Reads_Back()
+    {
+        var cc = new bravelia.MDF.V3.CCBLOCK(ConversionType.TextRange, "");
+        cc.KeyValuePairs["low"] = new sRange { Min = 0, Max = 10 };
+        cc.KeyValuePairs["high"] = new sRange { Min = 11, Max = 20 };
+        cc.DefaultText = "none";
+        var ms = new MemoryStream();
+        cc.writeBlock(new BinaryWriter(ms));
+        ms.Position = 0;
+        MDFReader.encodingFoundInIDBLOCK = Encoding.ASCII;
+        var read = (bravelia.MDF.V3.CCBLOCK)Activator.CreateInstance(typeof(bravelia.MDF.V3.CCBLOCK),
+            BindingFlags.NonPublic | BindingFlags.Instance, null, new object[] { new BinaryReader(ms), Encoding.ASCII }, null);
+        Assert.Equal("none", read.DefaultText);
+        Assert.Equal(11.0, ((sRange)read.KeyValuePairs["high"]).Min);
+        Assert.Equal(10.0, ((sRange)read.KeyValuePairs["low"]).Max);
+    }
 }

@@ -364,18 +364,25 @@ namespace bravelia.MDF.V3
                     break;
                 case ConversionType.TextRange:
                     {
-                        // The default entry gets a 0.0/0.0 range. Its text block follows directly.
+                        // The default entry gets a 0.0/0.0 range. Each entry links to its text block;
+                        // the text blocks follow this block in entry order.
+                        var texts = new List<TXBLOCK> { new TXBLOCK(this.DefaultText) };
+                        long link = retVal + BlockSize;
                         bw.Write(0.0); // Range (use 0.0/0.0 and refer to first crossRef)
                         bw.Write(0.0);
-                        new TXBLOCK(this.DefaultText).writeBlock(bw);    // reference 0 index
+                        bw.Write((uint)link);    // reference 0 index
                         foreach (KeyValuePair<object, object> kv in this.KeyValuePairs)
                         {
                             string txt = (string)kv.Key;
                             sRange val = (sRange)kv.Value;
+                            link += texts[texts.Count - 1].BlockSize;
+                            texts.Add(new TXBLOCK(txt));
                             bw.Write(val.Min);
                             bw.Write(val.Max);
-                            new TXBLOCK(txt).writeBlock(bw);
+                            bw.Write((uint)link);
                         }
+                        foreach (TXBLOCK tx in texts)
+                            tx.writeBlock(bw);
                     }
 
                     break;
