@@ -189,4 +189,15 @@ public class MDFTests
         Assert.Equal(11.0, ((sRange)read.KeyValuePairs["high"]).Min);
         Assert.Equal(10.0, ((sRange)read.KeyValuePairs["low"]).Max);
     }
+
+    [Theory]
+    [InlineData(ConversionType.Date)]
+    [InlineData(ConversionType.Time)]
+    public void V3_Date_And_Time_Conversions_Are_Written(ConversionType type)
+    {
+        var cc = new bravelia.MDF.V3.CCBLOCK(type, "");
+        var ms = new MemoryStream();
+        cc.writeBlock(new BinaryWriter(ms));
+        Assert.Equal(cc.BlockSize, ms.Length);
+    }
 }

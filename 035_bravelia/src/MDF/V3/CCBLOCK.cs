@@ -205,6 +205,11 @@ namespace bravelia.MDF.V3
             this.formula = string.Empty;
             this.convType = conversionType;
             this.unit = unit;
+            // A date or time conversion starts with zero fields, which writeBlock writes.
+            if (conversionType == ConversionType.Date)
+                this.date = new DateType(0, 0, 0, 0, 0, 0);
+            if (conversionType == ConversionType.Time)
+                this.time = new TimeType(0, 0);
             if (!double.IsNaN(min) && !double.IsNaN(max))
             {
                 this.Min = min;
