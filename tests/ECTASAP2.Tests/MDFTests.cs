@@ -200,4 +200,12 @@ public class MDFTests
         cc.writeBlock(new BinaryWriter(ms));
         Assert.Equal(cc.BlockSize, ms.Length);
     }
+
+    [Fact]
+    public void V4_Header_Reads_Its_Start_Angle()
+    {
+        // The header's data starts at 136: flags at 150, a reserved byte, the start angle at 152.
+        using (var reader = OpenPatched(MDFType.V4, 100, (b, time, cn) => { b[150] = 1; BitConverter.GetBytes(1.5).CopyTo(b, 152); }))
+            Assert.Equal(1.5, ((HDBLOCKV4)reader.Header).StartAngle);
+    }
 }

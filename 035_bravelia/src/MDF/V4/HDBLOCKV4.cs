@@ -128,13 +128,14 @@ namespace bravelia.MDF.V4
             }
             // The data section follows the links in this order: 8-byte start time in nanoseconds,
             // UTC offset and DST offset as 16-bit minutes, time flags, time quality,
-            // angle/distance flags, then two doubles.
+            // angle/distance flags, a reserved byte, then two doubles.
             this.mStartTime = br.ReadUInt64();
             this.mUTCOffset = br.ReadInt16();
             this.mDstOffset = br.ReadInt16();
             this.mFlags = (TimeFlagsType)br.ReadByte();
             this.mTimeQuality = (TimeQualityType)br.ReadByte();
             byte flags = br.ReadByte();
+            br.ReadByte(); // reserved
             // Bit 0 marks the start angle as valid. The double is present either way and must be
             // consumed so the distance field stays aligned.
             if ((flags & 1) > 0)
@@ -458,6 +459,7 @@ namespace bravelia.MDF.V4
                 flags |= 2;
             }
             bw.Write(flags);
+            bw.Write((byte)0); // reserved
             bw.Write(double.IsNaN(StartAngle) ? 0.0 : StartAngle);
             bw.Write(double.IsNaN(StartDistance) ? 0.0 : StartDistance);
             return 64;
