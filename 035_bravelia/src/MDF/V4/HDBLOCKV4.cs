@@ -245,7 +245,7 @@ namespace bravelia.MDF.V4
             // Only the base offset is stored, with no daylight saving, and mDstOffset stays 0. A
             // zone one hour ahead of UTC gives 60, and one 5:30 ahead gives 330.
             this.mUTCOffset = Convert.ToInt16(TimeZoneInfo.Local.BaseUtcOffset.TotalMinutes);
-            this.mFlags = TimeFlagsType.OffsetsValid; // As we set the UTC time zone info only daylight saving info is undefined.
+            this.mFlags = TimeFlagsType.LocalTime; // The start time is local time, so readers add no offsets to it.
             this.mTimeQuality = timeQuality;
 
             // Author, organization, project and subject become common properties in the comment
