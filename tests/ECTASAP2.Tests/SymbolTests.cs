@@ -33,4 +33,23 @@ public class SymbolTests
         Assert.Equal(engine + 2, updated.Project.MeasDict["engine.temp"].Address);
         Assert.False(updated.Project.MeasDict.ContainsKey("unknown_var"));
     }
+
+    static ELFFile Build(string source, string extension, string gccOptions)
+    {
+        var src = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + extension);
+        File.WriteAllText(src, source);
+        using (var p = Process.Start(new ProcessStartInfo("gcc", $"{gccOptions} -no-pie -o \"{src}.elf\" \"{src}\"") { UseShellExecute = false }))
+            p.WaitForExit();
+        return ELFFile.open(src + ".elf");
+    }
+
+    [Fact]
+    public void A_Type_Referenced_By_Section_Offset_In_32_Bit_DWARF_With_8_Byte_Addresses_Is_Found()
+    {
+        // one unit by hand: 8-byte addresses, 4-byte offsets, the variable's type given as DW_FORM_ref_addr
+        var elf = Build(".data; .globl v; v: .long 0\n.text; .globl _start; _start: ret\n" +
+            ".section .debug_abbrev; a: .uleb128 1,0x11,1,0,0, 2,0x34,0,3,8,0x49,0x10,2,0xa,0,0, 3,0x24,0,3,8,0xb,0xb,0,0, 0\n" +
+            ".section .debug_info; .long e-s; s: .value 3; .long a; .byte 8, 1, 2; .string \"v\"; .long t; .byte 9, 3; .quad v; t: .byte 3; .string \"int\"; .byte 4, 0; e:\n", ".s", "-nostdlib");
+        Assert.Equal("int", elf.Dwarf.Symbols["v"].Type.Name);
+    }
 }

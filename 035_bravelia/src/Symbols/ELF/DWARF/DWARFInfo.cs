@@ -160,10 +160,13 @@ namespace bravelia.Symbols.ELF.DWARF
                     switch (dataForm)
                     {
                         case DW_FORM.addr:
-                        case DW_FORM.ref_addr:
                             attr.Value = readValue(reader, header.AddressSize, header.ChangeEndianess);
                             break;
-                        // section offsets have the width of the unit's DWARF format (4 or 8 bytes)
+                        // section offsets have the width of the unit's DWARF format (4 or 8 bytes);
+                        // only DWARF 2 gave ref_addr the address size
+                        case DW_FORM.ref_addr:
+                            attr.Value = readValue(reader, header.Version <= 2 ? header.AddressSize : header.Is64Bit ? 8 : 4, header.ChangeEndianess);
+                            break;
                         case DW_FORM.sec_offset:
                             attr.Value = readValue(reader, header.Is64Bit ? 8 : 4, header.ChangeEndianess);
                             break;
