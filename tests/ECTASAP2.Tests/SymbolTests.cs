@@ -52,4 +52,12 @@ public class SymbolTests
             ".section .debug_info; .long e-s; s: .value 3; .long a; .byte 8, 1, 2; .string \"v\"; .long t; .byte 9, 3; .quad v; t: .byte 3; .string \"int\"; .byte 4, 0; e:\n", ".s", "-nostdlib");
         Assert.Equal("int", elf.Dwarf.Symbols["v"].Type.Name);
     }
+
+    [Fact]
+    public void Members_Of_A_Struct_Array_Are_Listed_At_Their_Elements_Addresses()
+    {
+        var elf = Build("struct S { int a; short b; } arr[3];\nint main(void) { return arr[1].a; }\n", ".c", "-g -gdwarf-3 -O0");
+        var symbols = elf.Dwarf.Symbols.enumSymbols().ToDictionary(t => t.Item1, t => t.Item2.Address);
+        Assert.Equal(elf.Symbols["arr"].Symbol.Value + 2 * 8 + 4, symbols["arr[2].b"]);
+    }
 }

@@ -793,7 +793,7 @@ namespace bravelia.Symbols.ELF.DWARF
                 return enumSymbols(this.Values);
             }
 
-            private IEnumerable<Tuple<string, UpdaterSymbols>> enumSymbols(IEnumerable<SymbolValue> symbols, string parent = "")
+            private IEnumerable<Tuple<string, UpdaterSymbols>> enumSymbols(IEnumerable<SymbolValue> symbols, string parent = "", ulong baseAddress = 0)
             {
                 foreach (SymbolValue symbol in symbols)
                 {
@@ -802,17 +802,17 @@ namespace bravelia.Symbols.ELF.DWARF
                         dwarfInfo.expandSymbol(symbol);
                     }
                     string symboldName = symbol.getName(parent);
-                    yield return new Tuple<string, UpdaterSymbols>(symboldName, new UpdaterSymbols(symbol.Address, symbol.Size, symbol.BitOffset, -1, symbol));
+                    yield return new Tuple<string, UpdaterSymbols>(symboldName, new UpdaterSymbols(symbol.Address + baseAddress, symbol.Size, symbol.BitOffset, -1, symbol));
                     if (symbol.ArrayDim != null)
                     {
                         IList<string> arrayIndexes = symbol.buildArrayIndexes();
                         for (int i = 0; i < arrayIndexes.Count; i++)
                         {
                             string arraySymboldName = symbol.getName(parent, arrayIndexes[i]);
-                            yield return new Tuple<string, UpdaterSymbols>(arraySymboldName, new UpdaterSymbols(symbol.Address + (ulong)i * symbol.EntrySize, symbol.EntrySize <= 0 ? symbol.Size : symbol.EntrySize * 8, symbol.BitOffset, i, symbol));
+                            yield return new Tuple<string, UpdaterSymbols>(arraySymboldName, new UpdaterSymbols(symbol.Address + (ulong)i * symbol.EntrySize + baseAddress, symbol.EntrySize <= 0 ? symbol.Size : symbol.EntrySize * 8, symbol.BitOffset, i, symbol));
                             if (symbol.Childs != null)
                             {
-                                foreach (Tuple<string, UpdaterSymbols> x in enumSymbols(symbol.Childs, arraySymboldName))
+                                foreach (Tuple<string, UpdaterSymbols> x in enumSymbols(symbol.Childs, arraySymboldName, baseAddress + (ulong)i * symbol.EntrySize))
                                 {
                                     yield return x;
                                 }
@@ -821,7 +821,7 @@ namespace bravelia.Symbols.ELF.DWARF
                     }
                     else if (symbol.Childs != null)
                     {
-                        foreach (Tuple<string, UpdaterSymbols> x in enumSymbols(symbol.Childs, symboldName))
+                        foreach (Tuple<string, UpdaterSymbols> x in enumSymbols(symbol.Childs, symboldName, baseAddress))
                         {
                             yield return x;
                         }
