@@ -143,6 +143,8 @@ public class A2LTests
         meas.Conversion = "";
         meas.Format = "%6.1";
         Assert.Equal("12.5", meas.toStringValue(12.5, bravelia.Helpers.ValueObjectFormat.Physical));
+        meas.Format = "%6d";
+        Assert.Equal("13", meas.toStringValue(12.75, bravelia.Helpers.ValueObjectFormat.Physical));
     }
 
     [Fact]

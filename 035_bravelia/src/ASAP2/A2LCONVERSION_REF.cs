@@ -370,7 +370,7 @@ namespace bravelia.ASAP2
         /// <summary>
         /// Drops the leading character, lowercases the rest and splits on '.', 'd' or 'f'. The
         /// second piece is the count. For example, "%8.3f" splits into "8", "3", "" and gives 3. A
-        /// format with no separator gives 0.
+        /// format with no separator, or with nothing after it such as "%8d", gives 0.
         /// </summary>
         public static int getDecimalCount(string format)
         {
@@ -379,7 +379,7 @@ namespace bravelia.ASAP2
             if (string.IsNullOrEmpty(format) || format.Length < 2)
                 return 0;
 			string[] arr = format.Substring(1).ToLower().Split(FMT_SEPARATORS);
-			return arr.Length < 2 ? 0 : int.Parse(arr[1]);
+			return arr.Length < 2 || arr[1].Length == 0 ? 0 : int.Parse(arr[1]);
         }
 		internal static readonly char[] FMT_SEPARATORS = new char[] { '.', 'd', 'f' };
 		#endregion
