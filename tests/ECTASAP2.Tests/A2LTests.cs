@@ -77,16 +77,17 @@ public class A2LTests
     public void Formulas_With_Constants_Repeats_Or_A_Second_Variable_Leave_The_Others_Compiled()
     {
         // engine.a2l with a system constant and FORM conversions: a constant, a repeated variable, two
-        // functions whose names overlap, and one with two variables that cannot be compiled
+        // functions whose names overlap, a function of two arguments, and one with two variables that cannot be compiled
         string Form(string name, string formula) => "    /begin COMPU_METHOD " + name + " \"\" FORM \"%6.1\" \"-\"\n      /begin FORMULA \"" + formula + "\"\n      /end FORMULA\n    /end COMPU_METHOD\n";
         var file = Path.GetTempFileName();
         File.WriteAllText(file, File.ReadAllText(DataFile("engine.a2l"))
             .Replace("\"parameters\"\n", "\"parameters\"\n      SYSTEM_CONSTANT \"k\" \"2\"\n")
-            .Replace("    /begin RECORD_LAYOUT RL_UW", Form("Scaled", "X1*$(k)") + Form("Square", "X1*X1") + Form("Tan", "tan(X1)+atan(X1)") + Form("Two", "X1+X2") + "    /begin RECORD_LAYOUT RL_UW"));
+            .Replace("    /begin RECORD_LAYOUT RL_UW", Form("Scaled", "X1*$(k)") + Form("Square", "X1*X1") + Form("Tan", "tan(X1)+atan(X1)") + Form("Pow", "pow(X1, 2)") + Form("Two", "X1+X2") + "    /begin RECORD_LAYOUT RL_UW"));
         var comp = Parse(file).Project.CompDict;
         Assert.Equal(20, ((A2LCOMPU_METHOD)comp["Scaled"]).toPhysical(10));
         Assert.Equal(9, ((A2LCOMPU_METHOD)comp["Square"]).toPhysical(3));
         Assert.Equal(System.Math.Tan(1) + System.Math.Atan(1), ((A2LCOMPU_METHOD)comp["Tan"]).toPhysical(1), 9);
+        Assert.Equal(9, ((A2LCOMPU_METHOD)comp["Pow"]).toPhysical(3));
     }
 
     [Fact]

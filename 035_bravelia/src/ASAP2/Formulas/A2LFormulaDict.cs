@@ -238,9 +238,6 @@ namespace bravelia.ASAP2.Formulas
             {
                 switch (f[i])
                 {
-                    case ',':
-                        s[i] = '.';
-                        break;
                     case ' ':
                     case '\t':
                     case '\n':
@@ -321,7 +318,7 @@ namespace bravelia.ASAP2.Formulas
             CONSTANTS_REGEX = new Regex(@"([A-Z_]+[A-Z0-9_]*(\[\d+\])*)", RegexOptions.IgnoreCase);
             SYSTEM_CONSTANTS_REGEX = new Regex(@"\$\(([A-Z_]+[A-Z0-9_]*(\[\d+\])*)\)", RegexOptions.IgnoreCase);
             BIT_OPERATION_REGEX = new Regex(@"([A-Z_]+[A-Z0-9_]*(\[\d+\])*)[\|\&\^]", RegexOptions.IgnoreCase);
-            EXPRESSION_REGEX = new Regex(@"\A[A-Za-z0-9_.()\[\]+\-*/%&|^~<>!=?:$\s]*\z");
+            EXPRESSION_REGEX = new Regex(@"\A[A-Za-z0-9_.,()\[\]+\-*/%&|^~<>!=?:$\s]*\z");
             MEMBER_ACCESS_REGEX = new Regex(@"\.\s*[A-Za-z_]");
         }
 
