@@ -168,10 +168,10 @@ namespace bravelia.Diagnose.Comm
                         var udsFrame = new UDSFrame(frame.ID, _iFSM.YieldReceivedData.ToArray(), false);
                         UDSFrameQueue.Instance.enqueueFrame(udsFrame);
                     }
-                    // Any state change wakes the sender, including a flow control frame or an
-                    // error, so it can send the next frames or stop.
-                    if (rs != s) // await response or time out
-                        _waitMRE?.Set();
+                    // Every accepted frame wakes the sender: a state change (flow control frame or
+                    // error) lets it send the next frames or stop, and a consecutive frame or a
+                    // response-pending reply restarts its wait.
+                    _waitMRE?.Set();
                 }
             }
             return true;
