@@ -305,11 +305,11 @@ namespace bravelia.Diagnose.ODX
                         // Needs Identifiers to exist, so the SID constant must come before the
                         // table key in PARAMS order.
                         if (pr.TableRef?.ROWS == null || Identifiers == null) continue;
-                        // A copy, so the response offset stays unchanged. Only a table structure
-                        // inside a row moves the copy for the rows after it.
-                        int responsePos = responseDataBytePos;
                         foreach (TableRow tr in pr.TableRef.ROWS)
                         {
+                            // A copy per row, so the response offset stays unchanged and a table
+                            // structure inside one row does not move the rows after it.
+                            int responsePos = responseDataBytePos;
                             // KEY is parsed as a decimal ushort: "61849" is read, "0xF199" or
                             // "F199" fails and is reported as a warning.
                             if (tr.STRUCTURE_REF == null || !ushort.TryParse(tr.KEY, out ushort id))
