@@ -596,6 +596,7 @@ namespace ZentaRio
 			// 加载当前布局
 			if (applyLayout)
 			{
+				int chartDepth = nativeUpdateDepth, overviewDepth = overviewUpdateDepth;
 				try 
 				{
 					// 当前布局的对象标签
@@ -656,6 +657,20 @@ namespace ZentaRio
 				catch (Exception ex)
 				{
 					GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message);
+					// A layout that fails partway still ends the updates it began and reattaches
+					// the events, so the charts do not stay frozen.
+					while (nativeUpdateDepth > chartDepth) EndChartUpdate();
+					while (overviewUpdateDepth > overviewDepth) EndOverviewUpdate();
+					ToggleFirstCursorPositionChanged(true);
+					ToggleFirstCursorMouseClick(true);
+					ToggleSecondCursorPositionChanged(true);
+					ToggleSecondCursorMouseClick(true);
+					SetCursorPositionHandler(true);
+					SetCursor0MouseDownHandler(true);
+					SetCursor0MouseUpHandler(true);
+					SetCursor1PositionHandler(true);
+					SetCursor1MouseDownHandler(true);
+					ToggleCursorMouseUp(true);
 				}
 			}
 			

@@ -408,6 +408,30 @@ namespace ZentaRio.Tests
         }
 
         [Fact]
+        public void SavedChannelPropertiesThatFailPartwayLeaveTheChartsLive()
+        {
+            // Saved properties whose Speed row has no Enabled value: applying them throws partway.
+            var layout = new System.Data.DataSet("CTLayoutTemplate");
+            var rows = layout.Tables.Add("Channel");
+            rows.Columns.Add("Name"); rows.Columns.Add("DisplayName"); rows.Columns.Add("Enabled", typeof(bool));
+            rows.Columns.Add("Minimum", typeof(double)); rows.Columns.Add("Maximum", typeof(double)); rows.Columns.Add("Color", typeof(int));
+            rows.Rows.Add("Speed", "Speed", null, 0d, 2000d, 0);
+            Directory.CreateDirectory(Path.Combine(dir, "Common"));
+            layout.WriteXml(Path.Combine(dir, "Common", "DefaultChannelProperties.CTTX"), System.Data.XmlWriteMode.WriteSchema);
+            SessionClass session = LoadCsv("Time;Speed;Temp\n0;1000;20\n0.5;1100;20.5\n1;1250.5;21\n");
+            chart.SetApplySavedChannelProperties(true);
+            Assert.True(chart.LoadPartData(owner, session, 0, session.parti[0], 0, CommonEnums.SIDE.MAIN, false));
+            chart.SetSideCount(1);
+            chart.StartLayouts(true);
+            chart.SetCursorsCount(2);
+            var charts = Descendants(chart).OfType<LightningChartLib.WinForms.Charting.LightningChart>().ToList();
+            Assert.All(charts, c => Assert.False(c.IsUpdating));
+            // Cursor 2 dragged in the main chart: the overview's cursor B still follows.
+            charts.Single(c => c.Name == "Main").ViewXY.LineSeriesCursors[1].ValueAtXAxis = 0.5;
+            Assert.Equal(0.5, charts.Single(c => c.Name != "Main").ViewXY.LineSeriesCursors[1].ValueAtXAxis);
+        }
+
+        [Fact]
         public void CursorValuesReachTheMainMenusChartValueStore()
         {
             // The main menu's chart-value server (018), as the tool's remoting start hands it to the chart.
