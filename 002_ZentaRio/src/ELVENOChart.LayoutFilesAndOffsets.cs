@@ -218,8 +218,8 @@ namespace ZentaRio
 					if (saved)
 					{
 						// The file is written and the snapshot is repointed only when something
-						// changed. Write errors are swallowed, and in that case the snapshot keeps
-						// its previous data.
+						// changed. A write error returns false, and the snapshot keeps its
+						// previous data.
 						try 
 						{
 							// 保存
@@ -232,7 +232,7 @@ namespace ZentaRio
 							snapshots[layoutIndex] = snapshot;
 						} 
 						catch
-						{ }
+						{ saved = false; }
 					}
 				}
 				#endregion
@@ -243,7 +243,7 @@ namespace ZentaRio
 					// 当前已保存标识符
 					saved = true;
 					// With no usable existing file, the control's layout becomes the file and the
-					// snapshot directly. It returns true even if the write fails.
+					// snapshot directly. It returns false if the write fails.
 					try 
 					{
 						// 保存
@@ -256,7 +256,7 @@ namespace ZentaRio
 						snapshots[layoutIndex] = snapshot;
 					} 
 					catch
-					{ }
+					{ saved = false; }
 				}
 			}
 			
