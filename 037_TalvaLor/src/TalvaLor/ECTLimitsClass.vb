@@ -514,9 +514,8 @@ uscita:
                                 Dim tt1 As Byte = CByte(tt)
                                 Valore = CM0.BintoingDouble_X(tt1, Bytes, SignedVariable)
                             End If
-                            ' Converting Double to ULong rounds a fractional value to the nearest
-                            ' integer, with ties going to even.
-                            EC1.Value = CType(Valore, ULong)
+                            ' The value is kept as read, so a Signed variable may be negative.
+                            EC1.Value = Valore
                         Else
                             ' The first failed read ends the loop. Entries already read keep their
                             ' new Value.
