@@ -153,6 +153,16 @@ Public Class ServerTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub LimitFormulaTakesANegativeFractionalVariable()
+        ' GAIN is -1.5, so LIMIT, of {GAIN} * #B, runs from -1.5 * 255 to 0 over its 255 raw steps.
+        App.Emulation.CalibrationLoader.CurrentDevice = New Asap3Device("", "ECU", Nothing)
+        App.Emulation.CalibrationLoader.CurrentDevice.Calibration(0) = New Asap3Calibration With {.e4Data = {&HFD, 0}}
+        Assert.True(App.Emulation.CalibrationLoader.LoadCalibrationObjects(Nothing, "ECU", FormulaDescriptor.Device(), "T", 0))
+        Dim limit = App.Emulation.CalibrationLoader.CurrentDevice.Calibration(0).OGGETTI_ARRAY(2).riga(2).Scaling
+        Assert.Equal({-382.5, 0.0}, {limit.BintoingDouble_X(0, 1, False), limit.BintoingDouble_X(255, 1, False)})
+    End Sub
+
     ''' <summary>The list window's title row, which Carico_lingua_form reads as the device and descriptor lists load, is in the server's file.</summary>
     <Fact>
     Public Sub ListWindowTakesItsTitleFromTheServersFile()

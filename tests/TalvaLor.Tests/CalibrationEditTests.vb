@@ -161,4 +161,15 @@ Public Class CalibrationEditTests
         Assert.True(conversion.Wait(TimeSpan.FromSeconds(20)))
         Assert.False(conversion.Result)
     End Sub
+
+    <Fact>
+    Public Sub LimitFormulaTakesANegativeFractionalVariable()
+        ' GAIN is -1.5, so LIMIT, of {GAIN} * #B, runs from -1.5 * 255 to 0 over its 255 raw steps.
+        Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
+        Dim calibration As New Calibration(1, ECTCommunicationModule.GetIps(False)(0).ECTCommObj, False, Nothing, Nothing, Nothing, LandaVik.LorneNex.AlterDeviceEnum.CanAlterDevice, New List(Of String))
+        calibration.Calibration_0based_Array = {&HFD, 0}
+        Assert.True(calibration.Leggi_descrittore_dtb(False, True, Nothing, "All", FormulaDescriptor.Device(), "T", 0, True))
+        Dim limit = calibration.OGGETTI_ARRAY(2).riga(2).Scaling
+        Assert.Equal({-382.5, 0.0}, {limit.BintoingDouble_X(0, 1, False), limit.BintoingDouble_X(255, 1, False)})
+    End Sub
 End Class

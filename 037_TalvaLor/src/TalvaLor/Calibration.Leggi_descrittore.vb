@@ -354,12 +354,10 @@ Partial Public Class Calibration
                                 tempbyte8 = CByte(TemporayWord)
                                 Result = .riga(2).Scaling.BintoingDouble_X(tempbyte8, CType(OGGETTI_ARRAY(k), OggettoDescrittoreClass).BytesSingolaVar, CType(OGGETTI_ARRAY(k), OggettoDescrittoreClass).Signed)
                             End If
-                            ' CUInt rounds half to even and raises OverflowException for negative
-                            ' results: 12.5 becomes 12 and 13.5 becomes 14. The dictionary
-                            ' therefore only receives whole, non-negative values from here.
-                            TemporayWord = CUInt(Result)
+                            ' The dictionary receives the scaled value as it is, negative or
+                            ' fractional.
+                            DictionaryVariabiliConValore(CType(OGGETTI_ARRAY(k), OggettoDescrittoreClass).FactoryName).Value = Result
                         End With
-                        DictionaryVariabiliConValore(CType(OGGETTI_ARRAY(k), OggettoDescrittoreClass).FactoryName).Value = CDbl(TemporayWord)
                     End If
 
                 Case Else

@@ -306,14 +306,10 @@ Partial Module CalibrationLoader
                                 End If
                             End With
 
-                            ' CUInt rounds to the nearest integer with halves going to even, so
-                            ' 2.5 becomes 2 and 3.5 becomes 4. A negative or too large scaled
-                            ' value throws OverflowException, and the Catch turns it into False.
-                            NuovoValore = CUInt(NuovoValoreScalato)
-
-                            ' The dictionary now holds the scaled value read from memory, and the
-                            ' second pass uses it when rows are rescaled.
-                            VariabiliFormule(Calibration(calIndex).OGGETTI_ARRAY(j).FactoryName).Value = NuovoValore
+                            ' The dictionary now holds the scaled value read from memory, negative
+                            ' or fractional as it is, and the second pass uses it when rows are
+                            ' rescaled.
+                            VariabiliFormule(Calibration(calIndex).OGGETTI_ARRAY(j).FactoryName).Value = NuovoValoreScalato
                         End If
                 End Select
             Next j
