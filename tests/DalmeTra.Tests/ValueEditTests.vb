@@ -8,7 +8,7 @@ Imports VallaLin
 ''' </summary>
 Public Class ValueEditTests
 
-    Private Shared Function Edit(typed As String, start As Double) As Double
+    Private Shared Function Edit(typed As String, start As Double, Optional representation As Integer = 0) As Double
         Registry.SetValue("HKEY_CURRENT_USER\Software\PelreRen Srl\ECUCommClient\ECTSettings", "IP", "127.0.0.1")
         Dim comm = ECTCommunicationModule.GetIps(False)(0).ECTCommObj
         comm.DevIDVAR("TESTECU") = New DeviceMapClass With {.LSBMSB = True}
@@ -16,7 +16,7 @@ Public Class ValueEditTests
         calibration.BasicCalibrationInfo.Devicename = "TESTECU"
         App.State.ApplicationState.Calibrations = {calibration}
         App.Data.StartupModule.DeviceXmlStore = New ECTDbClassLibrary.JalvaNo() With {.DisableSettingWriteProperty = True}
-        Dim idle As New OggettoDescrittoreClassFromDatabase With {.tipo = 1, .BytesSingolaVar = 2}
+        Dim idle As New OggettoDescrittoreClassFromDatabase With {.tipo = 1, .BytesSingolaVar = 2, .Representation_for_256_type = representation}
         idle.riga(2).Scaling = New ScaleConverter()
 
         DialogDriver.WhenShown(Function(c) TypeOf c Is TextBox AndAlso c.Name = "Testo",
@@ -42,6 +42,12 @@ Public Class ValueEditTests
     Public Sub ValueOutsideTheLimitsIsSetToTheNearestLimit()
         Assert.Equal(1500.0, Edit("2000", 800))
         Assert.Equal(500.0, Edit("100", 800))
+    End Sub
+
+    ''' <summary>A negative number typed for a value shown in hex (representation 512) is taken as its two's complement, 0xFFFF, not as 0.</summary>
+    <Fact>
+    Public Sub NegativeNumberForAHexValueIsTakenAsItsTwosComplement()
+        Assert.Equal(1500.0, Edit("-1", 800, 512))
     End Sub
 
     ''' <summary>Text that is no number, typed into the bit-field editor (EditCalibrationBitValue), changes nothing.</summary>

@@ -124,20 +124,22 @@ Partial Module CalibrationGridModule
         ' The array is sized to the width first, so a failed conversion below still returns that
         ' many zero bytes.
         Array.Resize(result, width)
+        ' An integer value is first held to what the width can hold, from the signed minimum to
+        ' the unsigned maximum, and a negative one is taken as its two's complement. For one byte,
+        ' 300 gives {255}, -1 gives {255} and -200 gives {128}.
+        If Not isFloat AndAlso width <= 4 Then value = Math.Max(-(256.0 ^ width) / 2, Math.Min(256.0 ^ width - 1, Math.Round(value)))
+        If Not isFloat AndAlso width <= 4 AndAlso value < 0 Then value += 256.0 ^ width
 
         Select Case width
             Case 1
                 Try
-                    ' A value outside 0..255 throws, the error is swallowed and the byte stays 0.
-                    ' For example, 300 gives {0} and -1 gives {0}. In-range values round half to
-                    ' even, so 2.5 gives 2.
+                    ' Values round half to even, so 2.5 gives 2.
                     result(0) = CByte(value)
                 Catch
                 End Try
             Case 2
                 Try
-                    ' GetBytes replaces the array with one in the machine's byte order. Negative
-                    ' or too-large values leave the zeroed array in place.
+                    ' GetBytes replaces the array with one in the machine's byte order.
                     result = BitConverter.GetBytes(CUShort(value))
                 Catch
                 End Try
@@ -157,7 +159,7 @@ Partial Module CalibrationGridModule
                     If isFloat Then
                         result = BitConverter.GetBytes(CDbl(value))
                     Else
-                        result = BitConverter.GetBytes(CULng(value))
+                        result = If(value < 0, BitConverter.GetBytes(CLng(value)), BitConverter.GetBytes(CULng(value)))
                     End If
 
                 Catch
