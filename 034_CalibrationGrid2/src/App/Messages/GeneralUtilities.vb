@@ -333,18 +333,19 @@ Partial Module GeneralUtilities
     End Function
 
     ''' <summary>
-    ''' The comparison ignores case and surrounding spaces. The returned index is zero-based.
+    ''' The comparison ignores case and surrounding spaces. The returned index is zero-based, and
+    ''' -1 when no item matches.
     ''' </summary>
     Public Function FindListBoxItem(ByVal listBox As System.Windows.Forms.ListBox, ByVal text As String) As Integer
 
         'Ritorna la posizione della stringa text nella listbox
-        'Restituisce 0 se la stringa non e' contenuta nella listbox
+        'Restituisce -1 se la stringa non e' contenuta nella listbox
         'Non distingue tra maiuscolo e minuscolo
 
         Dim result As Integer
         Dim i As Integer
 
-        FindListBoxItem = 0
+        result = -1
 
         For i = 0 To CShort(listBox.Items.Count - 1)
             If UCase(Trim(listBox.Items(i))) = UCase(Trim(text)) Then
