@@ -21,4 +21,24 @@ Public Class Asap2ExportTests
         Assert.Equal({"coolant", "rpm"}, measurements.Select(Function(m) m.Name).OrderBy(Function(n) n).ToArray())
         Assert.Equal(&H10000UL, CULng(measurements.Single(Function(m) m.Name = "rpm").Address))
     End Sub
+
+    ' The export dialog's name check: a bad name is counted when the table has no check-box
+    ' column, and when its export flag is empty.
+    <Fact>
+    Public Sub BadNameIsCountedWithoutAFlagColumnOrWithAnEmptyFlag()
+        Dim table As New DataTable("Channels")
+        table.Columns.Add("VarNameL1") : table.Columns.Add("Exportable", GetType(Boolean))
+        table.Rows.Add("1bad", DBNull.Value)
+        ControlRegistry.EditorFlagIgnoreUnexportedNames = False
+        Dim name As New IxdeLio.CheckNameFormat.LegalNames With {.Name = "VarNameL1", .CheckType = IxdeLio.CheckNameFormat.Checktypeenum.checkFormEmptyNotAllowed}
+        Using host As New Form, checker As New IxdeLio.CheckNameFormat With {.Tabella = table}
+            host.Controls.Add(checker)
+            For Each legal In {({name}), ({name, New IxdeLio.CheckNameFormat.LegalNames With {.Name = "Exportable", .DisplayIndex = 1}})}
+                checker.LegalNamesList = legal
+                checker.CaricaDati("")
+                checker.GridErrorChecker()
+                Assert.Equal(1, checker.ErrorCount())
+            Next
+        End Using
+    End Sub
 End Class

@@ -312,9 +312,10 @@ Public Class CheckNameFormat
                 isEmptyAllowed = validLegalColType.CheckType <> Checktypeenum.checkFormEmptyNotAllowed
             End If
 
-            ' Throws if the cell at m_ExportableType is not a check box. The catch then returns
-            ' True without recording an error.
-            currentExportable = CType(SymbolNames.Rows(IndiceRiga).Cells(m_ExportableType), DataGridViewCheckBoxCell).Value
+            ' A flag cell that is no check box (the table has no check-box column) leaves the row
+            ' exported; an empty flag counts as not exported, as the export takes only true flags.
+            Dim flagCell As DataGridViewCheckBoxCell = TryCast(SymbolNames.Rows(IndiceRiga).Cells(m_ExportableType), DataGridViewCheckBoxCell)
+            currentExportable = flagCell Is Nothing OrElse (Not IsDBNull(flagCell.Value) AndAlso CBool(flagCell.Value))
 
             Dim NomeSbagliato As Boolean = False
 
