@@ -16,12 +16,12 @@ Public Class PackageTests
         Return f
     End Function
 
-    Private Shared Function Build(ByRef first() As Byte, ByRef second() As Byte) As String
+    Private Shared Function Build(ByRef first() As Byte, ByRef second() As Byte, Optional firstName As String = "MAIN", Optional firstTitle As String = "ECU_A") As String
         first = New Byte(299) {} : second = New Byte(40) {}
         Call New Random(7).NextBytes(first)
         Call New Random(8).NextBytes(second)
-        Dim images = {TempFile("MAIN.HDR", first), TempFile("SETUP.HDR", second)}
-        Dim titles = {"ECU_A", "ECU_B"}
+        Dim images = {TempFile(firstName & ".HDR", first), TempFile("SETUP.HDR", second)}
+        Dim titles = {firstTitle, "ECU_B"}
         Dim package = Path.Combine(Path.GetDirectoryName(images(0)), "PACK.HDP")
         PackageBuilder.BuildPackage(titles, images, package)
         Return package
@@ -37,6 +37,16 @@ Public Class PackageTests
         Assert.Equal({"MAIN.HDR", "SETUP.HDR"}, files.Select(Function(f) Path.GetFileName(f.Replace("\", "/"))).ToArray())
         Assert.Equal(first, File.ReadAllBytes(files(0)))
         Assert.Equal(second, File.ReadAllBytes(files(1)))
+    End Sub
+
+    <Fact>
+    Public Sub NamesAndPathsOfTheFullEntryLengthStayApart()
+        Dim first() As Byte = Nothing, second() As Byte = Nothing
+        Dim package = Build(first, second, New String("M"c, 124), New String("A"c, 128))
+        Dim titles() As String = Nothing, files() As String = Nothing
+        Assert.True(PackageBuilder.ExtractPackage(Nothing, package, titles, files, Path.GetTempPath()))
+        Assert.Equal({New String("A"c, 128), "ECU_B"}, titles)
+        Assert.Equal({New String("M"c, 124) & ".HDR", "SETUP.HDR"}, files.Select(Function(f) Path.GetFileName(f.Replace("\", "/"))).ToArray())
     End Sub
 
     <Fact>

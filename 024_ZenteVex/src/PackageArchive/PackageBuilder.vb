@@ -310,7 +310,7 @@ Module PackageBuilder
                             'Lunghezza fissa con indirizzamento dell'immagine
                             For contImages = 0 To maxElementi - 1
                                 Array.ConstrainedCopy(myArray, contByteHDP, stringBytes, 0, UBound(stringBytes) + 1)
-                                contByteHDP = contByteHDP + UBound(stringBytes)
+                                contByteHDP = contByteHDP + UBound(stringBytes) + 1
                                 '*** Make string from byte
                                 nomeImmagine = PadToLength("", 128)
                                 nomeImmagine = System.Text.Encoding.GetEncoding(65001).GetString(stringBytes).Trim
@@ -341,7 +341,7 @@ Module PackageBuilder
                             If contHDRLenBytes(contHDR) = 4 + 128 * maxElementi Then
                                 For contImages = 0 To maxElementi - 1
                                     Array.ConstrainedCopy(myArray, contByteHDP, stringBytes, 0, UBound(stringBytes) + 1)
-                                    contByteHDP = contByteHDP + UBound(stringBytes)
+                                    contByteHDP = contByteHDP + UBound(stringBytes) + 1
                                     '*** Make string from byte
                                     nomeImmagine = PadToLength("", 128)
                                     nomeImmagine = System.Text.Encoding.GetEncoding(65001).GetString(stringBytes)
