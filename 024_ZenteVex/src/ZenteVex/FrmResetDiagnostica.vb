@@ -434,9 +434,9 @@ Public Class FrmResetDiagnostica
                 ' Eight 4-byte reads at offsets 8, 12, ... 36 check the same 32 bytes written
                 ' above. Bytes 1 to 4 of MessageData hold the data read.
                 temp_uint = CType(AddressAbs.ReadOnlyAddressValue + 48 * index + 8 + 2 * 2 * i, ULong)
-                ' A read that does not return 4 bytes, or an item already marked, ends the checks
-                ' for this item.
-                If (CType(DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadCAN_versioni(MainFormHelper.IsOnlineMode, DevID, temp_uint, 4, MessageData, cp_addressingmode_eeprom), ULong) <> 4) Or IsCollegato Then Exit For
+                ' A read that does not return 4 bytes, or an item already marked, marks the item and
+                ' ends the checks for it.
+                If (CType(DeviceSetupModule.ServerNodes(0).ECTCommObj.SCO_ReadCAN_versioni(MainFormHelper.IsOnlineMode, DevID, temp_uint, 4, MessageData, cp_addressingmode_eeprom), ULong) <> 4) Or IsCollegato Then IsCollegato = True : Exit For
                 If (MessageData(1) <> 0 Or MessageData(2) <> 0) Then
                     IsCollegato = True
                 End If
