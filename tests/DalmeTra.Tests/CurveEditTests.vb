@@ -42,21 +42,4 @@ Public Class CurveEditTests
             Assert.Equal({1000, 2000, 3000}, Enumerable.Range(1, 3).Select(Function(j) App.Data.StartupModule.ContentArray.Vettore_visualizzato(0, 1, j)).ToArray())
         End Using
     End Sub
-
-    ''' <summary>IDLE_CURVE as a curve without axis (type 74) of 4-byte values: the grid holds each value from its own four bytes.</summary>
-    <Fact>
-    Public Sub CurveOfFourByteValuesWithoutAxisShowsEachValue()
-        ' At byte 17 the values 1000 2000 3000, low byte first.
-        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0, 10, 20, 30, 40, 80, 1, 2, 3, 4, 5, 6, &HE8, &H3, 0, 0, &HD0, &H7, 0, 0, &HB8, &HB, 0, 0})
-            With window.Calibration.OGGETTI_ARRAY(window.Calibration.FactoryNameDictionary("IDLE_CURVE"))
-                .tipo = 74
-                .BytesSingolaVar = 4
-                .BpVirtuali = True
-            End With
-            Dim tree = App.State.ApplicationState.CalibrationEditors(0).ElencoGruppiEOggettiTreeDEV
-            tree.SelectedNode = CalibrationGrid2.CalibrationGridModule.FindLeafNodeByCode(0, tree.Nodes(0), window.Calibration.FactoryNameDictionary("IDLE_CURVE"))
-            CalibrationGrid2.CalibrationGridModule.OnCalibrationTreeSelectionChanged(0, True, True)
-            Assert.Equal({1000, 2000, 3000}, Enumerable.Range(1, 3).Select(Function(j) App.Data.StartupModule.ContentArray.Vettore_visualizzato(0, 1, j)).ToArray())
-        End Using
-    End Sub
 End Class

@@ -1181,8 +1181,8 @@ Namespace CalibrationExport
 									TestoValoreBin(j + 1, 0) = EvneZa.SegnaBinario(Value, ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex)).ToString.Trim
 
 								Next
-								' The values follow Bp1Count axis cells, so they start at
-								' byte_inizio + Bp1Count * BytesSingolaVar.
+								' The values follow Bp1Count axis cells. With the 2-byte step
+								' below they start at byte_inizio + Bp1Count * 2.
 								AssoluteStart = .Bp1Count
 
 							End If
@@ -1191,10 +1191,11 @@ Namespace CalibrationExport
 
 						For k = 0 To .Bp1Count - 1
 
-							' Offsets here step by BytesSingolaVar bytes per cell, as the axis
-							' loops above. Example: 2-byte cells, AssoluteStart 8 and k 3 read at
+							' Offsets here step by 2 bytes per cell, while the axis loops above
+							' step by BytesSingolaVar. The two address the same cells only when
+							' BytesSingolaVar is 2. Example: AssoluteStart 8 and k 3 read at
 							' byte_inizio + 22.
-							If Not CalibrationGridModule.ReadValueFromBytes(calIndex, ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex), .byte_inizio.QByte + (k + AssoluteStart) * .BytesSingolaVar, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, Value, ReadAlwaysFromPC) Then
+							If Not CalibrationGridModule.ReadValueFromBytes(calIndex, ApplicationState.Calibrations(calIndex).OGGETTI_ARRAY(objIndex), .byte_inizio.QByte + (k + AssoluteStart) * 2, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, Value, ReadAlwaysFromPC) Then
 								TestoValore(k + 1, 1) = ""
 								TestoValoreBin(k + 1, 1) = ""
 								Continue For

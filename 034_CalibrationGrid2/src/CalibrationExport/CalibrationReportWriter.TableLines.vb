@@ -897,7 +897,7 @@ Namespace CalibrationExport
                             Next i
 
                             ' offset counts axis elements, not bytes. The value reads below
-                            ' multiply it by BytesSingolaVar.
+                            ' multiply it by 2.
                             offset = .Bp1Count
 
                         End If
@@ -905,10 +905,9 @@ Namespace CalibrationExport
                         If .BpVirtuali Then offset = 0
 
                         For i = 0 To .Bp1Count - 1
-                            ' The byte address is byte_inizio + (element index) × BytesSingolaVar.
-                            ' With Bp1Count 8 and 2-byte elements, the axis fills bytes 0..15 and
-                            ' value 0 is read at byte 16.
-                            CalibrationGridModule.ReadValueFromBytes(calibrationIndex, ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex), .byte_inizio.QByte + (i + offset) * .BytesSingolaVar, ApplicationState.Calibrations(calibrationIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calibrationIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, rawValue, readFromDevice)
+                            ' The byte address is byte_inizio + (element index) × 2. With Bp1Count
+                            ' 8, the axis fills bytes 0..15 and value 0 is read at byte 16.
+                            CalibrationGridModule.ReadValueFromBytes(calibrationIndex, ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex), .byte_inizio.QByte + (i + offset) * 2, ApplicationState.Calibrations(calibrationIndex).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(calibrationIndex).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, rawValue, readFromDevice)
                             value = .riga(2).Scaling.BintoingDouble_X(rawValue, .BytesSingolaVar, .Signed)
                             cellText(i + 1, 1) = FORMATTA_VALORE(value, .riga(2).Format)
                             cellBinary(i + 1, 1) = SegnaBinario(rawValue, ApplicationState.Calibrations(calibrationIndex).OGGETTI_ARRAY(objectIndex)).ToString.Trim

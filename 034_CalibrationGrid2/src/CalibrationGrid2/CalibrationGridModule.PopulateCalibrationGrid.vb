@@ -89,10 +89,9 @@ Partial Module CalibrationGridModule
         StartOffset = 0
         For a = 0 To (CType(objDescriptor, GallaNor.OggettoDescrittoreClass).Bp1Count - 1)
 
-            ' Each value sits BytesSingolaVar bytes after the previous one, counted from the object's
-            ' start byte. With StartOffset 0 and 2-byte values, value a = 3 is read at
-            ' byte_inizio.QByte + 6.
-            If ReadValueFromBytes(e, ApplicationState.Calibrations(e).OGGETTI_ARRAY(m), CType(objDescriptor, GallaNor.OggettoDescrittoreClass).byte_inizio.QByte + (a + StartOffset) * CType(objDescriptor, GallaNor.OggettoDescrittoreClass).BytesSingolaVar, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), BufferReturned, _CodeOperation) = False Then
+            ' Each value sits two bytes after the previous one, counted from the object's start
+            ' byte. With StartOffset 0, value a = 3 is read at byte_inizio.QByte + 6.
+            If ReadValueFromBytes(e, ApplicationState.Calibrations(e).OGGETTI_ARRAY(m), CType(objDescriptor, GallaNor.OggettoDescrittoreClass).byte_inizio.QByte + (a + StartOffset) * 2, ApplicationState.Calibrations(e).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(e).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue(), BufferReturned, _CodeOperation) = False Then
                 Exit Sub
             End If
 

@@ -450,8 +450,8 @@ Namespace Calibration.Conversion
                         End With
 
 
-                    ' Type 74 checks only its values, one every BytesSingolaVar bytes from
-                    ' byte_inizio, against row 2.
+                    ' Type 74 checks only its 16-bit values, starting at byte_inizio, against row
+                    ' 2.
                     Case 74
                         Dim valueRaw As UInt64
                         Dim valuedouble As Double
@@ -461,7 +461,7 @@ Namespace Calibration.Conversion
                         dataOffset = 0
                         With ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1)
                             For step1 As Integer = 0 To .Bp1Count - 1
-                                CalibrationGridModule.ReadValueFromBytes(IdTabella1, ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1), .byte_inizio.QByte + (step1 + dataOffset) * .BytesSingolaVar, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, valueRaw, lowByteFirst)
+                                CalibrationGridModule.ReadValueFromBytes(IdTabella1, ApplicationState.Calibrations(IdTabella1).OGGETTI_ARRAY(BASEOGG1), .byte_inizio.QByte + (step1 + dataOffset) * 2, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.Devicename, ApplicationState.Calibrations(IdTabella1).BasicCalibrationInfo.IndirizzoAssolutoInizioTabSelezionata.ReadOnlyAddressValue, valueRaw, lowByteFirst)
                                 valuedouble = CalibrationGridModule.ScaleRawValue(valueRaw, .riga(2), .BytesSingolaVar, .Signed)
                                 If valuedouble < ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).riga(2).MinEdit Or valuedouble > ApplicationState.Calibrations(IdTabella2).OGGETTI_ARRAY(BASEOGG2).riga(2).MaxEdit Then
                                     Return False
