@@ -639,7 +639,17 @@ namespace ZentaRio
 					FixYAxesPositionMainChart_WithoutMainChartUpdate();
 					EndChartUpdate();
 					EndOverviewUpdate();
-					
+				} 
+				catch (Exception ex)
+				{
+					GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message);
+				}
+				finally
+				{
+					// A layout that fails partway still ends the updates it began and reattaches
+					// the events, so the charts do not stay frozen.
+					while (nativeUpdateDepth > chartDepth) EndChartUpdate();
+					while (overviewUpdateDepth > overviewDepth) EndOverviewUpdate();
 					// 恢复主图表更新事件
 					ToggleFirstCursorPositionChanged(true);
 					ToggleFirstCursorMouseClick(true);
@@ -647,24 +657,6 @@ namespace ZentaRio
 					ToggleSecondCursorMouseClick(true);
 					
 					// 恢复光标事件处理
-					SetCursorPositionHandler(true);
-					SetCursor0MouseDownHandler(true);
-					SetCursor0MouseUpHandler(true);
-					SetCursor1PositionHandler(true);
-					SetCursor1MouseDownHandler(true);
-					ToggleCursorMouseUp(true);
-				} 
-				catch (Exception ex)
-				{
-					GallaNor.CommonModuleAC.SuperDebugPrint(ex.Message);
-					// A layout that fails partway still ends the updates it began and reattaches
-					// the events, so the charts do not stay frozen.
-					while (nativeUpdateDepth > chartDepth) EndChartUpdate();
-					while (overviewUpdateDepth > overviewDepth) EndOverviewUpdate();
-					ToggleFirstCursorPositionChanged(true);
-					ToggleFirstCursorMouseClick(true);
-					ToggleSecondCursorPositionChanged(true);
-					ToggleSecondCursorMouseClick(true);
 					SetCursorPositionHandler(true);
 					SetCursor0MouseDownHandler(true);
 					SetCursor0MouseUpHandler(true);
