@@ -50,6 +50,17 @@ Public Class PackageTests
     End Sub
 
     <Fact>
+    Public Sub NamesAndPathsWithAccentsKeepTheirPlaces()
+        Dim first() As Byte = Nothing, second() As Byte = Nothing
+        Dim package = Build(first, second, "M" & ChrW(&HC2) & "IN", ChrW(&HC9) & "CU_A")
+        Dim titles() As String = Nothing, files() As String = Nothing
+        Assert.True(PackageBuilder.ExtractPackage(Nothing, package, titles, files, Path.GetTempPath()))
+        Assert.Equal({ChrW(&HC9) & "CU_A", "ECU_B"}, titles)
+        Assert.Equal({"M" & ChrW(&HC2) & "IN.HDR", "SETUP.HDR"}, files.Select(Function(f) Path.GetFileName(f.Replace("\", "/"))).ToArray())
+        Assert.Equal(second, File.ReadAllBytes(files(1)))
+    End Sub
+
+    <Fact>
     Public Sub DamagedOrTruncatedPackageIsRefused()
         Dim first() As Byte = Nothing, second() As Byte = Nothing
         Dim package = Build(first, second)

@@ -71,10 +71,11 @@ Module PackageBuilder
         contElements = contElements + UBound(CheckSumBytes) + 1
 
         For contHDP = 0 To UBound(in_hdpImmaginiPathFile)
-            ' Each name is cut or padded to 128 characters. The layout assumes this encodes to
-            ' exactly 128 UTF-8 bytes, which holds only when every character is ASCII.
+            ' Each name is cut or padded to 128 characters, and its UTF-8 bytes are cut to the 128
+            ' the layout gives it (a short name with non-ASCII characters loses only pad spaces).
             symStr = PadToLength(LandaVik.FileModule.GetFileAndExt(in_hdpImmaginiPathFile(contHDP)), 128)
             stringBytes = System.Text.Encoding.GetEncoding(65001).GetBytes(symStr)
+            ReDim Preserve stringBytes(127)
 
             'Add stringBytes
             System.Array.ConstrainedCopy(stringBytes, 0, streamTotHDP, contElements, UBound(stringBytes) + 1)
@@ -89,6 +90,7 @@ Module PackageBuilder
         For contHDP = 0 To UBound(in_hdpImmaginiPathFile)
             symStr = PadToLength(in_hdpPathFile(contHDP), 128)
             stringBytes = System.Text.Encoding.GetEncoding(65001).GetBytes(symStr)
+            ReDim Preserve stringBytes(127)
 
             'Add stringBytes
             System.Array.ConstrainedCopy(stringBytes, 0, streamTotHDP, contElements, UBound(stringBytes) + 1)
