@@ -61,6 +61,18 @@ Public Class PackageTests
     End Sub
 
     <Fact>
+    Public Sub PackageOfMoreThanEightMegabytesBuilds()
+        Dim big = Enumerable.Repeat(CByte(&HFF), 9000000).ToArray()
+        Dim image = TempFile("BIG.HDR", big)
+        Dim package = Path.Combine(Path.GetDirectoryName(image), "PACK.HDP")
+        PackageBuilder.BuildPackage({"ECU_A"}, {image}, package)
+        ' the stored checksum is the low 16 bits of the sum of the bytes before it
+        Dim bytes = File.ReadAllBytes(package), sum As Long = 0
+        For i = 0 To bytes.Length - 3 : sum += bytes(i) : Next
+        Assert.Equal(CUShort(sum And &HFFFF), BitConverter.ToUInt16(bytes, bytes.Length - 2))
+    End Sub
+
+    <Fact>
     Public Sub DamagedOrTruncatedPackageIsRefused()
         Dim first() As Byte = Nothing, second() As Byte = Nothing
         Dim package = Build(first, second)

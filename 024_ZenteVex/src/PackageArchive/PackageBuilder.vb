@@ -151,10 +151,10 @@ Module PackageBuilder
             contElements = contElements + dimFileImage
         Next
 
-        ' The byte sum is added as an Integer, and only its low 16 bits are stored.
+        ' The byte sum is kept to its low 16 bits as it is added, and those are stored.
         IntCheckSum = 0
         For contHDP = 0 To UBound(streamHDP)
-            IntCheckSum = IntCheckSum + streamHDP(contHDP)
+            IntCheckSum = (IntCheckSum + streamHDP(contHDP)) And &HFFFF
         Next
         IntToBytes(IntCheckSum, 4, CheckSumBytes)
         ' On little-endian machines the first two bytes are the low 16 bits. For example, a sum of
