@@ -61,7 +61,7 @@ Public Class PackageTests
     End Sub
 
     <Fact>
-    Public Sub PackageOfMoreThanEightMegabytesBuilds()
+    Public Sub PackageOfMoreThanEightMegabytesBuildsAndExtracts()
         Dim big = Enumerable.Repeat(CByte(&HFF), 9000000).ToArray()
         Dim image = TempFile("BIG.HDR", big)
         Dim package = Path.Combine(Path.GetDirectoryName(image), "PACK.HDP")
@@ -70,6 +70,9 @@ Public Class PackageTests
         Dim bytes = File.ReadAllBytes(package), sum As Long = 0
         For i = 0 To bytes.Length - 3 : sum += bytes(i) : Next
         Assert.Equal(CUShort(sum And &HFFFF), BitConverter.ToUInt16(bytes, bytes.Length - 2))
+        Dim titles() As String = Nothing, files() As String = Nothing
+        Assert.True(PackageBuilder.ExtractPackage(Nothing, package, titles, files, Path.GetTempPath()))
+        Assert.Equal(big, File.ReadAllBytes(files(0)))
     End Sub
 
     <Fact>

@@ -268,7 +268,7 @@ Module PackageBuilder
                 System.Array.ConstrainedCopy(myArray, contByteHDP, checkSumFileByte, 0, UBound(checkSumFileByte) + 1)
                 calculatedCheckSumFile = 0
                 For contByte = 0 To UBound(checkSumFileByte)
-                    calculatedCheckSumFile = calculatedCheckSumFile + checkSumFileByte(contByte)
+                    calculatedCheckSumFile = (calculatedCheckSumFile + checkSumFileByte(contByte)) And &HFFFF
                 Next
 
                 'Check integrita file HDP
