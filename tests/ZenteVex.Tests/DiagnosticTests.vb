@@ -47,6 +47,54 @@ Public Class DiagnosticTests
         End Using
         Assert.Equal(expected, Upload())
     End Sub
+
+    ' Catches the next OK-only message box: its text.
+    Private Shared Function CatchMessage() As Func(Of String)
+        Dim shown As String = Nothing
+        DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "OK" AndAlso c.FindForm().GetType().Name = "MessageBoxForm",
+                               Sub(c)
+                                   shown = DialogDriver.MessageText(c.FindForm())
+                                   CType(c, Button).PerformClick()
+                               End Sub)
+        Return Function() shown
+    End Function
+
+    ' The page as the menu opens it, its button's click called (the page is not shown here).
+    Private Shared Sub ClickReset(selectDevice As Boolean)
+        Assert.True(MenuNavigation.MenuController.LoadMenuPage("resetdiagnosticdatamenu"))
+        Dim page = Global.My.MyProject.Forms.frmMDI.MainPanel.Controls.OfType(Of ZenteVex.FrmResetDiagnostica).Single()
+        page.ListaDevice.ClearSelection()
+        If selectDevice Then page.ListaDevice.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("ValueColumn").Value) = MemoryInterfaceSession.Device).Selected = True
+        GetType(ZenteVex.FrmResetDiagnostica).GetMethod("CMD1_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(page, {page.CMD1, EventArgs.Empty})
+    End Sub
+
+    ' The session's device with its reset row's mode set.
+    Private Sub SetResetMode(mode As Object)
+        Dim s = AppSession.DeviceSetupModule.DevicesXml
+        Dim ds As New DataSet
+        Dim locked, signed, signatureOk, encrypted, protectedDb As Boolean
+        Dim signature = ""
+        Assert.True(s.MyRead_DEVICE_MACRO(AppSession.DeviceSetupModule.RemoteDevice, AppSession.DeviceSetupModule.Remotable32Agent, AppSession.DeviceSetupModule.AlterDevice, ds, session.DeviceFile, locked, signed, signatureOk, signature, False, encrypted, protectedDb, False, True))
+        ds.Tables("TabDiagReset").Rows(0)("Mode") = mode
+        Assert.True(AppSession.DeviceSetupModule.RemoteDevice.Remotable_Write_DATABASE_MACRO(session.DeviceFile, LorneNex.DatabaseTypeEnum.Device, ds, MemoryInterfaceSession.Device, False, False, False, "", locked, encrypted, protectedDb))
+    End Sub
+
+    <Fact>
+    Public Sub ResetThatFailsShowsItsErrorAndGivesTheMainFormBack()
+        ' a reset row without a mode: the reset stops with an error
+        SetResetMode(DBNull.Value)
+        Dim form = Global.My.MyProject.Forms.frmMDI
+        Try
+            Dim shown = CatchMessage()
+            ClickReset(True)
+            Assert.StartsWith("Error: '", shown())
+            Assert.True(form.Visible AndAlso form.Enabled)
+        Finally
+            DialogDriver.Disarm()
+            MenuNavigation.MenuController.ClearMainPanel()
+            SetResetMode("")
+        End Try
+    End Sub
 End Class
 
 ''' <summary>The learn functions page (learn reset) as the menu opens it, against the simulated ECU.</summary>

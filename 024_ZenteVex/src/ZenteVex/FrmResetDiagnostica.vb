@@ -192,10 +192,14 @@ Public Class FrmResetDiagnostica
         Dim DeviceFileFullPathWithMultiDeviceIDIFRequired As String = DeviceSetupModule.DevicesXml.GetDeviceFileFullPathWithMultiDeviceIDIFRequired(ListaDevice, CurrentSelectedRowIndex)
 
         ' Both Using objects are disposed even when the reset throws, so the control, timer and
-        ' file watcher come back on. EnableMainForm below is skipped if ResetDiag_Main throws.
+        ' file watcher come back on. An error of the reset is shown, and the main form comes back.
         Using ControlDisabler As New ControlDisabling(Me, MyTimer), WatcherDisabler As New FileSystemWatcherDisabling(frmMDI.MyFileSystemWatcher)
             MainFormState.DisableMainForm()
-            ResetDiag_Main(DeviceFileFullPathWithMultiDeviceIDIFRequired)
+            Try
+                ResetDiag_Main(DeviceFileFullPathWithMultiDeviceIDIFRequired)
+            Catch ex As Exception
+                AppUtilities.ShowMessageBox(frmMDI, "Error: '" & ex.Message & "' while resetting diagnostic data", MsgBoxStyle.OkOnly, "!")
+            End Try
             MainFormState.EnableMainForm()
         End Using
     End Sub
