@@ -68,6 +68,15 @@ Public Class DiagnosticTests
         GetType(ZenteVex.FrmResetDiagnostica).GetMethod("CMD1_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(page, {page.CMD1, EventArgs.Empty})
     End Sub
 
+    <Fact>
+    Public Sub ResetButtonWithNoDeviceSelectedDoesNothing()
+        Try
+            ClickReset(False)
+        Finally
+            MenuNavigation.MenuController.ClearMainPanel()
+        End Try
+    End Sub
+
     ' The session's device with its reset row's mode set.
     Private Sub SetResetMode(mode As Object)
         Dim s = AppSession.DeviceSetupModule.DevicesXml

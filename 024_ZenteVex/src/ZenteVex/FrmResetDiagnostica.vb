@@ -178,7 +178,8 @@ Public Class FrmResetDiagnostica
     Private Sub CMD1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMD1.Click
         Dim CurrentSelectedRowIndex As Integer
         Dim DeviceCollectionIndex As Integer
-        ' Needs a selected row. MultiSelect is off, so index 0 is the only one.
+        ' No selected row: nothing to reset. MultiSelect is off, so index 0 is the only one.
+        If ListaDevice.SelectedRows.Count = 0 Then Exit Sub
         CurrentSelectedRowIndex = ListaDevice.SelectedRows(0).Index
         DeviceCollectionIndex = CType(ListaDevice.Rows(CurrentSelectedRowIndex).Cells("DeviceIndexColumn").Value, Integer)
         Dim DevicesSelectCount As Integer = CType(DeviceSetupModule.DevicesXml.deviceListDataSet.Tables("Devices").Rows(DeviceCollectionIndex)("ChildrenCount"), Integer)
