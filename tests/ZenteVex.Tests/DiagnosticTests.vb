@@ -59,6 +59,36 @@ Public Class DiagnosticTests
         Return Function() shown
     End Function
 
+    <Fact>
+    Public Sub ResetRetriesAndReportsALastItemThatDoesNotClear()
+        Fill(&HFF)
+        ' the ECU keeps the state byte of its last item (&H5030) set: put back in its memory (the simulated interface's
+        ' state file, after its 4096-byte header) while the reset waits to read it back
+        Dim done As New Threading.ManualResetEventSlim
+        Dim ecu = Task.Run(Sub()
+                               Using state As New FileStream(Path.Combine(Path.GetTempPath(), "EcbClientDLL-server.bin"), FileMode.Open, FileAccess.Write, FileShare.ReadWrite)
+                                   Do
+                                       state.Position = 4096 + &H5030
+                                       state.WriteByte(&HFF)
+                                       state.Flush()
+                                   Loop Until done.Wait(5)
+                               End Using
+                           End Sub)
+        AnswerYes()
+        Dim shown = CatchMessage()
+        Try
+            Using page As New ZenteVex.FrmResetDiagnostica
+                page.ResetDiag_Main(session.DeviceFile)
+            End Using
+        Finally
+            done.Set()
+            ecu.Wait()
+            DialogDriver.Disarm()
+        End Try
+        ' message 97 names it (items are counted from 1)
+        Assert.Equal(CStr(MenuData.MenuItems.MainMenuData.Tables("MsgBox").Select("ID='MSG97'")(0)(AppSession.DeviceSetupModule.LanguageCode)).Replace("%s", " 2"), shown())
+    End Sub
+
     ' The page as the menu opens it, its button's click called (the page is not shown here).
     Private Shared Sub ClickReset(selectDevice As Boolean)
         Assert.True(MenuNavigation.MenuController.LoadMenuPage("resetdiagnosticdatamenu"))

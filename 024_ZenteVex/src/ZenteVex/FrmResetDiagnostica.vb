@@ -398,7 +398,8 @@ Public Class FrmResetDiagnostica
         ' IsCollegato is true when the previous item did not read back as zero. The loop then
         ' steps index back to retry that item, up to four retries counted by j. On the fifth pass
         ' j returns to 0, the current index is recorded in MB_non_rispondono and the loop goes on.
-        For index = 0 To NumberOfItems - 1
+        ' One pass more than the items only retries or records the last item, then ends the loop.
+        For index = 0 To NumberOfItems
             If IsCollegato Then
                 j = j + 1
                 If j < 5 Then
@@ -411,6 +412,7 @@ Public Class FrmResetDiagnostica
             Else
                 j = 0
             End If
+            If index = NumberOfItems Then Exit For
             ' Each item is a 48-byte block. For example, with index 2 the block starts at base +
             ' 96 and the sixteen words go to base + 104 through base + 134.
             temp_uint = CType(AddressAbs.ReadOnlyAddressValue + 48 * index, ULong)
