@@ -144,4 +144,23 @@ public class DataFileTests
         var curve = PARFile.open(file, module).Values.Single(v => v.Characteristic.Name == "WarmupCurve");
         Assert.Equal(new[] { 0.0, 20.0, 40.0 }, curve.AxisValue[0]);
     }
+
+    [Fact]
+    public void Entries_Before_The_Axis_Are_Stepped_Over_Read_And_Written()
+    {
+        // The curve's first two bytes (3 and 0) become an identification and a rescale count.
+        var a2l = Path.GetTempFileName();
+        File.WriteAllText(a2l, File.ReadAllText(DataFile("engine.a2l")).Replace("NO_AXIS_PTS_X 1 UBYTE\n      AXIS_PTS_X 2 UWORD INDEX_INCR DIRECT\n      FNC_VALUES 3",
+            "IDENTIFICATION 1 UBYTE\n      NO_RESCALE_X 2 UBYTE\n      AXIS_PTS_X 3 UWORD INDEX_INCR DIRECT\n      FNC_VALUES 4"));
+        var parser = new A2LParser();
+        Assert.True(parser.parse(a2l));
+        var s19 = bravelia.ASAP2.Values.DataFile.open(DataFile("engine.s19"), parser.Project.getNode<A2LMODULE>(true).createInitialMemorySegments(false));
+        var curve = (A2LCHARACTERISTIC)parser.Project.CharDict["WarmupCurve"];
+        ICharValue value = CharacteristicValue.getValue<CurveValue>(s19, curve);
+        Assert.Equal(new[] { 10.0, 20.0, 30.0 }, (double[])value.Value);
+        value.Value = new[] { 11.0, 12.0, 13.0 };
+        Assert.True(CharacteristicValue.setValue(s19, value));
+        Assert.Equal(new[] { 11.0, 12.0, 13.0 }, (double[])((ICharValue)CharacteristicValue.getValue<CurveValue>(s19, curve)).Value);
+        Assert.Equal(new byte[] { 0xC8, 0x00, 0x00, 0x00 }, s19.findMemSeg(0x1000).getDataBytes(0x1000, 4));
+    }
 }

@@ -296,7 +296,7 @@ namespace bravelia.ASAP2.Values
                     objData.skipUnused(axisValues[idx], new[] { raw });
                     objData.CompuMethod = compuTemp2;
                 }
-                else if (layoutItem is A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc)
+                else if (idx >= 0 && layoutItem == objData.RecordLayout.NoAxisPts[idx])
                 {
                     // A stored count for an interleaved axis is skipped for the same reason as
                     // above, so those axes keep their count from the caller.
@@ -1105,11 +1105,11 @@ namespace bravelia.ASAP2.Values
                             objData.skipUnused(axisValue, new[] { rawAxis });
                         }
                         else
-                            objData.Offset = A2LRECORD_LAYOUT_REF.calculateSize(layoutItem.Position + 1, objData.RecordLayout, axisDesc, 0);
+                            objData.Offset = (int)((long)addr - memSeg.Address) + A2LRECORD_LAYOUT_REF.calculateSize(layoutItem.Position + 1, objData.RecordLayout, axisDesc, 0);
                     }
                     else if (layoutItem is A2LRECORD_LAYOUT.NoAxisPtsLayoutDesc na)
                     {
-                        if (na == objData.RecordLayout.NoAxisPts[idx])
+                        if (idx >= 0 && na == objData.RecordLayout.NoAxisPts[idx])
                         {
                             var rawAxis = axisDesc[idx];
                             // The stored count is the supplied axis length capped at
@@ -1121,7 +1121,7 @@ namespace bravelia.ASAP2.Values
                             writeValues(1, objData, count);
                         }
                         else
-                            objData.Offset = A2LRECORD_LAYOUT_REF.calculateSize(layoutItem.Position + 1, objData.RecordLayout, axisDesc, 0);
+                            objData.Offset = (int)((long)addr - memSeg.Address) + A2LRECORD_LAYOUT_REF.calculateSize(layoutItem.Position + 1, objData.RecordLayout, axisDesc, 0);
                     }
                 }
                 if (axisDesc != null)
