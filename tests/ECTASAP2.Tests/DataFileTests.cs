@@ -163,4 +163,17 @@ public class DataFileTests
         Assert.Equal(new[] { 11.0, 12.0, 13.0 }, (double[])((ICharValue)CharacteristicValue.getValue<CurveValue>(s19, curve)).Value);
         Assert.Equal(new byte[] { 0xC8, 0x00, 0x00, 0x00 }, s19.findMemSeg(0x1000).getDataBytes(0x1000, 4));
     }
+
+    [Fact]
+    public void A_Bit_Field_Write_Keeps_The_Bits_Beside_It()
+    {
+        var (parser, s19) = Load(DataFile("engine.s19"));
+        var idle = (A2LCHARACTERISTIC)parser.Project.CharDict["IdleTemp"];
+        // Stored 0x00C8: the field 0x00F0 holds 12. Raw 26 (0x1A) is cut to its four bits.
+        idle.Bitmask = 0x00F0;
+        ICharValue value = CharacteristicValue.getValue<SingleValue>(s19, idle, bravelia.Helpers.ValueObjectFormat.Raw);
+        value.Value = 26.0;
+        Assert.True(CharacteristicValue.setValue(s19, value));
+        Assert.Equal(new byte[] { 0xA8, 0x00 }, s19.findMemSeg(0x1000).getDataBytes(0x1000, 2));
+    }
 }

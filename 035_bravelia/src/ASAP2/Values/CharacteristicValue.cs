@@ -957,7 +957,7 @@ namespace bravelia.ASAP2.Values
                         // the masked bits are cleared, and the new value is shifted into place.
                         // Example: mask 0x00F0, ShiftCount 4, stored 0x1234, value 0xA gives
                         // (0x1234 & 0xFF0F) | 0xA0 = 0x12A4.
-                        value = ((ulong)readRaw(objData, true) & ~mask) | ((ulong)value << objData.ShiftCount);
+                        value = ((ulong)readRaw(objData, true) & ~mask) | (((ulong)value << objData.ShiftCount) & mask);
                         // The merged word already holds the untouched neighbour bits, so it is
                         // written with a full mask.
                         mask = ulong.MaxValue;
