@@ -176,4 +176,11 @@ public class DataFileTests
         Assert.True(CharacteristicValue.setValue(s19, value));
         Assert.Equal(new byte[] { 0xA8, 0x00 }, s19.findMemSeg(0x1000).getDataBytes(0x1000, 2));
     }
+
+    [Fact]
+    public void Percent_Multiply_Scales_The_Original()
+    {
+        // 200 times 50 percent gives 100.
+        Assert.Equal(100.0, CharacteristicValue.modifyMulFunc(200, 50, true));
+    }
 }

@@ -1227,7 +1227,7 @@ namespace bravelia.ASAP2.Values
         public static double modifySubFunc(double originalValue, double value, bool treatValueAsPercent)
             => (treatValueAsPercent ? originalValue - (originalValue * (value / 100)) : originalValue - value);
         public static double modifyMulFunc(double originalValue, double value, bool treatValueAsPercent)
-            => (treatValueAsPercent ? originalValue * originalValue * (value / 100) : originalValue * value);
+            => (treatValueAsPercent ? originalValue * (value / 100) : originalValue * value);
         public static double modifyDivFunc(double originalValue, double value, bool treatValueAsPercent)
             => (treatValueAsPercent ? (originalValue / originalValue) * (value / 100) : originalValue / value);
         /// <summary>
