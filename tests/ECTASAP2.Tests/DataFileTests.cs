@@ -178,9 +178,10 @@ public class DataFileTests
     }
 
     [Fact]
-    public void Percent_Multiply_Scales_The_Original()
+    public void Percent_Multiply_And_Divide_Scale_The_Original()
     {
-        // 200 times 50 percent gives 100.
+        // 200 times 50 percent gives 100, and 200 divided by 50 percent gives 400.
         Assert.Equal(100.0, CharacteristicValue.modifyMulFunc(200, 50, true));
+        Assert.Equal(400.0, CharacteristicValue.modifyDivFunc(200, 50, true));
     }
 }

@@ -1229,7 +1229,7 @@ namespace bravelia.ASAP2.Values
         public static double modifyMulFunc(double originalValue, double value, bool treatValueAsPercent)
             => (treatValueAsPercent ? originalValue * (value / 100) : originalValue * value);
         public static double modifyDivFunc(double originalValue, double value, bool treatValueAsPercent)
-            => (treatValueAsPercent ? (originalValue / originalValue) * (value / 100) : originalValue / value);
+            => (treatValueAsPercent ? originalValue / (value / 100) : originalValue / value);
         /// <summary>
         /// Mirrors the value inside [LowerLimit, UpperLimit]. Both branches equal LowerLimit +
         /// UpperLimit - originalValue. Example: limits 0..100, value 30 gives 70.
