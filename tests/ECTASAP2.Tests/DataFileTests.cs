@@ -184,4 +184,22 @@ public class DataFileTests
         Assert.Equal(100.0, CharacteristicValue.modifyMulFunc(200, 50, true));
         Assert.Equal(400.0, CharacteristicValue.modifyDivFunc(200, 50, true));
     }
+
+    [Fact]
+    public void Shared_Axis_Points_Step_Over_A_Reserved_Byte()
+    {
+        // Shared axis points at 0x100F: a reserved byte, then the curve's count 3 and its points.
+        var a2l = Path.GetTempFileName();
+        File.WriteAllText(a2l, File.ReadAllText(DataFile("engine.a2l")).Replace("    /begin CHARACTERISTIC IdleTemp",
+            "    /begin RECORD_LAYOUT RL_AXIS\n      RESERVED 1 BYTE\n      NO_AXIS_PTS_X 2 UBYTE\n      AXIS_PTS_X 3 UWORD INDEX_INCR DIRECT\n    /end RECORD_LAYOUT\n" +
+            "    /begin AXIS_PTS WarmupAxis \"\" 0x100F CoolantTemp RL_AXIS 0 Temp 3 -40 200\n    /end AXIS_PTS\n    /begin CHARACTERISTIC IdleTemp"));
+        var parser = new A2LParser();
+        Assert.True(parser.parse(a2l));
+        var s19 = bravelia.ASAP2.Values.DataFile.open(DataFile("engine.s19"), parser.Project.getNode<A2LMODULE>(true).createInitialMemorySegments(false));
+        ICharValue value = CharacteristicValue.getValue<ValBlkValue>(s19, (A2LAXIS_PTS)parser.Project.CharDict["WarmupAxis"]);
+        Assert.Equal(new[] { 0.0, 20.0, 40.0 }, (double[])value.Value);
+        value.Value = new[] { 0.0, 30.0, 40.0 };
+        Assert.True(CharacteristicValue.setValue(s19, value));
+        Assert.Equal(new byte[] { 0x00, 0x03, 0x00, 0x50, 0x00, 0x8C, 0x00 }, s19.findMemSeg(0x100F).getDataBytes(0x100F, 7));
+    }
 }

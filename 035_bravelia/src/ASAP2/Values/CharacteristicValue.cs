@@ -187,6 +187,11 @@ namespace bravelia.ASAP2.Values
                     values = new double[(int)count[0] * 2];
                     readValuesOrdered(values.Length, objData, objData.RecordLayout.AxisRescaleX.IndexOrder, record.Deposit, values);
                 }
+                else // align only
+                {
+                    objData.align();
+                    objData.Offset += objData.DataType.getSizeInByte();
+                }
             }
             // Null when the layout has neither an AXIS_PTS nor an AXIS_RESCALE entry.
             return values;
@@ -217,6 +222,11 @@ namespace bravelia.ASAP2.Values
                 {
                     objData.CompuMethod = (format == ValueObjectFormat.Physical) ? record.RefCompuMethod : A2LCOMPU_METHOD.mDefaultCompuMethod;
                     writeValuesOrdered((int)dcount[0], objData, objData.RecordLayout.AxisPts[0].IndexOrder, record.Deposit, count);
+                }
+                else // align only
+                {
+                    objData.align();
+                    objData.Offset += objData.DataType.getSizeInByte();
                 }
             }
         }
