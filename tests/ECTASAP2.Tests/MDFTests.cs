@@ -190,6 +190,15 @@ public class MDFTests
         Assert.Equal(10.0, ((sRange)read.KeyValuePairs["low"]).Max);
     }
 
+    // Params[3] = 0: exponential gives ln(((raw - P6) * P5 - P2) / P0) / P1, logarithmic the same with exp.
+    [Theory]
+    [InlineData(ConversionType.Exponential, Math.E, 1.0)]
+    public void V3_Exponential_And_Logarithmic_Conversions(ConversionType type, double raw, double phys)
+    {
+        var cc = new bravelia.MDF.V3.CCBLOCK(type, "") { Params = new[] { 1.0, 1, 0, 0, 1, 1, 0 } };
+        Assert.Equal(phys, cc.toPhysical(raw), 9);
+    }
+
     [Theory]
     [InlineData(ConversionType.Date)]
     [InlineData(ConversionType.Time)]

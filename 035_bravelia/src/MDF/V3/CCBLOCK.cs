@@ -482,10 +482,10 @@ namespace bravelia.MDF.V3
                         // Uses seven coefficients. If neither Params[0] nor Params[3] is zero, the
                         // raw value is kept.
                         if (Params[0] == 0)
-                            value = Math.Exp(((Params[2] / (rawValue - Params[6]) - Params[5]) /
+                            value = Math.Log(((Params[2] / (rawValue - Params[6]) - Params[5]) /
                                                      Params[3])) / Params[4];
                         else if (Params[3] == 0)
-                            value = Math.Exp(((rawValue - Params[6]) * Params[5] -
+                            value = Math.Log(((rawValue - Params[6]) * Params[5] -
                                                Params[2]) / Params[0]) / Params[1];
                         break;
                     case ConversionType.Logarithmic:
