@@ -193,6 +193,7 @@ public class MDFTests
     // Params[3] = 0: exponential gives ln(((raw - P6) * P5 - P2) / P0) / P1, logarithmic the same with exp.
     [Theory]
     [InlineData(ConversionType.Exponential, Math.E, 1.0)]
+    [InlineData(ConversionType.Logarithmic, 1.0, Math.E)]
     public void V3_Exponential_And_Logarithmic_Conversions(ConversionType type, double raw, double phys)
     {
         var cc = new bravelia.MDF.V3.CCBLOCK(type, "") { Params = new[] { 1.0, 1, 0, 0, 1, 1, 0 } };

@@ -489,12 +489,12 @@ namespace bravelia.MDF.V3
                                                Params[2]) / Params[0]) / Params[1];
                         break;
                     case ConversionType.Logarithmic:
-                        // Same as the exponential case, but the second branch tests Params[4]. If
-                        // neither is zero, the raw value is kept.
+                        // Same as the exponential case, with Math.Exp in place of Math.Log. If
+                        // neither Params[0] nor Params[3] is zero, the raw value is kept.
                         if (Params[0] == 0)
                             value = Math.Exp(((Params[2] / (rawValue - Params[6]) - Params[5]) /
                                                      Params[3])) / Params[4];
-                        else if (Params[4] == 0)
+                        else if (Params[3] == 0)
                             value = Math.Exp(((rawValue - Params[6]) * Params[5] -
                                                Params[2]) / Params[0]) / Params[1];
                         break;
