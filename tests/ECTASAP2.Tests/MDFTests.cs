@@ -200,6 +200,18 @@ public class MDFTests
         Assert.Equal(phys, cc.toPhysical(raw), 9);
     }
 
+    [Fact]
+    public void Data_From_A_Later_Start_Gives_Its_First_Time_As_Minimum()
+    {
+        // Times 0, 0.1, 0.2 from 0.15 start at the record of 0.1.
+        using (var reader = OpenPatched(MDFType.V3, 100, (b, time, cn) => { }))
+        {
+            var channel = reader.OpenChannels.Single(c => c.Name == "Oil_Temp");
+            Assert.True(reader.getRawData(0.15, double.MaxValue, channel, out _, out var limits));
+            Assert.Equal(0.1, limits.Min, 6);
+        }
+    }
+
     [Theory]
     [InlineData(ConversionType.Date)]
     [InlineData(ConversionType.Time)]

@@ -347,7 +347,7 @@ namespace bravelia.MDF {
                     if (i == 0) {
                         double ts = cn.NoOfBits == 0 ? getValueDouble(cn, j) : convertAsDouble(cn, ValueObjectFormat.Physical, mathParser, rec);
                         record.Timestamp = limitsX.Max = ts;
-                        if (j == 0)
+                        if (j == start)
                             limitsX.Min = ts;
                     }
                     else {
