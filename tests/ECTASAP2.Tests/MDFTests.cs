@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Runtime.InteropServices;
 using System.Text;
 using bravelia.ASAP2;
 using bravelia.Helpers;
@@ -209,6 +210,13 @@ public class MDFTests
             var channel = reader.OpenChannels.Single(c => c.Name == "Oil_Temp");
             Assert.True(reader.getRawData(0.15, double.MaxValue, channel, out _, out var limits));
             Assert.Equal(0.1, limits.Min, 6);
+            var points = new[] { Marshal.AllocHGlobal(3 * DataPoint.Size) };
+            try
+            {
+                Assert.True(reader.getData(ValueObjectFormat.Physical, 0.15, double.MaxValue, new[] { channel }, new uint[] { 3 }, points, out var limitsX, out _));
+                Assert.Equal(0.1, limitsX[0].Min, 6);
+            }
+            finally { Marshal.FreeHGlobal(points[0]); }
         }
     }
 

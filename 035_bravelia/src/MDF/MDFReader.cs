@@ -419,7 +419,7 @@ namespace bravelia.MDF {
                         double value = k == 0 && cn2.NoOfBits == 0 ? getValueDouble(cn2, i) : convertAsDouble(cn2, k == 0 ? ValueObjectFormat.Physical : format, mathParser, rec);
                         if (k == 0) {
                             yArr[0] = (limitsX[j].Max = value);
-                            if (i == 0)
+                            if (i == mStart)
                                 limitsX[j].Min = value;
                         }
                         else {
