@@ -934,13 +934,15 @@ namespace bravelia.DBC
         /// old name silently. Throws ApplicationException for a name isValidDesignator rejects, or
         /// one already used by a value table, environment variable, attribute definition, source or
         /// message. dbcBase itself is excluded only from the source and message comparisons. Signal
-        /// names are not compared at all.
+        /// names are not compared at all. Without a file (an environment or attribute definition
+        /// made by its public constructor) only the name itself is checked.
         /// </summary>
         public static bool checkIdentifier(DBCFile dbcFile, IDBCBase dbcBase, string identifier)
         {
             if (string.IsNullOrEmpty(identifier)) return false;
             if (identifier.Length > 255) return false;
             if (!identifier.isValidDesignator()) throw new ApplicationException("Name not valid");
+            if (dbcFile == null) return true;
 
             foreach (ValueTable value in dbcFile.ValueTables.Values)
             {
