@@ -1056,7 +1056,8 @@ namespace bravelia.Comm.XCP
             if (_protocolLayer.OptionalCmds.Contains("GET_DAQ_CLOCK") && DAQProcInfo != null && (DAQProcInfo.Properties & DAQProperties.TIMESTAMP_SUPPORTED) > 0)
             {
                 RespGetDAQClock clock;
-                GetDAQClock(out clock);
+                if (CmdResult.OK != (result = GetDAQClock(out clock)))
+                    return false;
                 DAQClock = clock.Timestamp;
             }
             else
