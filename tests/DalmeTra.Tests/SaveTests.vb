@@ -102,4 +102,25 @@ Public Class SaveTests
             LandaVik.Folders.SET_Directory_Data_ECT(dataBefore)
         End Try
     End Sub
+
+    ''' <summary>Save as of the ECU's table not yet read whole, with no ECU answering: nothing is written and the communication problem is shown.</summary>
+    <Fact>
+    Public Sub SaveAsOfAnEcuTableThatCannotBeReadShowsTheCommunicationProblem()
+        Using window As New EngineWindow({&H84, &H3, 90, 0, 225, 0})
+            window.Calibration.BasicCalibrationInfo.TabelType = 1
+            window.Calibration.Requested_Calibration_Category_assignment = LandaVik.LorneNex.SoftwareCategory.MainCalibration
+            window.Calibration.DIRTROVATA_EDITOR = window.Data
+            window.Calibration.NomeInCalibrazione = "SAVED"
+            Dim before = Application.OpenForms.Cast(Of Form)().ToArray()
+            DialogDriver.WhenShown(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "Save", Sub(c) CType(c, Button).PerformClick())
+            Dim quality As Boolean
+            CalibrationGrid2.CalibrationGridModule.SaveCalibrationAs(0, False, quality)
+
+            Assert.EndsWith("SAVED.TAB", Global.My.MyProject.Forms.MainForm.FiledialogSave.FileName)
+            Assert.False(IO.File.Exists(Global.My.MyProject.Forms.MainForm.FiledialogSave.FileName))
+            Dim alerts = Application.OpenForms.Cast(Of Form)().Except(before).Where(Function(f) f.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Communication problem with the ECU:"))).ToArray()
+            Array.ForEach(alerts, Sub(f) f.Close())
+            Assert.Single(alerts)
+        End Using
+    End Sub
 End Class

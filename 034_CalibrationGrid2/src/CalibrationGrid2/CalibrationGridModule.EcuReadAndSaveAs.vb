@@ -426,8 +426,8 @@ proseguiSave:
             'salva le modifiche fino a qua
             IsDownloadInProgress = True
             ' A complete table is saved only after all num_bytes_tabella bytes are in memory. If
-            ' the download fails, GiaLettaTutta stays False and nothing is written, though menus
-            ' are still refreshed and the workspace exported.
+            ' the download fails, GiaLettaTutta stays False, the communication problem is shown and
+            ' nothing is written, though menus are still refreshed and the workspace exported.
             If ApplicationState.Calibrations(IndiceEditor).BasicCalibrationInfo.TabelType = LandaVik.LorneNex.TablesStructure.CompleteTable Then
                 If ApplicationState.Calibrations(IndiceEditor).GiaLettaTutta = False Then
                     'verifica se si e' scaricata la tabella per intero altrimenti la legge a spizzichi!
@@ -435,6 +435,8 @@ proseguiSave:
                         ApplicationState.Calibrations(IndiceEditor).GiaLettaTutta = True
                         'aggiorna lo stato della tabella
                         MarkAllObjectsRead(IndiceEditor)
+                    Else
+                        ApplicationState.Calibrations(IndiceEditor).ECTCommObj.MessaggioProblemaComunicazione(ApplicationState.Calibrations(IndiceEditor).BasicCalibrationInfo.Devicename, StartupModule.ResourceDataSet, ApplicationState.LanguageIndex, "", False)
                     End If
                 End If
                 If ApplicationState.Calibrations(IndiceEditor).GiaLettaTutta Then
