@@ -24,4 +24,15 @@ Public Class WorkspaceTests
         Assert.Equal("L0", MainMenuStartup.LanguageCode)
     End Sub
 
+    <Fact>
+    Public Sub WorkspaceThatCannotBeCopiedLeavesTheMainMenuShown()
+        Dim workspace = Path.Combine(LandaVik.Folders.GetWorkspaceDirectory(""), "held.XML")
+        File.WriteAllText(workspace, "<Workspace />")
+        ' Held open, unshared, by another program: the temporary copy cannot be made.
+        Using held As New FileStream(workspace, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            WorkspaceManagement.WorkspaceManager.LoadWorkspaceFile(workspace, True)
+        End Using
+        Assert.True(Global.My.MyProject.Forms.MainMenuForm.Visible)
+    End Sub
+
 End Class

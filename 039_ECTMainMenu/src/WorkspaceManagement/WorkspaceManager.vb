@@ -143,19 +143,19 @@ Namespace WorkspaceManagement
             ' <dir>\~Current. ResetWorkspaceState deletes the same path.
             Dim sTempFileFullPath As String = sWorkspaceDirectory & "\~" & TempFileSuffix
 
-            ' CopyFile without the overwrite flag throws if the target exists, so any earlier copy
-            ' is removed first.
-            If IO.File.Exists(sTempFileFullPath) = True Then
-                IO.File.Delete(sTempFileFullPath)
-            End If
-
-            My.Computer.FileSystem.CopyFile(sFileName, sTempFileFullPath)
-
-            Dim bAlarmed_Open As Boolean = False
-            Dim bAlarmed_Write As Boolean = False
-            Dim bAlarmed_Close As Boolean = False
-
             Try
+                ' CopyFile without the overwrite flag throws if the target exists, so any earlier copy
+                ' is removed first.
+                If IO.File.Exists(sTempFileFullPath) = True Then
+                    IO.File.Delete(sTempFileFullPath)
+                End If
+
+                My.Computer.FileSystem.CopyFile(sFileName, sTempFileFullPath)
+
+                Dim bAlarmed_Open As Boolean = False
+                Dim bAlarmed_Write As Boolean = False
+                Dim bAlarmed_Close As Boolean = False
+
                 ' This reads the temporary copy, not the file the caller passed.
                 If MainMenuStartup.DevicesXmlStore.MyRead_GENERAL_MACRO(MainMenuStartup.DeviceManagementService, LorneNex.DatabaseTypeEnum.WorkSpace_DB_Type, MainMenuStartup.AlterDeviceMode, dtsMyReadOut, sTempFileFullPath, bAlarmed_Open, bAlarmed_Write, bAlarmed_Close) Then
 
